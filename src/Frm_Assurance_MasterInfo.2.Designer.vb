@@ -1,0 +1,54 @@
+Partial Class Frm_Assurance_MasterInfo
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Grp_Verf_Chrt_AC As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents Btn_Help As System.Windows.Forms.Button
+    Friend WithEvents Btn_Cancel As System.Windows.Forms.Button
+    Friend WithEvents Btn_OK As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Txt_YearBegin As System.Windows.Forms.TextBox
+    Friend WithEvents Rb_Custom As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_TallyGateway As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
+    Friend WithEvents Chk_IndexSheet As System.Windows.Forms.CheckBox
+    Friend WithEvents Btn_QuickTip As System.Windows.Forms.Button
+    Friend WithEvents DGV_Display As System.Windows.Forms.DataGridView
+    Friend WithEvents Column2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Chk_PrimaryGroup As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Parent As System.Windows.Forms.CheckBox
+    Friend WithEvents lb_ArrangeSheets As System.Windows.Forms.ListBox
+    Friend WithEvents Chk_SelectLedger As System.Windows.Forms.CheckedListBox
+    Friend WithEvents DGV_DisplayExt As System.Windows.Forms.DataGridView
+    Friend WithEvents Chk_FixedAssetsCrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_LoanAdvAssetsCrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CurrentAssetsCrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CurrLiatDrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_BankAccCrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_UnsecureLoadDrBal As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_LoadLiabtDrBal As CheckBox
+    Friend WithEvents Chk_Der_InDirExpensesDrBal As CheckBox
+    Friend WithEvents Chk_Der_InDirIncomesDrBal As CheckBox
+    Friend WithEvents Chk_SundryCreditorsDrBal As CheckBox
+    Friend WithEvents Chk_SundryDebtorsCrBal As CheckBox
+    Friend WithEvents Chk_SundryDeb_CrBal As CheckBox
+    Friend WithEvents Chk_CurrentAssets_CrBal As CheckBox
+    Friend WithEvents Chk_CurrLiab_DrBal As CheckBox
+    Friend WithEvents Chk_FixedAssets_CrBal As CheckBox
+    Friend WithEvents Chk_LoadAdvAssets_CrBal As CheckBox
+    Friend WithEvents Chk_UnsecuredLoan_DrBal As CheckBox
+    Friend WithEvents Chk_LoadLiab_DrBal As CheckBox
+    Friend WithEvents Chk_BankAccount_CrBal As CheckBox
+    Friend WithEvents DGV_ListOfLedgers As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn42 As DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,52 @@
+Partial Class Frm_Audit_CashBankTrans
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Chk_CashPaymentsAccountedInReceipt As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashTransInFixedAssetAcs As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashTransInInvestmentAcs As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashTransInUnsecuredLoans As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_TransInCapitalAcsOtherThanCash As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashTransInCapitalAcs As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ContraTransactions As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPaymentsMoreThan2Lakh As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPaymentsMoreThan10K As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashReceiptsMoreThan2Lakh As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashReceiptsMoreThan10K As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPayments As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashReceipts As System.Windows.Forms.CheckBox
+    Friend WithEvents DGV_CashDetails As System.Windows.Forms.DataGridView
+    Friend WithEvents DGV_Greater As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn150 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn151 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn152 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn153 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn154 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn155 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Narration As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column85 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column86 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column87 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column88 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGV_LedVch_Summary As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Rb_TallyGateway As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_Custom As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Txt_YearBegin As System.Windows.Forms.TextBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Rb_DailyBreakup As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_Ledgers As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_Vouchers As System.Windows.Forms.RadioButton
+    Friend WithEvents Chk_CashReceiptsVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPaymentsmorethan2LakhVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Chk_CashReceiptsmorethan10KVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPaymentsVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashPaymentsmorethan10KVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashReceiptsmorethan2LakhVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CashTransInCapitalAcsVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ContraTransactionsVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_TransInCapitalAcsotherthanCashVch As System.Windows.Forms.CheckBox
+End Class

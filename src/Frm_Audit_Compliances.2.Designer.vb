@@ -1,0 +1,49 @@
+Partial Class Frm_Audit_Compliances
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Btn_OK As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Rb_TallyGateway As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_Custom As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Txt_YearBegin As System.Windows.Forms.TextBox
+    Friend WithEvents Grp_Verf_Chrt_AC As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Chk_CusSupWithDupGSTNo As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchwithoutTDS As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_IncomeVchwithGST As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchwithTDS As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_IncomeVchwithoutGST As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchWithoutGST As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchWithGST As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SellerWithoutGSTNo As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CustomerWithoutGSTNo As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_GSTLiabilityDuringYear As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_TDSLiabilityDuringYear As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_PrepaidExpenses_BillWise As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_GSTLiabilityDuringYearVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchWithoutGSTVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SellerWithoutGSTNoVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CustomerWithoutGSTNoVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchWithGSTVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_IncomeVchwithGSTVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_CusSupWithDupGSTNoVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_IncomeVchwithoutGSTVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchwithTDSVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_PrepaidExpenses_BillWiseVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_TDSLiabilityDuringYearVch As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_ExpenseVchwithoutTDSVch As System.Windows.Forms.CheckBox
+    Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
+    Friend WithEvents DGV_PrepaidExpBillWise As System.Windows.Forms.DataGridView
+    Friend WithEvents Col_Date As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Col_LedgerName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Col_VchType As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Deletion As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ClBal As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Chk_TransInDutiesTaxesAcsDuringYear As CheckBox
+    Friend WithEvents Chk_TransInDutiesTaxesAcsDuringYearVch As CheckBox
+End Class

@@ -1,0 +1,61 @@
+Partial Class Frm_Audit_MISDetails
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents DataGridViewTextBoxColumn44 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn49 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn50 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn51 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn52 As DataGridViewTextBoxColumn
+    Friend WithEvents DGV_PeriodicPaymentReceipt As DataGridView
+    Friend WithEvents DGV_Payables As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn62 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn63 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn64 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn65 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn66 As DataGridViewTextBoxColumn
+    Friend WithEvents DGV_Receivables As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn67 As DataGridViewTextBoxColumn
+    Friend WithEvents GroupName As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn68 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn69 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn70 As DataGridViewTextBoxColumn
+    Friend WithEvents DGV_RepeatedTrans As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn71 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn72 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn73 As DataGridViewTextBoxColumn
+    Friend WithEvents Column4 As DataGridViewTextBoxColumn
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Rb_DailyBreakup As RadioButton
+    Friend WithEvents Rb_Ledgers As RadioButton
+    Friend WithEvents Rb_Vouchers As RadioButton
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Chk_SelectAll4Vchrs As CheckBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Chk_FixedAssetsSoldDuringYearVch As CheckBox
+    Friend WithEvents Chk_FixedAssetAnalysisVch As CheckBox
+    Friend WithEvents Chk_FixedAssetAdditionsDuringYearVch As CheckBox
+    Friend WithEvents Chk_AdvancesToSuppliersVch As CheckBox
+    Friend WithEvents Chk_AdvancesToStaffVch As CheckBox
+    Friend WithEvents Chk_AdvancesFromCustomersVch As CheckBox
+    Friend WithEvents Chk_PeriodicPaymentsAndReceiptsVch As CheckBox
+    Friend WithEvents Chk_TransInSalaryPayableVch As CheckBox
+    Friend WithEvents Chk_TransInterestAndLatefeesVch As CheckBox
+    Friend WithEvents Chk_TransInBadDebtsVch As CheckBox
+    Friend WithEvents Chk_PendingAdvancesVch As CheckBox
+    Friend WithEvents Chk_LoansRepaymentsVch As CheckBox
+    Friend WithEvents DataGridViewTextBoxColumn55 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn56 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn57 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn58 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn59 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn60 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn61 As DataGridViewTextBoxColumn
+    Friend WithEvents Perc As DataGridViewTextBoxColumn
+    Friend WithEvents DGV_LedVch_Summary As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn34 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn35 As DataGridViewTextBoxColumn
+    Friend WithEvents CorrLedgerName As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn45 As DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,209 @@
+Imports Excel = Microsoft.Office.Interop.Excel
+Partial Public Class Frm_ConvertSalariesData
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Reads header labels from row 1 of the active sheet. It then finds the matching header row on
+    ''' each selected worksheet, or on each sheet of each selected workbook, and converts the rows
+    ''' under it.
+    ''' </summary>
+    Protected Sub CheckForMultipleBankStatements()
+        Try
+            Dim icolumncount, irowCount As Integer
+            icolumncount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            irowCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            For i As Integer = 1 To icolumncount
+                Try
+                    ' An empty header cell has no value, so ToString throws and the label is
+                    ' skipped. RowValues therefore holds only non-empty labels, appended to
+                    ' whatever it already contains.
+                    RowValues.Add(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value.ToString())
+                Catch ex As Exception
+                End Try
+            Next
+            ' This relies on implicit conversion of the string "0" to Integer.
+            ProgressBar1.Value = "0"
+            pintMultiple = 1
+
+            ' Only the exact strings "Worksheet" and "Workbook" start processing. Any other value
+            ' only resets the progress bar.
+            If GlobalVariable1.MultipleType = "Worksheet" Then
+                For s As Integer = 0 To GlobalVariable1.ListOfSelectedItems.Count - 1
+                    ' The sheet the headers came from is not searched. It is converted using its
+                    ' own used-range row and column counts.
+                    If Globals.ThisAddIn.Application.ActiveSheet.Name <> GlobalVariable1.ListOfSelectedItems(s).ToString() Then
+
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ListOfSelectedItems(s).ToString).Activate()
+                        ' This range runs from A1 down to the last non-empty cell in column A,
+                        ' found by jumping up from row 65536. Find therefore searches column A
+                        ' only.
+                        Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
+                        Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
+                        ' This matches the whole cell value of the first non-empty header label.
+                        ' If no cell matches, Find returns Nothing and FoundCell.Column throws.
+                        ' The outer Catch then ends the whole run without a message.
+                        Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+
+                        Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+                        Dim foundFirstRowIndex As Integer = FoundCell.Column
+                        Dim foundFirstRowIndrowex As Integer = FoundCell.Row
+                        Dim foundsecondflag As Boolean = False
+                        ' The flag is overwritten for every column it reads. Only the last column
+                        ' whose cell has a value decides whether the sheet is converted, because
+                        ' empty cells throw and leave the flag unchanged.
+                        For Col2 As Integer = foundFirstRowIndex To pintColCount
+                            Try
+                                If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(foundFirstRowIndrowex, Col2).Value.ToString()) Then
+                                    foundsecondflag = True
+                                Else
+                                    foundsecondflag = False
+                                End If
+                            Catch ex As Exception
+                            End Try
+                        Next
+                        ' Empty rows are removed before conversion, so conversion reads the
+                        ' compacted rows.
+                        If foundsecondflag = True Then
+                            If chk_RemoveUnwantedRows.Checked Then
+                                Remove_Empty_Rows_Mulitple(foundFirstRowIndrowex)
+                            End If
+                            convertData_Multiple(foundFirstRowIndrowex, foundFirstRowIndex)
+                        End If
+
+                    Else
+                        If chk_RemoveUnwantedRows.Checked = True Then
+                            Remove_Empty_Rows_Mulitple(irowCount)
+                        End If
+                        convertData_Multiple(irowCount, icolumncount)
+
+                    End If
+                Next
+                ' The output table is built once, after every selected sheet has added its rows to
+                ' datatab.
+                If rb_LedgerNames.Checked Then
+                    ConvertExcelToDataTable_Salaries_Ledgers(datatab)
+                Else
+                    ConvertExcelToDataTable_Salaries_Total(datatab)
+                End If
+
+                dgv_SalesData.Dock = DockStyle.Fill
+                ' The bar is forced to its maximum before UpdatePBar, however many sheets were
+                ' processed.
+                pintMultiple = ProgressBar1.Maximum
+                ProgressBar1.Value = pintMultiple
+                UpdatePBar()
+
+
+            ElseIf GlobalVariable1.MultipleType = "Workbook" Then
+                For s As Integer = 0 To GlobalVariable1.ListOfSelectedItems.Count - 1
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.Name <> GlobalVariable1.ListOfSelectedItems(s).ToString() Then
+
+                        ' Activating the workbook makes its active sheet the reference for the
+                        ' name check below.
+                        Globals.ThisAddIn.Application.Workbooks(GlobalVariable1.ListOfSelectedItems(s)).Activate()
+                        Dim pob As New List(Of String)
+                        Try
+                            For Each ws As Microsoft.Office.Interop.Excel.Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
+                                ' Sheets whose names contain "Bnk_stmt" are excluded. The match is
+                                ' case-sensitive.
+                                If ws.Name.Contains("Bnk_stmt") = False Then
+                                    pob.Add(ws.Name)
+                                End If
+                            Next
+                        Catch ex As Exception
+                        End Try
+                        For io As Integer = 0 To pob.Count - 1
+                            ' In another workbook, the sheet that is active when that workbook is
+                            ' activated takes the empty Else branch and is not converted.
+                            If Globals.ThisAddIn.Application.ActiveSheet.Name <> pob(io).ToString() Then
+
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(pob(io).ToString).Activate()
+                                Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
+                                Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
+                                Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+                                Dim foundFirstRowIndex As Integer = FoundCell.Column
+                                Dim foundFirstRowIndrowex As Integer = FoundCell.Row
+                                Dim foundsecondflag As Boolean = False
+                                For Col2 As Integer = foundFirstRowIndex To pintColCount
+                                    Try
+                                        If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(foundFirstRowIndrowex, Col2).Value.ToString()) Then
+                                            foundsecondflag = True
+                                        Else
+                                            foundsecondflag = False
+                                        End If
+                                    Catch ex As Exception
+                                    End Try
+                                Next
+                                If foundsecondflag = True Then
+                                    If chk_RemoveUnwantedRows.Checked Then
+                                        Remove_Empty_Rows_Mulitple(foundFirstRowIndrowex)
+                                    End If
+                                    convertData_Multiple(foundFirstRowIndrowex, foundFirstRowIndex)
+                                End If
+
+                            Else
+
+                            End If
+
+                        Next
+                    Else
+                        ' In the workbook that holds the header sheet, its other sheets are
+                        ' searched and converted as well.
+                        Dim pob As New List(Of String)
+                        Try
+                            For Each ws As Microsoft.Office.Interop.Excel.Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
+                                If ws.Name.Contains("Bnk_stmt") = False Then
+                                    pob.Add(ws.Name)
+                                End If
+                            Next
+                        Catch ex As Exception
+                        End Try
+                        For io As Integer = 0 To pob.Count - 1
+                            If Globals.ThisAddIn.Application.ActiveSheet.Name <> pob(io).ToString() Then
+
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(pob(io).ToString).Activate()
+                                Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
+                                Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
+                                Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+                                Dim foundFirstRowIndex As Integer = FoundCell.Column
+                                Dim foundFirstRowIndrowex As Integer = FoundCell.Row
+                                Dim foundsecondflag As Boolean = False
+                                For Col2 As Integer = foundFirstRowIndex To pintColCount
+                                    Try
+                                        If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(foundFirstRowIndrowex, Col2).Value.ToString()) Then
+                                            foundsecondflag = True
+                                        Else
+                                            foundsecondflag = False
+                                        End If
+                                    Catch ex As Exception
+                                    End Try
+                                Next
+                                If foundsecondflag = True Then
+                                    If chk_RemoveUnwantedRows.Checked Then
+                                        Remove_Empty_Rows_Mulitple(foundFirstRowIndrowex)
+                                    End If
+                                    convertData_Multiple(foundFirstRowIndrowex, foundFirstRowIndex)
+                                End If
+
+                            Else
+                                ' The header sheet itself is converted with the row and column
+                                ' counts taken at the start.
+                                convertData_Multiple(irowCount, icolumncount)
+
+                            End If
+
+                        Next
+                    End If
+                Next
+
+                pintMultiple = ProgressBar1.Maximum
+                ProgressBar1.Value = pintMultiple
+                UpdatePBar()
+            End If
+        Catch ex As Exception
+        End Try
+
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Partial Class Frm_CostCentre
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,394 @@
+Imports Microsoft.Office.Interop
+Imports System.Xml
+Imports System.Text
+Imports System.IO
+Partial Public Class Frm_ImportIntegratedVouchers
+    Inherits System.Windows.Forms.Form
+
+#Region "New_Code Added on 19 July 2022"
+    Private Sub TallyPushData(ByVal XMLData As String, ByVal voucherType As String)
+        Dim request As System.Net.WebRequest = Nothing
+        Dim response As System.Net.WebResponse
+        Dim responseStream As System.IO.Stream
+        Dim responseStatus As String
+        Dim responseStreamReader As System.IO.StreamReader
+        Dim data As String = Nothing
+        Dim responseData As String
+
+        data = XMLData
+        request = System.Net.WebRequest.Create("http://localhost:9000")
+
+        CType(request, System.Net.HttpWebRequest).UserAgent = ".NET Framework Example Client"
+        request.Method = "POST"
+        Dim dataAsString As String = data
+        ' ContentLength is set from this byte array, not the string, because non-ASCII characters
+        ' take more than one byte in UTF-8.
+        Dim dataAsByteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(dataAsString)
+        'Set the content type of the data being posted to XML 
+        request.ContentType = "application/strXml-www-form-urlencoded"
+        ' Set the content length of the string being posted.
+        request.ContentLength = dataAsByteArray.Length
+        Try
+            ' Message is a field and is reset before each post, so counts from an earlier post are
+            ' not carried over.
+            Message = ""
+            responseStream = request.GetRequestStream()
+            responseStream.Write(dataAsByteArray, 0, dataAsByteArray.Length)
+            responseStream.Close()
+            response = request.GetResponse()
+            responseStatus = CType(response, System.Net.HttpWebResponse).StatusDescription.ToString
+            responseStream = response.GetResponseStream()
+            responseStreamReader = New System.IO.StreamReader(responseStream)
+            responseData = responseStreamReader.ReadToEnd.ToString
+            ' The comparison is exact, including the trailing CRLF. Any other text goes on to the
+            ' parsing below.
+            If (responseData) = ("<RESPONSE>Unknown Request, cannot be processed</RESPONSE>" & vbCrLf) Then
+                EndPrb()
+                exitStatus = True
+                Message = "Unknown Request"
+                MessageBox.Show(Me, "Unknown Request, cannot be processed.", voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            Else
+            End If
+
+            Dim isError As Integer = 0
+            ' InStrRev returns 0 when the tag is absent. Only zero versus non-zero is used.
+            isError = InStrRev(responseData, "<LINEERROR>")
+
+            Dim APIRes As String = Nothing
+            Dim ds As New DataTable
+            APIRes = responseData
+
+            ' This matches an error count of exactly 1 only. Other counts reach the error branch
+            ' only through a LINEERROR tag.
+            Dim DoesError As Boolean = APIRes.Contains("<ERRORS>1</ERRORS>")
+
+            Dim Tally_DocxmlDocumentStart As Integer = 1
+            Dim Tally_DocxmlDocumentEnd As Integer = 1
+            Dim Splitstring As String = Nothing
+            Try
+                If isError = 0 And DoesError = False Then
+                    Try
+                        Dim Tally_DocxmlDocumentStartT As String = "<DATA>"
+                        Dim Tally_DocxmlDocumentEndT As String = "</DATA>"
+
+                        Tally_DocxmlDocumentStart = APIRes.IndexOf("<DATA>")
+                        Tally_DocxmlDocumentEnd = APIRes.IndexOf("</DATA>")
+                        ' IndexOf is 0-based and Mid is 1-based, hence the +1. For
+                        ' "<R><DATA>xy</DATA>", start is 3 and end is 11, so Mid(s, 3+6+1, 11-3-6)
+                        ' gives "xy". A missing tag makes the length negative, which Mid rejects,
+                        ' so the Catch below runs.
+                        Dim respoString As String _
+                            = Mid(APIRes, Tally_DocxmlDocumentStart + Tally_DocxmlDocumentStartT.Length + 1,
+                                Tally_DocxmlDocumentEnd - Tally_DocxmlDocumentStart - Tally_DocxmlDocumentStartT.Length)
+
+                        Dim CrtIncompdata As DataSet = New DataSet()
+                        CrtIncompdata.ReadXml(New System.IO.StringReader(respoString))
+                        ' Tables(0) holds the rows of the first element type inside <DATA>. A
+                        ' missing count column throws on lookup and falls into the Catch below.
+                        ds = CrtIncompdata.Tables(0)
+                        For Each dr As DataRow In ds.Rows
+                            ' Counts are compared as text, and only non-zero ones are listed. If
+                            ' every count is zero, the box below shows an empty message.
+                            If dr("Created").ToString <> "0" Then
+                                Message = Message & "Created :" & dr("Created").ToString & vbCrLf
+                            End If
+                            If dr("Altered").ToString <> "0" Then
+                                Message = Message & "Altered :" & dr("Altered").ToString & vbCrLf
+                            End If
+                            If dr("Combined").ToString <> "0" Then
+                                Message = Message & "Combined :" & dr("Combined").ToString & vbCrLf
+                            End If
+                            If dr("Ignored").ToString <> "0" Then
+                                Message = Message & "Ignored :" & dr("Ignored").ToString & vbCrLf
+                            End If
+                            If dr("Deleted").ToString <> "0" Then
+                                Message = Message & "Deleted :" & dr("Deleted").ToString & vbCrLf
+                            End If
+                        Next
+                        responseStreamReader.Close()
+                        responseStream.Close()
+                        response.Close()
+
+                        dataAsByteArray = Nothing
+                        responseStatus = Nothing
+                        responseData = Nothing
+                        responseStatus = Nothing
+
+                        responseStream = Nothing
+
+                        EndPrb()
+                        Try
+                            ' Focus handling is best effort, so failures are ignored. Bringing
+                            ' Excel forward and then making this form topmost keeps the box above
+                            ' Excel.
+                            AppActivate("Microsoft excel")
+                        Catch err As Exception
+                        End Try
+
+                        Try
+                            Me.TopMost = True
+                            Me.Activate()
+                        Catch ert As Exception
+                        End Try
+                        MessageBox.Show(Me, Message, voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+                    Catch ex As Exception
+                        EndPrb()
+                        ' No error tags were found, so the post was accepted. Only the reading of
+                        ' the counts failed.
+                        MessageBox.Show(Me, "Data imported. Please check tally.imp file for details", voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End Try
+
+                Else
+                    Try
+                        Dim account As String = Nothing
+
+                        Dim Tally_Docxml As String = "<DATA>"
+                        Dim Tally_Docxml1 As String = "<DESC>"
+                        Tally_DocxmlDocumentStart = APIRes.IndexOf("<DATA>")
+                        ' Error responses are cut at <DESC> instead of </DATA>. The fragment is
+                        ' wrapped back in <DATA>...</DATA> so it parses as a document with a
+                        ' single root.
+                        Tally_DocxmlDocumentEnd = APIRes.IndexOf("<DESC>")
+                        Dim respoString As String _
+                            = Mid(APIRes, Tally_DocxmlDocumentStart + Tally_Docxml.Length + 1,
+                                Tally_DocxmlDocumentEnd - Tally_DocxmlDocumentStart - Tally_Docxml.Length)
+                        Dim LineErrors As DataSet = New DataSet()
+                        LineErrors.ReadXml(New System.IO.StringReader("<DATA>" & vbCrLf & respoString & vbCrLf & "</DATA>"))
+                        ds = LineErrors.Tables(0)
+                        For Each dr As DataRow In ds.Rows
+                            If dr("Created").ToString <> "0" Then
+                                Message = Message & "Created :" & dr("Created").ToString & vbCrLf
+                            End If
+                            If dr("Altered").ToString <> "0" Then
+                                Message = Message & "Altered :" & dr("Altered").ToString & vbCrLf
+                            End If
+                            If dr("Combined").ToString <> "0" Then
+                                Message = Message & "Combined :" & dr("Combined").ToString & vbCrLf
+                            End If
+                            If dr("Ignored").ToString <> "0" Then
+                                Message = Message & "Ignored :" & dr("Ignored").ToString & vbCrLf
+                            End If
+                            If dr("Deleted").ToString <> "0" Then
+                                Message = Message & "Deleted :" & dr("Deleted").ToString & vbCrLf
+                            End If
+                            ' A row without a LINEERROR column throws here. The Catch then falls
+                            ' back to the ERRORS column. If that is missing too, the outer Catch
+                            ' shows the tally.imp notice.
+                            Try
+                                If dr("LINEERROR").ToString <> "" Then
+                                    Message = Message & "Error :" & dr("LINEERROR").ToString & vbCrLf
+                                    Try
+                                        ' This tests the whole accumulated Message, not just this
+                                        ' row's error. Once an out-of-range error appears, each
+                                        ' later line error appends the hint again.
+                                        If Message.Contains("is Out of Range!") = True Then
+                                            Message = Message & "Please change financial year beginning date using ""Alter"" company option, then try to import."
+                                        End If
+                                    Catch ex As Exception
+                                    End Try
+                                End If
+                            Catch ex As Exception
+                                If dr("ERRORS").ToString <> "" Then
+                                    Message = Message & "Error :" & dr("ERRORS").ToString & ",Check tally.imp" & vbCrLf
+                                End If
+                            End Try
+                        Next
+                    Catch ex As Exception
+                        EndPrb()
+                        exitStatus = True
+                        MessageBox.Show(Me, "Please check tally.imp for details.", voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End Try
+                    ' This runs whether or not parsing failed. After a parse failure the user sees
+                    ' the tally.imp box and then this one.
+                    EndPrb()
+
+                    Try
+                        AppActivate("Microsoft excel")
+                    Catch err As Exception
+                    End Try
+
+                    Try
+                        Me.TopMost = True
+                        Me.Activate()
+                    Catch ert As Exception
+                    End Try
+                    ' Any error response marks the run as failed, even if some vouchers were
+                    ' created.
+                    exitStatus = True
+                    MessageBox.Show(Me, "Failed to POST! ," & Message, voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+                End If
+
+            Catch ex As System.Exception
+                EndPrb()
+                exitStatus = True
+                MessageBox.Show(Me, ex.Message, voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End Try
+
+        Catch ex As System.Exception
+            ' This Catch receives failures while connecting, writing or reading the response.
+            ' Parsing failures are handled by the inner Trys.
+            EndPrb()
+            exitStatus = True
+            MessageBox.Show(Me, "Unable to connect to the tally server", voucherType, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' &amp; is escaped first, so the &amp; written by &amp;quot; is not escaped a second time.
+    ''' Matches are partial, so text inside each cell is replaced, not only whole-cell values.
+    ''' </summary>
+    Protected Sub change_symbol(ByVal SheetName As String)
+        With Globals.ThisAddIn.Application
+            .ScreenUpdating = False
+            .DisplayAlerts = False
+            .Worksheets(SheetName).UsedRange.Select()
+            .Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Excel.XlLookAt.xlPart,
+                              SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                             SearchFormat:=False, ReplaceFormat:=False)
+            .Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=Excel.XlLookAt.xlPart,
+                          SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                         SearchFormat:=False, ReplaceFormat:=False)
+            ' < and > become parentheses, not entities, and undo_change_symbol does not turn them
+            ' back. The sheet keeps the parentheses afterwards.
+            .Selection.Replace(What:="<", Replacement:="(", LookAt:=Excel.XlLookAt.xlPart,
+             SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+            SearchFormat:=False, ReplaceFormat:=False)
+            .Selection.Replace(What:=">", Replacement:=")", LookAt:=Excel.XlLookAt.xlPart,
+             SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+            SearchFormat:=False, ReplaceFormat:=False)
+            ' Screen updating and alerts stay off on return, so the caller has to turn them back
+            ' on.
+            .ScreenUpdating = False
+            .DisplayAlerts = False
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' &amp;amp; is undone before &amp;quot;. A cell that held the literal text &amp;quot; before
+    ''' escaping therefore ends up as a quote mark.
+    ''' </summary>
+    Protected Sub undo_change_symbol(ByVal SheetName As String)
+        With Globals.ThisAddIn.Application
+            .ScreenUpdating = False
+            .DisplayAlerts = False
+            .Worksheets(SheetName).UsedRange.Select()
+            .Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart,
+                              SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                             SearchFormat:=False, ReplaceFormat:=False)
+            .Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Excel.XlLookAt.xlPart,
+                        SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                       SearchFormat:=False, ReplaceFormat:=False)
+            .ScreenUpdating = False
+            .DisplayAlerts = False
+        End With
+    End Sub
+#End Region
+
+    Private Sub rb_Inventories_CheckedChanged(sender As Object, e As EventArgs) Handles rb_Inventories.CheckedChanged
+        If rb_Inventories.Checked = True Then
+            If ValidateIfInventoryVouchersSelected() = False Then
+                ' Repainting and alerts are turned back on before the box, so Excel displays
+                ' normally while it is open.
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(Me, "The current worksheet does not contain inventory data.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                ' Reverting raises CheckedChanged again with Checked False. That branch does
+                ' nothing, so no loop follows.
+                rb_Accounting.Checked = True
+            Else
+            End If
+        Else
+
+        End If
+    End Sub
+
+    Private Sub chk_CostCentres_CheckedChanged(sender As Object, e As EventArgs) Handles chk_CostCentres.CheckedChanged
+        If chk_CostCentres.Checked = True Then
+
+            If ValidateIfCostCentreVouchersSelected() = False Then
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(Me, "The current worksheet does not contain cost centre data.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                ' Unchecking raises CheckedChanged again, and the False branch ignores it.
+                chk_CostCentres.Checked = False
+            Else
+            End If
+        Else
+
+        End If
+
+    End Sub
+
+    Private Sub chk_BillWise_CheckedChanged(sender As Object, e As EventArgs) Handles chk_BillWise.CheckedChanged
+        If chk_BillWise.Checked = True Then
+
+            If ValidateIfBillWiseVouchersSelected() = False Then
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(Me, "The current worksheet does not contain bill-wise data.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                chk_BillWise.Checked = False
+            Else
+            End If
+        Else
+
+        End If
+    End Sub
+    ''' <summary>
+    ''' Refills SelCompanies with every company name the server returns. SelCompanies must already
+    ''' exist, and on failure it may be empty or only partly filled.
+    ''' </summary>
+    Private Sub CheckSelectedCompanies()
+        SelCompanies.Clear()
+        Try
+            Dim connstring As String = Nothing
+            Dim odbcConn As Odbc.OdbcConnection = Nothing
+            ' Process bitness picks the DSN, because a process can only load an ODBC driver of its
+            ' own bitness.
+            If IntPtr.Size = 4 Then
+                odbcConn = New Odbc.OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+            ElseIf IntPtr.Size = 8 Then
+                odbcConn = New Odbc.OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+            End If
+            Dim mastercmdTxt As String = "Select $Name from Company"
+            Try
+                Dim mastercmd As New Odbc.OdbcCommand(mastercmdTxt)
+                odbcConn.Open()
+                mastercmd.Connection = odbcConn
+                Dim Masterdr As Odbc.OdbcDataReader = mastercmd.ExecuteReader()
+                While (Masterdr.Read())
+                    SelCompanies.Add(Masterdr(0).ToString)
+                End While
+
+                EndProgressBar()
+
+                odbcConn.Close()
+            Catch ex As Exception
+                odbcConn.Close()
+                EndProgressBar()
+                MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+                ' Names read before the failure stay in SelCompanies.
+                Exit Sub
+            End Try
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub chk_AutoNumberVchrs_CheckedChanged(sender As Object, e As EventArgs) Handles chk_AutoNumberVchrs.CheckedChanged
+        If chk_AutoNumberVchrs.Checked = True Then
+            ' Declining unchecks the box, which raises the event with Checked False, and that is
+            ' ignored.
+            If MessageBox.Show(Me, "If ""Auto Number Vouchers"" option is selected, then voucher nos. are added sequentially from the last voucher no. available in Tally, for each of the voucher types." & vbCrLf & vbCrLf & " Do you want to continue?", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                chk_AutoNumberVchrs.Checked = False
+            Else
+                ' The box is already checked, so this raises no further CheckedChanged event.
+                chk_AutoNumberVchrs.Checked = True
+            End If
+        End If
+    End Sub
+End Class

@@ -1,0 +1,51 @@
+Partial Class Frm_MasterInfo
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Acc_Voucher As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Acc_Groups As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Acc_Ledgers As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_CategoryAnalysis As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_PriceList As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_ItemMovementAnalysis As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_StackItems As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_Godowns As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Compli_ITClassification As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Payroll_PTComputation As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Payroll_PayInfo As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Payroll_Employee As System.Windows.Forms.CheckBox
+    Friend WithEvents Btn_OK As System.Windows.Forms.Button
+    Friend WithEvents Btn_Cancel As System.Windows.Forms.Button
+    Friend WithEvents Btn_Help As System.Windows.Forms.Button
+    Friend WithEvents Chk_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Cost_CostCategory As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Cost_LedgerCostBreakup As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Cost_CostBreakup As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Cost_CategorySum As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Inv_GrpSummary As System.Windows.Forms.CheckBox
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGV_Display As System.Windows.Forms.DataGridView
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGV_Display1 As System.Windows.Forms.DataGridView
+    Friend WithEvents Chk_IndexSheet As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Compli_TDSRates As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Acc_GroupSummary As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Acc_ExpenseLedgers As System.Windows.Forms.CheckBox
+End Class

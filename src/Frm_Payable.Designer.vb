@@ -1,0 +1,147 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Frm_Payable
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Dgv_Display = New System.Windows.Forms.DataGridView()
+        Me.DataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn3 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn4 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn5 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn6 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn7 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.ParentName = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Col_Date = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Col_LedgerName = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Col_VchType = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Debit = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        CType(Me.Dgv_Display, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'Dgv_Display
+        '
+        Me.Dgv_Display.AllowUserToAddRows = False
+        Me.Dgv_Display.AllowUserToDeleteRows = False
+        Me.Dgv_Display.BackgroundColor = System.Drawing.Color.White
+        Me.Dgv_Display.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.Dgv_Display.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ParentName, Me.Col_Date, Me.Col_LedgerName, Me.Col_VchType, Me.Debit})
+        Me.Dgv_Display.GridColor = System.Drawing.Color.Gray
+        Me.Dgv_Display.Location = New System.Drawing.Point(8, 97)
+        Me.Dgv_Display.Name = "Dgv_Display"
+        Me.Dgv_Display.ReadOnly = True
+        Me.Dgv_Display.Size = New System.Drawing.Size(269, 67)
+        Me.Dgv_Display.TabIndex = 22
+        Me.Dgv_Display.Visible = False
+        '
+        'DataGridViewTextBoxColumn1
+        '
+        Me.DataGridViewTextBoxColumn1.HeaderText = "AccName"
+        Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
+        '
+        'DataGridViewTextBoxColumn2
+        '
+        Me.DataGridViewTextBoxColumn2.HeaderText = "RSF"
+        Me.DataGridViewTextBoxColumn2.Name = "DataGridViewTextBoxColumn2"
+        '
+        'DataGridViewTextBoxColumn3
+        '
+        Me.DataGridViewTextBoxColumn3.HeaderText = "Op Bal Credit"
+        Me.DataGridViewTextBoxColumn3.Name = "DataGridViewTextBoxColumn3"
+        '
+        'DataGridViewTextBoxColumn4
+        '
+        Me.DataGridViewTextBoxColumn4.HeaderText = "Tr Debit"
+        Me.DataGridViewTextBoxColumn4.Name = "DataGridViewTextBoxColumn4"
+        '
+        'DataGridViewTextBoxColumn5
+        '
+        Me.DataGridViewTextBoxColumn5.HeaderText = "Tr Credit"
+        Me.DataGridViewTextBoxColumn5.Name = "DataGridViewTextBoxColumn5"
+        '
+        'DataGridViewTextBoxColumn6
+        '
+        Me.DataGridViewTextBoxColumn6.HeaderText = "Cls Bal Debit"
+        Me.DataGridViewTextBoxColumn6.Name = "DataGridViewTextBoxColumn6"
+        '
+        'DataGridViewTextBoxColumn7
+        '
+        Me.DataGridViewTextBoxColumn7.HeaderText = "Cls Bal Credit"
+        Me.DataGridViewTextBoxColumn7.Name = "DataGridViewTextBoxColumn7"
+        '
+        'ParentName
+        '
+        Me.ParentName.HeaderText = "AccName"
+        Me.ParentName.Name = "ParentName"
+        Me.ParentName.ReadOnly = True
+        '
+        'Col_Date
+        '
+        Me.Col_Date.HeaderText = "Group Name"
+        Me.Col_Date.Name = "Col_Date"
+        Me.Col_Date.ReadOnly = True
+        '
+        'Col_LedgerName
+        '
+        Me.Col_LedgerName.HeaderText = "Credit Amount"
+        Me.Col_LedgerName.Name = "Col_LedgerName"
+        Me.Col_LedgerName.ReadOnly = True
+        '
+        'Col_VchType
+        '
+        Me.Col_VchType.HeaderText = "Pending Bills"
+        Me.Col_VchType.Name = "Col_VchType"
+        Me.Col_VchType.ReadOnly = True
+        '
+        'Debit
+        '
+        Me.Debit.HeaderText = "Vouchers"
+        Me.Debit.Name = "Debit"
+        Me.Debit.ReadOnly = True
+        '
+        'Frm_Payable
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(298, 261)
+        Me.Controls.Add(Me.Dgv_Display)
+        Me.Name = "Frm_Payable"
+        Me.Text = "Frm_Payable"
+        CType(Me.Dgv_Display, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Friend WithEvents Dgv_Display As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn5 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As DataGridViewTextBoxColumn
+    Friend WithEvents ParentName As DataGridViewTextBoxColumn
+    Friend WithEvents Col_Date As DataGridViewTextBoxColumn
+    Friend WithEvents Col_LedgerName As DataGridViewTextBoxColumn
+    Friend WithEvents Col_VchType As DataGridViewTextBoxColumn
+    Friend WithEvents Debit As DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,53 @@
+Partial Class Frm_Queries
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Q1_OBACB0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q1_OBOCB0 As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Q2_OBAWCBG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q2_OBOCBG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q2_OBACBG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q3_OAVG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q3_OBG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q3_CLG0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q5_UnusedLed As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q5_NPan As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q4_CCY As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q4_RPY As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q4_BWY As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_IndexSheet As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q1_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q3_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q4_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents Btn_Help As System.Windows.Forms.Button
+    Friend WithEvents Btn_Ok As System.Windows.Forms.Button
+    Friend WithEvents Btn_Cancel As System.Windows.Forms.Button
+    Friend WithEvents Chk_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Q6_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SunDr_NotEql As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SunDr_Eql As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SunCr_NotEql As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_SunCr_Eql As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_RelationType As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_BillCreditPeriod As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q4_BWN As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Q7_SelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents Chk_Q4_CCN As System.Windows.Forms.CheckBox
+    Friend WithEvents Btn_QuickTip As System.Windows.Forms.Button
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Rb_Display_Flds As System.Windows.Forms.RadioButton
+    Friend WithEvents Rb_Default As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Dgv_Display As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn9 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column8 As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class

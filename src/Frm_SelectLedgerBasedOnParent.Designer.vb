@@ -1,0 +1,116 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Frm_SelectLedgerBasedOnParent
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Chk_SelectParent = New System.Windows.Forms.CheckedListBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.Btn_Ok = New System.Windows.Forms.Button()
+        Me.Btn_Cancel = New System.Windows.Forms.Button()
+        Me.Chk_SelectAll = New System.Windows.Forms.CheckBox()
+        Me.Cbo_ParentName = New System.Windows.Forms.ComboBox()
+        Me.SuspendLayout()
+        '
+        'Chk_SelectParent
+        '
+        Me.Chk_SelectParent.CheckOnClick = True
+        Me.Chk_SelectParent.FormattingEnabled = True
+        Me.Chk_SelectParent.HorizontalScrollbar = True
+        Me.Chk_SelectParent.Location = New System.Drawing.Point(27, 57)
+        Me.Chk_SelectParent.Name = "Chk_SelectParent"
+        Me.Chk_SelectParent.Size = New System.Drawing.Size(252, 184)
+        Me.Chk_SelectParent.TabIndex = 0
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(8, 9)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(77, 13)
+        Me.Label1.TabIndex = 1
+        Me.Label1.Text = "Select Parent :"
+        '
+        'Btn_Ok
+        '
+        Me.Btn_Ok.Location = New System.Drawing.Point(153, 264)
+        Me.Btn_Ok.Name = "Btn_Ok"
+        Me.Btn_Ok.Size = New System.Drawing.Size(60, 22)
+        Me.Btn_Ok.TabIndex = 2
+        Me.Btn_Ok.Text = "Ok"
+        Me.Btn_Ok.UseVisualStyleBackColor = True
+        '
+        'Btn_Cancel
+        '
+        Me.Btn_Cancel.Location = New System.Drawing.Point(219, 264)
+        Me.Btn_Cancel.Name = "Btn_Cancel"
+        Me.Btn_Cancel.Size = New System.Drawing.Size(60, 22)
+        Me.Btn_Cancel.TabIndex = 3
+        Me.Btn_Cancel.Text = "Cancel"
+        Me.Btn_Cancel.UseVisualStyleBackColor = True
+        '
+        'Chk_SelectAll
+        '
+        Me.Chk_SelectAll.AutoSize = True
+        Me.Chk_SelectAll.Location = New System.Drawing.Point(27, 247)
+        Me.Chk_SelectAll.Name = "Chk_SelectAll"
+        Me.Chk_SelectAll.Size = New System.Drawing.Size(70, 17)
+        Me.Chk_SelectAll.TabIndex = 4
+        Me.Chk_SelectAll.Text = "Select All"
+        Me.Chk_SelectAll.UseVisualStyleBackColor = True
+        '
+        'Cbo_ParentName
+        '
+        Me.Cbo_ParentName.FormattingEnabled = True
+        Me.Cbo_ParentName.Location = New System.Drawing.Point(27, 30)
+        Me.Cbo_ParentName.Name = "Cbo_ParentName"
+        Me.Cbo_ParentName.Size = New System.Drawing.Size(252, 21)
+        Me.Cbo_ParentName.TabIndex = 53
+        '
+        'Frm_SelectLedgerBasedOnParent
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(291, 291)
+        Me.Controls.Add(Me.Cbo_ParentName)
+        Me.Controls.Add(Me.Chk_SelectAll)
+        Me.Controls.Add(Me.Btn_Cancel)
+        Me.Controls.Add(Me.Btn_Ok)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.Chk_SelectParent)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "Frm_SelectLedgerBasedOnParent"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "List of Parent"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents Chk_SelectParent As CheckedListBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Btn_Ok As Button
+    Friend WithEvents Btn_Cancel As Button
+    Friend WithEvents Chk_SelectAll As CheckBox
+    Friend WithEvents Cbo_ParentName As ComboBox
+End Class

@@ -1,0 +1,255 @@
+Imports Microsoft.Office.Interop.Excel
+
+Partial Public Class Frm_ServicesConvertData
+    Inherits System.Windows.Forms.Form
+
+    ''Declare Module Variables
+
+    ''' <summary>
+    ''' Reads the header values from the first row of the active sheet, then finds and converts the
+    ''' matching row on each selected worksheet, or on every sheet of each selected workbook. Any
+    ''' error that escapes the inner handlers reaches the outer Catch and ends the whole run with no
+    ''' message.
+    ''' </summary>
+    Protected Sub CheckForMultipleBankStatements()
+
+
+Try
+
+            ' These are counts from UsedRange, not the last row and column numbers. A used range
+            ' of C3:F10 gives 4 columns and 8 rows.
+            Dim intLastColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
+            Dim intLastRow = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
+
+            'Validation added
+            'Loop here is to store the items from the first row into RowValues list
+            'Step 1 is to get the values stored in the first row
+            Dim iCounter1 As Integer = 1
+            For iCounter2 = 1 To intLastColumn
+                Try
+                    ' An empty header cell has a Nothing value, so ToString throws and the cell is
+                    ' skipped. RowValues(0) is therefore the first non-empty header, which is not
+                    ' always A1.
+                    RowValues.Add((Globals.ThisAddIn.Application.ActiveSheet.Cells(iCounter1, iCounter2).Value).ToString)
+                Catch ex As Exception
+
+                End Try
+            Next
+
+
+            ProgressBar1.Value = "0"
+            pintMultiple = 1
+
+            ' The comparison is exact. Any other MultipleType value converts nothing and leaves
+            ' the progress bar at 0.
+            If GlobalVariable1.MultipleType = "Worksheet" Then
+
+            Dim iMult As Integer = 0
+            Dim jMult As Integer = GlobalVariable1.ListOfSelectedItems.Count - 1
+
+                For iMult = 0 To jMult
+                    ' The sheet the headers came from is not searched. It is converted with its
+                    ' own measured row and column counts.
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSelectedItems(iMult).ToString Then
+                        ' Activate must come first, because every ActiveSheet call below reads the
+                        ' sheet it makes active.
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ListOfSelectedItems(iMult).ToString).Activate()
+
+                        'Validation added
+                        'Get the range up to the LastRow of the Worksheet
+                        Dim mySelection As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(XlDirection.xlUp))
+
+                        'This Loop here searches for the value, the code then calculates where the row is based on the first value
+                        Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+
+                        ' The search range covers only column A, from A1 to the last filled cell
+                        ' found by going up from A65536. That makes foundCell.Column always 1, so
+                        ' this loop checks from column 1 to the used column count.
+                        Dim intLastGColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
+                        Dim iCount1 As Integer = foundCell.Column
+                        Dim iCount2 As Integer = foundCell.Row
+
+                        Dim bolChecker As Boolean = False
+                        'Checks the values of the found row against the RowValues collection
+                        For iCounters1 As Integer = iCount1 To intLastGColumn
+                            Try
+                                ' An empty cell throws and is skipped, so it does not change
+                                ' bolChecker.
+                                If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(iCount2, iCounters1).Value.ToString) Then
+                                    bolChecker = True
+                                Else
+                                    bolChecker = False
+                                End If
+                            Catch ex As Exception
+
+                            End Try
+                        Next
+
+                        'Convert the found Row
+                        If bolChecker Then
+                            If chk_RemoveUnwantedRows.Checked Then
+                                ' Row removal runs before conversion of the same sheet.
+                                Remove_Empty_Rows_Mulitple(iCount2)
+                            End If
+                            convertData_Multiple(iCount2, iCount1)
+                        End If
+
+                    Else
+                        If chk_RemoveUnwantedRows.Checked Then
+                            Remove_Empty_Rows_Mulitple(intLastRow)
+                        End If
+                        ' This uses the counts taken from the starting sheet before any other
+                        ' sheet was activated.
+                        convertData_Multiple(intLastRow, intLastColumn)
+                    End If
+                Next
+                ' The grid is filled once, after every selected item has been processed, not once
+                ' per sheet.
+                addDataToDataGridView(datatab)
+                ' The bar is set to its maximum at the end, whatever happened during the loop.
+                pintMultiple = ProgressBar1.Maximum
+                ProgressBar1.Value = pintMultiple
+                UpdatePBar()
+
+            ElseIf GlobalVariable1.MultipleType = "Workbook" Then
+
+            Dim iw As Integer = 0
+            Dim jw As Integer = GlobalVariable1.ListOfSelectedItems.Count - 1
+
+                For iw = 0 To jw
+                    ' The starting workbook is handled in the Else branch below, without
+                    ' activating it again.
+                    If Not Globals.ThisAddIn.Application.ActiveWorkbook.Name = GlobalVariable1.ListOfSelectedItems(iw).ToString Then
+
+                        Globals.ThisAddIn.Application.Workbooks(GlobalVariable1.ListOfSelectedItems(iw)).Activate()
+                        Dim objList As New List(Of String)
+                        Try
+                            For Each ws As Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
+                                ' Sheets whose name contains "Bnk_stmt" are left out. Contains is
+                                ' case-sensitive, so "bnk_stmt" would still be processed.
+                                If Not ws.Name.Contains("Bnk_stmt") Then
+                                    objList.Add(ws.Name)
+                                End If
+                            Next
+                        Catch ex As Exception
+
+                        End Try
+
+                        ' Check ActiveSheet Name
+                        For i = 0 To objList.Count - 1
+                            ' In a newly activated workbook, the sheet that is active on
+                            ' activation has no Else branch, so it is neither searched nor
+                            ' converted.
+                            If Not Globals.ThisAddIn.Application.ActiveSheet.Name = objList(i).ToString Then
+
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objList(i).ToString).Activate()
+
+                                'Validation added
+                                'Get the range up to the LastRow of the Worksheet
+                                Dim mySelection As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(XlDirection.xlUp))
+
+                                'This Loop here searches for the value, the code then calculates where the row is based on the first value
+                                Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+
+                                Dim intLastGColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
+                                Dim iCount1 As Integer = foundCell.Column
+                                Dim iCount2 As Integer = foundCell.Row
+
+                                Dim bolChecker As Boolean = False
+                                'Checks the values of the found row against the RowValues collection
+                                For iCounters1 As Integer = iCount1 To intLastGColumn
+                                    Try
+                                        If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(iCount2, iCounters1).Value.ToString) Then
+                                            bolChecker = True
+                                        Else
+                                            bolChecker = False
+                                        End If
+                                    Catch ex As Exception
+
+                                    End Try
+                                Next
+
+                                'Convert the found Row
+                                If bolChecker Then
+                                    If chk_RemoveUnwantedRows.Checked Then
+                                        Remove_Empty_Rows_Mulitple(iCount2)
+                                    End If
+                                    convertData_Multiple(iCount2, iCount1)
+                                End If
+                            End If
+                        Next
+
+                    Else
+                        Dim objList As New List(Of String)
+                        Try
+                            For Each ws As Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
+                                If Not ws.Name.Contains("Bnk_stmt") Then
+                                    objList.Add(ws.Name)
+                                End If
+
+                            Next
+                        Catch ex As Exception
+
+                        End Try
+
+                        ' Check ActiveSheet Name
+                        For i = 0 To objList.Count - 1
+                            ' In the starting workbook, the active sheet is the header source. It
+                            ' takes the Else branch and is converted with the starting counts.
+                            If Not Globals.ThisAddIn.Application.ActiveSheet.Name = objList(i).ToString Then
+
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objList(i).ToString).Activate()
+
+                                'Validation added
+                                'Get the range up to the LastRow of the Worksheet
+                                Dim mySelection As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(XlDirection.xlUp))
+
+                                'This Loop here searches for the value, the code then calculates where the row is based on the first value
+                                Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+
+                                Dim intLastGColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
+                                Dim iCount1 As Integer = foundCell.Column
+                                Dim iCount2 As Integer = foundCell.Row
+
+                                Dim bolChecker As Boolean = False
+                                'Checks the values of the found row against the RowValues collection
+                                For iCounters1 As Integer = iCount1 To intLastGColumn
+                                    Try
+                                        If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(iCount2, iCounters1).Value.ToString) Then
+                                            bolChecker = True
+                                        Else
+                                            bolChecker = False
+                                        End If
+                                    Catch ex As Exception
+
+                                    End Try
+                                Next
+
+                                'Convert the found Row
+                                If bolChecker Then
+                                    If chk_RemoveUnwantedRows.Checked Then
+                                        Remove_Empty_Rows_Mulitple(iCount2)
+                                    End If
+                                    convertData_Multiple(iCount2, iCount1)
+                                End If
+                            Else
+                                convertData_Multiple(intLastRow, intLastColumn)
+                            End If
+                        Next
+                    End If
+                Next
+                ' As in the worksheet branch, the grid and progress bar are updated once, after
+                ' all workbooks are done.
+                addDataToDataGridView(datatab)
+                pintMultiple = ProgressBar1.Maximum
+                ProgressBar1.Value = pintMultiple
+                UpdatePBar()
+            End If
+
+Catch ex As Exception
+
+End Try
+
+    End Sub
+
+    End Class

@@ -1,0 +1,63 @@
+Partial Class Frm_ServicesConvertData
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel6 As TableLayoutPanel
+    Friend WithEvents TabControl1 As System.Windows.Forms.CustomTabControl
+    Friend WithEvents Input As TabPage
+    Friend WithEvents TableLayoutPanel4 As TableLayoutPanel
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents cb_DrPartyName As ComboBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents cb_DrAmt As ComboBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents cb_SelectJVDate As ComboBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents cb_VchNumber As ComboBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents grp_BankDetails As GroupBox
+    Friend WithEvents chk_LoadTallyData As CheckBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents cb_CompanyName As ComboBox
+    Friend WithEvents txt_CompanyName As TextBox
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents dgv_SalesData As DataGridView
+    Friend WithEvents tab_Statistics As TabPage
+    Friend WithEvents dgv_Statistics As DataGridView
+    Friend WithEvents Col1 As DataGridViewTextBoxColumn
+    Friend WithEvents Col2 As DataGridViewTextBoxColumn
+    Friend WithEvents TableLayoutPanel7 As TableLayoutPanel
+    Friend WithEvents btn_DeleteUnwantedRows As Button
+    Friend WithEvents btn_ExportToExcel As Button
+    Friend WithEvents ProgressBar1 As ProgressBar
+    Friend WithEvents btn_FillData As Button
+    Friend WithEvents TableLayoutPanel3 As TableLayoutPanel
+    Friend WithEvents btn_Cancel As Button
+    Friend WithEvents btn_FormView As Button
+    Friend WithEvents btn_Help As Button
+    Friend WithEvents TableLayoutPanel5 As TableLayoutPanel
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents rb_ImportBankStatement As RadioButton
+    Friend WithEvents rb_Activesheet As RadioButton
+    Friend WithEvents grp_BrowseData As GroupBox
+    Friend WithEvents btn_BrowsePath As Button
+    Friend WithEvents txt_BrowsePath As TextBox
+    Friend WithEvents cb_worksheets As ComboBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents rb_MultipleDebit As RadioButton
+    Friend WithEvents rb_SingleDebit As RadioButton
+    Friend WithEvents grp_SelectMultipleDrDetails As GroupBox
+    Friend WithEvents chkl_AdditionalDetails As CheckedListBox
+    Friend WithEvents grp_SelectMultipleCrDetails As GroupBox
+    Friend WithEvents chkl_DrOrCr As CheckedListBox
+    Friend WithEvents OpenFileDialog1 As OpenFileDialog
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents rb_MultipleCredit As RadioButton
+    Friend WithEvents rb_SingleCredit As RadioButton
+    Friend WithEvents cb_CrPartyName As ComboBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents cb_CrAmt As ComboBox
+    Friend WithEvents Label9 As Label
+End Class

@@ -1,0 +1,21 @@
+Public Class Frm_TCAAT_HelpForm
+
+    ''' <summary>
+    ''' Only gReHelpVal 1 (contents) or 2 (search) opens help; any other value does nothing, and
+    ''' errors are swallowed.
+    ''' </summary>
+    Sub TCAATHelpFileLoad()
+        Try
+            If (gReHelpVal = 1) Then
+                Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.TableOfContents, "")
+            ElseIf (gReHelpVal = 2) Then
+                Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.Find, "")
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub Frm_TCAAT_HelpForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+
+    End Sub
+End Class
