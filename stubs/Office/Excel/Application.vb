@@ -16,13 +16,13 @@ Namespace Microsoft.Office.Interop.Excel
         Friend LastFind As FindArgs
         Private _cutCopyMode As Object = False
         Private ReadOnly _workbooks As Workbooks
-        Private ReadOnly _windows As Windows
+        Private ReadOnly _windows As WindowList
         Private ReadOnly _wsf As WorksheetFunction
         Private ReadOnly _commandBars As New Microsoft.Office.Core.CommandBars()
 
         Public Sub New()
             _workbooks = New Workbooks(Me)
-            _windows = New Windows(Me)
+            _windows = New WindowList(Me)
             _wsf = New WorksheetFunction()
         End Sub
 
@@ -113,7 +113,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property Windows As Windows
+        Public ReadOnly Property Windows As WindowList
             Get
                 Return _windows
             End Get
@@ -356,8 +356,10 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
     End Class
 
+    ''' <summary>Application.Windows (named apart from Excel's "Windows" so that the add-in's
+    ''' Windows.Forms.X names keep resolving to System.Windows.Forms).</summary>
     <DefaultMember("Item")>
-    Public Class Windows
+    Public Class WindowList
         Implements IEnumerable
         Private ReadOnly app As _Application
 

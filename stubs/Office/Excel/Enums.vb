@@ -1,7 +1,7 @@
 ' Stand-in for the enumerations of Excel's object model (Microsoft.Office.Interop.Excel) that the
 ' add-in names, with Excel's numeric values. A few members the add-in writes that Excel's enums lack
-' (XlHAlign.xlCenter/xlLeft, XlVAlign.xlCenter/xlBottom, Constants.xlHAlign*/xlVAlignTop,
-' XlSortOrientation.xlTopToBottom) carry the value of the constant they stand for.
+' (XlHAlign.xlCenter/xlLeft, XlVAlign.xlCenter/xlBottom, XlSortOrientation.xlTopToBottom) carry
+' the value of the constant they stand for.
 Namespace Microsoft.Office.Interop.Excel
 
     Public Enum Constants
@@ -16,9 +16,6 @@ Namespace Microsoft.Office.Interop.Excel
         xlSolid = 1
         xlTop = -4160
         xlTopToBottom = 1
-        xlHAlignLeft = -4131
-        xlHAlignRight = -4152
-        xlVAlignTop = -4160
     End Enum
 
     Public Enum XlHAlign

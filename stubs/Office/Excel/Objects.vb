@@ -511,15 +511,4 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
     End Class
 
-    Public Class Validation
-        Public Property Type As Object
-        Public Property Formula1 As Object
-        Public Sub Add(Type As Object, Optional AlertStyle As Object = Nothing, Optional [Operator] As Object = Nothing, Optional Formula1 As Object = Nothing, Optional Formula2 As Object = Nothing)
-            Me.Type = Type
-            Me.Formula1 = Formula1
-        End Sub
-        Public Sub Delete()
-        End Sub
-    End Class
-
 End Namespace

@@ -45,9 +45,8 @@ Namespace Microsoft.Office.Interop.Excel
                         Next
                     Next
                 Else
-                    Using fs As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                        XL = New XLWorkbook(fs)
-                    End Using
+                    ' ClosedXML reads parts of its source stream again when saving: keep it open.
+                    XL = New XLWorkbook(New MemoryStream(File.ReadAllBytes(f)))
                 End If
                 If fromFile.Value Then
                     ' Workbooks.Add(Template): a new, unsaved book based on the file.
@@ -221,9 +220,10 @@ Namespace Microsoft.Office.Interop.Excel
                 s.TabActive = (ActiveWs IsNot Nothing AndAlso s Is ActiveWs.XL)
                 s.TabSelected = s.TabActive
             Next
-            Using fs As New FileStream(f, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
-                XL.SaveAs(fs)
-            End Using
+            ' ClosedXML keeps the stream it last saved to: hand it one that stays open.
+            Dim ms As New MemoryStream()
+            XL.SaveAs(ms)
+            File.WriteAllBytes(f, ms.ToArray())
         End Sub
 
         Public Sub Save()
