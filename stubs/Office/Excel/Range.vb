@@ -7,6 +7,7 @@ Imports System.Linq
 Imports System.Reflection
 Imports System.Text
 Imports ClosedXML.Excel
+Imports Microsoft.VisualBasic.CompilerServices
 
 Namespace Microsoft.Office.Interop.Excel
 
@@ -18,7 +19,7 @@ Namespace Microsoft.Office.Interop.Excel
 
     <DefaultMember("Item")>
     Public Class Range
-        Implements IEnumerable
+        Implements IEnumerable, IConvertible
         Friend ReadOnly Ws As Worksheet
         Friend ReadOnly Areas_ As List(Of Area)
         Friend ReadOnly Kind As RangeKind
@@ -1510,6 +1511,151 @@ Namespace Microsoft.Office.Interop.Excel
             Return True
         End Function
 #End Region
+
+        ' A range used as a value (late-bound "If ws.Cells(r, c) = x", "s = ws.Cells(r, c)") stands
+        ' for its first cell's Value, as the default member does through COM.
+        Private Shared Function V(o As Object) As Object
+            Return If(TypeOf o Is Range, CType(o, Range).ScalarValue(), o)
+        End Function
+        Public Shared Operator =(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator =(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <>(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectNotEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <>(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectNotEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectLess(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectLess(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectGreater(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectGreater(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <=(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectLessEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <=(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectLessEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >=(a As Range, b As Object) As Boolean
+            Return CBool(Operators.CompareObjectGreaterEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >=(a As Object, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectGreaterEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator +(a As Range, b As Object) As Object
+            Return Operators.AddObject(V(a), V(b))
+        End Operator
+        Public Shared Operator +(a As Object, b As Range) As Object
+            Return Operators.AddObject(V(a), V(b))
+        End Operator
+        Public Shared Operator -(a As Range, b As Object) As Object
+            Return Operators.SubtractObject(V(a), V(b))
+        End Operator
+        Public Shared Operator -(a As Object, b As Range) As Object
+            Return Operators.SubtractObject(V(a), V(b))
+        End Operator
+        Public Shared Operator &(a As Range, b As Object) As Object
+            Return Operators.ConcatenateObject(V(a), V(b))
+        End Operator
+        Public Shared Operator &(a As Object, b As Range) As Object
+            Return Operators.ConcatenateObject(V(a), V(b))
+        End Operator
+
+        Public Shared Operator =(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <>(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectNotEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectLess(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectGreater(V(a), V(b), False))
+        End Operator
+        Public Shared Operator <=(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectLessEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator >=(a As Range, b As Range) As Boolean
+            Return CBool(Operators.CompareObjectGreaterEqual(V(a), V(b), False))
+        End Operator
+        Public Shared Operator +(a As Range, b As Range) As Object
+            Return Operators.AddObject(V(a), V(b))
+        End Operator
+        Public Shared Operator -(a As Range, b As Range) As Object
+            Return Operators.SubtractObject(V(a), V(b))
+        End Operator
+        Public Shared Operator &(a As Range, b As Range) As Object
+            Return Operators.ConcatenateObject(V(a), V(b))
+        End Operator
+
+        Private Function Conv() As IConvertible
+            Dim v = ScalarValue()
+            Return If(v Is Nothing, CType("", IConvertible), CType(v, IConvertible))
+        End Function
+        Public Function GetTypeCode() As TypeCode Implements IConvertible.GetTypeCode
+            Dim v = ScalarValue()
+            Return If(v Is Nothing, TypeCode.Empty, Type.GetTypeCode(v.GetType()))
+        End Function
+        Private Function ToBoolean(p As IFormatProvider) As Boolean Implements IConvertible.ToBoolean
+            Return Conv().ToBoolean(p)
+        End Function
+        Private Function ToChar(p As IFormatProvider) As Char Implements IConvertible.ToChar
+            Return Conv().ToChar(p)
+        End Function
+        Private Function ToSByte(p As IFormatProvider) As SByte Implements IConvertible.ToSByte
+            Return Conv().ToSByte(p)
+        End Function
+        Private Function ToByte(p As IFormatProvider) As Byte Implements IConvertible.ToByte
+            Return Conv().ToByte(p)
+        End Function
+        Private Function ToInt16(p As IFormatProvider) As Short Implements IConvertible.ToInt16
+            Return Conv().ToInt16(p)
+        End Function
+        Private Function ToUInt16(p As IFormatProvider) As UShort Implements IConvertible.ToUInt16
+            Return Conv().ToUInt16(p)
+        End Function
+        Private Function ToInt32(p As IFormatProvider) As Integer Implements IConvertible.ToInt32
+            Return Conv().ToInt32(p)
+        End Function
+        Private Function ToUInt32(p As IFormatProvider) As UInteger Implements IConvertible.ToUInt32
+            Return Conv().ToUInt32(p)
+        End Function
+        Private Function ToInt64(p As IFormatProvider) As Long Implements IConvertible.ToInt64
+            Return Conv().ToInt64(p)
+        End Function
+        Private Function ToUInt64(p As IFormatProvider) As ULong Implements IConvertible.ToUInt64
+            Return Conv().ToUInt64(p)
+        End Function
+        Private Function ToSingle(p As IFormatProvider) As Single Implements IConvertible.ToSingle
+            Return Conv().ToSingle(p)
+        End Function
+        Private Function ToDouble(p As IFormatProvider) As Double Implements IConvertible.ToDouble
+            Return Conv().ToDouble(p)
+        End Function
+        Private Function ToDecimal(p As IFormatProvider) As Decimal Implements IConvertible.ToDecimal
+            Return Conv().ToDecimal(p)
+        End Function
+        Private Function ToDateTime(p As IFormatProvider) As Date Implements IConvertible.ToDateTime
+            Return Conv().ToDateTime(p)
+        End Function
+        Private Function ToString1(p As IFormatProvider) As String Implements IConvertible.ToString
+            Return Conv().ToString(p)
+        End Function
+        Private Function ToType(t As Type, p As IFormatProvider) As Object Implements IConvertible.ToType
+            Return Conv().ToType(t, p)
+        End Function
 
         Public Overrides Function ToString() As String
             Dim v = ScalarValue()

@@ -347,7 +347,7 @@ Namespace Microsoft.Office.Interop.Excel
             End If
             Dim added As Worksheet = Nothing
             For i = 1 To n
-                Dim s = wb.XL.AddWorksheet(wb.NextSheetName(), pos)
+                Dim s = wb.XL.AddWorksheet(wb.NextSheetName(), pos + i - 1)
                 added = wb.Wrap(s)
             Next
             added.Activate()
