@@ -124,4 +124,99 @@ Partial Public Class GlobalVariable1
     Public Shared TallyRequest As WebRequest
 
 
+    ''' <summary>
+    ''' The data source names of the accounting program's ODBC server: tconnectionstr for a 64-bit
+    ''' process, tconnectionstr1 for a 32-bit one.
+    ''' </summary>
+    Public Shared tconnectionstr As String = "TallyODBC64_9000"
+    Public Shared tconnectionstr1 As String = "TallyODBC_9000"
+    ''' <summary>
+    ''' The password of Prisarex.mdb; the other openers of that file pass an empty one.
+    ''' </summary>
+    Public Shared pwd As String = ""
+    Public Shared STATUSCODE As Integer
+
+    ''' <summary>
+    ''' Posts RequestXML to the accounting program on port 9000 and returns its reply. A failed
+    ''' connection throws to the caller.
+    ''' </summary>
+    Public Shared Function Response_TallyRequest() As String
+        TallyRequest = WebRequest.Create("http://localhost:9000")
+        TallyRequest.Method = "POST"
+        Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(RequestXML)
+        TallyRequest.ContentType = "application/x-www-form-urlencoded"
+        TallyRequest.ContentLength = CLng(bytes.Length)
+        Using requestStream As IO.Stream = TallyRequest.GetRequestStream()
+            requestStream.Write(bytes, 0, bytes.Length)
+        End Using
+        Using webResponse As WebResponse = TallyRequest.GetResponse()
+            Using responseReader As New IO.StreamReader(webResponse.GetResponseStream())
+                Return responseReader.ReadToEnd()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Drops the request just used, so the next call creates a fresh one.
+    ''' </summary>
+    Public Shared Sub HttpReplace()
+        If TallyRequest IsNot Nothing Then TallyRequest.Abort()
+        TallyRequest = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Resets Excel's text-to-columns settings to tab-delimited, so that the next Paste of
+    ''' tab-separated text fills one cell per field.
+    ''' </summary>
+    Public Shared Sub Delimiters()
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").TextToColumns(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"), DataType:=Microsoft.Office.Interop.Excel.XlTextParsingType.xlDelimited,
+            TextQualifier:=Microsoft.Office.Interop.Excel.XlTextQualifier.xlTextQualifierDoubleQuote, ConsecutiveDelimiter:=False, Tab:=True,
+            Semicolon:=False, Comma:=False, Space:=False, Other:=False)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps only ASCII letters, digits and underscores in the active sheet's name, as
+    ''' HormoniseColName does for its column names.
+    ''' </summary>
+    Public Shared Sub HormoniseWorksheetName()
+        Dim sheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+        Dim harmonised As String = System.Text.RegularExpressions.Regex.Replace(sheetName, "[^A-Za-z0-9_]", "")
+        If harmonised <> sheetName AndAlso harmonised <> "" Then Globals.ThisAddIn.Application.ActiveSheet.Name = harmonised
+    End Sub
+
+    ''' <summary>
+    ''' Column number to column letters, 1 to 702 (A to ZZ); anything else gives "-".
+    ''' </summary>
+    Public Shared Function ConvertToLetter(ByVal num As Integer) As String
+        num = num - 1
+        If num < 0 Or num >= 702 Then Return "-"
+        If (num < 26) Then
+            Return Chr(num + 65)
+        Else
+            Return Chr(num \ 26 + 64) + Chr(num Mod 26 + 65)
+        End If
+    End Function
+
+    ''' <summary>
+    ''' The counterpart of EncryptJustMeBoth_Global. Its decryption is not part of this build, so
+    ''' it throws, and every licence value read through it counts as missing.
+    ''' </summary>
+    Public Shared Function DecryprJustMeBoth_Global(ByRef gwinpwd As String, pTextToDecrypt As String) As String
+        Throw New CryptographicException("The stored value cannot be decrypted.")
+    End Function
+
+    ''' <summary>
+    ''' Clears the template variables set while a template is built or run.
+    ''' </summary>
+    Public Shared Sub Empty_Template_Variables()
+        temp_prim_Fld = Nothing
+        temp_sec_Fld = Nothing
+        temp_Groupby_Fld = Nothing
+        temp_Sel_Fld = Nothing
+        temp_Cond_Fld = Nothing
+        temp_GFunName = Nothing
+        temp_mysheetname = Nothing
+        temp_sheetnames.Clear()
+    End Sub
+
 End Class

@@ -1,6 +1,12 @@
 Partial Class Ribbon1
     Inherits Microsoft.Office.Tools.Ribbon.RibbonBase
 
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Public Sub New()
+        MyBase.New(Globals.Factory.GetRibbonFactory())
+        InitializeComponent()
+    End Sub
+
     Friend WithEvents T_CAAT As Microsoft.Office.Tools.Ribbon.RibbonTab
     Friend WithEvents Grp_TCAAT_ExportFromTally As Microsoft.Office.Tools.Ribbon.RibbonGroup
     Friend WithEvents Mnu_TCAAT_Open_Tally As Microsoft.Office.Tools.Ribbon.RibbonButton

@@ -23,6 +23,15 @@ Partial Public NotInheritable Class ThisAddIn
         ThisAddIn_Startup()
     End Sub
     ''' <summary>
+    ''' Start-up: folders and databases first, then the right-click menus, then the daily licence re-check.
+    ''' </summary>
+    Private Sub ThisAddIn_Startup() Handles Me.Startup
+        Create_Tree_DB_file_And_Create_Folders_in_ProgramDATA()
+        Create_Prisarex_Prk_Database_And_Related_Functions_To_Be_Loaded()
+        Common_RightClick_Function_for_eCAAT_BI_TS()
+        InitializeAddInAsync()
+    End Sub
+    ''' <summary>
     ''' The object must really be a Byte array or CType throws. Passing True appends to an existing
     ''' file, so calling this twice on one path doubles the bytes.
     ''' </summary>
