@@ -19,6 +19,12 @@ Imports System.Windows.Input
 
 Partial Public Class Frm_Audit_CashBankTrans
     Inherits Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     Private Sub VouchersInLedgers_CashReceiptGr10k()
         ' Screen updates and alerts stay off for the whole run. The row and column work below goes

@@ -17,6 +17,12 @@ Imports System.Text.RegularExpressions
 
 Partial Public Class Frm_Audit_Exceptions
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     ''' <summary>
     ''' For each checked ledger, this asks Tally for its vouchers over one financial year and

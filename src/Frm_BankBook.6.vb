@@ -11,6 +11,12 @@ Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 
 Partial Public Class Frm_BankBook
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     ''' <summary>
     ''' Reads the company record from StatCompanyOperations over ODBC into a temporary sheet and

@@ -12,6 +12,12 @@ Imports System.Net.Mail
 Imports System.Net.Mime.MediaTypeNames
 Partial Public Class Frm_BillWiseTrans
     Inherits Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     ''' <summary>
     ''' Gathers vouchers for every checked entry in one of three lists: ledgers, groups, or the

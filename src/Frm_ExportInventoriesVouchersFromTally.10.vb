@@ -5,6 +5,12 @@ Imports System.Data.Odbc
 
 Partial Public Class Frm_ExportInventoriesVouchersFromTally
     Inherits Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     Private Sub Monthly_Transaction()
 

@@ -9,6 +9,12 @@ Imports System.Text.RegularExpressions
 
 Partial Public Class Frm_InOutFlow_Monthly_Report1
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
 
     ''' <summary>

@@ -13,6 +13,12 @@ Imports Microsoft.Win32
 
 Partial Public Class Frm_JournalType1
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     Private Sub Extract_OnlyJournal_Summary()
         Try

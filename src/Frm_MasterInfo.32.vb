@@ -2,6 +2,12 @@ Imports System.Text.RegularExpressions
 Imports Microsoft.Office.Interop
 
 Partial Public Class Frm_MasterInfo
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
     Sub Payroll_PTComputation()
         Try
             Dim str_FieldsLists As String = Nothing

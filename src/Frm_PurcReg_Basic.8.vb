@@ -5,6 +5,12 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Partial Public Class Frm_PurcReg_Basic
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     ''' <summary>
     ''' Reads the response for RequestXML and lists each voucher's ledger lines in DGV_Display_Vch,

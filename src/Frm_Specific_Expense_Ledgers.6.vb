@@ -7,6 +7,12 @@ Imports excel = Microsoft.Office.Interop.Excel
 
 Partial Public Class Frm_Specific_Expense_Ledgers
     Inherits System.Windows.Forms.Form
+    ''' <summary>The running add-in, which this class's code reads as ThisAddIn.Application.</summary>
+    Private Shared ReadOnly Property ThisAddIn As ThisAddIn
+        Get
+            Return Globals.ThisAddIn
+        End Get
+    End Property
 
     ''' <summary>
     ''' Builds one worksheet from the ledgers checked in whichever list its radio button selects and
