@@ -191,11 +191,7 @@ Partial Public Class Frm_Audit_MISDetails
     Dim msoffice As String
     Dim Org_Ledger As String
 
-    Dim Tr_Led As String
-    Dim Tr_Bal As String
-    Dim Org As String
     Dim CurrentSheetName As String
-    Dim LedgerName2 As String
     Dim Act_ShtName As String
     Dim SheetFileName As String
     Dim Org_SheetName As String

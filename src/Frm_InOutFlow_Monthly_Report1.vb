@@ -136,9 +136,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
     Friend WithEvents FolderBrowserDialog1 As FolderBrowserDialog
 
     Dim Mon_Year As String
-    Dim Tr_Bal As String
-    Dim Tr_Led As String
-    Private LedgerName As String
 
     Private Ledger As String
     Private StartDate1 As String

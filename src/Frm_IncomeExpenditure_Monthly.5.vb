@@ -17,7 +17,6 @@ Imports System.IO.StringWriter
 Imports System.Data.OleDb
 Imports Microsoft.VisualBasic.Strings
 Imports System.Collections
-Imports System.Collections.IEnumerable
 
 Partial Public Class Frm_IncomeExpenditure_Monthly
     Inherits System.Windows.Forms.Form

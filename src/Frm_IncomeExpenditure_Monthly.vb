@@ -77,15 +77,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 #Region " Variable Declaration "
 
     Private Mon_Year As String
-    Private Tr_Bal As String
-    Private Tr_Led As String
     Private LedgerName As String
     Private Ledger As String
-    Private EndDate1 As String
-    Dim VchType As String
-    Dim LedSel As ArrayList
-    Dim ConSel As ArrayList
-    Dim ContainsLedger As String
 #End Region
 
 End Class

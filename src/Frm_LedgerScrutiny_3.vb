@@ -56,18 +56,6 @@ Partial Public Class Frm_LedgerScrutiny_3
    Friend WithEvents Chk_SelectLedger1 As System.Windows.Forms.CheckedListBox
    Friend WithEvents RTxt_XML1 As System.Windows.Forms.RichTextBox
 
-   ''' <summary>
-   ''' In a VB declaration list the trailing As ArrayList types every name in the list, not just the
-   ''' last one. At class level, Dim makes the fields Private, and each starts as Nothing. Calling
-   ''' Add, Count or For Each on one before it is assigned throws NullReferenceException. ArrayList
-   ''' holds Object, so each item read back needs a cast or late binding, and a wrong item type
-   ''' shows up only at run time.
-   ''' </summary>
-   Dim Ary_LongPendingStaffAdvancesLedgers, Ary_LoansRepaymentsLedgers, Ary_InterestLateFeeLedgers, Ary_TDSLiabilityDuringYearLedgers, _
-  Ary_FixedAssetsSoldDuringYearLedgers, Ary_FixedAssetsPurchasedDuringYearLedgers, _
-  Ary_SalaryPayableLedgers, Ary_BadDebtorsLedgers, Ary_SalesAccountLedgers, Ary_SuspenseAccountLedgers, Ary_SundryDebtorsLedgers, _
-  Ary_SundryCreditorsLedgers, Ary_FixedAssetsLedgers, Ary_RcptPymtsCashBankLedgers, Ary_CrCapitalAcct4Ledegrs, Ary_CashTransUnsecuredLoan4Ledgers, Ary_IncomeReceivedCash4Ledgers, _
-  Ary_GSTLiabilities4Ledgers, Ary_InvestmentHavingCash4Ledgers, Ary_ExpensesThroughCash4Ledgers, Ary_SundryDebtorsCB4Ledgers As ArrayList
 
 
    ''' <summary>

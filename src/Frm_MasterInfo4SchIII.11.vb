@@ -8,7 +8,6 @@ Imports System.Math
 Imports System.Reflection.Emit
 Imports System.Security.Cryptography.X509Certificates
 Imports Microsoft.Office.Interop.Excel
-Imports ms = Microsoft.Office.Core
 Imports ms2 = Microsoft.Office.Interop.Word
 
 Partial Public Class Frm_MasterInfo4SchIII

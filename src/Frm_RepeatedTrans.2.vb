@@ -1,7 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Data
 Imports Excel = Microsoft.Office.Interop.Excel
-Imports Microsoft = Microsoft.Office.Core
 Imports System.IO
 Imports System.ComponentModel
 Imports System.IO.Path

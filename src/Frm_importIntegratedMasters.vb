@@ -122,7 +122,6 @@ Partial Public Class Frm_importIntegratedMasters
     Dim NumRows As Integer = 1
     Dim LedgerName As String = Nothing
 
-    Dim RowCnt4LedTrans As Integer = 0
     Dim StockItemName As String = Nothing
 
     ''' <summary>

@@ -13,7 +13,6 @@ Partial Public Class GlobalVariable1
 
 
     Public Shared gReHelpFile_Pro As String
-    Public Shared Property IsitForSampling As Boolean
     Public Shared Temp_ID As Integer
     Public Shared ParetoPercentage As Double
     Public Shared CelValue As Object

@@ -88,11 +88,6 @@ Partial Public Class Ribbon1
         Await Add_MixPanel(Mnu_TCAAT_IndexSheet.Label, Grp_TCAAT_ExportFromTally.Label, "")
     End Sub
 
-    Private Async Sub Mnu_tCAAT_CompanyGeneralInfo_Click(sender As Object, e As RibbonControlEventArgs)
-        ' The submenu label is passed as the third argument. Moving an item to another submenu
-        ' changes what is reported for it without any change to this line's own label.
-        Await Add_MixPanel(Mnu_tCAAT_CompanyGeneralInfo.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_TallyMaster.Label)
-    End Sub
     Private Async Sub Mnu_TCAAT_MasterInfo_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel(Mnu_TCAAT_MasterInfo.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_TallyMaster.Label)
     End Sub
@@ -152,10 +147,6 @@ Partial Public Class Ribbon1
     Private Async Sub Mnu_TCAAT_MultipleCompanies_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel("Trial Balance - " + Mnu_TCAAT_MultipleCompanies.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Accounting.Label)
     End Sub
-    Private Async Sub Mnu_TCAAT_ListOfLedgers_Click(sender As Object, e As RibbonControlEventArgs)
-        ' Items under QueryMasters have no prefix, so the reported name is the bare menu label.
-        Await Add_MixPanel(Mnu_TCAAT_ListOfLedgers.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
-    End Sub
 
     Private Async Sub Mnu_TCAAT_LedgerGroups_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel(Mnu_TCAAT_LedgerGroups.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
@@ -180,17 +171,11 @@ Partial Public Class Ribbon1
         Await Add_MixPanel(Mnu_TCAAT_SpecificExpenseLedgers.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
     End Sub
 
-    Private Async Sub Mnu_TCAAT_SpecificLedgers_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel(Mnu_TCAAT_SpecificLedgers.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
-    End Sub
 
     Private Async Sub Mnu_TCAAT_GSTRelatedLedgers_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel(Mnu_TCAAT_GSTRelatedLedgers.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
     End Sub
 
-    Private Async Sub Mnu_TCAAT_VoucherTypes_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel(Mnu_TCAAT_VoucherTypes.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_QueryMasters.Label)
-    End Sub
     Private Async Sub Mnu_TCAAT_InventoryTransactions_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel(Mnu_TCAAT_InventoryTransactions.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Inventory.Label)
     End Sub
@@ -347,21 +332,11 @@ Partial Public Class Ribbon1
         Await Add_MixPanel("Audit - " + Mnu_TCAAT_MISDetails.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
     End Sub
 
-    ''' <summary>
-    ''' This handler reports under the Analyse submenu with the "Audit - " prefix like its
-    ''' neighbours, though its control name lacks the TCAAT part.
-    ''' </summary>
-    Private Async Sub Mnu_LedgerScrutiny3_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel("Audit - " + Mnu_LedgerScrutiny3.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
-    End Sub
 
     Private Async Sub Mnu_TCAAT_DailyBreakup_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel("Audit - " + Mnu_TCAAT_DailyBreakup.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
     End Sub
 
-    Private Async Sub Mnu_tCAAT_Document_Assurance_Verify_Trans_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel("Audit - " + Mnu_tCAAT_Document_Assurance_Verify_Trans.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
-    End Sub
 
     Private Async Sub Mnu_TCAAT_AuditSummaries_Click(sender As Object, e As RibbonControlEventArgs)
         Await Add_MixPanel("Audit - " + Mnu_TCAAT_AuditSummaries.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
@@ -371,13 +346,7 @@ Partial Public Class Ribbon1
         Await Add_MixPanel("Audit - " + Mnu_TCAAT_Ratios.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
     End Sub
 
-    Private Async Sub Mnu_TCAAT_CrossTab_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel("Audit - " + Mnu_TCAAT_CrossTab.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
-    End Sub
 
-    Private Async Sub Mnu_TCAAT_Sparklines_Click(sender As Object, e As RibbonControlEventArgs)
-        Await Add_MixPanel("Audit - " + Mnu_TCAAT_Sparklines.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_Analyse.Label)
-    End Sub
     Private Async Sub Mnu_TCAAT_AllVouchers_Click(sender As Object, e As RibbonControlEventArgs)
         ' Statistics items share the Analyse submenu with the audit items and differ only by
         ' prefix.

@@ -8,8 +8,6 @@ Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
 
-    Private Property A1 As Office.CommandBarButton
-    Private Property A2 As Office.CommandBarButton
 
     Private Sub ListOfLedgers()
         Try

@@ -272,98 +272,20 @@ Begin:
 
 #Region " Declaration For Menus "
 
-    Private ReadOnly Property Configure_OpenTally As CommandBarButton
-    Private ReadOnly Property Configure_Company_Info As CommandBarButton
-    Private ReadOnly Property Configure_WorkNBackground As CommandBarButton
 
 
-    Private ReadOnly Property Doc_Log_FileInfo As CommandBarButton
-    Private ReadOnly Property Doc_Log_ExcelLog As CommandBarButton
-    Private ReadOnly Property Doc_log_ActivitiesLog As CommandBarButton
-    Private ReadOnly Property Doc_SampleData As CommandBarButton
-    Private ReadOnly Property Doc_Checklist As CommandBarButton
-    Private ReadOnly Property Doc_Rerun As CommandBarButton
-    Private ReadOnly Property Doc_Refresh As CommandBarButton
-    Private ReadOnly Property Doc_IndexSheets As CommandBarButton
 
-    Private ReadOnly Property Profile_GeneralInfo As CommandBarButton
-    Private ReadOnly Property Profile_MasterInfo As CommandBarButton
-    Private ReadOnly Property Profile_Queries As CommandBarButton
 
     'Accounts
-    Private ReadOnly Property Acc_Daybok_Transactions As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_BillWiseTransactions As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_Ledger_Voucher As CommandBarButton
-    Private ReadOnly Property ACC_Daybok_Cash_Trans As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_Bank_Trans As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_CashBank_Trans As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_Bank_Grp_Summary As CommandBarButton
-    Private ReadOnly Property Acc_Daybok_ConsolidateLedgers As CommandBarButton
-    Private ReadOnly Property Acc_Trial_Bal_Closing_Ledger_Bal As CommandBarButton
-    Private ReadOnly Property Acc_Trans_Sumy_Groupwise As CommandBarButton
-    Private ReadOnly Property Acc_Trans_Sumy_Ledgerwise As CommandBarButton
-    Private ReadOnly Property Acc_Trans_Sumy_LedgerAndGrup As CommandBarButton
-    Private ReadOnly Property Acc_Trial_Bal_Ledgerwithgroups As CommandBarButton
-    Private ReadOnly Property Acc_Trial_Bal_PeriodWise As CommandBarButton
-    Private ReadOnly Property Acc_Trial_Bal_For_Multi_Company As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_ListOfLedger As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_VoucherTypes As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_LedgerGroup As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_Grup_Config As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_ExpenseLedgers As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_SpacificExpenceLedger As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_RevenueLedgers As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_SpecificRevenueLedger As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_Specific_Ledgers As CommandBarButton
-    Private ReadOnly Property Acc_Qry_Master_GSTRelatedLedgers As CommandBarButton
 
     'Inventory
-    Private ReadOnly Property Inven_Transactions As CommandBarButton
-    Private ReadOnly Property Inven_StockSummary As CommandBarButton
-    Private ReadOnly Property Inven_Godowns As CommandBarButton
-    Private ReadOnly Property Inven_Stock_Item_Configuration As CommandBarButton
-    Private ReadOnly Property Inven_Stock_Inven_Bal As CommandBarButton
-    Private ReadOnly Property Inven_Stock_Category_Analy As CommandBarButton
-    Private ReadOnly Property Inven_Stock_Group_Sumary As CommandBarButton
-    Private ReadOnly Property Inven_Stock_ItemDetails As CommandBarButton
-    Private ReadOnly Property Inven_Stock_ItemList As CommandBarButton
-    Private ReadOnly Property Inven_Stock_GroupDetails As CommandBarButton
 
     'Cost Centre
-    Private ReadOnly Property Cost_Centre_Transactions As CommandBarButton
-    Private ReadOnly Property Cost_Centre_Breakup_Ledgercost As CommandBarButton
-    Private ReadOnly Property Cost_Centre_Breakup_Ledger_Cost As CommandBarButton
-    Private ReadOnly Property Cost_Centre_Breakup_Category_Summary As CommandBarButton
-    Private ReadOnly Property Cost_Centre_Categort As CommandBarButton
 
 
     'Payroll
-    Private ReadOnly Property Payroll_Transactions As CommandBarButton
-    Private ReadOnly Property Payroll_Salary As CommandBarButton
-    Private ReadOnly Property Compliances_Prof_Tax As CommandBarButton
-    Private ReadOnly Property Payroll_Employees As CommandBarButton
-    Private ReadOnly Property Compliances_ITClassification As CommandBarButton
-    Private ReadOnly Property Compliances_TDSRates As CommandBarButton
 
     'GST
-    Private ReadOnly Property GST_Trans_Sales As CommandBarButton
-    Private ReadOnly Property GST_Trans_Purchases As CommandBarButton
-    Private ReadOnly Property GST_Trans_DutiesAndTaxes As CommandBarButton
-    Private ReadOnly Property GST_Trans_AllGSTransactions As CommandBarButton
-    Private ReadOnly Property GST_Trans_GSTR1_Doc_Sumy As CommandBarButton
-    Private ReadOnly Property GST_Trans_GSTR2_HSNSAC_Sumr As CommandBarButton
-    Private ReadOnly Property GST_Master_Regn_Config_Info As CommandBarButton
-    Private ReadOnly Property GST_Master_GSTRates As CommandBarButton
-    Private ReadOnly Property GST_Master_Party_GSTIN As CommandBarButton
-    Private ReadOnly Property GST_Master_GST_UQC As CommandBarButton
-    Private ReadOnly Property GST_Reports_GSTR1 As CommandBarButton
-    Private ReadOnly Property GST_Reports_GSTR2 As CommandBarButton
-    Private ReadOnly Property GST_Reports_GSTR3B As CommandBarButton
-    Private ReadOnly Property GST_Reports_GST_eSugam As CommandBarButton
-    Private ReadOnly Property GST_Reports_GSTR2Matching As CommandBarButton
-    Private ReadOnly Property GST_Reports_Convert_JsonToExcel As CommandBarButton
-    Private ReadOnly Property GST_Reports_Convert_Excel2Json As CommandBarButton
-    Private ReadOnly Property GST_Reports_Convert_XML2Excel As CommandBarButton
 
 #End Region
 

@@ -71,17 +71,3 @@ Partial Friend NotInheritable Class Globals
         End Get
     End Property
 End Class
-
-Partial Friend NotInheritable Class ThisRibbonCollection
-    Inherits Global.Microsoft.Office.Tools.Ribbon.RibbonCollectionBase
-
-    Friend Sub New(ByVal factory As Global.Microsoft.Office.Tools.Ribbon.RibbonFactory)
-        MyBase.New(factory)
-    End Sub
-
-    Friend ReadOnly Property Ribbon1() As Ribbon1
-        Get
-            Return Me.GetRibbon(Of Ribbon1)()
-        End Get
-    End Property
-End Class

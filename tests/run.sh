@@ -1,0 +1,27 @@
+#!/usr/bin/env bash
+# The README's test command: installs, starts the stand-ins, builds, runs the xunit tests under Xvfb,
+# and ends with "N passed, N failed".
+set -uo pipefail
+cd "$(dirname "$0")/.."
+export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all
+need=""
+for p in mono-complete xvfb xauth mariadb-server unixodbc odbc-mariadb; do
+  dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
+done
+if [ -n "$need" ]; then apt-get update -qq && apt-get install -y -qq $need >/dev/null || exit 1; fi
+[ -x stubs/Accounting/start.sh ] && { bash stubs/Accounting/start.sh || exit 1; }
+dotnet build tests/TCAAT.Tests.vbproj -nologo -v q 2>&1 | grep -E "error|Build succeeded" | sort -u | tail -40
+[ -f tests/bin/Debug/net48/TCAAT.Tests.dll ] || { echo "0 passed, 1 failed"; exit 1; }
+runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null)
+export HOME_FOR_TESTS=$(mktemp -d)
+out=$(mktemp)
+HOME="$HOME_FOR_TESTS" xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" tests/bin/Debug/net48/TCAAT.Tests.dll -parallel none -noshadow 2>&1 | tee "$out"
+total=$(grep -oE "Total: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
+failed=$(grep -oE "Failed: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
+errors=$(grep -oE "Errors: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
+skipped=$(grep -oE "Skipped: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
+total=${total:-0}; failed=$(( ${failed:-1} + ${errors:-0} )); skipped=${skipped:-0}
+passed=$(( total - failed - skipped ))
+[ "$total" -gt 0 ] || failed=1
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ]
