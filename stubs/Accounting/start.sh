@@ -65,8 +65,14 @@ load_db() {
   log "loading the sample company into database $DB"
   { echo "DROP DATABASE IF EXISTS $DB; CREATE DATABASE $DB CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci; USE $DB;"
     cat "$HERE/schema.sql" "$HERE/sample.sql" "$HERE/views.sql"
-    echo "CREATE USER IF NOT EXISTS 'acct'@'127.0.0.1'; CREATE USER IF NOT EXISTS 'acct'@'localhost';"
-    echo "GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'127.0.0.1'; GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'localhost';"
+  } | "${MDB[@]}"
+  # ODBC user `acct`: reads the collections only (catalog listings show no base table);
+  # `acctxml` (the XML server's) reads and writes everything in the database.
+  { for u in acct acctxml; do for h in 127.0.0.1 localhost; do
+      echo "DROP USER IF EXISTS '$u'@'$h'; CREATE USER '$u'@'$h';"; done; done
+    echo "GRANT ALL PRIVILEGES ON $DB.* TO 'acctxml'@'127.0.0.1'; GRANT ALL PRIVILEGES ON $DB.* TO 'acctxml'@'localhost';"
+    "${MDB[@]}" -N -e "SELECT table_name FROM information_schema.tables WHERE table_schema = '$DB' AND table_name NOT LIKE 'tl\\_%'" |
+      while read -r t; do echo "GRANT SELECT ON $DB.\`$t\` TO 'acct'@'127.0.0.1'; GRANT SELECT ON $DB.\`$t\` TO 'acct'@'localhost';"; done
   } | "${MDB[@]}"
   echo "$sum" >"$RUN/loaded.md5"
 }
@@ -97,7 +103,7 @@ start_proxy() {
     dotnet build "$HERE/Proxy/AcctSqlProxy.vbproj" -c Release -nologo -v q >"$RUN/proxy-build.log" 2>&1 \
       || { cat "$RUN/proxy-build.log"; exit 1; }
   fi
-  setsid mono "$exe" "$PROXY_ADDR" 9000 127.0.0.1 "$DBPORT" </dev/null >"$RUN/proxy.log" 2>&1 &
+  setsid mono "$exe" "$PROXY_ADDR" 9000 127.0.0.1 "$DBPORT" acct "$DB" </dev/null >"$RUN/proxy.log" 2>&1 &
   echo $! >"$RUN/proxy.pid"
   for _ in $(seq 1 100); do (exec 3<>"/dev/tcp/$PROXY_ADDR/9000") 2>/dev/null && return; sleep 0.2; done
   log "proxy did not start, see $RUN/proxy.log"; exit 1

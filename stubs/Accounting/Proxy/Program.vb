@@ -1,7 +1,9 @@
 ' Stand-in for the accounting program's ODBC server: listens where the add-in's connection strings
 ' point (SERVER={(local)};PORT=9000), passes the MariaDB client/server protocol through to the
 ' stand-in database and rewrites the accounting program's SQL dialect in the statements it carries.
-' Usage: mono AcctSqlProxy.exe <listen address> <listen port> <database host> <database port>
+' The accounting program has no users or databases of its own: every login is made as the stand-in's
+' reading user, on its database, whatever the connection string says.
+' Usage: mono AcctSqlProxy.exe <listen address> <listen port> <database host> <database port> <user> <database>
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -12,21 +14,29 @@ Module Program
 
     Private UpstreamHost As String
     Private UpstreamPort As Integer
+    Private LoginUser As String
+    Private LoginDatabase As String
     Private ReadOnly LogStatements As Boolean = Environment.GetEnvironmentVariable("ACCT_PROXY_LOG") = "1"
 
     ' Capability bits the proxy cannot carry through a rewrite: TLS and compression.
     Private Const ClientCompress As Integer = &H20
     Private Const ClientSsl As Integer = &H800
+    Private Const ClientConnectWithDb As Integer = &H8
+    Private Const ClientSecureConnection As Integer = &H8000
+    Private Const ClientPluginAuth As Integer = &H80000
+    Private Const ClientLenencAuthData As Integer = &H200000
     Private Const ComQuery As Byte = &H3
     Private Const ComStmtPrepare As Byte = &H16
 
     Function Main(args As String()) As Integer
-        If args.Length < 4 Then
-            Console.Error.WriteLine("usage: AcctSqlProxy <listen address> <listen port> <database host> <database port>")
+        If args.Length < 6 Then
+            Console.Error.WriteLine("usage: AcctSqlProxy <listen address> <listen port> <database host> <database port> <user> <database>")
             Return 2
         End If
         UpstreamHost = args(2)
         UpstreamPort = CInt(args(3))
+        LoginUser = args(4)
+        LoginDatabase = args(5)
         Dim listener As New TcpListener(IPAddress.Parse(args(0)), CInt(args(1)))
         listener.Start()
         Console.WriteLine("listening on " & args(0) & ":" & args(1) & ", database " & UpstreamHost & ":" & UpstreamPort)
@@ -45,10 +55,12 @@ Module Program
             client.NoDelay = True
             upstream.NoDelay = True
             Dim up As TcpClient = upstream
-            Dim toClient As New Thread(Sub() ServerToClient(up.GetStream(), client.GetStream(), client, up))
+            Dim clientStream As NetworkStream = client.GetStream()
+            Dim serverStream As NetworkStream = upstream.GetStream()
+            Dim toClient As New Thread(Sub() ServerToClient(serverStream, clientStream, client, up))
             toClient.IsBackground = True
             toClient.Start()
-            ClientToServer(client.GetStream(), upstream.GetStream())
+            ClientToServer(clientStream, serverStream)
         Catch ex As Exception
         Finally
             client.Close()
@@ -90,6 +102,10 @@ Module Program
 
     ' Commands (packets with sequence number 0) that carry SQL text are rewritten; the rest pass.
     Private Sub ClientToServer(client As Stream, server As Stream)
+        Dim login As Byte() = ReadPacket(client)
+        If login Is Nothing Then Return
+        login = RewriteLogin(login)
+        server.Write(login, 0, login.Length)
         Do
             Dim packet As Byte() = ReadPacket(client)
             If packet Is Nothing Then Return
@@ -117,6 +133,61 @@ Module Program
             server.Write(packet, 0, packet.Length)
         Loop
     End Sub
+
+    ' The client's handshake response, made for the stand-in's user (no password) and database.
+    Private Function RewriteLogin(packet As Byte()) As Byte()
+        If packet.Length < 4 + 33 Then Return packet
+        Dim caps As Integer = BitConverter.ToInt32(packet, 4)
+        Dim p As Integer = 4 + 32
+        p = SkipZeroTerminated(packet, p)
+        If (caps And ClientLenencAuthData) <> 0 Then
+            Dim first As Integer = packet(p)
+            Dim n As Long
+            If first < &HFB Then
+                n = first : p += 1
+            ElseIf first = &HFC Then
+                n = BitConverter.ToUInt16(packet, p + 1) : p += 3
+            ElseIf first = &HFD Then
+                n = packet(p + 1) Or (CInt(packet(p + 2)) << 8) Or (CInt(packet(p + 3)) << 16) : p += 4
+            Else
+                n = BitConverter.ToInt64(packet, p + 1) : p += 9
+            End If
+            p += CInt(n)
+        ElseIf (caps And ClientSecureConnection) <> 0 Then
+            p += 1 + packet(p)
+        Else
+            p = SkipZeroTerminated(packet, p)
+        End If
+        If (caps And ClientConnectWithDb) <> 0 Then p = SkipZeroTerminated(packet, p)
+        Dim rest As Integer = packet.Length - p
+        Using ms As New MemoryStream()
+            ms.Write(New Byte(3) {}, 0, 4)
+            ms.Write(BitConverter.GetBytes(caps Or ClientConnectWithDb), 0, 4)
+            ms.Write(packet, 8, 28)
+            Dim user As Byte() = Encoding.UTF8.GetBytes(LoginUser)
+            ms.Write(user, 0, user.Length)
+            ms.WriteByte(0)
+            ms.WriteByte(0)
+            Dim db As Byte() = Encoding.UTF8.GetBytes(LoginDatabase)
+            ms.Write(db, 0, db.Length)
+            ms.WriteByte(0)
+            If rest > 0 Then ms.Write(packet, p, rest)
+            Dim result As Byte() = ms.ToArray()
+            Dim length As Integer = result.Length - 4
+            result(0) = CByte(length And &HFF)
+            result(1) = CByte((length >> 8) And &HFF)
+            result(2) = CByte((length >> 16) And &HFF)
+            result(3) = packet(3)
+            Return result
+        End Using
+    End Function
+
+    Private Function SkipZeroTerminated(packet As Byte(), p As Integer) As Integer
+        While p < packet.Length AndAlso packet(p) <> 0
+            p += 1
+        End While
+        Return p + 1
+    End Function
 
     ' One protocol packet with its 4-byte header, or Nothing at end of stream.
     Private Function ReadPacket(s As Stream) As Byte()
