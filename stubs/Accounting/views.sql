@@ -92,6 +92,7 @@ SELECT l.*,
        IF(l.$GSTApplicable = 'Applicable', 'Yes', 'No') AS $IsGSTApplicable,
        l.$TDSDeducteeType AS $DeducteeType, l.$TDSDeducteeType AS $TDSDeducteeTypeMST,
        IF(l.$PayType <> '', 'Yes', 'No') AS $ForPayroll, 'No' AS $IsCostTrackingOn, 'No' AS $Audited,
+       '' AS $CalculationBasis, '' AS $ServiceCategory,
        l.$CreatedDate AS $CreatedOn, l.$AlteredOn AS $UpdatedDateTime, 'No' AS $IsDeleted,
        'No' AS $IsSecurityOnWhenEntered, '' AS $ObjectUpdateAction, '' AS $TypeOfUpdateActivity, '' AS $_Performance
 FROM tl_ledger l
