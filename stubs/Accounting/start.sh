@@ -66,13 +66,13 @@ load_db() {
   { echo "DROP DATABASE IF EXISTS $DB; CREATE DATABASE $DB CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci; USE $DB;"
     cat "$HERE/schema.sql" "$HERE/sample.sql" "$HERE/views.sql"
   } | "${MDB[@]}"
-  # ODBC user `acct`: reads the collections only (catalog listings show no base table);
-  # `acctxml` (the XML server's) reads and writes everything in the database.
-  { for u in acct acctxml; do for h in 127.0.0.1 localhost; do
+  # `acct` (the XML server's user) reads and writes the whole database; `acctodbc`, the user the
+  # proxy logs every ODBC client in as, reads the collections only (so catalog listings show no base table).
+  { for u in acct acctodbc; do for h in 127.0.0.1 localhost; do
       echo "DROP USER IF EXISTS '$u'@'$h'; CREATE USER '$u'@'$h';"; done; done
-    echo "GRANT ALL PRIVILEGES ON $DB.* TO 'acctxml'@'127.0.0.1'; GRANT ALL PRIVILEGES ON $DB.* TO 'acctxml'@'localhost';"
+    echo "GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'127.0.0.1'; GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'localhost';"
     "${MDB[@]}" -N -e "SELECT table_name FROM information_schema.tables WHERE table_schema = '$DB' AND table_name NOT LIKE 'tl\\_%'" |
-      while read -r t; do echo "GRANT SELECT ON $DB.\`$t\` TO 'acct'@'127.0.0.1'; GRANT SELECT ON $DB.\`$t\` TO 'acct'@'localhost';"; done
+      while read -r t; do echo "GRANT SELECT ON $DB.\`$t\` TO 'acctodbc'@'127.0.0.1'; GRANT SELECT ON $DB.\`$t\` TO 'acctodbc'@'localhost';"; done
   } | "${MDB[@]}"
   echo "$sum" >"$RUN/loaded.md5"
 }
@@ -89,7 +89,7 @@ register_odbc() {
     | odbcinst -i -d -r >/dev/null
   for dsn in TallyODBC64_9000 TallyODBC_9000; do
     odbcinst -u -s -l -n "$dsn" >/dev/null 2>&1 || true
-    printf '[%s]\nDriver=Tally ODBC Driver\nSERVER=(local)\nPORT=9000\nDATABASE=%s\nUSER=acct\nPASSWORD=\n' "$dsn" "$DB" \
+    printf '[%s]\nDriver=Tally ODBC Driver\nSERVER=(local)\nPORT=9000\nDATABASE=%s\nUSER=acctodbc\nPASSWORD=\n' "$dsn" "$DB" \
       | odbcinst -i -s -l -r >/dev/null
   done
   : "$inst" "$sys"
@@ -103,7 +103,7 @@ start_proxy() {
     dotnet build "$HERE/Proxy/AcctSqlProxy.vbproj" -c Release -nologo -v q >"$RUN/proxy-build.log" 2>&1 \
       || { cat "$RUN/proxy-build.log"; exit 1; }
   fi
-  setsid mono "$exe" "$PROXY_ADDR" 9000 127.0.0.1 "$DBPORT" acct "$DB" </dev/null >"$RUN/proxy.log" 2>&1 &
+  setsid mono "$exe" "$PROXY_ADDR" 9000 127.0.0.1 "$DBPORT" acctodbc "$DB" </dev/null >"$RUN/proxy.log" 2>&1 &
   echo $! >"$RUN/proxy.pid"
   for _ in $(seq 1 100); do (exec 3<>"/dev/tcp/$PROXY_ADDR/9000") 2>/dev/null && return; sleep 0.2; done
   log "proxy did not start, see $RUN/proxy.log"; exit 1
