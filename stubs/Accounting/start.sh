@@ -10,7 +10,7 @@ DBPORT="${ACCT_DB_PORT:-3399}"
 PROXY_ADDR=127.0.0.2
 SOCK="$RUN/mysqld.sock"
 MDB=(mariadb --no-defaults --socket="$SOCK" -uroot)
-DRIVER_LIB=/usr/lib/x86_64-linux-gnu/odbc/libmaodbc.so
+driver_lib() { ls /usr/lib/*/odbc/libmaodbc.so /usr/lib/odbc/libmaodbc.so 2>/dev/null | head -1; }
 
 log() { echo "start.sh: $*"; }
 
@@ -35,9 +35,10 @@ install_packages() {
   local need=()
   command -v mariadbd >/dev/null 2>&1 || need+=(mariadb-server)
   command -v odbcinst >/dev/null 2>&1 || need+=(unixodbc)
-  [ -f "$DRIVER_LIB" ] || need+=(odbc-mariadb)
+  [ -n "$(driver_lib)" ] || need+=(odbc-mariadb)
   if [ ${#need[@]} -gt 0 ]; then
     log "installing ${need[*]}"
+    apt-get update -qq || true
     DEBIAN_FRONTEND=noninteractive apt-get install -y "${need[@]}"
   fi
 }
@@ -82,17 +83,14 @@ register_odbc() {
   if ! grep -qE "^[0-9.]+[[:space:]]+\(local\)([[:space:]]|$)" /etc/hosts 2>/dev/null; then
     echo "$PROXY_ADDR (local)" >>/etc/hosts || log "cannot add '(local)' to /etc/hosts"
   fi
-  local inst; inst="$(odbcinst -j | sed -n 's/^DRIVERS[^:]*: *//p')"
-  local sys; sys="$(odbcinst -j | sed -n 's/^SYSTEM DATA SOURCES: *//p')"
   odbcinst -u -d -n "Tally ODBC Driver" >/dev/null 2>&1 || true
-  printf '[Tally ODBC Driver]\nDescription=MariaDB Connector/ODBC behind the accounting stand-in\nDriver=%s\n' "$DRIVER_LIB" \
+  printf '[Tally ODBC Driver]\nDescription=MariaDB Connector/ODBC behind the accounting stand-in\nDriver=%s\n' "$(driver_lib)" \
     | odbcinst -i -d -r >/dev/null
   for dsn in TallyODBC64_9000 TallyODBC_9000; do
     odbcinst -u -s -l -n "$dsn" >/dev/null 2>&1 || true
     printf '[%s]\nDriver=Tally ODBC Driver\nSERVER=(local)\nPORT=9000\nDATABASE=%s\nUSER=acctodbc\nPASSWORD=\n' "$dsn" "$DB" \
       | odbcinst -i -s -l -r >/dev/null
   done
-  : "$inst" "$sys"
 }
 
 start_proxy() {
