@@ -286,7 +286,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                             Inv_Validate_VchType = Nothing
 
                             If chk_indexSheets.Checked = True Then
-                                IndexSheet()
+                                eCAAT_IndexSheets()
                             End If
 
                             ' Me.Close does not end this handler. After either branch of this Try,
@@ -348,7 +348,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         End If
 
                         If chk_indexSheets.Checked = True Then
-                            IndexSheet()
+                            eCAAT_IndexSheets()
                         End If
 
                         ' As in the Tally branch, closing the form does not stop execution, so the
@@ -393,7 +393,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                     EndPrb()
                     ' The summary sheet is written only when at least one check produced a row.
                     If ValidationSummaryData.Rows.Count > 0 Then
-                        IndexSheet()
+                        eCAAT_IndexSheets()
                         Globals.ThisAddIn.Application.ScreenUpdating = False
                         Globals.ThisAddIn.Application.DisplayAlerts = False
                         ' The new sheet goes after the current one and becomes active, which the
@@ -777,7 +777,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                     MessageBox.Show("Some of the voucher data is invalid. Refer Validation Summary for details. Please update the data and import.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
 
-                    IndexSheet()
+                    eCAAT_IndexSheets()
                     Dim ws As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet)
                     Dim ShNm1 As String = Nothing
                     Try
@@ -902,7 +902,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         ValidationStatus = "Yes"
                     End If
                     If ValidationSummaryData.Rows.Count > 0 Then
-                        IndexSheet()
+                        eCAAT_IndexSheets()
                         Globals.ThisAddIn.Application.ScreenUpdating = False
                         Globals.ThisAddIn.Application.DisplayAlerts = False
                         Dim ws As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet)

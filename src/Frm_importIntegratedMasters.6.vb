@@ -652,7 +652,7 @@ Partial Public Class Frm_importIntegratedMasters
                             ' Index sheets are built after validation and before the result
                             ' message.
                             If chk_indexSheets.Checked = True Then
-                                GlobalVariable1.IndexSheet()
+                                GlobalVariable1.eCAAT_IndexSheets()
                             End If
 
 
@@ -730,7 +730,7 @@ Partial Public Class Frm_importIntegratedMasters
                         End If
 
                         If chk_indexSheets.Checked = True Then
-                            GlobalVariable1.IndexSheet()
+                            GlobalVariable1.eCAAT_IndexSheets()
                         End If
 
                         If ListOfValidOrNot.Contains(False) Then

@@ -55,7 +55,7 @@ Partial Public Class GlobalVariable1
                             ' current sheet and field lists.
                             LoadGlobalVariables()
                             Try
-                                HormoniseColName()
+                                HarmoniseColumnName()
                                 System.Windows.Forms.MessageBox.Show("Special characters removed from column name.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 ' This is set only when the rename completes without throwing. If
                                 ' the rename fails, the status stays as it was.

@@ -117,7 +117,7 @@ Partial Public Class GlobalVariable1
         Return (0)
     End Function
 
-    Public Shared Function HormoniseColName()
+    Public Shared Function HarmoniseColumnName()
         Globals.ThisAddIn.Application.DisplayAlerts() = False
         Globals.ThisAddIn.Application.ScreenUpdating() = False
         Dim strVal As String

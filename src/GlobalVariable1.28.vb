@@ -29,7 +29,7 @@ Partial Public Class GlobalVariable1
     ''' Renames every sheet to its stripped form, then builds the index sheet of the other
     ''' worksheets with type and size counts.
     ''' </summary>
-    Public Shared Sub IndexSheet()
+    Public Shared Sub eCAAT_IndexSheets()
         processThread.Show("Adding Index Sheets...Please Wait")
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False

@@ -174,8 +174,22 @@ Partial Public Class GlobalVariable1
     End Sub
 
     ''' <summary>
+    ''' The harmonising of the active sheet's column names, under the name most callers use.
+    ''' </summary>
+    Public Shared Sub HormoniseColName()
+        HarmoniseColumnName()
+    End Sub
+
+    ''' <summary>
+    ''' The index sheet of the workbook, under the name the report forms use.
+    ''' </summary>
+    Public Shared Sub IndexSheet()
+        eCAAT_IndexSheets()
+    End Sub
+
+    ''' <summary>
     ''' Keeps only ASCII letters, digits and underscores in the active sheet's name, as
-    ''' HormoniseColName does for its column names.
+    ''' HarmoniseColumnName does for its column names.
     ''' </summary>
     Public Shared Sub HormoniseWorksheetName()
         Dim sheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -218,4 +232,56 @@ Partial Public Class GlobalVariable1
         temp_sheetnames.Clear()
     End Sub
 
+
+    ''' <summary>
+    ''' The settings of one scheduled task, as the add and modify forms of the task scheduler fill them.
+    ''' </summary>
+    Public Class Task_Scheduler
+        Public Property Name As String
+        Public Property Author As String
+        Public Property Description As String
+        Public Property TaskType As String
+        Public Property Task_Repeat As Boolean
+        Public Property Task_Repeat_Value As String
+        Public Property Task_Repeat_Duration As String
+        Public Property After_Task_Repeat_Duration As Boolean
+        Public Property Random_Delay As Boolean
+        Public Property Random_Delay_Value As String
+        Public Property Trigger_Execution_TimeLimit_Status As Boolean
+        Public Property Trigger_Execution_TimeLimit_Value As String
+        Public Property EndBoundary_Status As Boolean
+        Public Property EndBoundary_Value As String
+        Public Property Trigger_Enabled As Boolean
+        Public Property StartBoundary As String
+        Public Property TriggerType As String
+        Public Property Recur_value As String
+        Public Property SCH_WeekDay_Names As String
+        Public Property SCH_Month_Names As String
+        Public Property SCH_Days As String
+        Public Property Computer_is_on_AC_Power As Boolean
+        Public Property Wakeup_Mode As String
+        Public Property Computer_is_on_Battery_Power As Boolean
+        Public Property Wake_the_Computer As Boolean
+        Public Property Idle_Status As Boolean
+        Public Property Computer_Idle_Value As String
+        Public Property Computer_Wait_Idle_Value As String
+        Public Property Ceases_To_be_Idle As Boolean
+        Public Property Restart_idle_resumes As Boolean
+        Public Property Allow_Demand As Boolean
+        Public Property Allow_Hard_Terminate As Boolean
+        Public Property Missed_Task_Run_As_Possible As Boolean
+        Public Property Task_Fails_Restart_every_Status As Boolean
+        Public Property Task_Fails_Restart_every_Time As String
+        Public Property Task_Fails_Restart_every_Attempt As String
+        Public Property Settings_Execution_Time_Limit_Status As Boolean
+        Public Property Settings_Execution_Time_Limit As String
+        Public Property Delete_task_After_Status As Boolean
+        Public Property Delete_task_After_Value As String
+        Public Property Multiple_Instance_Option As String
+        Public Property Created_Date As Date
+        Public Property Status As Boolean
+        Public Property Action As String
+        Public Property Program_or_Script As String
+        Public Property Arguments As String
+    End Class
 End Class

@@ -63,7 +63,7 @@ Partial Public Class Ribbon1
     ''' </summary>
     Private Sub Btn_TCAAT_IndexSheet_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_IndexSheet.Click
         ' ADD ECAAT INDEX SHEET IN EXCEL WORKBOOK
-        IndexSheet()
+        eCAAT_IndexSheets()
 
         Try
             Task.Run(Function() Add_MixPanel(Mnu_TCAAT_IndexSheet.Label, Grp_TCAAT_ExportFromTally.Label, ""))

@@ -139,7 +139,7 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 
     Private Sub Doc_IndexSheets_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        IndexSheet()
+        eCAAT_IndexSheets()
     End Sub
 
     Private Sub Profile_GeneralInfo_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
