@@ -172,7 +172,13 @@ Namespace GridViewExtensions
             End If
             Dim g As DataGridView = grid
             grid = Nothing
-            If hadFilter Then SetRowFilter(g, baseFilter)
+            If hadFilter AndAlso filteredView Is Nothing AndAlso filteredBinding Is Nothing Then
+                For Each row As DataGridViewRow In g.Rows
+                    If Not row.IsNewRow Then row.Visible = True
+                Next
+            ElseIf hadFilter Then
+                SetRowFilter(baseFilter)
+            End If
             filteredView = Nothing
             filteredBinding = Nothing
             appliedFilter = Nothing
@@ -205,6 +211,7 @@ Namespace GridViewExtensions
         Private Sub GridSourceChanged(sender As Object, e As EventArgs)
             FindView()
             SyncFilters()
+            If CurrentExpression().Length > 0 Then ApplyFilters()
         End Sub
 
         Private Sub GridColumnsChanged(sender As Object, e As DataGridViewColumnEventArgs)
@@ -337,10 +344,10 @@ Namespace GridViewExtensions
                         full = baseFilter
                     End If
                     Try
-                        SetRowFilter(grid, full)
+                        SetRowFilter(full)
                     Catch ex As Exception
                         ' An expression that cannot be read or evaluated filters nothing.
-                        SetRowFilter(grid, baseFilter)
+                        SetRowFilter(baseFilter)
                     End Try
                 Else
                     Try
@@ -355,7 +362,7 @@ Namespace GridViewExtensions
             ShowFilterText()
         End Sub
 
-        Private Sub SetRowFilter(g As DataGridView, expression As String)
+        Private Sub SetRowFilter(expression As String)
             appliedFilter = expression
             If filteredBinding IsNot Nothing Then
                 filteredBinding.Filter = If(expression.Length = 0, Nothing, expression)
