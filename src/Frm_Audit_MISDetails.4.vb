@@ -4,7 +4,6 @@ Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Data
 Imports System.Data.OleDb
-Imports System.Diagnostics
 Imports System.Management
 Imports Microsoft.Office.Interop.Excel
 Imports Microsoft.Office.Tools

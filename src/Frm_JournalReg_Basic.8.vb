@@ -2,7 +2,7 @@ Imports System.Data.OleDb
 Imports Excel = Microsoft.Office.Interop.Excel
 Imports T_CAAT.GlobalVariable1
 Imports System.Collections
-Imports WINCER_PF.processThread
+Imports WINCER_PF
 
 Imports T_CAAT.ExtensionMethods
 Imports System.Data.Odbc

@@ -8,7 +8,6 @@ Imports System.Security.Cryptography
 Imports System.Text.RegularExpressions
 Imports System.Xml
 Imports System.Xml.Serialization
-Imports System.Diagnostics
 Imports System.Runtime.InteropServices
 Imports Microsoft.Office.Interop
 Imports System.Reflection

@@ -6,7 +6,6 @@ Imports System
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports Microsoft.Office.Tools.Excel.ExtensionMethods
 Imports System.Data
-Imports System.Diagnostics
 
 Imports System.IO
 Imports System.Management

@@ -9,7 +9,6 @@ Imports WindowsApplication
 Imports WINCER_Tab.CustomTabControl
 Imports WINCER_GRD
 Imports Microsoft.Win32
-Imports System.Diagnostics
 Imports System.Media
 Imports System.Data.SqlClient
 Imports System.Data.SqlTypes

@@ -1,6 +1,5 @@
 Imports Microsoft.Office.Interop
 Imports System.IO
-Imports System.Diagnostics
 Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports WINCER_PF

@@ -1,3 +1,4 @@
+Imports WINCER_PF
 Imports System.Data.Odbc
 Imports System.IO
 Imports System.Text.RegularExpressions

@@ -3,7 +3,6 @@ Imports Microsoft.Office.Interop.Excel
 Imports Microsoft.Office.Tools.Ribbon
 Imports System.Net.Http
 Imports Newtonsoft.Json
-Imports System.Windows.Forms
 Imports WINCER_Tab.CustomTabControl
 Imports System.Data.SqlClient
 Imports iTextSharp

@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 Imports System.Security.AccessControl
 Imports System.Data.OleDb
 Imports System.Data.SqlClient

@@ -1,6 +1,5 @@
 Imports System
 Imports System.Reflection
-Imports System.Windows.Forms
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Excel

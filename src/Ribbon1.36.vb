@@ -9,7 +9,6 @@ Imports Microsoft.Office.Interop
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Collections.Generic
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 Imports Microsoft.Office.Tools.Ribbon
 
 Partial Public Class Ribbon1

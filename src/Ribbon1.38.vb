@@ -1,6 +1,5 @@
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Tools.Ribbon
-Imports System.Windows.Forms
 Imports System.Data
 Imports System.Net.Http
 Imports Microsoft.VisualBasic.ApplicationServices

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Windows.Forms
 Imports Microsoft.Office.Tools.Ribbon
 Imports [Excel] = Microsoft.Office.Interop.Excel
 

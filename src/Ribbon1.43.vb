@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports System.Reflection
 Imports System.Runtime.InteropServices
-Imports System.Windows.Forms
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Excel

@@ -5,7 +5,6 @@ Imports Microsoft.Office.Interop
 Imports System.Net.Http
 Imports Newtonsoft.Json
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
-Imports System.Windows.Forms
 Imports System.Runtime.Remoting.Messaging
 Imports Microsoft.Office.Tools.Ribbon
 Imports System.IO.Compression
