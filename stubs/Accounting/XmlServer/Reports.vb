@@ -16,6 +16,11 @@ Namespace XmlServer
                 Case "NEGATIVESTOCK" : Return Stock.Summary(r, db, True)
                 Case "STOCK VOUCHERS" : Return Stock.Vouchers(r, db)
                 Case "ITEM DAILY" : Return Stock.Daily(r, db)
+                Case "LEDGER VOUCHERS" : Return Vouchers.LedgerVouchers(r, db)
+                Case "LIST OF ACCOUNTS" : Return Masters.ListOfAccounts(r, db)
+                Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
+                     "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
+                    Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))
                 Case Else : Return Empty
             End Select
         End Function

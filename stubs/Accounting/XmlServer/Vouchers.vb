@@ -1,9 +1,195 @@
-' Part of the XML/HTTP stand-in for the accounting program (see Server.vb): voucher collections and
-' voucher exports.
+' Part of the XML/HTTP stand-in for the accounting program (see Server.vb): vouchers read from
+' MariaDB and written as VOUCHER objects (collections, voucher exports) or as Ledger Vouchers lines.
+Imports System.Data
+Imports System.Xml.Linq
+
 Namespace XmlServer
+    Public Class Vch
+        Public Row As DataRow
+        Public Ledger As New List(Of DataRow), Inv As New List(Of DataRow), Bills As New List(Of DataRow), Costs As New List(Of DataRow)
+        Public ReadOnly Property Id As Integer
+            Get
+                Return CInt(Row("$MasterID"))
+            End Get
+        End Property
+        Public Function F(name As String) As String
+            Return Str(Row(name))
+        End Function
+    End Class
+
     Public Module Vouchers
+        ''' <summary>Vouchers matching a condition on tl_voucher v / tl_vouchertype t, with all their lines.</summary>
+        Public Function Load(db As Db, cond As String, ParamArray args As Object()) As List(Of Vch)
+            Const From = " FROM tl_voucher v LEFT JOIN tl_vouchertype t ON t.`$Name` = v.`$VoucherTypeName` LEFT JOIN tl_ledger p ON p.`$Name` = v.`$PartyLedgerName` WHERE "
+            Dim res As New List(Of Vch)
+            Dim byId As New Dictionary(Of Integer, Vch)
+            For Each r As DataRow In db.Query("SELECT v.*, t.`$Parent` AS base_, p.`$LedStateName` AS state_, p.`$GSTRegistrationType` AS gstreg_, p.`$CountryName` AS country_," &
+                    " p.`$Address1` AS a1_, p.`$Address2` AS a2_, p.`$Address3` AS a3_" & From & cond & " ORDER BY v.`$Date`, v.`$MasterID`", args).Rows
+                Dim v As New Vch With {.Row = r}
+                res.Add(v) : byId(v.Id) = v
+            Next
+            If res.Count = 0 Then Return res
+            For Each part In {"tl_ledgerentry", "tl_inventoryentry", "tl_billentry", "tl_costentry"}
+                Dim order = If(part = "tl_ledgerentry" OrElse part = "tl_inventoryentry", ", x.`$LineNo`", "")
+                For Each r As DataRow In db.Query("SELECT x.* FROM " & part & " x WHERE x.`$VoucherID` IN (SELECT v.`$MasterID`" & From & cond & ") ORDER BY x.`$VoucherID`" & order, args).Rows
+                    Dim v As Vch = Nothing
+                    If Not byId.TryGetValue(CInt(r("$VoucherID")), v) Then Continue For
+                    Select Case part
+                        Case "tl_ledgerentry" : v.Ledger.Add(r)
+                        Case "tl_inventoryentry" : v.Inv.Add(r)
+                        Case "tl_billentry" : v.Bills.Add(r)
+                        Case Else : v.Costs.Add(r)
+                    End Select
+                Next
+            Next
+            Return res
+        End Function
+
+        Private Function QtyText(q As Decimal, unit As String) As String
+            Return (" " & q.ToString("0.###", Inv) & " " & unit).TrimEnd()
+        End Function
+
+        ''' <summary>A VOUCHER object; listName is ALLLEDGERENTRIES.LIST or LEDGERENTRIES.LIST.</summary>
+        Public Function Xml(v As Vch, listName As String, units As Dictionary(Of String, String)) As XElement
+            Dim x = E("VOUCHER",
+                E("DATE", Dt(CDate(v.Row("$Date")))), E("GUID", v.F("$GUID")), E("VOUCHERTYPENAME", v.F("$VoucherTypeName")),
+                E("VOUCHERNUMBER", v.F("$VoucherNumber")), E("PARTYNAME", v.F("$PartyLedgerName")), E("PARTYLEDGERNAME", v.F("$PartyLedgerName")),
+                E("NARRATION", v.F("$Narration")), E("REFERENCE", v.F("$Reference")), E("REFERENCEDATE", v.F("$ReferenceDate")),
+                E("INSTRUMENTNUMBER", v.F("$InstrumentNumber")), E("BASICPURCHASEORDERNO", v.F("$BasicPurchaseOrderNo")),
+                E("PARTYGSTIN", v.F("$PartyGSTIN")), E("PLACEOFSUPPLY", v.F("$PlaceOfSupply")), E("STATENAME", v.F("state_")),
+                E("GSTREGISTRATIONTYPE", v.F("gstreg_")), E("COUNTRYOFRESIDENCE", v.F("country_")), E("ENTEREDBY", v.F("$EnteredBy")),
+                E("ISINVOICE", v.F("$IsInvoice")), E("ISOPTIONAL", v.F("$IsOptional")), E("ISCANCELLED", v.F("$IsCancelled")),
+                E("EFFECTIVEDATE", Dt(CDate(v.Row("$Date")))), E("ALTERID", v.F("$AlterID")), E("MASTERID", v.F("$MasterID")))
+            Dim addr = E("ADDRESS.LIST")
+            addr.RemoveNodes()
+            For Each a In {"a1_", "a2_", "a3_"}
+                If v.F(a) <> "" Then addr.Add(E("ADDRESS", v.F(a)))
+            Next
+            If addr.HasElements Then x.Add(addr)
+            If v.F("$BasicPurchaseOrderNo") <> "" Then x.Add(E("INVOICEORDERLIST.LIST", E("BASICORDERDATE", ""), E("BASICPURCHASEORDERNO", v.F("$BasicPurchaseOrderNo"))))
+            ' A ledger line that carries stock lines is written under them (ACCOUNTINGALLOCATIONS.LIST).
+            Dim underStock As New Dictionary(Of String, Decimal)(StringComparer.OrdinalIgnoreCase)
+            For Each i In v.Inv
+                Dim l = Str(i("$LedgerName"))
+                If l <> "" Then underStock(l) = If(underStock.ContainsKey(l), underStock(l), 0D) + Dec(i("$Amount"))
+            Next
+            For Each l In v.Ledger
+                Dim name = Str(l("$LedgerName"))
+                Dim amount = Dec(l("$Amount"))
+                If underStock.ContainsKey(name) Then amount -= underStock(name)
+                If amount = 0 AndAlso underStock.ContainsKey(name) Then Continue For
+                x.Add(LedgerLine(listName, v, name, amount))
+            Next
+            For Each i In v.Inv
+                Dim item = Str(i("$StockItemName"))
+                Dim unit = If(units.ContainsKey(item), units(item), "")
+                Dim stk = E("ALLINVENTORYENTRIES.LIST", E("STOCKITEMNAME", item), E("ISDEEMEDPOSITIVE", Str(i("$IsDeemedPositive"))),
+                    E("RATE", Dec(i("$Rate")).ToString("0.00", Inv) & If(unit <> "", "/" & unit, "")), E("AMOUNT", Num(Dec(i("$Amount")))),
+                    E("ACTUALQTY", QtyText(Dec(i("$ActualQty")), unit)), E("BILLEDQTY", QtyText(Dec(i("$BilledQty")), unit)),
+                    E("BATCHALLOCATIONS.LIST", E("GODOWNNAME", Str(i("$GodownName"))), E("AMOUNT", Num(Dec(i("$Amount")))),
+                        E("ACTUALQTY", QtyText(Dec(i("$ActualQty")), unit)), E("ORDERDUEDATE", Str(i("$OrderDueDate")))))
+                If Str(i("$LedgerName")) <> "" Then
+                    stk.Add(E("ACCOUNTINGALLOCATIONS.LIST", E("LEDGERNAME", Str(i("$LedgerName"))),
+                        E("ISDEEMEDPOSITIVE", If(Dec(i("$Amount")) < 0, "Yes", "No")), E("AMOUNT", Num(Dec(i("$Amount"))))))
+                End If
+                x.Add(stk)
+            Next
+            Return x
+        End Function
+
+        Private Function LedgerLine(listName As String, v As Vch, name As String, amount As Decimal) As XElement
+            Dim line = E(listName, E("LEDGERNAME", name), E("ISDEEMEDPOSITIVE", If(amount < 0, "Yes", "No")),
+                E("ISPARTYLEDGER", If(name = v.F("$PartyLedgerName"), "Yes", "No")), E("AMOUNT", Num(amount)))
+            For Each b In v.Bills.Where(Function(x) Str(x("$LedgerName")) = name)
+                line.Add(E("BILLALLOCATIONS.LIST", E("NAME", Str(b("$Name"))), E("BILLTYPE", Str(b("$BillType"))),
+                    E("BILLCREDITPERIOD", Str(b("$CreditPeriod"))), E("AMOUNT", Num(Dec(b("$Amount"))))))
+            Next
+            For Each cat In v.Costs.Where(Function(x) Str(x("$LedgerName")) = name).GroupBy(Function(x) Str(x("$Category")))
+                Dim c = E("CATEGORYALLOCATIONS.LIST", E("CATEGORY", cat.Key), E("ISDEEMEDPOSITIVE", If(amount < 0, "Yes", "No")))
+                For Each cc In cat
+                    c.Add(E("COSTCENTREALLOCATIONS.LIST", E("NAME", Str(cc("$CostCentre"))), E("AMOUNT", Num(Dec(cc("$Amount"))))))
+                Next
+                line.Add(c)
+            Next
+            If v.F("$InstrumentNumber") <> "" AndAlso {"Payment", "Receipt", "Contra"}.Contains(v.F("base_")) AndAlso name <> v.F("$PartyLedgerName") Then
+                line.Add(E("BANKALLOCATIONS.LIST", E("DATE", Dt(CDate(v.Row("$Date")))), E("INSTRUMENTDATE", v.F("$InstrumentDate")),
+                    E("TRANSACTIONTYPE", "Cheque"), E("INSTRUMENTNUMBER", v.F("$InstrumentNumber")), E("AMOUNT", Num(amount))))
+            End If
+            Return line
+        End Function
+
+        Public Function Units(db As Db) As Dictionary(Of String, String)
+            Dim d As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            For Each r As DataRow In db.Query("SELECT `$Name`, `$BaseUnits` FROM tl_stockitem").Rows
+                d(Str(r(0))) = Str(r(1))
+            Next
+            Return d
+        End Function
+
+        ''' <summary>The period condition shared by collections and voucher exports (vouchers in the books).</summary>
+        Private Function PeriodCond(r As Req, args As List(Of Object)) As String
+            args.Add(r.FromDate) : args.Add(r.ToDate)
+            Return "v.`$Date` >= ? AND v.`$Date` <= ? AND " & Books.InBooks
+        End Function
+
+        ''' <summary>An inline collection: vouchers (of a ledger with CHILDOF) or the masters of its TYPE.</summary>
         Public Function Collection(r As Req, db As Db) As String
-            Return Empty
+            Dim type = r.C("TYPE").ToUpperInvariant()
+            If type = "" Then type = r.Id.ToUpperInvariant()
+            If Not type.StartsWith("VOUCHER") Then Return Masters.Collection(r, db, type)
+            Dim args As New List(Of Object)
+            Dim cond = PeriodCond(r, args)
+            Dim ledger = r.C("CHILDOF")
+            If ledger <> "" Then
+                cond &= " AND v.`$MasterID` IN (SELECT `$VoucherID` FROM tl_ledgerentry WHERE `$LedgerName` = ?)"
+                args.Add(ledger)
+            End If
+            Dim filters = r.C("FILTERS").ToUpperInvariant()
+            For Each kind In {"Sales", "Purchase", "Receipt", "Payment", "Contra", "Journal"}
+                If filters.Contains("IS" & kind.ToUpperInvariant() & "VOUCHER") Then cond &= " AND t.`$Parent` = '" & kind & "'"
+            Next
+            Dim fetch = r.C("FETCH").ToUpperInvariant()
+            Dim listName = If(Not fetch.Contains("ALLLEDGERENTRIES") AndAlso fetch.Contains("LEDGERENTRIES"), "LEDGERENTRIES.LIST", "ALLLEDGERENTRIES.LIST")
+            Dim u = Units(db)
+            Return Data(Load(db, cond, args.ToArray()).Select(Function(v) Xml(v, listName, u)), "COLLECTION")
+        End Function
+
+        ''' <summary>Export of one voucher kind (Sales Vouchers, Journal Vouchers ...) as TALLYMESSAGE/VOUCHER.</summary>
+        Public Function Export(r As Req, db As Db, baseType As String) As String
+            Dim args As New List(Of Object)
+            Dim cond = PeriodCond(r, args) & " AND (t.`$Parent` = ? OR v.`$VoucherTypeName` = ?)"
+            args.Add(baseType) : args.Add(r.V("VOUCHERTYPENAME").IfEmpty(baseType))
+            Dim u = Units(db)
+            Return Data(Load(db, cond, args.ToArray()).Select(Function(v) E("TALLYMESSAGE", Xml(v, "ALLLEDGERENTRIES.LIST", u))))
+        End Function
+
+        <Runtime.CompilerServices.Extension>
+        Public Function IfEmpty(s As String, alt As String) As String
+            Return If(s = "", alt, s)
+        End Function
+
+        ''' <summary>Ledger Vouchers: one line per voucher touching the ledger, with the other side's ledger.</summary>
+        Public Function LedgerVouchers(r As Req, db As Db, Optional ledger As String = Nothing) As String
+            If ledger Is Nothing Then ledger = r.V("LEDGERNAME")
+            If ledger = "" Then Return Empty
+            Dim narr = r.Flag("ExplodeNarrFlag")
+            Dim res As New List(Of XElement)
+            For Each v In Load(db, "v.`$Date` >= ? AND v.`$Date` <= ? AND " & Books.InBooks & " AND v.`$MasterID` IN (SELECT `$VoucherID` FROM tl_ledgerentry WHERE `$LedgerName` = ?)",
+                               r.FromDate, r.ToDate, ledger)
+                Dim mine = v.Ledger.Where(Function(l) String.Equals(Str(l("$LedgerName")), ledger, StringComparison.OrdinalIgnoreCase)).Sum(Function(l) Dec(l("$Amount")))
+                Dim others = v.Ledger.Where(Function(l) Not String.Equals(Str(l("$LedgerName")), ledger, StringComparison.OrdinalIgnoreCase)).ToList()
+                Dim opposite = others.Where(Function(l) Math.Sign(Dec(l("$Amount"))) = -Math.Sign(mine)).OrderByDescending(Function(l) Math.Abs(Dec(l("$Amount")))).FirstOrDefault()
+                If opposite Is Nothing Then opposite = others.FirstOrDefault()
+                res.Add(E("DSPVCHDATE", DDate(CDate(v.Row("$Date")))))
+                res.Add(E("DSPVCHLEDACCOUNT", If(opposite Is Nothing, ledger, Str(opposite("$LedgerName")))))
+                res.Add(E("DSPVCHTYPE", v.F("$VoucherTypeName")))
+                res.Add(E("DSPEXPLVCHNUMBER", "(No. : " & v.F("$VoucherNumber") & ")"))
+                res.Add(E("DSPVCHDRAMT", If(mine < 0, Amt(mine), "")))
+                res.Add(E("DSPVCHCRAMT", If(mine > 0, Amt(mine), "")))
+                If narr Then res.Add(E("VCHLEDNARREXPLOSION", v.F("$Narration")))
+            Next
+            ' Four-space indent: the add-in matches "</DSPVCHCRAMT>" + CR LF + four spaces + "<VCHLEDNARREXPLOSION>".
+            Return Flat(res, "    ")
         End Function
     End Module
 End Namespace
