@@ -125,9 +125,14 @@ Namespace XmlServer
             Return Nothing
         End Function
 
-        ''' <summary>The group the ledger's $_PrimaryGroup names: the top group, or the reserved group nearest it.</summary>
-        Public Function PrimaryName(a As Acct) As String
-            Return a.Primary.Name
+        ''' <summary>What $_PrimaryGroup holds on the ODBC side: the nearest predefined (reserved) group.</summary>
+        Public Shared Function Reserved(a As Acct) As String
+            Dim g = If(a.IsLedger, a.Up, a)
+            Do While g IsNot Nothing
+                If g.Row IsNot Nothing AndAlso Str(g.Row("$IsReserved")) = "Yes" Then Return g.Name
+                g = g.Up
+            Loop
+            Return ""
         End Function
     End Class
 End Namespace

@@ -44,7 +44,7 @@ Namespace XmlServer
                     If a.Row.Table.Columns.Contains(lf(1)) Then
                         v = Str(a.Row(lf(1)))
                     ElseIf lf(1).Equals("$_PrimaryGroup", StringComparison.OrdinalIgnoreCase) Then
-                        v = a.Primary.Name
+                        v = Books.Reserved(a)
                     End If
                 End If
                 res.Add(E(lf(0), v))

@@ -15,7 +15,7 @@ Namespace XmlServer
 
     Public Module Stock
         ''' <summary>SQL condition on tl_voucher v: the voucher moves stock.</summary>
-        Public Const Moves As String = "v.`$IsCancelled` <> 'Yes' AND v.`$IsOptional` <> 'Yes' AND v.`$VoucherTypeName` NOT IN (SELECT `$Name` FROM tl_vouchertype WHERE `$Parent` IN ('Sales Order','Purchase Order','Memorandum','Attendance'))"
+        Public Const Moves As String = "v.`$IsCancelled` <> 'Yes' AND v.`$IsOptional` <> 'Yes' AND v.`$VoucherTypeName` NOT IN (SELECT `$Name` FROM tl_vouchertype WHERE `$Parent` IN ('Sales Order','Purchase Order','Memorandum','Physical Stock'))"
 
         ''' <summary>Every item's opening, inwards, outwards and closing for the period (values positive).</summary>
         Public Function Items(db As Db, f As Date, t As Date, Optional byGodown As Boolean = False) As List(Of StockPos)
@@ -39,7 +39,8 @@ Namespace XmlServer
                 ' Average cost: before the period, then over the period, for the item as a whole.
                 Dim pre = Avg(mOpV + mine.Sum(Function(r) Dec(r("piv"))), mOpQ + mine.Sum(Function(r) Dec(r("piq"))))
                 Dim opQ = mOpQ + mine.Sum(Function(r) Dec(r("piq")) - Dec(r("poq")))
-                Dim avgCost = Avg(opQ * pre + mine.Sum(Function(r) Dec(r("iv"))), opQ + mine.Sum(Function(r) Dec(r("iq"))))
+                ' The closing is valued at the average cost rounded to the paisa, as the ODBC side's StockItem does.
+                Dim avgCost = Math.Round(Avg(opQ * pre + mine.Sum(Function(r) Dec(r("iv"))), opQ + mine.Sum(Function(r) Dec(r("iq")))), 2)
                 Dim places = mine.Select(Function(r) Str(r("gd_"))).ToList()
                 If byGodown AndAlso Not places.Contains(Str(m("mgd_"))) AndAlso mOpQ <> 0 Then places.Add(Str(m("mgd_")))
                 For Each place In places.Distinct().Where(Function(p) Not byGodown OrElse p <> "")
@@ -55,7 +56,7 @@ Namespace XmlServer
                     s.OpVal = Math.Round(s.OpQty * pre, 2)
                     s.ClQty = s.OpQty + s.InQty - s.OutQty
                     s.ClVal = Math.Round(s.ClQty * avgCost, 2)
-                    s.Cons = Math.Round(s.OutQty * avgCost, 2)
+                    s.Cons = s.OpVal + s.InVal - s.ClVal
                     res.Add(s)
                 Next
             Next
