@@ -28,6 +28,10 @@ Namespace XmlServer
                 Case "VCHTYPE STATISTICS" : Return VchTypeStatistics(r, db)
                 Case "USER STATISTICS" : Return UserStatistics(r, db)
                 Case "COST CATEGORY SUMMARY" : Return CostCategorySummary(r, db)
+                Case "VOUCHER REGISTER" : Return Vouchers.Register(r, db)
+                Case "SALES ORDERS" : Return Vouchers.PendingOrders(r, db, "Sales Order")
+                Case "PURCHASE ORDERS" : Return Vouchers.PendingOrders(r, db, "Purchase Order")
+                Case "DAYBOOK", "DAY BOOK" : Return Vouchers.Register(r, db)
                 Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
                      "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
                     Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))

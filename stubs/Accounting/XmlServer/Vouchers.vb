@@ -87,7 +87,8 @@ Namespace XmlServer
                     E("RATE", Dec(i("$Rate")).ToString("0.00", Inv) & If(unit <> "", "/" & unit, "")), E("AMOUNT", Num(Dec(i("$Amount")))),
                     E("ACTUALQTY", QtyText(Dec(i("$ActualQty")), unit)), E("BILLEDQTY", QtyText(Dec(i("$BilledQty")), unit)),
                     E("BATCHALLOCATIONS.LIST", E("GODOWNNAME", Str(i("$GodownName"))), E("AMOUNT", Num(Dec(i("$Amount")))),
-                        E("ACTUALQTY", QtyText(Dec(i("$ActualQty")), unit)), E("ORDERDUEDATE", Str(i("$OrderDueDate")))))
+                        E("ACTUALQTY", QtyText(Dec(i("$ActualQty")), unit)), E("ORDERDUEDATE", Str(i("$OrderDueDate"))),
+                        E("ORDERNO", If(v.F("base_").EndsWith(" Order"), v.F("$VoucherNumber"), v.F("$BasicPurchaseOrderNo")))))
                 If Str(i("$LedgerName")) <> "" Then
                     stk.Add(E("ACCOUNTINGALLOCATIONS.LIST", E("LEDGERNAME", Str(i("$LedgerName"))),
                         E("ISDEEMEDPOSITIVE", If(Dec(i("$Amount")) < 0, "Yes", "No")), E("AMOUNT", Num(Dec(i("$Amount"))))))
@@ -161,6 +162,42 @@ Namespace XmlServer
             args.Add(baseType) : args.Add(r.V("VOUCHERTYPENAME").IfEmpty(baseType))
             Dim u = Units(db)
             Return Data(Load(db, cond, args.ToArray()).Select(Function(v) E("TALLYMESSAGE", Xml(v, "ALLLEDGERENTRIES.LIST", u))))
+        End Function
+
+        ''' <summary>Voucher Register: every voucher of the type VOUCHERTYPENAME names (orders included) in the period.</summary>
+        Public Function Register(r As Req, db As Db) As String
+            Dim vt = r.V("VOUCHERTYPENAME")
+            Dim u = Units(db)
+            Dim list = Load(db, "v.`$Date` >= ? AND v.`$Date` <= ? AND v.`$IsCancelled` <> 'Yes' AND (v.`$VoucherTypeName` = ? OR t.`$Parent` = ? OR ? = '')", r.FromDate, r.ToDate, vt, vt, vt)
+            Return Data(list.Select(Function(v) E("TALLYMESSAGE", Xml(v, "ALLLEDGERENTRIES.LIST", u))))
+        End Function
+
+        ''' <summary>Sales Orders / Purchase Orders: order lines still pending (ordered less invoiced against the order).</summary>
+        Public Function PendingOrders(r As Req, db As Db, base As String) As String
+            Dim invoiceBase = If(base = "Sales Order", "Sales", "Purchase")
+            Dim rows = db.Query("SELECT v.`$Date`, v.`$VoucherNumber`, v.`$PartyLedgerName`, i.`$StockItemName`, i.`$ActualQty`, i.`$Rate`, i.`$OrderDueDate`," &
+                " (SELECT COALESCE(SUM(i2.`$ActualQty`), 0) FROM tl_inventoryentry i2 JOIN tl_voucher v2 ON v2.`$MasterID` = i2.`$VoucherID`" &
+                "  JOIN tl_vouchertype t2 ON t2.`$Name` = v2.`$VoucherTypeName` WHERE t2.`$Parent` = ? AND v2.`$IsCancelled` <> 'Yes'" &
+                "  AND v2.`$BasicPurchaseOrderNo` = v.`$VoucherNumber` AND v2.`$PartyLedgerName` = v.`$PartyLedgerName` AND i2.`$StockItemName` = i.`$StockItemName` AND v2.`$Date` <= ?) AS done_" &
+                " FROM tl_voucher v JOIN tl_vouchertype t ON t.`$Name` = v.`$VoucherTypeName` JOIN tl_inventoryentry i ON i.`$VoucherID` = v.`$MasterID`" &
+                " WHERE t.`$Parent` = ? AND v.`$IsCancelled` <> 'Yes' AND v.`$Date` <= ? ORDER BY v.`$Date`, v.`$MasterID`, i.`$LineNo`", invoiceBase, r.ToDate, base, r.ToDate)
+            Dim u = Units(db)
+            Dim res As New List(Of XElement)
+            For Each x As DataRow In rows.Rows
+                Dim pending = Dec(x("$ActualQty")) - Dec(x("done_"))
+                If pending <= 0 Then Continue For
+                Dim item = Str(x("$StockItemName"))
+                Dim due = If(IsDBNull(x("$OrderDueDate")), CDate(x("$Date")), CDate(x("$OrderDueDate")))
+                res.Add(E("DORDATE", DDate(CDate(x("$Date")))))
+                res.Add(E("DORNAME", Str(x("$PartyLedgerName"))))
+                res.Add(E("DORITEM", item))
+                res.Add(E("DORPNDGQTY", QtyText(pending, If(u.ContainsKey(item), u(item), "")).Trim()))
+                res.Add(E("DORRATE", Dec(x("$Rate")).ToString("0.00", Inv)))
+                res.Add(E("DORVALUE", Amt(pending * Dec(x("$Rate")))))
+                res.Add(E("DORDUEON", DDate(due)))
+                res.Add(E("ORDERDUEDAYS", Math.Max(0, (r.ToDate - due).Days).ToString(Inv)))
+            Next
+            Return Flat(res)
         End Function
 
         <Runtime.CompilerServices.Extension>
