@@ -32,6 +32,13 @@ Namespace XmlServer
                 Case "SALES ORDERS" : Return Vouchers.PendingOrders(r, db, "Sales Order")
                 Case "PURCHASE ORDERS" : Return Vouchers.PendingOrders(r, db, "Purchase Order")
                 Case "DAYBOOK", "DAY BOOK" : Return Vouchers.Register(r, db)
+                Case "TNETSA ACCOUNTBALANCES" : Return Named.AccountBalances(r, db)
+                Case "TNETSA PERIODICREGISTER" : Return Named.PeriodicRegister(r, db)
+                Case "TNETSA CASHWITHDRAWDEPOSITSTOBANK" : Return Named.CashWithdrawDeposits(r, db)
+                Case "RECEIPTS AND PAYMENTS" : Return Named.ReceiptsAndPayments(r, db)
+                Case "LEDGER EMAIL VALIDATION" : Return Named.LedgerEmail(r, db)
+                Case "MULTI LEDGER FOR GSTPARTY" : Return Named.PartyGstin(r, db)
+                Case "COMPANY GST DETAILS" : Return Named.CompanyGst(r, db)
                 Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
                      "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
                     Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))
