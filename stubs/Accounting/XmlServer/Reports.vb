@@ -87,7 +87,8 @@ Namespace XmlServer
             Dim ledgerWise = r.Flag("IsLedgerWise")
             Dim explode = r.Flag("ExplodeFlag") OrElse r.Flag("EXPLODEFLAG")
             Dim all = r.Flag("DSPShowAllAccounts")
-            Dim onlyTrans = r.RawText.Contains("TBalDebits") AndAlso r.RawText.Contains("Filter")
+            Dim onlyTrans = r.Filters.Any(Function(f) f.Contains("TBalDebits") OrElse f.Contains("TBalCredits"))
+            Dim parents = r.Filters.Select(Function(f) Text.RegularExpressions.Regex.Match(f, "^\$Parent\s*=\s*[""']?(.*?)[""']?\s*$")).Where(Function(m) m.Success).Select(Function(m) m.Groups(1).Value).ToList()
             Dim lines As New List(Of Acct)
             Select Case kind
                 Case "negative"
@@ -113,6 +114,7 @@ Namespace XmlServer
                         For Each a In b.Roots : Books.Walk(a, lines, False, explode) : Next
                     End If
             End Select
+            If parents.Count > 0 Then lines = lines.Where(Function(a) parents.All(Function(p) String.Equals(a.Parent, p, StringComparison.OrdinalIgnoreCase))).ToList()
             lines = lines.Where(Function(a) (all AndAlso kind <> "negative") OrElse (If(onlyTrans, a.Dr <> 0 OrElse a.Cr <> 0, a.HasAmounts OrElse a.Cl <> 0))).ToList()
             Dim totDr = lines.Where(Function(a) a.IsLedger OrElse Not ledgerWise).Sum(Function(a) If(a.Up Is Nothing OrElse ledgerWise, a.Dr, 0D))
             Dim totCr = lines.Where(Function(a) a.IsLedger OrElse Not ledgerWise).Sum(Function(a) If(a.Up Is Nothing OrElse ledgerWise, a.Cr, 0D))

@@ -16,6 +16,7 @@ Namespace XmlServer
         Public Coll As XmlElement      ' inline COLLECTION definition, if any
         Public LineFields As New List(Of String())  ' {xml tag, $field} added to ledger lines
         Public Params As New List(Of String)
+        Public Filters As New List(Of String)       ' formulas of the filters the report's LOCAL lines add
         Public Company As String = ""
         Public FromDate As Date, ToDate As Date
         Public RawText As String
@@ -44,6 +45,14 @@ Namespace XmlServer
             Next
             For Each p As XmlElement In root.SelectNodes("BODY/DESC/FUNCPARAMLIST/PARAM")
                 Params.Add(p.InnerText.Trim())
+            Next
+            For Each l As XmlElement In root.SelectNodes("BODY/DESC/TDL/TDLMESSAGE/*/LOCAL")
+                Dim m = Regex.Match(l.InnerText, "Filter\s*:\s*(.+)$", RegexOptions.IgnoreCase)
+                If Not m.Success Then Continue For
+                For Each f In m.Groups(1).Value.Split(","c)
+                    Dim def = root.SelectSingleNode("BODY/DESC/TDL/TDLMESSAGE/SYSTEM[@NAME='" & f.Trim().Replace("'", "") & "']")
+                    If def IsNot Nothing Then Filters.Add(def.InnerText.Trim())
+                Next
             Next
             Company = V("SVCURRENTCOMPANY")
         End Sub
