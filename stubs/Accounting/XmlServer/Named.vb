@@ -124,6 +124,80 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
+        ''' <summary>GST rates set on stock groups and items, with how many items take each rate.</summary>
+        Public Function GstRates(r As Req, db As Db) As String
+            Dim applFrom = db.Scalar("SELECT `$GSTApplicableDate` FROM tl_company ORDER BY (`$IsCurrent` = 'Yes') DESC LIMIT 1")
+            Dim items = db.Query("SELECT * FROM tl_stockitem ORDER BY `$Name`").Rows.Cast(Of DataRow)().ToList()
+            Dim res As New List(Of XElement)
+            Dim emit = Sub(x As DataRow, own As Integer, fromGroup As Integer)
+                           res.Add(E("GSTRATENAME", Str(x("$Name"))))
+                           res.Add(E("GSTITEMOFRATECOUNT", own.ToString(Inv)))
+                           res.Add(E("GSTAPPLFROM", If(applFrom Is Nothing, "", DDate(CDate(applFrom)))))
+                           res.Add(E("GSTHSNCODE", Str(x("$HSNCode"))))
+                           res.Add(E("GSTTAXTYPE", If(Dec(x("$IntegratedTax")) = 0, "Exempt", "Taxable")))
+                           res.Add(E("IGSTRATE", Dec(x("$IntegratedTax")).ToString("0.##", Inv)))
+                           res.Add(E("CGSTRATE", Dec(x("$CentralTax")).ToString("0.##", Inv)))
+                           res.Add(E("SGSTRATE", Dec(x("$StateTax")).ToString("0.##", Inv)))
+                           res.Add(E("GSTADDITIONALCESS", Dec(x("$Cess")).ToString("0.##", Inv)))
+                           res.Add(E("GSTITEMOFGRPRATECOUNT", fromGroup.ToString(Inv)))
+                       End Sub
+            For Each g As DataRow In db.Query("SELECT * FROM tl_stockgroup WHERE `$IntegratedTax` <> 0 OR `$HSNCode` <> '' ORDER BY `$Name`").Rows
+                Dim mine = items.Where(Function(i) Str(i("$Parent")) = Str(g("$Name"))).ToList()
+                emit(g, mine.Where(Function(i) Dec(i("$IntegratedTax")) <> 0).Count(), mine.Where(Function(i) Dec(i("$IntegratedTax")) = 0).Count())
+            Next
+            For Each i In items.Where(Function(x) Dec(x("$IntegratedTax")) <> 0 OrElse Str(x("$HSNCode")) <> "")
+                emit(i, 1, 0)
+            Next
+            Return Flat(res)
+        End Function
+
+        ''' <summary>Units with their formal names and the unit quantity code they report as.</summary>
+        Public Function GstUnits(r As Req, db As Db) As String
+            Dim res As New List(Of XElement)
+            For Each u As DataRow In db.Query("SELECT * FROM tl_unit ORDER BY `$Name`").Rows
+                res.Add(E("GSTUQCSETUPSYMBOL", Str(u("$Name"))))
+                res.Add(E("GSTUQCSETUPFORMALNAME", Str(u("$FormalName"))))
+                res.Add(E("GSTREPUOM", (Str(u("$Name")) & "-" & Str(u("$FormalName"))).ToUpperInvariant()))
+            Next
+            Return Flat(res)
+        End Function
+
+        ''' <summary>Fixed-asset ledgers: opening, additions (put to use 180 days or more / less before the period's end), depreciation, closing.</summary>
+        Public Function FixedAssets(r As Req, db As Db) As String
+            Dim b As New Books(db, r.FromDate, r.ToDate)
+            Dim res As New List(Of XElement)
+            For Each l In b.LedgersInOrder().Where(Function(a) a.Primary.Name = "Fixed Assets" AndAlso a.HasAmounts)
+                Dim adds = db.Query("SELECT v.`$Date`, e.`$Amount` FROM tl_ledgerentry e JOIN tl_voucher v ON v.`$MasterID` = e.`$VoucherID` WHERE e.`$LedgerName` = ? AND e.`$Amount` < 0" &
+                    " AND v.`$Date` >= ? AND v.`$Date` <= ? AND " & Books.InBooks, l.Name, r.FromDate, r.ToDate).Rows.Cast(Of DataRow)().ToList()
+                Dim longer = adds.Where(Function(x) (r.ToDate - CDate(x(0))).Days >= 180).Sum(Function(x) Dec(x(1)))
+                res.Add(E("TNETSAVCHNAME", E("TNETSAVCHDISPNAME", l.Name)))
+                res.Add(E("TNETSAFARDAYS", E("TNETSAFARDAYS1", Amt(longer)), E("TNETSAFARDAYS2", Amt(l.Dr - longer))))
+                res.Add(E("TNETSAFAROPBAL", Amt(l.Op)))
+                res.Add(E("TNETSAFARADDITIONS", Amt(l.Dr)))
+                res.Add(E("TNETSAFARDEPRN", Amt(l.Cr)))
+                res.Add(E("TNETSAFARCLBAL", Amt(l.Cl)))
+            Next
+            Return Flat(res)
+        End Function
+
+        ''' <summary>Advances outstanding: loans and advances given, suppliers paid ahead (Dr), customers' advances (Cr).</summary>
+        Public Function PendingAdvances(r As Req, db As Db) As String
+            Dim b As New Books(db, r.FromDate, r.ToDate)
+            Dim res As New List(Of XElement)
+            For Each l In b.LedgersInOrder()
+                Dim chain As New List(Of String)
+                Dim g = l.Up
+                Do While g IsNot Nothing : chain.Add(g.Name) : g = g.Up : Loop
+                Dim advance = chain.Contains("Loans & Advances (Asset)") OrElse (chain.Contains("Sundry Creditors") AndAlso l.Cl < 0) OrElse (chain.Contains("Sundry Debtors") AndAlso l.Cl > 0)
+                If Not advance OrElse l.Cl = 0 Then Continue For
+                res.Add(E("TNETSAPENDINGADVANCEPARTICULARS", l.Name))
+                res.Add(E("TNETSAPENDINGADVANCEOPBAL", Amt(l.Op)))
+                res.Add(E("TNETSAPENDINGADVANCETRANSACTIONS", E("TNETSAPENDINGADVANCEDEBIT", Amt(l.Dr)), E("TNETSAPENDINGADVANCECREDIT", Amt(l.Cr))))
+                res.Add(E("TNETSAPENDINGADVANCECLBAL", Amt(l.Cl)))
+            Next
+            Return Flat(res)
+        End Function
+
         ''' <summary>The open company's GST registration.</summary>
         Public Function CompanyGst(r As Req, db As Db) As String
             Dim t = db.Query("SELECT * FROM tl_company ORDER BY (`$Name` = ?) DESC, (`$IsCurrent` = 'Yes') DESC LIMIT 1", r.Company)

@@ -39,6 +39,10 @@ Namespace XmlServer
                 Case "LEDGER EMAIL VALIDATION" : Return Named.LedgerEmail(r, db)
                 Case "MULTI LEDGER FOR GSTPARTY" : Return Named.PartyGstin(r, db)
                 Case "COMPANY GST DETAILS" : Return Named.CompanyGst(r, db)
+                Case "GST RATE SETUP" : Return Named.GstRates(r, db)
+                Case "GST UQC SETUP" : Return Named.GstUnits(r, db)
+                Case "TNETSA FIXEDASSETSREGISTER" : Return Named.FixedAssets(r, db)
+                Case "TNETSA PENDING ADVANCES" : Return Named.PendingAdvances(r, db)
                 Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
                      "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
                     Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))
