@@ -198,6 +198,28 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
+        ''' <summary>Relative size factor per ledger: its largest entry against the average of its other entries.</summary>
+        Public Function RelativeSize(r As Req, db As Db) As String
+            Dim b As New Books(db, r.FromDate, r.ToDate)
+            Dim rows = db.Query("SELECT e.`$LedgerName` AS l, ABS(e.`$Amount`) AS a FROM tl_ledgerentry e JOIN tl_voucher v ON v.`$MasterID` = e.`$VoucherID`" &
+                " WHERE v.`$Date` >= ? AND v.`$Date` <= ? AND " & Books.InBooks, r.FromDate, r.ToDate).Rows.Cast(Of DataRow)()
+            Dim res As New List(Of XElement)
+            For Each l In b.LedgersInOrder()
+                Dim amounts = rows.Where(Function(x) Str(x("l")) = l.Name).Select(Function(x) Dec(x("a"))).OrderByDescending(Function(a) a).ToList()
+                If amounts.Count = 0 Then Continue For
+                Dim others = amounts.Skip(1).ToList()
+                Dim avgOthers = If(others.Count = 0, 0D, others.Average())
+                res.Add(E("SAACCNAME", E("SADISPNAME", l.Name)))
+                res.Add(E("TNETSARSFPRIMARY", l.Primary.Name))
+                res.Add(E("TNETSARSFPARENT", l.Parent))
+                res.Add(E("TNETSARSFHIGHESTAMOUNT", Num(amounts(0))))
+                res.Add(E("TNETSARSFAVGAMOUNT", Num(Math.Round(amounts.Average(), 2))))
+                res.Add(E("TNETSARSFCOUNT", amounts.Count.ToString(Inv)))
+                res.Add(E("TNETSARSFVALUE", If(avgOthers = 0, "", (amounts(0) / avgOthers).ToString("0.00", Inv))))
+            Next
+            Return Flat(res)
+        End Function
+
         ''' <summary>The open company's GST registration.</summary>
         Public Function CompanyGst(r As Req, db As Db) As String
             Dim t = db.Query("SELECT * FROM tl_company ORDER BY (`$Name` = ?) DESC, (`$IsCurrent` = 'Yes') DESC LIMIT 1", r.Company)

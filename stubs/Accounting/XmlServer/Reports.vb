@@ -43,6 +43,7 @@ Namespace XmlServer
                 Case "GST UQC SETUP" : Return Named.GstUnits(r, db)
                 Case "TNETSA FIXEDASSETSREGISTER" : Return Named.FixedAssets(r, db)
                 Case "TNETSA PENDING ADVANCES" : Return Named.PendingAdvances(r, db)
+                Case "TNETSA RELATIVESIZEFACTOR" : Return Named.RelativeSize(r, db)
                 Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
                      "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
                     Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))
