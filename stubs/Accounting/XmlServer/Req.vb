@@ -19,10 +19,8 @@ Namespace XmlServer
         Public Filters As New List(Of String)       ' formulas of the filters the report's LOCAL lines add
         Public Company As String = ""
         Public FromDate As Date, ToDate As Date
-        Public RawText As String
 
         Public Sub New(text As String)
-            RawText = text
             Doc = Load(text)
             Dim root As XmlElement = Doc.DocumentElement
             Kind = T(root, "HEADER/TALLYREQUEST").ToUpperInvariant()

@@ -160,8 +160,19 @@ Namespace XmlServer
             Dim args As New List(Of Object)
             Dim cond = PeriodCond(r, args) & " AND (t.`$Parent` = ? OR v.`$VoucherTypeName` = ?)"
             args.Add(baseType) : args.Add(r.V("VOUCHERTYPENAME").IfEmpty(baseType))
+            Dim list = Load(db, cond, args.ToArray())
+            If r.Flag("ExtractMode") Then
+                ' Extract: each ledger of these vouchers with its debit and credit totals.
+                Dim res As New List(Of XElement)
+                For Each g In list.SelectMany(Function(v) v.Ledger).GroupBy(Function(x) Str(x("$LedgerName"))).OrderBy(Function(x) x.Key)
+                    res.Add(E("DSPACCNAME", E("DSPDISPNAME", g.Key)))
+                    res.Add(E("EXTRACTAMOUNT", E("EXTRACTDRAMT", Amt(g.Where(Function(x) Dec(x("$Amount")) < 0).Sum(Function(x) Dec(x("$Amount"))))),
+                        E("EXTRACTCRAMT", Amt(g.Where(Function(x) Dec(x("$Amount")) > 0).Sum(Function(x) Dec(x("$Amount")))))))
+                Next
+                Return Flat(res)
+            End If
             Dim u = Units(db)
-            Return Data(Load(db, cond, args.ToArray()).Select(Function(v) E("TALLYMESSAGE", Xml(v, "ALLLEDGERENTRIES.LIST", u))))
+            Return Data(list.Select(Function(v) E("TALLYMESSAGE", Xml(v, "ALLLEDGERENTRIES.LIST", u))))
         End Function
 
         ''' <summary>Voucher Register: every voucher of the type VOUCHERTYPENAME names (orders included) in the period.</summary>
