@@ -403,7 +403,6 @@ Namespace Microsoft.Office.Interop.Excel
     ''' <summary>A workbook's window: freeze panes go to the active sheet's view.</summary>
     Public Class Window
         Private ReadOnly wb As Workbook
-        Private _freeze As Boolean
 
         Friend Sub New(wb As Workbook)
             Me.wb = wb
@@ -415,8 +414,24 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ''' <summary>Split and freeze state belongs to the active sheet's view.</summary>
         Public Property SplitRow As Integer
+            Get
+                Return wb.ActiveWs.SplitRow
+            End Get
+            Set(value As Integer)
+                wb.ActiveWs.SplitRow = value
+            End Set
+        End Property
+
         Public Property SplitColumn As Integer
+            Get
+                Return wb.ActiveWs.SplitColumn
+            End Get
+            Set(value As Integer)
+                wb.ActiveWs.SplitColumn = value
+            End Set
+        End Property
         Public Property DisplayGridlines As Boolean = True
         Public Property DisplayHeadings As Boolean = True
         Public Property DisplayWorkbookTabs As Boolean = True
@@ -429,11 +444,11 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property FreezePanes As Boolean
             Get
-                Return _freeze
+                Return wb.ActiveWs.Frozen
             End Get
             Set(value As Boolean)
-                _freeze = value
                 Dim ws = wb.ActiveWs
+                ws.Frozen = value
                 If value Then
                     Dim rows = SplitRow, cols = SplitColumn
                     If rows = 0 AndAlso cols = 0 Then

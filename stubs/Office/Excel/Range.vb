@@ -245,8 +245,9 @@ Namespace Microsoft.Office.Interop.Excel
                 If Kind = RangeKind.Columns AndAlso System.Text.RegularExpressions.Regex.IsMatch(s.Trim(), "^\$?[FA-Za-z]{1,3}$") Then s = s & ":" & s
                 Dim res As New List(Of Area)
                 For Each p In ParseAddress(s)
-                    Dim r1 = If(p.IsFullCols, a.R1, a.R1 + p.R1 - 1), r2 = If(p.IsFullCols, a.R2, a.R1 + p.R2 - 1)
-                    Dim c1 = If(p.IsFullRows, a.C1, a.C1 + p.C1 - 1), c2 = If(p.IsFullRows, a.C2, a.C1 + p.C2 - 1)
+                    ' Rows("5:5") / Columns("B:B") take whole rows or columns of this range.
+                    Dim r1 = If(p.IsFullCols OrElse Kind = RangeKind.Columns, a.R1, a.R1 + p.R1 - 1), r2 = If(p.IsFullCols OrElse Kind = RangeKind.Columns, a.R2, a.R1 + p.R2 - 1)
+                    Dim c1 = If(p.IsFullRows OrElse Kind = RangeKind.Rows, a.C1, a.C1 + p.C1 - 1), c2 = If(p.IsFullRows OrElse Kind = RangeKind.Rows, a.C2, a.C1 + p.C2 - 1)
                     res.Add(New Area(r1, c1, r2, c2))
                 Next
                 Return New Range(Ws, res)
@@ -656,7 +657,9 @@ Namespace Microsoft.Office.Interop.Excel
                     If c > a.C1 Then sb.Append(vbTab)
                     sb.Append(FormattedText(Cell(r, c)))
                 Next
-                sb.Append(vbCrLf)
+                ' Excel ends each line with CR LF; the add-in splits what it reads back at
+                ' Environment.NewLine, which is LF here.
+                sb.Append(Environment.NewLine)
             Next
             Return sb.ToString()
         End Function

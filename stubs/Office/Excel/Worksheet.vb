@@ -19,6 +19,8 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly PivotList As New List(Of PivotTable)
         Friend ReadOnly SparkList As New List(Of SparklineGroup)
         Friend FilterSort As Sort
+        Friend SplitRow, SplitColumn As Integer
+        Friend Frozen As Boolean
         Private _sort As Sort
         Private _tab As Tab
 
