@@ -647,12 +647,29 @@ Namespace Microsoft.Office.Interop.Excel
             Return r
         End Function
 
+        ''' <summary>Rows a copy takes: all areas' rows (bounded by the used range for whole
+        ''' columns), skipping rows an applied auto filter hides, as Excel copies only those shown.</summary>
+        Friend Function CopyRows() As List(Of Integer)
+            Dim res As New List(Of Integer)
+            Dim filtered = Ws.FilterMode
+            Dim fa = If(filtered, Ws.FilterArea.Value, Nothing)
+            For Each a0 In Areas_.OrderBy(Function(x) x.R1)
+                Dim x = If(a0.IsFullCols OrElse a0.IsFullRows, ReadArea(a0), New Area?(a0))
+                If x Is Nothing Then Continue For
+                For r = x.Value.R1 To x.Value.R2
+                    If filtered AndAlso r > fa.R1 AndAlso r <= fa.R2 AndAlso XLs.Row(r).IsHidden Then Continue For
+                    If Not res.Contains(r) Then res.Add(r)
+                Next
+            Next
+            Return res
+        End Function
+
         Friend Function ToTabText() As String
             Dim sb As New StringBuilder()
             Dim x = If(FA.IsFullCols OrElse FA.IsFullRows, ReadArea(FA), New Area?(FA))
             If x Is Nothing Then Return ""
             Dim a = x.Value
-            For r = a.R1 To a.R2
+            For Each r In CopyRows()
                 For c = a.C1 To a.C2
                     If c > a.C1 Then sb.Append(vbTab)
                     sb.Append(FormattedText(Cell(r, c)))
@@ -747,14 +764,17 @@ Namespace Microsoft.Office.Interop.Excel
                 Return
             End If
             Dim s = sx.Value
-            Dim rows = s.Rows, cols = s.Cols
+            ' The rows a copy carries: every area's rows, less those an active filter hides.
+            Dim srcRows = src.CopyRows()
+            Dim rows = srcRows.Count, cols = s.Cols
+            Dim contiguous = rows = s.Rows AndAlso src.Areas_.Count = 1
             ' Snapshot first: source and destination may overlap.
             Dim vals(rows - 1, cols - 1) As XLCellValue
             Dim forms(rows - 1, cols - 1) As String
             Dim srcCells(rows - 1, cols - 1) As IXLCell
             For i = 0 To rows - 1
                 For j = 0 To cols - 1
-                    Dim c = src.Cell(s.R1 + i, s.C1 + j)
+                    Dim c = src.Cell(srcRows(i), s.C1 + j)
                     srcCells(i, j) = c
                     vals(i, j) = SafeValue(c)
                     If c.HasFormula Then forms(i, j) = c.FormulaR1C1
@@ -763,7 +783,13 @@ Namespace Microsoft.Office.Interop.Excel
             Dim pr = If(transpose, cols, rows), pc = If(transpose, rows, cols)
             If (type = XlPasteType.xlPasteAll OrElse type = XlPasteType.xlPasteAllUsingSourceTheme OrElse type = XlPasteType.xlPasteAllExceptBorders) AndAlso Not transpose AndAlso Not skipBlanks Then
                 XLs.Range(d0.R1, d0.C1, d0.R1 + rows - 1, d0.C1 + cols - 1).Clear(XLClearOptions.Contents)
-                src.Ws.XL.Range(s.R1, s.C1, s.R2, s.C2).CopyTo(Cell(d0.R1, d0.C1))
+                If contiguous Then
+                    src.Ws.XL.Range(s.R1, s.C1, s.R2, s.C2).CopyTo(Cell(d0.R1, d0.C1))
+                Else
+                    For i = 0 To rows - 1
+                        src.Ws.XL.Range(srcRows(i), s.C1, srcRows(i), s.C2).CopyTo(Cell(d0.R1 + i, d0.C1))
+                    Next
+                End If
             Else
                 For i = 0 To rows - 1
                     For j = 0 To cols - 1
@@ -1072,7 +1098,8 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Private Function FilterAreaOf() As Area
-            Dim a = If(FA.Rows = 1 AndAlso FA.Cols = 1, CurrentRegion.FA, FA)
+            ' A single cell or a header row alone filters its whole region.
+            Dim a = If(FA.Rows = 1, CurrentRegion.FA, FA)
             Dim x = ReadArea(a)
             If x Is Nothing Then Return a
             Return x.Value
