@@ -137,10 +137,6 @@ Namespace Microsoft.Office.Tools.Excel
         End Function
     End Class
 
-    ''' <summary>A workbook host item (the add-in only declares variables of it).</summary>
-    Public Interface Workbook
-    End Interface
-
     ''' <summary>The host container of a document-level worksheet item.</summary>
     Public Class ExcelLocale1033
         Public ReadOnly Property Controls As New List(Of Object)
