@@ -132,19 +132,20 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Friend Function UsedArea() As Area?
-            Dim r = XL.RangeUsed(XLCellsUsedOptions.AllContents)
-            If r Is Nothing Then Return Nothing
-            Return New Area(r.RangeAddress.FirstAddress.RowNumber, r.RangeAddress.FirstAddress.ColumnNumber, r.RangeAddress.LastAddress.RowNumber, r.RangeAddress.LastAddress.ColumnNumber)
+            Dim lr = LastRow()
+            If lr = 0 Then Return Nothing
+            Dim fr = XL.FirstRowUsed(XLCellsUsedOptions.AllContents), fc = XL.FirstColumnUsed(XLCellsUsedOptions.AllContents)
+            Return New Area(fr.RowNumber(), fc.ColumnNumber(), lr, LastCol())
         End Function
 
         Friend Function LastRow() As Integer
-            Dim u = UsedArea()
-            Return If(u Is Nothing, 0, u.Value.R2)
+            Dim r = XL.LastRowUsed(XLCellsUsedOptions.AllContents)
+            Return If(r Is Nothing, 0, r.RowNumber())
         End Function
 
         Friend Function LastCol() As Integer
-            Dim u = UsedArea()
-            Return If(u Is Nothing, 0, u.Value.C2)
+            Dim c = XL.LastColumnUsed(XLCellsUsedOptions.AllContents)
+            Return If(c Is Nothing, 0, c.ColumnNumber())
         End Function
 
         Public Sub Activate()
