@@ -81,7 +81,7 @@ Namespace Microsoft.Office.Tools
         End Sub
 
         Private Sub EntryFinishInitialization() Implements Microsoft.VisualStudio.Tools.Applications.Runtime.IEntryPoint.FinishInitialization
-            FinishInitialization()
+            ' As in Office, the ribbons are created and loaded before the add-in's Startup.
             Dim list As New List(Of Microsoft.Office.Tools.Ribbon.RibbonBase)
             For Each r In If(CreateRibbonObjects(), New Microsoft.Office.Tools.Ribbon.IRibbonExtension() {})
                 Dim rb = TryCast(r, Microsoft.Office.Tools.Ribbon.RibbonBase)
@@ -91,6 +91,7 @@ Namespace Microsoft.Office.Tools
             For Each rb In ribbonObjects
                 rb.PerformLoad()
             Next
+            FinishInitialization()
         End Sub
 
         Private Sub EntryOnShutdown() Implements Microsoft.VisualStudio.Tools.Applications.Runtime.IEntryPoint.OnShutdown
