@@ -167,7 +167,7 @@ Partial Public Class Frm_TranwithOption
         Return Num
     End Function
 
-    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_TallyGateway.CheckedChanged
         ' Only hides the group; showing it again is left to the custom source handler.
         If Rb_TallyGateway.Checked = True Then
             GroupBox4.Visible = False

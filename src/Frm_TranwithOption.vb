@@ -1,6 +1,8 @@
 Partial Public Class Frm_TranwithOption
     Inherits Form
 
+    Dim StartDate1 As String = Nothing
+    Dim EndDate1 As String = Nothing
     Friend WithEvents TabControl1 As CustomTabControl
     Friend WithEvents Input As TabPage
     Friend WithEvents Rb_Custom As RadioButton
