@@ -209,7 +209,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Chk_Ext_VchType2.Items.Clear()
         Try
-            Dim wb As Workbook = Nothing
+            Dim wb As Excel.Workbook = Nothing
             Dim sheetName2 As String = ""
             Dim sheetName As String = Nothing
             Dim ObjConn As Object = Nothing

@@ -1114,4 +1114,37 @@ Skip:
     End Sub
 
 
+
+    Private Function getMonthName(ByVal Num As String) As String
+        Try
+            If Num = "01" Then
+                Return "Jan"
+            ElseIf Num = "02" Then
+                Return "Feb"
+            ElseIf Num = "03" Then
+                Return "Mar"
+            ElseIf Num = "04" Then
+                Return "Apr"
+            ElseIf Num = "05" Then
+                Return "May"
+            ElseIf Num = "06" Then
+                Return "Jun"
+            ElseIf Num = "07" Then
+                Return "Jul"
+            ElseIf Num = "08" Then
+                Return "Aug"
+            ElseIf Num = "09" Then
+                Return "Sep"
+            ElseIf Num = "10" Then
+                Return "Oct"
+            ElseIf Num = "11" Then
+                Return "Nov"
+            ElseIf Num = "12" Then
+                Return "Dec"
+            End If
+        Catch ex As Exception
+        End Try
+        ' Input other than "01" to "12", such as "1" or "13", comes back unchanged.
+        Return Num
+    End Function
 End Class

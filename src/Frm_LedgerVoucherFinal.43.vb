@@ -22,6 +22,7 @@ Imports System.Management
 Imports Excel
 Imports T_CAAT.clsCSVDelimeter
 Imports WINCER_PF
+Imports T_CAAT.ExtensionMethods
 
 Partial Public Class Frm_LedgerVoucherFinal
     Inherits System.Windows.Forms.Form
