@@ -20,6 +20,9 @@ Partial Public Class Frm_BillWiseTrans
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
+    Dim MonEndYear As Integer
+    Dim AddedRowCnt As Integer
+
     ''' <summary>
     ''' String fields start as Nothing rather than empty.
     ''' </summary>
