@@ -33,7 +33,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
             ' Failure here is ignored, and the loop uses whatever items are checked.
-            SelectAll(Chk_ListOfLedgers)
+            GlobalVariable1.SelectAll(Chk_ListOfLedgers)
         Catch ex As Exception
         End Try
         ' The grid is emptied first so rows from an earlier run are not written again.

@@ -1022,7 +1022,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' Found". Worksheets.Add makes the new sheet active, so ActiveSheet below refers
                 ' to it.
                 Dim newsheetrcpt = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-                Dim newNameRcpt As String = GFName()
+                Dim newNameRcpt As String = GFName
                 Try
                     SheetFileName = ListOfSheetNames(newNameRcpt)
                     Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName
@@ -1040,7 +1040,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' Tr_Bal is set only here in the routine, before the sheet is built.
             Tr_Bal = "No"
             Dim newsheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            Dim newName As String = GFName()
+            Dim newName As String = GFName
             Try
                 SheetFileName = ListOfSheetNames(newName)
                 ' Excel limits sheet names to 31 characters and forbids duplicates. If the rename

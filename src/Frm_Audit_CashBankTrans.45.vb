@@ -34,7 +34,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         StartProgressBar1()
         Dim str_Output As String = Nothing
         RequestXML = vbNullString
-        For Each item In Chk_ListOfLedgers.CheckedItems
+        For Each item As Object In Chk_ListOfLedgers.CheckedItems
             Ledger = item.ToString
             ' Only the first matching branch runs. A name containing both "&" and "Â" gets only
             ' its "&" escaped. Example: "R & D" becomes "R &amp; D". Double quotes are removed

@@ -35,7 +35,7 @@ Partial Public Class Frm_DailyBreakup
             Catch ex As Exception
             End Try
 
-            gQuery = "Select $Name from StockGroup"
+            Dim gQuery As String = "Select $Name from StockGroup"
             EOdbc.Open()
             Dim EDabt As New OdbcDataAdapter(gQuery, EOdbc)
             EDabt.Fill(DtblNew)

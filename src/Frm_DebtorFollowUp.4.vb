@@ -16,7 +16,7 @@ Partial Public Class Frm_DebtorFollowUp
 
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
         Try
-            System.Windows.Forms.Help.ShowHelp(Me, Global_Male.TCAAT_gReHelpFile, HelpNavigator.Topic, "DebtorFollow-Up.html")
+            System.Windows.Forms.Help.ShowHelp(Me, GlobalVariable1.TCAAT_gReHelpFile, HelpNavigator.Topic, "DebtorFollow-Up.html")
         Catch ex As Exception
         End Try
     End Sub
@@ -31,6 +31,25 @@ Partial Public Class Frm_DebtorFollowUp
 #End Region
 
 #Region "METHODS FORM LOAD"
+
+    Private Sub Frm_DebtorFollowUp_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Try
+            ReadCompanyFinActiveYear()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub Rb_TallyGateway_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_TallyGateway_Vch.CheckedChanged
+        If Rb_TallyGateway_Vch.Checked = True Then
+            Grp_CustomVch.Visible = False
+        End If
+    End Sub
+
+    Private Sub Rb_Custom_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Custom_Vch.CheckedChanged
+        If Rb_Custom_Vch.Checked = True Then
+            Grp_CustomVch.Visible = True
+        End If
+    End Sub
 
 #Region "PICK UP YEARLY DATE FROM TALLY"
     Private Sub ReadCompanyFinActiveYear()
@@ -105,8 +124,8 @@ Partial Public Class Frm_DebtorFollowUp
     Private Sub GetNewXMLFile(XmlStr As String)
         Try
             Try
-                If File.Exists(Global_Male.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
-                    File.Delete(Global_Male.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                If File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
+                    File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 End If
             Catch ex As Exception
             End Try
@@ -122,7 +141,7 @@ Partial Public Class Frm_DebtorFollowUp
                     listA.RemoveAt(ctr)
                 End If
             Next
-            File.WriteAllLines(Global_Male.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", listA)
+            File.WriteAllLines(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", listA)
         Catch ex As Exception
         End Try
     End Sub

@@ -14,6 +14,7 @@ Partial Public Class Frm_TransHoliday
     Friend WithEvents Column8 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Column9 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Column10 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Dim TransHolStartYear As Integer
 
     Private Sub Frm_TransHoliday_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
@@ -32,6 +33,7 @@ Partial Public Class Frm_TransHoliday
             dtStartDate = New Date(intYear - 1, 4, 1)
             dtEndDate = New Date(intYear, 3, 31)
             Dtp_StartDate.Value = dtStartDate
+            TransHolStartYear = dtStartDate.Year
             Dtp_EndDate.Value = dtEndDate
         Catch ex As Exception
         End Try

@@ -16,7 +16,7 @@ Partial Public Class Frm_VerifyBalance
         Try
             STartProgressBar()
             Dim LastYear As String = Nothing
-            gProcName = "Verification_of_Balances"
+            Dim gProcName As String = "Verification_of_Balances"
             LastYear = VerifyBalStartYear + 1
             Dim Report As String = Nothing
             RequestXML = Nothing
