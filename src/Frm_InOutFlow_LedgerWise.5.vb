@@ -235,7 +235,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Dim input As String = myxml
                 ' Encoded line breaks and &quot; entities are dropped before parsing, so names
                 ' lose embedded quotes.
-                Dim regex As New Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                Dim regex As New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
                 Dim result As String = regex.Replace(input, "")
                 myxml = result
             Catch ex As Exception

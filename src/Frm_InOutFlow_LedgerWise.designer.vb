@@ -1276,6 +1276,7 @@ Partial Class Frm_InOutFlow_LedgerWise
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TabControl1 As System.Windows.Forms.CustomTabControl
+    Friend WithEvents Input As System.Windows.Forms.TabPage
     Friend WithEvents GrpBoxGroupOn As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
     Friend WithEvents Label1 As System.Windows.Forms.Label

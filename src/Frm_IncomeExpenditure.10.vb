@@ -181,9 +181,9 @@ Partial Public Class Frm_IncomeExpenditure
 
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
-                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.Constants.xlVAlignTop
-                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.Constants.xlHAlignLeft
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.Constants.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
                 ' The sheet has a header row and one company row, so this gives 2 + 1 = 3. The
                 ' transposed block is pasted from A3, below the original data, so it doesn't
@@ -214,30 +214,30 @@ Partial Public Class Frm_IncomeExpenditure
                     ' Its own Try keeps a formatting failure from stopping the date read below.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B1:B3").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B9").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B24").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B26").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B28").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B33:B44").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B46:B53").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
-                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.Constants.xlHAlignRight
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                 Catch ex As Exception
 
                 End Try

@@ -145,7 +145,7 @@ Partial Public Class Frm_IncomeExpenditure
                         Exit Try
                     Else
                         Dim strArr() As String = strpastecode.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
-                        For Each str In strArr
+                        For Each str As String In strArr
                             ' Duplicate and blank lines are skipped, so lst always holds the same
                             ' names, in the same order, as the checklist.
                             If Chk_Grpledger.Items.Contains(str) Then
@@ -252,7 +252,7 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
             End Try
             Try
-                Dim doc As New Xml.XmlDocument
+                Dim doc As New System.Xml.XmlDocument
                 Try
                     ' If the text does not parse, GetNewXMLFile is called with it, and the
                     ' document is then read from test_Db.XML under pfFolderPath. A second failure
@@ -264,15 +264,15 @@ Partial Public Class Frm_IncomeExpenditure
                 End Try
                 ' The path is absolute, so this matches only the root ENVELOPE. AUDITSTATNAME is
                 ' searched only among its direct children.
-                Dim nodeList As Xml.XmlNodeList = doc.DocumentElement.SelectNodes("/ENVELOPE")
+                Dim nodeList As System.Xml.XmlNodeList = doc.DocumentElement.SelectNodes("/ENVELOPE")
                 Dim tmpString As String = Nothing
                 Dim AUDITSTATNAMEList As New ArrayList
                 Dim AUDITSTATDEFINITIONList As String = Nothing
                 Dim TotalAUDITSTATNAMEList As New ArrayList
-                For Each node As Xml.XmlNode In nodeList
+                For Each node As System.Xml.XmlNode In nodeList
                     Dim AUDITSTATNAMECOUNT As Integer = 0
-                    Dim AUDITSTATNAMENodes As Xml.XmlNodeList = node.SelectNodes("AUDITSTATNAME")
-                    For Each n As Xml.XmlNode In AUDITSTATNAMENodes
+                    Dim AUDITSTATNAMENodes As System.Xml.XmlNodeList = node.SelectNodes("AUDITSTATNAME")
+                    For Each n As System.Xml.XmlNode In AUDITSTATNAMENodes
                         Try
                             tmpString = n.InnerText
                             AUDITSTATNAMEList.Add(tmpString)

@@ -144,7 +144,7 @@ Partial Public Class Frm_JournalReg_Basic
                             If r > CDbl(DB_Trendline13) Or DB_Trendline13 = "0" Then
                                 Try
 
-                                    Ary_Cond.Add(CelValuewhich_is_original)
+                                    Ary_Cond.Add(CelValuwhich_is_original)
                                     Ary_Cond1.Add(CntValue)
                                     Ary_Count.Add(GlobalClMeasures1)
                                     Ary_Sum.Add(GlobalClMeasures2)
@@ -160,7 +160,7 @@ Partial Public Class Frm_JournalReg_Basic
 
                             Try
 
-                                Ary_Cond.Add(CelValuewhich_is_original)
+                                Ary_Cond.Add(CelValuwhich_is_original)
                                 Ary_Cond1.Add(CntValue)
                                 Ary_Count.Add(GlobalClMeasures1)
                                 Ary_Sum.Add(GlobalClMeasures2)

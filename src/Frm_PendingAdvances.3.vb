@@ -89,7 +89,7 @@ Partial Public Class Frm_PendingAdvances
                 Dim strInput As String = response
                 ' Encoded line breaks and &quot; entities are removed, so party names lose their
                 ' quotes and line breaks before parsing.
-                Dim objRegex2 = New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                Dim objRegex2 = New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
                 Dim result As String = objRegex2.Replace(strInput, "")
                 response = result
             Catch ex As Exception
