@@ -490,4 +490,40 @@ Partial Public Class Frm_LedgerScrutiny_2
         EndProgressBar()
     End Sub
 
+
+    Private Sub Delete_EmptyColumns()
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+
+        Dim ColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
+
+        ' Goes right to left so deletions don't shift columns still to be checked. Starting at
+        ' ColCount - 1 leaves the last used column unchecked.
+        For intColumnCount As Integer = ColCount - 1 To 1 Step -1
+            ' Only the header cell in row 1 decides whether a column is deleted.
+            If (Globals.ThisAddIn.Application.ActiveSheet.Cells(1, intColumnCount).Value = "") Then
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, intColumnCount).EntireColumn.Delete()
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+        Next
+    End Sub
+
+    Private Sub CheckRecordsAvailableOrNot()
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        ' The sheet counts as having no records when A2, B2, A3 and B3 are all blank. Row 1
+        ' headers are ignored.
+        If (Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(3, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(3, 2).Value = Nothing) Then
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
+            Globals.ThisAddIn.Application.Selection.ClearContents()
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = "No Records Found"
+            Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlToRight)).Select()
+            ' Removes columns B onward, leaving only the message column.
+            Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlToLeft)
+            ' The workbook is saved, so the cleared result is kept.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+        End If
+    End Sub
 End Class

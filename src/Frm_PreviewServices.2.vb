@@ -381,4 +381,7 @@ Partial Public Class Frm_PreviewServices
 
     End Sub
 
+    Private Function CheckNotEmpty(ByVal value As Object) As Boolean
+        Return value IsNot Nothing AndAlso Not String.IsNullOrEmpty(value.ToString())
+    End Function
 End Class

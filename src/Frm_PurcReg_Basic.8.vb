@@ -437,7 +437,7 @@ Partial Public Class Frm_PurcReg_Basic
                             ' The enumerator walks the string captured at the start of the loop.
                             ' Reassigning exp inside it does not change what is iterated, and each
                             ' Replace removes every occurrence of that character.
-                            For Each chr In exp
+                            For Each chr As Char In exp
                                 Select Case chr
                                     Case "0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c, "."c
                                     Case Else
@@ -451,7 +451,7 @@ Partial Public Class Frm_PurcReg_Basic
                     If DGV_Display_Vch.Rows(i).Cells(5).Value IsNot Nothing Then
                         Dim exp As String = DGV_Display_Vch.Rows(i).Cells(5).Value
                         If exp <> Nothing Then
-                            For Each chr In exp
+                            For Each chr As Char In exp
                                 Select Case chr
                                     Case "0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c, "."c
                                     Case Else

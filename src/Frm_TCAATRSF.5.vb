@@ -285,12 +285,12 @@ Partial Public Class Frm_TCAATRSF
                 Try
                     ' This local string shadows the cDs DataSet field assigned earlier, and only
                     ' the string is used in this block.
-                    Dim cDs As String = Windows.Forms.Clipboard.GetText()
+                    Dim cDs As String = System.Windows.Forms.Clipboard.GetText()
                     StartDate1 = cDs
                     Try
                         ' If CDate cannot parse the text, cDs keeps the raw clipboard text rather
                         ' than the dd-MM-yyyy form.
-                        cDs = Format(CDate(cDs), "dd-MM-yyyy")
+                        cDs = Strings.Format(CDate(cDs), "dd-MM-yyyy")
                     Catch ex As Exception
 
                     End Try
