@@ -6,7 +6,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 #End Region
 
 #Region "Form Events"
-    Private Sub Frm_LedgerScrutiny_2_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub Frm_LedgerScrutiny_2_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         QuickTip = "Ledger Scrutiny 2" ' To display Tip of the Form
 
         'Quick_2.0.11.19

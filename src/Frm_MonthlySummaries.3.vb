@@ -618,6 +618,23 @@ Partial Public Class Frm_MonthlySummaries
         End If
     End Sub
 
+    Private Sub Frm_MonthlySummaries_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            GettingActiveFinYearStart()
+        Catch ex As Exception
+        End Try
+        Try
+            GettingActiveFinYearEnd()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs) Handles Btn_Cancel.Click
+        Me.Close()
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
+
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
         Try
 

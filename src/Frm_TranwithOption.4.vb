@@ -10,7 +10,7 @@ Partial Public Class Frm_TranwithOption
     Friend WithEvents Chk_ShowClBal As CheckBox
     Friend WithEvents Chk_ShowTrans As CheckBox
 
-    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.Close()
         ' Restores screen updating and alerts on cancel so Excel is not left frozen or silent.
         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -20,7 +20,7 @@ Partial Public Class Frm_TranwithOption
     ''' <summary>
     ''' To display the help document
     ''' </summary>
-    Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
         Try
             ' Opens the LedgerWithGroups topic; any error opening help is ignored.
             Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.Topic, "LedgerWithGroups.html")
@@ -31,7 +31,7 @@ Partial Public Class Frm_TranwithOption
     ''' <summary>
     ''' To Select All the Checkboxes at Time
     ''' </summary>
-    Private Sub Chk_SelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Chk_SelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Chk_SelectAll.Click
         ' The select-all box drives all nine option boxes to its own state, so unticking it clears
         ' them all.
         If Chk_SelectAll.Checked = True Then

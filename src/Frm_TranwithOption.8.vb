@@ -90,19 +90,19 @@ Partial Public Class Frm_TranwithOption
     ''' handlers, which check the section again. Each handler reacts to only one direction, so
     ''' setting the partner box does not bounce back.
     ''' </summary>
-    Private Sub Chk_ShowOpBal_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_ShowOpBal_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_ShowOpBal.CheckedChanged
         If Chk_ShowOpBal.Checked = False Then
             Chk_OBGreaterthenZero.Checked = False
         End If
     End Sub
 
-    Private Sub Chk_ShowTrans_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_ShowTrans_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_ShowTrans.CheckedChanged
         If Chk_ShowTrans.Checked = False Then
             Chk_TransGreaterThenZero.Checked = False
         End If
     End Sub
 
-    Private Sub Chk_ShowClBal_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_ShowClBal_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_ShowClBal.CheckedChanged
         If Chk_ShowClBal.Checked = False Then
             Chk_ClosingBalanceGreaterZero.Checked = False
         End If

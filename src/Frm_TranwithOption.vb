@@ -31,7 +31,7 @@ Partial Public Class Frm_TranwithOption
     Friend WithEvents Chk_OBGreaterthenZero As CheckBox
     Friend WithEvents Chk_TransGreaterThenZero As CheckBox
 
-    Private Sub Frm_TranwithOption_Load(sender As Object, e As EventArgs)
+    Private Sub Frm_TranwithOption_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         If TCAAT_Pro_SelectState = True Then
             QuickTip = "Ledgers&Groups"
@@ -55,7 +55,7 @@ Partial Public Class Frm_TranwithOption
         End Try
 
     End Sub
-    Private Sub cmdOK_Click(sender As Object, e As EventArgs)
+    Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
