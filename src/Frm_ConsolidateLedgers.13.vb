@@ -120,7 +120,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Try
 
-                    Dim cn As OleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;" & "Data Source=" & s & ";" & "Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
+                    Dim cn As OleDbConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;" & "Data Source=" & s & ";" & "Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
                     Dim cmd As OleDbCommand = Nothing
                     Dim da As OleDbDataAdapter = Nothing
 

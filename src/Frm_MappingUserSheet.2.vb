@@ -44,9 +44,9 @@ Partial Public Class Frm_MappingUserSheet
                 Dim SQLSELECT As String = ""
                 Try
                     SQLSELECT = "Select CompanyName from MapDataConfiguration"
-                    Dim cmdPy As New OleDb.OleDbCommand(SQLSELECT)
+                    Dim cmdPy As New OleDbCommand(SQLSELECT)
                     cmdPy.Connection = cnonss
-                    Dim DREDPY As OleDb.OleDbDataReader
+                    Dim DREDPY As OleDbDataReader
                     DREDPY = cmdPy.ExecuteReader
                     Do While DREDPY.Read
                         ' Item(0) is the only selected column and is added as the raw object; a

@@ -73,13 +73,13 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim resString As String = Nothing
                 Dim TemplateName As String
                 TemplateName = Modify_SavedTemplateName
-                Dim Wincer_cmd As OleDb.OleDbCommand = Nothing
+                Dim Wincer_cmd As OleDbCommand = Nothing
                 Dim Wincer_da As OleDbDataAdapter = Nothing
                 Dim Wincer_ds As New DataSet()
                 ' The single ? placeholder is bound by position, not by the parameter name.
                 ' Any new parameter must be added in the order of its placeholder.
                 resString = "Select [Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber],[SavedTemplateName] From [TC_Auto_SaveTemplate] Where [SavedTemplateName] = ?"
-                Dim Wincer_odbcReader As OleDb.OleDbDataReader
+                Dim Wincer_odbcReader As OleDbDataReader
                 Using Wincer_SelectCmd As New OleDbCommand(resString)
                     Wincer_SelectCmd.Connection = Wincer_odbcconn
                     Wincer_SelectCmd.Parameters.AddWithValue("@SavedTemplateName", If(Modify_SavedTemplateName, String.Empty))
@@ -359,11 +359,11 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim resString As String = Nothing
                 Dim TemplateName As String
                 TemplateName = Modify_SavedTemplateName
-                Dim Wincer_cmd As OleDb.OleDbCommand = Nothing
+                Dim Wincer_cmd As OleDbCommand = Nothing
                 Dim Wincer_da As OleDbDataAdapter = Nothing
                 Dim Wincer_ds As New DataSet()
                 resString = "Select [Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber],[SavedTemplateName] From [TC_Auto_SaveTemplate] Where [SavedTemplateName] = ?"
-                Dim Wincer_odbcReader As OleDb.OleDbDataReader
+                Dim Wincer_odbcReader As OleDbDataReader
                 Using Wincer_SelectCmd As New OleDbCommand(resString)
                     Wincer_SelectCmd.Connection = Wincer_odbcconn
                     Wincer_SelectCmd.Parameters.AddWithValue("@SavedTemplateName", If(Modify_SavedTemplateName, String.Empty))
