@@ -207,4 +207,37 @@ Partial Public Class Frm_Statistics
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Writes the month-wise grid to a new sheet after the active one (MonthlyAll_FileName),
+    ''' with a last column TotalNos summing the months, then removes the months no pass filled.
+    ''' </summary>
+    Private Sub StatisticsMonthly_AllExcelSheet()
+        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Name = "AllVchStatistics"
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.ActiveSheet.Name = "AllVchStatistics" & "_" & DateAndTime.Now.Second
+        End Try
+        MonthlyAll_FileName = Globals.ThisAddIn.Application.ActiveSheet.Name
+        Dim ColCount As Integer = DGV_Display2MW.Columns.Count
+        For c As Integer = 0 To ColCount - 1
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, c + 1).Value = DGV_Display2MW.Columns(c).HeaderText
+        Next
+        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColCount + 1).Value = "TotalNos"
+        For r As Integer = 0 To DGV_Display2MW.Rows.Count - 1
+            If DGV_Display2MW.Rows(r).IsNewRow Then Continue For
+            Dim TotalNos As Double = 0
+            For c As Integer = 0 To ColCount - 1
+                Dim CellValue As Object = DGV_Display2MW.Rows(r).Cells(c).Value
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(r + 2, c + 1).Value = CellValue
+                If c > 0 AndAlso IsNumeric(CellValue) Then TotalNos = TotalNos + CDbl(CellValue)
+            Next
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(r + 2, ColCount + 1).Value = TotalNos
+        Next
+        Globals.ThisAddIn.Application.ActiveSheet.Rows(1).Font.Bold = True
+        RemoveBlankColumns()
+        Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+        Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+    End Sub
 End Class
