@@ -264,7 +264,7 @@ Partial Public Class Frm_BillWiseTrans
     ''' Checking the box passes Chk_Grpledger1 to SelectAll, and unchecking passes it to
     ''' UnSelectAll.
     ''' </summary>
-    Private Sub Chk_GrpSelectAll1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_GrpSelectAll1_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_GrpSelectAll1.CheckedChanged
         If Chk_GrpSelectAll1.Checked = True Then
             SelectAll(Chk_Grpledger1)
         Else
@@ -276,7 +276,7 @@ Partial Public Class Frm_BillWiseTrans
     ''' Any exception from LoadValidLedgerGroup1 is swallowed here, so a failed load leaves the form
     ''' open.
     ''' </summary>
-    Private Sub Cbo_LoadGroup1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub Cbo_LoadGroup1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cbo_LoadGroup1.SelectedIndexChanged
         Try
             LoadValidLedgerGroup1()
         Catch ex As Exception
@@ -287,7 +287,7 @@ Partial Public Class Frm_BillWiseTrans
     ''' This clears only the grouped ledger list. Other lists and their select-all boxes are left as
     ''' they are.
     ''' </summary>
-    Private Sub Btn_Mon_Par_Clear_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_Mon_Par_Clear_Click(sender As Object, e As EventArgs) Handles Btn_Mon_Par_Clear.Click
         Try
             Chk_Grpledger1.Items.Clear()
         Catch ex As Exception
@@ -298,11 +298,11 @@ Partial Public Class Frm_BillWiseTrans
     ''' Any key press closes the open dropdown, so while typing only the autocomplete suggestions
     ''' show.
     ''' </summary>
-    Private Sub Cbo_LedgerName1_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub Cbo_LedgerName1_KeyDown(sender As Object, e As KeyEventArgs) Handles Cbo_LedgerName1.KeyDown
         Me.Cbo_LedgerName1.DroppedDown = False
     End Sub
 
-    Private Sub Cbo_LedgerName1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub Cbo_LedgerName1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cbo_LedgerName1.SelectedIndexChanged
         Try
             Dim ComboSel As String = Cbo_LedgerName1.SelectedItem.ToString()
             ' Names were de-duplicated while loading, so at most one item matches and is checked
@@ -320,7 +320,7 @@ Partial Public Class Frm_BillWiseTrans
     ''' <summary>
     ''' This applies the same select-all pattern to the main ledger checked list.
     ''' </summary>
-    Private Sub Chk_SelectAll1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_SelectAll1_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_SelectAll1.CheckedChanged
         If Chk_SelectAll1.Checked = True Then
             SelectAll(Chk_SelectLedger1)
         Else
@@ -328,7 +328,7 @@ Partial Public Class Frm_BillWiseTrans
         End If
     End Sub
 
-    Private Sub Btn_ShowLedger_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_ShowLedger_Click(sender As Object, e As EventArgs) Handles Btn_ShowLedger.Click
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -498,7 +498,7 @@ Partial Public Class Frm_BillWiseTrans
     ''' <summary>
     ''' This applies the same select-all pattern to the name-search results.
     ''' </summary>
-    Private Sub Chk_MCon_SelectAll_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_MCon_SelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_MCon_SelectAll.CheckedChanged
         If Chk_MCon_SelectAll.Checked = True Then
             SelectAll(Chlb_Conledger1)
         Else

@@ -457,7 +457,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         ''' There is no Handles clause here, so this runs only if it is attached elsewhere with
         ''' AddHandler.
         ''' </summary>
-        Private Sub Input_StrDate_ValueChanged(sender As Object, e As EventArgs)
+        Private Sub Input_StrDate_ValueChanged(sender As Object, e As EventArgs) Handles Input_StrDate.ValueChanged
             Try
                 ' DateTimePicker.Value carries a time of day, while CDate of date-only text gives
                 ' midnight, so a picker holding a time never matches.
@@ -473,7 +473,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             End Try
         End Sub
 
-        Private Sub Input_EndDate_ValueChanged(sender As Object, e As EventArgs)
+        Private Sub Input_EndDate_ValueChanged(sender As Object, e As EventArgs) Handles Input_EndDate.ValueChanged
             Try
                 If Input_StrDate.Value = CDate(Txt_StartingPeriod1.Text) And Input_EndDate.Value = CDate(Txt_EndingPeriod1.Text) Then
                     Chk_OpBalClsBal1.Enabled = True
@@ -490,7 +490,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         ''' These date handlers only ever clear the option; they never enable it again, unlike the
         ''' Input date handlers.
         ''' </summary>
-        Private Sub Ext_StrDate_ValueChanged(sender As Object, e As EventArgs)
+        Private Sub Ext_StrDate_ValueChanged(sender As Object, e As EventArgs) Handles Ext_StrDate.ValueChanged
             Try
                 If Ext_StrDate.Value = CDate(Txt_StartingPeriod.Text) And Ext_EndDate.Value = CDate(Txt_EndingPeriod.Text) Then
 
@@ -503,7 +503,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
         End Sub
 
-        Private Sub Ext_EndDate_ValueChanged(sender As Object, e As EventArgs)
+        Private Sub Ext_EndDate_ValueChanged(sender As Object, e As EventArgs) Handles Ext_EndDate.ValueChanged
             Try
                 If Ext_StrDate.Value = CDate(Txt_StartingPeriod.Text) And Ext_EndDate.Value = CDate(Txt_EndingPeriod.Text) Then
 

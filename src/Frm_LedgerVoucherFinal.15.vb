@@ -33,7 +33,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     ''' Rebuilds the group list first, then clears the three selection radios. DB_PriGrp_Status is
     ''' stored as the strings "True" or "False", not as a Boolean.
     ''' </summary>
-    Private Sub Chk_PrimaryGroup_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_PrimaryGroup_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_PrimaryGroup.CheckedChanged
         Try
             If Chk_PrimaryGroup.Checked = True Then
                 Cb_PrimaryGroupList.Visible = True
@@ -210,7 +210,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     ''' Mirrors the first checkbox for the second set of controls. It writes the same
     ''' DB_PriGrp_Status flag, so whichever checkbox changed last sets it.
     ''' </summary>
-    Private Sub Chk_PrimaryGroup1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_PrimaryGroup1_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_PrimaryGroup1.CheckedChanged
         Try
             If Chk_PrimaryGroup1.Checked = True Then
                 Cb_PrimaryGroupList1.Visible = True

@@ -127,7 +127,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     End Sub
 
 
-    Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         Dim A As New Frm_TCAAT_TipOftheDay
         A.ShowDialog()
     End Sub

@@ -38,7 +38,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     ''' Trendlines and Columnar are exclusive, so checking this box clears and locks Columnar, and
     ''' unchecking it unlocks Columnar again.
     ''' </summary>
-    Private Sub Chk_Trendlines_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_Trendlines_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_Trendlines.CheckedChanged
         If Chk_Trendlines.Checked = True Then
 
             Chk_Columnar.Checked = False
@@ -67,7 +67,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     End Sub
 
 
-    Private Sub Chk_Columnar_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_Columnar_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_Columnar.CheckedChanged
 
         If Chk_Columnar.Checked = True Then
 

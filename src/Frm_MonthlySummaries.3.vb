@@ -551,7 +551,7 @@ Partial Public Class Frm_MonthlySummaries
 
 
     'Executes TALLY GATEWAY VISIBILITY
-    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_TallyGateway.CheckedChanged
         If Rb_TallyGateway.Checked = True Then
             Grp_CustomPeriod.Visible = False
         End If
@@ -559,7 +559,7 @@ Partial Public Class Frm_MonthlySummaries
     End Sub
 
     'Executes CUSTOM PERIOD VISIBILITY
-    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Custom.CheckedChanged
         ' The financial-year start is fetched before the custom period group is shown.
         If Rb_Custom.Checked = True Then
             GettingActiveFinYearStart()
