@@ -551,7 +551,7 @@ Partial Public Class Frm_MonthlySummaries
 
 
     'Executes TALLY GATEWAY VISIBILITY
-    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_TallyGateway.CheckedChanged
         If Rb_TallyGateway.Checked = True Then
             Grp_CustomPeriod.Visible = False
         End If
@@ -559,7 +559,7 @@ Partial Public Class Frm_MonthlySummaries
     End Sub
 
     'Executes CUSTOM PERIOD VISIBILITY
-    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Custom.CheckedChanged
         ' The financial-year start is fetched before the custom period group is shown.
         If Rb_Custom.Checked = True Then
             GettingActiveFinYearStart()
@@ -616,6 +616,23 @@ Partial Public Class Frm_MonthlySummaries
             Chk_SL_WinLoss.Checked = False
 
         End If
+    End Sub
+
+    Private Sub Frm_MonthlySummaries_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            GettingActiveFinYearStart()
+        Catch ex As Exception
+        End Try
+        Try
+            GettingActiveFinYearEnd()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs) Handles Btn_Cancel.Click
+        Me.Close()
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
