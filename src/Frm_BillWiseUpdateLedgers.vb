@@ -718,7 +718,7 @@ redo:
             ' formulas recalculate once rows move.
             Dim StrSort = Globals.ThisAddIn.Application.ActiveSheet.Range(columnalph & "2:" & columnalph & actRows).Value
             Dim newcol As New ArrayList()
-            For Each val In StrSort
+            For Each val As Object In StrSort
                 newcol.Add(val.ToString())
             Next
             ' Only the exact text "1" keeps this going; the sort repeats until no helper cell

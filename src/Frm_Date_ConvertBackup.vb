@@ -2,6 +2,8 @@ Imports System.Windows.Forms
 Imports System
 
 Partial Public Class Frm_Date_ConvertBackup
+    Private DateTimePicker1 As New DateTimePicker
+    Private DateTimePicker2 As New DateTimePicker
 
     Private Structure CurrentDate
         Dim Day As String

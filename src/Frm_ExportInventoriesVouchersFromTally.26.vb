@@ -92,7 +92,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' Encoded line breaks and &quot; entities are removed before parsing.
                 Dim pattern As String = "&#13;&#10;|&#10;|&#13;|&quot;"
                 Dim substitution As String = ""
-                Dim regex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(pattern, Text.RegularExpressions.RegexOptions.Compiled)
+                Dim regex As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex(pattern, System.Text.RegularExpressions.RegexOptions.Compiled)
                 Dim result As String = regex.Replace(input, substitution)
                 Res = result
             Catch ex As Exception

@@ -1,3 +1,4 @@
+Imports Excel = Microsoft.Office.Interop.Excel
 Imports System.Data.Odbc
 Imports System.Management
 Imports System.Drawing.Color
@@ -208,5 +209,109 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Chk_Monthly_Bar.Checked = False
             Chk_Monthly_Radar.Checked = False
         End If
+    End Sub
+    ''' <summary>
+    ''' Adds Parent and PrimaryGroup columns at B and C by looking up each ledger in column A, then
+    ''' keeps only the columns whose status is "True".
+    ''' </summary>
+    Private Sub Add_ParentAndPrimaryGroup()
+        Dim r As Integer
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        ' The lookup formulas below read LedgersListName and RCnt, so this call must come first.
+        Call LedgersList()
+        Try
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+            ' Row count is taken before the inserts, which add columns but not rows.
+            r = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
+            ' Two inserts at B shift the original data right twice, leaving B and C empty and
+            ' column A as the lookup key.
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Excel.XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Excel.XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            '*******************************New Col
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "PrimaryGroup"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            ' From B, RC[-1] is column A. With RCnt = 50 the table is R2C1:R50C3, and column 2 is
+            ' returned. The 0 means exact match, so an unknown ledger gives #N/A.
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-1]," & LedgersListName & "!R2C1:R" & RCnt & "C3,2,0)"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
+            ' From C, RC[-2] also points at column A; column 3 of the table is returned.
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-2]," & LedgersListName & "!R2C1:R" & RCnt & "C3,3,0)"
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
+            Try
+                ' A failed fill is ignored so that paste-values and the sheet deletion still run.
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & ""))
+            Catch ex As Exception
+
+            End Try
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & "").Select()
+            Globals.ThisAddIn.Application.Selection.Copy()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            ' Formulas become plain values here so the columns keep their data once the ledger
+            ' list sheet is deleted below.
+            Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False _
+        , Transpose:=False)
+            Globals.ThisAddIn.Application.CutCopyMode = False
+
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            ' With alerts off, Excel deletes the sheet without asking for confirmation.
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        End Try
+
+        Try
+            ' The column stays only when the status is exactly the string "True"; any other value
+            ' deletes it.
+            If DB_Trendline_PrimaryGroupStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                ' Whole-cell, case-insensitive match, so searching for "Parent" never hits
+                ' "PrimaryGroup". If nothing is found, Select throws and the catch skips the
+                ' deletion.
+                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DB_Trendline_ParentStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
     End Sub
 End Class

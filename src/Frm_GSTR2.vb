@@ -1,6 +1,9 @@
 Partial Public Class Frm_GSTR2
     Inherits System.Windows.Forms.Form
 
+    Private StartDate1 As String = Nothing
+    Private EndDate1 As String = Nothing
+
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
     Friend WithEvents cmdHelp As System.Windows.Forms.Button
     Friend WithEvents cmdOK As System.Windows.Forms.Button

@@ -1,6 +1,9 @@
 Partial Public Class Frm_GSTRates1
     Inherits System.Windows.Forms.Form
 
+    Private StartDate1 As String = Nothing
+    Private EndDate1 As String = Nothing
+
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents RTxt_XML As RichTextBox
     Friend WithEvents Rb_TallyGateway As RadioButton

@@ -17,6 +17,9 @@ Imports System.Reflection.Emit
 Partial Public Class Frm_GSTUQC
     Inherits System.Windows.Forms.Form
 
+    Private StartDate1 As String = Nothing
+    Private EndDate1 As String = Nothing
+
     Friend WithEvents DataGridViewTextBoxColumn8 As DataGridViewTextBoxColumn
     Friend WithEvents Rb_Custom As RadioButton
     Friend WithEvents Input As TabPage

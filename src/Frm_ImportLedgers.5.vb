@@ -203,7 +203,7 @@ Partial Public Class Frm_ImportLedgers
 RE:
             values = Globals.ThisAddIn.Application.ActiveSheet.Range(col & "2:" & col & totalrow).Value
             Dim StrArray As New ArrayList
-            For Each Value In values
+            For Each Value As Object In values
                 StrArray.Add(Value.ToString)
             Next
 

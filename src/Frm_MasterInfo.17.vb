@@ -263,7 +263,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, colIndex + 1) = DGV_Display1.Columns(colIndex).HeaderText.ToString
                 Next
                 Dim ExcelObj1 = Globals.ThisAddIn.Application.ActiveSheet
-                Dim MissingValue = Type.Missing
+                Dim MissingValue = System.Type.Missing
                 With ExcelObj1
                     .Range("A1", MissingValue).EntireRow.Font.Bold = True
                     ' The user's clipboard text is replaced by the grid data and then cleared.

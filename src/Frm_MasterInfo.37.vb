@@ -361,7 +361,7 @@ Partial Public Class Frm_MasterInfo
             If Dgv_GSTRates.RowCount = 0 Then
                 ' Worksheets.Add with After set to the active sheet places the new sheet after it
                 ' and makes it active. That is why the following lines can use ActiveSheet.
-                Dim newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Dim newShtName As String = GlobalVariable1.GFName
                 Try
                     ' If Excel rejects the name, for example because the workbook already has a
@@ -379,7 +379,7 @@ Partial Public Class Frm_MasterInfo
             Else
 
 
-                Dim newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Dim newShtName As String = GlobalVariable1.GFName
                 Try
                     Dim NewNameS As String = GlobalVariable1.ListOfSheetNames(newShtName)

@@ -430,7 +430,7 @@ Partial Public Class Frm_MasterInfo
 
                 ' The new sheet goes right after the active one and becomes the active sheet,
                 ' which every later ActiveSheet call writes to.
-                Dim newObj2 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim newObj2 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
 
                 Dim ws As String = GFName
 
@@ -452,7 +452,7 @@ Partial Public Class Frm_MasterInfo
 
             Else
 
-                Dim newObj2 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim newObj2 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
 
                 Dim ws As String = GFName
 
