@@ -61,5 +61,6 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
     Friend WithEvents Chk_InventoryVouchers As System.Windows.Forms.CheckBox
     Friend WithEvents Chk_Ext_InventoryTransactions As System.Windows.Forms.CheckBox
     Friend WithEvents Chk_Ext_InventoryVouchers As System.Windows.Forms.CheckBox
+    Friend WithEvents Chk_Ext_InventoryLedgers As System.Windows.Forms.CheckBox
     Friend WithEvents Rb_MonthlyColumnarCBValue As System.Windows.Forms.RadioButton
 End Class

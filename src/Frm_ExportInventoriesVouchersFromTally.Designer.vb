@@ -21,6 +21,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
     Friend WithEvents Chk_Narration As System.Windows.Forms.CheckBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents DGV_Display As System.Windows.Forms.DataGridView
+    Friend WithEvents DGV_ExtInventory As System.Windows.Forms.DataGridView
     Friend WithEvents Chk_Trendlines As System.Windows.Forms.CheckBox
     Friend WithEvents Chk_Trans_PriGrp As System.Windows.Forms.CheckBox
     Friend WithEvents Chk_Trans_Parent As System.Windows.Forms.CheckBox

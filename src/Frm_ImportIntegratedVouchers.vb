@@ -11,6 +11,8 @@ Partial Public Class Frm_ImportIntegratedVouchers
 
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
+	Private ValidationSummaryData As DataTable
+	Private VouchersInvalidCount As Integer = 0
 
 	Friend WithEvents chk_CostCentres As System.Windows.Forms.CheckBox
 	Friend WithEvents chk_BillWise As System.Windows.Forms.CheckBox

@@ -6,6 +6,9 @@ Partial Class Frm_MasterInfo
     Friend WithEvents DataGridViewTextBoxColumn37 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn38 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Dgv_GSTR1DocSummary As System.Windows.Forms.DataGridView
+    Friend WithEvents Dgv_GSTR1Summary As System.Windows.Forms.DataGridView
+    Friend WithEvents DGV_EmailID As System.Windows.Forms.DataGridView
+    Friend WithEvents DGV_ExtractMonthly As System.Windows.Forms.DataGridView
     Friend WithEvents DataGridViewTextBoxColumn39 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn40 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn41 As System.Windows.Forms.DataGridViewTextBoxColumn

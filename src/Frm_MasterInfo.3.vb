@@ -310,7 +310,7 @@ Partial Public Class Frm_MasterInfo
             If Chk_LM_Address.Checked = True Then
                 Try
 
-                    LM_Address()
+                    LM_Address_Old()
                 Catch ex As Exception
 
                 End Try
@@ -373,7 +373,7 @@ Partial Public Class Frm_MasterInfo
             If Chk_EmailId.Checked = True Then
                 Try
 
-                    LM_EmailID()
+                    LM_EmailID_Old()
                 Catch ex As Exception
 
                 End Try
