@@ -27,8 +27,11 @@ Partial Public Class Frm_TemplateForConvertData
 
         Dim path As String = Nothing
         ' Cancelling returns before the form is disposed and before any Excel application setting
-        ' is changed, so nothing needs putting back on that path.
-        If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then   'Select Path 
+        ' is changed, so nothing needs putting back on that path. Open (OpenInTempFolder) skips
+        ' the folder choice and writes the template to the temporary folder.
+        If OpenInTempFolder Then
+            path = System.IO.Path.GetTempPath().TrimEnd(System.IO.Path.DirectorySeparatorChar)
+        ElseIf FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then   'Select Path 
             path = FolderBrowserDialog1.SelectedPath
         Else
             Exit Sub
@@ -770,6 +773,17 @@ Partial Public Class Frm_TemplateForConvertData
         ' Puts back the automation security captured before the downloads. Only the file blocks
         ' are inside Try, so this line is reached only when no exception escapes outside them.
         Globals.ThisAddIn.Application.AutomationSecurity = securitySettings
+    End Sub
+
+    Private OpenInTempFolder As Boolean = False
+
+    ''' <summary>
+    ''' Opens the chosen template in Excel straight away: the same template Download writes, kept in
+    ''' the temporary folder instead of a folder the user picks.
+    ''' </summary>
+    Private Sub Btn_Open_Click(sender As Object, e As EventArgs) Handles Btn_Open.Click
+        OpenInTempFolder = True
+        Btn_Download_Click(sender, e)
     End Sub
 
 End Class
