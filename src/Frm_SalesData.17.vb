@@ -782,4 +782,59 @@ Partial Public Class Frm_SalesData
         Dim obj As New Frm_TCAAT_TipOftheDay
         obj.ShowDialog()
     End Sub
+
+    Private Sub cb_CompanyName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_CompanyName.SelectedIndexChanged
+        Try
+            ' As in the other conversion forms: the picked company goes into txt_CompanyName, which
+            ' the conversion reads. With no selection the text box keeps its value.
+            txt_CompanyName.Text = cb_CompanyName.SelectedItem.ToString
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub btn_AdditionalDetails_Click(sender As Object, e As EventArgs) Handles btn_AdditionalDetails.Click
+        Try
+            ' TabPage1 holds the GSTIN, registration type, place of supply and reference columns; the
+            ' button is hidden once the page is shown, as when saved settings show it.
+            Me.TabControl1.TabPages.Add(Me.TabPage1)
+            Me.TabControl1.SelectedTab = TabPage1
+            btn_AdditionalDetails.Visible = False
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub btn_Help_Click(sender As Object, e As EventArgs) Handles btn_Help.Click
+        Try
+            Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.Topic, "ST_DataConversion.html")
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the entry group of the chosen layout filling the shared container and hides the other
+    ''' two, the same layout the saved settings restore.
+    ''' </summary>
+    Private Sub ShowEntryLayout(ByVal shown As GroupBox)
+        For Each grp As GroupBox In New GroupBox() {Grp_SingleEntry, grp_MultipleRowsEntry, grp_MultipleColumnsEntry}
+            grp.Visible = (grp Is shown)
+            grp.Dock = If(grp Is shown, DockStyle.Fill, DockStyle.None)
+        Next
+    End Sub
+
+    Private Sub rb_SingleTrans_CheckedChanged(sender As Object, e As EventArgs) Handles rb_SingleTrans.CheckedChanged
+        If rb_SingleTrans.Checked = True Then ShowEntryLayout(Grp_SingleEntry)
+    End Sub
+
+    Private Sub rb_MultipleTrans_CheckedChanged(sender As Object, e As EventArgs) Handles rb_MultipleTrans.CheckedChanged
+        ' Any choice other than rows takes the multiple-columns layout, as with saved settings.
+        If rb_MultipleTrans.Checked = True Then ShowEntryLayout(If(rb_MultipleRows.Checked, grp_MultipleRowsEntry, grp_MultipleColumnsEntry))
+    End Sub
+
+    Private Sub rb_MultipleRows_CheckedChanged(sender As Object, e As EventArgs) Handles rb_MultipleRows.CheckedChanged
+        If rb_MultipleRows.Checked = True AndAlso rb_MultipleTrans.Checked = True Then ShowEntryLayout(grp_MultipleRowsEntry)
+    End Sub
+
+    Private Sub rb_MultipleColumns_CheckedChanged(sender As Object, e As EventArgs) Handles rb_MultipleColumns.CheckedChanged
+        If rb_MultipleColumns.Checked = True AndAlso rb_MultipleTrans.Checked = True Then ShowEntryLayout(grp_MultipleColumnsEntry)
+    End Sub
 End Class
