@@ -270,4 +270,57 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         End If
     End Sub
 
+    Private Sub Rb_Inv_ActiveFinYr_New_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Inv_ActiveFinYr_New.CheckedChanged
+        ' As Rb_EM_ActiveYr on the monthly tab: only the newly checked button acts.
+        If Rb_Inv_ActiveFinYr_New.Checked = True Then
+            Grp_CustomYr_New.Visible = False
+        End If
+    End Sub
+
+    Private Sub Rb_Inv_CustomYr_New_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Inv_CustomYr_New.CheckedChanged
+        If Rb_Inv_CustomYr_New.Checked = True Then
+            ' The active financial year bounds are loaded before the period group is shown.
+            GettingActiveFinYearStart()
+            GettingActiveFinYearEnd()
+            Grp_CustomYr_New.Visible = True
+        End If
+    End Sub
+
+    Private Sub Rb_Inv_Category_New_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Inv_Category_New.CheckedChanged
+        If Rb_Inv_Category_New.Checked = True Then
+            Grp_inv_Category_New.Visible = True
+            Grp_Inv_Group_New.Visible = False
+            Grp_Inv_Parent_New.Visible = False
+            Grp_Inv_Contains_New.Visible = False
+            Grp_Inv_StockItem_New.Visible = False
+            Dim obj As New Frm_InventoryTransaction_Category
+            obj.ShowDialog()
+            ' The stock items load unless the dialog left Close_LoadingBox set to "Close". The
+            ' progress bar ends either way.
+            If GlobalVariable1.Close_LoadingBox <> "Close" Then
+                Load_StockItem_UnderCategory()
+            End If
+            GlobalVariable1.EndProgressBar()
+        End If
+    End Sub
+
+    Private Sub Frm_ExportInventoriesVouchersFromTally_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' The tip form keeps a tip under this key for the inventory transactions screen.
+        QuickTip = "Inventory - Transactions"
+    End Sub
+
+    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        ' As in the register forms: the monthly tab starts from the company's active financial
+        ' year. Its ledger lists load when a ledger option is picked (LoadValidLedger1).
+        If TabControl1.SelectedTab IsNot Nothing AndAlso TabControl1.SelectedTab.Name = "Monthly" Then
+            STartProgressBar()
+            Try
+                GettingActiveFinYearStart()
+                Txt_FinYear.Text = Mon_Year
+            Catch ex As Exception
+            End Try
+            EndProgressBar()
+        End If
+    End Sub
+
 End Class
