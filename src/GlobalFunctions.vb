@@ -1,0 +1,426 @@
+Imports System.Data.OleDb
+Imports System.IO
+
+''' <summary>
+''' Shared helpers of the add-in that the forms and the ribbon call unqualified: import statistics,
+''' analytics, pushing master XML to the accounting program, the most-used-function counter, and
+''' the launchers that Search and Run dispatches to the ribbon jobs.
+''' </summary>
+Public Module GlobalFunctions
+
+    ''' <summary>Name / Action / Count rows of an integrated masters import, filled by each master's push.</summary>
+    Public dgv_StatsMasters As New DataTable
+    ''' <summary>Set by a master import when it stops (push failed, or only XML was written).</summary>
+    Public exitStatusG As Boolean = False
+    Public workSheetNotEmpty As Boolean = False
+    Public FavouriteMenuSelectedList As New List(Of String)
+    Public FavouriteFunctionSelectedList As New List(Of String)
+    Public FavouriteFunctionSelectedTag As New List(Of String)
+
+    Public Structure CurrentDate
+        Dim Day As String
+        Dim Month As String
+        Dim Year As String
+    End Structure
+
+    ''' <summary>
+    ''' Sends one analytics event. Every failure (no network, placeholder token) is swallowed, as the
+    ''' ribbon handlers expect of their telemetry.
+    ''' </summary>
+    Public Async Function Add_MixPanel(EventName As String, GroupName As String, MenuName As String) As Task
+        Try
+            Dim client As New MixpanelAnalytics.MixpanelClient(Mixpanel_TokenId)
+            Await client.TrackEventAsync(EventName, Environment.UserName, New Dictionary(Of String, Object) From {{"Group", GroupName}, {"Menu", MenuName}})
+        Catch ex As Exception
+        End Try
+    End Function
+
+    ''' <summary>Reads a date cell's text in the current culture.</summary>
+    Public Function CurrentDate_For_Date_format(ByVal VchDate As String) As Date
+        Return CDate(VchDate)
+    End Function
+
+    ''' <summary>Sets workSheetNotEmpty: True when the active sheet holds any value.</summary>
+    Public Sub ValidateWorksheetIsNotEmpty()
+        workSheetNotEmpty = False
+        Try
+            workSheetNotEmpty = Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Cells) <> 0
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>Writes a resource's bytes to a file, as ThisAddIn.SavefromResources does.</summary>
+    Public Sub SavefromResources(ByVal filepath As String, ByVal file As Object)
+        Dim b As Byte() = CType(file, Byte())
+        My.Computer.FileSystem.WriteAllBytes(filepath, b, True)
+    End Sub
+
+    ''' <summary>
+    ''' Counts one use of a function in eCAAT_MostUsedFunctions (the table Search and Run lists the
+    ''' most and last used functions from). A missing database or row is ignored.
+    ''' </summary>
+    Public Sub lanraVik_UpdateMostUsedFunctions(ByVal FunctionName As String, ByVal MenuName As String, ByVal PanelName As String)
+        Try
+            Using Conn As New OleDbConnection(GetConnectionStringAudit)
+                Conn.Open()
+                Using cmd As New OleDbCommand("Update [eCAAT_MostUsedFunctions] set [NoOfOccurance] = [NoOfOccurance] + 1, [LastUsed] = ? where [Function_Name] = ? and [Panel] = ?", Conn)
+                    cmd.Parameters.AddWithValue("@LastUsed", Now)
+                    cmd.Parameters.AddWithValue("@Function_Name", FunctionName)
+                    cmd.Parameters.AddWithValue("@Panel", PanelName)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Sub e2TSoft_UpdateMostUsedFunctions(ByVal FunctionName As String, ByVal MenuName As String, ByVal PanelName As String)
+        lanraVik_UpdateMostUsedFunctions(FunctionName, MenuName, PanelName)
+    End Sub
+
+    ''' <summary>
+    ''' Posts a master import envelope to the accounting program, like the import forms' own
+    ''' TallyPushData. In an integrated import (all True) the non-zero counts go to
+    ''' dgv_StatsMasters under MasterName; otherwise they are shown. A failed post or a reply with
+    ''' errors sets exitStatusG.
+    ''' </summary>
+    Public Sub TallyPushData_Masters(ByVal XMLData As String, ByVal MasterName As String, ByVal all As Boolean)
+        Dim reply As String
+        Try
+            RequestXML = XMLData
+            reply = Response_TallyRequest()
+            HttpReplace()
+        Catch ex As Exception
+            EndPrb()
+            exitStatusG = True
+            MessageBox.Show("Unable to connect to Tally. Please check that Tally is running.", MasterName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End Try
+        Dim summary As String = ""
+        If InStr(reply, "<LINEERROR>") = 0 And Not reply.Contains("<ERRORS>1</ERRORS>") Then
+            Try
+                Dim Ds As New DataSet
+                Ds.ReadXml(New StringReader(reply))
+                For Each row As DataRow In Ds.Tables(0).Rows
+                    For Each action As String In {"Created", "Altered", "Combined", "Ignored", "Deleted"}
+                        If row.Table.Columns.Contains(action) AndAlso row(action).ToString <> "0" Then
+                            summary = summary & action & " :" & row(action).ToString & vbCrLf
+                            If all Then
+                                If dgv_StatsMasters.Columns.Count = 0 Then
+                                    dgv_StatsMasters.Columns.Add("Name", GetType(String))
+                                    dgv_StatsMasters.Columns.Add("Action", GetType(String))
+                                    dgv_StatsMasters.Columns.Add("Count", GetType(Integer))
+                                End If
+                                dgv_StatsMasters.Rows.Add(MasterName, action, row(action).ToString)
+                            End If
+                        End If
+                    Next
+                Next
+            Catch ex As Exception
+            End Try
+            EndPrb()
+            If Not all Then MessageBox.Show(summary, MasterName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Else
+            EndPrb()
+            exitStatusG = True
+            Dim errs As String = ""
+            For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(reply, "<LINEERROR>(.*?)</LINEERROR>")
+                errs = errs & m.Groups(1).Value & vbCrLf
+            Next
+            MessageBox.Show("Errors found while importing " & MasterName & vbCrLf & errs, MasterName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+    End Sub
+
+    ' Launchers of Search and Run: each runs the job of the ribbon button of the same function.
+    Public Sub E2TallySoft_DCT_HarmoniseSheet()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_HarmoniseSheet.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_SalesReturns()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SalesReturns.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_PurchasesReturns()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PurchaseReturns.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_ServicesJvs()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ServicesJVs.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_BankCash()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_BankCash.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_RctAndPymt()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ReceiptPayment.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_Salaries()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Salaries.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_DCT_MapVouchers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_MapVouchers.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_SampleTemp_Masters()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_MastersTemplate.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_SampleTemp_Vouchers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_VouchersTemplate.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_SampleTemp_DataConversion()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_DataConversion.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_Import_Masters()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ImportMasters.PerformClick()
+    End Sub
+    Public Sub E2TallySoft_Import_Vouchers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ImportVouchers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Open_Tally()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Open_Tally.PerformClick()
+    End Sub
+    Public Sub T_CAAT_SampleData()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_TestData.PerformClick()
+    End Sub
+    Public Sub T_CAAT_IndexSheets()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_IndexSheet.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Master_Info()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_MasterInfo.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Queries()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Queries.PerformClick()
+    End Sub
+    Public Sub T_CAAT_DebtorFollowUp()
+        Globals.Ribbons.Ribbon1.Mnu_DebtorsFollowUp.PerformClick()
+    End Sub
+    Public Sub T_CAAT_DB_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_DBTransactions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Bill_wise_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_BillWiseTransactions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Ledger_Vouchers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_LedgerVouchers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Cash_Bank_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_BankCashTransaction.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Bank_Group_Summary()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_BankGroupSummary.PerformClick()
+    End Sub
+    Public Sub T_CAAT_ConsolidateLedgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ConsolidateLegders.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Closing_Ledger_Balances()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ClosingLedgerBalances.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Transactions_Summary_Group_Wise()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_GroupWise.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Transactions_Summary_Ledger_Wise()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_LedgerWise.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Ledgers_with_Groups()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_LedgersWithGroups.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Period_wise()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PeriodWise.PerformClick()
+    End Sub
+    Public Sub T_CAAT_For_Multiple_Companies()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_MultipleCompanies.PerformClick()
+    End Sub
+    Public Sub T_CAAT_List_of_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ListOfLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Ledger_Groups()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_LedgerGroups.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Group_Config()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_GroupConfig.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Revenue_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_RevenueLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Specific_Revenue_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SpecificRevenueLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Expense_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ExpenseLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Specific_Expense_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SpecificExpenseLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Specific_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SpecificLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_GST_related_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_GSTRelatedLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Voucher_Types()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_VoucherTypes.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Inv_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_InventoryTransactions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Stock_Summary()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_StockSummary.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Item_Configuration()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ItemConfiguration.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Inventory_Balances()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_InventoryBalances.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Category_Analysis()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CategoryAnalysis.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Group_Summary()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_GroupSummary.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Stock_Item_Details()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_StockItemDetails.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Stock_Item_List()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_StockItemList.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Stock_Group_Details()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_StockGroupDetails.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Godowns()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Godowns.PerformClick()
+    End Sub
+    Public Sub T_CAAT_CC_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CCTransactions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Cost_Centre()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_BreakUp_CostCentre.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Ledger_Cost()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_LedgerCost.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Category_Summary()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CategorySummary.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Category()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CC_Category.PerformClick()
+    End Sub
+    Public Sub T_CAAT_PR_Transactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PayrollTransaction.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Salary()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Salary.PerformClick()
+    End Sub
+    Public Sub T_CAAT_List()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_List.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Prof_Tax()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ProfTax.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Classification()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Classification.PerformClick()
+    End Sub
+    Public Sub T_CAAT_TDS_Rates()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_TDSRates.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Balance_Sheet()
+        Globals.Ribbons.Ribbon1.Mnu_BalanceSheet.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Profit_Loss()
+        Globals.Ribbons.Ribbon1.Mnu_ProfitAndLoss.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Sales_Register_Registers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SalesRegisters.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Sales_Register_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SalesLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Sales_Register_AllOrders()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SalesAllOrders.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Purchase_Register_Registers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PurchaseRegisters.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Purchase_Register_Ledgers()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PurchaseLedgers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Purchase_Register_AllOrders()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_PurchaseAllOrders.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_Contra()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherContra.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_CreditNote()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherCreditNote.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_DebitNote()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherDebitNote.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_Journal()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherJournal.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_Payment()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherPayment.PerformClick()
+    End Sub
+    Public Sub T_CAAT_OtherRegister_Receipt()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_OtherReceipt.PerformClick()
+    End Sub
+    Public Sub TCAAT_SalesRegisters4Zen()
+        Globals.Ribbons.Ribbon1.Mnu_SalesReg4Zen.PerformClick()
+    End Sub
+    Public Sub T_CAAT_AuditSummaries()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_AuditSummaries.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Compliances()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Compliances.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Exceptions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Exceptions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_ContraBalances()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ContraBalance.PerformClick()
+    End Sub
+    Public Sub T_CAAT_CashTransactions()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CashTransactions.PerformClick()
+    End Sub
+    Public Sub T_CAAT_MISDetails()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_MISDetails.PerformClick()
+    End Sub
+    Public Sub T_CAAT_DailyBreakup()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_DailyBreakup.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Ratios()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Ratios.PerformClick()
+    End Sub
+    Public Sub T_CAAT_for_CrossTab()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_CrossTab.PerformClick()
+    End Sub
+    Public Sub T_CAAT_for_Sparklines()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_Sparklines.PerformClick()
+    End Sub
+    Public Sub T_CAAT_All()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_AllVouchers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_User()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_AllUsers.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Relative_Size_Factor()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_RelativeSizeFactor.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Patterns()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ValidatePatterns.PerformClick()
+    End Sub
+    Public Sub T_CAAT_GSTIN()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ValidateGSTIN.PerformClick()
+    End Sub
+    Public Sub TCAAT_FilterAndExtract()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_FilterAndExtract.PerformClick()
+    End Sub
+    Public Sub TCAAT_TrimMaster()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_TrimMasters.PerformClick()
+    End Sub
+    Public Sub TCAAT_AIPoweredTallyReport()
+        Globals.Ribbons.Ribbon1.Mnu_NaturalLang2TallySQL.PerformClick()
+    End Sub
+    Public Sub T_CAAT_ImportLog()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_ImportLog.PerformClick()
+    End Sub
+    Public Sub T_CAAT_Search_and_Run()
+        Globals.Ribbons.Ribbon1.Mnu_TCAAT_SearchAndRun.PerformClick()
+    End Sub
+End Module
