@@ -1,3 +1,4 @@
+Imports T_CAAT.Migration_From_eCAAT_to_eCAAT_Family
 Imports Microsoft.Office.Interop
 Imports Microsoft.Win32.TaskScheduler
 

@@ -1,3 +1,4 @@
+Imports T_CAAT.Migration_From_eCAAT_to_eCAAT_Family
 Imports System.Data.SqlClient
 Imports Microsoft.Office.Tools.Ribbon
 Imports Microsoft.Win32

@@ -234,7 +234,7 @@ Partial Public NotInheritable Class ThisAddIn
                     If Not String.IsNullOrWhiteSpace(response) Then
 
 
-                        Dim verifyResponse As ApiResponse = JsonConvert.DeserializeObject(Of ApiResponse)(response)
+                        Dim verifyResponse As Frm_DalleVex_Surrender_License.ApiResponse = JsonConvert.DeserializeObject(Of Frm_DalleVex_Surrender_License.ApiResponse)(response)
 
                         If verifyResponse.success = True And verifyResponse.message = "Serial key verified and valid." Then
                             Try
@@ -250,7 +250,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 
                             If Not String.IsNullOrWhiteSpace(responseDB) Then
-                                Dim apiresponse_D As ApiResponse = JsonConvert.DeserializeObject(Of ApiResponse)(responseDB)
+                                Dim apiresponse_D As Frm_DalleVex_Surrender_License.ApiResponse = JsonConvert.DeserializeObject(Of Frm_DalleVex_Surrender_License.ApiResponse)(responseDB)
                                 If apiresponse_D.success Then
                                     tcaakey.SetValue("LKVID", GlobalVariable1.EncryptJustMeBoth_Global(GlobalVariable1.gWinPwd, CStr(Date.Now)))
 
