@@ -284,4 +284,36 @@ Partial Public Class GlobalVariable1
         Public Property Program_or_Script As String
         Public Property Arguments As String
     End Class
+
+    ''' <summary>
+    ''' Clears the additional ledgers chosen for a conversion (names, amount columns and their kinds),
+    ''' so the next dialog starts empty.
+    ''' </summary>
+    Public Shared Sub ClearAdditionalLedgerValues()
+        ledgerName1 = Nothing : LedgerAmount1 = Nothing : ledgerAmountType1 = Nothing : LedgerNameType1 = Nothing
+        ledgerName2 = Nothing : LedgerAmount2 = Nothing : ledgerAmountType2 = Nothing : LedgerNameType2 = Nothing
+        ledgerName3 = Nothing : LedgerAmount3 = Nothing : ledgerAmountType3 = Nothing : LedgerNameType3 = Nothing
+        ledgerName4 = Nothing : LedgerAmount4 = Nothing : ledgerAmountType4 = Nothing : LedgerNameType4 = Nothing
+        ledgerName5 = Nothing : LedgerAmount5 = Nothing : ledgerAmountType5 = Nothing : LedgerNameType5 = Nothing
+        ledgerName6 = Nothing : LedgerAmount6 = Nothing : ledgerAmountType6 = Nothing : LedgerNameType6 = Nothing
+        ledgerName7 = Nothing : LedgerAmount7 = Nothing : ledgerAmountType7 = Nothing : LedgerNameType7 = Nothing
+        ledgerName8 = Nothing : LedgerAmount8 = Nothing : ledgerAmountType8 = Nothing : LedgerNameType8 = Nothing
+        ledgerName9 = Nothing : LedgerAmount9 = Nothing : ledgerAmountType9 = Nothing : LedgerNameType9 = Nothing
+        ledgerName10 = Nothing : LedgerAmount10 = Nothing : ledgerAmountType10 = Nothing : LedgerNameType10 = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Keeps CRM_Connection_String when its server answers; otherwise switches to the alternate
+    ''' customer database, when one is set.
+    ''' </summary>
+    Public Shared Sub Check_for_Which_CRM_Connection_String_to_Use()
+        Try
+            Using cn As New SqlClient.SqlConnection(CRM_Connection_String)
+                cn.Open()
+            End Using
+        Catch ex As Exception
+            If Not String.IsNullOrEmpty(Alternate_Server_Connections.Alternate_CRM_Connection_String) Then CRM_Connection_String = Alternate_Server_Connections.Alternate_CRM_Connection_String
+        End Try
+    End Sub
+
 End Class

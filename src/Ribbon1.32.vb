@@ -36,7 +36,7 @@ Partial Public Class Ribbon1
                     End If
                 Catch ex As Exception
                 End Try
-                ListOfLedgers()
+                Globals.ThisAddIn.ListOfLedgers()
                 Try
                     processThread.Show("Harmonising LedgerNames...Please Wait")
                     ' This takes the row count of UsedRange and treats it as the last row. It

@@ -389,4 +389,30 @@ Partial Public Class Ribbon1
 			End Try
 		End If
 	End Sub
+	''' <summary>Set while a conversion runs from a Pro button; cleared when its dialog closes.</summary>
+	Private syviTorPro_Status As Boolean
+	''' <summary>"" when Windows hides known file extensions, else ".xlsx": what a workbook's caption name needs.</summary>
+	Private HideFileExtension As String = ""
+	Private NotEmpty As Boolean
+
+	Private Sub CheckHideFileExtOption()
+		Dim hide As Object = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Advanced", "HideFileExt", 1)
+		HideFileExtension = If(hide IsNot Nothing AndAlso CInt(hide) = 0, ".xlsx", "")
+	End Sub
+
+	''' <summary>Sets NotEmpty: True when any sheet of the active workbook holds a value.</summary>
+	Private Sub ValidateWorkbookIsNotEmpty()
+		NotEmpty = False
+		For Each sh As Object In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
+			If Globals.ThisAddIn.Application.WorksheetFunction.CountA(sh.Cells) <> 0 Then NotEmpty = True : Exit For
+		Next
+	End Sub
+
+	''' <summary>True when row 1 of the active sheet has the vouchers' "Trans Id" heading.</summary>
+	Private Function ValidateIfVouchersSelected() As Boolean
+		For Each heading As Object In Globals.ThisAddIn.Application.ActiveSheet.Range("A1:Z1").Value
+			If heading IsNot Nothing AndAlso heading.ToString = "Trans Id" Then Return True
+		Next
+		Return False
+	End Function
 End Class

@@ -34,10 +34,9 @@ Partial Public Class Ribbon1
         Duplicate_ColumnAvailable_JVs = "No"
 
         Try
-            Dim FileStatus As String
-            FileStatus = Verify_WhetherFileSavedInOneDrive()
-            ' The decision reads the globals set by the check, not the returned FileStatus. Only
-            ' the exact string "Yes" stops the run. If the check throws, the exception is
+            Verify_WhetherFileSavedInOneDrive()
+            ' The decision reads the globals set by the check. Only the exact string "Yes" stops
+            ' the run. If the check throws, the exception is
             ' swallowed and the run continues.
             If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
                 Exit Sub
@@ -46,12 +45,10 @@ Partial Public Class Ribbon1
 
         End Try
 
-        Dim ReadOnlyStatus As String
-        ReadOnlyStatus = VerifyWhetherExcelReadOnly()
+        VerifyWhetherExcelReadOnly()
 
         Try
-            ' As above, the global flag decides, not the returned ReadOnlyStatus. Only "Yes"
-            ' exits.
+            ' As above, the global flag decides. Only "Yes" exits.
             If File_ReadOnlyStatus = "Yes" Then
                 Exit Sub
             End If

@@ -259,7 +259,7 @@ Partial Public Class Ribbon1
         Try
             ' The task is not awaited, so this Catch only sees errors from starting it, not errors
             ' raised inside the call. The two labels are read when the task runs.
-            Task.Run(Function() GlobalFunctions.Add_MixPanel(Mnu_TCAAT_Salaries.Label, Group_TCAAT_DataConversionTool.Label, ""))
+            Threading.Tasks.Task.Run(Function() GlobalFunctions.Add_MixPanel(Mnu_TCAAT_Salaries.Label, Group_TCAAT_DataConversionTool.Label, ""))
         Catch ex As Exception
         End Try
     End Sub

@@ -227,7 +227,9 @@ Partial Public Class Ribbon1
         Await Add_MixPanel("Breakup -" + Mnu_TCAAT_BreakUp_CostCentre.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_CostCentre.Label)
     End Sub
 
-    Private Async Sub Mnu_TCAAT_LedgerCost_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Async Sub Mnu_TCAAT_LedgerCost_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_LedgerCost.Click
+        ' The ledger-wise cost breakup job is the context menu's; the ribbon button runs it too.
+        Globals.ThisAddIn.Cost_Centre_Breakup_Ledger_Cost_Click(Nothing, False)
         Await Add_MixPanel("Breakup -" + Mnu_TCAAT_LedgerCost.Label, Grp_TCAAT_ExportFromTally.Label, Mnu_TCAAT_CostCentre.Label)
     End Sub
 

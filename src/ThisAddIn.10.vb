@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Inven_Godowns_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Godowns_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Godowns.Click
 
         Try
             Dim result As Integer = MessageBox.Show("Do you want to import ""List of Godowns"" from Tally? ", "eCAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)

@@ -19,7 +19,7 @@ Imports WINCER_PF
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Inven_Stock_Item_Configuration_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_Item_Configuration_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_Item_Configuration.Click
 
         Try
 

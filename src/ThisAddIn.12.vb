@@ -10,7 +10,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' balances first, then item pricing settings. The activity log entry is written before
     ''' anything is imported, and only when the run is not a rerun.
     ''' </summary>
-    Private Sub Inven_Stock_Inven_Bal_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_Inven_Bal_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_Inven_Bal.Click
         Try
             ' The Yes branch is empty on purpose, so the import goes on below it. Any other
             ' answer restores screen updating and alerts before leaving.

@@ -21,7 +21,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' CategoryAnalysis table over ODBC, writes it to a new sheet, renames and formats the headers
     ''' and amount columns, and logs the action unless this is a rerun.
     ''' </summary>
-    Private Sub Inven_Stock_Category_Analy_Click(Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_Category_Analy_Click(Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_Category_Analy.Click
         Try
             If MessageBox.Show("Do you want to import ""Category Analysis"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Yes Then
 

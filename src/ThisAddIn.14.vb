@@ -19,7 +19,7 @@ Imports System.Security.Cryptography.X509Certificates
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Inven_Stock_Group_Sumary_Click(Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_Group_Sumary_Click(Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_Group_Sumary.Click
         Dim TAL = MessageBox.Show("Do you want to import ""Stock Summary details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If TAL = DialogResult.Yes Then
             Try

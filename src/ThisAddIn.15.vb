@@ -26,7 +26,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' record over ODBC, logs the run unless it is a rerun, and writes the rows to a new formatted
     ''' worksheet. Most failures are swallowed so that Excel is left usable.
     ''' </summary>
-    Private Sub Inven_Stock_ItemDetails_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_ItemDetails_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_ItemDetails.Click
         Try
             If MessageBox.Show("Do you want to import ""Stock Item Details report"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) <> DialogResult.Yes Then
                 Application.DisplayAlerts = True

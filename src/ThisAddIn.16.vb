@@ -26,7 +26,7 @@ Partial Public NotInheritable Class ThisAddIn
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 
-    Private Sub Inven_Stock_ItemList_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_ItemList_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_ItemList.Click
         Dim confirmationResult As DialogResult = MessageBox.Show("Do you want to import ""Stock Item List details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         ' If the user declines, Excel alerts and screen updating are turned back on and nothing is
         ' imported.

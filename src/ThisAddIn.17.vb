@@ -13,7 +13,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Inven_Stock_GroupDetails_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Stock_GroupDetails_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Stock_GroupDetails.Click
         Try
             Dim response As DialogResult
             ' "Yes" is the default button, so pressing Enter starts the import.

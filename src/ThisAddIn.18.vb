@@ -7,7 +7,7 @@ Imports Microsoft.Office.Interop.Excel
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Cost_Centre_Transactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Cost_Centre_Transactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Cost_Centre_Transactions.Click
 
         Try
             TallyCrush()

@@ -26,7 +26,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' into a new sheet, then renames the headers, turns the flags into Yes/No, and formats and
     ''' filters the sheet.
     ''' </summary>
-    Private Sub Cost_Centre_Breakup_Ledgercost_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Cost_Centre_Breakup_Ledgercost_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Cost_Centre_Breakup_Ledgercost.Click
         Try
             If MessageBox.Show("Do you want to import ""Cost Centre Breakup"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.No Then
                 Application.DisplayAlerts = True

@@ -8,7 +8,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' LedgerCostBreakup collection over ODBC, loads it into a new sheet, then renames the headers,
     ''' maps flags to Yes/No and formats the columns.
     ''' </summary>
-    Private Sub Cost_Centre_Breakup_Ledger_Cost_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Friend Sub Cost_Centre_Breakup_Ledger_Cost_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Cost_Centre_Breakup_Ledger_Cost.Click
         Try
             Dim retVal As DialogResult = MessageBox.Show("Do you want to import ""Ledger-wise Cost Breakup"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
             If retVal = Windows.Forms.DialogResult.Yes Then

@@ -16,7 +16,7 @@ Imports System.Management
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Cost_Centre_Breakup_Category_Summary_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Cost_Centre_Breakup_Category_Summary_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Cost_Centre_Breakup_Category_Summary.Click
         If MessageBox.Show("Do you want to import ""Category Summary"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
             Try
                 TallyCrush()

@@ -43,7 +43,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 
     '0601
-    Private Sub Cost_Centre_Categort_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Cost_Centre_Categort_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Cost_Centre_Categort.Click
         Try
             Dim FieldNames As String = Nothing
             Dim ResponseResult = MessageBox.Show("Do you want to import ""Cost Category details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)

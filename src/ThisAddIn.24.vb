@@ -28,7 +28,7 @@ Imports ReportsSheetStyles.SheetFormat
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Payroll_Salary_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Payroll_Salary_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles Payroll_Salary.Click
         ' Redraw and alerts stay off for the whole import, including the sheet rename and Replace
         ' calls. The success, failure and "No" paths set them back to True.
         Application.ScreenUpdating = False

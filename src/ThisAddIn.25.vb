@@ -15,7 +15,7 @@ Imports System.Windows.Forms
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Payroll_Employees_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Payroll_Employees_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Payroll_Employees.Click
 
         ' Screen updating and alerts stay off while the sheet is built. The exit paths below
         ' switch them back on.

@@ -36,7 +36,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' path turns screen updating back on, and the normal path also restores alerts. The outer
     ''' empty Catch means any unexpected error ends the command silently.
     ''' </summary>
-    Private Sub Compliances_Prof_Tax_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Compliances_Prof_Tax_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Compliances_Prof_Tax.Click
 
         ' Alerts are off so that renaming sheets, deleting rows and clearing the grid run without
         ' prompts.

@@ -7,7 +7,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Compliances_ITClassification_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Compliances_ITClassification_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Compliances_ITClassification.Click
 
         Try
 

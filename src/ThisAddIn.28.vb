@@ -12,7 +12,7 @@ Imports System.Net.Http
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Compliances_TDSRates_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Compliances_TDSRates_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Compliances_TDSRates.Click
 
         Try
             Dim rst_TDSRateChallan As DialogResult = MessageBox.Show("Do you want to import ""TDS Rates"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)

@@ -17,7 +17,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' Handlers here share one shape: TallyCrush runs first, and the form opens only when
     ''' CrushTally is not "Yes". Excel alerts and screen updating are then turned back on.
     ''' </summary>
-    Private Sub GST_Trans_Sales_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_Sales_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_Sales.Click
         Try
             ' CrushTally is read right after this call, so the call must come first. Otherwise the
             ' test would see whatever value an earlier click left behind.
@@ -39,7 +39,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub GST_Trans_Purchases_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_Purchases_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_Purchases.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -53,7 +53,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub GST_Trans_DutiesAndTaxes_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_DutiesAndTaxes_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_DutiesAndTaxes.Click
         ' The import runs only on Yes. On No, the handler returns without calling TallyCrush and
         ' without touching DisplayAlerts or ScreenUpdating.
         If MessageBox.Show("Do you want to import ""Duties and Taxes details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class ThisAddIn
             Globals.ThisAddIn.Application.ScreenUpdating = True
         End If
     End Sub
-    Private Sub GST_Trans_AllGSTransactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_AllGSTransactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_AllGSTransactions.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -86,7 +86,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub GST_Trans_GSTR1_Doc_Sumy_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_GSTR1_Doc_Sumy_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_GSTR1_Doc_Sumy.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -100,7 +100,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub GST_Trans_GSTR2_HSNSAC_Sumr_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Trans_GSTR2_HSNSAC_Sumr_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Trans_GSTR2_HSNSAC_Sumr.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -114,7 +114,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub GST_Master_Regn_Config_Info_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Master_Regn_Config_Info_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Master_Regn_Config_Info.Click
         ' Same confirm-first rule as the duties and taxes import. Declining skips the check, the
         ' import and the Excel restore.
         If MessageBox.Show("Do you want to import ""Regn/Config. Info"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class ThisAddIn
             Globals.ThisAddIn.Application.DisplayAlerts = True
         End If
     End Sub
-    Private Sub GST_Master_GSTRates_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Master_GSTRates_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Master_GSTRates.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
-    Private Sub GST_Master_Party_GSTIN_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Master_Party_GSTIN_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Master_Party_GSTIN.Click
         ' Same confirm-first rule. Nothing below runs unless the user answers Yes.
         If MessageBox.Show("Do you want to import ""Update Party GSTIN details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
             Try
@@ -164,7 +164,7 @@ Partial Public NotInheritable Class ThisAddIn
             Globals.ThisAddIn.Application.ScreenUpdating = True
         End If
     End Sub
-    Private Sub GST_Master_GST_UQC_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Master_GST_UQC_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Master_GST_UQC.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -178,7 +178,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub GST_Reports_GSTR1_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_GSTR1_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_GSTR1.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -191,7 +191,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
-    Private Sub GST_Reports_GSTR2_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_GSTR2_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_GSTR2.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -204,7 +204,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
-    Private Sub GST_Reports_GSTR3B_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_GSTR3B_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_GSTR3B.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -217,7 +217,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
-    Private Sub GST_Reports_GST_eSugam_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_GST_eSugam_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_GST_eSugam.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -230,7 +230,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
-    Private Sub GST_Reports_GSTR2Matching_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_GSTR2Matching_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_GSTR2Matching.Click
         Try
         Catch ex As Exception
         End Try
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' Unlike the other form handlers, this one does not call TallyCrush. The converter form opens
     ''' even when CrushTally would be "Yes".
     ''' </summary>
-    Private Sub GST_Reports_Convert_JsonToExcel_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_Convert_JsonToExcel_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_Convert_JsonToExcel.Click
         Try
             Dim jtoe As New Frm_JSON_Format
             jtoe.ShowDialog()
@@ -251,7 +251,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub GST_Reports_Convert_Excel2Json_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_Convert_Excel2Json_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_Convert_Excel2Json.Click
         Try
         Catch ex As Exception
         End Try
@@ -259,7 +259,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub GST_Reports_Convert_XML2Excel_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub GST_Reports_Convert_XML2Excel_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles GST_Reports_Convert_XML2Excel.Click
         Try
         Catch ex As Exception
         End Try
@@ -270,7 +270,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' Each financial-statement handler follows the same check, then modal form, then restore
     ''' sequence. It sets ScreenUpdating first.
     ''' </summary>
-    Private Sub Reports_Final_Acs_Balanc_Sheet_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Final_Acs_Balanc_Sheet_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Final_Acs_Balanc_Sheet.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -283,7 +283,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Final_Acs_Profit_Loss_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Final_Acs_Profit_Loss_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Final_Acs_Profit_Loss.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -297,7 +297,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Reports_Final_Acs_ReceiptsAndPayment_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Final_Acs_ReceiptsAndPayment_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Final_Acs_ReceiptsAndPayment.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then

@@ -31,7 +31,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' Imports the cash inflow and outflow of each ledger from the open company over ODBC into a
     ''' new formatted, filtered sheet, and logs the run unless it is a rerun.
     ''' </summary>
-    Private Sub Reports_Final_Acs_CashFlow_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Final_Acs_CashFlow_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Final_Acs_CashFlow.Click
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -304,7 +304,7 @@ AddtoTable1:
     ''' <summary>
     ''' Opens the sales registers dialog unless CrushTally is "Yes" after TallyCrush runs.
     ''' </summary>
-    Private Sub Reports_Sales_Reg_Registers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Sales_Reg_Registers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Sales_Reg_Registers.Click
         Try
 
 

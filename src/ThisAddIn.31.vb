@@ -9,7 +9,7 @@ Imports System.Net.Http
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Reports_Sales_Reg_Ledgers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Sales_Reg_Ledgers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Sales_Reg_Ledgers.Click
         ' The flag is a string, not a Boolean, and is set before the Try. Frm_LedgerVoucherFinal
         ' is also opened by the purchase ledger button; which of the two flags is "True" while it
         ' is open is the only difference between the two handlers.
@@ -46,7 +46,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
     ''' show the dialog modally, then restore Excel. Moving the restore lines inside the Try would
     ''' skip them when Exit Try or an exception occurs.
     ''' </summary>
-    Private Sub Reports_SalesReg_AllOrders_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_SalesReg_AllOrders_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_SalesReg_AllOrders.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -63,7 +63,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Sales_Reg_Vouchers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Sales_Reg_Vouchers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Sales_Reg_Vouchers.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -81,7 +81,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Sales_Reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Sales_Reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Sales_Reg_Extract.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -97,7 +97,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Sales_Reg_Columnr_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Sales_Reg_Columnr_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Sales_Reg_Columnr.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -113,7 +113,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Purchase_Reg_Registers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Purchase_Reg_Registers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Purchase_Reg_Registers.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -130,7 +130,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Purchase_Reg_Ledgers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Purchase_Reg_Ledgers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Purchase_Reg_Ledgers.Click
         ' This mirrors the sales ledger handler: the same form opens, but this flag is the one set
         ' to "True". Keep both handlers clearing their own flag on every path.
         TCAAT_PurchaseRegisterLedgers = "True"
@@ -151,7 +151,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
-    Private Sub Reports_PurchaseReg_AllOrders_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_PurchaseReg_AllOrders_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_PurchaseReg_AllOrders.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -168,7 +168,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Reports_Purchase_Reg_Voucher_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Purchase_Reg_Voucher_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Purchase_Reg_Voucher.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -184,7 +184,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
-    Private Sub Reports_Purchase_reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Purchase_reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Purchase_reg_Extract.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -200,7 +200,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
-    Private Sub Reports_Purchase_Reg_Columnar_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Purchase_Reg_Columnar_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Purchase_Reg_Columnar.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -215,7 +215,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_Contra_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_Contra_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_Contra.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -240,7 +240,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_CreditNote_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_CreditNote_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_CreditNote.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -261,7 +261,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_DebitNote_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_DebitNote_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_DebitNote.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -282,7 +282,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_Journal_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_Journal_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_Journal.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -303,7 +303,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_Payment_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_Payment_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_Payment.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -324,7 +324,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_OtherRegisters_Receipt_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_OtherRegisters_Receipt_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_OtherRegisters_Receipt.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -345,7 +345,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Reports_Journal_Reg_Vouchers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Journal_Reg_Vouchers_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Journal_Reg_Vouchers.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -360,7 +360,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Reports_Journal_Reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Journal_Reg_Extract_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Journal_Reg_Extract.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -376,7 +376,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
-    Private Sub Reports_Journal_Reg_Columnar_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Journal_Reg_Columnar_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Journal_Reg_Columnar.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -392,7 +392,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
-    Private Sub Reports_Journal_ForCrossTab_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Journal_ForCrossTab_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Journal_ForCrossTab.Click
         Try
             ' These two buttons run LoadGlobalVariables instead of TallyCrush and then check its
             ' results. CheckVal = 1 is the invalid worksheet name case, and gCFNum must hold at
@@ -422,7 +422,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 
         End Try
     End Sub
-    Private Sub Reports_Journal_ForSparkLine_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Journal_ForSparkLine_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Journal_ForSparkLine.Click
         ' This is reset before loading, so every sparkline run starts with it "False", even when a
         ' check below stops early.
         TCAAT_TrendlineStatus = "False"
@@ -446,7 +446,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 
         End Try
     End Sub
-    Private Sub Reports_Ratios_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Reports_Ratios_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Reports_Ratios.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -466,7 +466,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
     ''' <summary>
     ''' This opens Frm_Assurance_MasterInfo. The contra balance button below opens the same form.
     ''' </summary>
-    Private Sub Analyse_Audit_Ledger_Scrytiny_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_Ledger_Scrytiny_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_Ledger_Scrytiny.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -482,7 +482,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_Ledger_Scrytiny_2_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_Ledger_Scrytiny_2_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_Ledger_Scrytiny_2.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -497,7 +497,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_Summaries_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_Summaries_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_Summaries.Click
         Dim res
         ' The prompt comes before the data check. Choosing No returns at once without running
         ' TallyCrush or touching Excel settings.
@@ -526,7 +526,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Exit Sub
 
     End Sub
-    Private Sub Analyse_Audit_Compliances_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_Compliances_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_Compliances.Click
         Dim res
         ' Same confirm-then-check order as the summaries button: No returns before TallyCrush
         ' runs.
@@ -553,7 +553,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Exit Sub
     End Sub
 
-    Private Sub Analyse_Audit_Exceptions_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_Exceptions_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_Exceptions.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -569,7 +569,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_ContraBal_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_ContraBal_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_ContraBal.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -587,7 +587,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_CashTrans_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_CashTrans_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_CashTrans.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -603,7 +603,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_MISDetails_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_MISDetails_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_MISDetails.Click
         Try
             TallyCrush()
             Select Case CrushTally
@@ -619,7 +619,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
 Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Analyse_Audit_DailyBreakup_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Audit_DailyBreakup_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Audit_DailyBreakup.Click
         Try
             TallyCrush()
             Select Case CrushTally

@@ -36,7 +36,7 @@ Partial Public Class ThisAddIn
     ''' opens. Any exception from the check or the form is swallowed, and the two Application
     ''' settings below are restored either way.
     ''' </summary>
-    Private Sub Analyse_Statistics_All_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Statistics_All_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Statistics_All.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -54,7 +54,7 @@ Partial Public Class ThisAddIn
     ''' <summary>
     ''' Unlike the other statistics handlers, this one opens its form without calling TallyCrush.
     ''' </summary>
-    Private Sub Analyse_Statistics_User_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Statistics_User_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Statistics_User.Click
         Try
             Dim statsUser As New Frm_UserStatistics
             statsUser.ShowDialog()
@@ -64,7 +64,7 @@ Partial Public Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Analyse_Statistics_RelativeSizeFactor_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Statistics_RelativeSizeFactor_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Statistics_RelativeSizeFactor.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -78,7 +78,7 @@ Partial Public Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Analyse_Statistics_Repeated_Transactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Statistics_Repeated_Transactions_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Statistics_Repeated_Transactions.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -95,7 +95,7 @@ Partial Public Class ThisAddIn
     ''' <summary>
     ''' LoadGlobalVariables sets CheckVal. A value of 1 stops here without any message.
     ''' </summary>
-    Private Sub Analyse_Validate_Patterns_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Validate_Patterns_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Validate_Patterns.Click
         Try
             LoadGlobalVariables()
             If CheckVal = 1 Then
@@ -123,7 +123,7 @@ Partial Public Class ThisAddIn
     ''' <summary>
     ''' This uses the same CheckVal and gCFStr checks as pattern validation.
     ''' </summary>
-    Private Sub Analyse_Validate_GSTIN_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Validate_GSTIN_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Validate_GSTIN.Click
         Try
             LoadGlobalVariables()
             If CheckVal = 1 Then
@@ -143,7 +143,7 @@ Partial Public Class ThisAddIn
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub Analyse_Validate_FilterAndExtract_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Validate_FilterAndExtract_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Validate_FilterAndExtract.Click
         Try
             LoadGlobalVariables()
             If CheckVal = 1 Then

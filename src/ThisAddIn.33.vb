@@ -35,7 +35,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' Harmonises ledger names in the active sheet: trims and cleans column A, compares the result
     ''' with the original and keeps only the rows whose name changed.
     ''' </summary>
-    Private Sub Analyse_Validate_IdentifyMasters2Trim_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Analyse_Validate_IdentifyMasters2Trim_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Validate_IdentifyMasters2Trim.Click
         ' Alerts and screen updating are switched back on only after the outer Try, so they are
         ' restored even when a step fails.
         Application.DisplayAlerts = False
@@ -153,7 +153,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
     End Sub
 
-    Private Sub TCP_BillWise_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub TCP_BillWise_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles TCP_BillWise.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -167,7 +167,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.DisplayAlerts = True
     End Sub
 
-    Private Sub TCP_InvTrans_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub TCP_InvTrans_Click(Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles TCP_InvTrans.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then

@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ThisAddIn
         End Try
     End Sub
 
-    Private Sub QuickHormonise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub QuickHormonise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles QuickHormonise.Click
 
         ' Cleared first so values from an earlier click are not kept if this run fails.
         UndoFileLocation = Nothing

@@ -9,7 +9,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 
 
-    Private Sub ListOfLedgers()
+    Friend Sub ListOfLedgers()
         Try
             processThread.Show("Loading List of LedgerNames Results...Please Wait")
             Dim newQueryTable As Excel.QueryTable

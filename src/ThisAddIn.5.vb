@@ -230,4 +230,41 @@ Partial Public NotInheritable Class ThisAddIn
 
 #End Region
 #End Region
+#Region "T-CAAT and T-CAATPro popups"
+    ''' <summary>
+    ''' Fills the "T-CAAT" popup: one submenu per process, holding the context-menu buttons whose
+    ''' fields carry that process's prefix, in declaration order. Each button's caption is its field
+    ''' name after the prefix; assigning the field joins its Handles-clause handler.
+    ''' </summary>
+    Public Sub TCAAT_Right_Click_Controls(ByVal TCAAT_Control As Office.CommandBarControl)
+        Dim sections As String(,) = {{"Configuration", "Configure_"}, {"Documentation", "Doc_"}, {"Profile", "Profile_"},
+            {"Accounting", "Acc_"}, {"Inventory", "Inven_"}, {"Cost Centre", "Cost_Centre_"}, {"Payroll", "Payroll_"},
+            {"Payroll", "Compliances_"}, {"GST", "GST_"}, {"Registers", "Reports_"}, {"Analyse", "Analyse_"}}
+        Dim menus As New Dictionary(Of String, Office.CommandBarControl)
+        For k As Integer = 0 To sections.GetLength(0) - 1
+            If Not menus.ContainsKey(sections(k, 0)) Then
+                menus(sections(k, 0)) = TCAAT_Control.Controls.Add(Office.MsoControlType.msoControlPopup, Id:=1, Temporary:=True)
+                menus(sections(k, 0)).Caption = sections(k, 0)
+            End If
+            Add_Prefixed_Buttons(menus(sections(k, 0)), sections(k, 1))
+        Next
+        TCAAT_Control.Visible = True
+    End Sub
+
+    ''' <summary>Fills the "T-CAATPro" popup with the TCP_ buttons.</summary>
+    Public Sub TCAATPro_Right_Click_Controls(ByVal TCAATPro_Control As Office.CommandBarControl)
+        Add_Prefixed_Buttons(TCAATPro_Control, "TCP_")
+        TCAATPro_Control.Visible = True
+    End Sub
+
+    Private Sub Add_Prefixed_Buttons(ByVal Menu As Office.CommandBarControl, ByVal Prefix As String)
+        For Each prop As Reflection.PropertyInfo In Me.GetType().GetProperties().OrderBy(Function(x) x.MetadataToken)
+            If prop.PropertyType Is GetType(Office.CommandBarButton) AndAlso prop.Name.StartsWith(Prefix, StringComparison.OrdinalIgnoreCase) Then
+                Dim btn As Office.CommandBarButton = Menu.Controls.Add(Office.MsoControlType.msoControlButton)
+                btn.Caption = prop.Name.Substring(Prefix.Length).Replace("_", " ")
+                prop.SetValue(Me, btn)
+            End If
+        Next
+    End Sub
+#End Region
 End Class

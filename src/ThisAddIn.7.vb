@@ -62,7 +62,7 @@ Partial Public NotInheritable Class ThisAddIn
         End Try
     End Sub
 
-    Private Sub Configure_OpenTally_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Configure_OpenTally_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Configure_OpenTally.Click
         Dim firstfld As String = Nothing
         Dim conn As New OdbcConnection
         Try
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 
 
-    Private Sub Configure_Company_Info_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Configure_Company_Info_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Configure_Company_Info.Click
         Try
             Dim frm_OrgDetails As New Frm_OrganizationDetails()
             frm_OrgDetails.Initial_Details()
@@ -134,7 +134,7 @@ Partial Public NotInheritable Class ThisAddIn
         End Try
     End Sub
 
-    Private Sub Configure_WorkNBackground_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Configure_WorkNBackground_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Configure_WorkNBackground.Click
         Try
 
 

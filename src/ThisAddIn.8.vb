@@ -15,7 +15,7 @@ Imports Ini.NET
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
-    Private Sub Doc_Log_ExcelLog_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_Log_ExcelLog_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_Log_ExcelLog.Click
         ' The history form is shown only when Excel lists at least one recent file.
         If Globals.ThisAddIn.Application.RecentFiles.Count >= 1 Then
             Dim Frm As New FrmWorkbookHistory
@@ -25,7 +25,7 @@ Partial Public NotInheritable Class ThisAddIn
         End If
     End Sub
 
-    Private Sub Doc_log_ActivitiesLog_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_log_ActivitiesLog_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_log_ActivitiesLog.Click
         Try
             Dim Frm As New Frm_TCAAT_ActivitiesLog
             ' Results must be loaded before the row count is checked. An empty grid shows a
@@ -47,7 +47,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Doc_SampleData_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_SampleData_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_SampleData.Click
         Try
             Dim OpenBkname As String = Nothing
             ' If no workbook is active, ActiveWorkbook is Nothing and reading FullName throws. The
@@ -87,7 +87,7 @@ Partial Public NotInheritable Class ThisAddIn
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub Doc_Checklist_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_Checklist_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_Checklist.Click
         Try
             Try
                 Dim Result = MessageBox.Show("Do you want to open fresh sample data or already used one. " & vbCrLf & " Click ""Yes"" to load fresh Sample Data." & vbCrLf & " Click ""No"" to load saved sample data.", "eCAAT", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Information)
@@ -115,7 +115,7 @@ Partial Public NotInheritable Class ThisAddIn
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub Doc_Rerun_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_Rerun_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_Rerun.Click
         Try
             ' Rerun and Refresh only call TallyCrush. Neither branch on CrushTally does anything
             ' further here.
@@ -127,7 +127,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Application.DisplayAlerts = True
     End Sub
-    Private Sub Doc_Refresh_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_Refresh_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_Refresh.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -138,11 +138,11 @@ Partial Public NotInheritable Class ThisAddIn
         Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Doc_IndexSheets_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Doc_IndexSheets_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_IndexSheets.Click
         eCAAT_IndexSheets()
     End Sub
 
-    Private Sub Profile_GeneralInfo_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Profile_GeneralInfo_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Profile_GeneralInfo.Click
         Application.ScreenUpdating = False
         ' Alerts are turned on, not off, while screen updating is suspended for the dialog.
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class ThisAddIn
 
     End Sub
 
-    Private Sub Profile_MasterInfo_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Profile_MasterInfo_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Profile_MasterInfo.Click
         Try
             Dim Frm As New Frm_MasterInfo
             Frm.ShowDialog()
@@ -171,7 +171,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Profile_Queries_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Profile_Queries_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Profile_Queries.Click
         Try
             Dim Frm As New Frm_Queries
             Frm.ShowDialog()
@@ -181,7 +181,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_Transactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_Transactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_Transactions.Click
         ' Both flags are cleared on every invocation, before TallyCrush, so the day book form
         ' always starts with them False.
         AllGSTTrans_User = False
@@ -202,7 +202,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Daybok_BillWiseTransactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_BillWiseTransactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_BillWiseTransactions.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -237,7 +237,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_Ledger_Voucher_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_Ledger_Voucher_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_Ledger_Voucher.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -251,7 +251,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub ACC_Daybok_Cash_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub ACC_Daybok_Cash_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles ACC_Daybok_Cash_Trans.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -265,7 +265,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_Bank_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_Bank_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_Bank_Trans.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -279,7 +279,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_CashBank_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_CashBank_Trans_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_CashBank_Trans.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -293,7 +293,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_Bank_Grp_Summary_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_Bank_Grp_Summary_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_Bank_Grp_Summary.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -307,7 +307,7 @@ Partial Public NotInheritable Class ThisAddIn
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Daybok_ConsolidateLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Daybok_ConsolidateLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Daybok_ConsolidateLedgers.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -339,7 +339,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Trial_Bal_Closing_Ledger_Bal_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trial_Bal_Closing_Ledger_Bal_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trial_Bal_Closing_Ledger_Bal.Click
         Try
             Dim F As New Frm_TallyTrialBalance
 
@@ -354,7 +354,7 @@ M1:
         Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Trans_Sumy_Groupwise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trans_Sumy_Groupwise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trans_Sumy_Groupwise.Click
         Dim result = MessageBox.Show("Do you want to import ""Trial Balance with Group wise Transaction details"" from Tally? ", "eCAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If (result = DialogResult.Yes) Then
             Try
@@ -391,7 +391,7 @@ M1:
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Trans_Sumy_Ledgerwise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trans_Sumy_Ledgerwise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trans_Sumy_Ledgerwise.Click
         Dim result = MessageBox.Show("Do you want to import ""Trial Balance with Ledger wise Transaction details"" from Tally? ", "eCAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If (result = DialogResult.Yes) Then
             Try
@@ -424,7 +424,7 @@ M1:
             Globals.ThisAddIn.Application.DisplayAlerts = True
         End If
     End Sub
-    Private Sub Acc_Trans_Sumy_LedgerAndGrup_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trans_Sumy_LedgerAndGrup_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trans_Sumy_LedgerAndGrup.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -450,7 +450,7 @@ M1:
 
     End Sub
 
-    Private Sub Acc_Trial_Bal_Ledgerwithgroups_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trial_Bal_Ledgerwithgroups_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trial_Bal_Ledgerwithgroups.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then
@@ -464,7 +464,7 @@ M1:
 
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
-    Private Sub Acc_Trial_Bal_PeriodWise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trial_Bal_PeriodWise_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trial_Bal_PeriodWise.Click
         Try
             TallyCrush()
             If CrushTally = "Yes" Then

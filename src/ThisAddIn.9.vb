@@ -17,7 +17,7 @@ Partial Public NotInheritable Class ThisAddIn
     ''' This is the Click handler for a command bar button. CancelDefault is never changed, so the
     ''' button's default action is not cancelled.
     ''' </summary>
-    Private Sub Acc_Trial_Bal_For_Multi_Company_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Trial_Bal_For_Multi_Company_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Trial_Bal_For_Multi_Company.Click
         Try
             GlobalVariable1.TallyCrush()
             ' TallyCrush sets CrushTally. Only the value "Yes" skips the dialog, and the handler
@@ -43,7 +43,7 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 
 
-    Private Sub Acc_Qry_Master_ListOfLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_ListOfLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_ListOfLedger.Click
         Try
             ' The ledger list, ledger group, revenue and expense dialogs open without calling
             ' TallyCrush or checking CrushTally first.
@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_VoucherTypes_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_VoucherTypes_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_VoucherTypes.Click
         GlobalVariable1.TallyCrush()
         If GlobalVariable1.CrushTally = "Yes" Then
         Else
@@ -70,7 +70,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_LedgerGroup_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_LedgerGroup_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_LedgerGroup.Click
         Try
             Dim LGroup As New Frm_VoucherGroup
             LGroup.ShowDialog()
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_Grup_Config_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_Grup_Config_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_Grup_Config.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -96,7 +96,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_RevenueLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_RevenueLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_RevenueLedgers.Click
         Try
             Dim RevenueLedger As New Frm_RevenueLedgers
             RevenueLedger.ShowDialog()
@@ -107,7 +107,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_SpecificRevenueLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_SpecificRevenueLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_SpecificRevenueLedger.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -122,7 +122,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_ExpenseLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_ExpenseLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_ExpenseLedgers.Click
         Try
             Dim ExpenseLedger As New Frm_ExpenseLedgers
             ExpenseLedger.ShowDialog()
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_SpacificExpenceLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_SpacificExpenceLedger_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_SpacificExpenceLedger.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -148,7 +148,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_Specific_Ledgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_Specific_Ledgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_Specific_Ledgers.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -163,7 +163,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Acc_Qry_Master_GSTRelatedLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Acc_Qry_Master_GSTRelatedLedgers_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Acc_Qry_Master_GSTRelatedLedgers.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
@@ -178,7 +178,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Inven_Transactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_Transactions_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_Transactions.Click
 
         Try
             ' This follows the same pattern as the trial balance handler. The inventory dialog
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class ThisAddIn
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
-    Private Sub Inven_StockSummary_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Inven_StockSummary_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Inven_StockSummary.Click
         Try
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
