@@ -132,7 +132,7 @@ Partial Public Class Frm_AIAgent4TallyReports
 
                 End Try
                 Try
-                    HormonisingColumnNames()
+                    Frm_NaturalLanguage2TallyReport.HormonisingColumnNames()
                 Catch ex As Exception
 
                 End Try

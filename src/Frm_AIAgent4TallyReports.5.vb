@@ -750,4 +750,34 @@ Partial Public Class Frm_AIAgent4TallyReports
 
     End Sub
 
+
+    Private Sub GetNewXMLFile(ByVal XmlStr As String)
+        Try
+            Try
+                If System.IO.File.Exists(GlobalVariable1.pfFolderPath + "\WINCER\T_CAAT\test_Db.XML") = True Then
+                    System.IO.File.Delete(GlobalVariable1.pfFolderPath + "\WINCER\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+            End Try
+
+            Dim Arr() As String = XmlStr.Split(Environment.NewLine)
+
+            Dim XmlList As New List(Of String)(Arr)
+
+            ' Walks backwards so that RemoveAt never shifts lines that have not been checked yet.
+            For lst As Integer = XmlList.Count - 1 To 0 Step -1
+                If XmlList(lst).Contains("<UDF:") = True Or XmlList(lst).Contains("</UDF:") = True Then
+                    XmlList.RemoveAt(lst)
+                ElseIf XmlList(lst).Contains("CLASSNAME") = True Or XmlList(lst).Contains("/CLASSNAME") = True Then
+                    XmlList.RemoveAt(lst)
+                End If
+            Next
+
+            System.IO.File.WriteAllLines(GlobalVariable1.pfFolderPath + "\WINCER\T_CAAT\test_Db.XML", XmlList)
+
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
 End Class

@@ -698,6 +698,22 @@ Public Class Frm_TC_AddFunctionsToScheduler
         Me.Close()
     End Sub
 
+    ''' <summary>
+    ''' Deletes the result sheets the template's functions made (the first SheetCount names of
+    ''' temp_sheetnames) and forgets them. A sheet already gone is skipped.
+    ''' </summary>
+    Private Sub Delete_SeperateSheet_for_Results(ByVal SheetCount As Integer)
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        For i As Integer = SheetCount - 1 To 0 Step -1
+            Try
+                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(CStr(temp_sheetnames(i))).Delete
+            Catch ex As Exception
+            End Try
+            temp_sheetnames.RemoveAt(i)
+        Next
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+    End Sub
+
     Private Sub Rb_Default_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Default.CheckedChanged
         ' Grp_Default and Grp_Existing sit in almost the same place, so only one may be visible at
         ' a time.

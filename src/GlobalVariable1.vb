@@ -13,6 +13,8 @@ Partial Public Class GlobalVariable1
 
 
     Public Shared gReHelpFile_Pro As String
+    ''' <summary>Open grid windows; the font dialog of the Labelling ribbon needs one.</summary>
+    Public Shared g_WindowCount As Integer = 0
     Public Shared Temp_ID As Integer
     Public Shared ParetoPercentage As Double
     Public Shared CelValue As Object

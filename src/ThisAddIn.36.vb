@@ -7,6 +7,14 @@ Imports WINCER_PF
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
+    ''' <summary>
+    ''' Fixes the licence server of this run (test or production, from the TCAAT_LICENSING_URL
+    ''' setting): ServerUrls joins its paths to BaseUrl once, when first used.
+    ''' </summary>
+    Private Sub Test_Prod_Ind()
+        System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(ServerUrls).TypeHandle)
+    End Sub
+
     Private Async Function InitializeAddInAsync() As Task
         Try
             Await Task.Run(Sub() Test_Prod_Ind())
