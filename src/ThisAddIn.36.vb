@@ -7,6 +7,14 @@ Imports WINCER_PF
 Partial Public NotInheritable Class ThisAddIn
     Inherits Microsoft.Office.Tools.AddInBase
 
+    ''' <summary>
+    ''' Fixes the licence server of this run (test or production, from the TCAAT_LICENSING_URL
+    ''' setting): ServerUrls joins its paths to BaseUrl once, when first used.
+    ''' </summary>
+    Private Sub Test_Prod_Ind()
+        System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(ServerUrls).TypeHandle)
+    End Sub
+
     Private Async Function InitializeAddInAsync() As Task
         Try
             Await Task.Run(Sub() Test_Prod_Ind())
@@ -234,7 +242,7 @@ Partial Public NotInheritable Class ThisAddIn
                     If Not String.IsNullOrWhiteSpace(response) Then
 
 
-                        Dim verifyResponse As ApiResponse = JsonConvert.DeserializeObject(Of ApiResponse)(response)
+                        Dim verifyResponse As Frm_DalleVex_Surrender_License.ApiResponse = JsonConvert.DeserializeObject(Of Frm_DalleVex_Surrender_License.ApiResponse)(response)
 
                         If verifyResponse.success = True And verifyResponse.message = "Serial key verified and valid." Then
                             Try
@@ -250,7 +258,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 
                             If Not String.IsNullOrWhiteSpace(responseDB) Then
-                                Dim apiresponse_D As ApiResponse = JsonConvert.DeserializeObject(Of ApiResponse)(responseDB)
+                                Dim apiresponse_D As Frm_DalleVex_Surrender_License.ApiResponse = JsonConvert.DeserializeObject(Of Frm_DalleVex_Surrender_License.ApiResponse)(responseDB)
                                 If apiresponse_D.success Then
                                     tcaakey.SetValue("LKVID", GlobalVariable1.EncryptJustMeBoth_Global(GlobalVariable1.gWinPwd, CStr(Date.Now)))
 
