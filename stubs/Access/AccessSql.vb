@@ -92,6 +92,8 @@ Namespace AccessStub
                 res.Sql = AlterTable(toks, second)
                 res.ParamCount = _params
                 Return res
+            ElseIf (res.Verb = "INSERT" OrElse res.Verb = "UPDATE") AndAlso Not _conn.IsExcel Then
+                WrapDates(toks, first, res.Verb = "INSERT")
             ElseIf res.Verb = "SELECT" Then
                 Dim into = FindInto(toks, first)
                 If into >= 0 Then
@@ -349,6 +351,89 @@ Namespace AccessStub
                 If eq > 0 AndAlso part.Substring(0, eq).Trim().Equals("database", StringComparison.OrdinalIgnoreCase) Then Return part.Substring(eq + 1).Trim()
             Next
             Return ""
+        End Function
+
+        ' ---------------------------------------------------------------- dates written
+
+        ''' <summary>A value written to a date column goes through CDate, so that text such as
+        ''' "03/15/2024 10:20:30" is kept as a date, as Access keeps it.</summary>
+        Private Sub WrapDates(toks As List(Of Tok), first As Integer, isInsert As Boolean)
+            Dim at = NextSig(toks, first)
+            If isInsert Then
+                If at < 0 OrElse Not toks(at).IsWord("INTO") Then Return
+                at = NextSig(toks, at)
+            End If
+            If at < 0 Then Return
+            Dim tableEnd = at
+            If toks(at).Kind = TokKind.Ident AndAlso NextSig(toks, at) >= 0 AndAlso toks(NextSig(toks, at)).IsOp(".") Then tableEnd = NextSig(toks, NextSig(toks, at))
+            If tableEnd < 0 Then Return
+            Dim columns = _conn.ColumnCodes(Emit(toks.GetRange(at, tableEnd - at + 1)))
+            If columns.Count = 0 Then Return
+            Dim isDate = Function(name As String) columns.Exists(Function(c) c.Value = 7 AndAlso c.Key.Equals(name, StringComparison.OrdinalIgnoreCase))
+            Dim wraps As New List(Of Integer())
+            Dim j = NextSig(toks, tableEnd)
+            If isInsert Then
+                Dim names As New List(Of String)
+                If j >= 0 AndAlso toks(j).IsOp("(") Then
+                    Dim close = Matching(toks, j)
+                    For Each part In SplitTop(toks, j + 1, close)
+                        Dim s = Sig(part)
+                        If s.Count > 0 Then names.Add(NameOf_(s(s.Count - 1)))
+                    Next
+                    j = NextSig(toks, close)
+                Else
+                    names = columns.ConvertAll(Function(c) c.Key)
+                End If
+                If j < 0 OrElse Not toks(j).IsWord("VALUES") Then Return
+                Dim open = NextSig(toks, j)
+                If open < 0 OrElse Not toks(open).IsOp("(") Then Return
+                Dim k = 0, start = open + 1, depth = 0
+                For m = open + 1 To Matching(toks, open)
+                    If toks(m).IsOp("(") Then depth += 1
+                    If toks(m).IsOp(")") Then depth -= 1
+                    If (depth = 0 AndAlso toks(m).IsOp(",")) OrElse depth < 0 Then
+                        If k < names.Count AndAlso isDate(names(k)) Then wraps.Add({start, m - 1})
+                        k += 1 : start = m + 1
+                    End If
+                Next
+            Else
+                If j < 0 OrElse Not toks(j).IsWord("SET") Then Return
+                Dim start = j + 1, depth = 0, m = j + 1
+                While m <= toks.Count
+                    Dim atEnd = m = toks.Count OrElse (depth = 0 AndAlso toks(m).IsWord("WHERE"))
+                    If atEnd OrElse (depth = 0 AndAlso toks(m).IsOp(",")) Then
+                        Dim eq = start
+                        While eq < m AndAlso Not toks(eq).IsOp("=")
+                            eq += 1
+                        End While
+                        Dim target = LastSig(toks, eq)
+                        If eq < m AndAlso target >= start AndAlso isDate(NameOf_(toks(target))) Then wraps.Add({eq + 1, m - 1})
+                        start = m + 1
+                        If atEnd Then Exit While
+                    ElseIf toks(m).IsOp("(") Then
+                        depth += 1
+                    ElseIf toks(m).IsOp(")") Then
+                        depth -= 1
+                    End If
+                    m += 1
+                End While
+            End If
+            For w = wraps.Count - 1 To 0 Step -1
+                toks.Insert(wraps(w)(1) + 1, New Tok(TokKind.Op, ")", ")"))
+                toks.InsertRange(wraps(w)(0), {New Tok(TokKind.Word, "acc", "acc"), New Tok(TokKind.Op, "(", "("), New Tok(TokKind.Str, "'cdate'", "cdate"), New Tok(TokKind.Op, ",", ",")})
+            Next
+        End Sub
+
+        Private Shared Function Matching(toks As List(Of Tok), open As Integer) As Integer
+            Dim depth = 0
+            For j = open To toks.Count - 1
+                If toks(j).IsOp("(") Then depth += 1
+                If toks(j).IsOp(")") Then
+                    depth -= 1
+                    If depth = 0 Then Return j
+                End If
+            Next
+            Return toks.Count - 1
         End Function
 
         ' ---------------------------------------------------------------- DDL

@@ -207,6 +207,25 @@ Public NotInheritable Class OleDbConnection
         Return schemaName
     End Function
 
+    ''' <summary>Column names and OLE DB type numbers of a table, named as SQLite names it
+    ''' ("T" or ext1."T"); empty when there is no such table.</summary>
+    Friend Function ColumnCodes(sqlTable As String) As List(Of KeyValuePair(Of String, Integer))
+        Dim list As New List(Of KeyValuePair(Of String, Integer))
+        Dim dot = sqlTable.IndexOf("."c)
+        Dim pragma = If(Not sqlTable.StartsWith("""") AndAlso dot > 0,
+                        "PRAGMA " & sqlTable.Substring(0, dot) & ".table_info(" & sqlTable.Substring(dot + 1) & ")",
+                        "PRAGMA table_info(" & sqlTable & ")")
+        Using c = _db.CreateCommand()
+            c.CommandText = pragma
+            Using r = c.ExecuteReader()
+                While r.Read()
+                    list.Add(New KeyValuePair(Of String, Integer)(Convert.ToString(r("name")), OleDbDataReader.TypeCode(Convert.ToString(r("type")))))
+                End While
+            End Using
+        End Using
+        Return list
+    End Function
+
     ' ---------------------------------------------------------------- Excel sheets
 
     ''' <summary>The SQLite table for a sheet reference (Sheet1$, 'My Sheet$', Sheet1$A1:C9), loading
