@@ -1,0 +1,10 @@
+-- Wincer.mdb (WINCER\T_CAAT, and WINCER\eCAAT for Frm_TC_ViewSchedules): tables the add-in reads and writes there but never creates. Access SQL, one statement per line.
+CREATE TABLE [Organization_Details] ([sc_no] COUNTER, [Company_Name] TEXT(255), [address] MEMO, [Active_Status] YESNO);
+CREATE TABLE [ReRunMst] ([FilePath] MEMO, [TblNo] TEXT(255), [ReviewNo] MEMO, [TaskNo] MEMO, [chkFunc] MEMO, [typofFunc] MEMO, [FirstFld] MEMO, [SecFld] MEMO, [MinVal] MEMO, [MaxVal] MEMO, [IncrVal] MEMO, [PeriodType] MEMO, [CondtoDisp] MEMO, [Actualcond] MEMO, [RngFrom] MEMO, [RngTo] MEMO, [ResultType] MEMO, [TblName] MEMO, [ActualTblName] MEMO, [ActualFuncName] MEMO, [TaskDate] DATETIME, [GroupBy] MEMO, [intFld] MEMO, [gTopSummaryChk] MEMO, [gRESelFld_ToDis] MEMO, [gLowerBound] MEMO, [gUpperBound] MEMO, [GrowthFactorStatus] MEMO, [ActualFunctionName] TEXT(255));
+CREATE TABLE [eCAATActLog] ([FunctionName] MEMO, [WorksheetName] MEMO, [WorkbookName] MEMO, [Filepath] MEMO, [PerformedAt] DATETIME);
+CREATE TABLE [TCAAT_Act_Log] ([TblNo] MEMO, [CompanyName] MEMO, [Qry_SOAP] MEMO, [TaskDate] DATETIME, [WorkbookName] TEXT(255), [WorkSheetName] TEXT(255), [FilePath] TEXT(255));
+CREATE TABLE [TCT_WorkNBackground] ([Temp_ID] COUNTER, [TCT_Temp] MEMO, [Function_Name] MEMO, [Condition] MEMO, [Task_Date] DATETIME);
+CREATE TABLE [TCT_Template_Creation] ([Temp_ID] COUNTER, [Template_Name] TEXT(255) NOT NULL, [Test_Type] TEXT(255));
+CREATE TABLE [TC_Auto_SaveTemplate] ([Temp_ID] COUNTER, [Function_Name] MEMO, [CompanyName] MEMO, [Query_SOAP_Req] MEMO, [Cond] MEMO, [CheckOptions] MEMO, [MonthWise] MEMO, [IncrVal] MEMO, [VchType] MEMO, [Task_Date] DATETIME, [StartDate] MEMO, [EndDate] MEMO, [TCT_Temp_ID] INTEGER, [CompanyNumber] MEMO, [SavedTemplateName] TEXT(255));
+CREATE TABLE [TCAATPanel_Details] ([sc_no] COUNTER, [Panel_Name] TEXT(255), [Panel_Status] YESNO);
+CREATE TABLE [Task_Schedular] ([SL_NO] COUNTER, [TaskName] TEXT(255) NOT NULL, [Author] TEXT(255), [Description] MEMO, [Created_Date] DATETIME, [Status] YESNO, [SchedulerType] TEXT(20));
