@@ -112,16 +112,7 @@ Public NotInheritable Class OleDbConnection
         If Not File.Exists(path) Then Throw New OleDbException("Could not find file '" & _dataSource & "'.")
         AccessFunctions.Register()
         If _isExcel Then
-            Try
-                Using fs As New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete)
-                    Dim ms As New MemoryStream()
-                    fs.CopyTo(ms)
-                    ms.Position = 0
-                    _book = New XLWorkbook(ms)
-                End Using
-            Catch ex As Exception
-                Throw New OleDbException("External table is not in the expected format.", ex)
-            End Try
+            _book = OpenBook(path)
             _db = New SqliteConnection("Data Source=:memory:;Version=3")
             _db.Open()
         Else
@@ -140,7 +131,6 @@ Public NotInheritable Class OleDbConnection
 
     Public Overrides Sub Close()
         If _db IsNot Nothing Then _db.Dispose()
-        If _book IsNot Nothing Then _book.Dispose()
         _db = Nothing : _book = Nothing
         _sheets.Clear() : _attached.Clear()
         _state = ConnectionState.Closed
@@ -161,6 +151,32 @@ Public NotInheritable Class OleDbConnection
 
     Protected Overrides Function CreateDbCommand() As DbCommand
         Return New OleDbCommand("", Me)
+    End Function
+
+    ' The last workbook read, kept while its file is unchanged: the add-in opens a connection per
+    ' query. Reading cells is serialised on BookLock.
+    Private Shared ReadOnly BookLock As New Object()
+    Private Shared _bookKey As String
+    Private Shared _lastBook As XLWorkbook
+
+    Private Shared Function OpenBook(path As String) As XLWorkbook
+        Dim info As New FileInfo(path)
+        Dim key = path & "|" & info.LastWriteTimeUtc.Ticks.ToString(CultureInfo.InvariantCulture) & "|" & info.Length.ToString(CultureInfo.InvariantCulture)
+        SyncLock BookLock
+            If key = _bookKey Then Return _lastBook
+            Try
+                Using fs As New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete)
+                    Dim ms As New MemoryStream()
+                    fs.CopyTo(ms)
+                    ms.Position = 0
+                    _lastBook = New XLWorkbook(ms)
+                    _bookKey = key
+                End Using
+            Catch ex As Exception
+                Throw New OleDbException("External table is not in the expected format.", ex)
+            End Try
+            Return _lastBook
+        End SyncLock
     End Function
 
     Private Sub Run(sql As String)
@@ -236,6 +252,12 @@ Public NotInheritable Class OleDbConnection
         If dollar < 0 Then Return Nothing
         Dim sheetName = name.Substring(0, dollar).Trim("'"c)
         Dim range = name.Substring(dollar + 1).Trim("'"c).ToUpperInvariant()
+        SyncLock BookLock
+            Return SheetTableLocked(sheetName, range)
+        End SyncLock
+    End Function
+
+    Private Function SheetTableLocked(sheetName As String, range As String) As String
         Dim ws As IXLWorksheet = Nothing
         For Each w In _book.Worksheets
             If String.Equals(w.Name, sheetName, StringComparison.OrdinalIgnoreCase) Then ws = w : Exit For
@@ -269,15 +291,23 @@ Public NotInheritable Class OleDbConnection
     End Function
 
     Private Sub LoadSheet(ws As IXLWorksheet, range As String, table As String)
-        Dim rng As IXLRange = If(range.Length > 0, ws.Range(range), ws.RangeUsed())
+        Dim rng As IXLRange = Nothing
+        If range.Length > 0 Then
+            rng = ws.Range(range)
+        ElseIf ws.LastRowUsed() IsNot Nothing Then
+            rng = ws.Range(ws.FirstRowUsed().RowNumber(), ws.FirstColumnUsed().ColumnNumber(), ws.LastRowUsed().RowNumber(), ws.LastColumnUsed().ColumnNumber())
+        End If
         Dim rows = If(rng Is Nothing, 0, rng.RowCount())
         Dim cols = If(rng Is Nothing, 1, rng.ColumnCount())
         Dim values(rows - 1, cols - 1) As XLCellValue
-        For r = 1 To rows
-            For c = 1 To cols
-                values(r - 1, c - 1) = rng.Cell(r, c).Value
+        If rng IsNot Nothing Then
+            Dim top = rng.RangeAddress.FirstAddress.RowNumber, left = rng.RangeAddress.FirstAddress.ColumnNumber
+            For r = 0 To rows - 1
+                For c = 0 To cols - 1
+                    values(r, c) = ws.Cell(top + r, left + c).Value
+                Next
             Next
-        Next
+        End If
         Dim firstData = If(_header, 1, 0)
         ' Column names: the header row with "." as "#", F1, F2 ... where it is empty or absent.
         Dim names As New List(Of String)
@@ -399,11 +429,13 @@ Public NotInheritable Class OleDbConnection
         Dim want As Func(Of Integer, String) = Function(i) If(restrictions IsNot Nothing AndAlso i < restrictions.Length AndAlso restrictions(i) IsNot Nothing AndAlso Not TypeOf restrictions(i) Is DBNull, CStr(restrictions(i)), Nothing)
         Dim tables As New List(Of String())    ' name as listed, SQLite table, type
         If _isExcel Then
-            For Each ws In _book.Worksheets
-                Dim listed = ws.Name & "$"
-                If Not System.Text.RegularExpressions.Regex.IsMatch(ws.Name, "^[A-Za-z_][A-Za-z0-9_]*$") Then listed = "'" & listed & "'"
-                tables.Add({listed, Nothing, "TABLE"})
-            Next
+            SyncLock BookLock
+                For Each ws In _book.Worksheets
+                    Dim listed = ws.Name & "$"
+                    If Not System.Text.RegularExpressions.Regex.IsMatch(ws.Name, "^[A-Za-z_][A-Za-z0-9_]*$") Then listed = "'" & listed & "'"
+                    tables.Add({listed, Nothing, "TABLE"})
+                Next
+            End SyncLock
         Else
             Using c = _db.CreateCommand()
                 c.CommandText = "SELECT name, type FROM sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite!_%' ESCAPE '!'"
