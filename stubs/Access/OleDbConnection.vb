@@ -117,10 +117,12 @@ Public NotInheritable Class OleDbConnection
             _db.Open()
         Else
             Dim b As New SqliteConnectionStringBuilder() With {.DataSource = path, .Version = 3}
-            _db = New SqliteConnection(b.ToString())
+            ' Write-ahead logging lets one connection write while another still reads, as Access
+            ' allows; Mono's Open sets the journal mode named here.
+            _db = New SqliteConnection(b.ToString() & ";Journal Mode=WAL")
             Try
                 _db.Open()
-                Run("PRAGMA journal_mode=WAL")
+                Run("SELECT count(*) FROM sqlite_master")
             Catch ex As SqliteException
                 _db.Dispose() : _db = Nothing
                 Throw New OleDbException("Unrecognized database format '" & _dataSource & "'.", ex)
