@@ -108,6 +108,13 @@ Namespace AccessStub
                     Dim k = ToNum(a(0))
                     If Not k.HasValue OrElse CInt(Math.Floor(k.Value)) < 1 OrElse CInt(Math.Floor(k.Value)) >= n Then Return DBNull.Value
                     Return a(CInt(Math.Floor(k.Value)))
+                Case "concat"
+                    Dim sb As New StringBuilder()
+                    Dim any = False
+                    For Each v In a
+                        If Not TypeOf v Is DBNull Then sb.Append(Str(v)) : any = True
+                    Next
+                    Return If(any, CObj(sb.ToString()), DBNull.Value)
                 Case "format" : Return If(TypeOf a(0) Is DBNull, DBNull.Value, FormatValue(a(0), If(n > 1 AndAlso Not TypeOf a(1) Is DBNull, CStr(a(1)), "")))
             End Select
             For Each v In a

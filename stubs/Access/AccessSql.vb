@@ -81,6 +81,7 @@ Namespace AccessStub
             ' A trailing ";" ends the one statement Access runs.
             Dim last = LastSig(toks, toks.Count)
             If last >= 0 AndAlso toks(last).IsOp(";") Then toks.RemoveAt(last)
+            Concatenations(toks)
             Dim res As New Translated()
             Dim first = NextSig(toks, -1)
             If first < 0 Then res.Sql = "" : Return res
@@ -323,9 +324,7 @@ Namespace AccessStub
                             sb.Append(t.Text)
                         End If
                     Case Else
-                        If t.IsOp("&") Then
-                            sb.Append("||")
-                        ElseIf t.IsOp("/") Then
+                        If t.IsOp("/") Then
                             ' Access divides in floating point.
                             sb.Append("*1.0/")
                         ElseIf t.IsOp("(") Then
@@ -352,6 +351,68 @@ Namespace AccessStub
             Next
             Return ""
         End Function
+
+        ' ---------------------------------------------------------------- & joins
+
+        Private Shared ReadOnly Bounds As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
+            "AND", "OR", "NOT", "LIKE", "BETWEEN", "IN", "IS", "AS", "FROM", "WHERE", "GROUP", "BY", "ORDER", "HAVING",
+            "SELECT", "THEN", "ELSE", "WHEN", "END", "ON", "UNION", "VALUES", "SET", "INTO", "JOIN", "ASC", "DESC",
+            "DISTINCT", "ALL", "TOP", "PERCENT"}
+
+        Private Shared Function IsBound(toks As List(Of Tok), j As Integer) As Boolean
+            Dim t = toks(j)
+            If t.Kind = TokKind.Op Then Return t.Text = "," OrElse t.Text = ";" OrElse t.Text = "=" OrElse t.Text = "<>" OrElse t.Text = "<" OrElse t.Text = ">" OrElse t.Text = "<=" OrElse t.Text = ">=" OrElse t.Text = "!="
+            If t.Kind = TokKind.Word Then Return Bounds.Contains(t.Text)
+            If t.Kind = TokKind.Number Then Return LastSig(toks, j) >= 0 AndAlso toks(LastSig(toks, j)).IsWord("TOP")
+            Return False
+        End Function
+
+        ''' <summary>a &amp; b &amp; c becomes acc('concat', a, b, c): Access joins below + and -,
+        ''' and a Null part counts as empty text.</summary>
+        Private Shared Sub Concatenations(toks As List(Of Tok))
+            Do
+                Dim amp = toks.FindIndex(Function(t) t.IsOp("&"))
+                If amp < 0 Then Return
+                Dim first = amp - 1, depth = 0
+                While first >= 0
+                    If toks(first).IsOp(")") Then
+                        depth += 1
+                    ElseIf toks(first).IsOp("(") Then
+                        If depth = 0 Then Exit While
+                        depth -= 1
+                    ElseIf depth = 0 AndAlso IsBound(toks, first) Then
+                        Exit While
+                    End If
+                    first -= 1
+                End While
+                first += 1
+                Dim cuts As New List(Of Integer) From {first - 1}
+                Dim last = amp
+                depth = 0
+                While last < toks.Count
+                    If toks(last).IsOp("(") Then
+                        depth += 1
+                    ElseIf toks(last).IsOp(")") Then
+                        If depth = 0 Then Exit While
+                        depth -= 1
+                    ElseIf depth = 0 AndAlso toks(last).IsOp("&") Then
+                        cuts.Add(last)
+                    ElseIf depth = 0 AndAlso IsBound(toks, last) Then
+                        Exit While
+                    End If
+                    last += 1
+                End While
+                cuts.Add(last)
+                Dim joined As New List(Of Tok) From {New Tok(TokKind.Space, " ", " "), New Tok(TokKind.Word, "acc", "acc"), New Tok(TokKind.Op, "(", "("), New Tok(TokKind.Str, "'concat'", "concat")}
+                For k = 0 To cuts.Count - 2
+                    joined.Add(New Tok(TokKind.Op, ",", ","))
+                    joined.AddRange(toks.GetRange(cuts(k) + 1, cuts(k + 1) - cuts(k) - 1))
+                Next
+                joined.Add(New Tok(TokKind.Op, ")", ")"))
+                toks.RemoveRange(first, last - first)
+                toks.InsertRange(first, joined)
+            Loop
+        End Sub
 
         ' ---------------------------------------------------------------- dates written
 
@@ -420,7 +481,7 @@ Namespace AccessStub
             End If
             For w = wraps.Count - 1 To 0 Step -1
                 toks.Insert(wraps(w)(1) + 1, New Tok(TokKind.Op, ")", ")"))
-                toks.InsertRange(wraps(w)(0), {New Tok(TokKind.Word, "acc", "acc"), New Tok(TokKind.Op, "(", "("), New Tok(TokKind.Str, "'cdate'", "cdate"), New Tok(TokKind.Op, ",", ",")})
+                toks.InsertRange(wraps(w)(0), {New Tok(TokKind.Space, " ", " "), New Tok(TokKind.Word, "acc", "acc"), New Tok(TokKind.Op, "(", "("), New Tok(TokKind.Str, "'cdate'", "cdate"), New Tok(TokKind.Op, ",", ",")})
             Next
         End Sub
 
