@@ -314,7 +314,13 @@ Namespace AccessStub
         Public Overrides Function Invoke(args As Object()) As Object
             Dim rest(args.Length - 2) As Object
             Array.Copy(args, 1, rest, 0, rest.Length)
-            Return AccessFunctions.Eval(CStr(args(0)), rest)
+            Try
+                Return AccessFunctions.Eval(CStr(args(0)), rest)
+            Catch ex As InvalidCastException
+                Throw New OleDbException(ex.Message, ex)
+            Catch ex As Exception When Not TypeOf ex Is OleDbException
+                Throw New OleDbException("Invalid procedure call or argument.", ex)
+            End Try
         End Function
     End Class
 
