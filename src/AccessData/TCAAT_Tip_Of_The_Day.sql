@@ -1,4 +1,4 @@
--- TCAAT_Tip_Of_The_Day.prk (PRISAREX\T_CAAT): the table Frm_TCAAT_TipOftheDay reads, one row per feature name the form maps to a tip number. Access SQL, one statement per line.
+-- TCAAT_Tip_Of_The_Day.prk: the table Frm_TCAAT_TipOftheDay reads, one row per feature name the form maps to a tip number. Access SQL, one statement per line.
 CREATE TABLE [Tip_Of_the_Day] ([Sc_No] INTEGER, [Tip_Name] TEXT(255), [Tip_Description] MEMO, [Tip_of_the_Day_Example] MEMO, [Link1] MEMO, [Link2] MEMO, [Tip_Location] MEMO);
 INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (6,'Harmonize Sheet','');
 INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (7,'Sales / Returns','');
@@ -100,4 +100,3 @@ INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (123,
 INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (124,'Search And Run','');
 INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (125,'Function help','');
 INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (126,'Support & Feedback','');
-INSERT INTO [Tip_Of_the_Day] ([Sc_No],[Tip_Name],[Tip_Description]) VALUES (127,'Know more about T-CAAT','');

@@ -1,4 +1,4 @@
--- Wincer.mdb (WINCER\T_CAAT, and WINCER\eCAAT for Frm_TC_ViewSchedules): tables the add-in reads and writes there but never creates. Access SQL, one statement per line.
+-- Wincer.mdb (both folders the code opens it in): tables the add-in reads and writes there but never creates. Access SQL, one statement per line.
 CREATE TABLE [Organization_Details] ([sc_no] COUNTER, [Company_Name] TEXT(255), [address] MEMO, [Active_Status] YESNO);
 CREATE TABLE [ReRunMst] ([FilePath] MEMO, [TblNo] TEXT(255), [ReviewNo] MEMO, [TaskNo] MEMO, [chkFunc] MEMO, [typofFunc] MEMO, [FirstFld] MEMO, [SecFld] MEMO, [MinVal] MEMO, [MaxVal] MEMO, [IncrVal] MEMO, [PeriodType] MEMO, [CondtoDisp] MEMO, [Actualcond] MEMO, [RngFrom] MEMO, [RngTo] MEMO, [ResultType] MEMO, [TblName] MEMO, [ActualTblName] MEMO, [ActualFuncName] MEMO, [TaskDate] DATETIME, [GroupBy] MEMO, [intFld] MEMO, [gTopSummaryChk] MEMO, [gRESelFld_ToDis] MEMO, [gLowerBound] MEMO, [gUpperBound] MEMO, [GrowthFactorStatus] MEMO, [ActualFunctionName] TEXT(255));
 CREATE TABLE [eCAATActLog] ([FunctionName] MEMO, [WorksheetName] MEMO, [WorkbookName] MEMO, [Filepath] MEMO, [PerformedAt] DATETIME);
