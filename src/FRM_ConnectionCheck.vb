@@ -41,14 +41,14 @@ Public Class Frm_ConnectionCheck
 
     Private Sub Frm_ConnectionCheck_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Try
-            Dim pf_conn As New OleDb.OleDbConnection
-            pf_conn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\Prisarex.prk;Jet OLEDB:Database Password=" + "" + ";")
+            Dim pf_conn As New OleDbConnection
+            pf_conn = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\Prisarex.prk;Jet OLEDB:Database Password=" + "" + ";")
             pf_conn.Open()
-            Dim pf_rd As OleDb.OleDbDataReader
+            Dim pf_rd As OleDbDataReader
             Dim strSQLUsrSelect As String
             strSQLUsrSelect = _
                     "Select [TallyLoc],[DataLoc] from [TallyLocations]"
-            Dim pf_cmd As New OleDb.OleDbCommand(strSQLUsrSelect)
+            Dim pf_cmd As New OleDbCommand(strSQLUsrSelect)
             pf_cmd.Connection = pf_conn
             pf_rd = pf_cmd.ExecuteReader()
             ' Only the last row's TallyLoc is kept. With no rows the field stays Nothing, which VB

@@ -74,38 +74,38 @@ Partial Public Class FrmAnaliticalFilter
     ''' dispose each connection after use.
     ''' </summary>
     Dim pzStrSQL As String
-    Dim pzda As OleDb.OleDbDataAdapter
+    Dim pzda As OleDbDataAdapter
 
     Dim pzStrSQL1 As String
-    Dim pzda1 As OleDb.OleDbDataAdapter
+    Dim pzda1 As OleDbDataAdapter
 
     Dim pzStrSQL2 As String
-    Dim pzda2 As OleDb.OleDbDataAdapter
+    Dim pzda2 As OleDbDataAdapter
 
     Dim pzStrSQL3 As String
-    Dim pzda3 As OleDb.OleDbDataAdapter
+    Dim pzda3 As OleDbDataAdapter
 
     Dim pzStrSQL4 As String
-    Dim pzda4 As OleDb.OleDbDataAdapter
+    Dim pzda4 As OleDbDataAdapter
 
     Dim pzStrSQL5 As String
-    Dim pzda5 As OleDb.OleDbDataAdapter
+    Dim pzda5 As OleDbDataAdapter
 
     Dim pzStrSQL6 As String
-    Dim pzda6 As OleDb.OleDbDataAdapter
+    Dim pzda6 As OleDbDataAdapter
 
     Dim pzStrSQL7 As String
-    Dim pzda7 As OleDb.OleDbDataAdapter
+    Dim pzda7 As OleDbDataAdapter
 
     Dim pzStrSQL8 As String
-    Dim pzda8 As OleDb.OleDbDataAdapter
+    Dim pzda8 As OleDbDataAdapter
 
     Dim pzStrSQL9 As String
-    Dim pzda9 As OleDb.OleDbDataAdapter
+    Dim pzda9 As OleDbDataAdapter
 
     Dim pzStrSQL10 As String
-    Dim pzda10 As OleDb.OleDbDataAdapter
+    Dim pzda10 As OleDbDataAdapter
 
     Dim pzStrSQL11 As String
-    Dim pzda11 As OleDb.OleDbDataAdapter
+    Dim pzda11 As OleDbDataAdapter
 End Class

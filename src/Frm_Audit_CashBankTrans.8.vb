@@ -81,21 +81,21 @@ Partial Public Class Frm_Audit_CashBankTrans
         ShName = Globals.ThisAddIn.Application.ActiveSheet.Name
 
         Try
-            Dim conn As System.Data.OleDb.OleDbConnection
-            Dim cmd As System.Data.OleDb.OleDbCommand = Nothing
-            Dim adp As System.Data.OleDb.OleDbDataAdapter = Nothing
+            Dim conn As OleDbConnection
+            Dim cmd As OleDbCommand = Nothing
+            Dim adp As OleDbDataAdapter = Nothing
             Dim ds As New DataSet
             Dim dt As New DataTable
 
             ' HDR=YES turns row 1 into field names, so [Name] is the column headed "Name".
-            conn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            conn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             conn.Open()
 
             ' Grouping by Name returns each ledger once, whatever number of transactions it has.
             Dim sSql As String = "Select [Name] From [" & ShName & "$] Group By [Name]"
 
-            cmd = New System.Data.OleDb.OleDbCommand(sSql, conn)
-            adp = New System.Data.OleDb.OleDbDataAdapter(cmd)
+            cmd = New OleDbCommand(sSql, conn)
+            adp = New OleDbDataAdapter(cmd)
             adp.Fill(ds)
             dt = ds.Tables(0)
             cmd.Cancel()

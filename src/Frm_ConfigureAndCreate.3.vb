@@ -350,20 +350,20 @@ Partial Public Class Frm_ConfigureAndCreate
 
     Protected Sub loadconfigSettings()
         Try
-            Dim con As New System.Data.OleDb.OleDbConnection
+            Dim con As New OleDbConnection
             Try
                 ' Needs the ACE OLE DB 12.0 provider and E2TDB.mdb under pfFolderPath.
                 Dim dbProvider As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-                con = New System.Data.OleDb.OleDbConnection(dbProvider)
+                con = New OleDbConnection(dbProvider)
                 con.Open()
 
                 Dim selectSql As String = ""
                 Try
                     selectSql = "Select SettingsType from ConfigAndSave"
-                    Dim cmd As New System.Data.OleDb.OleDbCommand(selectSql)
+                    Dim cmd As New OleDbCommand(selectSql)
                     cmd.Connection = con
 
-                    Dim reader As System.Data.OleDb.OleDbDataReader = cmd.ExecuteReader()
+                    Dim reader As OleDbDataReader = cmd.ExecuteReader()
 
                     While reader.Read()
                         ' Items are appended without clearing, so each call adds the setting types

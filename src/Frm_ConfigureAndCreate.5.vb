@@ -26,12 +26,12 @@ Partial Public Class Frm_ConfigureAndCreate
         Dim RenameColumns As String = Nothing
         Dim selectedColToRename As String = Nothing
         Dim OtherDelimiter As String = Nothing
-        Dim cnt As New OleDb.OleDbConnection
+        Dim cnt As New OleDbConnection
         Try
             ' The ACE OLE DB provider must be installed for the process's bitness. Otherwise Open
             ' throws and the outer catch skips the whole restore.
             Dim strdb As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-            cnt = New OleDb.OleDbConnection(strdb)
+            cnt = New OleDbConnection(strdb)
             cnt.Open()
             Dim str As String = ""
             Try
@@ -39,12 +39,12 @@ Partial Public Class Frm_ConfigureAndCreate
                     "DeleteColumnYesOrNoCombinedCol ,TotalMultipleColumns ,SelectedColumnsToAdd ,NewColumnNameMultiCollAdd ,DeleteColYesNoMultiColAdd ," &
                     "TotalMultipleRows ,SumBasedOnColumns ,SelectedColumnsToAddRow ,DeleteColYesNoMultiRow ,DeleteSelectedColumns ,SelectedColToDelete ," &
                     "FixDate ,SelectedColsToFixDate ,RemoveEmptyCols, RemoveEmptyRows,RenameColumns,selectedColToRename  from ConfigAndSave where SettingsType = ?"
-                Dim cmd As New OleDb.OleDbCommand(str)
+                Dim cmd As New OleDbCommand(str)
                 cmd.Connection = cnt
                 ' OLE DB binds parameters by position to the ? placeholders and ignores the name
                 ' given here, so keep one parameter per placeholder, in the same order.
                 cmd.Parameters.AddWithValue("@SettingsType", cb_settingsType.SelectedItem.ToString)
-                Dim reader As OleDb.OleDbDataReader = cmd.ExecuteReader()
+                Dim reader As OleDbDataReader = cmd.ExecuteReader()
                 ' If several rows share the SettingsType, each pass overwrites the locals and the
                 ' last row read wins. With no matching row they stay Nothing, and no section below
                 ' is restored.

@@ -313,7 +313,7 @@ Partial Class Frm_ConvertRcptAndPymtData
             Dim cat1 As New ADOX.Catalog
             Dim strCAAT1 As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & sPath3 & "\E2TDB.mdb;Jet OLEDB:Database Password=;"
             Dim sqlstr As String
-            Dim cn1 As OleDb.OleDbConnection = New System.Data.OleDb.OleDbConnection(strCAAT1)
+            Dim cn1 As OleDbConnection = New OleDbConnection(strCAAT1)
             ' The open is outside the inner Try. If it fails, the outer Catch ends the handler
             ' with no message, and nothing is deleted or saved.
             cn1.Open()
@@ -333,7 +333,7 @@ Partial Class Frm_ConvertRcptAndPymtData
                 ' must stay in the same order as the 37 values in paramValues below. Adding or
                 ' moving a column means changing both lists together.
                 sqlstr = "Insert Into [ReceiptAndPaymentConfiguration] (CompanyName,VchDate,VoucherNumber,VoucherType,VoucherTypeColumn,BankOrcash,BankNamecol,BankOrcashCol,PartyLedgerName,TypeOfAmount,AmountCol,ReceiptAmountCol,PaymentAmountCol, TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit )Values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
-                Dim comm1 As OleDb.OleDbCommand = New OleDb.OleDbCommand(sqlstr, cn1)
+                Dim comm1 As OleDbCommand = New OleDbCommand(sqlstr, cn1)
                 Dim paramValues As String() = {str_CompanyName, str_VchSelectDate, str_VchNumber, str_VchType, str_VchTypeCol, str_BankOrCash, str_BankNamecol, str_BankOrCashLedgerName, str_PartyLedgerName, str_Amttype, str_Amtcol, str_RcptAmtcol, str_PymtAmtcol, str_TransType, str_PartyName, str_BuyerName, str_BillDueDate, str_InvoiceNo, str_EnteredBy, str_GSTIN, str_GSTRegType, str_PAN, str_VatTinNo, str_CST, str_Address, str_Country, str_StateName, str_PlaceOfSupply, str_CostCategory, str_CostCentre, str_CCDebit, str_CCCredit, str_BillType, str_BillRefName, str_CreditPeriod, str_BWDebit, str_BWCredit}
                 For Each paramValue As String In paramValues
                     ' Any field left as Nothing is stored as an empty string, not NULL, so readers

@@ -50,10 +50,10 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Dim BwCrCol As String = Nothing
         Try
 
-            Dim connect As New OleDb.OleDbConnection
+            Dim connect As New OleDbConnection
             ' The mapping table is read from E2TDB.mdb under pfFolderPath, through the ACE OLE DB
             ' provider.
-            connect = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb" & ";Jet OLEDB:Database Password=" & ";")
+            connect = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb" & ";Jet OLEDB:Database Password=" & ";")
             connect.Open()
             Dim Str As String = ""
             Try
@@ -61,13 +61,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 ' CompanyName to 36 for BWCredit. Adding, removing or reordering a column here
                 ' shifts every reader.Item index after it.
                 Str = "Select CompanyName,VchDate,VoucherNumber,VoucherType,VoucherTypeColumn,BankOrCash,BankNameCol,BankOrCashCol,PartyLedgerName,TypeOfAmount,Amountcol,ReceiptAmountCol,PaymentAmountCol,TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit from ReceiptAndPaymentConfiguration where CompanyName = ?"
-                Dim command As New OleDb.OleDbCommand(Str)
+                Dim command As New OleDbCommand(Str)
                 command.Connection = connect
                 ' OLE DB binds "?" placeholders by position, not by name. With no company
                 ' selected, SelectedItem is Nothing and ToString throws; the Catch below then only
                 ' closes the connection.
                 command.Parameters.AddWithValue("@CompanyName", cb_selectConfigSettings.SelectedItem.ToString)
-                Dim reader As OleDb.OleDbDataReader = command.ExecuteReader
+                Dim reader As OleDbDataReader = command.ExecuteReader
                 ' Every matching row overwrites the same locals, so with duplicate company rows
                 ' the last row read wins. With no row, every field stays Nothing and
                 ' txt_CompanyName is set to Nothing.

@@ -48,19 +48,19 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     ''' </summary>
     Protected Sub LoadconfigSettings()
         Try
-            Dim cnAdoDotNet As New OleDb.OleDbConnection
+            Dim cnAdoDotNet As New OleDbConnection
             Try
                 ' The ACE OLE DB 12.0 provider must be installed and match the bitness of the
                 ' Excel process.
                 Dim connString As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\PRISAREX\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-                cnAdoDotNet = New System.Data.OleDb.OleDbConnection(connString)
+                cnAdoDotNet = New OleDbConnection(connString)
                 cnAdoDotNet.Open()
                 Dim strHeader As String = ""
                 Try
                     strHeader = "Select CompanyName from ReceiptAndPaymentConfiguration"
-                    Dim cmd As New OleDb.OleDbCommand(strHeader)
+                    Dim cmd As New OleDbCommand(strHeader)
                     cmd.Connection = cnAdoDotNet
-                    Dim rdr As System.Data.OleDb.OleDbDataReader
+                    Dim rdr As OleDbDataReader
                     rdr = cmd.ExecuteReader
                     Do While rdr.Read
                         ' Names are appended without clearing the list first, so each call adds

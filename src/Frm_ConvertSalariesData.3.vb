@@ -63,10 +63,10 @@ Partial Public Class Frm_ConvertSalariesData
             Dim dr As OleDbDataReader
 
             Dim objConn As OleDbConnection
-            objConn = New Data.OleDb.OleDbConnection
+            objConn = New OleDbConnection
             Try
                 Dim sConnection As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\PRISAREX\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-                objConn = New Data.OleDb.OleDbConnection(sConnection)
+                objConn = New OleDbConnection(sConnection)
                 objConn.Open()
                 Dim s As String = ""
 

@@ -144,13 +144,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     lstSelFlds.Items.Clear()
                     PriLst.Clear()
                     Seclst.Clear()
-                    Dim cn As New OleDb.OleDbConnection
+                    Dim cn As New OleDbConnection
                     Dim schema, schema_Column, schema_fld_type As New DataTable
                     ' HDR=YES makes row 1 the column names. The provider reads the workbook file
                     ' at FullName, not the copy open in Excel.
-                    cn = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                    cn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     cn.Open()
-                    schema = cn.GetOleDbSchemaTable(Data.OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+                    schema = cn.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
                     setabname = cboAppendSecondaryFile.Items(j).ToString
 
                     ' Names with a space, a leading digit or symbol, or punctuation are wrapped in
@@ -171,9 +171,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim Dt_column_SC As DataTable
                     Dim Dt_column_PC As DataTable
 
-                    Dt_column_SC = cn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, setabname, Nothing})
+                    Dt_column_SC = cn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, setabname, Nothing})
                     Dim Dt_column_Count_SC As Integer = Dt_column_SC.Rows.Count
-                    Dt_column_PC = cn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
+                    Dt_column_PC = cn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
                     Dim Dt_column_Count_PC As Integer = Dt_column_PC.Rows.Count
 
                     Dim DT_Type As Object

@@ -182,10 +182,10 @@ Partial Public Class Frm_ImportIntegratedVouchers
             "Data Source=" & sourcepath & "\E2TDB.mdb;" & _
              "Jet OLEDB:Database Password=;"
 
-            Dim sqlConnection1 As New System.Data.OleDb.OleDbConnection(ConnStr)
+            Dim sqlConnection1 As New OleDbConnection(ConnStr)
 
-            Dim DeleteTableCommand As System.Data.OleDb.OleDbCommand
-            Dim ToInsertDataCommand As System.Data.OleDb.OleDbCommand
+            Dim DeleteTableCommand As OleDbCommand
+            Dim ToInsertDataCommand As OleDbCommand
             Dim ToInsertDataQuery As String
 
             sqlConnection1.Open()
@@ -194,7 +194,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                 ' sheet and location. Arguments that are Nothing are matched and stored as empty
                 ' strings.
                 ToDeleteTableQuery = "Delete from [ValidateWorkbookStatus] where WorkbookName = ? and WorkSheetName = ? and Location = ?"
-                DeleteTableCommand = New OleDb.OleDbCommand(ToDeleteTableQuery, sqlConnection1)
+                DeleteTableCommand = New OleDbCommand(ToDeleteTableQuery, sqlConnection1)
                 DeleteTableCommand.Parameters.AddWithValue("@WorkbookName", If(ActiveWorkbookName, ""))
                 DeleteTableCommand.Parameters.AddWithValue("@WorkSheetName", If(ActivesheetName, ""))
                 DeleteTableCommand.Parameters.AddWithValue("@Location", If(Location, ""))
@@ -215,7 +215,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                 ' OLE DB binds "?" placeholders by position, not by name, so the AddWithValue
                 ' calls must follow the column order in this query.
                 ToInsertDataQuery = "Insert Into " & "[ValidateWorkbookStatus]" & " (WorkbookName ,WorkSheetName ,Location , ValidatedOrNot ,IsValidOrNot ,LastUpdatedDateAndTime) Values (?, ?, ?, ?, ?, ?)"
-                ToInsertDataCommand = New System.Data.OleDb.OleDbCommand(ToInsertDataQuery, sqlConnection1)
+                ToInsertDataCommand = New OleDbCommand(ToInsertDataQuery, sqlConnection1)
                 ToInsertDataCommand.Parameters.AddWithValue("@WorkbookName", If(ActiveWorkbookName, ""))
                 ToInsertDataCommand.Parameters.AddWithValue("@WorkSheetName", If(ActivesheetName, ""))
                 ToInsertDataCommand.Parameters.AddWithValue("@Location", If(Location, ""))

@@ -30,17 +30,17 @@ Partial Public Class Frm_ImportIntegratedVouchers
         Try
             Dim FullPath As String = pfFolderPath & "\WINCER\efin2_Tally"
             Dim DatabasePath As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-            Dim connection As OleDb.OleDbConnection
-            connection = New OleDb.OleDbConnection(DatabasePath)
+            Dim connection As OleDbConnection
+            connection = New OleDbConnection(DatabasePath)
             connection.Open()
-            Dim command As New OleDb.OleDbCommand With {
+            Dim command As New OleDbCommand With {
                 .Connection = connection,
                 .CommandText = "Select [WorkBookName],[WorkSheetName],[WorkBookPath],[PerformedDate],[SizeOfTheFile],[ValidationStatus] From [e2T_DB_ValidationStatus] Where [WorkBookName] = ?"
             }
             ' OleDb binds parameters by position, not by name. Each AddWithValue must follow the
             ' order of the ? marks in the command text.
             command.Parameters.AddWithValue("@WorkBookName", DB_WorkBookName)
-            Dim dr As OleDb.OleDbDataReader
+            Dim dr As OleDbDataReader
             Try
                 dr = command.ExecuteReader
                 ' If several rows share the workbook name, the fields hold whichever row the
@@ -477,7 +477,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                             ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
                             Dim SQLString As String = Nothing
                             Dim nflag As Boolean = False
-                            Using connection As New OleDb.OleDbConnection(ConnectionString)
+                            Using connection As New OleDbConnection(ConnectionString)
                                 connection.Open()
                                 If nflag = False Then
                                     SQLString = Nothing
@@ -488,7 +488,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                                        "([WorkBookName],[WorkSheetName],[WorkBookPath],[PerformedDate],[SizeOfTheFile],[ValidationStatus]) " &
                                        "Values (?,?,?,Now(),?,?); "
 
-                                    Dim command As New OleDb.OleDbCommand(SQLString, connection)
+                                    Dim command As New OleDbCommand(SQLString, connection)
                                     ' Values are bound in the order of the column list.
                                     ' PerformedDate has no parameter because Now() is evaluated by
                                     ' the Access engine.
@@ -666,10 +666,10 @@ Partial Public Class Frm_ImportIntegratedVouchers
                 Dim last_ValidationStatus As String = ""
                 Dim last_ValidateOrNot As String = ""
                 Try
-                    Dim conn As OleDb.OleDbConnection
-                    conn = New OleDb.OleDbConnection
+                    Dim conn As OleDbConnection
+                    conn = New OleDbConnection
                     Dim DatabasePath As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-                    conn = New OleDb.OleDbConnection(DatabasePath)
+                    conn = New OleDbConnection(DatabasePath)
                     conn.Open()
 
                     Dim sqlStr As String = ""
@@ -677,7 +677,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                     ' status row was written makes this query return nothing, and the user is
                     ' asked to validate again.
                     sqlStr = "Select ValidatedOrNot,IsValidOrNot from [ValidateWorkbookStatus] where WorkbookName = ? and worksheetName = ? and Location = ? and LastUpdatedDateAndTime = CDate(?)"
-                    Dim command As New OleDb.OleDbCommand(sqlStr)
+                    Dim command As New OleDbCommand(sqlStr)
                     command.Connection = conn
                     command.Parameters.AddWithValue("@WorkbookName", Globals.ThisAddIn.Application.ActiveWorkbook.Name)
                     command.Parameters.AddWithValue("@worksheetName", Activesheetselected)
@@ -686,7 +686,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                     ' with CDate, so both conversions depend on the Windows date format. If the
                     ' modified time could not be read above, the default Date value is sent.
                     command.Parameters.AddWithValue("@LastUpdatedDateAndTime", CStr(currentFileLastModifiedDateTime))
-                    Dim dr As OleDb.OleDbDataReader = command.ExecuteReader
+                    Dim dr As OleDbDataReader = command.ExecuteReader
                     While dr.Read
                         last_ValidationStatus = dr(0).ToString
                         last_ValidateOrNot = dr(1).ToString

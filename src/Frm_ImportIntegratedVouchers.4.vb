@@ -29,26 +29,26 @@ Partial Public Class Frm_ImportIntegratedVouchers
             ' makes row 1 the column names.
             gReFirstFld = strActiveSheetName & "$"
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-            Dim myOleDbCommand As OleDb.OleDbCommand = Nothing
+            Dim myOleDbCommand As OleDbCommand = Nothing
             Dim ds As New DataSet
-            Dim myOleDbConnection As OleDb.OleDbConnection
-            Dim myOleDbDataAdapter As OleDb.OleDbDataAdapter = Nothing
-            Dim myOleDbParameter() As OleDb.OleDbParameter = Nothing
+            Dim myOleDbConnection As OleDbConnection
+            Dim myOleDbDataAdapter As OleDbDataAdapter = Nothing
+            Dim myOleDbParameter() As OleDbParameter = Nothing
             Dim myMessageBox As DialogResult
-            myOleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";" & "Extended Properties=""Excel 12.0;HDR=YES;""")
+            myOleDbConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";" & "Extended Properties=""Excel 12.0;HDR=YES;""")
             myOleDbConnection.Open()
             gREQryStr = "SELECT [VchNumber] " & " FROM [" & gReFirstFld & "] where [VchNumber] is not null"
-            myOleDbCommand = New OleDb.OleDbCommand(gREQryStr, myOleDbConnection)
+            myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
             myOleDbCommand.CommandTimeout = 300
             AssignParameters(myOleDbCommand, myOleDbParameter)
-            myOleDbDataAdapter = New OleDb.OleDbDataAdapter(myOleDbCommand)
+            myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
             myOleDbDataAdapter.Fill(VchNodatset)
             myOleDbCommand.Cancel()
             gREQryStr = "SELECT [Trans Id] " & " FROM [" & gReFirstFld & "] where [Trans Id] is not null"
-            myOleDbCommand = New OleDb.OleDbCommand(gREQryStr, myOleDbConnection)
+            myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
             myOleDbCommand.CommandTimeout = 300
             AssignParameters(myOleDbCommand, myOleDbParameter)
-            myOleDbDataAdapter = New OleDb.OleDbDataAdapter(myOleDbCommand)
+            myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
             myOleDbDataAdapter.Fill(TransnoDataset)
             myOleDbCommand.Cancel()
             myOleDbConnection.Close()

@@ -54,27 +54,27 @@ Public Class Frm_JournalReport_Configuration
                     Str_BaseCurrency = Trim(Txt_BaseCurrency.Text)
                     Str_CurrencyCode = Trim(Txt_CurrencyCode.Text)
 
-                    Dim ExcelConnection As New System.Data.OleDb.OleDbConnection
+                    Dim ExcelConnection As New OleDbConnection
                     ExcelConnection.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
                     ExcelConnection.Open()
 
                     Try
-                        Dim objcmd As New System.Data.OleDb.OleDbCommand
+                        Dim objcmd As New OleDbCommand
                         ' This clears every row before the single insert, so the table is meant to
                         ' hold one settings row. A failed delete is ignored and the insert still
                         ' runs.
                         Dim cmd As String = "Delete From [Journal_Report]"
-                        objcmd = New System.Data.OleDb.OleDbCommand(cmd, ExcelConnection)
+                        objcmd = New OleDbCommand(cmd, ExcelConnection)
                         objcmd.ExecuteNonQuery()
                     Catch ex As Exception
                     End Try
                     Try
-                        Dim objcmd As System.Data.OleDb.OleDbCommand
+                        Dim objcmd As OleDbCommand
                         ' OLE DB binds the ? placeholders by position and ignores the parameter
                         ' names. The AddWithValue calls must stay in the same order as this column
                         ' list.
                         Dim cmd As String = "Insert Into [Journal_Report] ([JobCode],[Analysis1],[Analysis2],[Analysis3],[Analysis4],[Analysis5],[Analysis6],[BaseCurrency],[CurrencyCode]) " & "Values (?,?,?,?,?,?,?,?,?)"
-                        objcmd = New System.Data.OleDb.OleDbCommand(cmd, ExcelConnection)
+                        objcmd = New OleDbCommand(cmd, ExcelConnection)
                         objcmd.Parameters.AddWithValue("@JobCode", Str_JobCode)
                         objcmd.Parameters.AddWithValue("@Analysis1", Str_Analysis1)
                         objcmd.Parameters.AddWithValue("@Analysis2", Str_Analysis2)
@@ -120,13 +120,13 @@ Public Class Frm_JournalReport_Configuration
     ''' </summary>
     Private Sub Rb_View_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_View.CheckedChanged
         Try
-            Dim objcmd As New OleDb.OleDbCommand
-            Dim reader As OleDb.OleDbDataReader
-            Dim ExcelConnection As New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
+            Dim objcmd As New OleDbCommand
+            Dim reader As OleDbDataReader
+            Dim ExcelConnection As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             ExcelConnection.Open()
             Dim MySQLQuery As String
             MySQLQuery = "Select [JobCode],[Analysis1],[Analysis2],[Analysis3],[Analysis4],[Analysis5],[Analysis6],[BaseCurrency],[CurrencyCode] From [Journal_Report]"
-            objcmd = New OleDb.OleDbCommand(MySQLQuery, ExcelConnection)
+            objcmd = New OleDbCommand(MySQLQuery, ExcelConnection)
             reader = objcmd.ExecuteReader
             ' If several rows exist, each one overwrites the fields, so the last row read wins.
             While reader.Read
@@ -182,13 +182,13 @@ Public Class Frm_JournalReport_Configuration
     ''' </summary>
     Private Sub Rb_Edit_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Edit.CheckedChanged
         Try
-            Dim objcmd As New OleDb.OleDbCommand
-            Dim reader As OleDb.OleDbDataReader
-            Dim ExcelConnection As New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
+            Dim objcmd As New OleDbCommand
+            Dim reader As OleDbDataReader
+            Dim ExcelConnection As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             ExcelConnection.Open()
             Dim MySQLQuery As String
             MySQLQuery = "Select [JobCode],[Analysis1],[Analysis2],[Analysis3],[Analysis4],[Analysis5],[Analysis6],[BaseCurrency],[CurrencyCode] From [Journal_Report]"
-            objcmd = New OleDb.OleDbCommand(MySQLQuery, ExcelConnection)
+            objcmd = New OleDbCommand(MySQLQuery, ExcelConnection)
             reader = objcmd.ExecuteReader
             While reader.Read
                 Journal_JobCode = reader.Item(0)

@@ -135,7 +135,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             Seclst.Clear()
 
             ' DIRECT IMPORT PORTION
-            Dim excelConnection As New OleDb.OleDbConnection
+            Dim excelConnection As New OleDbConnection
 
             Dim dtTables As New DataTable
             Dim dS_SCHEMA As New DataTable
@@ -143,7 +143,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             ' ACE reads the workbook file on disk, so the schema reflects the last saved copy.
             ' HDR=YES makes row 1 the column names.
-            excelConnection = New System.Data.OleDb.OleDbConnection(("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + (Globals.ThisAddIn.Application.ActiveWorkbook.FullName + ";Extended Properties=""Excel 12.0;HDR=YES;""")))
+            excelConnection = New OleDbConnection(("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + (Globals.ThisAddIn.Application.ActiveWorkbook.FullName + ";Extended Properties=""Excel 12.0;HDR=YES;""")))
             excelConnection.Open()
 
             tabname = PriName
@@ -162,10 +162,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                 tabname = tabname & "$"
             End If
 
-            dtTables = excelConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+            dtTables = excelConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
             ' If tabname does not match ACE's table name exactly, no columns come back and every
             ' type list stays empty.
-            dS_SCHEMA = excelConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
+            dS_SCHEMA = excelConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
 
             Dim cnt As Integer = dS_SCHEMA.Rows.Count
             Dim i As Integer

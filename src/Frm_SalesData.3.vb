@@ -69,14 +69,14 @@ Partial Public Class Frm_SalesData
             Try
                 ' Needs the ACE OLE DB 12.0 provider and the database under pfFolderPath.
                 Dim ConString As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;" ' Your Connection string
-                myconn = New System.Data.OleDb.OleDbConnection(ConString)
+                myconn = New OleDbConnection(ConString)
                 myconn.Open()
                 Dim sqlquery As String = ""
                 Try
                     sqlquery = "Select CompanyName from SalesAndPurchaseConfiguration "
-                    Dim sqlcommand As New OleDb.OleDbCommand(sqlquery)
+                    Dim sqlcommand As New OleDbCommand(sqlquery)
                     sqlcommand.Connection = myconn
-                    Dim read As OleDb.OleDbDataReader = sqlcommand.ExecuteReader()
+                    Dim read As OleDbDataReader = sqlcommand.ExecuteReader()
                     While read.Read
                         cb_selectConfigSettings.Items.Add(read(0))
                     End While

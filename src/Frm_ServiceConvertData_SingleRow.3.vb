@@ -49,7 +49,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
         Try
 
-            Dim cn As New Data.OleDb.OleDbConnection
+            Dim cn As New OleDbConnection
 
             Try
 
@@ -59,7 +59,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                 ' be set before this runs.
                 cnstring = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
 
-                cn = New Data.OleDb.OleDbConnection(cnstring)
+                cn = New OleDbConnection(cnstring)
                 ' If the open fails, control jumps to the outer catch at 136, which still closes
                 ' the connection and calls EndPrb.
                 cn.Open()
@@ -69,10 +69,10 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                 Try
                     sql = "Select BankName from BankconfigurationSettings"
 
-                    Dim cmd As New Data.OleDb.OleDbCommand(sql)
+                    Dim cmd As New OleDbCommand(sql)
                     cmd.Connection = cn
 
-                    Dim reader As Data.OleDb.OleDbDataReader = cmd.ExecuteReader
+                    Dim reader As OleDbDataReader = cmd.ExecuteReader
 
                     While reader.Read()
                         cb_selectConfigSettings.Items.Add(reader.Item(0))

@@ -68,21 +68,21 @@ Partial Public Class Frm_ServicesConvertData
         Dim AddLed_Dr As String = Nothing
         Dim AddLed_Cr As String = Nothing
 
-        Dim ServiceCon_Conn As New System.Data.OleDb.OleDbConnection
+        Dim ServiceCon_Conn As New OleDbConnection
         Try
             Dim str As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=;"
-            ServiceCon_Conn = New System.Data.OleDb.OleDbConnection(str)
+            ServiceCon_Conn = New OleDbConnection(str)
             ServiceCon_Conn.Open()
             Dim ServConStr = ""
             Try
 
                 ServConStr = "Select CompanyName,VchDate,VoucherNumber,VoucherType,DebitDetailsOption,DebitPartyName,DebitAmount,DebitDetails,CreditDetailsOption,CreditPartyName,CreditAmount,CreditDetails,TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit,ItemName,Rate,Quantity,ItemLedger,UOM,Godown,AddLed_Dr,AddLed_Cr from ServicesConfiguration where CompanyName = ?"
-                Dim cmd1 As New OleDb.OleDbCommand(ServConStr)
+                Dim cmd1 As New OleDbCommand(ServConStr)
                 ' OLE DB binds "?" placeholders by position, not by name. The parameter name here
                 ' is only a label.
                 cmd1.Parameters.AddWithValue("@CompanyName", cb_selectConfigSettings.SelectedItem.ToString)
                 cmd1.Connection = ServiceCon_Conn
-                Dim reader As OleDb.OleDbDataReader = cmd1.ExecuteReader
+                Dim reader As OleDbDataReader = cmd1.ExecuteReader
                 ' Each row overwrites the values of the previous one, so if several rows share a
                 ' company name, the last row read wins.
                 While reader.Read()

@@ -7,19 +7,19 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
     ''' only match one of the Value strings bound to the combo lists there.
     ''' </summary>
     Private Sub Frm_TC_Modify_Schedule_Task_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim reader As OleDb.OleDbDataReader
+        Dim reader As OleDbDataReader
         Try
             Load_DefaultValues()
         Catch ex As Exception
         End Try
         Dim sql As String = Nothing
-        Using con As New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
+        Using con As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             con.Open()
             ' Columns are read by position, so this select list and the reader(n) indexes below
             ' must stay in the same order. Inserting a column shifts every later index, including
             ' the numbers passed to Enable_check_boxs_in_Forms.
             sql = "Select [TaskName],[Author],[Description],[TaskType],[TriggerType],[StartBoundary],[Recur_value],[SCH_WeekDay_Names], [SCH_Month_Names],[SCH_Days],[Random_Delay],[Random_Delay_Value],[Task_Repeat],[Task_Repeat_Value],[Task_Repeat_Duration],  [After_Task_Repeat_Duration],[Trigger_Execution_TimeLimit_Status],[Trigger_Execution_TimeLimit_Value],[EndBoundary_Status],  [EndBoundary_Value],[Trigger_Enabled],[Idle_Status],[Computer_Idle_Value],  [Computer_Wait_Idle_Value],[Ceases_To_be_Idle],[Restart_idle_resumes],[Computer_is_on_AC_Power],[Computer_is_on_Battery_Power],  [Wake_the_Computer],[Allow_Demand],[Missed_Task_Run_As_Possible],[Task_Fails_Restart_every_Status],[Task_Fails_Restart_every_Time], [Task_Fails_Restart_every_Attempt],[Settings_Execution_Time_Limit_Status],[Settings_Execution_Time_Limit],[Allow_Hard_Terminate],  [Delete_task_After_Status],[Delete_task_After_Value],[Multiple_Instance_Option],[Created_Date],[Status],[Actions],[Program_or_Script],[Arguments],[Wakeup_Mode] from [Task_Schedular] where [SL_No] = ?"
-            Using cmd As New OleDb.OleDbCommand(sql)
+            Using cmd As New OleDbCommand(sql)
                 cmd.Connection = con
                 ' OLE DB binds "?" placeholders by position, not by name, so "@SL_No" is only a
                 ' label. Parameters must be added in the order the placeholders appear.

@@ -41,9 +41,9 @@ Public Class Frm_TC_ViewSchedules
                     "iif([Status]=0,'Disabled','Enabled') as [Task Status] from  [Task_Schedular] where [SchedulerType] = '2' "
 
             Dim dt2 As New DataTable()
-            Using conect As New System.Data.OleDb.OleDbConnection(db_name)
+            Using conect As New OleDbConnection(db_name)
                 conect.Open()
-                Using da21 As New System.Data.OleDb.OleDbDataAdapter(strSQL, conect)
+                Using da21 As New OleDbDataAdapter(strSQL, conect)
                     da21.Fill(dt2)
                 End Using
                 conect.Close()
@@ -124,9 +124,9 @@ Public Class Frm_TC_ViewSchedules
 
                 Dim dt2 As New DataTable()
                 ' The database row is removed first, then the scheduler task.
-                Using conect As New System.Data.OleDb.OleDbConnection(db_name)
+                Using conect As New OleDbConnection(db_name)
                     conect.Open()
-                    Using cmd As New System.Data.OleDb.OleDbCommand(strSQL, conect)
+                    Using cmd As New OleDbCommand(strSQL, conect)
                         cmd.Parameters.AddWithValue("@SL_NO", DR.Cells(0).Value)
                         cmd.ExecuteNonQuery()
                     End Using
@@ -240,10 +240,10 @@ Public Class Frm_TC_ViewSchedules
             ' For EnableStatus True and Task_ID 7 this builds: Update [Task_Schedular] set
             ' [Status]=True where [SL_NO]= 7
             strSQL = "Update [Task_Schedular] set [Status]=" & EnableStatus & " where [SL_NO]= " & Task_ID & " "
-            Using conect As New System.Data.OleDb.OleDbConnection(db_name)
+            Using conect As New OleDbConnection(db_name)
 
                 conect.Open()
-                Using Cmd As New System.Data.OleDb.OleDbCommand()
+                Using Cmd As New OleDbCommand()
                     Cmd.CommandText = strSQL
                     Cmd.Connection = conect
                     Cmd.ExecuteNonQuery()

@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Partial Public Class GlobalVariable1
 
     Public Shared Function LoadForm() As String
-        Dim oledbCon As New OleDb.OleDbConnection
+        Dim oledbCon As New OleDbConnection
         Dim oCmd As OleDbCommand
         objExcel = Globals.ThisAddIn.Application
         Dim strMsg As String = ""
@@ -17,14 +17,14 @@ Partial Public Class GlobalVariable1
         ' In demo mode the table list and column schema come from the local database instead of
         ' the workbook.
         If gREeCAATDemo = True Then
-            oledbCon = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+            oledbCon = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
         Else
             ' HDR=YES makes the first sheet row the column names used in later queries.
-            oledbCon = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
+            oledbCon = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
         End If
         Dim i As Integer
         oledbCon.Open()
-        SchemaTable1 = oledbCon.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+        SchemaTable1 = oledbCon.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
         Dim f As New DumyComboForm
         For i = 0 To SchemaTable1.Rows.Count - 1
             f.ComboBox1.Items.Add(SchemaTable1.Rows(i).Item("TABLE_NAME").ToString())
@@ -33,14 +33,14 @@ Partial Public Class GlobalVariable1
         ' as the local table name.
         tabname = AVSheet + "$"
 
-        SchemaTable2 = oledbCon.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
+        SchemaTable2 = oledbCon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
         oledbCon.Close()
         Return 0
 
     End Function
     Public Shared Sub DropIfExists(tblno As String)
 
-        Using oRecCon As New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+        Using oRecCon As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
             oRecCon.Open()
             Dim oRecCmd As OleDbCommand = New OleDbCommand("DROP TABLE [" + tblno + "]", oRecCon)
             Try
@@ -59,7 +59,7 @@ Partial Public Class GlobalVariable1
             ' SELECT INTO cannot create a table that already exists, so any earlier copy is
             ' dropped first.
             DropIfExists(tabname)
-            Dim oledbCon As OleDb.OleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
+            Dim oledbCon As OleDbConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=" & Chr(34) & "Excel 12.0;HDR=YES;" & Chr(34))
             oledbCon.Open()
             Dim SourlceFileName As String = Nothing
 
@@ -79,11 +79,11 @@ Partial Public Class GlobalVariable1
             ' Catch returns without copying.
             SourlceFileName = SourlceFileName.TrimEnd(","c)
             QryString = "SELECT " & SourlceFileName & " INTO [;database=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb].[" & tabname & "] FROM [" & tabname & "]  "
-            Dim oCmd As OleDb.OleDbCommand = New OleDb.OleDbCommand(QryString, oledbCon)
+            Dim oCmd As OleDbCommand = New OleDbCommand(QryString, oledbCon)
             oCmd.ExecuteNonQuery()
             oCmd.Cancel()
             oledbCon.Close()
-            Using oRecCon As New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+            Using oRecCon As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
                 oRecCon.Open()
                 QryString = Nothing
                 ' Adding the counter after the copy numbers the existing rows from 1 upward, so

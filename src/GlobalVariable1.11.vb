@@ -216,7 +216,7 @@ Partial Public Class GlobalVariable1
             DB_con = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             DB_con.Open()
 
-            Table = DB_con.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+            Table = DB_con.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
 
             Dim cn As Integer
             Dim cnn As Integer
@@ -318,7 +318,7 @@ Partial Public Class GlobalVariable1
             End If
 
 
-            Table1 = DB_con.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New [Object]() {Nothing, Nothing, tabname})
+            Table1 = DB_con.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New [Object]() {Nothing, Nothing, tabname})
 
             For n As Integer = 0 To Table1.Rows.Count - 1
                 If Table.Rows(Fcnt)("TABLE_TYPE").ToString() = "TABLE" Then

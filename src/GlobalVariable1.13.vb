@@ -35,7 +35,7 @@ Partial Public Class GlobalVariable1
         AvailableSheets.Clear()
         Dim table As Integer
         CheckVal = 0
-        Dim Connection As New System.Data.OleDb.OleDbConnection
+        Dim Connection As New OleDbConnection
         Dim Dbtables As System.Data.DataTable = New System.Data.DataTable
         Dim Dbtables1 As System.Data.DataTable = New System.Data.DataTable
         objExcel = Globals.ThisAddIn.Application
@@ -49,7 +49,7 @@ Partial Public Class GlobalVariable1
         Dim Selecttable As System.Data.DataTable = New System.Data.DataTable
         ' HDR=YES makes the first row the column names. The provider opens the file at FullName,
         ' so only what is saved on disk is read.
-        Connection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=""Excel 12.0;HDR=YES;""")
+        Connection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=""Excel 12.0;HDR=YES;""")
 
         Connection.Open()
 
@@ -127,9 +127,9 @@ Partial Public Class GlobalVariable1
             Try
 
                 Dim Sqlquery As String = "Select [" & gCFAllFields(count).ToString() & "] from [" & tabname & "]"
-                Dim Query As OleDb.OleDbCommand = New OleDb.OleDbCommand(Sqlquery, Connection)
+                Dim Query As OleDbCommand = New OleDbCommand(Sqlquery, Connection)
                 Query.CommandType = System.Data.CommandType.Text
-                Dim DbDataReader As System.Data.OleDb.OleDbDataReader = Query.ExecuteReader()
+                Dim DbDataReader As OleDbDataReader = Query.ExecuteReader()
             Catch ex As Exception
                 MessageBox.Show(gCFAllFields(count).ToString() & " : The given Field Name is not valid, change the name to proceed", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 CheckVal = 1

@@ -111,19 +111,19 @@ ReCheck:
         Dim cnn
 
         If gREeCAATDemo = True Then
-            cnn = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & "C:\ProgramData\WINCER\T_CAAT\Wincer.mdb" & ";Jet OLEDB:Database Password=;")
+            cnn = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & "C:\ProgramData\WINCER\T_CAAT\Wincer.mdb" & ";Jet OLEDB:Database Password=;")
         Else
             ' HDR=YES makes the first row of each sheet the column names, so SelCol must match a
             ' header cell.
-            cnn = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            cnn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
         End If
 
         cnn.Open()
         Dim i As Integer
-        Dim Table As DataTable = cnn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+        Dim Table As DataTable = cnn.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
         ' Restricting on tabname returns only the columns of that one table or sheet, so tabname
         ' must be set first.
-        Dim Column As DataTable = cnn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
+        Dim Column As DataTable = cnn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
         For j = 0 To Column.Rows.Count - 1
             If (Table.Rows(i).Item("TABLE_TYPE").ToString <> "TABLE") Then
                 Continue For

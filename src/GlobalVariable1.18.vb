@@ -1,12 +1,12 @@
 Imports System.Management
 
 Partial Public Class GlobalVariable1
-    Public Shared Function FillDataset(ByVal cmd As String, ByVal cmdType As CommandType, Optional ByVal parameters() As OleDb.OleDbParameter = Nothing) As DataSet
+    Public Shared Function FillDataset(ByVal cmd As String, ByVal cmdType As CommandType, Optional ByVal parameters() As OleDbParameter = Nothing) As DataSet
         Dim ds As New DataSet()
         Dim provider As String
         Dim ConStr As String
-        Dim oleCmd As OleDb.OleDbCommand = Nothing
-        Dim dataAdapter As OleDb.OleDbDataAdapter = Nothing
+        Dim oleCmd As OleDbCommand = Nothing
+        Dim dataAdapter As OleDbDataAdapter = Nothing
         ' GFName picks the data source: the listed tasks read the workbook at path s, while the
         ' demo flag or the second list of tasks read the local database. The demo check comes
         ' before the second list, so demo mode sends every task not in the first list to the
@@ -28,17 +28,17 @@ Partial Public Class GlobalVariable1
             provider = "Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;"""
             ConStr = [String].Format(provider, s)
         End If
-        Using connection As OleDb.OleDbConnection = New OleDb.OleDbConnection(ConStr)
+        Using connection As OleDbConnection = New OleDbConnection(ConStr)
             connection.Open()
             Try
-                oleCmd = New OleDb.OleDbCommand(cmd, connection)
+                oleCmd = New OleDbCommand(cmd, connection)
                 oleCmd.CommandType = cmdType
                 ' Five minutes, because large sheets or grouped queries can run well past the
                 ' default timeout.
                 oleCmd.CommandTimeout = 300
 
                 AssignParameters(oleCmd, parameters)
-                dataAdapter = New OleDb.OleDbDataAdapter(oleCmd)
+                dataAdapter = New OleDbDataAdapter(oleCmd)
                 Try
                     dataAdapter.Fill(ds)
                     ' Reset on every successful fill, so a status of HarmonisedTrue only ever
@@ -100,7 +100,7 @@ Partial Public Class GlobalVariable1
                 ' Fill errors are caught inside, so this is True whenever no OleDbException
                 ' escapes the outer block.
                 ValidateQry = True
-            Catch ex As OleDb.OleDbException
+            Catch ex As OleDbException
                 ValidateQry = False
             Finally
                 Try
@@ -141,17 +141,17 @@ Partial Public Class GlobalVariable1
             ' the probe below.
             CheckVal = 0
 
-            Dim ObjCon As New OleDb.OleDbConnection
+            Dim ObjCon As New OleDbConnection
             Dim dtDatasets As New DataTable
             Dim dtColumnList As New DataTable
 
             Try
                 Dim dtSheets As DataTable
-                ObjCon = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                ObjCon = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                 ObjCon.Open()
                 dtSheets = New DataTable()
 
-                dtDatasets = ObjCon.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+                dtDatasets = ObjCon.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
 
                 Dim frm As New DumyComboForm
                 Dim Sheetindex As Integer
@@ -162,7 +162,7 @@ Partial Public Class GlobalVariable1
                 Next
 
                 'load columns in sheet to Dt_Cols
-                dtColumnList = ObjCon.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname})
+                dtColumnList = ObjCon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname})
                 ' Sheetindex is never assigned and stays 0, so every column is tested against the
                 ' TABLE_TYPE of the first schema row.
                 For J = 0 To dtColumnList.Rows.Count - 1
@@ -198,13 +198,13 @@ Partial Public Class GlobalVariable1
             End Try
 
             ' This opens outside any Try, so a missing or locked workbook throws to the caller.
-            ObjCon = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            ObjCon = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             ObjCon.Open()
 
             Dim strQuery As String = "select count(*) from [" & tabname & "]"
-            Dim oledbCommand As New OleDb.OleDbCommand(strQuery, ObjCon)
+            Dim oledbCommand As New OleDbCommand(strQuery, ObjCon)
             oledbCommand.CommandType = CommandType.Text
-            Dim oSQLReader As OleDb.OleDbDataReader
+            Dim oSQLReader As OleDbDataReader
             Try
                 oSQLReader = oledbCommand.ExecuteReader
                 While oSQLReader.Read()
@@ -222,9 +222,9 @@ Partial Public Class GlobalVariable1
             For count As Integer = 0 To gCFAllFields.Count - 1
                 Try
                     Dim qry As String = "Select [" & gCFAllFields.Item(count).ToString & "] from [" & tabname & "]"
-                    Dim oledbCommandVal As New OleDb.OleDbCommand(qry, ObjCon)
+                    Dim oledbCommandVal As New OleDbCommand(qry, ObjCon)
                     oledbCommandVal.CommandType = CommandType.Text
-                    Dim oSQLReaderval As OleDb.OleDbDataReader = oledbCommandVal.ExecuteReader
+                    Dim oSQLReaderval As OleDbDataReader = oledbCommandVal.ExecuteReader
                 Catch ex As Exception
                     ' Brackets are added so the grid shows the names as they would appear in a
                     ' query.
@@ -254,20 +254,20 @@ Partial Public Class GlobalVariable1
     ''' </summary>
     Public Shared Sub TCAAT_PanelEnableDisable()
         Try
-            Dim ConnTCA_Panel As New OleDb.OleDbConnection
-            Dim Comm_TCAPanel As New OleDb.OleDbCommand
+            Dim ConnTCA_Panel As New OleDbConnection
+            Dim Comm_TCAPanel As New OleDbCommand
             TC_PanelStatus_Arry = New ArrayList
 
-            ConnTCA_Panel = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
+            ConnTCA_Panel = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             ConnTCA_Panel.Open()
             Try
                 Dim SQ_Qu As String
-                Dim DR_TCA_Panel As OleDb.OleDbDataReader
+                Dim DR_TCA_Panel As OleDbDataReader
 
                 ' Position in the list decides which group a value controls, so the Sc_No order is
                 ' the mapping. The registry fallback follows the same order.
                 SQ_Qu = "Select [Panel_Name],[Panel_Status] From [TCAATPanel_Details] order by [Sc_No]"
-                Comm_TCAPanel = New OleDb.OleDbCommand(SQ_Qu, ConnTCA_Panel)
+                Comm_TCAPanel = New OleDbCommand(SQ_Qu, ConnTCA_Panel)
                 DR_TCA_Panel = Comm_TCAPanel.ExecuteReader
                 While DR_TCA_Panel.Read
                     TC_PanelStatus_Arry.Add(DR_TCA_Panel.Item(1))
@@ -326,19 +326,19 @@ Partial Public Class GlobalVariable1
     ''' </summary>
     Public Shared Sub LoadAutoOpenWorkbooks()
         Try
-            Dim ConnLoadAutoOpen As New OleDb.OleDbConnection
-            Dim Comm_LoadAutoOpen As New OleDb.OleDbCommand
+            Dim ConnLoadAutoOpen As New OleDbConnection
+            Dim Comm_LoadAutoOpen As New OleDbCommand
             AutoOpenWorkbooks = New ArrayList
 
-            ConnLoadAutoOpen = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
+            ConnLoadAutoOpen = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             ConnLoadAutoOpen.Open()
 
             Try
                 Dim SQ_Qu As String
-                Dim DR_LoadAutoOpen As OleDb.OleDbDataReader
+                Dim DR_LoadAutoOpen As OleDbDataReader
 
                 SQ_Qu = "Select [FileName] as [Workbooks], [FilePath] as [Places], [AutoOpenStatus] as [Auto Open] from AutoOpenWorkbook"
-                Comm_LoadAutoOpen = New OleDb.OleDbCommand(SQ_Qu, ConnLoadAutoOpen)
+                Comm_LoadAutoOpen = New OleDbCommand(SQ_Qu, ConnLoadAutoOpen)
                 DR_LoadAutoOpen = Comm_LoadAutoOpen.ExecuteReader
 
                 While DR_LoadAutoOpen.Read

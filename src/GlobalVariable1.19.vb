@@ -27,16 +27,16 @@ Partial Public Class GlobalVariable1
 
         Dim str As String = Nothing
         Try
-            Dim cn As New OleDb.OleDbConnection
+            Dim cn As New OleDbConnection
             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + "C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb" + ";Jet OLEDB:Database Password=;"
             cn.Open()
 
-            Dim Cmd As OleDb.OleDbCommand = Nothing
+            Dim Cmd As OleDbCommand = Nothing
             ' OLE DB binds "?" placeholders by position, not by name. The AddWithValue calls must
             ' stay in the same order as the column list.
             str = "Insert into [TCAAT_ReRunMst] ([TblNo],[CompanyName],[Qry_SOAP],[TaskDate],[ActualFuncName]) Values (?,?,?,now(),?)"
             Try
-                Cmd = New OleDb.OleDbCommand(str, cn)
+                Cmd = New OleDbCommand(str, cn)
                 Cmd.Parameters.AddWithValue("?", If(GFName, ""))
                 Cmd.Parameters.AddWithValue("?", If(ALgReFirstFld, ""))
                 Cmd.Parameters.AddWithValue("?", If(ALgReSecFld, ""))
@@ -61,14 +61,14 @@ Partial Public Class GlobalVariable1
         ' This runs even when the rerun insert above failed. The two tables are written
         ' independently.
         Try
-            Dim cn As New OleDb.OleDbConnection
+            Dim cn As New OleDbConnection
             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + "C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb" + ";Jet OLEDB:Database Password=;"
             cn.Open()
 
-            Dim Cmd As OleDb.OleDbCommand = Nothing
+            Dim Cmd As OleDbCommand = Nothing
             str = "Insert into [TCAAT_Act_Log] ([TblNo],[CompanyName],[Qry_SOAP],[TaskDate],[WorkbookName],[WorkSheetName],[FilePath]) Values (?,?,?,now(),?,?,?)"
             Try
-                Cmd = New OleDb.OleDbCommand(str, cn)
+                Cmd = New OleDbCommand(str, cn)
                 Cmd.Parameters.AddWithValue("?", If(GFName, ""))
                 Cmd.Parameters.AddWithValue("?", If(ALgReFirstFld, ""))
                 Cmd.Parameters.AddWithValue("?", If(ALgReSecFld, ""))

@@ -7,17 +7,17 @@ Partial Public Class GlobalVariable1
     Public Shared Function IE_Summary() As String
         Dim Str_query As String = Nothing
         Try
-            Dim getConnection As New OleDb.OleDbConnection
+            Dim getConnection As New OleDbConnection
             If gREeCAATDemo = True Then
-                getConnection = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=" + ";")
+                getConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=" + ";")
             Else
-                getConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                getConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             End If
             getConnection.Open()
 
             Dim setcommand As OleDbCommand
             Dim mstrSQL As String
-            Dim setDataReader As OleDb.OleDbDataReader
+            Dim setDataReader As OleDbDataReader
             Dim Fld_str As String = ""
             Dim dSum As ArrayList = New ArrayList
             Dim qs As String = ""
@@ -192,9 +192,9 @@ Partial Public Class GlobalVariable1
             Tloc = Tallypath
             Dim Finloc As String = Nothing
             Finloc = Datapath
-            Dim con1 As New OleDb.OleDbConnection
-            Dim cmd1 As New OleDb.OleDbCommand
-            con1 = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + pfFolderPath + "\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=" & ";")
+            Dim con1 As New OleDbConnection
+            Dim cmd1 As New OleDbCommand
+            con1 = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + pfFolderPath + "\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=" & ";")
             con1.Open()
             Dim SQl1 As String = Nothing
             Dim SQL2 As String = Nothing

@@ -107,7 +107,7 @@ Partial Public Class GlobalVariable1
         Dim templateName As String = Nothing
         templateName = "TrenDLine_" & GFName
         Dim Sql_stmt As String
-        Dim rr As OleDb.OleDbDataReader
+        Dim rr As OleDbDataReader
 
         ' Every staged row is stamped with this run's template name, type and heading before the
         ' rerun inserts copy them.

@@ -85,7 +85,7 @@ Partial Public Class GlobalVariable1
 
     Public Shared Sub Delete_SavedTemplate_SelectedRow()
         Try
-            Dim con As New OleDb.OleDbConnection
+            Dim con As New OleDbConnection
             con.ConnectionString =
             "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
             con.Open()
@@ -115,7 +115,7 @@ Partial Public Class GlobalVariable1
         ' fails.
         Try
 
-            Dim con As New OleDb.OleDbConnection
+            Dim con As New OleDbConnection
             con.ConnectionString =
             "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
             con.Open()

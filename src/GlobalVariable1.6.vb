@@ -138,7 +138,7 @@ Partial Public Class GlobalVariable1
     End Function
 
     Public Shared Function RecordSetToDataTable(ByVal objRS As ADODB.Recordset) As System.Data.DataTable
-        Dim objDA As New System.Data.OleDb.OleDbDataAdapter
+        Dim objDA As New OleDbDataAdapter
         Dim objDT As New System.Data.DataTable
 
         Try

@@ -28,8 +28,39 @@ Partial Public NotInheritable Class ThisAddIn
     Private Sub ThisAddIn_Startup() Handles Me.Startup
         Create_Tree_DB_file_And_Create_Folders_in_ProgramDATA()
         Create_Prisarex_Prk_Database_And_Related_Functions_To_Be_Loaded()
+        Create_Databases_Shipped_With_The_AddIn()
         Common_RightClick_Function_for_eCAAT_BI_TS()
         InitializeAddInAsync()
+    End Sub
+    ''' <summary>
+    ''' Builds the databases the add-in reads but never creates from the SQL shipped in its AccessData
+    ''' folder (one statement per line, "--" lines are comments), each only where it is missing.
+    ''' </summary>
+    Private Sub Create_Databases_Shipped_With_The_AddIn()
+        Dim sqlFolder As String = Path.Combine(Path.GetDirectoryName(GetType(ThisAddIn).Assembly.Location), "AccessData")
+        Dim databases(,) As String = {{"Wincer.sql", "\WINCER\T_CAAT\Wincer.mdb"}, {"Wincer.sql", "\WINCER\eCAAT\Wincer.mdb"},
+                                      {"E2TDB.sql", "\WINCER\T_CAAT\E2TDB.mdb"}, {"E2TDB.sql", "\PRISAREX\T_CAAT\E2TDB.mdb"},
+                                      {"TCAAT_Tip_Of_The_Day.sql", "\PRISAREX\T_CAAT\TCAAT_Tip_Of_The_Day.prk"}, {"Prisarex.sql", "\PRISAREX\T_CAAT\Prisarex.prk"}}
+        For i As Integer = 0 To databases.GetUpperBound(0)
+            Dim dbPath As String = GlobalVariable1.pfFolderPath & databases(i, 1)
+            Try
+                If File.Exists(dbPath) Then Continue For
+                Directory.CreateDirectory(Path.GetDirectoryName(dbPath))
+                Dim connString As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & dbPath & ";"
+                Dim catalog As New ADOX.Catalog
+                catalog.Create(connString)
+                Using con As New OleDbConnection(connString)
+                    con.Open()
+                    For Each statement As String In File.ReadAllLines(Path.Combine(sqlFolder, databases(i, 0)))
+                        If statement.Trim = "" OrElse statement.StartsWith("--") Then Continue For
+                        Using cmd As New OleDbCommand(statement, con)
+                            cmd.ExecuteNonQuery()
+                        End Using
+                    Next
+                End Using
+            Catch ex As Exception
+            End Try
+        Next
     End Sub
     ''' <summary>
     ''' The object must really be a Byte array or CType throws. Passing True appends to an existing

@@ -15,7 +15,7 @@ Partial Public NotInheritable Class ThisAddIn
         FldrPath = GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT"
         Dim connstring As String = Nothing
         connstring = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & FldrPath & "\Tree_DB.mdb;Jet OLEDB:Database Password=" & GlobalVariable1.gWinPwd & ";"
-        Dim con As New System.Data.OleDb.OleDbConnection(connstring)
+        Dim con As New OleDbConnection(connstring)
         Try
             If File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\Tree_DB.mdb") = True Then
             Else
@@ -34,19 +34,19 @@ Partial Public NotInheritable Class ThisAddIn
 
                 con.Open()
 
-                Using cmd1 As New OleDb.OleDbCommand("create table Java([CompID] Memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[WPPS] Memo)", con)
+                Using cmd1 As New OleDbCommand("create table Java([CompID] Memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[WPPS] Memo)", con)
                     cmd1.ExecuteNonQuery()
                     cmd1.Cancel()
                 End Using
 
-                Using cmd2 As New OleDb.OleDbCommand("Create table Java_T ([CompID] memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[UserId] Memo,[OFID] Memo,[MFID] Memo,[YFID] Memo,[Yahoo] Memo,[UUID]  Memo,[KLID] Memo,[Digit16] Memo,[TMAID] Memo,[LANG] Memo)", con)
+                Using cmd2 As New OleDbCommand("Create table Java_T ([CompID] memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[UserId] Memo,[OFID] Memo,[MFID] Memo,[YFID] Memo,[Yahoo] Memo,[UUID]  Memo,[KLID] Memo,[Digit16] Memo,[TMAID] Memo,[LANG] Memo)", con)
                     cmd2.ExecuteNonQuery()
                     cmd2.Cancel()
                 End Using
 
                 'Change Template
                 Try
-                    Using cmd3 As New OleDb.OleDbCommand("Create table Java_CT ([CompID] memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[UserId] Memo,[OFID] Memo,[MFID] Memo,[YFID] Memo,[Yahoo] Memo,[UUID]  Memo,[KLID] Memo,[Digit16] Memo,[TCTAID] Memo,[LANG] Memo)", con)
+                    Using cmd3 As New OleDbCommand("Create table Java_CT ([CompID] memo,[FUID] Memo,[RFID] Memo,[WID] Memo,[UserId] Memo,[OFID] Memo,[MFID] Memo,[YFID] Memo,[Yahoo] Memo,[UUID]  Memo,[KLID] Memo,[Digit16] Memo,[TCTAID] Memo,[LANG] Memo)", con)
                         cmd3.ExecuteNonQuery()
                         cmd3.Cancel()
                     End Using
