@@ -468,4 +468,23 @@ Public NotInheritable Class OleDbDataAdapter
         End Set
     End Property
 
+    ''' <summary>Fills the table from an ADODB recordset, its fields as columns, read late-bound from its current row on.</summary>
+    Public Overloads Function Fill(dataTable As DataTable, adodbRecordSet As Object) As Integer
+        Dim fields = adodbRecordSet.Fields
+        For i As Integer = 0 To fields.Count - 1
+            If Not dataTable.Columns.Contains(fields(i).Name) Then dataTable.Columns.Add(CStr(fields(i).Name), GetType(Object))
+        Next
+        Dim count As Integer = 0
+        Do While Not adodbRecordSet.EOF
+            Dim row = dataTable.NewRow()
+            For i As Integer = 0 To fields.Count - 1
+                row(CStr(fields(i).Name)) = If(fields(i).Value, DBNull.Value)
+            Next
+            dataTable.Rows.Add(row)
+            count += 1
+            adodbRecordSet.MoveNext()
+        Loop
+        Return count
+    End Function
+
 End Class
