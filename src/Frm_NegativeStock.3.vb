@@ -6,6 +6,13 @@ Imports Microsoft.Office.Interop.Excel
 Partial Public Class Frm_NegativeStock
     Inherits System.Windows.Forms.Form
 
+    ' The year the request in NegativeStock1 starts from (01-Apr of it to 31-Mar of the next).
+    Public NSYearStartYear As String = Nothing
+
+    Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
+        NegativeStock()
+    End Sub
+
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
         Me.Close()
     End Sub
