@@ -5,8 +5,8 @@ Imports System.Collections
 Imports System.Text
 Imports Microsoft.Office.Interop.Excel
 
-Public Class Frm_JournalCol
-    Private Sub Frm_JournalCol_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+Public Class Frm_ContraRegisters
+    Private Sub Frm_ContraRegisters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
@@ -141,12 +141,12 @@ Public Class Frm_JournalCol
                 ' is always taken.
                 If Rb_Details.Checked = True Then
 
-                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Data</TYPE><ID>Journal Vouchers</ID></HEADER><BODY><DESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><REPORT NAME=""Journal Vouchers"" ISMODIFY=""Yes""><ADD> SET: ColumnarDayBook :""Yes""</ADD><ADD> SET: COLREGWithPartyAddress :" & PartyAddress & "</ADD><ADD> SET: COLREGWithVchType :" & VoucherType & "</ADD><ADD> SET: COLREGWithVchNo :" & VoucherNumber & "</ADD><ADD> SET: COLREGWithVchRef :" & VoucherReferenceNo & "</ADD><ADD> SET: COLREGWithSTNo :" & PartyTaxRegNo & "</ADD><ADD> SET: COLREGWithServiceTaxNo :" & ServiceTaxRegNo & "</ADD><ADD> SET: COLREGWithPANNo :" & PAN & "</ADD><ADD> SET: COLREGWithCSTNo :" & CSTNumber & "</ADD><ADD> SET: COLREGWithExciseRegNo :" & ExRegNo & "</ADD><ADD> SET: COLREGWithNarr :" & VoucherNarration & "</ADD><ADD> SET: COLREGWithQty :" & QuantityDetails & "</ADD><ADD> SET: COLREGWithAltUnit :" & Alternateunits & "</ADD><ADD> SET: COLREGWithRate :" & RateDetails & "</ADD><ADD> SET: COLREGWithAmount :" & ItemValue & "</ADD><ADD> SET: ExplodeFlag :""Yes""</ADD></REPORT></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
+                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Data</TYPE><ID>" & RegisterNameAsPerSelection & "</ID></HEADER><BODY><DESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><REPORT NAME=""" & RegisterNameAsPerSelection & """ ISMODIFY=""Yes""><ADD> SET: ColumnarDayBook :""Yes""</ADD><ADD> SET: COLREGWithPartyAddress :" & PartyAddress & "</ADD><ADD> SET: COLREGWithVchType :" & VoucherType & "</ADD><ADD> SET: COLREGWithVchNo :" & VoucherNumber & "</ADD><ADD> SET: COLREGWithVchRef :" & VoucherReferenceNo & "</ADD><ADD> SET: COLREGWithSTNo :" & PartyTaxRegNo & "</ADD><ADD> SET: COLREGWithServiceTaxNo :" & ServiceTaxRegNo & "</ADD><ADD> SET: COLREGWithPANNo :" & PAN & "</ADD><ADD> SET: COLREGWithCSTNo :" & CSTNumber & "</ADD><ADD> SET: COLREGWithExciseRegNo :" & ExRegNo & "</ADD><ADD> SET: COLREGWithNarr :" & VoucherNarration & "</ADD><ADD> SET: COLREGWithQty :" & QuantityDetails & "</ADD><ADD> SET: COLREGWithAltUnit :" & Alternateunits & "</ADD><ADD> SET: COLREGWithRate :" & RateDetails & "</ADD><ADD> SET: COLREGWithAmount :" & ItemValue & "</ADD><ADD> SET: ExplodeFlag :""Yes""</ADD></REPORT></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
 
 
                 ElseIf Rb_Summary.Checked = True Then
 
-                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Data</TYPE><ID>Journal Vouchers</ID></HEADER><BODY><DESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><REPORT NAME=""Journal Vouchers"" ISMODIFY=""Yes""><ADD> SET: ColumnarDayBook :""Yes""</ADD><ADD> SET: COLREGWithPartyAddress :" & PartyAddress & "</ADD><ADD> SET: COLREGWithVchType :" & VoucherType & "</ADD><ADD> SET: COLREGWithVchNo :" & VoucherNumber & "</ADD><ADD> SET: COLREGWithVchRef :" & VoucherReferenceNo & "</ADD><ADD> SET: COLREGWithSTNo :" & PartyTaxRegNo & "</ADD><ADD> SET: COLREGWithServiceTaxNo :" & ServiceTaxRegNo & "</ADD><ADD> SET: COLREGWithPANNo :" & PAN & "</ADD><ADD> SET: COLREGWithCSTNo :" & CSTNumber & "</ADD><ADD> SET: COLREGWithExciseRegNo :" & ExRegNo & "</ADD><ADD> SET: COLREGWithNarr :" & VoucherNarration & "</ADD><ADD> SET: COLREGWithQty :" & QuantityDetails & "</ADD><ADD> SET: COLREGWithAltUnit :" & Alternateunits & "</ADD><ADD> SET: COLREGWithRate :" & RateDetails & "</ADD><ADD> SET: COLREGWithAmount :" & ItemValue & "</ADD><ADD> SET: ExplodeFlag :""No""</ADD></REPORT></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
+                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Data</TYPE><ID>" & RegisterNameAsPerSelection & "</ID></HEADER><BODY><DESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><REPORT NAME=""" & RegisterNameAsPerSelection & """ ISMODIFY=""Yes""><ADD> SET: ColumnarDayBook :""Yes""</ADD><ADD> SET: COLREGWithPartyAddress :" & PartyAddress & "</ADD><ADD> SET: COLREGWithVchType :" & VoucherType & "</ADD><ADD> SET: COLREGWithVchNo :" & VoucherNumber & "</ADD><ADD> SET: COLREGWithVchRef :" & VoucherReferenceNo & "</ADD><ADD> SET: COLREGWithSTNo :" & PartyTaxRegNo & "</ADD><ADD> SET: COLREGWithServiceTaxNo :" & ServiceTaxRegNo & "</ADD><ADD> SET: COLREGWithPANNo :" & PAN & "</ADD><ADD> SET: COLREGWithCSTNo :" & CSTNumber & "</ADD><ADD> SET: COLREGWithExciseRegNo :" & ExRegNo & "</ADD><ADD> SET: COLREGWithNarr :" & VoucherNarration & "</ADD><ADD> SET: COLREGWithQty :" & QuantityDetails & "</ADD><ADD> SET: COLREGWithAltUnit :" & Alternateunits & "</ADD><ADD> SET: COLREGWithRate :" & RateDetails & "</ADD><ADD> SET: COLREGWithAmount :" & ItemValue & "</ADD><ADD> SET: ExplodeFlag :""No""</ADD></REPORT></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
 
                 End If
 
@@ -571,9 +571,9 @@ Public Class Frm_JournalCol
                 ' GFName is chosen only after the data has loaded, and it becomes the base for the
                 ' new sheet name.
                 If Rb_Details.Checked = True Then
-                    GlobalVariable1.GFName = "JournalRegCol_Details"
+                    GlobalVariable1.GFName = RegisterShtName & "RegCol_Details"
                 ElseIf Rb_Summary.Checked = True Then
-                    GlobalVariable1.GFName = "JournalRegCol_Summary"
+                    GlobalVariable1.GFName = RegisterShtName & "RegCol_Summary"
                 End If
 
 

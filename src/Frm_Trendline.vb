@@ -1,6 +1,6 @@
-Public Class Frm_TCAAT_TrendLines
+Public Class Frm_Trendline
     Dim FldName As String = Nothing
-    Private Sub Frm_TCAAT_TrendLines_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_Trendline_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         cmb_DebitColumn.Items.Clear()
         cmb_DebitColumn.Items.Add("Debit")
         cmb_DebitColumn.Items.Add("Credit")
@@ -24,8 +24,49 @@ Public Class Frm_TCAAT_TrendLines
 
     End Sub
 
+    ''' <summary>
+    ''' Keeps the choices in the DB_Trendline settings that the calling form's DB_TrendLines reads.
+    ''' </summary>
     Private Sub btn_ok_Click(sender As Object, e As EventArgs) Handles btn_ok.Click
-
+        If Chk_Count_Occurrence.Checked = True And txt_TrendCondtion.Text = "" Then
+            MessageBox.Show("Please Enter Count Occurrence Value.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        If Chk_Variances.Checked = True And txt_Resultcondition.Text = "" Then
+            MessageBox.Show("Please Enter Variance Value.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        DB_Trendline1 = If(rad_OptionCombine.Checked, "CombineDebitAndCredit", "")
+        DB_Trendline2 = cmb_DebitColumn.Text
+        DB_Trendline3 = cmb_CreditColumn.Text
+        DB_Trendline4 = If(Rb_minusdebit.Checked, "Debit", "Credit")
+        DB_Trendline5 = cb_BaseColumn.Text
+        DB_Trendline7 = cb_TransposeColumn.Text
+        DB_Trendline9.Clear()
+        DB_Trendline19.Clear()
+        For Each fld As Object In lstGrpSelFlds.CheckedItems
+            DB_Trendline9.Add(fld.ToString)
+            DB_Trendline19.Add(fld.ToString)
+        Next
+        DB_Trendline10 = If(Chk_Count_Occurrence.Checked, "Occurence", "")
+        DB_Trendline11 = If(Chk_Count_Occurrence.Checked, txt_TrendCondtion.Text, "0")
+        DB_Trendline12 = If(Chk_Variances.Checked, "Variance", "")
+        DB_Trendline13 = If(Chk_Variances.Checked, txt_Resultcondition.Text, "0")
+        ' Each statistic is listed by name when ticked and with an "NA" prefix when not.
+        DB_Trendline14.Clear()
+        For Each stat As CheckBox In {Chk_Count, Chk_Sum, Chk_Average, Chk_Minimum, Chk_Maximum, Chk_MVF}
+            Dim statName As String = stat.Name.Substring(4)
+            DB_Trendline14.Add(If(stat.Checked, statName, "NA" & statName))
+        Next
+        If rb_SparkLine.Checked = True Then DB_Trendline15 = "Sparklines"
+        If rb_Lines.Checked = True Then
+            DB_Trendline16 = "Lines"
+        ElseIf rb_Column.Checked = True Then
+            DB_Trendline16 = "Column"
+        ElseIf rb_winLoss.Checked = True Then
+            DB_Trendline16 = "WinLoss"
+        End If
+        Me.Close()
     End Sub
 
     Private Sub btn_Cancel_Click(sender As Object, e As EventArgs) Handles btn_Cancel.Click

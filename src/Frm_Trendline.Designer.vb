@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class Frm_TCAAT_TrendLines
+Partial Class Frm_Trendline
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -23,7 +23,7 @@ Partial Class Frm_TCAAT_TrendLines
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_TCAAT_TrendLines))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_Trendline))
         Me.rb_SparkLine = New System.Windows.Forms.RadioButton()
         Me.Chk_MVF = New System.Windows.Forms.CheckBox()
         Me.Chk_Maximum = New System.Windows.Forms.CheckBox()
@@ -588,7 +588,7 @@ Partial Class Frm_TCAAT_TrendLines
         Me.btn_Cancel.Text = "Cancel"
         Me.btn_Cancel.UseVisualStyleBackColor = True
         '
-        'Frm_TCAAT_TrendLines
+        'Frm_Trendline
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -600,7 +600,7 @@ Partial Class Frm_TCAAT_TrendLines
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "Frm_TCAAT_TrendLines"
+        Me.Name = "Frm_Trendline"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "TrendLines"
         CType(Me.ErrorProvider1, System.ComponentModel.ISupportInitialize).EndInit()
