@@ -139,7 +139,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
                 Me.Close()
 
-                Dim ptt As New Frm_DayBook
+                Dim ptt As New DayBook_Ledger
                 ptt.ShowDialog()
                 Exit Sub
             End If

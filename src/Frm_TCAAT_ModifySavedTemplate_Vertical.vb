@@ -171,7 +171,7 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim form7 As Form = New Frm_Queries()
                 form7.ShowDialog()
             ElseIf SelectedFun = "Transactions" Then
-                Dim form13 As Form = New Frm_DayBook()
+                Dim form13 As Form = New DayBook_Ledger()
                 form13.ShowDialog()
             ElseIf SelectedFun = "Bill-wise Transactions" Then
                 Dim form22 As Form = New Frm_BillWiseTrans()
@@ -180,7 +180,7 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim form28 As Form = New Frm_LedgerVoucherFinal()
                 form28.ShowDialog()
             ElseIf SelectedFun = "Cash Transactions" Then
-                Dim form31 As Form = New Frm_CashBook()
+                Dim form31 As Form = New Frm_CashBookCol()
                 form31.ShowDialog()
             ElseIf SelectedFun = "Bank Transactions" Then
                 Dim form33 As Form = New Frm_BankBook()
@@ -274,7 +274,7 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim form92 As Form = New Frm_SalesRegType2()
                 form92.ShowDialog()
             ElseIf SelectedFun = "Sales-Columnar" Then
-                Dim form94 As Form = New Frm_SalesRegCol()
+                Dim form94 As Form = New Frm_SalesRegisters_Columnar()
                 form94.ShowDialog()
             ElseIf SelectedFun = "Purchase-Vouchers" Then
                 Dim form96 As Form = New Frm_PurcReg_Basic()
@@ -283,7 +283,7 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim form98 As Form = New Frm_PurchaseRegType2()
                 form98.ShowDialog()
             ElseIf SelectedFun = "Purchase-Columnar" Then
-                Dim form100 As Form = New Frm_PurchaseRegCol()
+                Dim form100 As Form = New Frm_PurchaseRegisters_Columnar()
                 form100.ShowDialog()
             ElseIf SelectedFun = "Journal-Vouchers" Then
                 Dim form102 As Form = New Frm_JournalReg_Basic()

@@ -361,13 +361,13 @@ Public Class Frm_TC_AddFunctionsToScheduler
             Dim bol_frm As New Frm_GSTUQC
             bol_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Transactions") Then
-            Dim new_frm As New Frm_DayBook
+            Dim new_frm As New DayBook_Ledger
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Ledger Vouchers") Then
             Dim new_frm As New Frm_LedgerVoucherFinal
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Cash Transactions") Then
-            Dim new_frm As New Frm_CashBook
+            Dim new_frm As New Frm_CashBookCol
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Bank Transactions") Then
             Dim new_frm As New Frm_BankBook
@@ -440,10 +440,12 @@ Public Class Frm_TC_AddFunctionsToScheduler
             Dim new_frm As New Frm_GST_eSugam
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Balance Sheet") Then
-            Dim new_frm As New Frm_BalanceSheet
+            BSPnLStatus = "BalanceSheet"
+            Dim new_frm As New Frm_TallyBalanceSheet
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Profit & Loss") Then
-            Dim new_frm As New Frm_ProfitLoss
+            BSPnLStatus = "ProfitAndLoss"
+            Dim new_frm As New Frm_TallyBalanceSheet
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Receipts & Payments") Then
             Dim new_frm As New Frm_RecPay
@@ -457,7 +459,7 @@ Public Class Frm_TC_AddFunctionsToScheduler
             Dim new_frm As New Frm_SalesRegType2
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Sales-Columnar") Then
-            Dim new_frm As New Frm_SalesRegCol
+            Dim new_frm As New Frm_SalesRegisters_Columnar
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Purchase-Vouchers") Then
             Dim new_frm As New Frm_PurcReg_Basic
@@ -466,7 +468,7 @@ Public Class Frm_TC_AddFunctionsToScheduler
             Dim new_frm As New Frm_PurchaseRegType2
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Purchase-Columnar") Then
-            Dim new_frm As New Frm_PurchaseRegCol
+            Dim new_frm As New Frm_PurchaseRegisters_Columnar
             new_frm.ShowDialog()
         ElseIf LCase(Selected_TempFunctionName) = LCase("Journal-Vouchers") Then
             Dim new_frm As New Frm_JournalReg_Basic
