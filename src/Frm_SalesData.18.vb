@@ -84,7 +84,7 @@ Partial Public Class Frm_SalesData
                 GlobalVariable1.ActLogWorkbookName = ""
                 GlobalVariable1.ActLogWorkSheetName = ""
                 GlobalVariable1.ActLogFilePath = ""
-                Dim frm_purchase_Data As New Frm_PurchaseData
+                Dim frm_purchase_Data As New Frm_SalesData
                 frm_purchase_Data.Text = "Sales Returns"
                 frm_purchase_Data.Label31.Text = "GST Sales Return Amt : "
                 frm_purchase_Data.Label7.Text = "Sales Returns : "
@@ -198,7 +198,7 @@ Partial Public Class Frm_SalesData
     End Sub
 
     Private Sub Btn_Mul_Next_Click(sender As Object, e As EventArgs) Handles Btn_Mul_Next.Click
-        Dim FRM_GSTFillno As New Frm_PurchaseData
+        Dim FRM_GSTFillno As New Frm_SalesData
         FRM_GSTFillno.ShowDialog()
 
         ' Every combo here must have a selection. SelectedItem is Nothing otherwise, ToString then
