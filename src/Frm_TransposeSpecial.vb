@@ -2,9 +2,9 @@
 ''' Collects the transpose choices into the shared TransposeRows2Columns_* values; only Btn_OK_Click
 ''' writes them.
 ''' </summary>
-Public Class Frm_TransposeRowsToColumns
+Public Class Frm_TransposeSpecial
 
-    Private Sub Frm_TransposeRowsToColumns_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_TransposeSpecial_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Cbo_SelectColumn4RowWise.Items.Clear()
             Chlb_SelectColumns2Compare.Items.Clear()

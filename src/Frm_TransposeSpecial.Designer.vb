@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class Frm_TransposeRowsToColumns
+Partial Class Frm_TransposeSpecial
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -22,7 +22,7 @@ Partial Class Frm_TransposeRowsToColumns
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_TransposeRowsToColumns))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_TransposeSpecial))
         Me.Chk_GroupBy = New System.Windows.Forms.CheckBox()
         Me.Cbo_GroupBy = New System.Windows.Forms.ComboBox()
         Me.Cbo_BaseColumnToTranspose = New System.Windows.Forms.ComboBox()
@@ -192,7 +192,7 @@ Partial Class Frm_TransposeRowsToColumns
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Transpose Rows To Columns :"
         '
-        'Frm_TransposeRowsToColumns
+        'Frm_TransposeSpecial
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -204,7 +204,7 @@ Partial Class Frm_TransposeRowsToColumns
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "Frm_TransposeRowsToColumns"
+        Me.Name = "Frm_TransposeSpecial"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Transpose Rows To Columns"
         Me.GroupBox1.ResumeLayout(False)
