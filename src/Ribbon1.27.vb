@@ -53,7 +53,7 @@ Partial Public Class Ribbon1
                 End If
             Catch ex As Exception
             End Try
-            Dim obj As New Frm_SalesRegisters
+            Dim obj As New Frm_SalesReg_Basic
             ' ShowDialog is modal, so the lines after this Try run only once the dialog has
             ' closed.
             obj.ShowDialog()
@@ -109,7 +109,7 @@ Partial Public Class Ribbon1
             Catch ex As Exception
             End Try
             ' This is the same form that the purchase-ledger button opens.
-            Dim obj As New Frm_DayBook
+            Dim obj As New Frm_LedgerVoucherFinal
             obj.ShowDialog()
         Catch ex As Exception
             TCAAT_SalesRegisterLedgers = "False"
@@ -246,7 +246,7 @@ Partial Public Class Ribbon1
                 End If
             Catch ex As Exception
             End Try
-            Dim obj As New Frm_DayBook
+            Dim obj As New Frm_LedgerVoucherFinal
             obj.ShowDialog()
         Catch ex As Exception
             TCAAT_PurchaseRegisterLedgers = "False"

@@ -94,7 +94,7 @@ Partial Public Class Ribbon1
             Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Select()
         Catch ex As Exception
         End Try
-        Dim frm As New Frm_ConfigureAndCreateNew
+        Dim frm As New Frm_ConfigureAndCreate
         frm.ShowDialog()
         Try
             AppActivate(Globals.ThisAddIn.Application.ActiveWorkbook.Application.Caption)

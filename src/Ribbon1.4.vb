@@ -248,7 +248,7 @@ Partial Public Class Ribbon1
                 Catch ex As Exception
                 End Try
 
-                Dim f As New Frm_DayBook
+                Dim f As New DayBook_Ledger
                 f.ShowDialog()
             End If
 

@@ -33,7 +33,7 @@ Partial Public Class Ribbon1
         ' Reset so that a "Yes" left over from an earlier run cannot trigger the duplicate report.
         ' The flag is read again below, after the worksheet scan.
         Duplicate_ColumnAvailable_Purc = "No"
-        Dim Frm As Frm_PurchaseData
+        Dim Frm As Frm_SalesData
         Try
             ' An exception from this check is swallowed and the command continues as if the file
             ' were stored locally. Either a cloud-stored file or a second Excel instance ends the
@@ -65,7 +65,7 @@ Partial Public Class Ribbon1
         ' The duplicate-column check below depends on this scan running first. It must stay
         ' between the flag reset and that check.
         IdentifyAndRemove_SpecialCharactersFromWorkSheet()
-        Frm = New Frm_PurchaseData
+        Frm = New Frm_SalesData
         ' Set before the form is shown, so the form can see that it was opened for purchases.
         CheckReturnvalue = "purchase"
         Frm.rb_Activesheet.Checked = True

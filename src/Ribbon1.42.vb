@@ -56,7 +56,7 @@ Partial Public Class Ribbon1
 
         Call IdentifyAndRemove_SpecialCharactersFromWorkSheet()
 
-        Dim frm As New Frm_BankDataConvert
+        Dim frm As New Frm_ConvertRcptAndPymtData
         ' All three lists are shared state and are cleared before each scan, so duplicates from an
         ' earlier click are not reported again.
         Ary_DuplicateColumnAvailable_Bank.Clear()

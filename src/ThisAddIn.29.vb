@@ -275,7 +275,8 @@ Partial Public NotInheritable Class ThisAddIn
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
             Else
-                Dim Balance_Sheet As New Frm_BalanceSheet
+                GlobalVariable1.BSPnLStatus = "BalanceSheet"
+                Dim Balance_Sheet As New Frm_TallyBalanceSheet
                 Balance_Sheet.ShowDialog()
             End If
         Catch ex As Exception
@@ -288,7 +289,8 @@ Partial Public NotInheritable Class ThisAddIn
             GlobalVariable1.TallyCrush()
             If GlobalVariable1.CrushTally = "Yes" Then
             Else
-                Dim Profit_Loss As New Frm_ProfitLoss
+                GlobalVariable1.BSPnLStatus = "ProfitAndLoss"
+                Dim Profit_Loss As New Frm_TallyBalanceSheet
                 Profit_Loss.ShowDialog()
             End If
         Catch ex As Exception

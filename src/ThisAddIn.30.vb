@@ -312,7 +312,7 @@ AddtoTable1:
             If GlobalVariable1.CrushTally = "Yes" Then
 
             Else
-                Dim Frm As New Frm_SalesRegisters
+                Dim Frm As New Frm_SalesReg_Basic
                 ' The dialog is modal, so the screen and alert settings below are restored only
                 ' once it closes.
                 Frm.ShowDialog()

@@ -105,7 +105,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Try
             End Select
 
-            Dim log As New Frm_SalesRegCol
+            Dim log As New Frm_SalesRegisters_Columnar
             log.ShowDialog()
         Catch ex As Exception
 
@@ -207,7 +207,7 @@ Last:   Globals.ThisAddIn.Application.ScreenUpdating = True
                 Case "Yes"
                     Exit Try
             End Select
-            Dim log As New Frm_PurchaseRegCol
+            Dim log As New Frm_PurchaseRegisters_Columnar
             log.ShowDialog()
         Catch ex As Exception
 

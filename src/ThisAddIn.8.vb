@@ -192,7 +192,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' below runs.
             If CrushTally = "Yes" Then
             Else
-                Dim Frm As New Frm_DayBook
+                Dim Frm As New DayBook_Ledger
                 Frm.ShowDialog()
             End If
         Catch ex As Exception
@@ -256,7 +256,7 @@ Partial Public NotInheritable Class ThisAddIn
             TallyCrush()
             If CrushTally = "Yes" Then
             Else
-                Dim Frm As New Frm_CashBook
+                Dim Frm As New Frm_CashBookCol
                 Frm.ShowDialog()
             End If
         Catch ex As Exception
