@@ -275,7 +275,7 @@ Partial Public Class Frm_BankSummary
                     StartDate1 = _Copy
                     Try
 
-                        _Copy = Format(CDate(_Copy), "dd-MM-yyyy")
+                        _Copy = Strings.Format(CDate(_Copy), "dd-MM-yyyy")
 
                     Catch ex As Exception
 

@@ -176,4 +176,89 @@ Partial Public Class Frm_PurchaseRegisters
         End Try
     End Sub
 
+
+    Private Sub Add_ParentAndPrimaryGroup()
+        Dim r As Integer
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Call LedgersList()
+        Try
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+            r = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlToRight, CopyOrigin:=Microsoft.Office.Interop.Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlToRight, CopyOrigin:=Microsoft.Office.Interop.Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "PrimaryGroup"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-1]," & LedgersListName & "!R2C1:R" & RCnt & "C3,2,0)"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-2]," & LedgersListName & "!R2C1:R" & RCnt & "C3,3,0)"
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
+            Try
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & ""))
+            Catch ex As Exception
+
+            End Try
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & "").Select()
+            Globals.ThisAddIn.Application.Selection.Copy()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Microsoft.Office.Interop.Excel.XlPasteType.xlPasteValues, Operation:=Microsoft.Office.Interop.Excel.Constants.xlNone, SkipBlanks:=False _
+        , Transpose:=False)
+            Globals.ThisAddIn.Application.CutCopyMode = False
+
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        End Try
+
+        Try
+            If DB_Trendline_PrimaryGroupStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DB_Trendline_ParentStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
 End Class

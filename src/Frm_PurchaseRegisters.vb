@@ -22,6 +22,7 @@ Partial Public Class Frm_PurchaseRegisters
     Dim Month_StartDate As String = Nothing
     Dim Month_EndDate As String = Nothing
     Dim Mon_Year As String = Nothing
+    Dim MonEndYear As Integer
     Dim lst As New List(Of String)
     Dim MySource As New AutoCompleteStringCollection
     Dim msoffice As String = Nothing
@@ -51,6 +52,7 @@ Partial Public Class Frm_PurchaseRegisters
     Dim ContainsLedger As String = Nothing
     Dim ShtLookUp As String = Nothing
     Dim SalesColumnarOrgSht As String = Nothing
+    Dim xlApp As Microsoft.Office.Interop.Excel.Application = Globals.ThisAddIn.Application
 
     Dim GSTR2_SalesSht As String = Nothing
     Dim Contains_LedgerName As String = Nothing
@@ -102,6 +104,7 @@ Partial Public Class Frm_PurchaseRegisters
     ''' </summary>
     Dim objAdCon = Nothing
     Dim objAdRs = Nothing
+    Dim qt As Microsoft.Office.Interop.Excel.QueryTable
 
     ''' <summary>
     ''' This holds the components created by InitializeComponent; Dispose releases them with the

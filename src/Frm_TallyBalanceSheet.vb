@@ -4,6 +4,8 @@ Partial Public Class Frm_TallyBalanceSheet
 
     Private msoffice As String = Nothing
     Private DetailsOrSummary As String = Nothing
+    Private StartDate1 As String = Nothing
+    Private EndDate1 As String = Nothing
 
     Public Sub New()
         InitializeComponent()
