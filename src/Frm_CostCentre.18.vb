@@ -651,7 +651,7 @@ Partial Public Class Frm_CostCentre
                 Dim my_str As String = str
                 ' Removes encoded carriage returns, line feeds and `&quot;` entities from the raw
                 ' response. This keeps each voucher type name on one line and free of quote marks.
-                Dim myRegex As New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                Dim myRegex As New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
                 Dim NewString As String = myRegex.Replace(my_str, "")
                 str = NewString
 

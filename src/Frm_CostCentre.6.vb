@@ -329,7 +329,7 @@ Partial Public Class Frm_CostCentre
                     M_Ary_CostCentre.Clear()
 
                     For N_Index As Integer = 0 To M_Chk_Grpledger.CheckedItems.Count - 1
-                        Dim M_Chk_GrpLedger As String = M_Chk_Grpledger.CheckedItems(N_Index).ToString
+                        Dim M_Chk_GrpLedger As String = Me.M_Chk_Grpledger.CheckedItems(N_Index).ToString
                         M_Ary_CostCentre.Add(M_Chk_GrpLedger)
                     Next
 

@@ -26,7 +26,7 @@ Partial Public Class Frm_CostCentre
     Private Sub ExtractVisibleCells()
         Try
             ' Only cells the filter leaves visible are copied.
-            Globals.ThisAddIn.Application.ActiveSheet.usedrange.specialcells(Interop.Excel.XlCellType.xlCellTypeVisible).copy()
+            Globals.ThisAddIn.Application.ActiveSheet.usedrange.specialcells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeVisible).copy()
             Dim strName As String
             Dim SheetName As String
             strName = Globals.ThisAddIn.Application.ActiveSheet.name

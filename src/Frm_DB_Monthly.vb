@@ -722,7 +722,7 @@ Public Class Frm_DB_Monthly
 
             cboAppendSecondaryFile.Items.Clear()
             Dim newFN As String = Nothing
-            For s = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Count
+            For s As Integer = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Count
                 newFN = Globals.ThisAddIn.Application.Worksheets(s).Name
                 newFN = newFN.Replace("$", "")
                 newFN = newFN.Replace("'", "")

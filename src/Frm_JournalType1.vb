@@ -1,5 +1,8 @@
 Partial Public Class Frm_JournalType1
     Inherits System.Windows.Forms.Form
+    Private components As System.ComponentModel.IContainer
+    Dim StartDate1 As String = Nothing
+    Dim EndDate1 As String = Nothing
 
     Friend WithEvents Column6 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox

@@ -290,7 +290,7 @@ Partial Public Class Frm_LedgerVoucherNew
                     Try
                         ' If the text cannot be parsed as a date, the text box shows the
                         ' unconverted clipboard text.
-                        retrivedText = Format(CDate(retrivedText), "dd-MM-yyyy")
+                        retrivedText = Strings.Format(CDate(retrivedText), "dd-MM-yyyy")
                     Catch ex As Exception
 
                     End Try

@@ -278,14 +278,14 @@ Partial Public Class Frm_PurchaseRegType2
                                     ' When the amount text contains "=", only the part between the
                                     ' first and second "=" is kept.
                                     Dim ar As String() = Ledamount.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = Ledamount.Replace("-", "")
                                 End If
                             Else
                                 If Ledamount.Contains("=") Then
                                     Dim ar As String() = Ledamount.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = Ledamount
@@ -315,14 +315,14 @@ Partial Public Class Frm_PurchaseRegType2
                             If Ledamount.Contains("-") Then
                                 If Ledamount.Contains("=") Then
                                     Dim ar As String() = Ledamount.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = Ledamount.Replace("-", "")
                                 End If
                             Else
                                 If Ledamount.Contains("=") Then
                                     Dim ar As String() = Ledamount.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = Ledamount
@@ -353,14 +353,14 @@ Partial Public Class Frm_PurchaseRegType2
                                 If AMOUNT.Contains("-") Then
                                     If AMOUNT.Contains("=") Then
                                         Dim ar As String() = AMOUNT.Split("=")
-                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                     Else
                                         DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = AMOUNT.Replace("-", "")
                                     End If
                                 Else
                                     If AMOUNT.Contains("=") Then
                                         Dim ar As String() = AMOUNT.Split("=")
-                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                     Else
                                         DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = AMOUNT
@@ -392,14 +392,14 @@ Partial Public Class Frm_PurchaseRegType2
                                 If AMOUNT.Contains("-") Then
                                     If AMOUNT.Contains("=") Then
                                         Dim ar As String() = AMOUNT.Split("=")
-                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                     Else
                                         DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = AMOUNT.Replace("-", "")
                                     End If
                                 Else
                                     If AMOUNT.Contains("=") Then
                                         Dim ar As String() = AMOUNT.Split("=")
-                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                        DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                     Else
                                         DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = AMOUNT
@@ -436,14 +436,14 @@ Partial Public Class Frm_PurchaseRegType2
                             If AMOUNT2.Contains("-") Then
                                 If AMOUNT2.Contains("=") Then
                                     Dim ar As String() = AMOUNT2.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = AMOUNT2.Replace("-", "")
                                 End If
                             Else
                                 If AMOUNT2.Contains("=") Then
                                     Dim ar As String() = AMOUNT2.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = AMOUNT2
@@ -475,7 +475,7 @@ Partial Public Class Frm_PurchaseRegType2
                             If AMOUNT2.Contains("-") Then
                                 If AMOUNT2.Contains("=") Then
                                     Dim ar As String() = AMOUNT2.Split("=")
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar.Item(1).Replace("-₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = ar(1).Replace("-₹ ", "")
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(4).Value = AMOUNT2.Replace("-", "")
                                 End If
@@ -483,7 +483,7 @@ Partial Public Class Frm_PurchaseRegType2
                                 If AMOUNT2.Contains("=") Then
                                     Dim ar As String() = AMOUNT2.Split("=")
 
-                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar.Item(1).Replace(" ₹ ", "")
+                                    DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = ar(1).Replace(" ₹ ", "")
 
                                 Else
                                     DGV_PurchaseExtract.Rows(DGV_PurchaseExtract.RowCount - 1).Cells(5).Value = AMOUNT2

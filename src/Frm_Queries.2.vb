@@ -27,6 +27,12 @@ Partial Public Class Frm_Queries
         TCAAT_DisplayFldList18.Clear()
         TCAAT_DisplayFldList19.Clear()
         TCAAT_DisplayFldList20.Clear()
+        Try
+            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application").OpenSubKey("CurVer")
+            msoffice = key.GetValue("").ToString()
+            key.Close()
+        Catch ex As Exception
+        End Try
     End Sub
 
 End Class

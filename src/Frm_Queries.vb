@@ -15,6 +15,7 @@ Partial Public Class Frm_Queries
     Dim Act_ShtName As String = Nothing
     Dim Deleted_ShtName1 As String = Nothing
     Dim LedgersCnt As Integer = 0
+    Dim msoffice As String = Nothing
 #End Region
 
     ''' <summary>

@@ -5,6 +5,10 @@ Imports System.Text.RegularExpressions
 
 Partial Public Class Frm_RatioAnalysis
     Inherits System.Windows.Forms.Form
+    Dim EduMode As String = Nothing
+    Private components As System.ComponentModel.IContainer
+    Dim StartDate1 As String = Nothing
+    Dim Mon_Year As String = Nothing
 
     Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -1,5 +1,7 @@
 Partial Public Class Frm_RecPay
     Inherits System.Windows.Forms.Form
+    Dim StartDate1 As String = Nothing
+    Dim EndDate1 As String = Nothing
 
     Friend WithEvents DataGridViewTextBoxColumn8 As DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn9 As DataGridViewTextBoxColumn

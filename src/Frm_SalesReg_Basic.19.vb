@@ -462,7 +462,7 @@ Partial Public Class Frm_SalesReg_Basic
                     ' Each ledger is compared with every grid row, case-insensitively. When names
                     ' repeat in the table, the last matching ledger's Parent and PrimaryGroup
                     ' remain in the row.
-                    For Each row In LedgerTable.Rows
+                    For Each row As DataRow In LedgerTable.Rows
                         For i = 0 To DGV_DisplayMonthWise.RowCount - 1
                             If LCase(row(0)) = LCase(DGV_DisplayMonthWise.Rows(i).Cells(1).Value) Then
 

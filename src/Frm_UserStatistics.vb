@@ -1,5 +1,7 @@
 Partial Public Class Frm_UserStatistics
     Inherits System.Windows.Forms.Form
+    Dim StartDate1 As String = Nothing
+    Dim EndDate1 As String = Nothing
 
     Friend WithEvents Label1 As Label
     Friend WithEvents Column1 As DataGridViewTextBoxColumn
