@@ -1401,7 +1401,7 @@ gt:
 
             Catch ex As Exception
             End Try
-            c = Selected_StockItem
+            Dim c As String = Selected_StockItem
             c = REMOVEALPHANUMERIC(c)
 
             Try

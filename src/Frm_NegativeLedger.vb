@@ -2,6 +2,7 @@ Imports WntCls1
 
 Partial Public Class Frm_NegativeLedger
     Inherits System.Windows.Forms.Form
+    Public NLYearStartYear As String = Nothing
 
     Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -29,6 +29,8 @@ Partial Public Class Frm_UserStatistics
             GlobalVariable1.STartProgressBar()
             Dim VchOutput As String = Nothing
 
+            Dim Show_User As String = Nothing
+            Dim Show_Del_Can As String = Nothing
             GlobalVariable1.RequestXML = Nothing
             ' These "Yes"/"No" strings go unchanged into the SET lines of the request, so they
             ' must stay in that form.
