@@ -1401,18 +1401,18 @@ gt:
 
             Catch ex As Exception
             End Try
-            Dim c As String = Selected_StockItem
-            c = REMOVEALPHANUMERIC(c)
+            Dim StockSheetName As String = Selected_StockItem
+            StockSheetName = REMOVEALPHANUMERIC(StockSheetName)
 
             Try
                 ' Spaces become underscores for the sheet name. If the rename fails, for
                 ' example because another sheet already has that name, the current second
                 ' (0-59) is appended. A failure there too ends in the outer handler's message.
-                c = c.Replace(" ", "_")
-                Globals.ThisAddIn.Application.ActiveSheet.Name = c
+                StockSheetName = StockSheetName.Replace(" ", "_")
+                Globals.ThisAddIn.Application.ActiveSheet.Name = StockSheetName
             Catch ex As Exception
-                c = c.Replace(" ", "_")
-                Globals.ThisAddIn.Application.ActiveSheet.Name = c & "_" & Now.Second
+                StockSheetName = StockSheetName.Replace(" ", "_")
+                Globals.ThisAddIn.Application.ActiveSheet.Name = StockSheetName & "_" & Now.Second
             End Try
         Catch ex As Exception
             ' The outer handler turns alerts and screen updating back on before reporting.

@@ -130,7 +130,7 @@ Partial Public Class Frm_AuditSummaries
                     ' Removes encoded carriage returns, line feeds and quotes, so each narration
                     ' fits in a single grid cell.
                     Const ptnr As String = "&#13;&#10;|&#10;|&#13;|&quot;"  ' Define pattern
-                    Dim ptrgx As New Text.RegularExpressions.Regex(ptnr, Text.RegularExpressions.RegexOptions.Compiled)   ' Create a Regex object.
+                    Dim ptrgx As New System.Text.RegularExpressions.Regex(ptnr, System.Text.RegularExpressions.RegexOptions.Compiled)   ' Create a Regex object.
                     Dim ReplacedText As String = ptrgx.Replace(ptg, "")
 
                     GetData = ReplacedText
@@ -621,4 +621,19 @@ Partial Public Class Frm_AuditSummaries
         Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("LedgerVoucherSummary")
 
     End Sub
+
+    Private Sub Del_EmpCol()
+        Try
+            Dim lIntToNum As Long, lIntDltCnt As Long
+            lIntToNum = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            For lIntDltCnt = lIntToNum To 1 Step -1
+                If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(lIntDltCnt)) = 0 Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns(lIntDltCnt).EntireColumn.Delete()
+                End If
+            Next
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+        Catch ex As Exception
+        End Try
+    End Sub
+
 End Class

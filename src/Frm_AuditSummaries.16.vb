@@ -1744,4 +1744,54 @@ Partial Public Class Frm_AuditSummaries
 
     End Sub
 
+
+    Private Sub Col_LoadLedger()
+        STartProgressBar()
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Chlb_Columnar.Items.Clear()
+        Try
+
+            Dim TY_Connection1 As New System.Data.Odbc.OdbcConnection
+
+
+            Dim TY_DataTable1 As New System.Data.DataTable
+
+            Try
+                If IntPtr.Size = 4 Then
+                    TY_Connection1 = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                ElseIf IntPtr.Size = 8 Then
+                    TY_Connection1 = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                End If
+            Catch ex As Exception
+
+            End Try
+
+            Dim TY_Query1 As String
+
+            TY_Query1 = "Select $Name as [Name] From  LedgerUnderExpensesGroup"
+
+
+            TY_Connection1.Open()
+            Dim TY_Adapter1 As New System.Data.Odbc.OdbcDataAdapter(TY_Query1, TY_Connection1)
+            TY_Adapter1.Fill(TY_DataTable1)
+            TY_Connection1.Close()
+            For Each ROW As DataRow In TY_DataTable1.Rows
+                If ROW(0) = Nothing Then
+                    GoTo A
+                Else
+                    If ROW(0).ToString.Contains("Profit & Loss A/c") Then
+                        GoTo A
+                    End If
+                    Chlb_Columnar.Items.Add(ROW(0))
+                End If
+
+A:
+            Next
+
+        Catch EX As Exception
+        End Try
+        EndProgressBar()
+    End Sub
+
 End Class

@@ -109,7 +109,7 @@ Partial Public Class Frm_Audit_Exceptions
             Exit Sub
         Else
             Try
-                Dim xmlDoc As New Xml.XmlDocument()
+                Dim xmlDoc As New System.Xml.XmlDocument()
                 xmlDoc.Load(New System.IO.StringReader(ResponseXML))
                 ' The absolute path matches only the root ENVELOPE, so the outer loop runs at most
                 ' once.

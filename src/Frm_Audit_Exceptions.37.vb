@@ -73,7 +73,7 @@ Partial Public Class Frm_Audit_Exceptions
         Else
             Try
 
-                Dim Doc As New Xml.XmlDocument
+                Dim Doc As New System.Xml.XmlDocument
                 Doc.Load(New StringReader(GetVchData))
 
                 Dim vchBatchAllocs As XmlNodeList = Doc.DocumentElement.SelectNodes("/ENVELOPE")

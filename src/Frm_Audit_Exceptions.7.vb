@@ -142,7 +142,7 @@ Partial Public Class Frm_Audit_Exceptions
                 RS = CreateObject("ADODB.Recordset")
                 ' The cursor is client-side; 1 and 3 are the ADO keyset cursor and optimistic lock
                 ' values.
-                RS.CursorLocation = adUseClient
+                RS.CursorLocation = 3
                 RS.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", objConnection8, 1, 3)
             Catch ex As Exception
                 EndProgressBar()

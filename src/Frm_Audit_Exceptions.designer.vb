@@ -3002,6 +3002,7 @@ Partial Class Frm_Audit_Exceptions
     Friend WithEvents DataGridViewTextBoxColumn7 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Deletion As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ClBal As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Dgv_NoRecordLedger As System.Windows.Forms.DataGridView
     Friend WithEvents Column9 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DGV_ListOfLedgers As System.Windows.Forms.DataGridView

@@ -39,7 +39,7 @@ Partial Public Class Frm_Audit_MISDetails
             Dim TmpVal As String = Nothing
 
             RequestXML = Nothing
-            For Each COLLECTIONS In Chk_ListOfLedgers.CheckedItems
+            For Each COLLECTIONS As Object In Chk_ListOfLedgers.CheckedItems
 
                 ' Org_Ledger keeps the name as listed, for matching LEDGERNAME in the response.
                 ' Ledger is escaped for the request and also shows escaped in the progress

@@ -709,7 +709,7 @@ Partial Public Class Frm_Audit_MISDetails
         If DGV_LedVch_Summary.RowCount = 0 Then
             EndProgressBar()
             Dim wksheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(after:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            Dim FileName = GFName()
+            Dim FileName = GFName
             Try
                 ' Excel sheet names are limited to 31 characters and must be unique in the
                 ' workbook. If renaming fails, the new sheet keeps Excel's default name.
@@ -725,7 +725,7 @@ Partial Public Class Frm_Audit_MISDetails
         Else
             Me.Validation = "No"
             Dim wksheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(after:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            Dim FileName = GFName()
+            Dim FileName = GFName
             Try
                 SheetFileName = ListOfSheetNames(FileName)
                 Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName

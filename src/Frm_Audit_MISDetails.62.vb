@@ -66,7 +66,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Dim input As String = ResponseXML
                 ' Encoded line breaks and &quot; entities are deleted rather than decoded, so the
                 ' dates and amounts read from the XML carry neither.
-                Dim regex = New Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                Dim regex = New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
                 Dim result = regex.Replace(input, "")
                 ResponseXML = result
 

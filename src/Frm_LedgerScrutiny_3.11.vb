@@ -113,7 +113,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             gg = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Global.Globals.ThisAddIn.Application.Cells(1, 1).select
+                Globals.ThisAddIn.Application.Cells(1, 1).select
                 With Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight))
                     .Select()
                 End With
@@ -123,49 +123,49 @@ Partial Public Class Frm_LedgerScrutiny_3
                     .Replace(What:="$", Replacement:="", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 End With
 
-                Global.Globals.ThisAddIn.Application.Cells(1, 1).value = "Name"
-                Global.Globals.ThisAddIn.Application.Cells(1, 2).value = "Parent"
-                Global.Globals.ThisAddIn.Application.Cells(1, 3).value = "PrimaryGroup"
-                Global.Globals.ThisAddIn.Application.Cells(1, 4).value = "Amount"
+                Globals.ThisAddIn.Application.Cells(1, 1).value = "Name"
+                Globals.ThisAddIn.Application.Cells(1, 2).value = "Parent"
+                Globals.ThisAddIn.Application.Cells(1, 3).value = "PrimaryGroup"
+                Globals.ThisAddIn.Application.Cells(1, 4).value = "Amount"
 
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
-                Global.Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
-                Global.Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignTop
-                Global.Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select
+                Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignTop
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select
                 ' Row 2 is selected first so that freezing panes keeps only the header row fixed
                 ' while scrolling.
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
-                Global.Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignCenter
-                Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignCenter
-                Global.Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
-                Global.Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+                Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignCenter
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignCenter
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
                 Try
-                    Global.Globals.ThisAddIn.Application.ActiveSheet.Range("A2:C2").Select
-                    Global.Globals.ThisAddIn.Application.Selection.EntireColumn.Select
-                    With Global.Globals.ThisAddIn.Application.Selection
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("A2:C2").Select
+                    Globals.ThisAddIn.Application.Selection.EntireColumn.Select
+                    With Globals.ThisAddIn.Application.Selection
                         .HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
                     End With
-                    Global.Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select
-                    Global.Globals.ThisAddIn.Application.Selection.EntireColumn.Select
-                    With Global.Globals.ThisAddIn.Application.Selection
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select
+                    Globals.ThisAddIn.Application.Selection.EntireColumn.Select
+                    With Globals.ThisAddIn.Application.Selection
                         .HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
                     End With
-                    Global.Globals.ThisAddIn.Application.ActiveSheet.Columns("D:D").EntireColumn.Select
-                    With Global.Globals.ThisAddIn.Application.Selection
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("D:D").EntireColumn.Select
+                    With Globals.ThisAddIn.Application.Selection
                         ' Column D holds the balance amounts, so it gets the Comma number style
                         ' and right alignment.
                         .Style = "Comma"
                     End With
-                    Global.Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+                    Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Catch ex As Exception
 
                 End Try
                 Try
-                    Global.Globals.ThisAddIn.Application.Range("A1").Select()
-                    Global.Globals.ThisAddIn.Application.Selection.AutoFilter
+                    Globals.ThisAddIn.Application.Range("A1").Select()
+                    Globals.ThisAddIn.Application.Selection.AutoFilter
                 Catch ex As Exception
 
                 End Try
@@ -179,16 +179,16 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Try
                     ' A blank row 2 in columns A to E means the query returned no ledger. The
                     ' whole sheet is then cleared and a single message is left in A1.
-                    If Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Global.Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
-                        Global.Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select
-                        Global.Globals.ThisAddIn.Application.Selection.ClearContents
-                        Global.Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
-                        Global.Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select
+                        Globals.ThisAddIn.Application.Selection.ClearContents
+                        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit
                     End If
                 Catch ex As Exception
 
                 End Try
-                Global.Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
             Catch ex As Exception

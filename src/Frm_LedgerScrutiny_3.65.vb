@@ -261,7 +261,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     ' parsing, so line breaks and quotes inside names or narration are lost. For
                     ' example, "A&#13;&#10;B" becomes "AB". The pair is listed first so it is
                     ' removed as one match.
-                    Dim regex = New Text.RegularExpressions.Regex("" & "&#13;&#10;" & "|" & "&#10;" & "|" & "&#13;" & "|" & "&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                    Dim regex = New System.Text.RegularExpressions.Regex("" & "&#13;&#10;" & "|" & "&#10;" & "|" & "&#13;" & "|" & "&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
                     Dim EmpResult = regex.Replace(txnResponse, "")
                     response = EmpResult
                 Catch ex As Exception

@@ -585,7 +585,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     ' Encoded line breaks and &quot; entities are removed before parsing, so text
                     ' reaches the grid without line breaks or double quotes.
-                    Dim REptn As New Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", Text.RegularExpressions.RegexOptions.Compiled)
+                    Dim REptn As New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", System.Text.RegularExpressions.RegexOptions.Compiled)
 
                     Dim Result1 = REptn.Replace(input1, "")
 

@@ -205,8 +205,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                                 "<REPORT NAME=""Ledger Vouchers"" ISMODIFY=""Yes"">" &
                                                     "<ADD> SET:ExplodeVNum :""Yes""</ADD>" &
                                                     "<ADD> SET: ExplodeFlag :""No""</ADD>" &
-                                                    "<ADD> SET: SVFROMDATE :""" & Day(Dtp_StartDate_Ext.Value) & "/" & Month(Dtp_StartDate_Ext.Value) & "/" & Year(Dtp_StartDate_Ext.Value) & """</ADD>" &
-                                                    "<ADD> SET: SVTODATE :""" & Day(Dtp_EndDate_Ext.Value) & "/" & Month(Dtp_EndDate_Ext.Value) & "/" & Year(Dtp_EndDate_Ext.Value) & """</ADD>" &
+                                                    "<ADD> SET: SVFROMDATE :""" & DateAndTime.Day(Dtp_StartDate_Ext.Value) & "/" & Month(Dtp_StartDate_Ext.Value) & "/" & Year(Dtp_StartDate_Ext.Value) & """</ADD>" &
+                                                    "<ADD> SET: SVTODATE :""" & DateAndTime.Day(Dtp_EndDate_Ext.Value) & "/" & Month(Dtp_EndDate_Ext.Value) & "/" & Year(Dtp_EndDate_Ext.Value) & """</ADD>" &
                                                     "<ADD> SET:ExplodeNarrFlag :""No""</ADD>" &
                                                 "</REPORT>" &
                                             "</TDLMESSAGE>" &

@@ -39,7 +39,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             ' Each pass fetches, tabulates and writes one ledger. The grid is cleared on every
             ' pass, so the sheet copy at the end holds only that ledger's rows.
-            For Each val In Ary_SundryCreditorsLedgers
+            For Each val As Object In Ary_SundryCreditorsLedgers
 
                 Ledger = val.ToString()
 

@@ -993,7 +993,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             DGV_DisplayExt.Rows(i).Cells(4).Value = DGV_DisplayExt.Rows(i).Cells(4).Value.ToString.Replace("-", "")
                             Dim cellValue As String = DGV_DisplayExt.Rows(i).Cells(4).Value
                             If (cellValue <> Nothing) Then
-                                For Each chr In cellValue
+                                For Each chr As Char In cellValue
                                     Select Case chr
                                         Case "0"c To "9"c, "."c
                                         Case Else
@@ -1008,7 +1008,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Else
                             Dim cellValue2 As String = DGV_DisplayExt.Rows(i).Cells(5).Value
                             If (cellValue2 <> Nothing) Then
-                                For Each chr In cellValue2
+                                For Each chr As Char In cellValue2
                                     Select Case chr
                                         Case "0"c To "9"c, "."c
                                         Case Else

@@ -791,4 +791,204 @@ Partial Public Class Frm_SalesReg_Basic
             GlobalVariable1.EndProgressBar()
         End Try
     End Sub
+
+    Private Sub Add_ParentAndPrimaryGroup()
+        Dim r As Integer
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Call LedgersList()
+        Try
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+            r = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Excel.XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            Globals.ThisAddIn.Application.Selection.Insert(Shift:=Excel.XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C1").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "PrimaryGroup"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-1]," & LedgersListName & "!R2C1:R" & RCnt & "C3,2,0)"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-2]," & LedgersListName & "!R2C1:R" & RCnt & "C3,3,0)"
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
+            Try
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & ""))
+            Catch ex As Exception
+
+            End Try
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C" & r & "").Select()
+            Globals.ThisAddIn.Application.Selection.Copy()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+            Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False _
+        , Transpose:=False)
+            Globals.ThisAddIn.Application.CutCopyMode = False
+
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+        End Try
+
+        Try
+            If DB_Trendline_PrimaryGroupStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DB_Trendline_ParentStatus = "True" Then
+            Else
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
+                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False _
+        , SearchFormat:=False).Select()
+                Dim tmpField As String = Globals.ThisAddIn.Application.Selection.Address
+                tmpField = REMOVEALPHA(tmpField)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("" & tmpField & ":" & tmpField & "").Delete()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+
+    Private Sub LedgersList()
+        Try
+            Dim querytable As Excel.QueryTable
+            Dim ADOcn As Object = Nothing
+            Dim RecordSet As Object = Nothing
+            Dim tbl As String, j As Integer
+            Dim tbColl As String
+            tbl = "ListofAllLedgers"
+            tbColl = "$Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group]"
+            Try
+                If IntPtr.Size = 4 Then
+                    ADOcn = CreateObject("ADODB.Connection")
+                    ADOcn.Open("DSN=TallyODBC_9000;")
+                ElseIf IntPtr.Size = 8 Then
+                    ADOcn = CreateObject("ADODB.Connection")
+                    ADOcn.Open("DSN=TallyODBC64_9000;")
+                End If
+            Catch ex As Exception
+            End Try
+            Try
+                HttpReplace()
+            Catch ex As Exception
+            End Try
+            j = 1
+            Try
+                RecordSet = CreateObject("ADODB.Recordset")
+                RecordSet.CursorLocation = 3
+                RecordSet.Open("Select " & tbColl & " From  " & tbl & " ", ADOcn, 1, 3)
+                Try
+                    HttpReplace()
+                Catch ex As Exception
+                End Try
+            Catch ex As Exception
+            End Try
+            Try
+                HttpReplace()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = "All_ListofLedgers"
+                LedgersListName = Globals.ThisAddIn.Application.ActiveSheet.Name
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ActiveSheet.Name = "All_ListofLedgers_" & Now.Millisecond
+                LedgersListName = Globals.ThisAddIn.Application.ActiveSheet.Name
+            End Try
+            Try
+                Delimiters()
+            Catch ex As Exception
+            End Try
+            querytable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            cDs = New Data.DataSet
+            querytable.Refresh()
+            ADOcn.Close()
+            ADOcn = Nothing
+            Try
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.Cells(1, 1).select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
+                Try
+                    If msoffice = "Excel.Application.14" Then Globals.ThisAddIn.Application.Selection.Replace(What:="$", Replacement:="", LookAt:=Excel.XlLookAt.xlPart,
+                                                    SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                                                    SearchFormat:=False, ReplaceFormat:=False)
+                Catch ex As Exception
+
+                End Try
+                Globals.ThisAddIn.Application.Cells(1, 1).value = "Name"
+                Globals.ThisAddIn.Application.Cells(1, 2).value = "Parent"
+                Globals.ThisAddIn.Application.Cells(1, 3).value = "Primary_Group"
+                Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select
+                Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+                Try
+                    Globals.ThisAddIn.Application.Range("A1").Select()
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                Catch ex As Exception
+                End Try
+                Try
+                    HormoniseColName()
+                    HormoniseWorksheetName()
+                Catch ex As Exception
+                End Try
+                Try
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And
+                        Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select() : Globals.ThisAddIn.Application.Selection.ClearContents()
+                        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit
+                    End If
+                Catch ex As Exception
+                End Try
+                RCnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+            Catch ex As Exception
+            End Try
+        Catch ex As Exception
+            EndProgressBar()
+        End Try
+    End Sub
+
 End Class

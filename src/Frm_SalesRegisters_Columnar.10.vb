@@ -996,11 +996,11 @@ Partial Public Class Frm_SalesRegisters_Columnar
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=xlPart,
-                    SearchOrder:=xlByRows, MatchCase:=False, SearchFormat:=False,
+                    Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=XlLookAt.xlPart,
+                    SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                     ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=xlPart,
-                    SearchOrder:=xlByRows, MatchCase:=False, SearchFormat:=False,
+                    Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=XlLookAt.xlPart,
+                    SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                     ReplaceFormat:=False)
                 Catch ex As Exception
 
@@ -1012,11 +1012,11 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select
             ' Removing the CDate(' and ') text lets Excel turn column A back into dates.
-            Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=xlPart,
-            SearchOrder:=xlByRows, MatchCase:=False, SearchFormat:=False,
+            Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=XlLookAt.xlPart,
+            SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
             ReplaceFormat:=False)
-            Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=xlPart,
-            SearchOrder:=xlByRows, MatchCase:=False, SearchFormat:=False,
+            Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=XlLookAt.xlPart,
+            SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
             ReplaceFormat:=False)
 
             Try
@@ -1102,8 +1102,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 ' When no "Narration" header exists, Find returns Nothing. The Select then throws,
                 ' the Catch skips the deletion, and the sheet is left as it is.
                 Globals.ThisAddIn.Application.Selection.Find(What:="Narration",
-                After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=xlFormulas, LookAt:=xlWhole,
-                SearchOrder:=xlByRows, SearchDirection:=xlNext, MatchCase:=False,
+                After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlWhole,
+                SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False,
                 SearchFormat:=False).Select
                 Dim str As String = Globals.ThisAddIn.Application.Selection.Address
                 str = REMOVEALPHA(str)
@@ -1141,8 +1141,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' When the "VchNumber" header is missing, the Catch only puts the selection back on
             ' A1.
             Globals.ThisAddIn.Application.Selection.Find(What:="VchNumber",
-            After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=xlFormulas, LookAt:=xlWhole,
-            SearchOrder:=xlByRows, SearchDirection:=xlNext, MatchCase:=False,
+            After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlWhole,
+            SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False,
             SearchFormat:=False).Select
             str1 = Globals.ThisAddIn.Application.Selection.Address
             str1 = REMOVEALPHA(str1)
@@ -1234,8 +1234,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 Globals.ThisAddIn.Application.Rows("1:1").Select
                 Try
                     ' Only row 1 is searched, so data cells that contain "#" are left alone.
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="#", Replacement:=".", LookAt:=xlPart,
-                        SearchOrder:=xlByRows, MatchCase:=False, SearchFormat:=False,
+                    Globals.ThisAddIn.Application.Selection.Replace(What:="#", Replacement:=".", LookAt:=XlLookAt.xlPart,
+                        SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                         ReplaceFormat:=False)
                 Catch ex As Exception
 
@@ -1249,8 +1249,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select
                 Globals.ThisAddIn.Application.Selection.Find(What:="VchNumber",
-                After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=xlFormulas, LookAt:=xlWhole,
-                SearchOrder:=xlByRows, SearchDirection:=xlNext, MatchCase:=False,
+                After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlWhole,
+                SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False,
                 SearchFormat:=False).Select
                 Dim str2 As String = Globals.ThisAddIn.Application.Selection.Address
                 str2 = REMOVEALPHA(str2)
@@ -1274,6 +1274,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
         Try
             Dim SheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+            Dim XL_LastRow_AllCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName).Sort.SortFields.Clear
             ' Rows are sorted by column A, then D, then E. Row 1 is kept as the header.
@@ -1285,7 +1286,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD" & XL_LastRow_AllCol))
                 .Header = XlYesNoGuess.xlYes
                 .MatchCase = False
-                .Orientation = xlSortColumns
+                .Orientation = XlSortOrientation.xlSortColumns
                 .SortMethod = XlSortMethod.xlPinYin
                 .Apply()
 
@@ -1310,7 +1311,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 Globals.ThisAddIn.Application.Columns("D:G").Select
                 Globals.ThisAddIn.Application.Selection.Cut
                 Globals.ThisAddIn.Application.Columns("C:C").select
-                Globals.ThisAddIn.Application.Selection.Insert(Shift:=xlToRight)
+                Globals.ThisAddIn.Application.Selection.Insert(Shift:=XlDirection.xlToRight)
                 Globals.ThisAddIn.Application.Range("A2").select
             Catch ex As Exception
 
@@ -1327,8 +1328,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Globals.ThisAddIn.Application.Sheets(Sheet_Name1).Select()
             Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select
             Globals.ThisAddIn.Application.Selection.Find(What:="Narration",
-After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=xlFormulas, LookAt:=xlWhole,
-SearchOrder:=xlByRows, SearchDirection:=xlNext, MatchCase:=False,
+After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlWhole,
+SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False,
 SearchFormat:=False).Select
             Dim tr1 As String = Globals.ThisAddIn.Application.Selection.Address
             tr1 = REMOVEALPHA(tr1)
