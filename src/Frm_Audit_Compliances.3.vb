@@ -1,3 +1,7 @@
+Imports System.Text.RegularExpressions
+Imports System.IO
+Imports System.Data.Odbc
+Imports System.Xml
 Imports System.Windows.Forms
 Imports Microsoft.Office.Interop
 Imports System.Math
@@ -1413,4 +1417,1120 @@ Partial Public Class Frm_Audit_Compliances
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
+
+    Private Sub DisplayListOfLedgers()
+        Try
+
+
+            Dim LineName As String = Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Value
+            If LineName = "No Records Found" Then
+                Exit Sub
+            End If
+        Catch ex As Exception
+
+        End Try
+        Try
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Call STartProgressBar()
+
+            Dim ActiveSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+            GFName = "DayBook_Extract"
+            gREQryStr = "Select [Name] From [" & ActiveSheetName & "$] Group By [Name]"
+            Dim xSheetName As String = ""
+            s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
+
+            With New FrmNavigate
+                If FrmResultsEarlyBinding() Then
+
+                    If cDs.Tables(0).Rows.Count = 0 Then
+                        Call EndProgressBar()
+                        Exit Sub
+                    End If
+
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    Globals.ThisAddIn.Application.ScreenUpdating = False
+
+                    .LoadClassify()
+                    .ExportToExcel()
+
+                    xSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+
+                End If
+            End With
+
+            Dim ShtName As String = ActualShtName
+            Try
+                SheetFileName = ListOfSheetNames(ShtName)
+                Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName
+            Catch ex As Exception
+
+            End Try
+            Add_Filter()
+            Dim LastRow As Integer
+            LastRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C1").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "PrimaryGroup"
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D1").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "ClosingBalance"
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-1]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C4,2,0)"
+
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-2]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C4,3,0)"
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-3]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C4,4,0)"
+
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2:D2").Select()
+                Try
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("B2:D" & LastRow))
+                Catch ex As Exception
+
+                End Try
+
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2:D" & LastRow).Select()
+                Globals.ThisAddIn.Application.Selection.Copy()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
+                Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:= _
+                False, Transpose:=False)
+                Globals.ThisAddIn.Application.CutCopyMode = False
+                Globals.ThisAddIn.Application.ActiveSheet.Cells.Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Cells.EntireColumn.AutoFit()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Name"
+
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("D:D").Select()
+                Globals.ThisAddIn.Application.Selection.Style = "Comma"
+
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("B:D").Select()
+                    Globals.ThisAddIn.Application.Selection.Replace(What:="#N/A", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows,
+                                                           MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                Catch ex As Exception
+
+                End Try
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+
+    Private Sub ListOfLedgersDetails4Vouchers()
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Try
+            Call GlobalVariable1.SelectAll(Chk_ListOfLedgers)
+        Catch ex As Exception
+
+        End Try
+
+        Me.DGV_DisplayExt.Rows.Clear()
+        Me.DGV_DisplayExt.DataSource = Nothing
+
+        Dim Response_Trans As String
+        Try
+            GlobalVariable1.StartProgressBar1()
+
+            Response_Trans = Nothing
+            GlobalVariable1.RequestXML = Nothing
+
+            For Each itemChecked As Object In Me.Chk_ListOfLedgers.CheckedItems
+                Ledger = itemChecked.ToString()
+                Tr_Led = Ledger
+                If Ledger.Contains("&") Then
+                    Try
+                        Ledger = Ledger.Replace("&", "&amp;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("""") Then
+                    Try
+                        Ledger = Ledger.Replace("""", "")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Â") Then
+                    Try
+                        Ledger = Ledger.Replace("Â", "&#194;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ĉ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ĉ", "&#264;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ê") Then
+                    Try
+                        Ledger = Ledger.Replace("Ê", "&#202;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ĝ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ĝ", "&#284;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ĥ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ĥ", "&#292;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Î") Then
+                    Try
+                        Ledger = Ledger.Replace("Î", "&#206;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ĵ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ĵ", "&#308;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ô") Then
+                    Try
+                        Ledger = Ledger.Replace("Ô", "&#212;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ŝ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ŝ", "&#348;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Û") Then
+                    Try
+                        Ledger = Ledger.Replace("Û", "&#219;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ŵ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ŵ", "&#372;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ŷ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ŷ", "&#374;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("Ẑ") Then
+                    Try
+                        Ledger = Ledger.Replace("Ẑ", "&#7824;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("â") Then
+                    Try
+                        Ledger = Ledger.Replace("â", "&#226;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ĉ") Then
+                    Try
+                        Ledger = Ledger.Replace("ĉ", "&#265;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ê") Then
+                    Try
+                        Ledger = Ledger.Replace("ê", "&#234;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ĝ") Then
+                    Try
+                        Ledger = Ledger.Replace("ĝ", "&#285;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ĥ") Then
+                    Try
+                        Ledger = Ledger.Replace("ĥ", "&#293;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("î") Then
+                    Try
+                        Ledger = Ledger.Replace("î", "&#238;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ĵ") Then
+                    Try
+                        Ledger = Ledger.Replace("ĵ", "&#309;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ô") Then
+                    Try
+                        Ledger = Ledger.Replace("ô", "&#244;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ŝ") Then
+                    Try
+                        Ledger = Ledger.Replace("ŝ", "&#349;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("û") Then
+                    Try
+                        Ledger = Ledger.Replace("û", "&#251;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ŵ") Then
+                    Try
+                        Ledger = Ledger.Replace("ŵ", "&#373;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ŷ") Then
+                    Try
+                        Ledger = Ledger.Replace("ŷ", "&#375;")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("ẑ") Then
+                    Try
+                        Ledger = Ledger.Replace("ẑ", "&#7825;")
+                    Catch ex As Exception
+                    End Try
+                Else
+                    Ledger = Ledger
+                End If
+
+                Try
+                    If Rb_TallyGateway.Checked = True Then
+                        GlobalVariable1.RequestXML = "<ENVELOPE>" +
+                                                     "<HEADER>" +
+                                                     "<VERSION>1</VERSION>" +
+                                                     "<TALLYREQUEST>Export</TALLYREQUEST>" +
+                                                     "<TYPE>Collection</TYPE>" +
+                                                     "<ID>Vouchers of Party</ID>" +
+                                                     "</HEADER>" +
+                                                     "<BODY>" +
+                                                     "<DESC>" +
+                                                     "<STATICVARIABLES>" +
+                                                     "<EXPLODEFLAG>Yes</EXPLODEFLAG>" +
+                                                     "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" +
+                                                     "<SVFROMDATE TYPE=" + """Date""" + ">" + """" + "01/04/" + GlobalVariable1.gReMinVal + """" + "</SVFROMDATE>" +
+                                                     "<SVTODATE TYPE=" + """Date""" + ">" + """" + "31/03/" + GlobalVariable1.gReMaxVal + """" + "</SVTODATE>" +
+                                                     "</STATICVARIABLES>" +
+                                                     "<TDL>" +
+                                                     "<TDLMESSAGE>" +
+                                                     "<COLLECTION NAME=" + """Vouchers of Party""" + " ISMODIFY=" + """No""" + ">" +
+                                                     "<TYPE>VOUCHERS:LEDGER</TYPE>" +
+                                                     "<CHILDOF>" + """" + Ledger + """" + "</CHILDOF>" +
+                                                     "<FETCH>ADDRESS.LIST,DATE,PARTYNAME,ALLLEDGERENTRIES.LIST,Narration,NARRATION," +
+                                                             "INSTRUMENTNUMBER,REFERENCE,ENTEREDBY</FETCH>" +
+                                                     "</COLLECTION>" +
+                                                     "</TDLMESSAGE>" +
+                                                     "</TDL>" +
+                                                     "</DESC>" +
+                                                     "</BODY>" +
+                                                     "</ENVELOPE>"
+                    ElseIf Rb_Custom.Checked = True Then
+                        GlobalVariable1.RequestXML = "<ENVELOPE>" +
+                                                     "<HEADER>" +
+                                                     "<VERSION>1</VERSION>" +
+                                                     "<TALLYREQUEST>Export</TALLYREQUEST>" +
+                                                     "<TYPE>Collection</TYPE>" +
+                                                     "<ID>Vouchers of Party</ID>" +
+                                                     "</HEADER>" +
+                                                     "<BODY>" +
+                                                     "<DESC>" +
+                                                     "<STATICVARIABLES>" +
+                                                     "<EXPLODEFLAG>Yes</EXPLODEFLAG>" +
+                                                     "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" +
+                                                     "<SVFROMDATE TYPE=" + """Date""" + ">" + """" + "01/04/" + GlobalVariable1.gReMinVal + """" + "</SVFROMDATE>" +
+                                                     "<SVTODATE TYPE=" + """Date""" + ">" + """" + "31/03/" + GlobalVariable1.gReMaxVal + """" + "</SVTODATE>" +
+                                                     "</STATICVARIABLES>" +
+                                                     "<TDL>" +
+                                                     "<TDLMESSAGE>" +
+                                                     "<COLLECTION NAME=" + """Vouchers of Party""" + " ISMODIFY=" + """No""" + ">" +
+                                                     "<TYPE>VOUCHERS:LEDGER</TYPE>" +
+                                                     "<CHILDOF>" + """" + Ledger + """" + "</CHILDOF>" +
+                                                     "<FETCH>ADDRESS.LIST,DATE,PARTYNAME,ALLLEDGERENTRIES.LIST,Narration,NARRATION," +
+                                                             "INSTRUMENTNUMBER,REFERENCE,ENTEREDBY</FETCH>" +
+                                                     "</COLLECTION>" +
+                                                     "</TDLMESSAGE>" +
+                                                     "</TDL>" +
+                                                     "</DESC>" +
+                                                     "</BODY>" +
+                                                     "</ENVELOPE>"
+                    End If
+                    Response_Trans = Nothing
+                    Response_Trans = GlobalVariable1.Response_TallyRequest()
+
+                    Try
+                        If Ledger.Contains("&#194;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Â")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Â")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#264;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ĉ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ĉ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#202;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ê")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ê")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#284;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ĝ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ĝ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#292;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ĥ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ĥ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#206;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Î")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Î")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#308;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ĵ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ĵ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#212;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ô")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ô")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#348;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ŝ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ŝ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#219;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Û")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Û")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#372;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ŵ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ŵ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#374;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ŷ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ŷ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#7824;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "Ẑ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "Ẑ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#226;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "â")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "â")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#265;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ĉ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ĉ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#234;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ê")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ê")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#285;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ĝ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ĝ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#293;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ĥ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ĥ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#238;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "î")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "î")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#309;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ĵ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ĵ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#244;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ô")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ô")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#349;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ŝ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ŝ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#251;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "û")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "û")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#373;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ŵ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ŵ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#375;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ŷ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ŷ")
+                            Catch ex As Exception
+                            End Try
+                        ElseIf Ledger.Contains("&#7825;") Then
+                            Try
+                                Response_Trans = Response_Trans.Replace("?", "ẑ")
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Response_Trans = Response_Trans.Replace("�", "ẑ")
+                            Catch ex As Exception
+                            End Try
+                        Else
+                            Response_Trans = Response_Trans.Replace("?", "")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        GlobalVariable1.HttpReplace()
+                    Catch ex As Exception
+                    End Try
+                Catch ex As Exception
+                    GlobalVariable1.EndProgressBar()
+                    MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
+                End Try
+
+                Try
+                    GlobalVariable1.HttpReplace()
+                Catch ex As Exception
+                End Try
+                GlobalVariable1.EndProgressBar()
+                PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
+                If Response_Trans = Nothing Then
+                    GlobalVariable1.EndProgressBar()
+                    Exit Sub
+                End If
+
+                Try
+                    Dim inputGst As String = Response_Trans
+                    Dim objRegex As New Regex("&#13;&#10;|&#10;|&#13;|&quot;", RegexOptions.Compiled)
+                    Dim selectedGst As String = objRegex.Replace(inputGst, "")
+                    Response_Trans = selectedGst
+                Catch ex As Exception
+                End Try
+                Try
+                    Response_Trans = Response_Trans.Replace(ChrW(5).ToString(), " ")
+                Catch ex As Exception
+                End Try
+
+                Try
+                    Dim GroupTB As XmlDocument = New XmlDocument()
+                    Try
+                        GroupTB.Load(New StringReader(Response_Trans))
+                    Catch ex As Exception
+                        GetNewXMLFile(Response_Trans)
+                        GroupTB.Load(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    End Try
+                    Dim Vch_Nodes As XmlNodeList = GroupTB.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                    For Each Vch_Node As XmlNode In Vch_Nodes
+                        Dim VchDate As String = ""
+                        Dim VchType As String = ""
+                        Dim VchNo_1 As String = ""
+                        Dim VchDate_New As String = Nothing
+                        Dim isOptional As String = "NO"
+
+                        Try
+                            VchDate = Vch_Node.SelectSingleNode("DATE").InnerText
+                            VchType = Vch_Node.SelectSingleNode("VOUCHERTYPENAME").InnerText
+                            Try
+                                If VchType = ("Attendance") Then
+                                    Continue For
+                                End If
+                            Catch ex As Exception
+                            End Try
+                            VchNo_1 = Vch_Node.SelectSingleNode("VOUCHERNUMBER").InnerText
+                            isOptional = Vch_Node.SelectSingleNode("ISOPTIONAL").InnerText
+                            If LCase(isOptional) = LCase("Yes") Then
+                                VchNo_1 = "(Optional) " & VchNo_1
+                            End If
+                        Catch ex As Exception
+
+                        End Try
+                        Try
+
+                            If VchDate IsNot Nothing Or VchDate <> "" Then
+                                VchDate_New = CStr(CDate(VchDate.Substring(6, 2) & "/" & VchDate.Substring(4, 2) & "/" & VchDate.Substring(0, 4)))
+                                VchDate_New = VchDate.Substring(6, 2) & " " & getMonthName(VchDate.Substring(4, 2)) & " " & VchDate.Substring(0, 4)
+                            End If
+                        Catch ex As Exception
+                            VchDate_New = VchDate.Substring(6, 2) & " " & getMonthName(VchDate.Substring(4, 2)) & " " & VchDate.Substring(0, 4)
+                        End Try
+
+                        Try
+                            Me.DGV_DisplayExt.Refresh()
+                            Me.DGV_DisplayExt.ColumnCount = 8
+                        Catch ex As Exception
+                        End Try
+                        Me.DGV_DisplayExt.Rows.Add()
+                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(0).Value = VchDate_New
+                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(2).Value = VchType
+                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(3).Value = VchNo_1
+                        Dim ledgers_List As XmlNodeList
+                        Dim id As Integer = 0
+                        ledgers_List = Vch_Node.SelectNodes("LEDGERENTRIES.LIST")
+                        For Each ledger_Node As XmlNode In ledgers_List
+                            If id = 0 Then
+                                Dim Ledger_Name As String = ""
+                                Dim Ledger_Amt As String = ""
+                                Try
+                                    Ledger_Name = ledger_Node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Ledger_Amt = ledger_Node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+
+                                End Try
+                                Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                If Ledger_Amt.Contains("-") Then
+                                    If Ledger_Amt.Contains("=") Then
+                                        Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                    Else
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                    End If
+                                Else
+                                    If Ledger_Amt.Contains("=") Then
+                                        Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                    Else
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                    End If
+                                End If
+
+                            Else
+                                Try
+                                    Me.DGV_DisplayExt.Refresh()
+                                    Me.DGV_DisplayExt.ColumnCount = 8
+                                Catch ex As Exception
+                                End Try
+                                Me.DGV_DisplayExt.Rows.Add()
+                                Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(0).Value = VchDate_New
+                                Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(2).Value = VchType
+                                Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(3).Value = VchNo_1
+
+                                Dim Ledger_Name As String = ""
+                                Dim Ledger_Amt As String = ""
+                                Try
+                                    Ledger_Name = ledger_Node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Ledger_Amt = ledger_Node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+
+                                End Try
+                                Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                If Ledger_Amt.Contains("-") Then
+                                    If Ledger_Amt.Contains("=") Then
+                                        Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                    Else
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                    End If
+                                Else
+                                    If Ledger_Amt.Contains("=") Then
+                                        Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                    Else
+                                        Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                    End If
+                                End If
+
+                            End If
+                            id = id + 1
+                        Next
+
+                        Try
+                            Dim ledgers_List_1 As XmlNodeList
+                            ledgers_List_1 = Vch_Node.SelectNodes("ALLLEDGERENTRIES.LIST")
+                            For Each ledger_Node_1 As XmlNode In ledgers_List_1
+
+                                If id = 0 Then
+                                    Dim Ledger_Name As String = ""
+                                    Dim Ledger_Amt As String = ""
+                                    Try
+                                        Ledger_Name = ledger_Node_1.SelectSingleNode("LEDGERNAME").InnerText
+                                        Ledger_Amt = ledger_Node_1.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                    If Ledger_Amt.Contains("-") Then
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                        End If
+                                    Else
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                        End If
+                                    End If
+
+                                Else
+                                    Try
+                                        Me.DGV_DisplayExt.Refresh()
+                                        Me.DGV_DisplayExt.ColumnCount = 8
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows.Add()
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(0).Value = VchDate_New
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(2).Value = VchType
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(3).Value = VchNo_1
+
+                                    Dim Ledger_Name As String = ""
+                                    Dim Ledger_Amt As String = ""
+                                    Try
+                                        Ledger_Name = ledger_Node_1.SelectSingleNode("LEDGERNAME").InnerText
+                                        Ledger_Amt = ledger_Node_1.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                    If Ledger_Amt.Contains("-") Then
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                        End If
+                                    Else
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                        End If
+                                    End If
+
+                                End If
+                                id = id + 1
+                            Next
+                        Catch ex As Exception
+                        End Try
+
+                        Try
+                            Dim ledgers_List_2 As XmlNodeList
+                            ledgers_List_2 = Vch_Node.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
+                            For Each ledger_Node_2 As XmlNode In ledgers_List_2
+
+                                If id = 0 Then
+                                    Dim Ledger_Name As String = ""
+                                    Dim Ledger_Amt As String = ""
+                                    Try
+                                        Ledger_Name = ledger_Node_2.SelectSingleNode("LEDGERNAME").InnerText
+                                        Ledger_Amt = ledger_Node_2.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                    If Ledger_Amt.Contains("-") Then
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                        End If
+                                    Else
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                        End If
+                                    End If
+
+                                Else
+                                    Try
+                                        Me.DGV_DisplayExt.Refresh()
+                                        Me.DGV_DisplayExt.ColumnCount = 8
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows.Add()
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(0).Value = VchDate_New
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(2).Value = VchType
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(3).Value = VchNo_1
+
+                                    Dim Ledger_Name As String = ""
+                                    Dim Ledger_Amt As String = ""
+                                    Try
+                                        Ledger_Name = ledger_Node_2.SelectSingleNode("LEDGERNAME").InnerText
+                                        Ledger_Amt = ledger_Node_2.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+                                    Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(1).Value = Ledger_Name
+                                    If Ledger_Amt.Contains("-") Then
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Dedit_Creadit(1).Replace("-₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(4).Value = Ledger_Amt.Replace("-", "")
+                                        End If
+                                    Else
+                                        If Ledger_Amt.Contains("=") Then
+                                            Dim Dedit_Creadit() As String = Ledger_Amt.Split("=")
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Dedit_Creadit(1).Replace(" ₹ ", "")
+                                        Else
+                                            Me.DGV_DisplayExt.Rows(Me.DGV_DisplayExt.RowCount - 1).Cells(5).Value = Ledger_Amt
+                                        End If
+                                    End If
+
+                                End If
+                                id = id + 1
+                            Next
+                        Catch ex As Exception
+                        End Try
+                    Next
+
+                Catch ex As Exception
+                End Try
+
+            Next
+            If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
+                Try
+                    Dim Objconnection As New OdbcConnection
+                    Dim Dt_GetData As New DataTable
+                    Dim Req_Parent As String
+
+                    Try
+                        If IntPtr.Size = 4 Then     ' 32-bit
+                            Objconnection = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                        ElseIf IntPtr.Size = 8 Then ' 64-bit
+                            Objconnection = New OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                    Req_Parent = ""
+                    Req_Parent = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
+                    Objconnection.Open()
+                    Dim Ledg_Parent As OdbcDataAdapter = New OdbcDataAdapter(Req_Parent, Objconnection)
+                    Ledg_Parent.Fill(Dt_GetData)
+                    Objconnection.Close()
+
+                    For Each Ledg As DataRow In Dt_GetData.Rows
+                        For GV_R = 0 To DGV_DisplayExt.RowCount - 1
+                            If LCase(Ledg(0)) = LCase(Me.DGV_DisplayExt.Rows(GV_R).Cells(1).Value) Then
+                                DGV_DisplayExt.Rows(GV_R).Cells(6).Value = Ledg(1)
+                                DGV_DisplayExt.Rows(GV_R).Cells(7).Value = Ledg(2)
+                            End If
+                        Next
+                    Next
+                Catch ex As Exception
+
+                End Try
+
+            End If
+            Try
+                For GV_R = 0 To DGV_DisplayExt.Rows.Count - 1
+                    If Not Me.DGV_DisplayExt.Rows(GV_R).Cells(4).Value Is Nothing Then
+                        Me.DGV_DisplayExt.Rows(GV_R).Cells(4).Value = Me.DGV_DisplayExt.Rows(GV_R).Cells(4).Value.ToString.Replace("-", "")
+                        Dim cellText As String = DGV_DisplayExt.Rows(GV_R).Cells(4).Value
+                        If Not cellText = Nothing Then
+                            For Each ch As Char In cellText
+                                Select Case ch
+                                    Case "0"
+                                    Case "1"
+                                    Case "2"
+                                    Case "3"
+                                    Case "4"
+                                    Case "5"
+                                    Case "6"
+                                    Case "7"
+                                    Case "8"
+                                    Case "9"
+                                    Case "."
+                                    Case Else
+                                        cellText = cellText.Replace(ch, String.Empty)
+                                End Select
+                            Next
+
+                        End If
+                        Me.DGV_DisplayExt.Rows(GV_R).Cells(4).Value = cellText
+                    End If
+                    If Not Me.DGV_DisplayExt.Rows(GV_R).Cells(5).Value Is Nothing Then
+                        Dim cellText As String = DGV_DisplayExt.Rows(GV_R).Cells(5).Value
+                        If Not cellText = Nothing Then
+                            For Each ch As Char In cellText
+                                Select Case ch
+                                    Case "0"
+                                    Case "1"
+                                    Case "2"
+                                    Case "3"
+                                    Case "4"
+                                    Case "5"
+                                    Case "6"
+                                    Case "7"
+                                    Case "8"
+                                    Case "9"
+                                    Case "."
+                                    Case Else
+                                        cellText = cellText.Replace(ch, String.Empty)
+                                End Select
+                            Next
+
+                        End If
+                        Me.DGV_DisplayExt.Rows(GV_R).Cells(5).Value = cellText
+                    End If
+                Next
+            Catch ex As Exception
+            End Try
+            DGV_DisplayExt.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            DGV_DisplayExt.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+
+            If DGV_DisplayExt.RowCount = 0 Then
+                GlobalVariable1.EndProgressBar()
+                Dim NewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing,
+                                                   Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim gfname As String = GlobalVariable1.GFName
+                Try
+                    SheetFileName = GlobalVariable1.ListOfSheetNames(gfname)
+                    Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName
+                Catch ex As Exception
+
+                End Try
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit
+                Exit Sub
+            End If
+            Tr_Bal = "No"
+            Dim NewSheet_1 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing,
+                                                   Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            Dim gfname_1 As String = GlobalVariable1.GFName
+            Try
+                SheetFileName = GlobalVariable1.ListOfSheetNames(gfname_1)
+                Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName
+            Catch ex As Exception
+            End Try
+            Try
+                GlobalVariable1.Delimiters()
+            Catch ex As Exception
+
+            End Try
+
+            For Col_Len = 0 To Me.DGV_DisplayExt.Columns.Count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, Col_Len + 1) = Me.DGV_DisplayExt.Columns(Col_Len).HeaderText().ToString()
+            Next
+            Dim ActSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+            Dim misValue As Object = System.Reflection.Missing.Value
+            With ActSheet
+                .Range("A1", misValue).EntireRow.Font.Bold = True
+
+                DGV_DisplayExt.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+                Me.DGV_DisplayExt.SelectAll()
+                Dim contents As String = TryCast(DGV_DisplayExt.GetClipboardContent().GetData(DataFormats.UnicodeText), String)
+                System.Windows.Forms.Clipboard.SetText(contents, TextDataFormat.UnicodeText)
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Paste
+            End With
+
+            releaseObject1(ActSheet)
+
+
+            Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.font.bold = True
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+
+            For K As Object = 0 To Globals.ThisAddIn.Application.ActiveSheet.UsedRange.columns.count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, K + 1).entirecolumn.select
+                If Globals.ThisAddIn.Application.Selection.ColumnWidth > 80 Then
+                    Globals.ThisAddIn.Application.Selection.ColumnWidth = 80
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, K + 1).entirecolumn.WrapText = True
+                End If
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, K + 1).select
+            Next
+
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 4).entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 5).entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 6).entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 7).entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.Cells(1, 8).entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.Cells(1, 1).Select()
+            Catch ex As Exception
+
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").EntireColumn.Select
+                Globals.ThisAddIn.Application.Selection.Style = "Comma"
+            Catch ex As Exception
+
+            End Try
+            Try
+                If Chk_PrimaryGroup.Checked = False Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("H:H").Delete
+                End If
+            Catch ex As Exception
+
+            End Try
+            Try
+                If Chk_Parent.Checked = False Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("G:G").Delete
+                End If
+            Catch ex As Exception
+
+            End Try
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+            GlobalVariable1.EndProgressBar()
+
+
+            Try
+                If File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
+                    File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+
+            End Try
+            GlobalVariable1.FreezeHeaderRow()
+
+            Try
+                EmpCol()
+                GlobalVariable1.HormoniseColName()
+            Catch ex As Exception
+            End Try
+
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.Selection.AutoFilter()
+
+        Catch ex As Exception
+        End Try
+        GlobalVariable1.EndProgressBar()
+    End Sub
+
 End Class

@@ -1182,4 +1182,122 @@ Partial Public Class Frm_Audit_Exceptions
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
+
+    Private Sub Delete_ParentAndPrimaryGroup()
+        Try
+            Dim Adr As String
+            If Not Chk_Parent.Checked Then
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select() 'Reset
+                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:= _
+                    Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:= _
+                    Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:= _
+                    Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase _
+                    :=False, SearchFormat:=False).Select()
+                Adr = Globals.ThisAddIn.Application.Selection.Address
+                Adr = REMOVEALPHA(Adr)
+
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(Adr & ":" & Adr).EntireColumn.Delete()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            End If
+            If Not Chk_PrimaryGroup.Checked Then
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select() 'Reset
+                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:= _
+                    Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:= _
+                    Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:= _
+                    Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase _
+                    :=False, SearchFormat:=False).Select()
+                Adr = Globals.ThisAddIn.Application.Selection.Address
+                Adr = REMOVEALPHA(Adr)
+
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(Adr & ":" & Adr).EntireColumn.Delete()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+            Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+
+    Private Sub AccountForHighOptions()
+        Globals.ThisAddIn.Application.Sheets(Act_ShtName).Select()
+        Dim i As Integer
+        i = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+        Globals.ThisAddIn.Application.ActiveSheet.Range("F1").Select()
+        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
+        Globals.ThisAddIn.Application.ActiveSheet.Range("G1").Select()
+        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "PrimaryGroup"
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
+        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-5]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C3,2,0)"
+        Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select()
+        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-6]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C3,3,0)"
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select()
+        Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & i))
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & i & "").Select()
+        Globals.ThisAddIn.Application.Selection.Copy()
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
+        Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)
+        Globals.ThisAddIn.Application.CutCopyMode = False
+
+        Globals.ThisAddIn.Application.ActiveSheet.Cells.Select()
+        Globals.ThisAddIn.Application.ActiveSheet.Cells.EntireColumn.AutoFit()
+
+        Globals.ThisAddIn.Application.ActiveSheet.Columns("F:G").Select()
+
+        With Globals.ThisAddIn.Application.Selection
+            .HorizontalAlignment = Excel.Constants.xlLeft
+            .WrapText = False
+            .Orientation = 0
+            .AddIndent = False
+            .IndentLevel = 0
+            .ShrinkToFit = False
+            .ReadingOrder = Excel.Constants.xlContext
+            .MergeCells = False
+        End With
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+
+        Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
+
+        With Globals.ThisAddIn.Application.Selection
+            .HorizontalAlignment = Excel.Constants.xlCenter
+            .VerticalAlignment = Excel.Constants.xlCenter
+            .WrapText = False
+            .Orientation = 0
+            .AddIndent = False
+            .IndentLevel = 0
+            .ShrinkToFit = False
+            .ReadingOrder = Excel.Constants.xlContext
+            .MergeCells = False
+        End With
+
+        Try
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("F:G").Select()
+            Globals.ThisAddIn.Application.Selection.Replace(What:="#N/A", Replacement:="",
+                                                            LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
+                                                            ReplaceFormat:=False)
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+    End Sub
+
 End Class

@@ -1251,4 +1251,52 @@ Partial Public Class Frm_Audit_MISDetails
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
+
+    Private Sub Delete_ParentAndPrimaryGroup()
+        Try
+            Dim Adr As String
+            If Not Chk_Parent.Checked Then
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select() 'Reset
+                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:= _
+                    Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:= _
+                    Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:= _
+                    Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase _
+                    :=False, SearchFormat:=False).Select()
+                Adr = Globals.ThisAddIn.Application.Selection.Address
+                Adr = REMOVEALPHA(Adr)
+
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(Adr & ":" & Adr).EntireColumn.Delete()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            End If
+            If Not Chk_PrimaryGroup.Checked Then
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select() 'Reset
+                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:= _
+                    Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:= _
+                    Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:= _
+                    Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase _
+                    :=False, SearchFormat:=False).Select()
+                Adr = Globals.ThisAddIn.Application.Selection.Address
+                Adr = REMOVEALPHA(Adr)
+
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(Adr & ":" & Adr).EntireColumn.Delete()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+                Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+
+            Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            Globals.ThisAddIn.Application.Selection.AutoFilter() 'Reset
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select() 'Reset
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
 End Class

@@ -305,4 +305,249 @@ Partial Public Class Frm_LedgerScrutiny_3
             Call GlobalVariable1.EndProgressBar()
         End Try
     End Sub
+
+    Private Sub GettingActiveFinYearEnd()
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Try
+            Dim ss As String = Nothing
+            Dim cc As String = Nothing
+            ss =
+            "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3"
+            cc = "StatCompanyOperations"
+
+
+            Dim Refr As Microsoft.Office.Interop.Excel.QueryTable
+            Dim xConnection As Object = Nothing
+            Dim MyRecordSet As Object = Nothing
+            Dim i As Integer
+
+            Try
+                If IntPtr.Size = 4 Then
+                    xConnection = CreateObject("ADODB.Connection")
+                    xConnection.Open("DSN=TallyODBC_9000;")
+                ElseIf IntPtr.Size = 8 Then
+                    xConnection = CreateObject("ADODB.Connection")
+                    xConnection.Open("DSN=TallyODBC64_9000;")
+                End If
+            Catch ex As Exception
+                Call GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End Try
+            Try
+                Call GlobalVariable1.HttpReplace()
+            Catch EX As Exception
+            End Try
+            i = 1
+            Try
+                MyRecordSet = CreateObject("ADODB.Recordset")
+                MyRecordSet.CursorLocation = 3
+                MyRecordSet.Open("Select " & ss & " from  " & cc & " ", xConnection, 1, 3)
+                Try
+                    Call GlobalVariable1.HttpReplace()
+                Catch EX As Exception
+                End Try
+            Catch ex As Exception
+                Call GlobalVariable1.HttpReplace()
+                Call GlobalVariable1.EndProgressBar()
+                Exit Sub
+            End Try
+
+            Try
+                Call GlobalVariable1.HttpReplace()
+            Catch EX As Exception
+            End Try
+
+            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear"
+            Catch
+
+                Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
+            End Try
+            Try
+                Call GlobalVariable1.Delimiters()
+            Catch EX As Exception
+            End Try
+
+            Refr = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=MyRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            GlobalVariable1.cDs = New DataSet()
+            Refr.Refresh()
+            xConnection.Close()
+            xConnection = Nothing
+
+
+            Try
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.Cells(1, 1).select
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+
+                Globals.ThisAddIn.Application.Selection.Replace(What:="$", Replacement:="", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+
+                Globals.ThisAddIn.Application.Cells(1, 1).value = "Starting From"
+                Globals.ThisAddIn.Application.Cells(1, 2).value = "Books From"
+                Globals.ThisAddIn.Application.Cells(1, 3).value = "VAT Applicable Date"
+                Globals.ThisAddIn.Application.Cells(1, 4).value = "Name"
+                Globals.ThisAddIn.Application.Cells(1, 5).value = "Company Name"
+                Globals.ThisAddIn.Application.Cells(1, 6).value = "Address"
+                Globals.ThisAddIn.Application.Cells(1, 7).value = "EMail"
+                Globals.ThisAddIn.Application.Cells(1, 8).value = "State Name"
+                Globals.ThisAddIn.Application.Cells(1, 9).value = "PIN"
+                Globals.ThisAddIn.Application.Cells(1, 10).value = "Phone No"
+                Globals.ThisAddIn.Application.Cells(1, 11).value = "Country"
+                Globals.ThisAddIn.Application.Cells(1, 12).value = "VAT Paymentt Period"
+                Globals.ThisAddIn.Application.Cells(1, 13).value = "CST Paymentt Period"
+                Globals.ThisAddIn.Application.Cells(1, 14).value = "Service Tax Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 15).value = "TDS Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 16).value = "TCS Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 17).value = "Provident Fund  Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 18).value = "Prof. Tax Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 19).value = "ESI Payment Period"
+                Globals.ThisAddIn.Application.Cells(1, 20).value = "Service Tax Reg. No."
+                Globals.ThisAddIn.Application.Cells(1, 21).value = "Service Tax Assessee Code"
+                Globals.ThisAddIn.Application.Cells(1, 22).value = "Service Tax Entity Type"
+                Globals.ThisAddIn.Application.Cells(1, 23).value = "Service Tax Major Service"
+                Globals.ThisAddIn.Application.Cells(1, 24).value = "Service Tax Division Code"
+                Globals.ThisAddIn.Application.Cells(1, 25).value = "Service Tax Division Name"
+                Globals.ThisAddIn.Application.Cells(1, 26).value = "Service Tax Range Code"
+                Globals.ThisAddIn.Application.Cells(1, 27).value = "Service Tax Range Name"
+                Globals.ThisAddIn.Application.Cells(1, 28).value = "Service Tax Commrt. Code"
+                Globals.ThisAddIn.Application.Cells(1, 29).value = "Service Tax Commrt. Name"
+                Globals.ThisAddIn.Application.Cells(1, 30).value = "Service Tax Premises Code No."
+                Globals.ThisAddIn.Application.Cells(1, 31).value = "VAT Dealer Type"
+                Globals.ThisAddIn.Application.Cells(1, 32).value = "Connect Name"
+                Globals.ThisAddIn.Application.Cells(1, 33).value = "Mobile Numbers"
+                Globals.ThisAddIn.Application.Cells(1, 34).value = "Company Number in Tally"
+                Globals.ThisAddIn.Application.Cells(1, 35).value = "Statutory Version of Tally"
+                Globals.ThisAddIn.Application.Cells(1, 36).value = "VAT Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 37).value = "CST Paymentt Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 38).value = "ST Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 39).value = "TDS Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 40).value = "TCS Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 41).value = "PF Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 42).value = "Prof. Tax Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 43).value = "ESI Payment Due Date"
+                Globals.ThisAddIn.Application.Cells(1, 44).value = "User Account Ids"
+                Globals.ThisAddIn.Application.Cells(1, 45).value = "DataBase Name in Tally"
+                Globals.ThisAddIn.Application.Cells(1, 46).value = "This Year Begin Date"
+                Globals.ThisAddIn.Application.Cells(1, 47).value = "This Year End Date"
+                Globals.ThisAddIn.Application.Cells(1, 48).value = "Previous Year Begin Date"
+                Globals.ThisAddIn.Application.Cells(1, 49).value = "Previous Year End Date"
+                Globals.ThisAddIn.Application.Cells(1, 50).value = "This Quarter Begin Date"
+                Globals.ThisAddIn.Application.Cells(1, 51).value = "This Quarter End Date"
+                Globals.ThisAddIn.Application.Cells(1, 52).value = "Previous Quarter Begin Date"
+                Globals.ThisAddIn.Application.Cells(1, 53).value = "Previous Quarter End Date"
+                Globals.ThisAddIn.Application.Cells(1, 54).value = "Name"
+                Globals.ThisAddIn.Application.Cells(1, 55).value = "Address1"
+                Globals.ThisAddIn.Application.Cells(1, 56).value = "Address2"
+                Globals.ThisAddIn.Application.Cells(1, 57).value = "Address3"
+
+                Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignTop
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+
+                Dim sd As Integer
+                sd = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlDown)).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                Globals.ThisAddIn.Application.Selection.Copy()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A" & sd & "").Select()
+                Globals.ThisAddIn.Application.Selection.PasteSpecial(Microsoft.Office.Interop.Excel.XlPasteType.xlPasteAll, Microsoft.Office.Interop.Excel.XlPasteSpecialOperation.xlPasteSpecialOperationNone, False, True)
+                For i = sd - 1 To 1 Step -1
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Entirerow.delete
+                Next
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B1:B3").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B9").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B24").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B26").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B28").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B33:B44").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B46:B53").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight)).Select()
+                    Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                Catch ex As Exception
+
+                End Try
+
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+
+                Globals.ThisAddIn.Application.ActiveWindow.SplitColumn = 1
+                Globals.ThisAddIn.Application.ActiveWindow.SplitRow = 0
+
+                Globals.ThisAddIn.Application.ActiveWindow.FreezePanes = True
+
+                Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+
+
+                Try
+
+                    Call GlobalVariable1.HormoniseColName()
+                    Call GlobalVariable1.HormoniseWorksheetName()
+                Catch ex As Exception
+
+                End Try
+
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Select()
+                    Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
+                    Globals.ThisAddIn.Application.Selection.Copy()
+                Catch ex As Exception
+
+                End Try
+
+                Try
+                    Dim cbData As String = Clipboard.GetText()
+
+
+                    EndDate1 = cbData
+                    Try
+                        cbData = Format(CDate(cbData), "dd-MM-yyyy")
+                    Catch ex As Exception
+
+                    End Try
+
+                    Dtp_EndDate_Ext.Value = CDate(EndDate1)
+                Catch ex As Exception
+
+                End Try
+
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                Catch ex As Exception
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                End Try
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+            Catch ex As Exception
+                Call GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+            End Try
+
+            Call GlobalVariable1.EndProgressBar()
+        Catch ex As Exception
+            Call GlobalVariable1.EndProgressBar()
+        End Try
+    End Sub
+
 End Class
