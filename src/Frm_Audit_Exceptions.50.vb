@@ -138,7 +138,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_TransactionsonHolidays_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_TransactionsonHolidays_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_TransactionsonHolidays.CheckedChanged
         If Chk_TransactionsonHolidays.Checked = True Then
             Chk_TransactionsonHolidays_Vch.Enabled = True
         Else
@@ -153,7 +153,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_AcsSquaredOffDuringYear_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_AcsSquaredOffDuringYear_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_AcsSquaredOffDuringYear.CheckedChanged
         If Chk_AcsSquaredOffDuringYear.Checked = True Then
             Chk_AcsSquaredOffDuringYear_Vch.Enabled = True
         Else
@@ -168,7 +168,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_AcsOnlyCurrentYear_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_AcsOnlyCurrentYear_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_AcsOnlyCurrentYear.CheckedChanged
         If Chk_AcsOnlyCurrentYear.Checked = True Then
             Chk_AcsOnlyCurrentYear_Vch.Enabled = True
         Else
@@ -183,7 +183,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_StockItemsUsedOnlyCurrentYear_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_StockItemsUsedOnlyCurrentYear_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_StockItemsUsedOnlyCurrentYear.CheckedChanged
         If Chk_StockItemsUsedOnlyCurrentYear.Checked = True Then
             Chk_StockItemsUsedOnlyCurrentYear_Vch.Enabled = True
         Else
@@ -218,7 +218,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' defaults the mode to Vouchers, so a detail request always has a mode. Unticking a detail box
     ''' never changes the mode.
     ''' </summary>
-    Private Sub Chk_TransInCapitalWIP_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_TransInCapitalWIP_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_TransInCapitalWIP_Vch.CheckedChanged
         If Chk_TransInCapitalWIP_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 ' Setting Checked to True raises Rb_Vouchers.CheckedChanged;
@@ -228,7 +228,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_DebtorsLedgersBalancesLT1000_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_DebtorsLedgersBalancesLT1000_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_DebtorsLedgersBalancesLT1000_Vch.CheckedChanged
         If Chk_DebtorsLedgersBalancesLT1000_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 Rb_Vouchers.Checked = True
@@ -236,7 +236,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_CreditorsLedgersBalancesLT1000_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_CreditorsLedgersBalancesLT1000_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_CreditorsLedgersBalancesLT1000_Vch.CheckedChanged
         If Chk_CreditorsLedgersBalancesLT1000_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 Rb_Vouchers.Checked = True
@@ -244,7 +244,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_FixedAssetsPurchasedLT5000_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_FixedAssetsPurchasedLT5000_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_FixedAssetsPurchasedLT5000_Vch.CheckedChanged
         If Chk_FixedAssetsPurchasedLT5000_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 Rb_Vouchers.Checked = True
@@ -292,7 +292,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_AcsOnlyCurrentYear_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_AcsOnlyCurrentYear_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_AcsOnlyCurrentYear_Vch.CheckedChanged
         If Chk_AcsOnlyCurrentYear_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 Rb_Vouchers.Checked = True
@@ -300,7 +300,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_StockItemsUsedOnlyCurrentYear_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_StockItemsUsedOnlyCurrentYear_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_StockItemsUsedOnlyCurrentYear_Vch.CheckedChanged
         If Chk_StockItemsUsedOnlyCurrentYear_Vch.Checked = True Then
 
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
@@ -309,7 +309,7 @@ Partial Public Class Frm_Audit_Exceptions
         End If
     End Sub
 
-    Private Sub Chk_SalesTransAccountedJVs_Vch_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_SalesTransAccountedJVs_Vch_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_SalesTransAccountedJVs_Vch.CheckedChanged
         If Chk_SalesTransAccountedJVs_Vch.Checked = True Then
             If Rb_Vouchers.Checked = False And Rb_Ledgers.Checked = False And Rb_DailyBreakup.Checked = False Then
                 Rb_Vouchers.Checked = True
@@ -322,7 +322,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' enabled when it is set here. Each assignment raises that box's CheckedChanged, so if no mode
     ''' is chosen, the first box defaults it to Vouchers.
     ''' </summary>
-    Private Sub Chk_SelectAll4Vchrs_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_SelectAll4Vchrs_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_SelectAll4Vchrs.CheckedChanged
         If Chk_SelectAll4Vchrs.Checked = True Then
             Chk_TransInCapitalWIP_Vch.Checked = True
             Chk_DebtorsLedgersBalancesLT1000_Vch.Checked = True
@@ -357,7 +357,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' this runs correctly both when Rb_Vouchers turns on and when it turns off because another
     ''' mode took over. If no radio is checked, the captions stay as they were.
     ''' </summary>
-    Private Sub Rb_Vouchers_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_Vouchers_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Vouchers.CheckedChanged
         If Rb_Vouchers.Checked = True Then
             Chk_TransInCapitalWIP_Vch.Text = "Vouchers"
             Chk_DebtorsLedgersBalancesLT1000_Vch.Text = "Vouchers"
@@ -410,7 +410,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' Ledgers first where that routine tests Vouchers first. The caption strings in both routines
     ''' must stay identical.
     ''' </summary>
-    Private Sub Rb_Ledgers_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_Ledgers_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Ledgers.CheckedChanged
         If Rb_Ledgers.Checked = True Then
             Chk_TransInCapitalWIP_Vch.Text = "Ledgers"
             Chk_DebtorsLedgersBalancesLT1000_Vch.Text = "Ledgers"

@@ -4,7 +4,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Public Class Frm_Audit_Exceptions
     Inherits System.Windows.Forms.Form
 
-    Private Sub Rb_DailyBreakup_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Rb_DailyBreakup_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Rb_DailyBreakup.CheckedChanged
         ' The checks run in order, so Breakup wins over Vouchers, then Ledgers. If no option is
         ' checked, all labels stay unchanged.
         If Rb_DailyBreakup.Checked = True Then

@@ -1,6 +1,8 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Frm_Audit_MISDetails
     Inherits System.Windows.Forms.Form
+    Dim Quote As String = Chr(34)
+    Dim Curr_Symbol As String = "₹"
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
