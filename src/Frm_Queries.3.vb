@@ -181,4 +181,18 @@ Partial Public Class Frm_Queries
 
 
     End Sub
+    ''' <summary>
+    ''' Runs the chosen query. The unused-ledgers list is the query this form carries.
+    ''' </summary>
+    Private Sub Btn_Ok_Click(sender As Object, e As EventArgs) Handles Btn_Ok.Click
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        If Chk_Q5_UnusedLed.Checked = True Then
+            UnUsedLedgersList()
+        Else
+            MessageBox.Show("Please select the query to run.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
 End Class

@@ -20,6 +20,17 @@ Partial Public Class Frm_RatioAnalysis
             ToList()
     End Function
 
+    ''' <summary>
+    ''' "Yearly" builds the one-year ratio sheet; any other breakup builds one column per period.
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        If Cbo_Breakup.SelectedItem Is Nothing OrElse Cbo_Breakup.SelectedItem.ToString() = "Yearly" Then
+            RatioAnalysis_Yearly()
+        Else
+            BreakUps()
+        End If
+    End Sub
+
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.Close()
         Globals.ThisAddIn.Application.ScreenUpdating = True
