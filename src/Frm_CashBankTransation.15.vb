@@ -1932,4 +1932,1030 @@ Partial Public Class Frm_CashBankTransation
 
 #End Region
 
+
+    Private Sub SingleWorkSheet()
+        Try
+            StartProgressBar1()
+            Dim uResponseData As String = Nothing
+            RequestXML = Nothing
+            DGV_Display_BT.Rows.Clear()
+
+            For Each PItem As Object In Chk_Grpledger_BT.CheckedItems
+
+                Ledger = PItem.ToString
+                If Ledger.Contains("&") Then
+                    Try
+                        Ledger = Ledger.Replace("&", "&amp;")
+                        Ledger = Ledger.Replace("'", "")
+                        Ledger = Ledger.Replace("""", "")
+                    Catch ex As Exception
+
+                    End Try
+                Else
+                    Ledger = Ledger
+                End If
+
+
+                Try
+                    RequestXML = "<ENVELOPE>" & _
+                "<HEADER>" & _
+                "<VERSION>1</VERSION>" & _
+                "<TALLYREQUEST>Export</TALLYREQUEST>" & _
+                "<TYPE>Collection</TYPE>" & _
+                "<ID>Vouchers of Party</ID>" & _
+                "</HEADER>" & _
+                "<BODY>" & _
+                "<DESC>" & _
+                "<STATICVARIABLES>" & _
+                "<SVFROMDATE TYPE=""Date"">""" & Txt_StartingPeriod_BT.Text & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & Txt_EndingPeriod_BT.Text & """</SVTODATE>" & _
+                "<EXPLODEFLAG>Yes</EXPLODEFLAG>" & _
+                "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & _
+                "</STATICVARIABLES>" & _
+                "<TDL>" & _
+                "<TDLMESSAGE>" & _
+                "<COLLECTION NAME=""Vouchers of Party"" ISMODIFY=""No"">" & _
+                 "<TYPE>VOUCHERS:LEDGER</TYPE>" & _
+                "<CHILDOF>""" & Ledger & """</CHILDOF>" & _
+                "<FETCH>ALLLEDGERENTRIES.LIST,PARTYNAME,Narration</FETCH>" & _
+                "</COLLECTION>" & _
+                "</TDLMESSAGE>" & _
+                "</TDL>" & _
+                "</DESC>" & _
+                "</BODY>" & _
+                "</ENVELOPE>"
+                    uResponseData = Nothing
+                    uResponseData = Response_TallyRequest()
+                    Try
+                        uResponseData = uResponseData.Replace("?", "")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        HttpReplace()
+                    Catch ex As Exception
+                    End Try
+                Catch ex As Exception
+                    EndProgressBar()
+                    MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
+                Try
+                    HttpReplace()
+                Catch ex As Exception
+                End Try
+
+                STartProgressBar()
+
+                If uResponseData = Nothing Then
+                    EndProgressBar()
+                    Exit Sub
+                End If
+                Try
+                    Dim Data1 As String = uResponseData
+                    Dim Regex2 As New Regex("&#13;&#10;|&#10;|&#13;|&quot;", RegexOptions.Compiled)
+                    Dim replacementString As [String] = Regex2.Replace(Data1, "")
+                    uResponseData = replacementString
+                Catch ex As Exception
+                End Try
+                Try
+                    Dim Xdoc As New XmlDocument
+                    Xdoc.XmlResolver = Nothing
+                    Try
+                        Xdoc.Load(New StringReader(uResponseData))
+                    Catch ex As Exception
+                        GetNewXMLFile(uResponseData)
+                        Xdoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                    End Try
+
+                    Dim xvchtype As XmlNodeList = Xdoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+
+                    For Each xvch As XmlNode In xvchtype
+
+                        Dim Date1 As String = ""
+                        Dim TransType As String = ""
+                        Dim VchNo As String = ""
+                        Dim PartyLedName As String = ""
+                        Dim AmtDR As String = Nothing
+                        Dim AmtCR As String = Nothing
+                        Dim Flag As String = "NO"
+
+                        Try
+                            Date1 = xvch.SelectSingleNode("DATE").InnerText
+                            TransType = xvch.SelectSingleNode("VOUCHERTYPENAME").InnerText
+                            VchNo = xvch.SelectSingleNode("VOUCHERNUMBER").InnerText
+                            Flag = xvch.SelectSingleNode("ISOPTIONAL").InnerText
+                            If LCase(Flag) = LCase("Yes") Then
+                                VchNo = "(Optional)" & VchNo
+                            End If
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            PartyLedName = xvch.SelectSingleNode("PARTYNAME").InnerText
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            AmtDR = xvch.SelectSingleNode("NARRATION").InnerText
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            If Not Date1 Is Nothing Or Date1 <> "" Then
+                                AmtCR = CStr(CDate(Date1.Substring(6, 2) & "/" & Date1.Substring(4, 2) & "/" & Date1.Substring(0, 4)))
+                                AmtCR = Date1.Substring(6, 2) & " " & getMonthName(Date1.Substring(4, 2)) & " " & Date1.Substring(0, 4)
+                            End If
+                        Catch ex As Exception
+                            AmtCR = Date1.Substring(6, 2) & " " & getMonthName(Date1.Substring(4, 2)) & " " & Date1.Substring(0, 4)
+                        End Try
+
+                        If LCase(TransType) = LCase("payroll") Then
+                            Dim rcout As Integer = DGV_Display_BT.RowCount
+                            Try
+                                Try
+                                    DGV_Display_BT.Refresh()
+                                    DGV_Display_BT.ColumnCount = 11
+                                Catch ex As Exception
+                                End Try
+                                DGV_Display_BT.Rows.Add()
+                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(7).Value = AmtDR
+
+                                Dim ALLLedgerEntry As XmlNodeList = xvch.SelectNodes("CATEGORYENTRY.LIST/EMPLOYEEENTRIES.LIST")
+                                Dim Counter As Integer = 0
+                                For Each ALD As XmlNode In ALLLedgerEntry
+                                    If Counter = 0 Then
+                                        Dim PayhrdAll As XmlNodeList = ALD.SelectNodes("PAYHEADALLOCATIONS.LIST")
+                                        Dim cnt As Integer = 0
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        For Each Pad As XmlNode In PayhrdAll
+                                            If cnt = 0 Then
+                                                Try
+                                                    Ledname = Pad.SelectSingleNode("PAYHEADNAME").InnerText
+                                                    LedAmount = Pad.SelectSingleNode("AMOUNT").InnerText
+                                                Catch ex As Exception
+                                                End Try
+
+
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                                If LedAmount.Contains("-") Then
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                                    End If
+                                                Else
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                                    End If
+                                                End If
+                                            Else
+
+                                                Try
+                                                    DGV_Display_BT.Refresh()
+                                                    DGV_Display_BT.ColumnCount = 11
+                                                Catch ex As Exception
+                                                End Try
+                                                DGV_Display_BT.Rows.Add()
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+                                                Try
+                                                    Ledname = Pad.SelectSingleNode("PAYHEADNAME").InnerText
+                                                    LedAmount = Pad.SelectSingleNode("AMOUNT").InnerText
+                                                Catch ex As Exception
+                                                End Try
+
+
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                                If LedAmount.Contains("-") Then
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                                    End If
+                                                Else
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                                    End If
+                                                End If
+                                            End If
+                                            cnt = cnt + 1
+                                        Next
+                                    Else
+                                        Dim PayhrdAll As XmlNodeList = ALD.SelectNodes("PAYHEADALLOCATIONS.LIST")
+                                        Dim cnt As Integer = 0
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        For Each Pad As XmlNode In PayhrdAll
+                                            Try
+                                                Ledname = Pad.SelectSingleNode("PAYHEADNAME").InnerText
+                                                LedAmount = Pad.SelectSingleNode("AMOUNT").InnerText
+                                            Catch ex As Exception
+                                            End Try
+                                            Dim IsLedAvl As Boolean = False
+                                            Dim LedIndex As Integer = 0
+                                            For i = rcout To DGV_Display_BT.RowCount - 1
+                                                If DGV_Display_BT.Rows(i).Cells(1).Value = Ledname Then
+                                                    IsLedAvl = True
+                                                    LedIndex = i
+                                                    Exit For
+                                                Else
+                                                    IsLedAvl = False
+                                                End If
+                                            Next
+                                            If IsLedAvl = True Then
+                                                If LedAmount.Contains("-") Then
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CInt(TotalAmount(1).Replace("-₹ ", ""))
+                                                    Else
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CInt(LedAmount.Replace("-", ""))
+                                                    End If
+                                                Else
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CInt(TotalAmount(1).Replace(" ₹ ", ""))
+                                                    Else
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CInt(LedAmount)
+                                                    End If
+                                                End If
+                                            Else
+                                                Try
+                                                    DGV_Display_BT.Refresh()
+                                                    DGV_Display_BT.ColumnCount = 11
+                                                Catch ex As Exception
+                                                End Try
+                                                DGV_Display_BT.Rows.Add()
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                                If LedAmount.Contains("-") Then
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                                    End If
+                                                Else
+                                                    If LedAmount.Contains("=") Then
+                                                        Dim TotalAmount() As String
+                                                        TotalAmount = LedAmount.Split("=")
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                                    Else
+                                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                                    End If
+                                                End If
+                                            End If
+
+
+                                        Next
+                                    End If
+                                    Counter = Counter + 1
+                                Next
+                                Dim loopExit As Boolean = False
+                                For i As Integer = rcout To DGV_Display_BT.RowCount - 1
+                                    If LCase(DGV_Display_BT.Rows(i).Cells(1).Value) = LCase("Salary Payable") Then
+                                        loopExit = True
+                                        Exit For
+                                    End If
+                                Next
+                                If loopExit = False Then
+                                    Try
+                                        DGV_Display_BT.Refresh()
+                                        DGV_Display_BT.ColumnCount = 11
+                                    Catch ex As Exception
+                                    End Try
+                                    DGV_Display_BT.Rows.Add()
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                    Dim DrTot As Decimal = Nothing
+                                    Dim CR As Decimal = Nothing
+                                    For i = rcout To DGV_Display_BT.RowCount - 1
+                                        DrTot = DrTot + CDec(DGV_Display_BT.Rows(i).Cells(4).Value)
+                                        CR = CR + CDec(DGV_Display_BT.Rows(i).Cells(5).Value)
+                                    Next
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = "Salary Payable"
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = DrTot - CR
+                                    If DrTot - CR = 0 Then
+                                        DGV_Display_BT.Rows.RemoveAt(DGV_Display_BT.RowCount - 1)
+                                    End If
+                                End If
+
+                            Catch ex As Exception
+                            End Try
+                        Else
+                            Try
+                                DGV_Display_BT.Refresh()
+                                DGV_Display_BT.ColumnCount = 11
+                            Catch ex As Exception
+                            End Try
+                            DGV_Display_BT.Rows.Add()
+                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(7).Value = AmtDR
+
+                            Dim ALLLedgerEntry As XmlNodeList = xvch.SelectNodes("LEDGERENTRIES.LIST")
+                            Dim Counter As Integer = 0
+                            For Each ALD As XmlNode In ALLLedgerEntry
+                                If Counter = 0 Then
+                                    Dim Ledname As String = ""
+                                    Dim LedAmount As String = ""
+                                    Try
+                                        Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                        LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+
+
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                    If LedAmount.Contains("-") Then
+                                        If LedAmount.Contains("=") Then
+                                            Dim TotalAmount() As String
+                                            TotalAmount = LedAmount.Split("=")
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                        Else
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                        End If
+                                    Else
+                                        If LedAmount.Contains("=") Then
+                                            Dim TotalAmount() As String
+                                            TotalAmount = LedAmount.Split("=")
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                        Else
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                        End If
+                                    End If
+                                Else
+                                    Try
+                                        DGV_Display_BT.Refresh()
+                                        DGV_Display_BT.ColumnCount = 11
+                                    Catch ex As Exception
+                                    End Try
+                                    DGV_Display_BT.Rows.Add()
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+
+                                    Dim Ledname As String = ""
+                                    Dim LedAmount As String = ""
+                                    Try
+                                        Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                        LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                    Catch ex As Exception
+                                    End Try
+                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                    If LedAmount.Contains("-") Then
+                                        If LedAmount.Contains("=") Then
+                                            Dim TotalAmount() As String
+                                            TotalAmount = LedAmount.Split("=")
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                        Else
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                        End If
+                                    Else
+                                        If LedAmount.Contains("=") Then
+                                            Dim TotalAmount() As String
+                                            TotalAmount = LedAmount.Split("=")
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                        Else
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                        End If
+                                    End If
+                                End If
+                                Counter = Counter + 1
+                            Next
+                            Try
+                                Dim ALLLedgerEntry1 As XmlNodeList = xvch.SelectNodes("ALLLEDGERENTRIES.LIST")
+                                For Each ALD As XmlNode In ALLLedgerEntry1
+                                    If Counter = 0 Then
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        Try
+                                            Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                            LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                        Catch ex As Exception
+                                        End Try
+
+
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                        If LedAmount.Contains("-") Then
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                            End If
+                                        Else
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                            End If
+                                        End If
+                                        Dim TransactionType As String = Nothing
+                                        Try
+                                            TransactionType = ALD.SelectSingleNode("BANKALLOCATIONS.LIST/TRANSACTIONTYPE").InnerText
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(10).Value = TransactionType
+                                    Else
+                                        Try
+                                            DGV_Display_BT.Refresh()
+                                            DGV_Display_BT.ColumnCount = 11
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows.Add()
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        Try
+                                            Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                            LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                        If LedAmount.Contains("-") Then
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                            End If
+                                        Else
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                            End If
+                                        End If
+
+                                        Dim TransactionType As String = Nothing
+                                        Try
+                                            TransactionType = ALD.SelectSingleNode("BANKALLOCATIONS.LIST/TRANSACTIONTYPE").InnerText
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(10).Value = TransactionType
+                                    End If
+                                    Counter = Counter + 1
+                                Next
+                            Catch ex As Exception
+                            End Try
+                            Try
+                                Dim ALLLedgerEntry1 As XmlNodeList = xvch.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
+                                For Each ALD As XmlNode In ALLLedgerEntry1
+                                    If Counter = 0 Then
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        Try
+                                            Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                            LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                        If LedAmount.Contains("-") Then
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                            End If
+                                        Else
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                            End If
+                                        End If
+                                    Else
+                                        Try
+                                            DGV_Display_BT.Refresh()
+                                            DGV_Display_BT.ColumnCount = 11
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows.Add()
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(0).Value = AmtCR
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(2).Value = TransType
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(3).Value = VchNo
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(6).Value = PartyLedName
+
+                                        Dim Ledname As String = ""
+                                        Dim LedAmount As String = ""
+                                        Try
+                                            Ledname = ALD.SelectSingleNode("LEDGERNAME").InnerText
+                                            LedAmount = ALD.SelectSingleNode("AMOUNT").InnerText
+                                        Catch ex As Exception
+                                        End Try
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = Ledname
+                                        If LedAmount.Contains("-") Then
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = TotalAmount(1).Replace("-₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = LedAmount.Replace("-", "")
+                                            End If
+                                        Else
+                                            If LedAmount.Contains("=") Then
+                                                Dim TotalAmount() As String
+                                                TotalAmount = LedAmount.Split("=")
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = TotalAmount(1).Replace(" ₹ ", "")
+                                            Else
+                                                DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = LedAmount
+                                            End If
+                                        End If
+                                    End If
+                                    Counter = Counter + 1
+                                Next
+                            Catch ex As Exception
+                            End Try
+                        End If
+
+                    Next
+                Catch ex As Exception
+                End Try
+                If Chk_Parent_BT.Checked = True Or Chk_PrimaryGrp_BT.Checked = True Then
+                    Try
+                        Dim connection As New System.Data.Odbc.OdbcConnection()
+                        Dim dt_BalanceSheet As New DataTable
+                        Try
+                            If IntPtr.Size = 4 Then '32-bit
+                                connection = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                            ElseIf IntPtr.Size = 8 Then '64-bit
+                                connection = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+                            End If
+                        Catch ex As Exception
+
+                        End Try
+                        Dim Query As String = ""
+                        Query = ""
+                        Query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
+                        connection.Open()
+                        Dim dataadapter As New System.Data.Odbc.OdbcDataAdapter(Query, connection)
+                        dataadapter.Fill(dt_BalanceSheet)
+                        connection.Close()
+                        Try
+                            For Each row As DataRow In dt_BalanceSheet.Rows
+                                For intC As Integer = 0 To DGV_Display_BT.RowCount - 1
+                                    If LCase(row.Item(0)) = LCase(DGV_Display_BT.Rows(intC).Cells(1).Value) Then
+                                        DGV_Display_BT.Rows(intC).Cells(8).Value = row.Item(1)
+                                        DGV_Display_BT.Rows(intC).Cells(9).Value = row.Item(2)
+                                    End If
+                                Next
+                            Next
+                        Catch ex As Exception
+                        End Try
+                    Catch ex As Exception
+                    End Try
+
+
+                End If
+                Try
+                    For i As Integer = 0 To DGV_Display_BT.Rows.Count - 1
+                        If Not DGV_Display_BT.Rows(i).Cells(4).Value Is Nothing Then
+                            DGV_Display_BT.Rows(i).Cells(4).Value = DGV_Display_BT.Rows(i).Cells(4).Value.ToString().Replace("-", "")
+                            Dim DrAmt As String = CStr(DGV_Display_BT.Rows(i).Cells(4).Value)
+                            If DrAmt <> Nothing Then
+                                For Each c In DrAmt
+                                    Select Case c
+                                        Case "."c, "0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c : Continue For
+                                        Case Else : DrAmt = DrAmt.Replace(c, String.Empty)
+                                    End Select
+                                Next
+                            End If
+                            DGV_Display_BT.Rows(i).Cells(4).Value = DrAmt
+                        End If
+                        If Not DGV_Display_BT.Rows(i).Cells(5).Value Is Nothing Then
+                            Dim CrAmt As String = CStr(DGV_Display_BT.Rows(i).Cells(5).Value)
+                            If CrAmt <> Nothing Then
+                                For Each c In CrAmt
+                                    Select Case c
+                                        Case "."c, "0"c, "1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c : Continue For
+                                        Case Else : CrAmt = CrAmt.Replace(c, String.Empty)
+                                    End Select
+                                Next
+                            End If
+                            DGV_Display_BT.Rows(i).Cells(5).Value = CrAmt
+                        End If
+                    Next
+                Catch ex As Exception
+                End Try
+                Dim rcout2 As Integer = DGV_Display_BT.Rows.Count
+                DGV_Display_BT.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+                DGV_Display_BT.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+
+                GFName = "CashBank_Transactions"
+
+            Next
+            If DGV_Display_BT.RowCount = 0 Then
+                EndProgressBar()
+                MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End If
+            Dim xlWorkSheet2 As Object
+            xlWorkSheet2 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            Dim bs_Name As String = "Bank_Transaction"
+            Try
+                SheetFileName = ListOfSheetNames(bs_Name)
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
+            End Try
+            Try
+                Delimiters()
+            Catch ex As Exception
+            End Try
+            For j As Integer = 0 To DGV_Display_BT.Columns.Count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1) = DGV_Display_BT.Columns(j).HeaderText.ToString
+            Next
+            Dim xlRange_H As Object = Globals.ThisAddIn.Application.ActiveSheet
+            Dim missing As Object = System.Reflection.Missing.Value
+            xlRange_H.Range("A1", missing).EntireRow.Font.Bold = True
+            DGV_Display_BT.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+            DGV_Display_BT.SelectAll()
+            Dim dataInClipboard As String = TryCast(DGV_Display_BT.GetClipboardContent().GetData(DataFormats.UnicodeText), String)
+            Clipboard.SetText(dataInClipboard, TextDataFormat.UnicodeText)
+            xlRange_H.Range("A2:" & ConvertToLetter(DGV_Display_BT.ColumnCount) & DGV_Display_BT.RowCount + 1, missing).Select()
+            xlRange_H.Paste()
+            Clipboard.Clear()
+            releaseObject1(xlRange_H)
+            Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+            For j As Object = 0 To Globals.ThisAddIn.Application.ActiveSheet.UsedRange.columns.count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1).entirecolumn.select()
+                If Globals.ThisAddIn.Application.Selection.ColumnWidth > 80 Then
+                    Globals.ThisAddIn.Application.Selection.ColumnWidth = 80
+                    Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1).entirecolumn.WrapText = True
+                End If
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1).select()
+            Next
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select()
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 4).entirecolumn.select()
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 5).entirecolumn.select()
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 6).entirecolumn.select()
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.Cells(1, 1).select()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").EntireColumn.Select
+                Globals.ThisAddIn.Application.Selection.Style = "Comma"
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Cells.Select
+                Globals.ThisAddIn.Application.ScreenUpdating = False
+                Dim y As Integer = 15
+                Do While y >= 1
+                    If Chk_PrimaryGrp_BT.Checked = False Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, y).Value = "PrimaryGroup" Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns(y).Select()
+                            Globals.ThisAddIn.Application.Selection.Delete()
+                        End If
+                    End If
+                    If Chk_Parent_BT.Checked = False Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, y).Value = "Parent" Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns(y).Select()
+                            Globals.ThisAddIn.Application.Selection.Delete()
+                        End If
+                    End If
+                    If Chk_Narration_BT.Checked = False Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, y).Value = "Narration" Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns(y).Select()
+                            Globals.ThisAddIn.Application.Selection.Delete()
+                        End If
+                    End If
+                    If Chk_PartyName_BT.Checked = False Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, y).Value = "PartyLedgerName" Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns(y).Select()
+                            Globals.ThisAddIn.Application.Selection.Delete()
+                        End If
+                    End If
+                    If Chk_TransType_BT.Checked = False Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, y).Value = "Trans_Type" Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns(y).Select()
+                            Globals.ThisAddIn.Application.Selection.Delete()
+                        End If
+                    End If
+                    y = y - 1
+                Loop
+
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+            Try
+                If IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
+                    IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+            End Try
+            Try
+
+            Catch ex As Exception
+            End Try
+
+            If Chk_OBCB_BT.Checked = True Then
+                Dim rcout As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
+                Dim StartDate12 As String = Nothing
+                Dim EndDate12 As String = Nothing
+                StartDate12 = Trim(Txt_StartingPeriod_BT.Text)
+                EndDate12 = Trim(Txt_EndingPeriod_BT.Text)
+                Dim OpBal As String = Nothing
+                Dim ClsBal As String = Nothing
+                OpBal = "'" & EscapeSqlLiteral(Txt_StartingPeriod_BT.Text) & "'" & " as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
+                ClsBal = "'" & EscapeSqlLiteral(Txt_EndingPeriod_BT.Text) & "'" & " as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
+                Try
+                    Dim qrt As Excel.QueryTable
+                    Dim ObjCon As Object = Nothing
+                    Dim RecSet As Object = Nothing
+                    Try
+                        If IntPtr.Size = 4 Then '32-bit
+                            ObjCon = CreateObject("ADODB.Connection")
+                            ObjCon.Open("DSN=TallyODBC_9000;")
+                        ElseIf IntPtr.Size = 8 Then '64-bit
+                            ObjCon = CreateObject("ADODB.Connection")
+                            ObjCon.Open("DSN=TallyODBC64_9000;")
+                        End If
+                    Catch ex As Exception
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End Try
+
+                    Dim FirstRow As Integer = 1
+                    Try
+                        RecSet = CreateObject("ADODB.Recordset")
+                        RecSet.CursorLocation = 3
+                        Try
+                            If Rb_OBCBAll_BT.Checked = True Then
+                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger) & "'", ObjCon, 1, 3)
+                            ElseIf Rb_OBCBGrZero_BT.Checked = True Then
+                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger) & "' And $OpeningBalance > 0", ObjCon, 1, 3)
+                            End If
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            HttpReplace()
+                        Catch ex As Exception
+                        End Try
+                    Catch ex As Exception
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End Try
+                    Try
+                        HttpReplace()
+                    Catch ex As Exception
+                    End Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
+                        TblName = "TrailBalance"
+                    Catch ex As Exception
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
+                        TblName = "TrailBalance" & "_" & Now.Second
+                    End Try
+
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
+                    End Try
+                    qrt = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    qrt.Refresh()
+                    Try
+                        RecSet = CreateObject("ADODB.Recordset")
+                        RecSet.CursorLocation = 3
+                        RecSet.Open("Select " & ClsBal & " from  Ledger Where $Name ='" & EscapeSqlLiteral(Ledger) & "'", ObjCon, 1, 3)
+                        Try
+                            HttpReplace()
+                        Catch ex As Exception
+                        End Try
+                    Catch ex As Exception
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End Try
+                    Dim rcout1 As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
+                    qrt = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A" & rcout1))
+                    cDs = New DataSet()
+                    qrt.Refresh()
+                    ObjCon.Close()
+                    ObjCon = Nothing
+
+                    Try
+                        Dim StartDate2 As Date = StartDate1
+                        Dim Enddate2 As Date = EndDate1
+
+                        Globals.ThisAddIn.Application.DisplayAlerts = False
+
+                        Globals.ThisAddIn.Application.Cells(1, 1).select
+                        Dim r As Object = Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight))
+                        r.Select()
+                        Dim Del As Object = Globals.ThisAddIn.Application.Selection
+                        Del.Replace(What:="$", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                        Globals.ThisAddIn.Application.Rows(rcout1 & ":" & rcout1).select()
+                        Dim row As Object = Globals.ThisAddIn.Application.Selection
+                        row.entirerow.delete(Shift:=Excel.XlDirection.xlUp)
+                        Dim rowcountTD2 As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+                        For i = 2 To rowcountTD2
+                            If i < rcout1 Then
+                                Globals.ThisAddIn.Application.Cells(i, 1).value = StartDate2
+                            Else
+                                Globals.ThisAddIn.Application.Cells(i, 1).value = Enddate2
+                            End If
+                            Try
+                                If Globals.ThisAddIn.Application.Cells(i, 5).value > 0 Then
+                                    Globals.ThisAddIn.Application.Cells(i, 7).value = Globals.ThisAddIn.Application.Cells(i, 5).value
+                                    Globals.ThisAddIn.Application.Cells(i, 6).value = 0
+                                Else
+                                    Globals.ThisAddIn.Application.Cells(i, 7).value = 0
+                                    Globals.ThisAddIn.Application.Cells(i, 6).value = Math.Abs(Globals.ThisAddIn.Application.Cells(i, 5).value)
+                                End If
+                            Catch ex As Exception
+
+                            End Try
+                        Next
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns(5).EntireColumn.Delete()
+                        Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+
+                        Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+                        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+                        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                        Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+                        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+                        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+                        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+                        Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+
+
+                        Dim xlrng As String
+                        xlrng = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.address
+                        xlrng = xlrng.Replace("$A$1", "$A$2")
+                        Globals.ThisAddIn.Application.ActiveSheet.range(xlrng).select()
+                        With Globals.ThisAddIn.Application.ActiveSheet.Sort
+                            .SortFields.Clear()
+                            .SortFields.Add(Key:=Globals.ThisAddIn.Application.Selection.Columns(2), Order:=Excel.XlSortOrder.xlAscending)
+                            .SetRange(Globals.ThisAddIn.Application.Selection)
+                            .Apply()
+                        End With
+                        Globals.ThisAddIn.Application.Cells(1, 1).select()
+                        Globals.ThisAddIn.Application.ActiveSheet.range(xlrng).select()
+                        Globals.ThisAddIn.Application.Selection.Copy()
+                        Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("A" & rcout).Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Paste()
+                        xlrng = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.address
+                        xlrng = xlrng.Replace("$A$1", "$A$2")
+                        Globals.ThisAddIn.Application.ActiveSheet.range(xlrng).select()
+                        With Globals.ThisAddIn.Application.ActiveSheet.Sort
+                            .SortFields.Clear()
+                            .SortFields.Add(Key:=Globals.ThisAddIn.Application.Selection.Columns(2), Order:=Excel.XlSortOrder.xlAscending)
+                            .SetRange(Globals.ThisAddIn.Application.Selection)
+                            .Apply()
+                        End With
+                        Dim TotalRange As String = Globals.ThisAddIn.Application.ActiveSheet.usedRange.address
+                        TotalRange = TotalRange.Replace("$", "")
+                        Dim arr_TotalRange() As String = TotalRange.Split(":")
+
+                        Try
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(key:=Globals.ThisAddIn.Application.Range("D2:D1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
+
+                            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+                                .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
+                                .Header = Excel.XlYesNoGuess.xlYes
+                                .MatchCase = False
+                                .Orientation = Excel.Constants.xlBoth
+                                .SortMethod = Excel.XlSortMethod.xlPinYin
+                                .Apply()
+                            End With
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Globals.ThisAddIn.Application.Range("A2").Select()
+                            Globals.ThisAddIn.Application.Selection.Copy()
+                            Globals.ThisAddIn.Application.Range("A1:A1048576").Select()
+                            Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteFormats, Operation:=Excel.XlPasteSpecialOperation.xlPasteSpecialOperationNone, SkipBlanks:=False, Transpose:=False)
+                            Globals.ThisAddIn.Application.CutCopyMode = False
+                            Globals.ThisAddIn.Application.Range("A2").Select()
+                        Catch ex As Exception
+                        End Try
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TblName).delete()
+                        Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+
+                        Globals.ThisAddIn.Application.Cells(1, 1).select
+                        Try
+                            Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+                            Globals.ThisAddIn.Application.Selection.entirecolumn.select()
+                            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                            Globals.ThisAddIn.Application.Cells(1, 4).entirecolumn.select()
+                            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                            Globals.ThisAddIn.Application.Cells(1, 5).entirecolumn.select()
+                            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                            Globals.ThisAddIn.Application.Cells(1, 6).entirecolumn.select()
+                            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                            Globals.ThisAddIn.Application.Cells(1, 1).select()
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").EntireColumn.Select
+                            Globals.ThisAddIn.Application.Selection.Style = "Comma"
+                        Catch ex As Exception
+                        End Try
+                        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+                    Catch ex As Exception
+                        EndProgressBar()
+                    End Try
+                Catch ex As Exception
+                    EndProgressBar()
+                End Try
+
+            End If
+
+            Try
+                HormoniseColName()
+                HormoniseWorksheetName()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Try
+                If uResponseData = Nothing Then
+                    EndProgressBar()
+                    MessageBox.Show("No records found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Me.Close()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
+                End If
+            Catch ex As Exception
+            End Try
+
+            EndProgressBar()
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End Try
+    End Sub
+
 End Class
