@@ -119,7 +119,7 @@ Partial Public Class Frm_CashBankTransation
             Master_LedgerNames()
             If Rb_CashBankTransactions.Checked = True Then
                 If Rb_Vouchers.Checked = True Then
-                    CashBankTransactions_Code()
+                    CashBankBook()
                 ElseIf Rb_Ledgers.Checked = True Then
                     Try
                         ' Ledger mode checks every listed ledger, so the report covers all of them

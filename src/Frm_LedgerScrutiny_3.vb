@@ -79,4 +79,5 @@ Partial Public Class Frm_LedgerScrutiny_3
    ''' StartDate1 and EndDate1 need converting before any date comparison.
    ''' </summary>
    Dim StartDate1, EndDate1, LedgerName1, LedgerName2 As String
+   Dim End_hit_count As Integer
 End Class
