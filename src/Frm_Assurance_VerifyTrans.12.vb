@@ -105,4 +105,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
         End If
     End Sub
 
+    Private Sub Chk_NegativeStock_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_NegativeStock.CheckedChanged
+        If Chk_NegativeStock.Checked Then
+            Chk_NegStockDlyBrkUps.Enabled = True
+        Else
+            Chk_NegStockDlyBrkUps.Enabled = False
+            Chk_NegStockDlyBrkUps.Checked = False
+        End If
+    End Sub
+
 End Class
