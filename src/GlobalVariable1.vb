@@ -176,6 +176,13 @@ Partial Public Class GlobalVariable1
     End Sub
 
     ''' <summary>
+    ''' Lets Excel raise its events again before a command writes its sheets.
+    ''' </summary>
+    Public Shared Sub TCAAT_SetDoCmdRunEventToYes()
+        Globals.ThisAddIn.Application.EnableEvents = True
+    End Sub
+
+    ''' <summary>
     ''' The harmonising of the active sheet's column names, under the name most callers use.
     ''' </summary>
     Public Shared Sub HormoniseColName()
