@@ -13,6 +13,11 @@ Public Class HostFixture
     Public ReadOnly Property Host As ExcelHost.Host
 
     Public Sub New()
+        ' A fresh install: no data folders left by an earlier run.
+        Dim data = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+        For Each folder In {"PRISAREX", "WINCER"}
+            If IO.Directory.Exists(IO.Path.Combine(data, folder)) Then IO.Directory.Delete(IO.Path.Combine(data, folder), True)
+        Next
         Dim ready As New ManualResetEventSlim()
         uiThread = New Thread(
             Sub()
@@ -45,6 +50,13 @@ Public Class HostFixture
                              End Sub, MethodInvoker))
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
+
+    ''' <summary>Answers the dialogs the next steps open, in order (see Dialogs); made on the UI thread, whose timer it uses.</summary>
+    Public Function Answering(ParamArray answers As DialogResult()) As Dialogs
+        Dim d As Dialogs = Nothing
+        Run(Sub() d = New Dialogs(answers))
+        Return d
+    End Function
 
     Public ReadOnly Property Excel As Microsoft.Office.Interop.Excel.Application
         Get

@@ -73,9 +73,9 @@ Namespace ExcelHost
 
         Private Function MakeControl(ctl As RibbonControl) As Control
             If Not ctl.Visible Then Return Nothing
-            If TypeOf ctl Is RibbonButton Then
+            If TypeOf ctl Is Microsoft.Office.Tools.Ribbon.RibbonButton Then
                 Dim b As New Button With {.Text = ctl.Label, .AutoSize = True, .Enabled = ctl.Enabled, .Tag = ctl}
-                AddHandler b.Click, Sub() Run(Sub() CType(ctl, RibbonButton).PerformClick(), ctl.Label)
+                AddHandler b.Click, Sub() Run(Sub() CType(ctl, Microsoft.Office.Tools.Ribbon.RibbonButton).PerformClick(), ctl.Label)
                 Return b
             End If
             If TypeOf ctl Is RibbonMenu Then
@@ -113,8 +113,8 @@ Namespace ExcelHost
                     Dim mi As New ToolStripMenuItem(ctl.Label) With {.Enabled = ctl.Enabled}
                     AddMenuItems(mi.DropDownItems, CType(ctl, RibbonMenu).Items)
                     target.Add(mi)
-                ElseIf TypeOf ctl Is RibbonButton Then
-                    Dim btn = CType(ctl, RibbonButton)
+                ElseIf TypeOf ctl Is Microsoft.Office.Tools.Ribbon.RibbonButton Then
+                    Dim btn = CType(ctl, Microsoft.Office.Tools.Ribbon.RibbonButton)
                     Dim mi As New ToolStripMenuItem(btn.Label) With {.Enabled = btn.Enabled}
                     AddHandler mi.Click, Sub() Run(Sub() btn.PerformClick(), btn.Label)
                     target.Add(mi)

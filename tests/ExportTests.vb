@@ -1,0 +1,43 @@
+''' <summary>Export jobs that read the sample company over ODBC and write their sheet.</summary>
+<Collection("Host")>
+Public Class ExportTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    <Fact>
+    Public Sub TallyCrushPassesWhileTheCompanyIsOpen()
+        host.Run(
+            Sub()
+                T_CAAT.GlobalVariable1.TallyCrush()
+                Assert.NotEqual("Yes", T_CAAT.GlobalVariable1.CrushTally)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OpenTallySaysTheCompanyIsAlreadyOpen()
+        Using answers = host.Answering()
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_Open_Tally.PerformClick())
+            Assert.Contains(answers.Texts, Function(t) t.Contains("already open"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GodownsWritesTheSampleGodowns()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_Godowns.PerformClick())
+        End Using
+        host.Run(
+            Sub()
+                Assert.Contains("Mst_Godowns", host.SheetNames())
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets("Mst_Godowns")
+                Dim names As New List(Of String)
+                For r As Integer = 2 To ws.UsedRange.Rows.Count
+                    names.Add(CStr(ws.Cells(r, 1).Value))
+                Next
+                Assert.Equal({"Main Location", "Warehouse - Pune"}, names.OrderBy(Function(n) n).ToArray())
+            End Sub)
+    End Sub
+End Class
