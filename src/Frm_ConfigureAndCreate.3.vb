@@ -389,4 +389,132 @@ Partial Public Class Frm_ConfigureAndCreate
         Catch ex As Exception
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Column number of the row-1 heading equal to ColName on the active sheet, 0 when absent.
+    ''' </summary>
+    Private Function HeadingColumn(ByVal ColName As String) As Integer
+        Dim colcount As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
+        For col As Integer = 1 To colcount
+            If CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col).Value) = ColName Then
+                Return col
+            End If
+        Next
+        Return 0
+    End Function
+
+    ''Combine Columns
+    ''' <summary>
+    ''' For every row of dgv_combineColumns, adds a column named NewColumnName after the last used
+    ''' column, holding the values of the "$"-joined ColumnNames joined by the row's delimiter
+    ''' ("None" joins without one, "Space" with a blank, "Others" rows hold the typed text).
+    ''' </summary>
+    Protected Sub Combinecolumns()
+        Try
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim rowcount As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
+            For i As Integer = 0 To dgv_combineColumns.Rows.Count - 1
+                Dim delim As String = CStr(dgv_combineColumns.Rows(i).Cells("Delimiter").Value)
+                If CStr(dgv_combineColumns.Rows(i).Cells("OtherDelim").Value) <> "Yes" Then
+                    If delim = "None" Then delim = ""
+                    If delim = "Space" Then delim = " "
+                End If
+                Dim srcCols As New List(Of Integer)
+                For Each colName As String In CStr(dgv_combineColumns.Rows(i).Cells("ColumnNames").Value).Split("$"c)
+                    Dim c As Integer = HeadingColumn(colName)
+                    If c > 0 Then srcCols.Add(c)
+                    If chk_DeleteCombinedColumns.Checked = True AndAlso Not columnsToDelete.Contains(colName) Then
+                        columnsToDelete.Add(colName)
+                    End If
+                Next
+                Dim newCol As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count) + 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, newCol).Value = CStr(dgv_combineColumns.Rows(i).Cells("NewColumnName").Value)
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(newCol).NumberFormat = "@"
+                For RoW As Integer = 2 To rowcount
+                    Dim parts As New List(Of String)
+                    For Each c As Integer In srcCols
+                        Dim v As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, c).Text)
+                        If v <> "" Then parts.Add(v)
+                    Next
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, newCol).Value = String.Join(delim, parts)
+                Next
+            Next
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''Total Multiple Columns
+    ''' <summary>
+    ''' For every row of dgv_TotalMultipleColumns, adds a column named NewColNameMultipleCols after
+    ''' the last used column holding, row by row, the sum of the "$"-joined columns; non-numeric
+    ''' cells count as 0.
+    ''' </summary>
+    Protected Sub TotalColumns()
+        Try
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim rowcount As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
+            For i As Integer = 0 To dgv_TotalMultipleColumns.Rows.Count - 1
+                Dim srcCols As New List(Of Integer)
+                For Each colName As String In CStr(dgv_TotalMultipleColumns.Rows(i).Cells("ColNamesTotalMultipleCols").Value).Split("$"c)
+                    Dim c As Integer = HeadingColumn(colName)
+                    If c > 0 Then srcCols.Add(c)
+                Next
+                Dim newCol As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count) + 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, newCol).Value = CStr(dgv_TotalMultipleColumns.Rows(i).Cells("NewColNameMultipleCols").Value)
+                For RoW As Integer = 2 To rowcount
+                    Dim total As Double = 0
+                    For Each c As Integer In srcCols
+                        Dim v As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, c).Value
+                        If v IsNot Nothing AndAlso IsNumeric(v) Then total += CDbl(v)
+                    Next
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, newCol).Value = total
+                Next
+            Next
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''Total Multiple Rows
+    ''' <summary>
+    ''' For every row of dgv_TotalMultipleRows (new name in cell 0, summed column in cell 1), adds a
+    ''' column holding on each row the total of the summed column over all rows that share its
+    ''' value in the cb_SumRowsBasedOn column. With chkl_DeleteColumnAddedRows the summed columns
+    ''' are queued for deletion.
+    ''' </summary>
+    Protected Sub TotalRows()
+        Try
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim rowcount As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
+            Dim keyCol As Integer = HeadingColumn(CStr(cb_SumRowsBasedOn.SelectedItem))
+            If keyCol = 0 Then Exit Sub
+            For i As Integer = 0 To dgv_TotalMultipleRows.Rows.Count - 1
+                Dim srcName As String = CStr(dgv_TotalMultipleRows.Rows(i).Cells(1).Value)
+                Dim srcCol As Integer = HeadingColumn(srcName)
+                If srcCol = 0 Then Continue For
+                If chkl_DeleteColumnAddedRows.Checked = True AndAlso Not columnsToDelete.Contains(srcName) Then
+                    columnsToDelete.Add(srcName)
+                End If
+                Dim totals As New Dictionary(Of String, Double)
+                For RoW As Integer = 2 To rowcount
+                    Dim key As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, keyCol).Text)
+                    Dim v As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, srcCol).Value
+                    If Not totals.ContainsKey(key) Then totals(key) = 0
+                    If v IsNot Nothing AndAlso IsNumeric(v) Then totals(key) += CDbl(v)
+                Next
+                Dim newCol As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count) + 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, newCol).Value = CStr(dgv_TotalMultipleRows.Rows(i).Cells(0).Value)
+                For RoW As Integer = 2 To rowcount
+                    Dim key As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, keyCol).Text)
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(RoW, newCol).Value = totals(key)
+                Next
+            Next
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class

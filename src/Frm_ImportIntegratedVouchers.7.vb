@@ -391,4 +391,252 @@ Partial Public Class Frm_ImportIntegratedVouchers
             End If
         End If
     End Sub
+#Region "Voucher import from the voucher template"
+    ''' <summary>
+    ''' Column number of each row-1 heading of the sheet (first one wins), for the template columns
+    ''' such as "Trans Id", "Date", "LedgerName", "VchType", "VchNumber", "Debit", "Credit".
+    ''' </summary>
+    Private Function SheetHeadings(ByVal SheetName As String) As Dictionary(Of String, Integer)
+        Dim heads As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+        Dim ws As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName)
+        Dim lastCol As Integer = ws.UsedRange.Columns.Count
+        For c As Integer = 1 To lastCol
+            Dim h As String = CStr(ws.Cells(1, c).Value & "").Trim()
+            If h <> "" AndAlso Not heads.ContainsKey(h) Then heads.Add(h, c)
+        Next
+        Return heads
+    End Function
+
+    ''' <summary>Text of the cell under the first of the given headings present; "" if none.</summary>
+    Private Function CellOf(ByVal ws As Object, ByVal heads As Dictionary(Of String, Integer), ByVal r As Integer, ByVal ParamArray names() As String) As String
+        For Each n As String In names
+            If heads.ContainsKey(n) Then
+                Dim v As Object = ws.Cells(r, heads(n)).Value
+                If v Is Nothing Then Return ""
+                If TypeOf v Is Date Then Return CDate(v).ToString("yyyyMMdd")
+                Return CStr(v).Trim()
+            End If
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>A template date (Excel date, serial number or dd-MM-yyyy text) as yyyyMMdd.</summary>
+    Private Function VchDate(ByVal s As String) As String
+        Dim d As Date
+        If s Like "########" Then Return s
+        If IsNumeric(s) Then Return Date.FromOADate(CDbl(s)).ToString("yyyyMMdd")
+        If Date.TryParseExact(s, {"dd-MM-yyyy", "dd/MM/yyyy", "dd-MMM-yyyy", "d-M-yyyy", "d/M/yyyy", "yyyy-MM-dd"}, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AllowWhiteSpaces, d) Then Return d.ToString("yyyyMMdd")
+        If IsDate(s) Then Return CDate(s).ToString("yyyyMMdd")
+        Return s
+    End Function
+
+    Private Function Amt(ByVal s As String) As Decimal
+        Dim d As Decimal = 0
+        Decimal.TryParse(s.Replace(",", ""), Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture, d)
+        Return d
+    End Function
+
+    Private Function AmtText(ByVal d As Decimal) As String
+        Return d.ToString("0.00", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' Turns the voucher sheet into one Import envelope. Rows with the same Trans Id (or, without
+    ''' one, VchNumber), VchType and Date make one voucher; a row naming a ledger adds a ledger entry
+    ''' (Debit as negative, Credit as positive amounts), a row naming an item adds an inventory entry
+    ''' allocated to "Ledger(For Stock Item)", and the cost-centre and bill columns add allocations to
+    ''' the ledger entry of the row, or of the row above when the row names no ledger. The envelope is
+    ''' posted to the accounting program, or saved as an XML file when rb_XML is chosen.
+    ''' </summary>
+    Private Sub ImportVouchersFromSheet(ByVal SheetName As String, ByVal WithInventory As Boolean, ByVal WithCostCentres As Boolean, ByVal WithBillWise As Boolean, ByVal WithAttendance As Boolean)
+        Dim title As String = If(WithAttendance, "Attendance", "Vouchers")
+        Try
+            WINCER_PF.processThread.Show("Converting " & title & " as XML...Please wait")
+            change_symbol(SheetName)
+            Dim ws As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName)
+            Dim heads As Dictionary(Of String, Integer) = SheetHeadings(SheetName)
+            Dim lastRow As Integer = ws.UsedRange.Rows.Count
+            Dim xml As New System.Text.StringBuilder
+            xml.Append("<ENVELOPE>" & vbCrLf & "<HEADER>" & vbCrLf & "<VERSION>1</VERSION>" & vbCrLf & "<TALLYREQUEST>Import</TALLYREQUEST>" & vbCrLf)
+            xml.Append("<TYPE>Data</TYPE>" & vbCrLf & "<ID>Vouchers</ID>" & vbCrLf & "</HEADER>" & vbCrLf & "<BODY>" & vbCrLf & "<DESC>" & vbCrLf & "</DESC>" & vbCrLf & "<DATA>" & vbCrLf)
+
+            Dim curKey As String = Nothing
+            Dim entryOpen As Boolean = False
+            Dim vchCount As Integer = 0
+            For r As Integer = 2 To lastRow + 1
+                Dim key As String = Nothing
+                If r <= lastRow Then
+                    Dim transId As String = CellOf(ws, heads, r, "Trans Id")
+                    If transId = "" Then transId = CellOf(ws, heads, r, "VchNumber")
+                    key = transId & "|" & CellOf(ws, heads, r, "VchType") & "|" & CellOf(ws, heads, r, "Date")
+                    If key = "||" Then Continue For
+                End If
+                If key <> curKey Then
+                    ' Closes the voucher of the rows above and opens the one of this row.
+                    If curKey IsNot Nothing Then
+                        If entryOpen Then xml.Append("</ALLLEDGERENTRIES.LIST>" & vbCrLf)
+                        xml.Append("</VOUCHER>" & vbCrLf & "</TALLYMESSAGE>" & vbCrLf)
+                        entryOpen = False
+                    End If
+                    curKey = key
+                    If r > lastRow Then Exit For
+                    vchCount += 1
+                    Dim vtype As String = CellOf(ws, heads, r, "VchType")
+                    xml.Append("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">" & vbCrLf)
+                    xml.Append("<VOUCHER VCHTYPE=""" & vtype & """ ACTION=""Create"">" & vbCrLf)
+                    xml.Append("<DATE>" & VchDate(CellOf(ws, heads, r, "Date")) & "</DATE>" & vbCrLf)
+                    xml.Append("<VOUCHERTYPENAME>" & vtype & "</VOUCHERTYPENAME>" & vbCrLf)
+                    xml.Append("<VOUCHERNUMBER>" & CellOf(ws, heads, r, "VchNumber") & "</VOUCHERNUMBER>" & vbCrLf)
+                    Dim party As String = CellOf(ws, heads, r, "PartyLedgerName")
+                    If party <> "" Then xml.Append("<PARTYLEDGERNAME>" & party & "</PARTYLEDGERNAME>" & vbCrLf)
+                    Dim refNo As String = CellOf(ws, heads, r, "Reference No")
+                    If refNo <> "" Then xml.Append("<REFERENCE>" & refNo & "</REFERENCE>" & vbCrLf)
+                    Dim narr As String = CellOf(ws, heads, r, "Narration")
+                    If narr <> "" Then xml.Append("<NARRATION>" & narr & "</NARRATION>" & vbCrLf)
+                    If Chk_ISOptional.Checked = True Or CellOf(ws, heads, r, "IS Optional").ToLower = "yes" Then xml.Append("<ISOPTIONAL>Yes</ISOPTIONAL>" & vbCrLf)
+                End If
+
+                If WithAttendance Then
+                    Dim emp As String = CellOf(ws, heads, r, "Employee Name", "Cost Centre", "LedgerName")
+                    Dim attType As String = CellOf(ws, heads, r, "Attendance Type")
+                    If attType = "" Then Continue For
+                    xml.Append("<ATTENDANCEENTRIES.LIST>" & vbCrLf & "<NAME>" & emp & "</NAME>" & vbCrLf & "<ATTENDANCETYPE>" & attType & "</ATTENDANCETYPE>" & vbCrLf)
+                    xml.Append("<ATTDTYPETIMEVALUE>" & CellOf(ws, heads, r, "Attendance Type Time Value") & "</ATTDTYPETIMEVALUE>" & vbCrLf & "</ATTENDANCEENTRIES.LIST>" & vbCrLf)
+                    Continue For
+                End If
+
+                Dim ledger As String = CellOf(ws, heads, r, "LedgerName", "Ledger Name", "Ledger")
+                Dim amount As Decimal = Amt(CellOf(ws, heads, r, "Credit")) - Amt(CellOf(ws, heads, r, "Debit"))
+                Dim item As String = If(WithInventory, CellOf(ws, heads, r, "Item Name"), "")
+                If item <> "" Then
+                    ' Items go before the ledger entries are reopened, so a ledger entry left open
+                    ' is closed first.
+                    If entryOpen Then xml.Append("</ALLLEDGERENTRIES.LIST>" & vbCrLf) : entryOpen = False
+                    Dim uom As String = CellOf(ws, heads, r, "UOM")
+                    Dim qty As String = (CellOf(ws, heads, r, "Quantity") & " " & uom).Trim()
+                    Dim rate As String = CellOf(ws, heads, r, "Rate/ Tax Rate") & If(uom <> "", "/" & uom, "")
+                    Dim deemed As String = If(amount < 0, "Yes", "No")
+                    Dim stockLedger As String = CellOf(ws, heads, r, "Ledger(For Stock Item)")
+                    If stockLedger = "" Then stockLedger = ledger
+                    xml.Append("<ALLINVENTORYENTRIES.LIST>" & vbCrLf & "<STOCKITEMNAME>" & item & "</STOCKITEMNAME>" & vbCrLf)
+                    xml.Append("<ISDEEMEDPOSITIVE>" & deemed & "</ISDEEMEDPOSITIVE>" & vbCrLf & "<RATE>" & rate & "</RATE>" & vbCrLf)
+                    xml.Append("<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "<ACTUALQTY>" & qty & "</ACTUALQTY>" & vbCrLf & "<BILLEDQTY>" & qty & "</BILLEDQTY>" & vbCrLf)
+                    Dim godown As String = CellOf(ws, heads, r, "Godown")
+                    If godown <> "" Then xml.Append("<BATCHALLOCATIONS.LIST>" & vbCrLf & "<GODOWNNAME>" & godown & "</GODOWNNAME>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "<ACTUALQTY>" & qty & "</ACTUALQTY>" & vbCrLf & "</BATCHALLOCATIONS.LIST>" & vbCrLf)
+                    xml.Append("<ACCOUNTINGALLOCATIONS.LIST>" & vbCrLf & "<LEDGERNAME>" & stockLedger & "</LEDGERNAME>" & vbCrLf)
+                    xml.Append("<ISDEEMEDPOSITIVE>" & deemed & "</ISDEEMEDPOSITIVE>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "</ACCOUNTINGALLOCATIONS.LIST>" & vbCrLf)
+                    xml.Append("</ALLINVENTORYENTRIES.LIST>" & vbCrLf)
+                    Continue For
+                End If
+
+                If ledger <> "" Then
+                    If entryOpen Then xml.Append("</ALLLEDGERENTRIES.LIST>" & vbCrLf)
+                    xml.Append("<ALLLEDGERENTRIES.LIST>" & vbCrLf & "<LEDGERNAME>" & ledger & "</LEDGERNAME>" & vbCrLf)
+                    xml.Append("<ISDEEMEDPOSITIVE>" & If(amount < 0, "Yes", "No") & "</ISDEEMEDPOSITIVE>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf)
+                    Dim ledNarr As String = CellOf(ws, heads, r, "LedgerWiseNarration")
+                    If ledNarr <> "" Then xml.Append("<NARRATION>" & ledNarr & "</NARRATION>" & vbCrLf)
+                    Dim transType As String = CellOf(ws, heads, r, "Trans Type(Cheque/Others)", "Transaction Type(Cheque/Others)")
+                    Dim instNo As String = CellOf(ws, heads, r, "Inst No", "Cheque No")
+                    If transType <> "" Or instNo <> "" Then
+                        xml.Append("<BANKALLOCATIONS.LIST>" & vbCrLf & "<DATE>" & VchDate(CellOf(ws, heads, r, "Date")) & "</DATE>" & vbCrLf)
+                        Dim valueDate As String = CellOf(ws, heads, r, "Value Date")
+                        If valueDate <> "" Then xml.Append("<INSTRUMENTDATE>" & VchDate(valueDate) & "</INSTRUMENTDATE>" & vbCrLf)
+                        xml.Append("<TRANSACTIONTYPE>" & If(transType = "", "Cheque", transType) & "</TRANSACTIONTYPE>" & vbCrLf)
+                        xml.Append("<INSTRUMENTNUMBER>" & instNo & "</INSTRUMENTNUMBER>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "</BANKALLOCATIONS.LIST>" & vbCrLf)
+                    End If
+                    entryOpen = True
+                End If
+                If Not entryOpen Then Continue For
+
+                If WithBillWise Then
+                    Dim refName As String = CellOf(ws, heads, r, "Ref. Name")
+                    Dim billType As String = CellOf(ws, heads, r, "BillType")
+                    If refName <> "" Or billType <> "" Then
+                        Dim billAmt As Decimal = Amt(CellOf(ws, heads, r, "Bill Credit")) - Amt(CellOf(ws, heads, r, "Bill Debit"))
+                        xml.Append("<BILLALLOCATIONS.LIST>" & vbCrLf & "<NAME>" & refName & "</NAME>" & vbCrLf & "<BILLTYPE>" & If(billType = "", "New Ref", billType) & "</BILLTYPE>" & vbCrLf)
+                        Dim period As String = CellOf(ws, heads, r, "CreditPeriod")
+                        If period <> "" Then xml.Append("<BILLCREDITPERIOD>" & period & "</BILLCREDITPERIOD>" & vbCrLf)
+                        xml.Append("<AMOUNT>" & AmtText(If(billAmt = 0, amount, billAmt)) & "</AMOUNT>" & vbCrLf & "</BILLALLOCATIONS.LIST>" & vbCrLf)
+                    End If
+                End If
+                If WithCostCentres Then
+                    Dim centre As String = CellOf(ws, heads, r, "Cost Centre")
+                    If centre <> "" Then
+                        Dim ccAmt As Decimal = Amt(CellOf(ws, heads, r, "CC Credit")) - Amt(CellOf(ws, heads, r, "CC Debit"))
+                        xml.Append("<CATEGORYALLOCATIONS.LIST>" & vbCrLf & "<CATEGORY>" & CellOf(ws, heads, r, "Cost Category") & "</CATEGORY>" & vbCrLf)
+                        xml.Append("<COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "<NAME>" & centre & "</NAME>" & vbCrLf & "<AMOUNT>" & AmtText(If(ccAmt = 0, amount, ccAmt)) & "</AMOUNT>" & vbCrLf)
+                        xml.Append("</COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "</CATEGORYALLOCATIONS.LIST>" & vbCrLf)
+                    End If
+                End If
+            Next
+            xml.Append("</DATA>" & vbCrLf & "</BODY>" & vbCrLf & "</ENVELOPE>")
+            undo_change_symbol(SheetName)
+
+            If vchCount = 0 Then
+                EndPrb()
+                MessageBox.Show(Me, "No Records to import in tally.", title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            If rb_XML.Checked = True Or asxmldata = True Then
+                Dim folder As String = If(asxmldata, savepath, txt_FolderPath.Text)
+                Dim fileName As String = folder & "\" & title & "_" & Date.Now.ToString("dd_MMM_yyyy_HH_mm_ss") & ".xml"
+                If Not File.Exists(fileName) Then
+                    File.WriteAllText(fileName, xml.ToString)
+                    EndPrb()
+                    MessageBox.Show(Me, title & " are converted to xml format", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Else
+                    EndPrb()
+                    MessageBox.Show(Me, "File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
+            Else
+                WINCER_PF.processThread.Show("Importing " & title & "...Please wait")
+                TallyPushData(xml.ToString, title)
+            End If
+        Catch ex As Exception
+            EndPrb()
+            Try
+                undo_change_symbol(SheetName)
+            Catch ex1 As Exception
+            End Try
+            MessageBox.Show(Me, ex.Message, title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    Protected Sub ImportAccVouchers_NEw(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, False, False, False, False)
+    End Sub
+
+    Protected Sub ImportAccCostcentresBillWise_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, False, True, True, False)
+    End Sub
+
+    Protected Sub ImportAccCostcentres_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, False, True, False, False)
+    End Sub
+
+    Protected Sub ImportAccBillWiseVouchers_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, False, False, True, False)
+    End Sub
+
+    Protected Sub InventoriesVouchers_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, True, False, False, False)
+    End Sub
+
+    Protected Sub Import_Inventories_CC_BW_Voucher_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, True, True, True, False)
+    End Sub
+
+    Protected Sub Import_Inventories_CC_Voucher_New(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, True, True, False, False)
+    End Sub
+
+    Protected Sub InventoriesBillWiseVouchers(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, True, False, True, False)
+    End Sub
+
+    Protected Sub AttendanceVouchers(ByVal SheetName As String)
+        ImportVouchersFromSheet(SheetName, False, False, False, True)
+    End Sub
+#End Region
+
 End Class

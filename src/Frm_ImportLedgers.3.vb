@@ -351,4 +351,118 @@ Partial Public Class Frm_ImportLedgers
             Me.Close()
         End Try
     End Sub
+    ''' <summary>
+    ''' Creates one ledger per sheet row. The create template is the alter template of UpdateLedger
+    ''' without its "New Ledger Name" column: name in column 1, parent group in 2, opening balance
+    ''' and Dr/Cr in 3 and 4, then the same fields as UpdateLedger reads from its column 6 onward.
+    ''' The envelope is saved or pushed as UpdateLedger does.
+    ''' </summary>
+    Private Sub createLedger()
+        Try
+            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(actSheet).Activate()
+            processThread.Show("Creating Ledgers...Please wait.")
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim xs As Integer = CType(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count, Integer)
+            If xs <= 1 Then
+                EndPrb()
+                MessageBox.Show("No Records to import in tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Exit Sub
+            End If
+            Dim xmldata As New System.Text.StringBuilder
+            xmldata.Append("<ENVELOPE>" & vbNewLine & "<HEADER>" & vbNewLine & "<VERSION>1</VERSION>" & vbNewLine)
+            xmldata.Append("<TALLYREQUEST>Import</TALLYREQUEST>" & vbNewLine & "<TYPE>Data</TYPE>" & vbNewLine & "<ID>All Masters</ID>" & vbNewLine)
+            xmldata.Append("</HEADER>" & vbNewLine & "<BODY>" & vbNewLine & "<DESC>" & vbNewLine & "<STATICVARIABLES>" & vbNewLine)
+            xmldata.Append("<IMPORTDUPS>@@DupIgnoreCombine</IMPORTDUPS>" & vbNewLine & "</STATICVARIABLES>" & vbNewLine & "</DESC>" & vbNewLine & "<DATA>" & vbNewLine)
+            change_symbol()
+            ' Cell k of the alter layout (3 to 34) is read from column k - 1 here.
+            Dim v(34) As String
+            For i As Integer = 2 To xs
+                processThread.Show("Converting Ledger as XML in row of " & i & " out of " & xs & "...Please Wait")
+                Dim Ledger As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value)
+                If Ledger = "" Then Continue For
+                For k As Integer = 3 To 34
+                    v(k) = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, k - 1).Value)
+                Next
+                Dim Openig As Double = 0
+                If IsNumeric(v(4)) Then Openig = CDbl(v(4))
+                If Openig > 0 AndAlso LCase(v(5)) = "dr" Then Openig = -Openig
+
+                xmldata.Append("<TALLYMESSAGE xmlns:UDF=""TallyUDF"">" & vbNewLine)
+                xmldata.Append("<LEDGER NAME=""" & Ledger & """ ACTION=""Create"">" & vbNewLine)
+                xmldata.Append("<NAME.LIST><NAME>" & Ledger & "</NAME>")
+                If v(6) <> "" Then xmldata.Append("<NAME>" & v(6) & "</NAME>")
+                xmldata.Append("</NAME.LIST>" & vbNewLine)
+                xmldata.Append("<PARENT>" & v(3) & "</PARENT>" & vbNewLine)
+                If v(10) <> "" Or v(11) <> "" Or v(12) <> "" Or v(13) <> "" Then
+                    xmldata.Append("<ADDRESS.LIST TYPE=""STRING"">" & vbNewLine)
+                    For k As Integer = 10 To 13
+                        If v(k) <> "" Then xmldata.Append("<ADDRESS>" & v(k) & "</ADDRESS>" & vbNewLine)
+                    Next
+                    xmldata.Append("</ADDRESS.LIST>" & vbNewLine)
+                End If
+                Dim tags() As String = {"PARTYGSTIN", "GSTREGISTRATIONTYPE", "ISCOSTCENTRESON", "", "", "", "", "COUNTRYNAME", "STATENAME", "PINCODE",
+                    "LEDGERCONTACT", "LEDGERPHONE", "LEDGERMOBILE", "LEDGERFAX", "EMAIL", "EMAILCC", "WEBSITE", "INCOMETAXNUMBER", "REGISTRATIONNUMBER",
+                    "VATTINNUMBER", "INTERSTATESTNUMBER", "VATDEALERTYPE"}
+                For k As Integer = 7 To 28
+                    If tags(k - 7) <> "" AndAlso v(k) <> "" Then xmldata.Append("<" & tags(k - 7) & ">" & v(k) & "</" & tags(k - 7) & ">" & vbNewLine)
+                Next
+                If v(14) <> "" Then xmldata.Append("<COUNTRYOFRESIDENCE>" & v(14) & "</COUNTRYOFRESIDENCE>" & vbNewLine)
+                If v(15) <> "" Then xmldata.Append("<LEDSTATENAME>" & v(15) & "</LEDSTATENAME>" & vbNewLine)
+                If v(30) <> "" Then
+                    xmldata.Append("<GSTDETAILS.LIST>" & vbNewLine & "<APPLICABLEFROM>20210907</APPLICABLEFROM>" & vbNewLine & "<CALCULATIONTYPE>On Value</CALCULATIONTYPE>" & vbNewLine)
+                    xmldata.Append("<HSNCODE>" & v(30) & "</HSNCODE>" & vbNewLine)
+                    If v(29) <> "" Then xmldata.Append("<HSN>" & v(29) & "</HSN>" & vbNewLine)
+                    xmldata.Append("<TAXABILITY>Taxable</TAXABILITY>" & vbNewLine & "<STATEWISEDETAILS.LIST>" & vbNewLine & "<STATENAME>&#4; Any</STATENAME>" & vbNewLine)
+                    Dim heads() As String = {"Integrated Tax", "Central Tax", "State Tax", "Cess"}
+                    For k As Integer = 0 To 3
+                        xmldata.Append("<RATEDETAILS.LIST>" & vbNewLine & "<GSTRATEDUTYHEAD>" & heads(k) & "</GSTRATEDUTYHEAD>" & vbNewLine & "<GSTRATEVALUATIONTYPE>Based on Value</GSTRATEVALUATIONTYPE>" & vbNewLine)
+                        If v(31 + k) <> "" Then xmldata.Append("<GSTRATE>" & v(31 + k) & "</GSTRATE>" & vbNewLine)
+                        xmldata.Append("</RATEDETAILS.LIST>" & vbNewLine)
+                    Next
+                    xmldata.Append("</STATEWISEDETAILS.LIST>" & vbNewLine & "</GSTDETAILS.LIST>" & vbNewLine)
+                End If
+                xmldata.Append("<OPENINGBALANCE>" & Openig & "</OPENINGBALANCE>" & vbNewLine)
+                xmldata.Append("</LEDGER>" & vbNewLine & "</TALLYMESSAGE>" & vbNewLine)
+            Next
+            xmldata.Append("</DATA>" & vbNewLine & "</BODY>" & vbNewLine & "</ENVELOPE>")
+            undo_change_symbol()
+
+            If rb_XML.Checked = True Or AsXMlData = True Then
+                Dim fileName As String = If(AsXMlData, savePAth, txt_FolderPath.Text) & "\Ledgers_" & Date.Now.ToString("dd_MMM_yyyy_HH_mm_ss") & ".xml"
+                If Not File.Exists(fileName) Then
+                    System.IO.File.WriteAllText(fileName, xmldata.ToString)
+                    EndPrb()
+                    If all = True Then
+                        Dim frm As New Frm_MessageBox
+                        frm.Text = "Ledgers"
+                        frm.lbl_Message.Text = "Ledgers are converted to xml format"
+                        frm.ShowDialog()
+                    Else
+                        MessageBox.Show("Ledgers are converted to xml format", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    End If
+                    exitStatus = True
+                Else
+                    EndPrb()
+                    MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                End If
+            Else
+                TallyPushData(xmldata.ToString)
+            End If
+        Catch ex As Exception
+            EndPrb()
+            Try
+                undo_change_symbol()
+            Catch ex1 As Exception
+            End Try
+        End Try
+        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+        If all = False Then
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End If
+    End Sub
+
 End Class

@@ -163,4 +163,144 @@ Partial Public Class Frm_importIntegratedMasters
         If value Is Nothing Then Return value
         Return value.Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;")
     End Function
+    Protected Sub change_symbol()
+        ' Same escaping as the other import forms: & first, then the quote, over the used range of
+        ' the active sheet. Screen updating and alerts stay off afterwards.
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+    End Sub
+
+    Private Sub Alter_ParentsOfLedgers()
+        AlterParentOfMasters("LEDGER")
+    End Sub
+
+    Private Sub Alter_StockGroupForStockItems()
+        AlterParentOfMasters("STOCKITEM")
+    End Sub
+
+    ''' <summary>
+    ''' Runs ListOf… (which fetches the names into a new active sheet), reads column A of that sheet
+    ''' from row 2 and deletes it. Returns Nothing when no sheet was added (no connection).
+    ''' </summary>
+    Private Function NamesFromTallyList(ByVal ListOf As System.Action) As HashSet(Of String)
+        Dim before As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+        ListOf()
+        If Globals.ThisAddIn.Application.ActiveSheet.Name = before Then Return Nothing
+        Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Dim rows As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+        For r As Integer = 2 To rows
+            Dim v As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, 1).Value)
+            If v <> "" Then names.Add(v.Trim())
+        Next
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ActiveSheet.Delete()
+        Globals.ThisAddIn.Application.Sheets(before).Select()
+        Return names
+    End Function
+
+    ''' <summary>
+    ''' Sheet with the master name in column A and its new parent (group or stock group) in column B.
+    ''' Validate marks in yellow the names and parents that the open company lacks; otherwise one
+    ''' Alter message per row, with the new PARENT, goes to the accounting program or to an XML file.
+    ''' </summary>
+    Private Sub AlterParentOfMasters(ByVal MasterTag As String)
+        Org_ActShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+        NumRows = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+        Dim label As String = If(MasterTag = "LEDGER", "Ledgers", "Stock Items")
+        If ValidateOrImport = "Validate" Then
+            Try
+                Dim masterNames As HashSet(Of String)
+                Dim parentNames As HashSet(Of String)
+                If MasterTag = "LEDGER" Then
+                    masterNames = NamesFromTallyList(AddressOf ListOfLedgers)
+                    If masterNames Is Nothing Then Exit Sub
+                    parentNames = NamesFromTallyList(AddressOf ListOfParents)
+                Else
+                    masterNames = NamesFromTallyList(AddressOf ListOfStockItems)
+                    If masterNames Is Nothing Then Exit Sub
+                    parentNames = NamesFromTallyList(AddressOf ListOfStockGroups)
+                End If
+                If parentNames Is Nothing Then Exit Sub
+                parentNames.Add("Primary")
+                parentNames.Add(ChrW(4) & " Primary")
+                Dim notFound As Integer = 0
+                For r As Integer = 2 To NumRows
+                    For c As Integer = 1 To 2
+                        Dim v As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, c).Value)
+                        If v = "" Then Continue For
+                        If Not If(c = 1, masterNames, parentNames).Contains(v.Trim()) Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Cells(r, c).Interior.Color = 65535
+                            notFound += 1
+                        End If
+                    Next
+                Next
+                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                If notFound = 0 Then
+                    MessageBox.Show("Alter parents of " & label & " validation has been completed successfully.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Else
+                    MessageBox.Show(notFound & " name(s) highlighted in the sheet are not available in Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
+            Catch ex As Exception
+            End Try
+        Else
+            Try
+                Dim Xml As String = ""
+                Xml = Xml + "<ENVELOPE>" & vbCrLf
+                Xml = Xml + "<HEADER>" & vbCrLf
+                Xml = Xml + "<VERSION>1</VERSION>" & vbCrLf
+                Xml = Xml + "<TALLYREQUEST>Import</TALLYREQUEST>" & vbCrLf
+                Xml = Xml + "<TYPE>Data</TYPE>" & vbCrLf
+                Xml = Xml + "<ID>All Masters</ID>" & vbCrLf
+                Xml = Xml + "</HEADER>" & vbCrLf
+                Xml = Xml + "<BODY>" & vbCrLf
+                Xml = Xml + "<DESC>" & vbCrLf
+                Xml = Xml + "<STATICVARIABLES>" & vbCrLf
+                Xml = Xml + "<IMPORTDUPS>@@DupIgnoreCombine</IMPORTDUPS>" & vbCrLf
+                Xml = Xml + "</STATICVARIABLES>" & vbCrLf
+                Xml = Xml + "</DESC>" & vbCrLf
+                Xml = Xml + "<DATA>" & vbCrLf
+                For r As Integer = 2 To NumRows
+                    Dim name As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, 1).Value)
+                    Dim parent As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, 2).Value)
+                    If name = "" Or parent = "" Then Continue For
+                    name = System.Security.SecurityElement.Escape(name.Trim())
+                    parent = System.Security.SecurityElement.Escape(parent.Trim())
+                    Xml = Xml + "<TALLYMESSAGE xmlns:UDF=""TallyUDF"">" & vbCrLf
+                    Xml = Xml + "<" & MasterTag & " NAME=""" + name + """ ACTION=""Alter"">" & vbCrLf
+                    Xml = Xml + "<NAME>" + name + "</NAME>" & vbCrLf
+                    Xml = Xml + "<PARENT>" + parent + "</PARENT>" & vbCrLf
+                    Xml = Xml + "</" & MasterTag & ">" & vbCrLf
+                    Xml = Xml + "</TALLYMESSAGE>" & vbCrLf
+                Next
+                Xml = Xml + "</DATA>" & vbCrLf
+                Xml = Xml + "</BODY>" & vbCrLf
+                Xml = Xml + "</ENVELOPE>"
+                If rb_Tally.Checked = True Then
+                    TallyPushData_Import2Tally(Xml)
+                ElseIf rb_XML.Checked = True Then
+                    Dim xmlFilePath As String = txt_FolderPath.Text + "\AlterParents_" + label.Replace(" ", "") + "_" + DateTime.Now.ToString("dd_MMM_yyyy_HH_mm_ss") + ".xml"
+                    If Not System.IO.File.Exists(xmlFilePath) Then
+                        System.IO.File.WriteAllText(xmlFilePath, Xml)
+                        EndPrb()
+                        Dim msgForm As New Frm_MessageBox
+                        msgForm.Text = label
+                        msgForm.lbl_Message.Text = label & " are converted to xml format"
+                        msgForm.ShowDialog()
+                    Else
+                        EndPrb()
+                        MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
+                End If
+            Catch ex As Exception
+            End Try
+        End If
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+    End Sub
+
 End Class

@@ -217,4 +217,65 @@ Partial Public Class Frm_importIntegratedMasters
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Lists in sheetNamescontainingMasters every sheet of the active workbook whose row 1 carries a
+    ''' master heading (accounting, inventory, cost-centre, bill-wise or attendance, as the loaders
+    ''' above look for) and ticks the options for the kinds found, which loads the check lists.
+    ''' </summary>
+    Public Sub load_Sheets_with_Masters()
+        sheetNamescontainingMasters.Clear()
+        Dim accHeads() As String = {"Group Name", "Ledger Name", "Voucher Type Name"}
+        Dim invHeads() As String = {"Unit Name", "Stock Group Name", "Stock Category Name", "Stock Item Name", "Godown Name", "Symbol"}
+        Dim ccHeads() As String = {"Cost Category Name", "Cost Centre Name"}
+        Dim attHeads() As String = {"Attendance Type Name", "Employee Name"}
+        Dim foundAcc As Boolean = False, foundInv As Boolean = False, foundCC As Boolean = False
+        Dim foundBW As Boolean = False, foundAtt As Boolean = False
+        Try
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            For i As Integer = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(i).Select()
+                Dim shtName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+                If shtName.Contains("_Altered") Or shtName.Contains("_Copy") Then Continue For
+                If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count <= 1 Then Continue For
+                Dim lastCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+                Dim isMaster As Boolean = False
+                For c As Integer = 1 To lastCol
+                    Dim head As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, c).Value)
+                    If head = "IsBillWiseOn" Then
+                        foundBW = True : isMaster = True
+                    ElseIf accHeads.Contains(head) Then
+                        foundAcc = True : isMaster = True
+                    ElseIf invHeads.Contains(head) Then
+                        foundInv = True : isMaster = True
+                    ElseIf ccHeads.Contains(head) Then
+                        foundCC = True : isMaster = True
+                    ElseIf attHeads.Contains(head) Then
+                        foundAtt = True : isMaster = True
+                    End If
+                Next
+                If isMaster And Not sheetNamescontainingMasters.Contains(shtName) Then
+                    sheetNamescontainingMasters.Add(shtName)
+                End If
+            Next
+            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
+
+            If foundAcc Then
+                rb_Accounting.Checked = True
+            ElseIf foundInv Then
+                rb_Inventories.Checked = True
+            End If
+            If foundCC Then chk_CostCentres.Checked = True
+            If foundBW Then chk_BillWise.Checked = True
+            If foundAtt And chk_Attendance.Visible Then chk_Attendance.Checked = True
+        Catch ex As Exception
+        End Try
+        Try
+            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
+
 End Class

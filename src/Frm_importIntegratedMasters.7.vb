@@ -4,6 +4,14 @@ Imports Microsoft.Office.Interop.Excel
 Partial Public Class Frm_importIntegratedMasters
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' MstersMandate is True while ValidateMandatoryData runs the check, so the report sheet it
+    ''' makes stays active; addedcnt counts the report sheets kept since the last reset.
+    ''' </summary>
+    Dim MstersMandate As Boolean = False
+    Dim addedcnt As Integer = 0
+    Dim TypeAll As Boolean = False
+
     Protected Sub ValidateMandatoryData()
 
         Dim ListOfCheckedMasters As New List(Of String)
@@ -185,5 +193,25 @@ Partial Public Class Frm_importIntegratedMasters
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Runs the mandatory-field check of ValidateMandatoryField on the active sheet and returns True
+    ''' when some red-headed column has blank cells (the "_MMD" copy then shows them). Unless
+    ''' MstersMandate is set, the checked sheet is made active again for the caller.
+    ''' </summary>
+    Protected Function ValidateInputDataMandatoryField() As Boolean
+        Dim checkedSheet As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+        ValidateMandatoryField()
+        ValidateInputDataMandatoryField = exitsub
+        If exitsub = True Then addedcnt = addedcnt + 1
+        If MstersMandate = False Then
+            Try
+                Globals.ThisAddIn.Application.ScreenUpdating = False
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(checkedSheet).Activate()
+            Catch ex As Exception
+            End Try
+        End If
+    End Function
 
 End Class

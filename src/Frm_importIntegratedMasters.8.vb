@@ -825,4 +825,111 @@ VName:
     End Sub
 
 
+    ''' <summary>
+    ''' Names ($Name) of the given collection in the open company, read over the same ODBC DSN the
+    ''' other routines use; Nothing when the company cannot be read.
+    ''' </summary>
+    Private Function TallyNamesOf(ByVal Collection As String) As HashSet(Of String)
+        Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Dim dsn As String = If(IntPtr.Size = 4, "DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}", "DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+        Try
+            Using con As New System.Data.Odbc.OdbcConnection(dsn)
+                con.Open()
+                Using cmd As New System.Data.Odbc.OdbcCommand("Select $Name from " & Collection, con)
+                    Using dr As System.Data.Odbc.OdbcDataReader = cmd.ExecuteReader()
+                        While dr.Read()
+                            names.Add(dr(0).ToString.Trim())
+                        End While
+                    End Using
+                End Using
+            End Using
+        Catch ex As Exception
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return Nothing
+        End Try
+        Return names
+    End Function
+
+    Protected Sub ValidateInventory()
+        ValidateInventoryMasters(sheetNamescontainingInvMasters, False)
+    End Sub
+
+    Protected Sub ValidateInventory_Alter()
+        ValidateInventoryMasters(sheetNamescontainingInvMasters_Alter, True)
+    End Sub
+
+    ''' <summary>
+    ''' For each checked inventory master sheet (picked by its A1 heading), checks against the open
+    ''' company the parents in column B (stock groups, categories, godowns) when creating, or the
+    ''' names in column A when altering. Names not found go to a red-tabbed "_NA" sheet and a False
+    ''' is added to ListOfValidOrNot, as ValidateAccounting does.
+    ''' </summary>
+    Private Sub ValidateInventoryMasters(ByVal InvSheets As List(Of String), ByVal AlterMode As Boolean)
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Try
+            For l = 0 To chkl_Masters.CheckedItems.Count - 1
+                Dim shtName As String = chkl_Masters.CheckedItems(l).ToString
+                If Not InvSheets.Contains(shtName) Then Continue For
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(shtName).Activate()
+                Try
+                    ValidateInputDataMandatoryField()
+                Catch ex As Exception
+                End Try
+
+                Dim head As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value)
+                Dim ownColl As String = Nothing
+                Dim parentColl As String = Nothing
+                Dim kind As String = Nothing
+                Select Case head
+                    Case "Stock Group Name" : ownColl = "StockGroup" : parentColl = "StockGroup" : kind = "StockGroups"
+                    Case "Stock Item Name" : ownColl = "StockItem" : parentColl = "StockGroup" : kind = "StockItems"
+                    Case "Stock Category Name" : ownColl = "CategoryAnalysis" : parentColl = "CategoryAnalysis" : kind = "StockCategories"
+                    Case "Godown Name" : ownColl = "ListofGodowns" : parentColl = "ListofGodowns" : kind = "Godowns"
+                    Case "Unit Name", "Symbol" : ownColl = "Unit" : kind = "Units"
+                    Case Else
+                        Continue For
+                End Select
+                Dim checkCol As Integer = If(AlterMode, 1, 2)
+                Dim coll As String = If(AlterMode, ownColl, parentColl)
+                If coll Is Nothing Then Continue For
+
+                processThread.Show("Validating " & kind & "...Please wait")
+                Dim known As HashSet(Of String) = TallyNamesOf(coll)
+                If known Is Nothing Then Return
+                known.Add("Primary")
+                known.Add(ChrW(4) & " Primary")
+                Dim missing As New List(Of String)
+                Dim rows As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+                For r As Integer = 2 To rows
+                    Dim v As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, checkCol).Value)
+                    If v Is Nothing OrElse v.Trim() = "" Then Continue For
+                    If Not known.Contains(v.Trim()) AndAlso Not missing.Contains(v.Trim()) Then missing.Add(v.Trim())
+                Next
+                EndProgressBar()
+                If missing.Count = 0 Then Continue For
+
+                ListOfValidOrNot.Add(False)
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet, Type.Missing, Type.Missing)
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(kind & "_NA")
+                Catch ex As Exception
+                End Try
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = If(AlterMode, head, "Parent")
+                For r As Integer = 0 To missing.Count - 1
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(r + 2, 1).Value = missing(r)
+                Next
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.Font.Bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
+                Globals.ThisAddIn.Application.ActiveSheet.Tab.Color = RGB(255, 0, 0)
+                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+            Next
+        Catch ex As Exception
+            EndProgressBar()
+        End Try
+    End Sub
+
 End Class
