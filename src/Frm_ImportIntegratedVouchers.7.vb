@@ -414,6 +414,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                 Dim v As Object = ws.Cells(r, heads(n)).Value
                 If v Is Nothing Then Return ""
                 If TypeOf v Is Date Then Return CDate(v).ToString("yyyyMMdd")
+                If TypeOf v Is Double Then Return CDbl(v).ToString(Globalization.CultureInfo.InvariantCulture)
                 Return CStr(v).Trim()
             End If
         Next

@@ -240,9 +240,11 @@ Partial Public Class Frm_importIntegratedMasters
                 If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count <= 1 Then Continue For
                 Dim lastCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                 Dim isMaster As Boolean = False
+                ' A ledger sheet with "IsBillWiseOn" in C1 holds bill-wise ledgers, not accounting masters.
+                Dim isBillWise As Boolean = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 3).Value) = "IsBillWiseOn"
                 For c As Integer = 1 To lastCol
                     Dim head As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, c).Value)
-                    If head = "IsBillWiseOn" Then
+                    If isBillWise Then
                         foundBW = True : isMaster = True
                     ElseIf accHeads.Contains(head) Then
                         foundAcc = True : isMaster = True
@@ -267,7 +269,7 @@ Partial Public Class Frm_importIntegratedMasters
             End If
             If foundCC Then chk_CostCentres.Checked = True
             If foundBW Then chk_BillWise.Checked = True
-            If foundAtt And chk_Attendance.Visible Then chk_Attendance.Checked = True
+            If foundAtt Then chk_Attendance.Checked = True
         Catch ex As Exception
         End Try
         Try
