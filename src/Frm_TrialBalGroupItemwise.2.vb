@@ -187,10 +187,10 @@ Partial Class Frm_TrialBalGroupItemwise
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Try
                 Dim boolLeap As Boolean
-                ' The text is converted implicitly to Integer, so "2024" gives LeapYear. Empty or
-                ' non-numeric text, or a year outside 1 to 9999, throws. The error is swallowed
-                ' and Leap keeps its value from the previous run.
-                boolLeap = Date.IsLeapYear(Txt_StartYear.Text)
+                ' The February of the financial year falls in the year after the starting year, so
+                ' "2023" (Apr 2023 to Mar 2024) gives LeapYear. Empty or non-numeric text throws;
+                ' the error is swallowed and Leap keeps its value from the previous run.
+                boolLeap = Date.IsLeapYear(Txt_StartYear.Text + 1)
                 If boolLeap = True Then
                     Leap = "LeapYear"
                 ElseIf boolLeap = False Then
