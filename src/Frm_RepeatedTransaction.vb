@@ -45,6 +45,19 @@ Partial Public Class Frm_RepeatedTrans
 
         End Try
 
+        ' As in the period-wise trial balance: when the company cannot be read, TallyCrush sets
+        ' CrushTally and the form closes instead of waiting for a run that cannot work.
+        Try
+            TallyCrush()
+        Catch ex As Exception
+        End Try
+        EndProgressBar()
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        If CrushTally = "Yes" Then
+            Me.Close()
+            Exit Sub
+        End If
+
     End Sub
 
     ''' <summary>
