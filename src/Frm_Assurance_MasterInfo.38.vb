@@ -13,6 +13,18 @@ Imports WINCER_PF
 Partial Public Class Frm_Assurance_MasterInfo
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>The filter line of the revenue ledger extract: the period it covers.</summary>
+    Dim GFilterCriteria As String = Nothing
+
+    ''' <summary>A period date as dd-MMM-yyyy; text that is not a date comes back as it is.</summary>
+    Private Function CatalystDateFormat(ByVal DateText As String) As String
+        Try
+            Return Strings.Format(CDate(DateText), "dd-MMM-yyyy")
+        Catch ex As Exception
+            Return DateText
+        End Try
+    End Function
+
     Private Sub RevenueLedgers()
         Try
             Try
@@ -50,7 +62,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                 End Try
 
-                GFilterCriteria = "to date from " & Data.Common.CatalystDateFormat(GFromDate) & " to " & Data.Common.CatalystDateFormat(GToDate)
+                GFilterCriteria = "to date from " & CatalystDateFormat(StartDate1) & " to " & CatalystDateFormat(EndDate1)
                 Dim abell As Integer = 1
 
                 Try
@@ -161,7 +173,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Catch ex As Exception
 
                     End Try
-                    GFilterCriteria = "to date from " & Data.Common.CatalystDateFormat(GFromDate) & " to " & Data.Common.CatalystDateFormat(GToDate)
+                    GFilterCriteria = "to date from " & CatalystDateFormat(StartDate1) & " to " & CatalystDateFormat(EndDate1)
 
                     Try
                         Globals.ThisAddIn.Application.Range("A1").Select()
