@@ -94,17 +94,24 @@ Partial Public Class Frm_BillWiseTrans
                 If Bills.Count = 0 Then Continue For
                 Dim Amount As Decimal = BillWise_Amount(BillWise_Text(Entry, "AMOUNT"))
                 Dim Group As Integer = 0
+                Dim FirstBill As Boolean = True
                 For Each Bill As XmlNode In Bills
                     If Group = 0 Or Rb_Row_Wise.Checked = False Then
+                        ' Later bills of the same entry (one row each) carry the date, ledger,
+                        ' type and number as FillFromAbove would fill them, but not the entry's
+                        ' amount, party and narration, so the amounts are not counted twice.
                         Grid.Rows.Add()
                         Dim R As DataGridViewRow = Grid.Rows(Grid.RowCount - 1)
                         R.Cells(0).Value = VchDate.ToOADate
                         R.Cells(1).Value = LedName
                         R.Cells(2).Value = VchTypeName
                         R.Cells(3).Value = VchNo
-                        If Amount < 0 Then R.Cells(4).Value = -Amount Else R.Cells(5).Value = Amount
-                        R.Cells(6).Value = BillWise_Text(Vch, "PARTYNAME")
-                        R.Cells(7).Value = BillWise_Text(Vch, "NARRATION").Replace("&#13;&#10;", "")
+                        If FirstBill Then
+                            If Amount < 0 Then R.Cells(4).Value = -Amount Else R.Cells(5).Value = Amount
+                            R.Cells(6).Value = BillWise_Text(Vch, "PARTYNAME")
+                            R.Cells(7).Value = BillWise_Text(Vch, "NARRATION").Replace("&#13;&#10;", "")
+                        End If
+                        FirstBill = False
                         Group = 0
                     ElseIf Group >= 10 Then
                         Exit For
@@ -268,6 +275,7 @@ Partial Public Class Frm_BillWiseTrans
                         If OtherName <> LedName And CorrLedgers.Contains(OtherName) = False Then CorrLedgers.Add(OtherName)
                     Next
                     Dim Amount As Decimal = BillWise_Amount(BillWise_Text(Entry, "AMOUNT"))
+                    Dim FirstBill As Boolean = True
                     For Each Bill As XmlNode In Entry.SelectNodes("BILLALLOCATIONS.LIST")
                         Dim BillAmount As Decimal = BillWise_Amount(BillWise_Text(Bill, "AMOUNT"))
                         DGV_LedVch_Summary.Rows.Add()
@@ -277,7 +285,11 @@ Partial Public Class Frm_BillWiseTrans
                         Cells(2).Value = String.Join(", ", CorrLedgers)
                         Cells(3).Value = VchTypeName
                         Cells(4).Value = BillWise_Text(Vch, "VOUCHERNUMBER")
-                        If Amount < 0 Then Cells(5).Value = -Amount Else Cells(6).Value = Amount
+                        ' The entry's amount goes on its first bill row only, so it is not counted twice.
+                        If FirstBill Then
+                            If Amount < 0 Then Cells(5).Value = -Amount Else Cells(6).Value = Amount
+                        End If
+                        FirstBill = False
                         Cells(7).Value = BillWise_Text(Vch, "NARRATION").Replace("&#13;&#10;", "")
                         Cells(8).Value = BillWise_Text(Bill, "BILLTYPE")
                         Cells(9).Value = BillWise_Text(Bill, "NAME")
