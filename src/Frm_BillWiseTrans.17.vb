@@ -153,8 +153,8 @@ Partial Public Class Frm_BillWiseTrans
             For i As Integer = 0 To Grid.RowCount - 1
                 Dim Key As String = LCase(CStr(Grid.Rows(i).Cells(LedgerCol).Value))
                 If Groups.ContainsKey(Key) Then
-                    Grid.Rows(i).Cells(Grid.ColumnCount - 2).Value = Groups(Key)(1)
-                    Grid.Rows(i).Cells(Grid.ColumnCount - 1).Value = Groups(Key)(2)
+                    Grid.Rows(i).Cells(Grid.ColumnCount - 2).Value = Groups(Key)(1).ToString
+                    Grid.Rows(i).Cells(Grid.ColumnCount - 1).Value = Groups(Key)(2).ToString
                 End If
             Next
         Catch ex As Exception

@@ -81,7 +81,7 @@ Partial Public Class Frm_MasterInfo
         Data(0, 1) = "Details"
         For c As Integer = 0 To tbl.Columns.Count - 1
             Data(c + 1, 0) = tbl.Columns(c).ColumnName
-            If tbl.Rows.Count > 0 Then Data(c + 1, 1) = tbl.Rows(0)(c)
+            If tbl.Rows.Count > 0 AndAlso Not IsDBNull(tbl.Rows(0)(c)) Then Data(c + 1, 1) = tbl.Rows(0)(c)
         Next
         MasterInfo_WriteSheet("CompanyInfo", Data)
         EndProgressBar()
@@ -206,7 +206,7 @@ Partial Public Class Frm_MasterInfo
         For c As Integer = 0 To tbl.Columns.Count - 1
             Data(0, c) = tbl.Columns(c).ColumnName
             For r As Integer = 0 To tbl.Rows.Count - 1
-                Data(r + 1, c) = tbl.Rows(r)(c)
+                If Not IsDBNull(tbl.Rows(r)(c)) Then Data(r + 1, c) = tbl.Rows(r)(c)
             Next
         Next
         MasterInfo_WriteSheet("Inventory_PriceList", Data)
