@@ -319,6 +319,24 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
         ' an error was swallowed.
         Me.Close()
     End Sub
+    ''' <summary>
+    ''' With the company's sheet selected, selects the sheet holding this template's results when
+    ''' the workbook has one (named after the saved template or its function) and records the
+    ''' workbook and sheet that the re-saved template replaces.
+    ''' </summary>
+    Private Sub Select_Sheet_based_on_Templates()
+        For Each ShtName As String In {Trim(Txt_TemplateName.Text), Trim(Txt_FunctionName.Text)}
+            If ShtName = "" Then Continue For
+            Try
+                Globals.ThisAddIn.Application.Sheets.Item(ShtName).Select()
+                Exit For
+            Catch ex As Exception
+            End Try
+        Next
+        SavedTemplate_UpdateFilePath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
+        SavedTemplate_UpdateResults = Globals.ThisAddIn.Application.ActiveSheet.Name
+    End Sub
+
     Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs) Handles Btn_Cancel.Click
         Me.Close()
     End Sub
