@@ -87,11 +87,13 @@ Partial Public Class Frm_LedgerVoucherFinal
 
     ''' <summary>
     ''' Writes the grid to a new sheet after the active one, headers in row 1, and returns the sheet
-    ''' name. Only the first eight columns go out unless bill-wise details were asked for. Dates and
-    ''' amounts are written as values unless KeepText is set.
+    ''' name. The voucher columns go out, the narration only when it was asked for (the monthly
+    ''' tidy-up drops it itself, so KeepText keeps it); the reply carries no bill allocations, so
+    ''' the bill-wise columns stay out. Dates and amounts are written as values unless KeepText
+    ''' is set.
     ''' </summary>
     Private Function LedgerGridToSheet(ByVal Grid As DataGridView, ByVal ShtName As String, Optional ByVal KeepText As Boolean = False) As String
-        Dim ColCnt As Integer = If(ShowBillWise = "Yes", Grid.Columns.Count, Math.Min(8, Grid.Columns.Count))
+        Dim ColCnt As Integer = If(KeepText Or ShowNarr = "Yes", 8, 7)
         Dim RowCnt As Integer = Grid.Rows.Count
         If Grid.AllowUserToAddRows Then RowCnt -= 1
         Dim Arr(RowCnt, ColCnt - 1) As Object
@@ -320,7 +322,10 @@ Partial Public Class Frm_LedgerVoucherFinal
         Catch ex As Exception
         End Try
         Try
-            If Chk_IndexSheet.Checked Then IndexSheet()
+            If Chk_IndexSheet.Checked Then
+                IndexSheet()
+                Globals.ThisAddIn.Application.Sheets(WorksheetName).Select()
+            End If
         Catch ex As Exception
         End Try
         EndProgressBar()
@@ -384,6 +389,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 MessageBox.Show("No response received from Tally", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
+            If responseFromTallyServer = Nothing Then Continue For
             If Rb_SpecificVch2.Checked Then
                 Select Case Pair
                     Case 0 : Optimise_Code3()
