@@ -23,8 +23,8 @@ Partial Public Class Frm_Tally2Excel
     ''' and fills Dgv_Purchase1 with one line per voucher: party GSTIN, invoice number, date and
     ''' value, place of supply, taxable value and the IGST, CGST, SGST and cess amounts. A ledger is a
     ''' tax ledger when its name contains the IGSTEqual, CGSTEqual, SGSTEqual or CessEqual text and,
-    ''' with LedgerNameSelection "True", it is one of ArySelectLedgerName; the other non-party lines
-    ''' make the taxable value. Writes the master details sheet (MasterDetailsName, summary below row
+    ''' with LedgerNameSelection "True", it is one of ArySelectLedgerName; the other non-party lines,
+    ''' those under the stock lines included, make the taxable value. Writes the master details sheet (MasterDetailsName, summary below row
     ''' 17) and the lines sheet, left active, and the totals the summary reads.
     ''' </summary>
     Private Sub Import_GSTReturn(ByVal ReportId As String, ByVal ReturnName As String)
@@ -73,7 +73,7 @@ Partial Public Class Frm_Tally2Excel
             Dim Party As String = NodeText(V, "PARTYLEDGERNAME")
             Dim InvValue As Double = 0, Taxable As Double = 0, Igst As Double = 0, Cgst As Double = 0, Sgst As Double = 0, Cess As Double = 0
             Dim TaxableLedgers As New List(Of String)
-            For Each L As XmlNode In V.SelectNodes("ALLLEDGERENTRIES.LIST|LEDGERENTRIES.LIST")
+            For Each L As XmlNode In V.SelectNodes("ALLLEDGERENTRIES.LIST|LEDGERENTRIES.LIST|ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST|INVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
                 Dim LedName As String = NodeText(L, "LEDGERNAME")
                 Dim Amt As Double = Math.Abs(Val(NodeText(L, "AMOUNT")))
                 If LedName = Party Or NodeText(L, "ISPARTYLEDGER") = "Yes" Then
