@@ -139,15 +139,28 @@ Partial Public Class Frm_MonthlySummaries
                 Rep(l + 1, ColCnt - 1) = Total
             End If
         Next
+        ' Parent and primary group come from the list of ledgers sheet (name, parent, primary
+        ' group), which is deleted at the end of the run, so they are written as values.
+        Try
+            Dim Lst As Object = Globals.ThisAddIn.Application.Sheets(Deleted_ShtName1)
+            Dim Groups As New Dictionary(Of String, Object())(StringComparer.OrdinalIgnoreCase)
+            For r As Integer = 2 To Lst.UsedRange.Rows.Count
+                Groups(CStr(If(Lst.Cells(r, 1).Value, ""))) = {Lst.Cells(r, 2).Value, Lst.Cells(r, 3).Value}
+            Next
+            For l As Integer = 0 To Ledgers.Count - 1
+                Dim G As Object() = Nothing
+                If Groups.TryGetValue(Ledgers(l), G) Then
+                    Rep(l + 1, 1) = G(0)
+                    Rep(l + 1, 2) = G(1)
+                End If
+            Next
+        Catch ex As Exception
+        End Try
         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
         Dim RepName As String = "MonthlyColumnar_" & If(Percentage, "Perc", "Nett") & If(Expenses, "Exp", "All")
         Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(RepName)
         Dim Sht As Object = Globals.ThisAddIn.Application.ActiveSheet
         Sht.Range("A1").Resize(Ledgers.Count + 1, ColCnt).Value = Rep
-        ' Parent and primary group come from the list of ledgers sheet; a ledger missing there
-        ' shows #N/A, which RemoveNotApplicable clears.
-        Sht.Range(Sht.Cells(2, 2), Sht.Cells(Ledgers.Count + 1, 2)).FormulaR1C1 = "=VLOOKUP(RC1,'" & Deleted_ShtName1 & "'!C1:C3,2,0)"
-        Sht.Range(Sht.Cells(2, 3), Sht.Cells(Ledgers.Count + 1, 3)).FormulaR1C1 = "=VLOOKUP(RC1,'" & Deleted_ShtName1 & "'!C1:C3,3,0)"
         Sht.Rows(1).Font.Bold = True
         Sht.Tab.ColorIndex = 33
         Try
