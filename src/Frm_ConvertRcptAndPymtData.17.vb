@@ -95,4 +95,115 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     End Sub
 
 
+
+    ''' <summary>The cell of the sheet column chosen in a combo box; "" when none is chosen.</summary>
+    Private Function MappedValue(ByVal dr As DataRow, ByVal cb As ComboBox) As String
+        Try
+            If cb.SelectedItem Is Nothing Then Return ""
+            Dim colName As String = cb.SelectedItem.ToString()
+            If colName = "" Or colName = "----Select the column----" Then Return ""
+            If dr.Table.Columns.Contains(colName) Then Return dr(colName).ToString().Trim()
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
+
+    Private Function AmountOf(ByVal text As String) As Double
+        Dim amt As Double = 0
+        If Not Double.TryParse(text, amt) Then amt = 0
+        Return amt
+    End Function
+
+    Protected Sub ConvertExcelToDataTable_receipts(Optional ByVal dtSource As System.Data.DataTable = Nothing)
+        FillReceiptsAndPayments(dtSource, True, False)
+    End Sub
+
+    Protected Sub ConvertExcelToDataTable_payments(Optional ByVal dtSource As System.Data.DataTable = Nothing)
+        FillReceiptsAndPayments(dtSource, False, True)
+    End Sub
+
+    Protected Sub ConvertExcelToDataTable_ReceiptAndpayments(Optional ByVal dtSource As System.Data.DataTable = Nothing)
+        FillReceiptsAndPayments(dtSource, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Writes two voucher lines per source row: a receipt debits the bank or cash ledger and
+    ''' credits the party; a payment debits the party and credits the bank or cash ledger. With
+    ''' both kinds, the voucher type column tells them apart, or with two amount columns the one
+    ''' holding the amount does. Without a table given, the active sheet is read first.
+    ''' </summary>
+    Private Sub FillReceiptsAndPayments(ByVal dtSource As System.Data.DataTable, ByVal receipts As Boolean, ByVal payments As Boolean)
+        Try
+            If dtSource Is Nothing Then
+                datatab.Rows.Clear()
+                If chk_RemoveUnwantedRows.Checked = True Then Remove_Empty_Rows_Mulitple(1)
+                ConvertData_Multiple(1, 1)
+                dtSource = datatab
+            End If
+            dgv_SalesData.Rows.Clear()
+            Dim slNo As Integer = 0
+            For Each dr As DataRow In dtSource.Rows
+                Dim isReceipt As Boolean = receipts
+                Dim amt As Double = AmountOf(MappedValue(dr, cb_Amt1))
+                If receipts And payments Then
+                    If rb_MultipleCredit.Checked = True Then
+                        isReceipt = (amt <> 0)
+                        If Not isReceipt Then amt = AmountOf(MappedValue(dr, cb_Amt2))
+                    Else
+                        isReceipt = MappedValue(dr, cb_SplitVchTypeCol).ToLower().StartsWith("r")
+                    End If
+                End If
+                If amt = 0 Then Continue For
+                If amt < 0 Then
+                    amt = -amt
+                    isReceipt = Not isReceipt
+                End If
+                Dim bank As String = MappedValue(dr, cb_BankName)
+                If bank = "" Then bank = txt_BankName.Text.Trim()
+                Dim party As String = MappedValue(dr, cb_CrPartyName)
+                Dim vchType As String
+                If Rb_VchType.Checked = True Then
+                    vchType = If(isReceipt, Cbo_VchType4Rct.Text, Cbo_VchType4Pymt.Text)
+                Else
+                    vchType = MappedValue(dr, If(isReceipt, Cbo_VchType4Rct, Cbo_VchType4Pymt))
+                End If
+                slNo += 1
+                For Each debitLine As Boolean In {True, False}
+                    Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
+                    row.Cells("SlNo").Value = slNo
+                    If RB_Date.Checked = True Then
+                        row.Cells("TrDate").Value = Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+                    Else
+                        row.Cells("TrDate").Value = MappedValue(dr, cb_SelectDate)
+                    End If
+                    row.Cells("VchNumber").Value = MappedValue(dr, cb_VchNumber)
+                    row.Cells("VchType").Value = vchType
+                    ' The bank is debited on a receipt, the party on a payment.
+                    row.Cells("PartyName").Value = If(debitLine = isReceipt, bank, party)
+                    row.Cells("DebitAmt").Value = If(debitLine, amt, 0)
+                    row.Cells("CreditAmount").Value = If(debitLine, 0, amt)
+                    Dim map As New Dictionary(Of String, ComboBox) From {
+                        {"Narration", cb_Narration}, {"LedgerWiseNarration", Cbo_LedgerWiseNarration}, {"PartyLedgerName", cb_PartyName},
+                        {"TransType", cb_TransType}, {"BuyerName", cb_BuyerName}, {"ValueDate", cb_ValueDate}, {"InvoiceNo", cb_SalesRefNo},
+                        {"EnteredBy", cb_EnteredBy}, {"InstNo", cb_InstNo}, {"InstrumentDate", Cbo_InstrumentDate},
+                        {"BillDueDate", cb_BillDueDate}, {"GSTIN", cb_GSTIN}, {"GSTRegType", cb_GSTRegType}, {"PAN", cb_Pan},
+                        {"VATTinNo", cb_VatTinNo}, {"CSTNo", cb_CSTNo}, {"Address1", cb_Address1}, {"Country", cb_Country},
+                        {"StateName", cb_StateName}, {"PlaceofSupply", cb_PlaceOfSupply}, {"CostCategory", cb_Category},
+                        {"CostCentre", cb_CostCentre}, {"CCDebit", cb_CCDebit}, {"CCCredit", cb_CCCredit}, {"BillType", cb_BillType},
+                        {"BillRefName", cb_RefName}, {"BWDebit", cb_BWDebit}, {"BWCredit", cb_BWCredit}, {"BillCreditPeriod", cb_CreditPeriod}}
+                    For Each kv As KeyValuePair(Of String, ComboBox) In map
+                        Try
+                            row.Cells(kv.Key).Value = MappedValue(dr, kv.Value)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                Next
+                Try
+                    ProgressBar1.Value = Math.Min(ProgressBar1.Maximum, ProgressBar1.Value + 1)
+                Catch ex As Exception
+                End Try
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class

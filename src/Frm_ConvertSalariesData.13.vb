@@ -281,4 +281,130 @@ Partial Public Class Frm_ConvertSalariesData
 
 
     End Sub
+
+    Private Function AmountOf(ByVal text As String) As Double
+        Dim amt As Double = 0
+        If Not Double.TryParse(text, amt) Then amt = 0
+        Return amt
+    End Function
+
+    ''' <summary>The cell of the sheet column chosen in a combo box; "" when none is chosen.</summary>
+    Private Function MappedValue(ByVal dr As DataRow, ByVal cb As ComboBox) As String
+        Try
+            If cb.SelectedItem Is Nothing Then Return ""
+            Dim colName As String = cb.SelectedItem.ToString()
+            If colName = "" Or colName = "----Select the column----" Then Return ""
+            If dr.Table.Columns.Contains(colName) Then Return dr(colName).ToString().Trim()
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' The salary ledgers of a row: each ticked earning column is debited, each ticked deduction
+    ''' column and the salary payable column are credited, every column's header being its ledger.
+    ''' </summary>
+    Private Function SalaryLines(ByVal dr As DataRow) As List(Of Object())
+        Dim lines As New List(Of Object())
+        For Each colName As Object In chkl_SelectEarnings.CheckedItems
+            If dr.Table.Columns.Contains(colName.ToString()) Then lines.Add(New Object() {colName.ToString(), AmountOf(dr(colName.ToString()).ToString()), True})
+        Next
+        For Each colName As Object In chkl_SelectDeductions.CheckedItems
+            If dr.Table.Columns.Contains(colName.ToString()) Then lines.Add(New Object() {colName.ToString(), AmountOf(dr(colName.ToString()).ToString()), False})
+        Next
+        If cb_SalaryPayable.SelectedItem IsNot Nothing Then
+            lines.Add(New Object() {cb_SalaryPayable.SelectedItem.ToString(), AmountOf(MappedValue(dr, cb_SalaryPayable)), False})
+        End If
+        Return lines
+    End Function
+
+    Private Sub AddSalaryLine(ByVal slNo As Integer, ByVal trDate As String, ByVal line As Object(), ByVal employee As String, ByVal dr As DataRow)
+        If CDbl(line(1)) = 0 Then Exit Sub
+        Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
+        row.Cells("SlNo").Value = slNo
+        row.Cells("TrDate").Value = trDate
+        row.Cells("VchNumber").Value = slNo
+        row.Cells("VchType").Value = "Journal"
+        row.Cells("PartyName").Value = line(0)
+        row.Cells("DebitAmt").Value = If(CBool(line(2)), line(1), 0)
+        row.Cells("CreditAmount").Value = If(CBool(line(2)), 0, line(1))
+        row.Cells("EmployeeName").Value = employee
+        If dr IsNot Nothing Then
+            Dim map As New Dictionary(Of String, ComboBox) From {
+                {"LedgerWiseNarration", Cbo_LedgerWiseNarration}, {"TransType", cb_TransType}, {"PartyLedgerName", cb_PartyName},
+                {"BuyerName", cb_BuyerName}, {"ValueDate", cb_ValueDate}, {"InvoiceNo", cb_SalesRefNo}, {"EnteredBy", cb_EnteredBy},
+                {"InstNo", cb_InstNo}, {"BillDueDate", cb_BillDueDate}, {"GSTIN", cb_GSTIN}, {"GSTRegType", cb_GSTRegType},
+                {"PAN", cb_Pan}, {"VATTinNo", cb_VatTinNo}, {"CSTNo", cb_CSTNo}, {"Address1", cb_Address1}, {"Country", cb_Country},
+                {"StateName", cb_StateName}, {"PlaceofSupply", cb_PlaceOfSupply}, {"BillType", cb_BillType}, {"BillRefName", cb_RefName},
+                {"BWDebit", cb_BWDebit}, {"BWCredit", cb_BWCredit}, {"BillCreditPeriod", cb_CreditPeriod}}
+            For Each kv As KeyValuePair(Of String, ComboBox) In map
+                Try
+                    row.Cells(kv.Key).Value = MappedValue(dr, kv.Value)
+                Catch ex As Exception
+                End Try
+            Next
+        End If
+    End Sub
+
+    Private Function SalaryDate(ByVal dr As DataRow) As String
+        If RB_Date.Checked = True Then Return Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+        Return MappedValue(dr, cb_SelectDate)
+    End Function
+
+    ''' <summary>One journal voucher per employee row, its earnings, deductions and net pay.</summary>
+    Protected Sub ConvertExcelToDataTable_Salaries_Ledgers(Optional ByVal dtSource As System.Data.DataTable = Nothing)
+        Try
+            If dtSource Is Nothing Then
+                datatab.Rows.Clear()
+                If chk_RemoveUnwantedRows.Checked = True Then Remove_Empty_Rows_Mulitple(1)
+                ConvertData_Multiple(1, 1)
+                dtSource = datatab
+            End If
+            dgv_SalesData.Rows.Clear()
+            Dim slNo As Integer = 0
+            For Each dr As DataRow In dtSource.Rows
+                Dim lines As List(Of Object()) = SalaryLines(dr)
+                If lines.All(Function(l) CDbl(l(1)) = 0) Then Continue For
+                slNo += 1
+                For Each l As Object() In lines
+                    AddSalaryLine(slNo, SalaryDate(dr), l, MappedValue(dr, cb_employeeName), dr)
+                Next
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>One journal voucher per date, each ledger carrying the total of all employees.</summary>
+    Protected Sub ConvertExcelToDataTable_Salaries_Total(Optional ByVal dtSource As System.Data.DataTable = Nothing)
+        Try
+            If dtSource Is Nothing Then
+                datatab.Rows.Clear()
+                If chk_RemoveUnwantedRows.Checked = True Then Remove_Empty_Rows_Mulitple(1)
+                ConvertData_Multiple(1, 1)
+                dtSource = datatab
+            End If
+            dgv_SalesData.Rows.Clear()
+            Dim totals As New Dictionary(Of String, List(Of Object()))
+            For Each dr As DataRow In dtSource.Rows
+                Dim trDate As String = SalaryDate(dr)
+                If Not totals.ContainsKey(trDate) Then totals(trDate) = New List(Of Object())
+                For Each l As Object() In SalaryLines(dr)
+                    Dim found As Object() = totals(trDate).FirstOrDefault(Function(t) t(0).ToString() = l(0).ToString() AndAlso CBool(t(2)) = CBool(l(2)))
+                    If found Is Nothing Then
+                        totals(trDate).Add(l)
+                    Else
+                        found(1) = CDbl(found(1)) + CDbl(l(1))
+                    End If
+                Next
+            Next
+            Dim slNo As Integer = 0
+            For Each kv As KeyValuePair(Of String, List(Of Object())) In totals
+                slNo += 1
+                For Each l As Object() In kv.Value
+                    AddSalaryLine(slNo, kv.Key, l, "", Nothing)
+                Next
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class

@@ -327,4 +327,118 @@ End Try
 
 
     End Sub
-    End Class
+    
+    ''' <summary>The cell of the sheet column chosen in a combo box; "" when none is chosen.</summary>
+    Private Function MappedValue(ByVal dr As DataRow, ByVal cb As ComboBox) As String
+        Try
+            If cb.SelectedItem Is Nothing Then Return ""
+            Dim colName As String = cb.SelectedItem.ToString()
+            If colName = "" Or colName = "----Select the column----" Then Return ""
+            If dr.Table.Columns.Contains(colName) Then Return dr(colName).ToString().Trim()
+        Catch ex As Exception
+        End Try
+        Return ""
+    End Function
+
+    Private Function AmountOf(ByVal text As String) As Double
+        Dim amt As Double = 0
+        If Not Double.TryParse(text, amt) Then amt = 0
+        Return amt
+    End Function
+
+    ''' <summary>
+    ''' Writes the voucher lines of every source row into the grid: the debit ledger(s) first, then
+    ''' the credit ledger(s). A single side takes the ledger and amount columns chosen for it; a
+    ''' multiple side takes each ticked amount column, whose header is the ledger. Cost-centre
+    ''' fields are copied only when withCostCentres is set.
+    ''' </summary>
+    Protected Sub addDataToDataGridView(ByVal dtSource As System.Data.DataTable, Optional ByVal withCostCentres As Boolean = True)
+        Try
+            dgv_SalesData.Rows.Clear()
+            Dim slNo As Integer = 0
+            For Each dr As DataRow In dtSource.Rows
+                slNo += 1
+                Dim lines As New List(Of Object())
+                If rb_MultipleDebit.Checked = True Then
+                    For Each colName As Object In chkl_AdditionalDetails.CheckedItems
+                        If dtSource.Columns.Contains(colName.ToString()) Then lines.Add(New Object() {colName.ToString(), AmountOf(dr(colName.ToString()).ToString()), True})
+                    Next
+                Else
+                    lines.Add(New Object() {MappedValue(dr, cb_DrPartyName), AmountOf(MappedValue(dr, cb_DrAmt)), True})
+                End If
+                If rb_MultipleCredit.Checked = True Then
+                    For Each colName As Object In chkl_DrOrCr.CheckedItems
+                        If dtSource.Columns.Contains(colName.ToString()) Then lines.Add(New Object() {colName.ToString(), AmountOf(dr(colName.ToString()).ToString()), False})
+                    Next
+                Else
+                    ' A single credit line without its own amount column balances the debits.
+                    Dim crAmt As Double = AmountOf(MappedValue(dr, cb_CrAmt))
+                    If crAmt = 0 Then crAmt = lines.Where(Function(l) CBool(l(2))).Sum(Function(l) CDbl(l(1)))
+                    lines.Add(New Object() {MappedValue(dr, cb_CrPartyName), crAmt, False})
+                End If
+                For Each l As Object() In lines
+                    If l(0).ToString() = "" OrElse CDbl(l(1)) = 0 Then Continue For
+                    Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
+                    row.Cells("SlNo").Value = slNo
+                    If RB_Date.Checked = True Then
+                        row.Cells("TrDate").Value = Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+                    Else
+                        row.Cells("TrDate").Value = MappedValue(dr, cb_SelectJVDate)
+                    End If
+                    row.Cells("VchNumber").Value = MappedValue(dr, cb_VchNumber)
+                    row.Cells("VchType").Value = If(RB_VoucherType.Checked, Cbo_Conect2TallyVchType.Text, MappedValue(dr, cb_vchType))
+                    row.Cells("PartyName").Value = l(0)
+                    row.Cells(If(CBool(l(2)), "DebitAmt", "CreditAmount")).Value = l(1)
+                    row.Cells(If(CBool(l(2)), "CreditAmount", "DebitAmt")).Value = 0
+                    Dim map As New Dictionary(Of String, ComboBox) From {
+                        {"Narration", cb_Narration}, {"LedgerWiseNarration", Cbo_LedgerWiseNarration}, {"TransType", cb_TransType},
+                        {"PartyLedgerName", cb_PartyLedgerName}, {"BuyerName", cb_BuyerName}, {"ValueDate", cb_ValueDate},
+                        {"InvoiceNo", cb_PurchaseInvoiceNo}, {"EnteredBy", cb_EnteredBy}, {"InstNo", cb_InstNo},
+                        {"BillDueDate", cb_BillDueDate}, {"GSTIN", cb_GSTIN}, {"GSTRegType", cb_GSTRegType}, {"PAN", cb_Pan},
+                        {"VATTinNo", cb_VatTinNo}, {"CSTNo", cb_CSTNo}, {"Address1", cb_Address1}, {"Country", cb_Country},
+                        {"StateName", cb_StateName}, {"PlaceOfSupply", cb_PlaceOfSupply}, {"BillType", cb_BillType},
+                        {"BillRefName", cb_RefName}, {"BWDebit", cb_BWDebit}, {"BWCredit", cb_BWCredit},
+                        {"BillCreditPeriod", cb_CreditPeriod}, {"ItemName", cb_ItemName}, {"Rate", cb_Rate},
+                        {"ItemLedger", cb_LedgerItem}, {"UOM", cb_UOM}, {"Quantity", cb_Qty}, {"Godown", cb_Godown}}
+                    If withCostCentres Then
+                        map.Add("CostCategory", cb_Category) : map.Add("CostCentre", cb_CostCentre)
+                        map.Add("CCDebit", cb_CCDebit) : map.Add("CCCredit", cb_CCCredit)
+                    End If
+                    For Each kv As KeyValuePair(Of String, ComboBox) In map
+                        Try
+                            row.Cells(kv.Key).Value = MappedValue(dr, kv.Value)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                Next
+                Try
+                    ProgressBar1.Value = Math.Min(ProgressBar1.Maximum, ProgressBar1.Value + 1)
+                Catch ex As Exception
+                End Try
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>Reads the active sheet into datatab and converts it with cost-centre details.</summary>
+    Protected Sub ConvertExcelToDataTable()
+        Try
+            datatab.Rows.Clear()
+            If chk_RemoveUnwantedRows.Checked = True Then Remove_Empty_Rows_Mulitple(1)
+            ConvertData_Multiple(1, 1)
+            addDataToDataGridView(datatab, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>Reads the active sheet into datatab and converts it without cost-centre details.</summary>
+    Protected Sub ConvertExcelToDataTable_WithoutCC()
+        Try
+            datatab.Rows.Clear()
+            If chk_RemoveUnwantedRows.Checked = True Then Remove_Empty_Rows_Mulitple(1)
+            ConvertData_Multiple(1, 1)
+            addDataToDataGridView(datatab, False)
+        Catch ex As Exception
+        End Try
+    End Sub
+End Class
