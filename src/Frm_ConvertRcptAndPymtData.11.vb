@@ -1791,4 +1791,9 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
         End Try
     End Sub
+    ''' <summary>False when a voucher number of the voucher sheet is used by more than one voucher.</summary>
+    Private Function Duplicate_Voucher_Number_Validation(ByVal sheetName As String) As Boolean
+        Return AccountingVoucherSheets.NoDuplicateVoucherNumbers(sheetName)
+    End Function
+
 End Class

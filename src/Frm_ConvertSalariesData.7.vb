@@ -462,4 +462,9 @@ Partial Public Class Frm_ConvertSalariesData
         End Try
     End Sub
 
+    ''' <summary>False when a voucher number of the voucher sheet is used by more than one voucher.</summary>
+    Private Function Duplicate_Voucher_Number_Validation(ByVal sheetName As String) As Boolean
+        Return AccountingVoucherSheets.NoDuplicateVoucherNumbers(sheetName)
+    End Function
+
 End Class

@@ -328,4 +328,9 @@ Partial Public Class Frm_PreviewServices
         End Try
 
     End Sub
+    ''' <summary>Imports the voucher sheet just written (the active sheet) into the accounting program.</summary>
+    Private Sub ImportAccVouchers_NEw()
+        AccountingVoucherSheets.PostAccountingVoucherSheet(Globals.ThisAddIn.Application.ActiveSheet.Name)
+    End Sub
+
 End Class

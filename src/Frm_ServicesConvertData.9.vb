@@ -1768,4 +1768,9 @@ Partial Public Class Frm_ServicesConvertData
 
 #End Region
 
+    ''' <summary>False when a voucher number of the voucher sheet is used by more than one voucher.</summary>
+    Private Function Duplicate_Voucher_Number_Validation(ByVal sheetName As String) As Boolean
+        Return AccountingVoucherSheets.NoDuplicateVoucherNumbers(sheetName)
+    End Function
+
 End Class

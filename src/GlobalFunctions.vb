@@ -40,6 +40,83 @@ Public Module GlobalFunctions
         Return CDate(VchDate)
     End Function
 
+    ''' <summary>
+    ''' Checks the accounting vouchers of a voucher sheet against the accounting program: a valid
+    ''' date, a known voucher type, known ledgers and debits equal to credits for each voucher
+    ''' (only the type in Validate_VchType unless it is "All VchType"). Faulty cells are coloured
+    ''' and each row gets its remarks in a "Validation Remarks" column after the data.
+    ''' </summary>
+    Public Sub ValidateAccountingVouchers(ByVal sheetName As String)
+        Try
+            Dim columnOf As Dictionary(Of String, Integer) = Nothing
+            Dim dt As DataTable = AccountingVoucherSheets.ReadVoucherSheet(sheetName, columnOf)
+            Dim sheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sheetName)
+            Dim ledgers As HashSet(Of String) = Nothing
+            Dim vchTypes As HashSet(Of String) = Nothing
+            Try
+                ledgers = AccountingVoucherSheets.MasterNames("Ledger")
+                vchTypes = AccountingVoucherSheets.MasterNames("VoucherType")
+            Catch ex As Exception
+                MessageBox.Show("Unable to connect to Tally. Ledgers and voucher types are not checked.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            End Try
+            Dim remarksCol As Integer = sheet.UsedRange.Columns.Count + 1
+            sheet.Cells(1, remarksCol).Value = "Validation Remarks"
+            Dim checkedCount As Integer = 0
+            Dim faultyCount As Integer = 0
+            Dim markCell = Sub(dr As DataRow, field As String)
+                               If columnOf.ContainsKey(field) Then sheet.Cells(CInt(dr("ExcelRow")), columnOf(field)).Interior.Color = 255
+                           End Sub
+            For Each v As List(Of DataRow) In AccountingVoucherSheets.GroupVouchers(dt)
+                Dim vchType As String = AccountingVoucherSheets.FirstOf(v, "VchType")
+                If Validate_VchType IsNot Nothing AndAlso Validate_VchType <> "All VchType" AndAlso Not String.Equals(vchType, Validate_VchType, StringComparison.OrdinalIgnoreCase) Then Continue For
+                checkedCount += 1
+                Dim remarks As New Dictionary(Of DataRow, List(Of String))
+                For Each dr As DataRow In v
+                    remarks(dr) = New List(Of String)
+                Next
+                Dim first As DataRow = v(0)
+                Try
+                    CurrentDate_For_Date_format(AccountingVoucherSheets.FirstOf(v, "Date"))
+                Catch ex As Exception
+                    remarks(first).Add("Invalid date")
+                    markCell(first, "Date")
+                End Try
+                If vchType = "" OrElse (vchTypes IsNot Nothing AndAlso Not vchTypes.Contains(vchType)) Then
+                    remarks(first).Add("Voucher type '" & vchType & "' does not exist")
+                    markCell(first, "VchType")
+                End If
+                Dim dr_Total As Decimal = 0
+                Dim cr_Total As Decimal = 0
+                For Each dr As DataRow In v
+                    Dim ledger As String = dr("Ledger").ToString()
+                    If ledger = "" Then
+                        remarks(dr).Add("Ledger name is blank")
+                        markCell(dr, "Ledger")
+                    ElseIf ledgers IsNot Nothing AndAlso Not ledgers.Contains(ledger) Then
+                        remarks(dr).Add("Ledger '" & ledger & "' does not exist")
+                        markCell(dr, "Ledger")
+                    End If
+                    dr_Total += AccountingVoucherSheets.AmountOf(dr("Debit"))
+                    cr_Total += AccountingVoucherSheets.AmountOf(dr("Credit"))
+                Next
+                If dr_Total <> cr_Total Then
+                    remarks(first).Add("Debit " & dr_Total & " and credit " & cr_Total & " do not match")
+                    For Each dr As DataRow In v
+                        markCell(dr, "Debit")
+                        markCell(dr, "Credit")
+                    Next
+                End If
+                If remarks.Values.Any(Function(l) l.Count > 0) Then faultyCount += 1
+                For Each kv As KeyValuePair(Of DataRow, List(Of String)) In remarks
+                    sheet.Cells(CInt(kv.Key("ExcelRow")), remarksCol).Value = If(kv.Value.Count = 0, "Valid", String.Join("; ", kv.Value))
+                Next
+            Next
+            MessageBox.Show("Vouchers validated : " & checkedCount & vbNewLine & "Vouchers with errors : " & faultyCount, "T-CAAT", MessageBoxButtons.OK,
+                            If(faultyCount = 0, MessageBoxIcon.Information, MessageBoxIcon.Warning))
+        Catch ex As Exception
+        End Try
+    End Sub
+
     ''' <summary>Sets workSheetNotEmpty: True when the active sheet holds any value.</summary>
     Public Sub ValidateWorksheetIsNotEmpty()
         workSheetNotEmpty = False
