@@ -837,4 +837,53 @@ Partial Public Class Frm_SalesData
     Private Sub rb_MultipleColumns_CheckedChanged(sender As Object, e As EventArgs) Handles rb_MultipleColumns.CheckedChanged
         If rb_MultipleColumns.Checked = True AndAlso rb_MultipleTrans.Checked = True Then ShowEntryLayout(grp_MultipleColumnsEntry)
     End Sub
+    Private Sub rb_AutoEntry_CheckedChanged(sender As Object, e As EventArgs) Handles rb_AutoEntry.CheckedChanged, rb_ManualEntry.CheckedChanged
+        ' The rate-wise ledger grids serve the automatic entry only.
+        grp_AutoMultiple.Visible = rb_AutoEntry.Checked
+    End Sub
+
+    Private Sub rb_ParentIGST_Click(sender As Object, e As EventArgs) Handles rb_ParentIGST.Click, rb_ParentSGSTCGST.Click
+        ' Shows the rate-wise grid of the chosen tax.
+        cb_ColumnToSegragateIGST.Visible = rb_ParentIGST.Checked
+        dgv_SegrgatedDataIGST.Visible = rb_ParentIGST.Checked
+        cb_ColumnToSegragateCGSTSGST.Visible = rb_ParentSGSTCGST.Checked
+        dgv_SegrgatedDataCGSTSGST.Visible = rb_ParentSGSTCGST.Checked
+    End Sub
+
+    Private Sub cb_ColumnToSegragateIGST_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_ColumnToSegragateIGST.SelectedIndexChanged
+        FillRatesOfColumn(dgv_SegrgatedDataIGST, cb_ColumnToSegragateIGST)
+    End Sub
+
+    Private Sub cb_ColumnToSegragateCGSTSGST_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_ColumnToSegragateCGSTSGST.SelectedIndexChanged
+        FillRatesOfColumn(dgv_SegrgatedDataCGSTSGST, cb_ColumnToSegragateCGSTSGST)
+    End Sub
+
+    ''' <summary>
+    ''' Lists each distinct rate of the chosen column of the active sheet in the first column of a
+    ''' rate-wise grid, one row per rate, for the user to name its ledgers.
+    ''' </summary>
+    Private Sub FillRatesOfColumn(ByVal grid As DataGridView, ByVal cb As ComboBox)
+        Try
+            If cb.SelectedItem Is Nothing OrElse cb.SelectedItem.ToString() = "----Select the column----" Then Exit Sub
+            If Not grid.Columns.Contains("Rate") Then
+                grid.Columns.Insert(0, New DataGridViewTextBoxColumn With {.Name = "Rate", .HeaderText = "Rate", .ReadOnly = True})
+            End If
+            grid.Rows.Clear()
+            Dim sheet = Globals.ThisAddIn.Application.ActiveSheet
+            Dim rateCol As Integer = 0
+            For c As Integer = 1 To sheet.UsedRange.Columns.Count
+                If Convert.ToString(sheet.Cells(1, c).Value).Replace("#", ".") = cb.SelectedItem.ToString() Then rateCol = c : Exit For
+            Next
+            If rateCol = 0 Then Exit Sub
+            Dim rates As New List(Of String)
+            For r As Integer = 2 To sheet.UsedRange.Rows.Count
+                Dim rate As String = Convert.ToString(sheet.Cells(r, rateCol).Value).Trim()
+                If rate <> "" AndAlso Not rates.Contains(rate) Then rates.Add(rate)
+            Next
+            For Each rate As String In rates
+                grid.Rows(grid.Rows.Add()).Cells("Rate").Value = rate
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class

@@ -353,13 +353,13 @@ Partial Public Class Frm_SalesData
                 Dim cess As Double = AmountOf(MappedValue(dr, cb_CessAmt2))
                 row.Cells("CreditAmount").Value = sales
                 If rb_AutoEntry.Checked = True Then
-                    ' The rate of the row picks the ledgers: the first cell of a rate-wise row
-                    ' holds the rate.
+                    ' The rate of the row picks the ledgers of the rate-wise row holding that rate.
                     Dim seg As DataGridViewRow = Nothing
                     Dim segGrid As DataGridView = If(igst <> 0, dgv_SegrgatedDataIGST, dgv_SegrgatedDataCGSTSGST)
                     Dim rate As String = MappedValue(dr, If(igst <> 0, cb_ColumnToSegragateIGST, cb_ColumnToSegragateCGSTSGST))
                     For Each sr As DataGridViewRow In segGrid.Rows
-                        If sr.Cells(0).Value IsNot Nothing AndAlso AmountOf(sr.Cells(0).Value.ToString()) = AmountOf(rate) Then
+                        Dim rateCell As DataGridViewCell = If(segGrid.Columns.Contains("Rate"), sr.Cells("Rate"), sr.Cells(0))
+                        If rateCell.Value IsNot Nothing AndAlso AmountOf(rateCell.Value.ToString()) = AmountOf(rate) Then
                             seg = sr
                             Exit For
                         End If
