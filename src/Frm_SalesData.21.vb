@@ -436,7 +436,8 @@ Partial Public Class Frm_SalesData
     ''' <summary>
     ''' Turns each grid row into voucher lines in dtPreview: the party's debit first, then a credit
     ''' line for the sales ledger and for every tax, charge and additional ledger with an amount.
-    ''' A sales return posts the same lines the other way round. Negative amounts change side.
+    ''' Purchases and sales returns post the same lines the other way round. Negative amounts
+    ''' change side.
     ''' </summary>
     Protected Sub PreviewData()
         Try
@@ -449,7 +450,9 @@ Partial Public Class Frm_SalesData
                 "Ledger Item", "UOM", "Quantity", "Godown"}
                 dtPreview.Columns.Add(c)
             Next
-            Dim isReturn As Boolean = RB_SalesReturn.Checked OrElse RB_Sales_Return.Checked OrElse Me.Text = "Sales Returns"
+            ' Purchases and sales returns credit the party and debit the other ledgers (the form is
+            ' opened for them with CheckReturnvalue "purchase" or "salesreturn").
+            Dim isReturn As Boolean = GlobalVariable1.CheckReturnvalue = "purchase" OrElse GlobalVariable1.CheckReturnvalue = "salesreturn"
             Dim pairs As New List(Of String()) From {New String() {"GSTSales", "CreditAmount"}, New String() {"IGSTLedger", "IGST"},
                 New String() {"CGSTLedger", "CGST"}, New String() {"SGSTLedger", "SGST"}, New String() {"CessLedger", "Cess"},
                 New String() {"RoundOffLedger", "RoundOff"}, New String() {"DiscountLedger", "Discount"},
