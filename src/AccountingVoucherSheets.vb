@@ -189,7 +189,7 @@ Public Module AccountingVoucherSheets
             End Try
             Dim tagOf = Function(tag As String) Regex.Match(reply, "<" & tag & ">(.*?)</" & tag & ">").Groups(1).Value
             Dim summary As String = "Created : " & tagOf("CREATED") & vbNewLine & "Altered : " & tagOf("ALTERED") & vbNewLine & "Errors : " & tagOf("ERRORS")
-            Dim errs As String = String.Join(vbNewLine, Regex.Matches(reply, "<LINEERROR>(.*?)</LINEERROR>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).Take(20))
+            Dim errs As String = String.Join(vbNewLine, Regex.Matches(reply, "<LINEERROR>(.*?)</LINEERROR>").Cast(Of Match)().Select(Function(m) System.Net.WebUtility.HtmlDecode(m.Groups(1).Value)).Take(20))
             MessageBox.Show(summary & If(errs = "", "", vbNewLine & vbNewLine & errs), "Vouchers", MessageBoxButtons.OK,
                             If(errs = "", MessageBoxIcon.Information, MessageBoxIcon.Error))
         Catch ex As Exception
