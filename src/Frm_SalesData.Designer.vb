@@ -1599,7 +1599,7 @@ Partial Class Frm_SalesData
         Me.btn_FillData.UseVisualStyleBackColor = True
         Me.cb_VchType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cb_VchType.FormattingEnabled = True
-        Me.cb_VchType.Items.AddRange(New Object() {"Journal", "Receipt", "Payment"})
+        Me.cb_VchType.Items.AddRange(New Object() {"Sales", "Credit Note", "Purchase", "Debit Note"})
         Me.cb_VchType.Location = New System.Drawing.Point(663, 66)
         Me.cb_VchType.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
         Me.cb_VchType.Name = "cb_vchType"
@@ -1833,7 +1833,7 @@ Partial Class Frm_SalesData
         Me.GroupBox3.Size = New System.Drawing.Size(269, 91)
         Me.GroupBox3.TabIndex = 42
         Me.GroupBox3.TabStop = False
-        Me.GroupBox3.Text = "Select Services Data:"
+        Me.GroupBox3.Text = "Select Sales Data:"
         Me.GroupBox3.ResumeLayout(False)
         Me.GroupBox3.PerformLayout()
         Me.rb_ImportBankStatement.AutoSize = True
@@ -2034,116 +2034,99 @@ Partial Class Frm_SalesData
         Me.Input.Controls.Add(Me.Panel3)
         Me.Panel3.Name = "Panel3"
         Me.Panel3.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Panel3.AutoScroll = True
-        Me.Panel3.Size = New System.Drawing.Size(1272, 160)
+        Me.Panel3.Size = New System.Drawing.Size(1004, 130)
         Me.GroupBox14.Location = New System.Drawing.Point(4, 4)
-        Me.grp_MultipleType.Location = New System.Drawing.Point(232, 4)
-        Me.GroupBox9.Location = New System.Drawing.Point(460, 4)
-        Me.grp_selectTypeofEntry.Location = New System.Drawing.Point(688, 4)
-        Me.TableLayoutPanel2.Location = New System.Drawing.Point(916, 4)
+        Me.grp_MultipleType.Location = New System.Drawing.Point(338, 4)
+        Me.GroupBox9.Location = New System.Drawing.Point(516, 4)
+        Me.grp_selectTypeofEntry.Location = New System.Drawing.Point(694, 4)
         Me.Panel3.Controls.Add(Me.btn_Next)
-        Me.btn_Next.Location = New System.Drawing.Point(1140, 4)
+        Me.btn_Next.Location = New System.Drawing.Point(872, 4)
         Me.btn_Next.Name = "btn_Next"
         Me.btn_Next.Size = New System.Drawing.Size(120, 30)
         Me.btn_Next.Text = "Next"
         Me.Panel3.Controls.Add(Me.GroupBox14)
         Me.GroupBox14.Name = "GroupBox14"
-        Me.GroupBox14.Text = "Group Box14"
-        Me.GroupBox14.Size = New System.Drawing.Size(220, 118)
+        Me.GroupBox14.Text = "Transaction"
+        Me.GroupBox14.Size = New System.Drawing.Size(326, 118)
         Me.GroupBox14.Controls.Add(Me.rb_Sales)
         Me.rb_Sales.Location = New System.Drawing.Point(8, 22)
         Me.rb_Sales.Name = "rb_Sales"
-        Me.rb_Sales.Size = New System.Drawing.Size(200, 24)
+        Me.rb_Sales.Size = New System.Drawing.Size(150, 24)
         Me.rb_Sales.Text = "Sales"
         Me.GroupBox14.Controls.Add(Me.RB_SalesReturn)
-        Me.RB_SalesReturn.Location = New System.Drawing.Point(8, 52)
+        Me.RB_SalesReturn.Location = New System.Drawing.Point(164, 22)
         Me.RB_SalesReturn.Name = "RB_SalesReturn"
-        Me.RB_SalesReturn.Size = New System.Drawing.Size(200, 24)
+        Me.RB_SalesReturn.Size = New System.Drawing.Size(150, 24)
         Me.RB_SalesReturn.Text = "Sales Return"
         Me.GroupBox14.Controls.Add(Me.Rb_DeliveryNote)
-        Me.Rb_DeliveryNote.Location = New System.Drawing.Point(8, 82)
+        Me.Rb_DeliveryNote.Location = New System.Drawing.Point(8, 52)
         Me.Rb_DeliveryNote.Name = "Rb_DeliveryNote"
-        Me.Rb_DeliveryNote.Size = New System.Drawing.Size(200, 24)
+        Me.Rb_DeliveryNote.Size = New System.Drawing.Size(150, 24)
         Me.Rb_DeliveryNote.Text = "Delivery Note"
+        Me.GroupBox14.Controls.Add(Me.RB_Sales_Purchase)
+        Me.RB_Sales_Purchase.Location = New System.Drawing.Point(164, 52)
+        Me.RB_Sales_Purchase.Name = "RB_Sales_Purchase"
+        Me.RB_Sales_Purchase.Size = New System.Drawing.Size(150, 24)
+        Me.RB_Sales_Purchase.Text = "Sales && Purchase"
+        Me.GroupBox14.Controls.Add(Me.RB_Sales_Return)
+        Me.RB_Sales_Return.Location = New System.Drawing.Point(8, 82)
+        Me.RB_Sales_Return.Name = "RB_Sales_Return"
+        Me.RB_Sales_Return.Size = New System.Drawing.Size(150, 24)
+        Me.RB_Sales_Return.Text = "Sales && Return"
         Me.Panel3.Controls.Add(Me.grp_MultipleType)
         Me.grp_MultipleType.Name = "grp_MultipleType"
-        Me.grp_MultipleType.Text = "Multiple Type"
-        Me.grp_MultipleType.Size = New System.Drawing.Size(220, 88)
+        Me.grp_MultipleType.Text = "Transactions per Voucher"
+        Me.grp_MultipleType.Size = New System.Drawing.Size(170, 84)
         Me.grp_MultipleType.Controls.Add(Me.rb_SingleTrans)
         Me.rb_SingleTrans.Location = New System.Drawing.Point(8, 22)
         Me.rb_SingleTrans.Name = "rb_SingleTrans"
-        Me.rb_SingleTrans.Size = New System.Drawing.Size(200, 24)
+        Me.rb_SingleTrans.Size = New System.Drawing.Size(150, 24)
         Me.rb_SingleTrans.Text = "Single Trans"
         Me.grp_MultipleType.Controls.Add(Me.rb_MultipleTrans)
-        Me.rb_MultipleTrans.Location = New System.Drawing.Point(8, 52)
+        Me.rb_MultipleTrans.Location = New System.Drawing.Point(8, 50)
         Me.rb_MultipleTrans.Name = "rb_MultipleTrans"
-        Me.rb_MultipleTrans.Size = New System.Drawing.Size(200, 24)
+        Me.rb_MultipleTrans.Size = New System.Drawing.Size(150, 24)
         Me.rb_MultipleTrans.Text = "Multiple Trans"
         Me.Panel3.Controls.Add(Me.GroupBox9)
         Me.GroupBox9.Name = "GroupBox9"
-        Me.GroupBox9.Text = "Group Box9"
-        Me.GroupBox9.Size = New System.Drawing.Size(220, 88)
+        Me.GroupBox9.Text = "Multiple Entries In"
+        Me.GroupBox9.Size = New System.Drawing.Size(170, 84)
         Me.GroupBox9.Controls.Add(Me.rb_MultipleRows)
         Me.rb_MultipleRows.Location = New System.Drawing.Point(8, 22)
         Me.rb_MultipleRows.Name = "rb_MultipleRows"
-        Me.rb_MultipleRows.Size = New System.Drawing.Size(200, 24)
+        Me.rb_MultipleRows.Size = New System.Drawing.Size(150, 24)
         Me.rb_MultipleRows.Text = "Multiple Rows"
         Me.GroupBox9.Controls.Add(Me.rb_MultipleColumns)
-        Me.rb_MultipleColumns.Location = New System.Drawing.Point(8, 52)
+        Me.rb_MultipleColumns.Location = New System.Drawing.Point(8, 50)
         Me.rb_MultipleColumns.Name = "rb_MultipleColumns"
-        Me.rb_MultipleColumns.Size = New System.Drawing.Size(200, 24)
+        Me.rb_MultipleColumns.Size = New System.Drawing.Size(150, 24)
         Me.rb_MultipleColumns.Text = "Multiple Columns"
         Me.Panel3.Controls.Add(Me.grp_selectTypeofEntry)
         Me.grp_selectTypeofEntry.Name = "grp_selectTypeofEntry"
-        Me.grp_selectTypeofEntry.Text = "select Typeof Entry"
-        Me.grp_selectTypeofEntry.Size = New System.Drawing.Size(220, 88)
+        Me.grp_selectTypeofEntry.Text = "GST Ledgers"
+        Me.grp_selectTypeofEntry.Size = New System.Drawing.Size(170, 84)
         Me.grp_selectTypeofEntry.Controls.Add(Me.rb_AutoEntry)
         Me.rb_AutoEntry.Location = New System.Drawing.Point(8, 22)
         Me.rb_AutoEntry.Name = "rb_AutoEntry"
-        Me.rb_AutoEntry.Size = New System.Drawing.Size(200, 24)
+        Me.rb_AutoEntry.Size = New System.Drawing.Size(150, 24)
         Me.rb_AutoEntry.Text = "Auto Entry"
         Me.grp_selectTypeofEntry.Controls.Add(Me.rb_ManualEntry)
-        Me.rb_ManualEntry.Location = New System.Drawing.Point(8, 52)
+        Me.rb_ManualEntry.Location = New System.Drawing.Point(8, 50)
         Me.rb_ManualEntry.Name = "rb_ManualEntry"
-        Me.rb_ManualEntry.Size = New System.Drawing.Size(200, 24)
+        Me.rb_ManualEntry.Size = New System.Drawing.Size(150, 24)
         Me.rb_ManualEntry.Text = "Manual Entry"
-        Me.Panel3.Controls.Add(Me.TableLayoutPanel2)
-        Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
-        Me.TableLayoutPanel2.ColumnCount = 3
-        Me.TableLayoutPanel2.AutoSize = True
-        Me.TableLayoutPanel2.Size = New System.Drawing.Size(216, 148)
-        Me.TableLayoutPanel2.Controls.Add(Me.RB_Sales_Purchase)
-        Me.RB_Sales_Purchase.Name = "RB_Sales_Purchase"
-        Me.RB_Sales_Purchase.AutoSize = True
-        Me.RB_Sales_Purchase.Text = "Sales Purchase"
-        Me.TableLayoutPanel2.Controls.Add(Me.Label76)
-        Me.Label76.Name = "Label76"
-        Me.Label76.AutoSize = True
-        Me.Label76.Text = "Sales / Purchase"
-        Me.TableLayoutPanel2.Controls.Add(Me.RB_Sales_Return)
-        Me.RB_Sales_Return.Name = "RB_Sales_Return"
-        Me.RB_Sales_Return.AutoSize = True
-        Me.RB_Sales_Return.Text = "Sales Return"
-        Me.TableLayoutPanel2.Controls.Add(Me.Label78)
-        Me.Label78.Name = "Label78"
-        Me.Label78.AutoSize = True
-        Me.Label78.Text = "Sales Return"
-        Me.TableLayoutPanel2.Controls.Add(Me.Label79)
-        Me.Label79.Name = "Label79"
-        Me.Label79.AutoSize = True
-        Me.Label79.Text = "Multiple"
         Me.TabControl1.Controls.Add(Me.TabPage3)
         Me.TabPage3.Name = "TabPage3"
         Me.TabPage3.Text = "Tax Details"
         Me.TabPage3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Panel4.Location = New System.Drawing.Point(4, 4)
-        Me.TableLayoutPanel8.Location = New System.Drawing.Point(4, 2498)
+        Me.TableLayoutPanel8.Location = New System.Drawing.Point(4, 1548)
         Me.TabPage3.Controls.Add(Me.TableLayoutPanel8)
         Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
         Me.TableLayoutPanel8.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.TableLayoutPanel8.ColumnCount = 3
+        Me.TableLayoutPanel8.ColumnCount = 5
         Me.TableLayoutPanel8.AutoSize = True
-        Me.TableLayoutPanel8.Size = New System.Drawing.Size(416, 196)
+        Me.TableLayoutPanel8.Size = New System.Drawing.Size(316, 252)
         Me.TableLayoutPanel8.Controls.Add(Me.Chk_Sales_TotalMultipleTransInSigleRow)
         Me.Chk_Sales_TotalMultipleTransInSigleRow.Name = "Chk_Sales_TotalMultipleTransInSigleRow"
         Me.Chk_Sales_TotalMultipleTransInSigleRow.AutoSize = True
@@ -2164,6 +2147,18 @@ Partial Class Frm_SalesData
         Me.Chk_AddPartyDetails.Name = "Chk_AddPartyDetails"
         Me.Chk_AddPartyDetails.AutoSize = True
         Me.Chk_AddPartyDetails.Text = "Add Party Details"
+        Me.TableLayoutPanel8.Controls.Add(Me.ch_BillWiseDetails)
+        Me.ch_BillWiseDetails.Name = "ch_BillWiseDetails"
+        Me.ch_BillWiseDetails.AutoSize = True
+        Me.ch_BillWiseDetails.Text = "Bill Wise Details"
+        Me.TableLayoutPanel8.Controls.Add(Me.chk_CostCentreDetails)
+        Me.chk_CostCentreDetails.Name = "chk_CostCentreDetails"
+        Me.chk_CostCentreDetails.AutoSize = True
+        Me.chk_CostCentreDetails.Text = "Cost Centre Details"
+        Me.TableLayoutPanel8.Controls.Add(Me.chk_InventoryDetails)
+        Me.chk_InventoryDetails.Name = "chk_InventoryDetails"
+        Me.chk_InventoryDetails.AutoSize = True
+        Me.chk_InventoryDetails.Text = "Inventory Details"
         Me.TableLayoutPanel8.Controls.Add(Me.Btn_DeleteRows)
         Me.Btn_DeleteRows.Name = "Btn_DeleteRows"
         Me.Btn_DeleteRows.AutoSize = True
@@ -2173,472 +2168,451 @@ Partial Class Frm_SalesData
         Me.Panel4.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Panel4.AutoScroll = True
         Me.Grp_SingleEntry.Location = New System.Drawing.Point(4, 4)
-        Me.grp_MultipleRowsEntry.Location = New System.Drawing.Point(4, 1476)
-        Me.grp_MultipleColumnsEntry.Location = New System.Drawing.Point(4, 2190)
+        Me.grp_MultipleRowsEntry.Location = New System.Drawing.Point(4, 574)
+        Me.grp_MultipleColumnsEntry.Location = New System.Drawing.Point(4, 1256)
         Me.Panel4.Controls.Add(Me.Grp_SingleEntry)
         Me.Grp_SingleEntry.Name = "Grp_SingleEntry"
         Me.Grp_SingleEntry.Text = "Single Entry"
-        Me.Grp_SingleEntry.Size = New System.Drawing.Size(440, 1466)
+        Me.Grp_SingleEntry.Size = New System.Drawing.Size(1007, 566)
         Me.Grp_SingleLedgers.Location = New System.Drawing.Point(8, 22)
-        Me.GroupBox10.Location = New System.Drawing.Point(8, 386)
-        Me.GroupBox11.Location = New System.Drawing.Point(8, 570)
-        Me.GroupBox12.Location = New System.Drawing.Point(8, 754)
-        Me.GroupBox13.Location = New System.Drawing.Point(8, 938)
-        Me.GroupBox17.Location = New System.Drawing.Point(8, 1092)
-        Me.GroupBox18.Location = New System.Drawing.Point(8, 1276)
+        Me.GroupBox10.Location = New System.Drawing.Point(339, 22)
+        Me.GroupBox11.Location = New System.Drawing.Point(670, 22)
+        Me.GroupBox12.Location = New System.Drawing.Point(8, 220)
+        Me.GroupBox13.Location = New System.Drawing.Point(339, 220)
+        Me.GroupBox17.Location = New System.Drawing.Point(670, 220)
+        Me.GroupBox18.Location = New System.Drawing.Point(8, 390)
         Me.Grp_SingleEntry.Controls.Add(Me.Grp_SingleLedgers)
         Me.Grp_SingleLedgers.Name = "Grp_SingleLedgers"
-        Me.Grp_SingleLedgers.Text = "Single Ledgers"
-        Me.Grp_SingleLedgers.Size = New System.Drawing.Size(420, 358)
+        Me.Grp_SingleLedgers.Text = "GST Sales"
+        Me.Grp_SingleLedgers.Size = New System.Drawing.Size(325, 192)
         Me.Grp_SingleLedgers.Controls.Add(Me.chk_GSTSalesOPtion)
         Me.chk_GSTSalesOPtion.Location = New System.Drawing.Point(8, 22)
         Me.chk_GSTSalesOPtion.Name = "chk_GSTSalesOPtion"
-        Me.chk_GSTSalesOPtion.Size = New System.Drawing.Size(400, 24)
-        Me.chk_GSTSalesOPtion.Text = "GSTSales Option"
+        Me.chk_GSTSalesOPtion.Size = New System.Drawing.Size(300, 22)
+        Me.chk_GSTSalesOPtion.Text = "Ledger from column"
         Me.Grp_SingleLedgers.Controls.Add(Me.chk_GSTSalesasHeader)
-        Me.chk_GSTSalesasHeader.Location = New System.Drawing.Point(8, 52)
+        Me.chk_GSTSalesasHeader.Location = New System.Drawing.Point(8, 48)
         Me.chk_GSTSalesasHeader.Name = "chk_GSTSalesasHeader"
-        Me.chk_GSTSalesasHeader.Size = New System.Drawing.Size(400, 24)
-        Me.chk_GSTSalesasHeader.Text = "GSTSalesas Header"
+        Me.chk_GSTSalesasHeader.Size = New System.Drawing.Size(300, 22)
+        Me.chk_GSTSalesasHeader.Text = "Header as ledger"
         Me.Grp_SingleLedgers.Controls.Add(Me.Label69)
-        Me.Label69.Location = New System.Drawing.Point(8, 85)
+        Me.Label69.Location = New System.Drawing.Point(8, 77)
         Me.Label69.Name = "Label69"
-        Me.Label69.Size = New System.Drawing.Size(150, 20)
-        Me.Label69.Text = "GSTSales :"
+        Me.Label69.Size = New System.Drawing.Size(120, 20)
+        Me.Label69.Text = "Ledger Column :"
         Me.Grp_SingleLedgers.Controls.Add(Me.cb_GSTSales)
-        Me.cb_GSTSales.Location = New System.Drawing.Point(168, 82)
+        Me.cb_GSTSales.Location = New System.Drawing.Point(133, 74)
         Me.cb_GSTSales.Name = "cb_GSTSales"
-        Me.cb_GSTSales.Size = New System.Drawing.Size(220, 24)
+        Me.cb_GSTSales.Size = New System.Drawing.Size(180, 24)
         Me.cb_GSTSales.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleLedgers.Controls.Add(Me.Label70)
-        Me.Label70.Location = New System.Drawing.Point(8, 115)
+        Me.Label70.Location = New System.Drawing.Point(8, 105)
         Me.Label70.Name = "Label70"
-        Me.Label70.Size = New System.Drawing.Size(150, 20)
-        Me.Label70.Text = "GSTSales :"
+        Me.Label70.Size = New System.Drawing.Size(120, 20)
+        Me.Label70.Text = "Ledger Name :"
         Me.Grp_SingleLedgers.Controls.Add(Me.txt_GSTSales)
-        Me.txt_GSTSales.Location = New System.Drawing.Point(168, 112)
+        Me.txt_GSTSales.Location = New System.Drawing.Point(133, 102)
         Me.txt_GSTSales.Name = "txt_GSTSales"
-        Me.txt_GSTSales.Size = New System.Drawing.Size(220, 24)
+        Me.txt_GSTSales.Size = New System.Drawing.Size(180, 24)
         Me.Grp_SingleLedgers.Controls.Add(Me.Label71)
-        Me.Label71.Location = New System.Drawing.Point(8, 145)
+        Me.Label71.Location = New System.Drawing.Point(8, 133)
         Me.Label71.Name = "Label71"
-        Me.Label71.Size = New System.Drawing.Size(150, 20)
+        Me.Label71.Size = New System.Drawing.Size(120, 20)
         Me.Label71.Text = "Sales Ref No :"
         Me.Grp_SingleLedgers.Controls.Add(Me.cb_SalesRefNo)
-        Me.cb_SalesRefNo.Location = New System.Drawing.Point(168, 142)
+        Me.cb_SalesRefNo.Location = New System.Drawing.Point(133, 130)
         Me.cb_SalesRefNo.Name = "cb_SalesRefNo"
-        Me.cb_SalesRefNo.Size = New System.Drawing.Size(220, 24)
+        Me.cb_SalesRefNo.Size = New System.Drawing.Size(180, 24)
         Me.cb_SalesRefNo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleLedgers.Controls.Add(Me.Label72)
-        Me.Label72.Location = New System.Drawing.Point(8, 175)
+        Me.Label72.Location = New System.Drawing.Point(8, 161)
         Me.Label72.Name = "Label72"
-        Me.Label72.Size = New System.Drawing.Size(150, 20)
+        Me.Label72.Size = New System.Drawing.Size(120, 20)
         Me.Label72.Text = "Party Name :"
         Me.Grp_SingleLedgers.Controls.Add(Me.cb_PartyName)
-        Me.cb_PartyName.Location = New System.Drawing.Point(168, 172)
+        Me.cb_PartyName.Location = New System.Drawing.Point(133, 158)
         Me.cb_PartyName.Name = "cb_PartyName"
-        Me.cb_PartyName.Size = New System.Drawing.Size(220, 24)
+        Me.cb_PartyName.Size = New System.Drawing.Size(180, 24)
         Me.cb_PartyName.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.Grp_SingleLedgers.Controls.Add(Me.Label73)
-        Me.Label73.Location = New System.Drawing.Point(8, 205)
-        Me.Label73.Name = "Label73"
-        Me.Label73.Size = New System.Drawing.Size(150, 20)
-        Me.Label73.Text = "Vch Type :"
-        Me.Grp_SingleLedgers.Controls.Add(Me.chk_OthersOption)
-        Me.chk_OthersOption.Location = New System.Drawing.Point(8, 232)
-        Me.chk_OthersOption.Name = "chk_OthersOption"
-        Me.chk_OthersOption.Size = New System.Drawing.Size(400, 24)
-        Me.chk_OthersOption.Text = "Others Option"
-        Me.Grp_SingleLedgers.Controls.Add(Me.ch_BillWiseDetails)
-        Me.ch_BillWiseDetails.Location = New System.Drawing.Point(8, 262)
-        Me.ch_BillWiseDetails.Name = "ch_BillWiseDetails"
-        Me.ch_BillWiseDetails.Size = New System.Drawing.Size(400, 24)
-        Me.ch_BillWiseDetails.Text = "Bill Wise Details"
-        Me.Grp_SingleLedgers.Controls.Add(Me.chk_CostCentreDetails)
-        Me.chk_CostCentreDetails.Location = New System.Drawing.Point(8, 292)
-        Me.chk_CostCentreDetails.Name = "chk_CostCentreDetails"
-        Me.chk_CostCentreDetails.Size = New System.Drawing.Size(400, 24)
-        Me.chk_CostCentreDetails.Text = "Cost Centre Details"
-        Me.Grp_SingleLedgers.Controls.Add(Me.chk_InventoryDetails)
-        Me.chk_InventoryDetails.Location = New System.Drawing.Point(8, 322)
-        Me.chk_InventoryDetails.Name = "chk_InventoryDetails"
-        Me.chk_InventoryDetails.Size = New System.Drawing.Size(400, 24)
-        Me.chk_InventoryDetails.Text = "Inventory Details"
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox10)
         Me.GroupBox10.Name = "GroupBox10"
-        Me.GroupBox10.Text = "Group Box10"
-        Me.GroupBox10.Size = New System.Drawing.Size(420, 178)
+        Me.GroupBox10.Text = "IGST"
+        Me.GroupBox10.Size = New System.Drawing.Size(325, 164)
         Me.GroupBox10.Controls.Add(Me.chk_IGSTOPtion)
         Me.chk_IGSTOPtion.Location = New System.Drawing.Point(8, 22)
         Me.chk_IGSTOPtion.Name = "chk_IGSTOPtion"
-        Me.chk_IGSTOPtion.Size = New System.Drawing.Size(400, 24)
-        Me.chk_IGSTOPtion.Text = "IGSTOPtion"
+        Me.chk_IGSTOPtion.Size = New System.Drawing.Size(300, 22)
+        Me.chk_IGSTOPtion.Text = "Ledger from column"
         Me.GroupBox10.Controls.Add(Me.chk_IGSTAsLedger)
-        Me.chk_IGSTAsLedger.Location = New System.Drawing.Point(8, 52)
+        Me.chk_IGSTAsLedger.Location = New System.Drawing.Point(8, 48)
         Me.chk_IGSTAsLedger.Name = "chk_IGSTAsLedger"
-        Me.chk_IGSTAsLedger.Size = New System.Drawing.Size(400, 24)
-        Me.chk_IGSTAsLedger.Text = "IGSTAs Ledger"
+        Me.chk_IGSTAsLedger.Size = New System.Drawing.Size(300, 22)
+        Me.chk_IGSTAsLedger.Text = "Header as ledger"
         Me.GroupBox10.Controls.Add(Me.Label27)
-        Me.Label27.Location = New System.Drawing.Point(8, 85)
+        Me.Label27.Location = New System.Drawing.Point(8, 77)
         Me.Label27.Name = "Label27"
-        Me.Label27.Size = New System.Drawing.Size(150, 20)
-        Me.Label27.Text = "IGSTLedger :"
+        Me.Label27.Size = New System.Drawing.Size(120, 20)
+        Me.Label27.Text = "Ledger Column :"
         Me.GroupBox10.Controls.Add(Me.cb_IGSTLedger)
-        Me.cb_IGSTLedger.Location = New System.Drawing.Point(168, 82)
+        Me.cb_IGSTLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_IGSTLedger.Name = "cb_IGSTLedger"
-        Me.cb_IGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_IGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_IGSTLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox10.Controls.Add(Me.Label28)
-        Me.Label28.Location = New System.Drawing.Point(8, 115)
+        Me.Label28.Location = New System.Drawing.Point(8, 105)
         Me.Label28.Name = "Label28"
-        Me.Label28.Size = New System.Drawing.Size(150, 20)
-        Me.Label28.Text = "IGSTLedger :"
+        Me.Label28.Size = New System.Drawing.Size(120, 20)
+        Me.Label28.Text = "Ledger Name :"
         Me.GroupBox10.Controls.Add(Me.txt_IGSTLedger)
-        Me.txt_IGSTLedger.Location = New System.Drawing.Point(168, 112)
+        Me.txt_IGSTLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_IGSTLedger.Name = "txt_IGSTLedger"
-        Me.txt_IGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_IGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox10.Controls.Add(Me.Label29)
-        Me.Label29.Location = New System.Drawing.Point(8, 145)
+        Me.Label29.Location = New System.Drawing.Point(8, 133)
         Me.Label29.Name = "Label29"
-        Me.Label29.Size = New System.Drawing.Size(150, 20)
-        Me.Label29.Text = "IGSTAmt :"
+        Me.Label29.Size = New System.Drawing.Size(120, 20)
+        Me.Label29.Text = "Amount :"
         Me.GroupBox10.Controls.Add(Me.cb_IGSTAmt)
-        Me.cb_IGSTAmt.Location = New System.Drawing.Point(168, 142)
+        Me.cb_IGSTAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_IGSTAmt.Name = "cb_IGSTAmt"
-        Me.cb_IGSTAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_IGSTAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_IGSTAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox11)
         Me.GroupBox11.Name = "GroupBox11"
-        Me.GroupBox11.Text = "Group Box11"
-        Me.GroupBox11.Size = New System.Drawing.Size(420, 178)
+        Me.GroupBox11.Text = "CGST"
+        Me.GroupBox11.Size = New System.Drawing.Size(325, 164)
         Me.GroupBox11.Controls.Add(Me.chk_CGSTOption)
         Me.chk_CGSTOption.Location = New System.Drawing.Point(8, 22)
         Me.chk_CGSTOption.Name = "chk_CGSTOption"
-        Me.chk_CGSTOption.Size = New System.Drawing.Size(400, 24)
-        Me.chk_CGSTOption.Text = "CGSTOption"
+        Me.chk_CGSTOption.Size = New System.Drawing.Size(300, 22)
+        Me.chk_CGSTOption.Text = "Ledger from column"
         Me.GroupBox11.Controls.Add(Me.chk_CGSTasHeader)
-        Me.chk_CGSTasHeader.Location = New System.Drawing.Point(8, 52)
+        Me.chk_CGSTasHeader.Location = New System.Drawing.Point(8, 48)
         Me.chk_CGSTasHeader.Name = "chk_CGSTasHeader"
-        Me.chk_CGSTasHeader.Size = New System.Drawing.Size(400, 24)
-        Me.chk_CGSTasHeader.Text = "CGSTas Header"
+        Me.chk_CGSTasHeader.Size = New System.Drawing.Size(300, 22)
+        Me.chk_CGSTasHeader.Text = "Header as ledger"
         Me.GroupBox11.Controls.Add(Me.Label30)
-        Me.Label30.Location = New System.Drawing.Point(8, 85)
+        Me.Label30.Location = New System.Drawing.Point(8, 77)
         Me.Label30.Name = "Label30"
-        Me.Label30.Size = New System.Drawing.Size(150, 20)
-        Me.Label30.Text = "CGSTLedger :"
+        Me.Label30.Size = New System.Drawing.Size(120, 20)
+        Me.Label30.Text = "Ledger Column :"
         Me.GroupBox11.Controls.Add(Me.cb_CGSTLedger)
-        Me.cb_CGSTLedger.Location = New System.Drawing.Point(168, 82)
+        Me.cb_CGSTLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_CGSTLedger.Name = "cb_CGSTLedger"
-        Me.cb_CGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_CGSTLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox11.Controls.Add(Me.Label32)
-        Me.Label32.Location = New System.Drawing.Point(8, 115)
+        Me.Label32.Location = New System.Drawing.Point(8, 105)
         Me.Label32.Name = "Label32"
-        Me.Label32.Size = New System.Drawing.Size(150, 20)
-        Me.Label32.Text = "CGSTLedger :"
+        Me.Label32.Size = New System.Drawing.Size(120, 20)
+        Me.Label32.Text = "Ledger Name :"
         Me.GroupBox11.Controls.Add(Me.txt_CGSTLedger)
-        Me.txt_CGSTLedger.Location = New System.Drawing.Point(168, 112)
+        Me.txt_CGSTLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_CGSTLedger.Name = "txt_CGSTLedger"
-        Me.txt_CGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_CGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox11.Controls.Add(Me.Label33)
-        Me.Label33.Location = New System.Drawing.Point(8, 145)
+        Me.Label33.Location = New System.Drawing.Point(8, 133)
         Me.Label33.Name = "Label33"
-        Me.Label33.Size = New System.Drawing.Size(150, 20)
-        Me.Label33.Text = "CGSTAmt :"
+        Me.Label33.Size = New System.Drawing.Size(120, 20)
+        Me.Label33.Text = "Amount :"
         Me.GroupBox11.Controls.Add(Me.cb_CGSTAmt)
-        Me.cb_CGSTAmt.Location = New System.Drawing.Point(168, 142)
+        Me.cb_CGSTAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_CGSTAmt.Name = "cb_CGSTAmt"
-        Me.cb_CGSTAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CGSTAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_CGSTAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox12)
         Me.GroupBox12.Name = "GroupBox12"
-        Me.GroupBox12.Text = "Group Box12"
-        Me.GroupBox12.Size = New System.Drawing.Size(420, 178)
+        Me.GroupBox12.Text = "SGST"
+        Me.GroupBox12.Size = New System.Drawing.Size(325, 164)
         Me.GroupBox12.Controls.Add(Me.chk_SGSTOption)
         Me.chk_SGSTOption.Location = New System.Drawing.Point(8, 22)
         Me.chk_SGSTOption.Name = "chk_SGSTOption"
-        Me.chk_SGSTOption.Size = New System.Drawing.Size(400, 24)
-        Me.chk_SGSTOption.Text = "SGSTOption"
+        Me.chk_SGSTOption.Size = New System.Drawing.Size(300, 22)
+        Me.chk_SGSTOption.Text = "Ledger from column"
         Me.GroupBox12.Controls.Add(Me.chk_SGSTAsLedger)
-        Me.chk_SGSTAsLedger.Location = New System.Drawing.Point(8, 52)
+        Me.chk_SGSTAsLedger.Location = New System.Drawing.Point(8, 48)
         Me.chk_SGSTAsLedger.Name = "chk_SGSTAsLedger"
-        Me.chk_SGSTAsLedger.Size = New System.Drawing.Size(400, 24)
-        Me.chk_SGSTAsLedger.Text = "SGSTAs Ledger"
+        Me.chk_SGSTAsLedger.Size = New System.Drawing.Size(300, 22)
+        Me.chk_SGSTAsLedger.Text = "Header as ledger"
         Me.GroupBox12.Controls.Add(Me.Label34)
-        Me.Label34.Location = New System.Drawing.Point(8, 85)
+        Me.Label34.Location = New System.Drawing.Point(8, 77)
         Me.Label34.Name = "Label34"
-        Me.Label34.Size = New System.Drawing.Size(150, 20)
-        Me.Label34.Text = "SGSTLedger :"
+        Me.Label34.Size = New System.Drawing.Size(120, 20)
+        Me.Label34.Text = "Ledger Column :"
         Me.GroupBox12.Controls.Add(Me.cb_SGSTLedger)
-        Me.cb_SGSTLedger.Location = New System.Drawing.Point(168, 82)
+        Me.cb_SGSTLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_SGSTLedger.Name = "cb_SGSTLedger"
-        Me.cb_SGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_SGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_SGSTLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox12.Controls.Add(Me.Label35)
-        Me.Label35.Location = New System.Drawing.Point(8, 115)
+        Me.Label35.Location = New System.Drawing.Point(8, 105)
         Me.Label35.Name = "Label35"
-        Me.Label35.Size = New System.Drawing.Size(150, 20)
-        Me.Label35.Text = "SGSTLedger :"
+        Me.Label35.Size = New System.Drawing.Size(120, 20)
+        Me.Label35.Text = "Ledger Name :"
         Me.GroupBox12.Controls.Add(Me.txt_SGSTLedger)
-        Me.txt_SGSTLedger.Location = New System.Drawing.Point(168, 112)
+        Me.txt_SGSTLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_SGSTLedger.Name = "txt_SGSTLedger"
-        Me.txt_SGSTLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_SGSTLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox12.Controls.Add(Me.Label36)
-        Me.Label36.Location = New System.Drawing.Point(8, 145)
+        Me.Label36.Location = New System.Drawing.Point(8, 133)
         Me.Label36.Name = "Label36"
-        Me.Label36.Size = New System.Drawing.Size(150, 20)
-        Me.Label36.Text = "SGSTAmt :"
+        Me.Label36.Size = New System.Drawing.Size(120, 20)
+        Me.Label36.Text = "Amount :"
         Me.GroupBox12.Controls.Add(Me.cb_SGSTAmt)
-        Me.cb_SGSTAmt.Location = New System.Drawing.Point(168, 142)
+        Me.cb_SGSTAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_SGSTAmt.Name = "cb_SGSTAmt"
-        Me.cb_SGSTAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_SGSTAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_SGSTAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox13)
         Me.GroupBox13.Name = "GroupBox13"
-        Me.GroupBox13.Text = "Group Box13"
-        Me.GroupBox13.Size = New System.Drawing.Size(420, 148)
+        Me.GroupBox13.Text = "Cess / Others"
+        Me.GroupBox13.Size = New System.Drawing.Size(325, 164)
+        Me.GroupBox13.Controls.Add(Me.chk_OthersOption)
+        Me.chk_OthersOption.Location = New System.Drawing.Point(8, 22)
+        Me.chk_OthersOption.Name = "chk_OthersOption"
+        Me.chk_OthersOption.Size = New System.Drawing.Size(300, 22)
+        Me.chk_OthersOption.Text = "Ledger from column"
         Me.GroupBox13.Controls.Add(Me.chk_CessAsHeader)
-        Me.chk_CessAsHeader.Location = New System.Drawing.Point(8, 22)
+        Me.chk_CessAsHeader.Location = New System.Drawing.Point(8, 48)
         Me.chk_CessAsHeader.Name = "chk_CessAsHeader"
-        Me.chk_CessAsHeader.Size = New System.Drawing.Size(400, 24)
-        Me.chk_CessAsHeader.Text = "Cess As Header"
+        Me.chk_CessAsHeader.Size = New System.Drawing.Size(300, 22)
+        Me.chk_CessAsHeader.Text = "Header as ledger"
         Me.GroupBox13.Controls.Add(Me.Label37)
-        Me.Label37.Location = New System.Drawing.Point(8, 55)
+        Me.Label37.Location = New System.Drawing.Point(8, 77)
         Me.Label37.Name = "Label37"
-        Me.Label37.Size = New System.Drawing.Size(150, 20)
-        Me.Label37.Text = "Cess Ledger :"
+        Me.Label37.Size = New System.Drawing.Size(120, 20)
+        Me.Label37.Text = "Ledger Column :"
         Me.GroupBox13.Controls.Add(Me.cb_CessLedger)
-        Me.cb_CessLedger.Location = New System.Drawing.Point(168, 52)
+        Me.cb_CessLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_CessLedger.Name = "cb_CessLedger"
-        Me.cb_CessLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CessLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_CessLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox13.Controls.Add(Me.Label38)
-        Me.Label38.Location = New System.Drawing.Point(8, 85)
+        Me.Label38.Location = New System.Drawing.Point(8, 105)
         Me.Label38.Name = "Label38"
-        Me.Label38.Size = New System.Drawing.Size(150, 20)
-        Me.Label38.Text = "Cess Ledger :"
+        Me.Label38.Size = New System.Drawing.Size(120, 20)
+        Me.Label38.Text = "Ledger Name :"
         Me.GroupBox13.Controls.Add(Me.txt_CessLedger)
-        Me.txt_CessLedger.Location = New System.Drawing.Point(168, 82)
+        Me.txt_CessLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_CessLedger.Name = "txt_CessLedger"
-        Me.txt_CessLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_CessLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox13.Controls.Add(Me.Label39)
-        Me.Label39.Location = New System.Drawing.Point(8, 115)
+        Me.Label39.Location = New System.Drawing.Point(8, 133)
         Me.Label39.Name = "Label39"
-        Me.Label39.Size = New System.Drawing.Size(150, 20)
-        Me.Label39.Text = "Cess Amt :"
+        Me.Label39.Size = New System.Drawing.Size(120, 20)
+        Me.Label39.Text = "Amount :"
         Me.GroupBox13.Controls.Add(Me.cb_CessAmt)
-        Me.cb_CessAmt.Location = New System.Drawing.Point(168, 112)
+        Me.cb_CessAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_CessAmt.Name = "cb_CessAmt"
-        Me.cb_CessAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CessAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_CessAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox17)
         Me.GroupBox17.Name = "GroupBox17"
-        Me.GroupBox17.Text = "Group Box17"
-        Me.GroupBox17.Size = New System.Drawing.Size(420, 178)
+        Me.GroupBox17.Text = "Discount"
+        Me.GroupBox17.Size = New System.Drawing.Size(325, 164)
         Me.GroupBox17.Controls.Add(Me.chk_discountOption)
         Me.chk_discountOption.Location = New System.Drawing.Point(8, 22)
         Me.chk_discountOption.Name = "chk_discountOption"
-        Me.chk_discountOption.Size = New System.Drawing.Size(400, 24)
-        Me.chk_discountOption.Text = "discount Option"
+        Me.chk_discountOption.Size = New System.Drawing.Size(300, 22)
+        Me.chk_discountOption.Text = "Ledger from column"
         Me.GroupBox17.Controls.Add(Me.chk_discountAsHeader)
-        Me.chk_discountAsHeader.Location = New System.Drawing.Point(8, 52)
+        Me.chk_discountAsHeader.Location = New System.Drawing.Point(8, 48)
         Me.chk_discountAsHeader.Name = "chk_discountAsHeader"
-        Me.chk_discountAsHeader.Size = New System.Drawing.Size(400, 24)
-        Me.chk_discountAsHeader.Text = "discount As Header"
+        Me.chk_discountAsHeader.Size = New System.Drawing.Size(300, 22)
+        Me.chk_discountAsHeader.Text = "Header as ledger"
         Me.GroupBox17.Controls.Add(Me.Label75)
-        Me.Label75.Location = New System.Drawing.Point(8, 85)
+        Me.Label75.Location = New System.Drawing.Point(8, 77)
         Me.Label75.Name = "Label75"
-        Me.Label75.Size = New System.Drawing.Size(150, 20)
-        Me.Label75.Text = "discount Ledger :"
+        Me.Label75.Size = New System.Drawing.Size(120, 20)
+        Me.Label75.Text = "Ledger Column :"
         Me.GroupBox17.Controls.Add(Me.cb_discountLedger)
-        Me.cb_discountLedger.Location = New System.Drawing.Point(168, 82)
+        Me.cb_discountLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_discountLedger.Name = "cb_discountLedger"
-        Me.cb_discountLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_discountLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_discountLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox17.Controls.Add(Me.Label80)
-        Me.Label80.Location = New System.Drawing.Point(8, 115)
+        Me.Label80.Location = New System.Drawing.Point(8, 105)
         Me.Label80.Name = "Label80"
-        Me.Label80.Size = New System.Drawing.Size(150, 20)
-        Me.Label80.Text = "Discount Ledger :"
+        Me.Label80.Size = New System.Drawing.Size(120, 20)
+        Me.Label80.Text = "Ledger Name :"
         Me.GroupBox17.Controls.Add(Me.txt_DiscountLedger)
-        Me.txt_DiscountLedger.Location = New System.Drawing.Point(168, 112)
+        Me.txt_DiscountLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_DiscountLedger.Name = "txt_DiscountLedger"
-        Me.txt_DiscountLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_DiscountLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox17.Controls.Add(Me.Label74)
-        Me.Label74.Location = New System.Drawing.Point(8, 145)
+        Me.Label74.Location = New System.Drawing.Point(8, 133)
         Me.Label74.Name = "Label74"
-        Me.Label74.Size = New System.Drawing.Size(150, 20)
+        Me.Label74.Size = New System.Drawing.Size(120, 20)
         Me.Label74.Text = "Discount Amt :"
         Me.GroupBox17.Controls.Add(Me.cb_discountAmt)
-        Me.cb_discountAmt.Location = New System.Drawing.Point(168, 142)
+        Me.cb_discountAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_discountAmt.Name = "cb_discountAmt"
-        Me.cb_discountAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_discountAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_discountAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_SingleEntry.Controls.Add(Me.GroupBox18)
         Me.GroupBox18.Name = "GroupBox18"
-        Me.GroupBox18.Text = "Group Box18"
-        Me.GroupBox18.Size = New System.Drawing.Size(420, 178)
+        Me.GroupBox18.Text = "Round Off"
+        Me.GroupBox18.Size = New System.Drawing.Size(325, 164)
         Me.GroupBox18.Controls.Add(Me.chk_roundoffOption)
         Me.chk_roundoffOption.Location = New System.Drawing.Point(8, 22)
         Me.chk_roundoffOption.Name = "chk_roundoffOption"
-        Me.chk_roundoffOption.Size = New System.Drawing.Size(400, 24)
-        Me.chk_roundoffOption.Text = "roundoff Option"
+        Me.chk_roundoffOption.Size = New System.Drawing.Size(300, 22)
+        Me.chk_roundoffOption.Text = "Ledger from column"
         Me.GroupBox18.Controls.Add(Me.chk_roundoffAsHeader)
-        Me.chk_roundoffAsHeader.Location = New System.Drawing.Point(8, 52)
+        Me.chk_roundoffAsHeader.Location = New System.Drawing.Point(8, 48)
         Me.chk_roundoffAsHeader.Name = "chk_roundoffAsHeader"
-        Me.chk_roundoffAsHeader.Size = New System.Drawing.Size(400, 24)
-        Me.chk_roundoffAsHeader.Text = "roundoff As Header"
+        Me.chk_roundoffAsHeader.Size = New System.Drawing.Size(300, 22)
+        Me.chk_roundoffAsHeader.Text = "Header as ledger"
         Me.GroupBox18.Controls.Add(Me.Label82)
-        Me.Label82.Location = New System.Drawing.Point(8, 85)
+        Me.Label82.Location = New System.Drawing.Point(8, 77)
         Me.Label82.Name = "Label82"
-        Me.Label82.Size = New System.Drawing.Size(150, 20)
-        Me.Label82.Text = "roundoff Ledger :"
+        Me.Label82.Size = New System.Drawing.Size(120, 20)
+        Me.Label82.Text = "Ledger Column :"
         Me.GroupBox18.Controls.Add(Me.cb_roundoffLedger)
-        Me.cb_roundoffLedger.Location = New System.Drawing.Point(168, 82)
+        Me.cb_roundoffLedger.Location = New System.Drawing.Point(133, 74)
         Me.cb_roundoffLedger.Name = "cb_roundoffLedger"
-        Me.cb_roundoffLedger.Size = New System.Drawing.Size(220, 24)
+        Me.cb_roundoffLedger.Size = New System.Drawing.Size(180, 24)
         Me.cb_roundoffLedger.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.GroupBox18.Controls.Add(Me.Label81)
-        Me.Label81.Location = New System.Drawing.Point(8, 115)
+        Me.Label81.Location = New System.Drawing.Point(8, 105)
         Me.Label81.Name = "Label81"
-        Me.Label81.Size = New System.Drawing.Size(150, 20)
-        Me.Label81.Text = "Round Off Ledger :"
+        Me.Label81.Size = New System.Drawing.Size(120, 20)
+        Me.Label81.Text = "Ledger Name :"
         Me.GroupBox18.Controls.Add(Me.txt_RoundOffLedger)
-        Me.txt_RoundOffLedger.Location = New System.Drawing.Point(168, 112)
+        Me.txt_RoundOffLedger.Location = New System.Drawing.Point(133, 102)
         Me.txt_RoundOffLedger.Name = "txt_RoundOffLedger"
-        Me.txt_RoundOffLedger.Size = New System.Drawing.Size(220, 24)
+        Me.txt_RoundOffLedger.Size = New System.Drawing.Size(180, 24)
         Me.GroupBox18.Controls.Add(Me.Label83)
-        Me.Label83.Location = New System.Drawing.Point(8, 145)
+        Me.Label83.Location = New System.Drawing.Point(8, 133)
         Me.Label83.Name = "Label83"
-        Me.Label83.Size = New System.Drawing.Size(150, 20)
-        Me.Label83.Text = "roundoff Amt :"
+        Me.Label83.Size = New System.Drawing.Size(120, 20)
+        Me.Label83.Text = "Amount :"
         Me.GroupBox18.Controls.Add(Me.cb_roundoffAmt)
-        Me.cb_roundoffAmt.Location = New System.Drawing.Point(168, 142)
+        Me.cb_roundoffAmt.Location = New System.Drawing.Point(133, 130)
         Me.cb_roundoffAmt.Name = "cb_roundoffAmt"
-        Me.cb_roundoffAmt.Size = New System.Drawing.Size(220, 24)
+        Me.cb_roundoffAmt.Size = New System.Drawing.Size(180, 24)
         Me.cb_roundoffAmt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Panel4.Controls.Add(Me.grp_MultipleRowsEntry)
         Me.grp_MultipleRowsEntry.Name = "grp_MultipleRowsEntry"
-        Me.grp_MultipleRowsEntry.Text = "Multiple Rows Entry"
-        Me.grp_MultipleRowsEntry.Size = New System.Drawing.Size(440, 708)
+        Me.grp_MultipleRowsEntry.Text = "Multiple Rows"
+        Me.grp_MultipleRowsEntry.Size = New System.Drawing.Size(440, 678)
         Me.grp_SingleEntryMultiple.Location = New System.Drawing.Point(8, 22)
-        Me.grp_AutoMultiple.Location = New System.Drawing.Point(8, 206)
+        Me.grp_AutoMultiple.Location = New System.Drawing.Point(8, 194)
         Me.grp_MultipleRowsEntry.Controls.Add(Me.grp_SingleEntryMultiple)
         Me.grp_SingleEntryMultiple.Name = "grp_SingleEntryMultiple"
-        Me.grp_SingleEntryMultiple.Text = "Single Entry Multiple"
-        Me.grp_SingleEntryMultiple.Size = New System.Drawing.Size(400, 178)
+        Me.grp_SingleEntryMultiple.Text = "Amount Columns"
+        Me.grp_SingleEntryMultiple.Size = New System.Drawing.Size(325, 168)
         Me.grp_SingleEntryMultiple.Controls.Add(Me.Label31)
         Me.Label31.Location = New System.Drawing.Point(8, 25)
         Me.Label31.Name = "Label31"
-        Me.Label31.Size = New System.Drawing.Size(150, 20)
+        Me.Label31.Size = New System.Drawing.Size(120, 20)
         Me.Label31.Text = "GST Sales Amt :"
         Me.grp_SingleEntryMultiple.Controls.Add(Me.cb_GSTSalesAmt2)
-        Me.cb_GSTSalesAmt2.Location = New System.Drawing.Point(168, 22)
+        Me.cb_GSTSalesAmt2.Location = New System.Drawing.Point(133, 22)
         Me.cb_GSTSalesAmt2.Name = "cb_GSTSalesAmt2"
-        Me.cb_GSTSalesAmt2.Size = New System.Drawing.Size(220, 24)
+        Me.cb_GSTSalesAmt2.Size = New System.Drawing.Size(180, 24)
         Me.cb_GSTSalesAmt2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_SingleEntryMultiple.Controls.Add(Me.Label23)
-        Me.Label23.Location = New System.Drawing.Point(8, 55)
+        Me.Label23.Location = New System.Drawing.Point(8, 53)
         Me.Label23.Name = "Label23"
-        Me.Label23.Size = New System.Drawing.Size(150, 20)
-        Me.Label23.Text = "IGSTAmt2 :"
+        Me.Label23.Size = New System.Drawing.Size(120, 20)
+        Me.Label23.Text = "Amount :"
         Me.grp_SingleEntryMultiple.Controls.Add(Me.cb_IGSTAmt2)
-        Me.cb_IGSTAmt2.Location = New System.Drawing.Point(168, 52)
+        Me.cb_IGSTAmt2.Location = New System.Drawing.Point(133, 50)
         Me.cb_IGSTAmt2.Name = "cb_IGSTAmt2"
-        Me.cb_IGSTAmt2.Size = New System.Drawing.Size(220, 24)
+        Me.cb_IGSTAmt2.Size = New System.Drawing.Size(180, 24)
         Me.cb_IGSTAmt2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_SingleEntryMultiple.Controls.Add(Me.Label24)
-        Me.Label24.Location = New System.Drawing.Point(8, 85)
+        Me.Label24.Location = New System.Drawing.Point(8, 81)
         Me.Label24.Name = "Label24"
-        Me.Label24.Size = New System.Drawing.Size(150, 20)
-        Me.Label24.Text = "CGSTAmt2 :"
+        Me.Label24.Size = New System.Drawing.Size(120, 20)
+        Me.Label24.Text = "Amount :"
         Me.grp_SingleEntryMultiple.Controls.Add(Me.cb_CGSTAmt2)
-        Me.cb_CGSTAmt2.Location = New System.Drawing.Point(168, 82)
+        Me.cb_CGSTAmt2.Location = New System.Drawing.Point(133, 78)
         Me.cb_CGSTAmt2.Name = "cb_CGSTAmt2"
-        Me.cb_CGSTAmt2.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CGSTAmt2.Size = New System.Drawing.Size(180, 24)
         Me.cb_CGSTAmt2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_SingleEntryMultiple.Controls.Add(Me.Label25)
-        Me.Label25.Location = New System.Drawing.Point(8, 115)
+        Me.Label25.Location = New System.Drawing.Point(8, 109)
         Me.Label25.Name = "Label25"
-        Me.Label25.Size = New System.Drawing.Size(150, 20)
-        Me.Label25.Text = "SGSTAmt2 :"
+        Me.Label25.Size = New System.Drawing.Size(120, 20)
+        Me.Label25.Text = "Amount :"
         Me.grp_SingleEntryMultiple.Controls.Add(Me.cb_SGSTAmt2)
-        Me.cb_SGSTAmt2.Location = New System.Drawing.Point(168, 112)
+        Me.cb_SGSTAmt2.Location = New System.Drawing.Point(133, 106)
         Me.cb_SGSTAmt2.Name = "cb_SGSTAmt2"
-        Me.cb_SGSTAmt2.Size = New System.Drawing.Size(220, 24)
+        Me.cb_SGSTAmt2.Size = New System.Drawing.Size(180, 24)
         Me.cb_SGSTAmt2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_SingleEntryMultiple.Controls.Add(Me.Label40)
-        Me.Label40.Location = New System.Drawing.Point(8, 145)
+        Me.Label40.Location = New System.Drawing.Point(8, 137)
         Me.Label40.Name = "Label40"
-        Me.Label40.Size = New System.Drawing.Size(150, 20)
-        Me.Label40.Text = "Cess Amt2 :"
+        Me.Label40.Size = New System.Drawing.Size(120, 20)
+        Me.Label40.Text = "Amount :"
         Me.grp_SingleEntryMultiple.Controls.Add(Me.cb_CessAmt2)
-        Me.cb_CessAmt2.Location = New System.Drawing.Point(168, 142)
+        Me.cb_CessAmt2.Location = New System.Drawing.Point(133, 134)
         Me.cb_CessAmt2.Name = "cb_CessAmt2"
-        Me.cb_CessAmt2.Size = New System.Drawing.Size(220, 24)
+        Me.cb_CessAmt2.Size = New System.Drawing.Size(180, 24)
         Me.cb_CessAmt2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_MultipleRowsEntry.Controls.Add(Me.grp_AutoMultiple)
         Me.grp_AutoMultiple.Name = "grp_AutoMultiple"
-        Me.grp_AutoMultiple.Text = "Auto Multiple"
-        Me.grp_AutoMultiple.Size = New System.Drawing.Size(420, 490)
+        Me.grp_AutoMultiple.Text = "Rate-wise Ledgers"
+        Me.grp_AutoMultiple.Size = New System.Drawing.Size(420, 474)
         Me.grp_AutoMultiple.Controls.Add(Me.chk_ConnectToTallyTransType)
         Me.chk_ConnectToTallyTransType.Location = New System.Drawing.Point(8, 22)
         Me.chk_ConnectToTallyTransType.Name = "chk_ConnectToTallyTransType"
-        Me.chk_ConnectToTallyTransType.Size = New System.Drawing.Size(400, 24)
+        Me.chk_ConnectToTallyTransType.Size = New System.Drawing.Size(300, 22)
         Me.chk_ConnectToTallyTransType.Text = "Connect To Tally Trans Type"
         Me.grp_AutoMultiple.Controls.Add(Me.rb_ParentIGST)
-        Me.rb_ParentIGST.Location = New System.Drawing.Point(8, 52)
+        Me.rb_ParentIGST.Location = New System.Drawing.Point(8, 48)
         Me.rb_ParentIGST.Name = "rb_ParentIGST"
-        Me.rb_ParentIGST.Size = New System.Drawing.Size(200, 24)
+        Me.rb_ParentIGST.Size = New System.Drawing.Size(150, 24)
         Me.rb_ParentIGST.Text = "Parent IGST"
         Me.grp_AutoMultiple.Controls.Add(Me.rb_ParentSGSTCGST)
-        Me.rb_ParentSGSTCGST.Location = New System.Drawing.Point(8, 82)
+        Me.rb_ParentSGSTCGST.Location = New System.Drawing.Point(8, 76)
         Me.rb_ParentSGSTCGST.Name = "rb_ParentSGSTCGST"
-        Me.rb_ParentSGSTCGST.Size = New System.Drawing.Size(200, 24)
+        Me.rb_ParentSGSTCGST.Size = New System.Drawing.Size(150, 24)
         Me.rb_ParentSGSTCGST.Text = "Parent SGSTCGST"
         Me.grp_AutoMultiple.Controls.Add(Me.Label41)
-        Me.Label41.Location = New System.Drawing.Point(8, 115)
+        Me.Label41.Location = New System.Drawing.Point(8, 107)
         Me.Label41.Name = "Label41"
-        Me.Label41.Size = New System.Drawing.Size(150, 20)
+        Me.Label41.Size = New System.Drawing.Size(120, 20)
         Me.Label41.Text = "Column To Segragate IGST :"
         Me.grp_AutoMultiple.Controls.Add(Me.cb_ColumnToSegragateIGST)
-        Me.cb_ColumnToSegragateIGST.Location = New System.Drawing.Point(168, 112)
+        Me.cb_ColumnToSegragateIGST.Location = New System.Drawing.Point(133, 104)
         Me.cb_ColumnToSegragateIGST.Name = "cb_ColumnToSegragateIGST"
-        Me.cb_ColumnToSegragateIGST.Size = New System.Drawing.Size(220, 24)
+        Me.cb_ColumnToSegragateIGST.Size = New System.Drawing.Size(180, 24)
         Me.cb_ColumnToSegragateIGST.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_AutoMultiple.Controls.Add(Me.dgv_SegrgatedDataIGST)
-        Me.dgv_SegrgatedDataIGST.Location = New System.Drawing.Point(8, 142)
+        Me.dgv_SegrgatedDataIGST.Location = New System.Drawing.Point(8, 132)
         Me.dgv_SegrgatedDataIGST.Name = "dgv_SegrgatedDataIGST"
         Me.dgv_SegrgatedDataIGST.Size = New System.Drawing.Size(400, 150)
+        Me.grp_AutoMultiple.Controls.Add(Me.Label15)
+        Me.Label15.Location = New System.Drawing.Point(8, 289)
         Me.grp_AutoMultiple.Controls.Add(Me.cb_ColumnToSegragateCGSTSGST)
-        Me.cb_ColumnToSegragateCGSTSGST.Location = New System.Drawing.Point(168, 298)
+        Me.cb_ColumnToSegragateCGSTSGST.Location = New System.Drawing.Point(133, 286)
         Me.cb_ColumnToSegragateCGSTSGST.Name = "cb_ColumnToSegragateCGSTSGST"
-        Me.cb_ColumnToSegragateCGSTSGST.Size = New System.Drawing.Size(220, 24)
+        Me.cb_ColumnToSegragateCGSTSGST.Size = New System.Drawing.Size(180, 24)
         Me.cb_ColumnToSegragateCGSTSGST.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.grp_AutoMultiple.Controls.Add(Me.dgv_SegrgatedDataCGSTSGST)
-        Me.dgv_SegrgatedDataCGSTSGST.Location = New System.Drawing.Point(8, 328)
+        Me.dgv_SegrgatedDataCGSTSGST.Location = New System.Drawing.Point(8, 314)
         Me.dgv_SegrgatedDataCGSTSGST.Name = "dgv_SegrgatedDataCGSTSGST"
         Me.dgv_SegrgatedDataCGSTSGST.Size = New System.Drawing.Size(400, 150)
         Me.Panel4.Controls.Add(Me.grp_MultipleColumnsEntry)
         Me.grp_MultipleColumnsEntry.Name = "grp_MultipleColumnsEntry"
-        Me.grp_MultipleColumnsEntry.Text = "Multiple Columns Entry"
-        Me.grp_MultipleColumnsEntry.Size = New System.Drawing.Size(420, 286)
-        Me.grp_MultipleColumnsEntry.Controls.Add(Me.cb_LedgerName)
-        Me.cb_LedgerName.Location = New System.Drawing.Point(168, 22)
-        Me.cb_LedgerName.Name = "cb_LedgerName"
-        Me.cb_LedgerName.Size = New System.Drawing.Size(220, 24)
-        Me.cb_LedgerName.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.grp_MultipleColumnsEntry.Text = "Amount Columns"
+        Me.grp_MultipleColumnsEntry.Size = New System.Drawing.Size(420, 274)
+        Me.grp_MultipleColumnsEntry.Controls.Add(Me.Label16)
+        Me.Label16.Location = New System.Drawing.Point(8, 22)
         Me.grp_MultipleColumnsEntry.Controls.Add(Me.dgv_MutlipleColumnsEntry)
-        Me.dgv_MutlipleColumnsEntry.Location = New System.Drawing.Point(8, 52)
+        Me.dgv_MutlipleColumnsEntry.Location = New System.Drawing.Point(8, 46)
         Me.dgv_MutlipleColumnsEntry.Name = "dgv_MutlipleColumnsEntry"
         Me.dgv_MutlipleColumnsEntry.Size = New System.Drawing.Size(400, 150)
         Me.grp_MultipleColumnsEntry.Controls.Add(Me.btn_AdditionalDetails)
-        Me.btn_AdditionalDetails.Location = New System.Drawing.Point(8, 208)
+        Me.btn_AdditionalDetails.Location = New System.Drawing.Point(8, 200)
         Me.btn_AdditionalDetails.Name = "btn_AdditionalDetails"
         Me.btn_AdditionalDetails.Size = New System.Drawing.Size(120, 30)
         Me.btn_AdditionalDetails.Text = "Additional Details"
         Me.grp_MultipleColumnsEntry.Controls.Add(Me.Btn_Mul_Next)
-        Me.Btn_Mul_Next.Location = New System.Drawing.Point(8, 244)
+        Me.Btn_Mul_Next.Location = New System.Drawing.Point(8, 234)
         Me.Btn_Mul_Next.Name = "Btn_Mul_Next"
         Me.Btn_Mul_Next.Size = New System.Drawing.Size(120, 30)
         Me.Btn_Mul_Next.Text = "Mul Next"
@@ -2793,6 +2767,14 @@ Partial Class Frm_SalesData
         Me.cb_SelectDate.Size = New System.Drawing.Size(277, 24)
         Me.cb_SelectDate.TabIndex = 47
         Me.GroupBox4.Controls.Add(Me.cb_SelectDate)
+        Me.cb_LedgerName.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cb_LedgerName.FormattingEnabled = True
+        Me.cb_LedgerName.Location = New System.Drawing.Point(141, 54)
+        Me.cb_LedgerName.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.cb_LedgerName.Name = "cb_LedgerName"
+        Me.cb_LedgerName.Size = New System.Drawing.Size(277, 24)
+        Me.cb_LedgerName.TabIndex = 53
+        Me.GroupBox1.Controls.Add(Me.cb_LedgerName)
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1043, 783)
