@@ -48,7 +48,7 @@ Public Module AccountingVoucherSheets
             For Each kv As KeyValuePair(Of String, Integer) In columnOf
                 Dim v As Object = sheet.Cells(r, kv.Value).Value
                 If TypeOf v Is Date Then
-                    dr(kv.Key) = CDate(v).ToString("dd-MM-yyyy")
+                    dr(kv.Key) = CDate(v).ToShortDateString()
                 Else
                     dr(kv.Key) = Convert.ToString(v).Trim()
                 End If

@@ -347,7 +347,7 @@ Partial Public Class Frm_ConvertSalariesData
     End Sub
 
     Private Function SalaryDate(ByVal dr As DataRow) As String
-        If RB_Date.Checked = True Then Return Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+        If RB_Date.Checked = True Then Return DTP_Date_Column_Value.Value.ToShortDateString()
         Return MappedValue(dr, cb_SelectDate)
     End Function
 

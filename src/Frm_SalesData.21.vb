@@ -248,7 +248,7 @@ Partial Public Class Frm_SalesData
     Private Sub FillCommonCells(ByVal row As DataGridViewRow, ByVal dr As DataRow, ByVal slNo As Integer)
         row.Cells("SlNo").Value = slNo
         If RB_Date.Checked = True Then
-            row.Cells("TrDate").Value = Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+            row.Cells("TrDate").Value = DTP_Date_Column_Value.Value.ToShortDateString()
         Else
             row.Cells("TrDate").Value = MappedValue(dr, cb_SelectDate)
         End If

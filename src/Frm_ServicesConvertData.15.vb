@@ -381,7 +381,7 @@ End Try
                     Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
                     row.Cells("SlNo").Value = slNo
                     If RB_Date.Checked = True Then
-                        row.Cells("TrDate").Value = Strings.Format(DTP_Date_Column_Value.Value, "dd-MM-yyyy")
+                        row.Cells("TrDate").Value = DTP_Date_Column_Value.Value.ToShortDateString()
                     Else
                         row.Cells("TrDate").Value = MappedValue(dr, cb_SelectJVDate)
                     End If
