@@ -350,7 +350,7 @@ End Try
     ''' Writes the voucher lines of every source row into the grid: the debit ledger(s) first, then
     ''' the credit ledger(s). A single side takes the ledger and amount columns chosen for it; a
     ''' multiple side takes each ticked amount column, whose header is the ledger. Cost-centre
-    ''' fields are copied only when withCostCentres is set.
+    ''' fields are copied only when cost centres are chosen and withCostCentres is set.
     ''' </summary>
     Protected Sub addDataToDataGridView(ByVal dtSource As System.Data.DataTable, Optional ByVal withCostCentres As Boolean = True)
         Try
@@ -400,7 +400,7 @@ End Try
                         {"BillRefName", cb_RefName}, {"BWDebit", cb_BWDebit}, {"BWCredit", cb_BWCredit},
                         {"BillCreditPeriod", cb_CreditPeriod}, {"ItemName", cb_ItemName}, {"Rate", cb_Rate},
                         {"ItemLedger", cb_LedgerItem}, {"UOM", cb_UOM}, {"Quantity", cb_Qty}, {"Godown", cb_Godown}}
-                    If withCostCentres Then
+                    If withCostCentres AndAlso chk_SelectCostCentres.Checked Then
                         map.Add("CostCategory", cb_Category) : map.Add("CostCentre", cb_CostCentre)
                         map.Add("CCDebit", cb_CCDebit) : map.Add("CCCredit", cb_CCCredit)
                     End If
