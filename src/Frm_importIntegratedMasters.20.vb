@@ -163,18 +163,6 @@ Partial Public Class Frm_importIntegratedMasters
         If value Is Nothing Then Return value
         Return value.Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;")
     End Function
-    Protected Sub change_symbol()
-        ' Same escaping as the other import forms: & first, then the quote, over the used range of
-        ' the active sheet. Screen updating and alerts stay off afterwards.
-        Globals.ThisAddIn.Application.ScreenUpdating = False
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
-        Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-        Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-        Globals.ThisAddIn.Application.ScreenUpdating = False
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-    End Sub
-
     Private Sub Alter_ParentsOfLedgers()
         AlterParentOfMasters("LEDGER")
     End Sub
