@@ -1,0 +1,20 @@
+Imports System.Data.Odbc
+
+''' <summary>Reads the sample company from the accounting stand-in, to compare a job's sheet with the books.</summary>
+Public Module Accounting
+    Public Function Query(sql As String) As DataTable
+        Dim table As New DataTable
+        Using con As New OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+            Using adapter As New OdbcDataAdapter(sql, con)
+                adapter.Fill(table)
+            End Using
+        End Using
+        Return table
+    End Function
+
+    ''' <summary>Each ledger's closing balance, credit positive.</summary>
+    Public Function ClosingBalances() As Dictionary(Of String, Decimal)
+        Return Query("Select $Name, $_ClosingBalance from Ledger").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), 0D, CDec(r(1))))
+    End Function
+End Module

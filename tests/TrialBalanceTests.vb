@@ -1,0 +1,79 @@
+''' <summary>The trial balance jobs against the sample company's books.</summary>
+<Collection("Host")>
+Public Class TrialBalanceTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    <Fact>
+    Public Sub LedgerWiseCarriesEachLedgersClosingBalance()
+        Dim books = Accounting.ClosingBalances()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_LedgerWise.PerformClick())
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "TB_Ledgerwise"))
+        For Each line In lines
+            Dim name = CStr(line("Name"))
+            If name = "Stock-in-Hand" Then
+                ' The opening stock, which balances the books.
+                Assert.Equal(books.Values.Sum(), Amount(line, "Closing_Debit") - Amount(line, "Closing_Credit"))
+            Else
+                Assert.True(books.ContainsKey(name), name)
+                Assert.Equal(books(name), Amount(line, "Closing_Credit") - Amount(line, "Closing_Debit"))
+            End If
+        Next
+        Dim shown = lines.Select(Function(l) CStr(l("Name"))).ToList()
+        Assert.All(books.Where(Function(b) b.Value <> 0).Select(Function(b) b.Key), Sub(name) Assert.Contains(name, shown))
+    End Sub
+
+    <Fact>
+    Public Sub GroupWiseBalances()
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_TrialOpTrans()
+                form.TransType = "Group"
+                form.Load_Records()
+            End Sub)
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "TB_Groupwise"))
+        Assert.NotEmpty(lines)
+        Assert.Equal(lines.Sum(Function(l) Amount(l, "Closing_Debit")), lines.Sum(Function(l) Amount(l, "Closing_Credit")))
+        Assert.Equal(lines.Sum(Function(l) Amount(l, "Opening_Debit")), lines.Sum(Function(l) Amount(l, "Opening_Credit")))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingLedgerBalancesListsEveryLedgerWithABalance()
+        Dim withBalance = Accounting.Query("Select $Name from Ledger Where $OpeningBalance <> 0 Or $_ClosingBalance <> 0").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_TallyTrialBalance()
+                form.Show()
+                form.cmdOK.PerformClick()
+            End Sub)
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "TrialBalance"))
+        Dim shown = lines.Select(Function(l) CStr(l("LedgerName"))).ToList()
+        Assert.Equal(withBalance.OrderBy(Function(n) n), shown.OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub StockSummaryWritesEachItemsOpeningQuantity()
+        Dim items = Accounting.Query("Select $Name, $OpeningBalance from StockItem").Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_StockSummaryItemwiseGroup()
+                form.Show()
+                form.cmdOK.PerformClick()
+            End Sub)
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "Mst_Stock_Ledgerwise_Det"))
+        For Each item In items
+            Dim line = lines.FirstOrDefault(Function(l) CStr(l("Particulars")) = item.Key)
+            Assert.NotNull(line)
+            Assert.Equal(item.Value, Amount(line, "OpQty"))
+        Next
+    End Sub
+End Class
