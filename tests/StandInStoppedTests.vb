@@ -1,0 +1,50 @@
+Imports System.IO
+
+''' <summary>The jobs' own messages when the accounting program is not running.</summary>
+<Collection("Host")>
+Public Class StandInStoppedTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    Private Shared Sub StandIn(argument As String)
+        Dim script = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "Accounting", "start.sh"))
+        Using p = Process.Start(New ProcessStartInfo("bash", """" & script & """ " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JobsSayTheAccountingProgramIsNotOpen()
+        Dim sheetsBefore As Integer = 0
+        StandIn("stop")
+        Try
+            host.Run(Sub() sheetsBefore = host.SheetNames().Count)
+            Using answers = host.Answering()
+                host.Run(
+                    Sub()
+                        Dim form As New T_CAAT.Frm_TallyTrialBalance()
+                        form.Show()
+                        form.cmdOK.PerformClick()
+                        form.Close()
+                    End Sub)
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Tally is not Connected"))
+            End Using
+            Using answers = host.Answering()
+                host.Run(
+                    Sub()
+                        Dim form As New T_CAAT.Frm_TrialOpTrans()
+                        form.TransType = "Group"
+                        form.Load_Records()
+                    End Sub)
+                Assert.NotEmpty(answers.Texts)
+            End Using
+            host.Run(Sub() Assert.Equal(sheetsBefore, host.SheetNames().Count))
+        Finally
+            StandIn("start")
+        End Try
+    End Sub
+End Class
