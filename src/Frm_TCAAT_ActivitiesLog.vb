@@ -62,7 +62,7 @@ Public Class Frm_TCAAT_ActivitiesLog
         Dim Temp_OleDbCommand As New OleDbCommand
         Dim Temp_OleDbDataReader As OleDbDataReader
         Dim Temp_OleDbConnection As OleDbConnection
-        Temp_OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+        Temp_OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
         Try
             Temp_OleDbConnection.Open()
             Temp_strActualSqlQuery = Temp_strSqlQuery
@@ -166,7 +166,7 @@ Public Class Frm_TCAAT_ActivitiesLog
         Dim Temp_OleDbCommand As New OleDbCommand
         Dim Temp_OleDbConnection As OleDbConnection
         Try
-            Temp_OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+            Temp_OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             Temp_OleDbConnection.Open()
             Temp_strActualSqlQuery = Temp_strSqlQuery
             Temp_OleDbCommand = New OleDbCommand(Temp_strActualSqlQuery, Temp_OleDbConnection)

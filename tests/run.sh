@@ -13,9 +13,13 @@ if [ -n "$need" ]; then apt-get update -qq && apt-get install -y -qq $need >/dev
 dotnet build tests/TCAAT.Tests.vbproj -nologo -v q 2>&1 | grep -E "error|Build succeeded" | sort -u | tail -40
 [ -f tests/bin/Debug/net48/TCAAT.Tests.dll ] || { echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null)
+repo=$(pwd)
+# The code's C:\ProgramData\... literals are relative paths under Mono: run where C:/ProgramData is the
+# machine-wide data folder (CommonApplicationData, /usr/share under Mono).
+run=/var/tmp/tcaat-run; mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramData"; cd "$run"
 export HOME_FOR_TESTS=$(mktemp -d)
 out=$(mktemp)
-HOME="$HOME_FOR_TESTS" xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" tests/bin/Debug/net48/TCAAT.Tests.dll -parallel none -noshadow 2>&1 | tee "$out"
+HOME="$HOME_FOR_TESTS" xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow 2>&1 | tee "$out"
 total=$(grep -oE "Total: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 errors=$(grep -oE "Errors: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")

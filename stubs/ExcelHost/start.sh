@@ -1,0 +1,11 @@
+#!/usr/bin/env bash
+# Starts the add-in in the Excel stand-in: the accounting stand-in first, then the host window.
+# Under Mono the code's C:\ProgramData\... literals are relative paths: the host runs where
+# C:/ProgramData is the machine-wide data folder (/usr/share under Mono).
+set -e
+cd "$(dirname "$0")/../.."
+bash stubs/Accounting/start.sh
+dotnet build stubs/ExcelHost/ExcelHost.vbproj -nologo -v q
+repo=$(pwd); run=/var/tmp/tcaat-run
+mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramData"; cd "$run"
+MONO_IOMAP=all exec mono "$repo/stubs/ExcelHost/bin/Debug/net48/ExcelHost.exe"
