@@ -258,4 +258,164 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
         GlobalVariable1.EndProgressBar()
     End Sub
+
+    ''' <summary>
+    ''' One stock item (Selected_Item) month by month for the Extract Monthly tab. Its Stock Vouchers
+    ''' are summed per month into DGV_ExtractMonthly below an Opening Balance row, and the grid goes
+    ''' to a new sheet named after the item, listed in Ary_SelectedWorkSheetNames for
+    ''' CombineAllSheetIntoOne_EM. Each sheet holds the header and 13 rows (opening and twelve
+    ''' months); the columnar sheets read its closing quantity (H) and value (J) in blocks of 13.
+    ''' </summary>
+    Private Sub Extract_Monthly_Reports()
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        DGV_ExtractMonthly.Rows.Clear()
+        Try
+            ' The months run from the period start: the picked date, or the active year's start,
+            ' which is read once into StartingDate and the pickers.
+            If Rb_EM_CustomYr.Checked = False And StartingDate = Nothing Then
+                GettingActiveFinYearStart()
+            End If
+            Dim FromDate As Date = New Date(DTP_EM_StartingYr.Value.Year, DTP_EM_StartingYr.Value.Month, 1)
+
+            Dim xmlString As String = Nothing
+            GlobalVariable1.RequestXML = Nothing
+            Try
+                If Rb_EM_CustomYr.Checked = True Then
+                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><SVFROMDATE TYPE=""Date"">""" & DTP_EM_StartingYr.Value.Day & "/" & DTP_EM_StartingYr.Value.Month & "/" & DTP_EM_StartingYr.Value.Year & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & DTP_EM_EndingYr.Value.Day & "/" & DTP_EM_EndingYr.Value.Month & "/" & DTP_EM_EndingYr.Value.Year & """</SVTODATE><STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME></STATICVARIABLES><REPORTNAME>Stock Vouchers</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                Else
+                    GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME></STATICVARIABLES><REPORTNAME>Stock Vouchers</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                End If
+                xmlString = GlobalVariable1.Response_TallyRequest()
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End Try
+            Try
+                GlobalVariable1.HttpReplace()
+            Catch ex As Exception
+            End Try
+            If xmlString = Nothing Then
+                Exit Sub
+            End If
+            xmlString = New Regex("&#13;&#10;|&#10;|&#13;|&quot;").Replace(xmlString, "").Replace(ChrW(5), " ")
+            Dim xmlDoc As New System.Xml.XmlDocument()
+            xmlDoc.Load(New IO.StringReader(xmlString))
+
+            ' Quantities come as "12.5 Nos": the number is summed and the first unit seen is kept.
+            Dim Unit As String = ""
+            Dim Num = Function(Text As String) As Double
+                          Dim m As Match = Regex.Match(If(Text, ""), "-?[0-9][0-9,]*\.?[0-9]*")
+                          If Not m.Success Then Return 0
+                          Dim rest As String = Text.Substring(m.Index + m.Length).Trim()
+                          If Unit = "" And rest <> "" And Not rest.StartsWith("/") Then Unit = rest
+                          Return Math.Abs(Val(m.Value.Replace(",", "")))
+                      End Function
+            Dim QtyText = Function(q As Double) As String
+                              Return (Strings.Format(q, "0.###") & " " & Unit).Trim()
+                          End Function
+
+            ' The opening comes from the item master, as on the Stock Items tab.
+            GettingOpbalance()
+            Dim ClQty As Double = Num(OB_Qty)
+            Dim ClValue As Double = Num(OB_Value)
+            Dim InQty(11), InValue(11), OutQty(11), OutValue(11), MonClQty(11), MonClValue(11) As Double
+
+            Dim root As System.Xml.XmlNode = xmlDoc.DocumentElement
+            Dim Dates = root.SelectNodes("DSPVCHDATE")
+            Dim Inwards = root.SelectNodes("DSPINBLOCK")
+            Dim Outwards = root.SelectNodes("DSPOUTBLOCK")
+            Dim Closings = root.SelectNodes("DSPCLBLOCK")
+            Dim LastMonth As Integer = -1
+            For idx As Integer = 0 To Dates.Count - 1
+                Dim VchDate As Date
+                If Not Date.TryParse(Dates(idx).InnerText, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, VchDate) Then Continue For
+                Dim mon As Integer = (VchDate.Year - FromDate.Year) * 12 + VchDate.Month - FromDate.Month
+                If mon < 0 Or mon > 11 Then Continue For
+                ' Months without vouchers keep the closing of the month before.
+                For k As Integer = LastMonth + 1 To mon - 1
+                    MonClQty(k) = ClQty : MonClValue(k) = ClValue
+                Next
+                Try
+                    InQty(mon) += Num(Inwards(idx).SelectSingleNode("DSPVCHINQTY").InnerText)
+                    InValue(mon) += Num(Inwards(idx).SelectSingleNode("DSPVCHINAMT").InnerText)
+                    OutQty(mon) += Num(Outwards(idx).SelectSingleNode("DSPVCHOUTQTY").InnerText)
+                    OutValue(mon) += Num(Outwards(idx).SelectSingleNode("DSPVCHNETTOUTAMT").InnerText)
+                    ClQty = Num(Closings(idx).SelectSingleNode("DSPVCHCLQTY").InnerText)
+                    ClValue = Num(Closings(idx).SelectSingleNode("DSPVCHCLAMT").InnerText)
+                Catch ex As Exception
+                End Try
+                MonClQty(mon) = ClQty : MonClValue(mon) = ClValue
+                LastMonth = mon
+            Next
+            For k As Integer = LastMonth + 1 To 11
+                MonClQty(k) = ClQty : MonClValue(k) = ClValue
+            Next
+
+            ' Quantity, rate (value / quantity) and value for inwards, outwards and closing; blank
+            ' where nothing moved.
+            Dim AddRow = Sub(Particulars As String, Values() As Double)
+                             DGV_ExtractMonthly.Rows.Add()
+                             Dim r As DataGridViewRow = DGV_ExtractMonthly.Rows(DGV_ExtractMonthly.RowCount - 1)
+                             r.Cells(0).Value = Particulars
+                             For b As Integer = 0 To 2
+                                 Dim q As Double = Values(b * 2), v As Double = Values(b * 2 + 1)
+                                 If q = 0 And v = 0 Then Continue For
+                                 r.Cells(1 + b * 3).Value = QtyText(q)
+                                 If q <> 0 Then r.Cells(2 + b * 3).Value = Strings.Format(v / q, "0.00")
+                                 r.Cells(3 + b * 3).Value = Strings.Format(v, "0.00")
+                             Next
+                         End Sub
+            AddRow("Opening Balance", {0, 0, 0, 0, Num(OB_Qty), Num(OB_Value)})
+            For k As Integer = 0 To 11
+                Dim MonDate As Date = FromDate.AddMonths(k)
+                AddRow(MonthName(MonDate.Month) & " " & MonDate.Year, {InQty(k), InValue(k), OutQty(k), OutValue(k), MonClQty(k), MonClValue(k)})
+            Next
+
+            '*************** NEW SHEET AFTER THE ACTIVE ONE, HEADERS FROM THE GRID *****************
+            GlobalVariable1.GFName = "Inv_ExtractMonthly"
+            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+            For col As Integer = 0 To DGV_ExtractMonthly.Columns.Count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col + 1) = DGV_ExtractMonthly.Columns(col).HeaderText.ToString()
+            Next
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").EntireRow.Font.Bold = True
+            DGV_ExtractMonthly.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+            DGV_ExtractMonthly.SelectAll()
+            Dim result As String = TryCast(DGV_ExtractMonthly.GetClipboardContent().GetData(System.Windows.Forms.DataFormats.UnicodeText), String)
+            System.Windows.Forms.Clipboard.SetText(result, System.Windows.Forms.TextDataFormat.UnicodeText)
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & ConvertToLetter(DGV_ExtractMonthly.ColumnCount) & (DGV_ExtractMonthly.RowCount + 1)).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Paste()
+            System.Windows.Forms.Clipboard.Clear()
+
+            Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:J").HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            For Each ColPair As String In {"C:D", "F:G", "I:J"}
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(ColPair).Style = "Comma"
+            Next
+            ' Outwards (E:G) goes before Inwards (B:D) so the letters still hold.
+            If Chk_Outwards.Checked = False Then
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("E:G").Delete()
+            End If
+            If Chk_Inwards.Checked = False Then
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("B:D").Delete()
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
+
+            Dim ItemSheetName As String = Selected_Item
+            Try
+                ItemSheetName = GlobalVariable1.REMOVEALPHANUMERIC(ItemSheetName)
+                If ItemSheetName.Length > 31 Then ItemSheetName = ItemSheetName.Substring(0, 25)
+                Globals.ThisAddIn.Application.ActiveSheet.Name = ItemSheetName
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ActiveSheet.Name = ItemSheetName & "_" & Now.Second
+            End Try
+            Ary_SelectedWorkSheetNames.Add(Globals.ThisAddIn.Application.ActiveSheet.Name)
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End Try
+    End Sub
 End Class

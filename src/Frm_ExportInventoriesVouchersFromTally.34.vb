@@ -86,7 +86,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
     End Sub
 
-    Private Sub Rb_MonthlyColumnarCBQty_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_MonthlyColumnarCBQty_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_MonthlyColumnarCBQty.CheckedChanged
         ' Monthly quantity summaries need both inwards and outwards, and they exclude
         ' separate-ledger mode.
         If Rb_MonthlyColumnarCBQty.Checked Then

@@ -492,4 +492,55 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
     End Sub
 
+    ''' <summary>
+    ''' Trendline shown in the display form rather than on a sheet: as AddTrendLine, adjacent rows of
+    ''' Dt with the same primary value (DB_Trendline5, else the first column) form a group whose
+    ''' amounts (DB_Trendline7, else the last column) are laid out in one row, transposed. Under
+    ''' Variance only groups whose spread, (max - min) * 100 / min, exceeds DB_Trendline13 are kept.
+    ''' The table goes to cDs for FrmNavigate, whose chart tab stays while TrendChartDisplayForm is set.
+    ''' </summary>
+    Private Sub addTrendlineNewlogic(ByVal Dt As DataTable)
+        If Dt Is Nothing OrElse Dt.Columns.Count = 0 Then Exit Sub
+        Dim KeyCol As Integer = If(Dt.Columns.Contains(DB_Trendline5), Dt.Columns.IndexOf(DB_Trendline5), 0)
+        Dim AmtCol As Integer = If(Dt.Columns.Contains(DB_Trendline7), Dt.Columns.IndexOf(DB_Trendline7), Dt.Columns.Count - 1)
+        Dim Threshold As Double = Val(DB_Trendline13)
+
+        Dim Trend As New DataTable
+        Trend.Columns.Add(Dt.Columns(KeyCol).ColumnName)
+        Dim Groups As New List(Of KeyValuePair(Of String, List(Of Double)))
+        For Each dr As DataRow In Dt.Rows
+            Dim Key As String = dr(KeyCol).ToString()
+            If Groups.Count = 0 OrElse Groups(Groups.Count - 1).Key <> Key Then
+                Groups.Add(New KeyValuePair(Of String, List(Of Double))(Key, New List(Of Double)))
+            End If
+            Groups(Groups.Count - 1).Value.Add(Val(dr(AmtCol).ToString().Replace(",", "")))
+        Next
+        Dim Width As Integer = 0
+        For Each g In Groups
+            Width = Math.Max(Width, g.Value.Count)
+        Next
+        For c As Integer = 1 To Width
+            Trend.Columns.Add(c.ToString(), GetType(Double))
+        Next
+        For Each g In Groups
+            Dim Spread As Double = (g.Value.Max - g.Value.Min) * 100 / g.Value.Min
+            If DB_Trendline12 = "Variance" And Threshold <> 0 And Not Spread > Threshold Then Continue For
+            Dim NewRow As DataRow = Trend.NewRow()
+            NewRow(0) = g.Key
+            For c As Integer = 0 To g.Value.Count - 1
+                NewRow(c + 1) = g.Value(c)
+            Next
+            Trend.Rows.Add(NewRow)
+        Next
+
+        If Trend.Rows.Count = 0 Then
+            MessageBox.Show("No records available to generate trendline.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        cDs = New DataSet
+        cDs.Tables.Add(Trend)
+        TrendChartDisplayForm = True
+        Dim Frm As New FrmNavigate
+        Frm.ShowDialog()
+    End Sub
 End Class

@@ -193,7 +193,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
     ''' <summary>
     ''' All six chart check boxes are set to the same state as Select All.
     ''' </summary>
-    Private Sub Chk_ChartSelectAll_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_ChartSelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_ChartSelectAll.CheckedChanged
         If Chk_ChartSelectAll.Checked = True Then
             Chk_Monthly_ColumnCluster.Checked = True
             Chk_Monthly_Pie.Checked = True

@@ -872,4 +872,25 @@ Line7:
         Classify_LedgerName()
     End Sub
 
+    ''' <summary>
+    ''' Inventory Ledgers on the Extract tab: one Inventory_Transaction run, and so one filtered sheet,
+    ''' for each ledger chosen in the Group, Ledger or Containing list (ListOfLedgers, filled by OK).
+    ''' </summary>
+    Private Sub Extract_InventoryLedgers()
+        If Dtp_StartDate1.Value.Date > Dtp_EndDate1.Value.Date Then
+            MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        If ListOfLedgers.Count = 0 Then
+            MessageBox.Show("Please select at least one ledger", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        For Each LedgerName As String In ListOfLedgers
+            SelectedLedgerName = LedgerName
+            Inventory_Transaction()
+        Next
+        GlobalVariable1.EndProgressBar()
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
+
 End Class
