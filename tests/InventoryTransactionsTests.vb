@@ -1,0 +1,64 @@
+''' <summary>
+''' Export › Inventory › Transactions: the ribbon opens the form, and its Stock Items tab writes each
+''' chosen item's movements (the accounting stand-in's Stock Vouchers) under its opening balance.
+''' </summary>
+<Collection("Host")>
+Public Class InventoryTransactionsTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    ''' <summary>Clicks the ribbon button; once the form is up, steps fill it in on the UI thread.</summary>
+    Private Sub RunForm(steps As Action(Of Form))
+        host.Run(
+            Sub()
+                Dim driver As New Timer With {.Interval = 200}
+                AddHandler driver.Tick,
+                    Sub()
+                        Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = "Frm_ExportInventoriesVouchersFromTally" AndAlso x.Visible)
+                        If f Is Nothing Then Exit Sub
+                        driver.Stop()
+                        Try
+                            steps(f)
+                        Finally
+                            If f.Visible Then f.Close()
+                        End Try
+                    End Sub
+                driver.Start()
+                host.Ribbon.Mnu_TCAAT_InventoryTransactions.PerformClick()
+                driver.Dispose()
+            End Sub)
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    <Fact>
+    Public Sub StockItemsTabWritesTheItemsMovementsWithRunningClosing()
+        RunForm(
+            Sub(f)
+                Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                tabs.SelectedTab = tabs.TabPages("Inventory")
+                Find(Of RadioButton)(f, "Rb_Inv_StockItem_New").Checked = True
+                Dim items = Find(Of CheckedListBox)(f, "Chlb_inv_StockItem_New")
+                items.SetItemChecked(items.Items.IndexOf("LED TV 32 inch"), True)
+                Find(Of Button)(f, "cmdOK").PerformClick()
+            End Sub)
+        host.Run(
+            Sub()
+                Assert.Contains("InvTrans_StockItem", host.SheetNames())
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets("InvTrans_StockItem")
+                Assert.Equal("Closing_Qty", CStr(ws.Cells(1, 11).Value))
+                Assert.Equal("Opening Balance", CStr(ws.Cells(2, 3).Value))
+                Dim rows As New List(Of String)
+                For r As Integer = 3 To ws.UsedRange.Rows.Count
+                    rows.Add(CStr(ws.Cells(r, 3).Value) & "/" & CStr(ws.Cells(r, 4).Value) & "/" & CStr(ws.Cells(r, 11).Value))
+                Next
+                Assert.Equal("Alpha Retail/Sales/18", rows.First())
+                Assert.Equal("Omega Suppliers/Purchase/26", rows.Last())
+            End Sub)
+    End Sub
+End Class
