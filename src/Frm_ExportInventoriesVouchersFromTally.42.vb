@@ -161,7 +161,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                     End Try
                     Try
-                        If PurOrderDate IsNot Nothing Or PurOrderDate <> "" Then
+                        If PurOrderDate IsNot Nothing And PurOrderDate <> "" Then
                             PO_Date = CDate(PurOrderDate.Substring(6, 2) & "/" & PurOrderDate.Substring(4, 2) & "/" & PurOrderDate.Substring(0, 4))
                             PO_Date = PurOrderDate.Substring(6, 2) & " " & getMonthName(PurOrderDate.Substring(4, 2)) & " " & PurOrderDate.Substring(0, 4)
                         End If
@@ -169,7 +169,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         PO_Date = PurOrderDate.Substring(6, 2) & " " & getMonthName(PurOrderDate.Substring(4, 2)) & " " & PurOrderDate.Substring(0, 4)
                     End Try
                     Try
-                        If Date1 IsNot Nothing Or Date1 <> "" Then
+                        If Date1 IsNot Nothing And Date1 <> "" Then
                             extractedDate = CDate(Date1.Substring(6, 2) & "/" & Date1.Substring(4, 2) & "/" & Date1.Substring(0, 4))
                             extractedDate = Date1.Substring(6, 2) & " " & getMonthName(Date1.Substring(4, 2)) & " " & Date1.Substring(0, 4)
                         End If
@@ -877,6 +877,12 @@ Line7:
     ''' for each ledger chosen in the Group, Ledger or Containing list (ListOfLedgers, filled by OK).
     ''' </summary>
     Private Sub Extract_InventoryLedgers()
+        ' Inventory_Transaction always sends the pickers' period, so with the period set in Tally
+        ' chosen they first take the active financial year.
+        If Rb_TallyGateway1.Checked = True Then
+            GettingActiveFinYearStart()
+            GettingActiveFinYearEnd()
+        End If
         If Dtp_StartDate1.Value.Date > Dtp_EndDate1.Value.Date Then
             MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub

@@ -821,7 +821,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
         Me.DGV_ExtInventory.Columns.Add("UOM", "UOM")
         Me.DGV_ExtInventory.Columns.Add("Rate", "Rate")
         Me.DGV_ExtInventory.Columns.Add("VoucherType", "VoucherType")
-        Me.DGV_ExtInventory.Columns.Add("VoucherNo", "VoucherNo")
+        Me.DGV_ExtInventory.Columns.Add("VchNo", "VchNo")
         Me.DGV_ExtInventory.Columns.Add("Debit", "Debit")
         Me.DGV_ExtInventory.Columns.Add("Credit", "Credit")
         Me.DGV_ExtInventory.Columns.Add("SalesLedger", "SalesLedger")
