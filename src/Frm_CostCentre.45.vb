@@ -53,31 +53,44 @@ Partial Public Class Frm_CostCentre
         Return n.InnerText.Trim()
     End Function
 
-    ''' <summary>Puts an amount of the reply in its Debit (negative) or Credit cell, as a plain number.</summary>
-    Private Sub CC_Amount(ByVal Row As DataGridViewRow, ByVal DrCol As Integer, ByVal AmountText As String)
+    ''' <summary>The index of the first column of Grid headed by one of the names, or -1.</summary>
+    Private Function CC_Col(ByVal Grid As DataGridView, ByVal ParamArray Headers() As String) As Integer
+        For Each h As String In Headers
+            For c As Integer = 0 To Grid.ColumnCount - 1
+                If Grid.Columns(c).HeaderText = h Then Return c
+            Next
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>Puts an amount of the reply in its debit (negative) or credit cell, as a plain number.</summary>
+    Private Sub CC_Amount(ByVal Row As DataGridViewRow, ByVal DrCol As Integer, ByVal CrCol As Integer, ByVal AmountText As String)
         If AmountText.Contains("=") Then AmountText = AmountText.Substring(AmountText.LastIndexOf("=") + 1)
         Dim Amt As Double = Val(New Regex("[^0-9.\-]").Replace(AmountText, ""))
-        If Amt < 0 Then
+        If Amt < 0 And DrCol >= 0 Then
             Row.Cells(DrCol).Value = -Amt
-        ElseIf Amt > 0 Then
-            Row.Cells(DrCol + 1).Value = Amt
+        ElseIf Amt > 0 And CrCol >= 0 Then
+            Row.Cells(CrCol).Value = Amt
         End If
     End Sub
 
     ''' <summary>
-    ''' Appends one row per ledger line of the vouchers to Grid, in the layout the grids of this form
-    ''' share: 0 date, 1 ledger, 2 voucher type, 3 voucher number, 4 debit, 5 credit, 6 party,
-    ''' 7 narration, then from 8 groups of category, cost centre, debit and credit (as many as the
-    ''' grid has room for up to Parent). Ledgers limits the lines to those ledgers (none: every
-    ''' line). OnlyWithCC keeps only lines carrying cost centres; WholeVoucher keeps every line of a
-    ''' voucher that has a kept line. Centres limits the allocations to those categories or centres.
+    ''' Appends one row per ledger line of the vouchers to Grid, each value in the column its header
+    ''' names (the grids of this form head them Date, Ledger Name, VoucherType, VoucherNumber, Debit,
+    ''' Credit, Party Ledger Name, Narration and, per cost centre, CategoryN, CostCentreN, DebitN and
+    ''' CreditN, in varying orders). Ledgers limits the lines to those ledgers (none: every line).
+    ''' OnlyWithCC keeps only lines carrying cost centres; WholeVoucher keeps every line of a voucher
+    ''' that has a kept line. Centres limits the allocations to those categories or cost centres.
     ''' </summary>
     Private Sub CC_FillGrid(ByVal Grid As DataGridView, ByVal Vouchers As XmlNodeList, ByVal Ledgers As ArrayList, ByVal OnlyWithCC As Boolean, ByVal WholeVoucher As Boolean, ByVal Centres As ArrayList)
-        Dim LastCC As Integer = Grid.ColumnCount - 1
-        For c As Integer = 0 To Grid.ColumnCount - 1
-            If Grid.Columns(c).HeaderText = "Parent" Then LastCC = c - 1 : Exit For
-        Next
-        Dim Groups As Integer = (LastCC - 7) \ 4
+        Dim DateCol As Integer = CC_Col(Grid, "Date")
+        Dim LedCol As Integer = CC_Col(Grid, "Ledger Name", "LedgerName")
+        Dim TypeCol As Integer = CC_Col(Grid, "VoucherType", "Vch Type", "Voucher Type")
+        Dim NoCol As Integer = CC_Col(Grid, "VoucherNumber", "Vch Number", "Voucher Number")
+        Dim DrCol As Integer = CC_Col(Grid, "Debit")
+        Dim CrCol As Integer = CC_Col(Grid, "Credit")
+        Dim PartyCol As Integer = CC_Col(Grid, "Party Ledger Name", "PartyLedgerName")
+        Dim NarrCol As Integer = CC_Col(Grid, "Narration")
         For Each Vch As XmlNode In Vouchers
             If CC_Text(Vch, "ISOPTIONAL") = "Yes" Or CC_Text(Vch, "ISCANCELLED") = "Yes" Then Continue For
             Dim Lines As New List(Of XmlNode)
@@ -86,12 +99,12 @@ Partial Public Class Frm_CostCentre
             Next
             Dim Kept As New List(Of XmlNode)
             For Each L As XmlNode In Lines
-                Dim Allocs As New List(Of XmlNode)
+                Dim Allocs As Integer = 0
                 For Each A As XmlNode In L.SelectNodes("CATEGORYALLOCATIONS.LIST/COSTCENTREALLOCATIONS.LIST")
-                    If Centres Is Nothing OrElse Centres.Contains(CC_Text(A, "NAME")) OrElse Centres.Contains(CC_Text(A.ParentNode, "CATEGORY")) Then Allocs.Add(A)
+                    If Centres Is Nothing OrElse Centres.Contains(CC_Text(A, "NAME")) OrElse Centres.Contains(CC_Text(A.ParentNode, "CATEGORY")) Then Allocs += 1
                 Next
                 If Ledgers IsNot Nothing AndAlso Ledgers.Count > 0 AndAlso Ledgers.Contains(CC_Text(L, "LEDGERNAME")) = False Then Continue For
-                If (OnlyWithCC Or Centres IsNot Nothing) AndAlso Allocs.Count = 0 Then Continue For
+                If (OnlyWithCC Or Centres IsNot Nothing) AndAlso Allocs = 0 Then Continue For
                 Kept.Add(L)
             Next
             If Kept.Count = 0 Then Continue For
@@ -103,20 +116,22 @@ Partial Public Class Frm_CostCentre
             End Try
             For Each L As XmlNode In Kept
                 Dim Row As DataGridViewRow = Grid.Rows(Grid.Rows.Add())
-                Row.Cells(0).Value = VchDate
-                Row.Cells(1).Value = CC_Text(L, "LEDGERNAME")
-                Row.Cells(2).Value = CC_Text(Vch, "VOUCHERTYPENAME")
-                Row.Cells(3).Value = CC_Text(Vch, "VOUCHERNUMBER")
-                CC_Amount(Row, 4, CC_Text(L, "AMOUNT"))
-                Row.Cells(6).Value = CC_Text(Vch, "PARTYLEDGERNAME")
-                Row.Cells(7).Value = CC_Text(Vch, "NARRATION")
-                Dim g As Integer = 0
+                If DateCol >= 0 Then Row.Cells(DateCol).Value = VchDate
+                If LedCol >= 0 Then Row.Cells(LedCol).Value = CC_Text(L, "LEDGERNAME")
+                If TypeCol >= 0 Then Row.Cells(TypeCol).Value = CC_Text(Vch, "VOUCHERTYPENAME")
+                If NoCol >= 0 Then Row.Cells(NoCol).Value = CC_Text(Vch, "VOUCHERNUMBER")
+                CC_Amount(Row, DrCol, CrCol, CC_Text(L, "AMOUNT"))
+                If PartyCol >= 0 Then Row.Cells(PartyCol).Value = CC_Text(Vch, "PARTYLEDGERNAME")
+                If NarrCol >= 0 Then Row.Cells(NarrCol).Value = CC_Text(Vch, "NARRATION")
+                Dim g As Integer = 1
                 For Each A As XmlNode In L.SelectNodes("CATEGORYALLOCATIONS.LIST/COSTCENTREALLOCATIONS.LIST")
-                    If g >= Groups Then Exit For
                     If Centres IsNot Nothing AndAlso Centres.Contains(CC_Text(A, "NAME")) = False AndAlso Centres.Contains(CC_Text(A.ParentNode, "CATEGORY")) = False Then Continue For
-                    Row.Cells(8 + g * 4).Value = CC_Text(A.ParentNode, "CATEGORY")
-                    Row.Cells(9 + g * 4).Value = CC_Text(A, "NAME")
-                    CC_Amount(Row, 10 + g * 4, CC_Text(A, "AMOUNT"))
+                    Dim CatCol As Integer = CC_Col(Grid, "Category" & g)
+                    If CatCol < 0 Then Exit For
+                    Row.Cells(CatCol).Value = CC_Text(A.ParentNode, "CATEGORY")
+                    Dim CentreCol As Integer = CC_Col(Grid, "CostCentre" & g, "Cost Centre" & g)
+                    If CentreCol >= 0 Then Row.Cells(CentreCol).Value = CC_Text(A, "NAME")
+                    CC_Amount(Row, CC_Col(Grid, "Debit" & g, "CC_Debit" & g), CC_Col(Grid, "Credit" & g, "CC_Credit" & g), CC_Text(A, "AMOUNT"))
                     g += 1
                 Next
             Next
@@ -132,8 +147,9 @@ Partial Public Class Frm_CostCentre
         Dim Cols As New List(Of Integer)
         For c As Integer = 0 To Grid.ColumnCount - 1
             If Grid.Columns(c).Visible = False Then Continue For
-            If c = 6 And WithParty = False Then Continue For
-            If c = 7 And WithNarration = False Then Continue For
+            Dim Head As String = Grid.Columns(c).HeaderText
+            If (Head = "Party Ledger Name" Or Head = "PartyLedgerName") And WithParty = False Then Continue For
+            If Head = "Narration" And WithNarration = False Then Continue For
             Cols.Add(c)
         Next
         Dim Data(Grid.RowCount, Cols.Count - 1) As Object
