@@ -78,6 +78,7 @@ Partial Class Frm_PANValidation
         Me.Btn_QuickTip = New System.Windows.Forms.Button()
         Me.RBtn_Single = New System.Windows.Forms.RadioButton()
         Me.RBtn_Multiple = New System.Windows.Forms.RadioButton()
+        Me.Starting_Position = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Ending_Position = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Value = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ValiType = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -221,10 +222,10 @@ Partial Class Frm_PANValidation
         Me.GrpBoxConditionDummy.SuspendLayout()
         Me.SuspendLayout()
         '
-        ' Starting_Position
+        'Starting_Position
         '
-        Me. Starting_Position.HeaderText = "Starting Position"
-        Me. Starting_Position.Name = " Starting_Position"
+        Me.Starting_Position.HeaderText = "Starting Position"
+        Me.Starting_Position.Name = "Starting_Position"
         '
         'Ending_Position
         '
@@ -245,12 +246,12 @@ Partial Class Frm_PANValidation
         '
         Me.TabControl1.Location = New System.Drawing.Point(10, 10)
         Me.TabControl1.Name = "TabControl1"
-        Me.TabControl1.Size = New System.Drawing.Size(1610, 511)
+        Me.TabControl1.Size = New System.Drawing.Size(1020, 521)
         Me.Controls.Add(Me.TabControl1)
         '
         'TableLayoutPanel1
         '
-        Me.TableLayoutPanel1.Location = New System.Drawing.Point(1630, 10)
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(1040, 10)
         Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
         Me.TableLayoutPanel1.Size = New System.Drawing.Size(110, 116)
         Me.TableLayoutPanel1.ColumnCount = 3
@@ -259,7 +260,7 @@ Partial Class Frm_PANValidation
         '
         'Btn_QuickTip
         '
-        Me.Btn_QuickTip.Location = New System.Drawing.Point(1630, 132)
+        Me.Btn_QuickTip.Location = New System.Drawing.Point(1040, 132)
         Me.Btn_QuickTip.Name = "Btn_QuickTip"
         Me.Btn_QuickTip.Text = "Quick Tip"
         Me.Btn_QuickTip.Size = New System.Drawing.Size(90, 28)
@@ -321,6 +322,22 @@ Partial Class Frm_PANValidation
         Me.GrpBoxAnalysisClassifyAccumulateDummy.Size = New System.Drawing.Size(170, 186)
         Me.Input.Controls.Add(Me.GrpBoxAnalysisClassifyAccumulateDummy)
         '
+        'Grp_ResultOption
+        '
+        Me.Grp_ResultOption.Location = New System.Drawing.Point(10, 202)
+        Me.Grp_ResultOption.Name = "Grp_ResultOption"
+        Me.Grp_ResultOption.Text = "Result"
+        Me.Grp_ResultOption.Size = New System.Drawing.Size(170, 78)
+        Me.Input.Controls.Add(Me.Grp_ResultOption)
+        '
+        'GroupBox7
+        '
+        Me.GroupBox7.Location = New System.Drawing.Point(10, 286)
+        Me.GroupBox7.Name = "GroupBox7"
+        Me.GroupBox7.Text = "Show"
+        Me.GroupBox7.Size = New System.Drawing.Size(170, 105)
+        Me.Input.Controls.Add(Me.GroupBox7)
+        '
         'Grp_PAN
         '
         Me.Grp_PAN.Location = New System.Drawing.Point(190, 10)
@@ -360,22 +377,6 @@ Partial Class Frm_PANValidation
         Me.Grp_Aadhaar.Text = "Aadhaar"
         Me.Grp_Aadhaar.Size = New System.Drawing.Size(240, 77)
         Me.Input.Controls.Add(Me.Grp_Aadhaar)
-        '
-        'Grp_ResultOption
-        '
-        Me.Grp_ResultOption.Location = New System.Drawing.Point(620, 10)
-        Me.Grp_ResultOption.Name = "Grp_ResultOption"
-        Me.Grp_ResultOption.Text = "Result"
-        Me.Grp_ResultOption.Size = New System.Drawing.Size(170, 78)
-        Me.Input.Controls.Add(Me.Grp_ResultOption)
-        '
-        'GroupBox7
-        '
-        Me.GroupBox7.Location = New System.Drawing.Point(620, 94)
-        Me.GroupBox7.Name = "GroupBox7"
-        Me.GroupBox7.Text = "Show"
-        Me.GroupBox7.Size = New System.Drawing.Size(170, 105)
-        Me.Input.Controls.Add(Me.GroupBox7)
         '
         'RB_PAN
         '
@@ -849,7 +850,7 @@ Partial Class Frm_PANValidation
         Me.Dgv_Others.Size = New System.Drawing.Size(560, 160)
         Me.Dgv_Others.AllowUserToAddRows = False
         Me.Dgv_Others.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.Dgv_Others.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me. Starting_Position, Me.Ending_Position, Me.Value, Me.ValiType})
+        Me.Dgv_Others.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Starting_Position, Me.Ending_Position, Me.Value, Me.ValiType})
         Me.Grp_Others.Controls.Add(Me.Dgv_Others)
         '
         'Btn_ViewPattern
@@ -890,6 +891,8 @@ Partial Class Frm_PANValidation
         Me.Cbo_StateCode.Location = New System.Drawing.Point(10, 96)
         Me.Cbo_StateCode.Name = "Cbo_StateCode"
         Me.Cbo_StateCode.Size = New System.Drawing.Size(220, 24)
+        Me.Cbo_StateCode.Items.AddRange(New Object() {"AN - 35", "AP (Before Division) - 28", "AD (AP New) - 37", "AR - 12", "AS - 18", "BH - 10", "CH - 04", "CT - 22", "DN - 26", "DD - 25", "DL - 07", "GA - 30", "GJ - 24", "HR - 06", "HP - 02", "JK - 01", "JH - 20", "KA - 29", "KL - 32", "LD - 31", "MP - 23", "MH - 27", "MN - 14", "ME - 17", "MI - 15", "NL - 13", "OR - 21", "PY - 34", "PB - 03", "RJ - 08", "SK - 11", "TN - 33", "TS - 36", "TR - 16", "UP - 09", "UT - 05", "WB - 19"})
+        Me.Cbo_StateCode.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.Grp_GSTIN.Controls.Add(Me.Cbo_StateCode)
         '
         'Rb_All_StateCode
@@ -1361,7 +1364,7 @@ Partial Class Frm_PANValidation
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1750, 531)
+        Me.ClientSize = New System.Drawing.Size(1160, 541)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -1415,5 +1418,8 @@ Partial Class Frm_PANValidation
         Me.PerformLayout()
 
     End Sub
+
+
+
 
 End Class
