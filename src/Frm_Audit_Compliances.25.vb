@@ -1136,4 +1136,18 @@ Partial Public Class Frm_Audit_Compliances
         EndProgressBar()
     End Sub
 
+    ''' <summary>
+    ''' The same listing over the expense ledgers: the income routine reads
+    ''' Ary_LedgersUnderIncomeVouchers, so that name is pointed at Ary_LedgersUnderExpenseVouchers
+    ''' for the call and put back after.
+    ''' </summary>
+    Private Sub ListOfLedgersDetails4VouchersWithGST()
+        Dim IncomeLedgers As ArrayList = Ary_LedgersUnderIncomeVouchers
+        Ary_LedgersUnderIncomeVouchers = Ary_LedgersUnderExpenseVouchers
+        Try
+            ListOfLedgersDetails4VouchersWithGST4Income()
+        Finally
+            Ary_LedgersUnderIncomeVouchers = IncomeLedgers
+        End Try
+    End Sub
 End Class

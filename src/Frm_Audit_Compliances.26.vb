@@ -1051,4 +1051,16 @@ Partial Public Class Frm_Audit_Compliances
         GlobalVariable1.EndProgressBar()
     End Sub
 
+    ''' <summary>
+    ''' The same listing over the expense ledgers, as ListOfLedgersDetails4VouchersWithGST does.
+    ''' </summary>
+    Private Sub ListOfLedgersDetails4VouchersWithOutGST()
+        Dim IncomeLedgers As ArrayList = Ary_LedgersUnderIncomeVouchers
+        Ary_LedgersUnderIncomeVouchers = Ary_LedgersUnderExpenseVouchers
+        Try
+            ListOfLedgersDetails4VouchersWithOutGST4Income()
+        Finally
+            Ary_LedgersUnderIncomeVouchers = IncomeLedgers
+        End Try
+    End Sub
 End Class

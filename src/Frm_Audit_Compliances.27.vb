@@ -817,12 +817,13 @@ Partial Public Class Frm_Audit_Compliances
 
                         Try
                             ' A voucher is kept only if some collected ledger name contains "tds"
-                            ' anywhere, case-insensitively. For example, "TDS on Contract" becomes
-                            ' "tds on contract" and matches. Names from inventory accounting
+                            ' anywhere, case-insensitively (only if none does, while
+                            ' KeepVouchersWithTDS is False). For example, "TDS on Contract"
+                            ' becomes "tds on contract" and matches. Names from inventory accounting
                             ' allocations are never collected, so they cannot make a voucher
                             ' qualify.
                             Dim arraycopy As Boolean = Cre_Led_AryLst.ToArray.Any(Function(x As Object) x.ToString.Contains("tds"))
-                            If arraycopy = True Then
+                            If arraycopy = KeepVouchersWithTDS Then
 
                             Else
                                 ' This voucher's rows are always the last i rows of the grid,
@@ -1094,4 +1095,19 @@ Partial Public Class Frm_Audit_Compliances
         GlobalVariable1.EndProgressBar()
     End Sub
 
+    ' False only while ListOfLedgersDetails4VouchersWithOutTDS runs.
+    Dim KeepVouchersWithTDS As Boolean = True
+
+    ''' <summary>
+    ''' The expense vouchers that post to no ledger whose name contains "tds": the TDS listing with
+    ''' its test turned round.
+    ''' </summary>
+    Private Sub ListOfLedgersDetails4VouchersWithOutTDS()
+        KeepVouchersWithTDS = False
+        Try
+            ListOfLedgersDetails4VouchersWithTDS()
+        Finally
+            KeepVouchersWithTDS = True
+        End Try
+    End Sub
 End Class

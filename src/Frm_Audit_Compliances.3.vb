@@ -2533,4 +2533,157 @@ Partial Public Class Frm_Audit_Compliances
         GlobalVariable1.EndProgressBar()
     End Sub
 
+    ''' <summary>
+    ''' Keeps, on the list made by DisplayListOfLedgers (Name, Parent, PrimaryGroup,
+    ''' ClosingBalance), only the expense ledgers: those whose primary group is Direct or Indirect
+    ''' Expenses, the groups ExpenseVouchersWithGST takes its ledgers from.
+    ''' </summary>
+    Private Sub ExpensesListOfLedgers()
+        KeepLedgersUnderPrimaryGroups("Direct Expenses", "Indirect Expenses")
+    End Sub
+
+    ''' <summary>
+    ''' Keeps only the income ledgers (Direct or Indirect Incomes) on the list of ledgers.
+    ''' </summary>
+    Private Sub IncomeListOfLedgers()
+        KeepLedgersUnderPrimaryGroups("Direct Incomes", "Indirect Incomes")
+    End Sub
+
+    Private Sub KeepLedgersUnderPrimaryGroups(ParamArray PrimaryGroups() As String)
+        Try
+            Dim LineName As String = Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Value
+            If LineName = "No Records Found" Then
+                Exit Sub
+            End If
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            ' Rows are deleted from the bottom up, so the rows still to be read keep their numbers.
+            For r As Integer = LastRow To 2 Step -1
+                Dim PrimaryGroup As String = "" & Globals.ThisAddIn.Application.ActiveSheet.Cells(r, 3).Value
+                If Array.IndexOf(PrimaryGroups, PrimaryGroup) < 0 Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows(r).Delete()
+                End If
+            Next
+            If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing Then
+                Globals.ThisAddIn.Application.ActiveSheet.Cells.ClearContents()
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = "No Records Found"
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lists the ledgers of the Negative Ledgers report (name, debit and credit closing amounts,
+    ''' signs dropped) on a new "NegativeLedgers" sheet after the active one, as the Negative Ledger
+    ''' form does; the names also go to Ary_Exception_NegativeLedger. A reply without ledgers gives
+    ''' a sheet holding only "No Records Found".
+    ''' </summary>
+    Private Sub NegativeLedger()
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Ary_Exception_NegativeLedger.Clear()
+        Dim response As String = Nothing
+        Try
+            RequestXML = "<ENVELOPE>" & "<HEADER>" & "<VERSION>1</VERSION>" & "<TALLYREQUEST>Export</TALLYREQUEST>" & "<TYPE>Data</TYPE>" & "<ID>Negative Ledgers</ID>" & "</HEADER>" & "<BODY>" & "<DESC>" & "<STATICVARIABLES>" & "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & "</STATICVARIABLES>" & "<TDL>" & "<TDLMESSAGE>" & "<REPORT NAME=""Negative Ledgers"" ISMODIFY=""Yes"">" & "</REPORT>" & "</TDLMESSAGE>" & "</TDL>" & "</DESC>" & "</BODY>" & "</ENVELOPE>"
+            gReSecFld = RequestXML
+            response = Response_TallyRequest()
+            Try
+                response = response.Replace("?", "")
+            Catch ex As Exception
+            End Try
+            Try
+                HttpReplace()
+            Catch ex As Exception
+            End Try
+        Catch ex As Exception
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End Try
+        If response = Nothing Then
+            EndProgressBar()
+            Exit Sub
+        End If
+        Dim Rows As New List(Of String())
+        Try
+            response = New Regex("&#13;&#10;|&#10;|&#13;|&quot;").Replace(response, "")
+            Dim XmlDoc As New XmlDocument
+            Try
+                XmlDoc.Load(New StringReader(response))
+            Catch ex As Exception
+                GetNewXMLFile(response)
+                XmlDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+            End Try
+            ' Each DSPACCNAME is paired by position with the DSPACCINFO that follows it.
+            Dim Names As XmlNodeList = XmlDoc.DocumentElement.SelectNodes("/ENVELOPE/DSPACCNAME")
+            Dim Infos As XmlNodeList = XmlDoc.DocumentElement.SelectNodes("/ENVELOPE/DSPACCINFO")
+            For k As Integer = 0 To Names.Count - 1
+                Dim LedName As String = "", DrAmt As String = "", CrAmt As String = ""
+                Try
+                    LedName = Names(k).SelectSingleNode("DSPDISPNAME").InnerText
+                    Ary_Exception_NegativeLedger.Add(LedName)
+                Catch ex As Exception
+                End Try
+                Try
+                    DrAmt = Infos(k).SelectSingleNode("DSPCLDRAMT/DSPCLDRAMTA").InnerText.Replace("-", "")
+                Catch ex As Exception
+                End Try
+                Try
+                    CrAmt = Infos(k).SelectSingleNode("DSPCLCRAMT/DSPCLCRAMTA").InnerText.Replace("-", "")
+                Catch ex As Exception
+                End Try
+                Rows.Add(New String() {LedName, DrAmt, CrAmt})
+            Next
+        Catch ex As Exception
+            EndProgressBar()
+        End Try
+        GFName = "NegativeLedgers"
+        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(GFName)
+        Catch ex As Exception
+        End Try
+        If Rows.Count = 0 Then
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Value = "No Records Found"
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Font.Bold = True
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
+            EndProgressBar()
+            Exit Sub
+        End If
+        Try
+            Delimiters()
+        Catch ex As Exception
+        End Try
+        ' "Name" is the header ReadLedgerNameFromActiveSheet reads the ledgers from.
+        Dim Headers() As String = {"Name", "Debit", "Credit"}
+        For c As Integer = 0 To 2
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, c + 1).Value = Headers(c)
+        Next
+        For r As Integer = 0 To Rows.Count - 1
+            For c As Integer = 0 To 2
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(r + 2, c + 1).Value = Rows(r)(c)
+            Next
+        Next
+        With Globals.ThisAddIn.Application.ActiveSheet
+            .Tab.ColorIndex = 33
+            .Cells(1, 1).EntireRow.Font.Bold = True
+            .Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            .Columns("B:C").Style = "Comma"
+            .Columns("B:C").HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            .Columns.AutoFit()
+        End With
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.Selection.AutoFilter()
+        Catch ex As Exception
+        End Try
+        Try
+            HormoniseColName()
+            HormoniseWorksheetName()
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+        EndProgressBar()
+    End Sub
 End Class
