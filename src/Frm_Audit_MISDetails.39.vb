@@ -453,4 +453,97 @@ Partial Public Class Frm_Audit_MISDetails
             EndProgressBar()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Outstanding: net pending payables. Lists the Sundry Creditors ledgers that close with a
+    ''' credit balance (Name, Opening Balance, On Account, Closing Balance) on a new sheet; the
+    ''' caller adds parent and primary group in F:G and sorts on the balance in D.
+    ''' </summary>
+    Public Sub OutStandingPayable()
+        NetPendingBalances("Select $Name as [Name], $OpeningBalance as [Opening Balance], $_OnAccountValue as [On Account], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance > 0", "LL_NetPendingPayables")
+    End Sub
+
+    ''' <summary>
+    ''' Outstanding: net pending receivables, the Sundry Debtors ledgers that close with a debit
+    ''' balance, laid out as OutStandingPayable does.
+    ''' </summary>
+    Public Sub OutStandingReceiable()
+        NetPendingBalances("Select $Name as [Name], $OpeningBalance as [Opening Balance], $_OnAccountValue as [On Account], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Debtors' And $_ClosingBalance < 0", "LL_NetPendingReceivables")
+    End Sub
+
+    Private Sub NetPendingBalances(ByVal Query As String, ByVal SheetName As String)
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim objADO As Object = Nothing
+        Dim RS As Object = Nothing
+        Try
+            If IntPtr.Size = 4 Then
+                objADO = CreateObject("ADODB.Connection")
+                objADO.Open("DSN=TallyODBC_9000;")
+            ElseIf IntPtr.Size = 8 Then
+                objADO = CreateObject("ADODB.Connection")
+                objADO.Open("DSN=TallyODBC64_9000;")
+            End If
+            RS = CreateObject("ADODB.Recordset")
+            RS.CursorLocation = 3
+            RS.Open(Query, objADO, 1, 3)
+        Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
+        End Try
+        Try
+            HttpReplace()
+        Catch ex As Exception
+        End Try
+        Try
+            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetName
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetName & "_" & Now.Millisecond
+            End Try
+            CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+            Dim oQuery_Table As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=RS, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+            oQuery_Table.Refresh()
+            objADO.Close()
+            objADO = Nothing
+            With Globals.ThisAddIn.Application.ActiveSheet
+                .Cells(1, 1).Value = "Name"
+                .Cells(1, 2).Value = "Opening Balance"
+                .Cells(1, 3).Value = "On Account"
+                .Cells(1, 4).Value = "Closing Balance"
+                Dim LastRow As Integer = .UsedRange.Rows.Count
+                If LastRow < 2 Then
+                    .Cells.ClearContents()
+                    .Cells(1, 1).Value = "No Records Found"
+                    .Cells(1, 1).Font.Bold = True
+                    .Columns("A:A").EntireColumn.AutoFit()
+                    EndProgressBar()
+                    Exit Sub
+                End If
+                ' Amounts are shown without their Dr/Cr sign, so the largest balance sorts first.
+                For r As Integer = 2 To LastRow
+                    For c As Integer = 2 To 4
+                        If IsNumeric(.Cells(r, c).Value) Then .Cells(r, c).Value = Math.Abs(CDbl(.Cells(r, c).Value))
+                    Next
+                Next
+                .Tab.ColorIndex = 33
+                .Cells(1, 1).EntireRow.Font.Bold = True
+                .Cells(1, 1).EntireRow.HorizontalAlignment = XlHAlign.xlHAlignCenter
+                .Columns("B:D").Style = "Comma"
+                .Columns("B:D").HorizontalAlignment = XlHAlign.xlHAlignRight
+                .Columns.AutoFit()
+            End With
+            Try
+                HormoniseColName()
+                HormoniseWorksheetName()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+        Catch ex As Exception
+            EndProgressBar()
+        End Try
+        EndProgressBar()
+    End Sub
 End Class

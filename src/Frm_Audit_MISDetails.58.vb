@@ -13,7 +13,7 @@ Partial Public Class Frm_Audit_MISDetails
     ''' <summary>
     ''' For each checked ledger, this asks the accounting package for that ledger's vouchers and
     ''' adds one grid row per entry. A voucher is kept only if the ledger itself appears in it with
-    ''' an amount that has no minus sign. Parent and primary group are then filled in if asked for.
+    ''' an amount that has no minus sign (with one, while FSKeepDebits is True). Parent and primary group are then filled in if asked for.
     ''' The grid is copied to a new sheet, which is formatted and filtered.
     ''' </summary>
     Private Sub ListOfLedgersDetails4VouchersFSSoldDuringYear()
@@ -720,7 +720,7 @@ Partial Public Class Frm_Audit_MISDetails
                                     ' the name before escaping: "R&amp;D" in the response equals
                                     ' "R&D" here.
                                     If Ledger_Child = Org_Ledger Then
-                                        If Amt_Child.Contains("-") Then
+                                        If Amt_Child.Contains("-") <> FSKeepDebits Then
                                         Else
                                             strArray.Add(Amt_Child)
                                         End If
@@ -779,7 +779,7 @@ Partial Public Class Frm_Audit_MISDetails
                                     Amt_Child = childnode.SelectSingleNode("AMOUNT").InnerText
 
                                     If Ledger_Child = Org_Ledger Then
-                                        If Amt_Child.Contains("-") Then
+                                        If Amt_Child.Contains("-") <> FSKeepDebits Then
                                         Else
                                             strArray.Add(Amt_Child)
                                         End If
@@ -829,7 +829,7 @@ Partial Public Class Frm_Audit_MISDetails
                                         Amt_Child = childnode.SelectSingleNode("AMOUNT").InnerText
 
                                         If Ledger_Child = Org_Ledger Then
-                                            If Amt_Child.Contains("-") Then
+                                            If Amt_Child.Contains("-") <> FSKeepDebits Then
                                             Else
                                                 strArray.Add(Amt_Child)
                                             End If
@@ -884,7 +884,7 @@ Partial Public Class Frm_Audit_MISDetails
                                         Amt_Child = childnode.SelectSingleNode("AMOUNT").InnerText
 
                                         If Ledger_Child = Org_Ledger Then
-                                            If Amt_Child.Contains("-") Then
+                                            If Amt_Child.Contains("-") <> FSKeepDebits Then
                                             Else
                                                 strArray.Add(Amt_Child)
                                             End If
@@ -939,7 +939,7 @@ Partial Public Class Frm_Audit_MISDetails
                                         Amt_Child = childnode.SelectSingleNode("AMOUNT").InnerText
 
                                         If Ledger_Child = Org_Ledger Then
-                                            If Amt_Child.Contains("-") Then
+                                            If Amt_Child.Contains("-") <> FSKeepDebits Then
                                             Else
                                                 strArray.Add(Amt_Child)
                                             End If
@@ -994,7 +994,7 @@ Partial Public Class Frm_Audit_MISDetails
                                         Amt_Child = childnode.SelectSingleNode("AMOUNT").InnerText
 
                                         If Ledger_Child = Org_Ledger Then
-                                            If Amt_Child.Contains("-") Then
+                                            If Amt_Child.Contains("-") <> FSKeepDebits Then
                                             Else
                                                 strArray.Add(Amt_Child)
                                             End If
@@ -1037,8 +1037,8 @@ Partial Public Class Frm_Audit_MISDetails
                         Try
 
                             ' A voucher stays only if some entry names the selected ledger, case
-                            ' included, with an amount lacking a minus sign. Its rows were
-                            ' appended last, so removing the last SlNo rows removes exactly this
+                            ' included, with an amount lacking a minus sign (or having one, while
+                            ' FSKeepDebits is True). Its rows were appended last, so removing the last SlNo rows removes exactly this
                             ' voucher's rows. That includes the lone row of a voucher with no
                             ' entries.
                             If strArray.Count = 0 Then
@@ -1408,4 +1408,19 @@ Partial Public Class Frm_Audit_MISDetails
 
     End Sub
 
+    ' True only while ListOfLedgersDetails4VouchersFSAdditionDuringYear runs.
+    Dim FSKeepDebits As Boolean = False
+
+    ''' <summary>
+    ''' The vouchers that add to each checked fixed-asset ledger: the sold-during-year listing,
+    ''' keeping the vouchers in which the ledger's amount has a minus sign (a debit) instead.
+    ''' </summary>
+    Private Sub ListOfLedgersDetails4VouchersFSAdditionDuringYear()
+        FSKeepDebits = True
+        Try
+            ListOfLedgersDetails4VouchersFSSoldDuringYear()
+        Finally
+            FSKeepDebits = False
+        End Try
+    End Sub
 End Class
