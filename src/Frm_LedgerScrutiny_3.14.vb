@@ -287,7 +287,7 @@ Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Next
             End If
             Try
-                GlobalVariable1.ConvertDataStylR_Sum(Dgv_Display, 2, 1)
+                ConvertDataStylR_Sum(Dgv_Display, 2, 1)
 
             Catch ex As Exception
             End Try
@@ -419,4 +419,32 @@ Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
 
     End Sub
 
+    ''' <summary>
+    ''' Turns the text that the clipboard paste left in the sheet into numbers, for each grid
+    ''' column whose filled cells are all numeric, so that the amount and overdue-days columns
+    ''' sum, sort and compare as numbers (the MIN over column G that follows relies on it). The
+    ''' grid's rows start on sheet row StartRow and its first column is sheet column StartCol.
+    ''' </summary>
+    Private Sub ConvertDataStylR_Sum(ByVal Grid As DataGridView, ByVal StartRow As Integer, ByVal StartCol As Integer)
+        For c As Integer = 0 To Grid.ColumnCount - 1
+            Dim Numeric As Boolean = False
+            For r As Integer = 0 To Grid.RowCount - 1
+                Dim v As String = "" & Grid.Rows(r).Cells(c).Value
+                If v.Trim() = "" Then Continue For
+                If Not IsNumeric(v) Then
+                    Numeric = False
+                    Exit For
+                End If
+                Numeric = True
+            Next
+            If Not Numeric Then Continue For
+            For r As Integer = 0 To Grid.RowCount - 1
+                Dim Cell As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(StartRow + r, StartCol + c)
+                Dim v As String = "" & Cell.Value
+                If v.Trim() <> "" AndAlso IsNumeric(v) Then
+                    Cell.Value = CDbl(v)
+                End If
+            Next
+        Next
+    End Sub
 End Class

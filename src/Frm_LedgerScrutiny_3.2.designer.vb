@@ -2,6 +2,7 @@ Partial Class Frm_LedgerScrutiny_3
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
     Friend WithEvents Grp_Custom_Ext As System.Windows.Forms.GroupBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Dtp_EndDate_Ext As System.Windows.Forms.DateTimePicker

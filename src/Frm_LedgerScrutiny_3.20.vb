@@ -986,4 +986,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
     End Sub
 
+    ''' <summary>
+    ''' Shows the form's progress bar again, full, once the sheet is written; it is hidden while
+    ''' the grid is copied to the sheet.
+    ''' </summary>
+    Private Sub ShowProgressBar()
+        ProgressBar1.Value = ProgressBar1.Maximum
+        ProgressBar1.Visible = True
+    End Sub
 End Class

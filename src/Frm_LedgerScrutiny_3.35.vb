@@ -543,4 +543,13 @@ Partial Public Class Frm_LedgerScrutiny_3
         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         EndProgressBar()
     End Sub
+
+    ''' <summary>
+    ''' Deletes the active sheet without Excel's prompt: the scratch sheet added for each ledger
+    ''' before its rows are collected in the grid, which the list sheet is built from later.
+    ''' </summary>
+    Private Sub ExcelDeleteSheet()
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ActiveSheet.Delete()
+    End Sub
 End Class

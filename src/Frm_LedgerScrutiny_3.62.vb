@@ -831,8 +831,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' ArrayList.Contains compares with Equals, so only a ledger named
                             ' exactly "Cash", in that case, matches; "Cash in Hand" or "cash" do
                             ' not. Rows are only ever appended, so the last flg rows are exactly
-                            ' this voucher's rows.
-                            If VchList.Contains("Cash") = True Then
+                            ' this voucher's rows. While CapitalVouchersWithCash is True the test
+                            ' turns round: the vouchers without cash are removed.
+                            If VchList.Contains("Cash") <> CapitalVouchersWithCash Then
                                 Dim n As Integer = flg
                                 For i = 1 To n
                                     DGV_DisplayExt.Rows.RemoveAt(DGV_DisplayExt.Rows.Count - 1)
@@ -893,7 +894,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             DGV_DisplayExt.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             DGV_DisplayExt.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            GlobalVariable1.GFName = "CrCapitalAccounts"
+            GlobalVariable1.GFName = If(CapitalVouchersWithCash, "CashCrInCapitalAcct", "CrCapitalAccounts")
 
             ' With no rows, a new sheet is still added and named, holding only "No Records Found"
             ' in A1. The Exit Sub skips the test_Db.XML delete, FreezeHeaderRow, HormoniseColName
@@ -907,7 +908,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     ' to it. If ListOfSheetNames or the rename fails, the sheet keeps the name
                     ' Excel gave it.
                     Dim sheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-                    Dim SName As String = "CrCapitalAccounts"
+                    Dim SName As String = GlobalVariable1.GFName
                     Try
                         SheetFileName = GlobalVariable1.ListOfSheetNames(SName)
                         Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
@@ -932,7 +933,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Same placement and naming as the empty case; the new sheet is active for all
             ' formatting below.
             Dim ws = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            Dim SNN As String = "CrCapitalAccounts"
+            Dim SNN As String = GlobalVariable1.GFName
             Try
                 SheetFileName = GlobalVariable1.ListOfSheetNames(SNN)
                 Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
@@ -1044,6 +1045,22 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Sub above.
             EmpRow()
         Catch ex As Exception
+        End Try
+    End Sub
+
+    ' True only while CashCreditsInCapitalAccount runs.
+    Dim CapitalVouchersWithCash As Boolean = False
+
+    ''' <summary>
+    ''' The capital-account vouchers that do post to Cash, on a "CashCrInCapitalAcct" sheet: the
+    ''' without-cash listing with its cash test turned round.
+    ''' </summary>
+    Private Sub CashCreditsInCapitalAccount()
+        CapitalVouchersWithCash = True
+        Try
+            CreditsCapitalAccountWithoutCash()
+        Finally
+            CapitalVouchersWithCash = False
         End Try
     End Sub
 End Class

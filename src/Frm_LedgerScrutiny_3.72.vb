@@ -1089,4 +1089,841 @@ Partial Public Class Frm_LedgerScrutiny_3
 
         End Try
     End Sub
+
+    ''' <summary>
+    ''' SundryDebtorsWithJournal over the Sundry Creditors ledgers: each ledger's vouchers for the
+    ''' period, one grid row per entry, written to a "SundryCreditorsLedgers" sheet.
+    ''' </summary>
+    Private Sub SundryCreditorsWithJournal()
+        Globals.ThisAddIn.Application.ScreenUpdating = False 'Turn ScreenUpdating off
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        DGV_DisplayExt.DataSource = Nothing
+        DGV_DisplayExt.Rows.Clear()
+        Try
+        GlobalVariable1.StartProgressBar1()
+        Dim Str_Response As String = Nothing
+        GlobalVariable1.RequestXML = Nothing
+        For Each item As Object In Ary_SundryCreditorsLedgers
+            Ledger = item.ToString()
+            If Ledger.Contains("&") Then
+                Try
+                    Ledger = Ledger.Replace("&", "&amp;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("""") Then
+                Try
+                    Ledger = Ledger.Replace("""", "")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Â") Then
+                Try
+                    Ledger = Ledger.Replace("Â", "&#194;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĉ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĉ", "&#264;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ê") Then
+                Try
+                    Ledger = Ledger.Replace("Ê", "&#202;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĝ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĝ", "&#284;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĥ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĥ", "&#292;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Î") Then
+                Try
+                    Ledger = Ledger.Replace("Î", "&#206;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĵ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĵ", "&#308;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ô") Then
+                Try
+                    Ledger = Ledger.Replace("Ô", "&#212;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŝ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŝ", "&#348;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Û") Then
+                Try
+                    Ledger = Ledger.Replace("Û", "&#219;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŵ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŵ", "&#372;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŷ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŷ", "&#374;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ẑ") Then
+                Try
+                    Ledger = Ledger.Replace("Ẑ", "&#7824;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("â") Then
+                Try
+                    Ledger = Ledger.Replace("â", "&#226;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĉ") Then
+                Try
+                    Ledger = Ledger.Replace("ĉ", "&#265;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ê") Then
+                Try
+                    Ledger = Ledger.Replace("ê", "&#234;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĝ") Then
+                Try
+                    Ledger = Ledger.Replace("ĝ", "&#285;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĥ") Then
+                Try
+                    Ledger = Ledger.Replace("ĥ", "&#293;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("î") Then
+                Try
+                    Ledger = Ledger.Replace("î", "&#238;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĵ") Then
+                Try
+                    Ledger = Ledger.Replace("ĵ", "&#309;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ô") Then
+                Try
+                    Ledger = Ledger.Replace("ô", "&#244;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŝ") Then
+                Try
+                    Ledger = Ledger.Replace("ŝ", "&#349;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("û") Then
+                Try
+                    Ledger = Ledger.Replace("û", "&#251;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŵ") Then
+                Try
+                    Ledger = Ledger.Replace("ŵ", "&#373;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŷ") Then
+                Try
+                    Ledger = Ledger.Replace("ŷ", "&#375;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ẑ") Then
+                Try
+                    Ledger = Ledger.Replace("ẑ", "&#7825;")
+                Catch ex As Exception
+                End Try
+            Else
+                Ledger = Ledger
+            End If
+            Try
+            GlobalVariable1.RequestXML = "<ENVELOPE>" + _
+                         "<HEADER>" + _
+                          "<VERSION>1</VERSION>" + _
+                          "<TALLYREQUEST>Export</TALLYREQUEST>" + _
+                          "<TYPE>Collection</TYPE>" + _
+                          "<ID>Vouchers of Party</ID>" + _
+                         "</HEADER>" + _
+                         "<BODY>" + _
+                          "<DESC>" + _
+                           "<STATICVARIABLES>" + _
+                            "<EXPLODEFLAG>Yes</EXPLODEFLAG>" + _
+                            "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" + _
+                            "<SVFROMDATE TYPE=""Date"">""" & _
+                            Dtp_StartDate_Ext.Value.Day & "/" & Dtp_StartDate_Ext.Value.Month & "/" & Dtp_StartDate_Ext.Value.Year & """</SVFROMDATE>" + _
+                            "<SVTODATE TYPE=""Date"">""" & Dtp_EndDate_Ext.Value.Day & "/" & Dtp_EndDate_Ext.Value.Month & "/" & Dtp_EndDate_Ext.Value.Year & """</SVTODATE>" + _
+                           "</STATICVARIABLES>" + _
+                           "<TDL>" + _
+                            "<TDLMESSAGE>" + _
+                             "<COLLECTION NAME=""Vouchers of Party"" ISMODIFY=""No"">" + _
+                              "<TYPE>VOUCHERS:LEDGER</TYPE>" + _
+                              "<CHILDOF>""" & Ledger & """</CHILDOF>" + _
+                              "<FETCH>ADDRESS.LIST,DATE,PARTYNAME,ALLLEDGERENTRIES.LIST,Narration,NARRATION,INSTRUMENTNUMBER,REFERENCE,ENTEREDBY</FETCH>" + _
+                             "</COLLECTION>" + _
+                            "</TDLMESSAGE>" + _
+                           "</TDL>" + _
+                          "</DESC>" + _
+                         "</BODY>" + _
+                  "</ENVELOPE>"
+            Str_Response = vbNullString
+            Str_Response = GlobalVariable1.Response_TallyRequest()
+                Try
+                    If Ledger.Contains("&#194;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Â")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Â")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#264;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ĉ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ĉ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#202;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ê")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ê")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#284;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ĝ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ĝ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#292;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ĥ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ĥ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#206;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Î")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Î")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#308;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ĵ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ĵ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#212;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ô")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ô")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#348;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ŝ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ŝ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#219;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Û")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Û")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#372;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ŵ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ŵ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#374;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ŷ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ŷ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#7824;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "Ẑ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "Ẑ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#226;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "â")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "â")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#265;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ĉ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ĉ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#234;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ê")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ê")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#285;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ĝ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ĝ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#293;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ĥ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ĥ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#238;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "î")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "î")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#309;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ĵ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ĵ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#244;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ô")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ô")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#349;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ŝ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ŝ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#251;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "û")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "û")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#373;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ŵ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ŵ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#375;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ŷ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ŷ")
+                        Catch ex As Exception
+                        End Try
+                    ElseIf Ledger.Contains("&#7825;") Then
+                        Try
+                            Str_Response = Str_Response.Replace("?", "ẑ")
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Str_Response = Str_Response.Replace("�", "ẑ")
+                        Catch ex As Exception
+                        End Try
+                    Else
+                        Str_Response = Str_Response.Replace("?", "")
+                    End If
+                Catch ex As Exception
+                End Try
+                Try
+                    GlobalVariable1.HttpReplace()
+                Catch ex As Exception
+                End Try
+            Catch exp As Exception
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Error in Tally Connection: " + exp.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End Try
+            Try
+                GlobalVariable1.HttpReplace()
+            Catch ex As Exception
+            End Try
+            GlobalVariable1.EndProgressBar()
+            PRISAREX_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
+            If Str_Response = vbNullString Then
+                GlobalVariable1.EndProgressBar()
+                Exit Sub
+            End If
+            Try
+                Dim inputString As String = Str_Response
+                Dim inputRegex As New System.Text.RegularExpressions.Regex("&#13;&#10;|&#10;|&#13;|&quot;", RegexOptions.Compiled)
+                Dim outputString As String = inputRegex.Replace(inputString, "")
+                Str_Response = outputString
+            Catch ex As Exception
+            End Try
+            Try
+                Str_Response = Str_Response.Replace(Chr(5), " ")
+            Catch ex As Exception
+            End Try
+            Try
+                Dim Str_xDoc As New XmlDocument()
+                Try
+                    Str_xDoc.Load(New System.IO.StringReader(Str_Response))
+                Catch ex As Exception
+                    GetNewXMLFile(Str_Response)
+                    Str_xDoc.Load(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                End Try
+                Dim Str_xNodeList As XmlNodeList
+                Str_xNodeList = Str_xDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                For Each Str_xNode As XmlNode In Str_xNodeList
+                    Dim V_Convert_Dt As String = ""
+                    Dim V_Type As String = ""
+                    Dim V_NO As String = ""
+                    Dim dateString As String = Nothing
+                    Try
+                        V_Convert_Dt = Str_xNode.SelectSingleNode("DATE").InnerText
+                        V_Type = Str_xNode.SelectSingleNode("VOUCHERTYPENAME").InnerText
+                        V_NO = Str_xNode.SelectSingleNode("VOUCHERNUMBER").InnerText
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        If V_Convert_Dt IsNot Nothing Or Not V_Convert_Dt = "" Then
+                            dateString = CDate(V_Convert_Dt.Substring(6, 2) & "/" & V_Convert_Dt.Substring(4, 2) & "/" & V_Convert_Dt.Substring(0, 4))
+                            dateString = V_Convert_Dt.Substring(6, 2) & " " & getMonthName(V_Convert_Dt.Substring(4, 2)) & " " & V_Convert_Dt.Substring(0, 4)
+                        End If
+                    Catch exx As Exception
+                        dateString = V_Convert_Dt.Substring(6, 2) & " " & getMonthName(V_Convert_Dt.Substring(4, 2)) & " " & V_Convert_Dt.Substring(0, 4)
+                    End Try
+                    Try
+                        DGV_DisplayExt.Refresh() : DGV_DisplayExt.ColumnCount = 6
+                    Catch ex As Exception
+                    End Try
+                    DGV_DisplayExt.Rows.Add()
+                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(0).Value = dateString
+                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(2).Value = V_Type
+                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(3).Value = V_NO
+                    Dim nodes As XmlNodeList = Str_xNode.SelectNodes("LEDGERENTRIES.LIST")
+                    Dim counter As Integer = 0
+                    For Each node As XmlNode In nodes
+                        If counter = 0 Then
+                            Dim V_LedgerName As String = ""
+                            Dim Vch_Amount As String = ""
+                            Try
+                                V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                            Catch ex As Exception
+                            End Try
+                            DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                            If Vch_Amount.Contains("-") Then
+                                If Vch_Amount.Contains("=") Then
+                                    Dim Str() As String = Vch_Amount.Split("=")
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                Else
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                End If
+                            Else
+                                If Vch_Amount.Contains("=") Then
+                                    Dim Str() As String = Vch_Amount.Split("=")
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                Else
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                End If
+                            End If
+                        Else
+                            Try
+                                DGV_DisplayExt.Refresh() : DGV_DisplayExt.ColumnCount = 6
+                            Catch ex As Exception
+                            End Try
+                            DGV_DisplayExt.Rows.Add()
+                            DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(0).Value = dateString
+                            DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(2).Value = V_Type
+                            DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(3).Value = V_NO
+                            Dim V_LedgerName As String = ""
+                            Dim Vch_Amount As String = ""
+                            Try
+                                V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                            Catch ex As Exception
+                            End Try
+                            DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                            If Vch_Amount.Contains("-") Then
+                                If Vch_Amount.Contains("=") Then
+                                    Dim Str() As String = Vch_Amount.Split("=")
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                Else
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                End If
+                            Else
+                                If Vch_Amount.Contains("=") Then
+                                    Dim Str() As String = Vch_Amount.Split("=")
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                Else
+                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                End If
+                            End If
+                        End If
+                        counter = counter + 1
+                    Next
+                    Try
+                        Dim node_alllist As XmlNodeList = Str_xNode.SelectNodes("ALLLEDGERENTRIES.LIST")
+                        For Each node As XmlNode In node_alllist
+                            If counter = 0 Then
+                                Dim V_LedgerName As String = ""
+                                Dim Vch_Amount As String = ""
+                                Try
+                                    V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                                If Vch_Amount.Contains("-") Then
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                    End If
+                                Else
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                    End If
+                                End If
+                            Else
+                                Try
+                                    DGV_DisplayExt.Refresh() : DGV_DisplayExt.ColumnCount = 6
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows.Add()
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(0).Value = dateString
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(2).Value = V_Type
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(3).Value = V_NO
+                                Dim V_LedgerName As String = ""
+                                Dim Vch_Amount As String = ""
+                                Try
+                                    V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                                If Vch_Amount.Contains("-") Then
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                    End If
+                                Else
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                    End If
+                                End If
+                            End If
+                            counter = counter + 1
+                        Next
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        Dim node_alllist As XmlNodeList = Str_xNode.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
+                        For Each node As XmlNode In node_alllist
+                            If counter = 0 Then
+                                Dim V_LedgerName As String = ""
+                                Dim Vch_Amount As String = ""
+                                Try
+                                    V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                                If Vch_Amount.Contains("-") Then
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                    End If
+                                Else
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                    End If
+                                End If
+                            Else
+                                Try
+                                    DGV_DisplayExt.Refresh() : DGV_DisplayExt.ColumnCount = 6
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows.Add()
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(0).Value = dateString
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(2).Value = V_Type
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(3).Value = V_NO
+                                Dim V_LedgerName As String = ""
+                                Dim Vch_Amount As String = ""
+                                Try
+                                    V_LedgerName = node.SelectSingleNode("LEDGERNAME").InnerText
+                                    Vch_Amount = node.SelectSingleNode("AMOUNT").InnerText
+                                Catch ex As Exception
+                                End Try
+                                DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = V_LedgerName
+                                If Vch_Amount.Contains("-") Then
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Str(1).Replace("-₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Vch_Amount.Replace("-", "")
+                                    End If
+                                Else
+                                    If Vch_Amount.Contains("=") Then
+                                        Dim Str() As String = Vch_Amount.Split("=")
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Str(1).Replace(" ₹ ", "")
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Vch_Amount
+                                    End If
+                                End If
+                            End If
+                            counter = counter + 1
+                        Next
+                    Catch ex As Exception
+                    End Try
+                Next
+            Catch ex As Exception
+            End Try
+        Next
+        Try
+            For i As Integer = 0 To DGV_DisplayExt.Rows.Count - 1
+                If Not DGV_DisplayExt.Rows(i).Cells(4).Value Is Nothing Then
+                    DGV_DisplayExt.Rows(i).Cells(4).Value = DGV_DisplayExt.Rows(i).Cells(4).Value.ToString().Replace("-", "")
+                    Dim inputString As String = DGV_DisplayExt.Rows(i).Cells(4).Value
+                    If Not inputString = Nothing Then
+                        For Each c As Char In inputString
+                            Select Case c
+                                Case "0"c To "9"c, "."c
+                                Case Else
+                                    inputString = inputString.Replace(c, String.Empty)
+                            End Select
+                        Next
+                    End If
+                    DGV_DisplayExt.Rows(i).Cells(4).Value = inputString
+                End If
+                If Not DGV_DisplayExt.Rows(i).Cells(5).Value Is Nothing Then
+                    Dim inputString As String = DGV_DisplayExt.Rows(i).Cells(5).Value
+                    If Not inputString = Nothing Then
+                        For Each c As Char In inputString
+                            Select Case c
+                                Case "0"c To "9"c, "."c
+                                Case Else
+                                    inputString = inputString.Replace(c, String.Empty)
+                            End Select
+                        Next
+                    End If
+                    DGV_DisplayExt.Rows(i).Cells(5).Value = inputString
+                End If
+            Next
+        Catch ex As Exception
+        End Try
+        DGV_DisplayExt.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        DGV_DisplayExt.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        GlobalVariable1.GFName = "SundryCreditorsLedgers"
+        If DGV_DisplayExt.RowCount = 0 Then
+            GlobalVariable1.EndProgressBar()
+            Try
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Missing.Value, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim SheetName As String = "SundryCreditorsLedgers"
+                Try
+                    SheetFileName = GlobalVariable1.ListOfSheetNames(SheetName)
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
+                Catch
+                End Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
+                Globals.ThisAddIn.Application.Selection.ClearContents()
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = "No Records Found"
+                Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Exit Sub
+            Catch ex As Exception
+            End Try
+            Exit Sub
+        End If
+        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Missing.Value, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+        Dim SheetName1 As String = "SundryCreditorsLedgers"
+        Try
+            SheetFileName = GlobalVariable1.ListOfSheetNames(SheetName1)
+            Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
+        Catch
+        End Try
+        Try
+            GlobalVariable1.Delimiters()
+        Catch ex As Exception
+        End Try
+        For i As Integer = 0 To DGV_DisplayExt.Columns.Count - 1
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, i + 1) = DGV_DisplayExt.Columns(i).HeaderText.ToString()
+        Next i
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A1").EntireRow.Font.Bold = True
+        DGV_DisplayExt.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText
+        DGV_DisplayExt.SelectAll()
+        Dim dataText As String = TryCast(DGV_DisplayExt.GetClipboardContent().GetData(DataFormats.UnicodeText), String)
+        Clipboard.SetText(dataText, TextDataFormat.UnicodeText)
+        Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Select()
+        Globals.ThisAddIn.Application.ActiveSheet.Paste()
+        releaseObject1(Globals.ThisAddIn.Application.ActiveSheet)
+        Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+        Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+        Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+        Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+        Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select
+        Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.Horizontalalignment = Excel.XlHAlign.xlHAlignCenter
+        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+        Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
+        For i As Object = 0 To Globals.ThisAddIn.Application.ActiveSheet.UsedRange.columns.count - 1
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, i + 1).entirecolumn.select
+            If Globals.ThisAddIn.Application.selection.ColumnWidth > 80 Then
+                Globals.ThisAddIn.Application.selection.ColumnWidth = 80
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, i + 1).entirecolumn.WrapText = True
+            End If
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, i + 1).select
+        Next
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+            Globals.ThisAddIn.Application.Selection.EntireColumn.Select
+            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            Globals.ThisAddIn.Application.Cells(1, 4).EntireColumn.Select
+            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            Globals.ThisAddIn.Application.Cells(1, 5).EntireColumn.Select
+            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            Globals.ThisAddIn.Application.Cells(1, 6).EntireColumn.Select
+            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+            Globals.ThisAddIn.Application.cells(1, 1).Select()
+        Catch ex As Exception
+        End Try
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").EntireColumn.Select
+            Globals.ThisAddIn.Application.Selection.Style = "Comma"
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+        GlobalVariable1.EndProgressBar()
+        Try
+            If System.IO.File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") = True Then
+                System.IO.File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+            End If
+        Catch ex As Exception
+        End Try
+        GlobalVariable1.FreezeHeaderRow()
+        Try
+            GlobalVariable1.HormoniseColName()
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End Try
+        Try
+            EmpRow()
+        Catch ex As Exception
+        End Try
+        Try
+            Globals.ThisAddIn.Application.Range("A1").Select()
+            Globals.ThisAddIn.Application.Selection.AutoFilter()
+        Catch ex As Exception
+        End Try
+    End Sub
+
 End Class

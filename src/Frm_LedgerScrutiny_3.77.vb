@@ -1026,4 +1026,793 @@ Partial Public Class Frm_LedgerScrutiny_3
 
         End If
     End Sub
+
+    ''' <summary>
+    ''' The ledger option of SalesTransactionsWithJournal: each sales account ledger's Ledger
+    ''' Vouchers for the chosen range, listed as SundryCreditorsWithJournal4LedgerOption lists the
+    ''' creditors, on a "SalesTransAccountingJV" sheet.
+    ''' </summary>
+    Private Sub SalesTransactionsWithJournal4LedgerOption()
+        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        DGV_LedVch_Summary.DataSource = Nothing
+        DGV_LedVch_Summary.Rows.Clear()
+        GlobalVariable1.STartProgressBar()
+        Dim ResponseXMLstr As String = Nothing
+        Dim ResponseXMLstr1 As String = Nothing
+        GlobalVariable1.RequestXML = Nothing
+        For Each Ledger1 As Object In Ary_SalesAccountLedgers
+            Ledger = Ledger1.ToString
+            If Ledger.Contains("&") Then
+                Try
+                    Ledger = Ledger.Replace("&", "&amp;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("""") Then
+                Try
+                    Ledger = Ledger.Replace("""", "")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Â") Then
+                Try
+                    Ledger = Ledger.Replace("Â", "&#194;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĉ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĉ", "&#264;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ê") Then
+                Try
+                    Ledger = Ledger.Replace("Ê", "&#202;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĝ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĝ", "&#284;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĥ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĥ", "&#292;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Î") Then
+                Try
+                    Ledger = Ledger.Replace("Î", "&#206;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ĵ") Then
+                Try
+                    Ledger = Ledger.Replace("Ĵ", "&#308;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ô") Then
+                Try
+                    Ledger = Ledger.Replace("Ô", "&#212;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŝ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŝ", "&#348;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Û") Then
+                Try
+                    Ledger = Ledger.Replace("Û", "&#219;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŵ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŵ", "&#372;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ŷ") Then
+                Try
+                    Ledger = Ledger.Replace("Ŷ", "&#374;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("Ẑ") Then
+                Try
+                    Ledger = Ledger.Replace("Ẑ", "&#7824;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("â") Then
+                Try
+                    Ledger = Ledger.Replace("â", "&#226;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĉ") Then
+                Try
+                    Ledger = Ledger.Replace("ĉ", "&#265;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ê") Then
+                Try
+                    Ledger = Ledger.Replace("ê", "&#234;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĝ") Then
+                Try
+                    Ledger = Ledger.Replace("ĝ", "&#285;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĥ") Then
+                Try
+                    Ledger = Ledger.Replace("ĥ", "&#293;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("î") Then
+                Try
+                    Ledger = Ledger.Replace("î", "&#238;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ĵ") Then
+                Try
+                    Ledger = Ledger.Replace("ĵ", "&#309;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ô") Then
+                Try
+                    Ledger = Ledger.Replace("ô", "&#244;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŝ") Then
+                Try
+                    Ledger = Ledger.Replace("ŝ", "&#349;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("û") Then
+                Try
+                    Ledger = Ledger.Replace("û", "&#251;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŵ") Then
+                Try
+                    Ledger = Ledger.Replace("ŵ", "&#373;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ŷ") Then
+                Try
+                    Ledger = Ledger.Replace("ŷ", "&#375;")
+                Catch ex As Exception
+                End Try
+            ElseIf Ledger.Contains("ẑ") Then
+                Try
+                    Ledger = Ledger.Replace("ẑ", "&#7825;")
+                Catch ex As Exception
+                End Try
+            Else
+                Ledger = Ledger
+            End If
+            Try
+                GlobalVariable1.RequestXML = "<ENVELOPE>" &
+                       "<HEADER>" &
+                       "<VERSION>1</VERSION>" &
+                       "<TALLYREQUEST>Export</TALLYREQUEST>" &
+                       "<TYPE>Data</TYPE>" &
+                       "<ID>Ledger Vouchers</ID>" &
+                       "</HEADER>" &
+                       "<BODY>" &
+                       "<DESC>" &
+                       "<STATICVARIABLES>" &
+                       "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" &
+                       "<LEDGERNAME>" & Ledger & "</LEDGERNAME>" &
+                       "</STATICVARIABLES>" &
+                       "<TDL>" &
+                       "<TDLMESSAGE>" &
+                                    "<REPORT NAME=""Ledger Vouchers"" ISMODIFY=""Yes"">" &
+                                      "<ADD> SET:ExplodeVNum :""Yes""</ADD>" &
+                                    "<ADD> SET: ExplodeFlag :""No""</ADD>" &
+                                      "<ADD> SET: SVFROMDATE :""" & Dtp_StartDate_Ext.Value.Day & "/" & Dtp_StartDate_Ext.Value.Month & "/" & Dtp_StartDate_Ext.Value.Year & """</ADD>" &
+                                      "<ADD> SET: SVTODATE :""" & Dtp_EndDate_Ext.Value.Day & "/" & Dtp_EndDate_Ext.Value.Month & "/" & Dtp_EndDate_Ext.Value.Year & """</ADD>" &
+                                      "<ADD> SET:ExplodeNarrFlag :""No""</ADD>" &
+                                    "</REPORT>" &
+                         "</TDLMESSAGE>" &
+                       "</TDL>" &
+                       "</DESC>" &
+                                    "</BODY>" &
+                                    "</ENVELOPE>"
+                ResponseXMLstr = Nothing
+                ResponseXMLstr = GlobalVariable1.Response_TallyRequest() 'B3-02022024
+                If Ledger.Contains("&#194;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Â")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Â")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#264;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ĉ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ĉ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#202;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ê")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ê")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#284;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ĝ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ĝ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#292;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ĥ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ĥ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#206;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Î")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Î")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#308;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ĵ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ĵ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#212;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ô")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ô")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#348;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ŝ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ŝ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#219;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Û")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Û")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#372;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ŵ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ŵ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#374;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ŷ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ŷ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#7824;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "Ẑ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "Ẑ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#226;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "â")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "â")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#265;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ĉ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ĉ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#234;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ê")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ê")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#285;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ĝ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ĝ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#293;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ĥ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ĥ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#238;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "î")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "î")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#309;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ĵ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ĵ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#244;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ô")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ô")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#349;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ŝ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ŝ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#251;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "û")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "û")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#373;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ŵ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ŵ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#375;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ŷ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ŷ")
+                    Catch ex As Exception
+                    End Try
+                ElseIf Ledger.Contains("&#7825;") Then
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("?", "ẑ")
+                    Catch ex As Exception
+                    End Try
+                    Try
+                        ResponseXMLstr = ResponseXMLstr.Replace("�", "ẑ")
+                    Catch ex As Exception
+                    End Try
+                Else
+                    ResponseXMLstr = ResponseXMLstr.Replace("?", "")
+                End If
+                If ResponseXMLstr.Contains("<ENVELOPE></ENVELOPE>") Then
+                    Validation = "Yes"
+                    Continue For
+                Else
+                    Validation = "No"
+                End If
+                Try
+                    GlobalVariable1.HttpReplace()
+                Catch ex As Exception
+                End Try
+            Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(text:="No response received from Tally", caption:="eCAAT", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)
+                GlobalVariable1.EndProgressBar()
+            End Try
+            Try
+                GlobalVariable1.HttpReplace()
+            Catch ex As Exception
+            End Try
+            ResponseXMLstr1 = Nothing
+            ResponseXMLstr1 = RTxt_XML.Text
+            ResponseXMLstr1 = ResponseXMLstr
+            Clipboard.SetText(ResponseXMLstr1)
+            Dim WShtCompanyName As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Type.Missing, Type.Missing)
+            Try
+                Try
+                    ResponseXMLstr1 = ResponseXMLstr1.Replace(vbCr, " ")
+                Catch ex As Exception
+                End Try
+                Try
+                    ResponseXMLstr1 = ResponseXMLstr1.Replace(vbLf, " ")
+                Catch ex As Exception
+                End Try
+                If ResponseXMLstr1.Contains("<DSPVCHDATE></DSPVCHDATE>") Then
+                    ResponseXMLstr1 = ResponseXMLstr1.Replace("<DSPVCHDATE></DSPVCHDATE>", "")
+                End If
+                If ResponseXMLstr1.Contains("</DSPVCHCRAMT>") Then
+                    ResponseXMLstr1 = ResponseXMLstr1.Replace("</DSPVCHCRAMT>", "</DSPVCHCRAMT><VCHLEDNARREXPLOSION></VCHLEDNARREXPLOSION>")
+                End If
+                If ResponseXMLstr1.Contains("</DSPVCHCRAMT><VCHLEDNARREXPLOSION></VCHLEDNARREXPLOSION>      <VCHLEDNARREXPLOSION>") Then
+                    ResponseXMLstr1 = ResponseXMLstr1.Replace("</DSPVCHCRAMT><VCHLEDNARREXPLOSION></VCHLEDNARREXPLOSION>      <VCHLEDNARREXPLOSION>", "</DSPVCHCRAMT>      <VCHLEDNARREXPLOSION>")
+                End If
+            Catch ex As Exception
+            End Try
+            ResponseXMLstr = ResponseXMLstr1
+            Try
+                ResponseXMLstr = ResponseXMLstr.Replace("""", "").Trim()
+            Catch ex As Exception
+            End Try
+            Try
+                Clipboard.Clear()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Delete()
+            Catch ex As Exception
+            End Try
+            GlobalVariable1.EndProgressBar()
+            PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
+            If ResponseXMLstr = Nothing Then
+                GlobalVariable1.EndProgressBar()
+            Else
+                Try
+                    Dim input As String = ResponseXMLstr
+                    Dim pattern As String = "&#13;&#10;|&#10;|&#13;|&quot;"
+                    Dim replacement As String = ""
+                    Dim regexObj As New Regex(pattern, RegexOptions.Compiled)
+                    Dim result As String = regexObj.Replace(input, replacement)
+                    ResponseXMLstr = result
+                Catch ex As Exception
+                End Try
+            End If
+            Try
+                ResponseXMLstr = ResponseXMLstr.Replace(ChrW(&H5), " ")
+            Catch ex As Exception
+            End Try
+            Try
+                Dim doc5op As New Xml.XmlDocument
+                Dim dirsop As Xml.XmlNodeList
+                Try
+                    doc5op.Load(New IO.StringReader(ResponseXMLstr))
+                Catch ex As Exception
+                    GetNewXMLFile(ResponseXMLstr)
+                    doc5op.Load(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                End Try
+                Try
+                    ResponseXMLstr = ResponseXMLstr.Replace("&amp:", "&")
+                Catch ex As Exception
+                End Try
+                dirsop = doc5op.DocumentElement.SelectNodes("/ENVELOPE")
+                Dim DSPVCHDATE As String = Nothing
+                Dim DSPVCHDATE1 = New ArrayList()
+                Dim DSPVCHLEDACCOUNT As String = Nothing
+                Dim DSPVCHLEDACCOUNT1 = New ArrayList()
+                Dim DSPVCHTYPE As String = Nothing
+                Dim DSPVCHTYPE1 = New ArrayList()
+                Dim DSPEXPLVCHNUMBER As String = Nothing
+                Dim DSPEXPLVCHNUMBER1 = New ArrayList()
+                Dim DSPVCHDRAMT As String = Nothing
+                Dim DSPVCHDRAMT1 = New ArrayList()
+                Dim DSPVCHCRAMT As String = Nothing
+                Dim DSPVCHCRAMT1 = New ArrayList()
+                For Each nodeop As Xml.XmlNode In dirsop
+                    Dim Counter As Integer = 0
+                    Dim nodeop1s As XmlNodeList = nodeop.SelectNodes("DSPVCHDATE")
+                    For Each nodeop1 As XmlNode In nodeop1s
+                        Try
+                            DSPVCHDATE = nodeop1.InnerText
+                            DSPVCHDATE = "CDate('" & DSPVCHDATE & "')"
+                            DSPVCHDATE1.Add(DSPVCHDATE)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    Dim nodeop2s As XmlNodeList = nodeop.SelectNodes("DSPVCHLEDACCOUNT")
+                    For Each nodeop2 As XmlNode In nodeop2s
+                        Try
+                            DSPVCHLEDACCOUNT = nodeop2.InnerText
+                            DSPVCHLEDACCOUNT1.Add(DSPVCHLEDACCOUNT)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    Dim nodeop3s As XmlNodeList = nodeop.SelectNodes("DSPVCHTYPE")
+                    For Each nodeop3 As XmlNode In nodeop3s
+                        Try
+                            If nodeop3.InnerText <> "" Then
+                                DSPVCHTYPE = nodeop3.InnerText
+                            Else
+                                DSPVCHTYPE = "-"
+                            End If
+                            DSPVCHTYPE1.Add(DSPVCHTYPE)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    Dim nodeop4s As XmlNodeList = nodeop.SelectNodes("DSPEXPLVCHNUMBER")
+                    For Each nodeop4 As XmlNode In nodeop4s
+                        Try
+                            If nodeop4.InnerText <> "" Then
+                                DSPEXPLVCHNUMBER = nodeop4.InnerText
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Length - 1)
+                            Else
+                                DSPEXPLVCHNUMBER = "-"
+                            End If
+                            DSPEXPLVCHNUMBER1.Add(DSPEXPLVCHNUMBER)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    Dim nodeop5s As XmlNodeList = nodeop.SelectNodes("DSPVCHDRAMT")
+                    For Each nodeop5 As XmlNode In nodeop5s
+                        Try
+                            DSPVCHDRAMT = nodeop5.InnerText
+                            DSPVCHDRAMT = DSPVCHDRAMT.Replace("-", "")
+                            DSPVCHDRAMT1.Add(DSPVCHDRAMT)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    Dim nodeop6s As XmlNodeList = nodeop.SelectNodes("DSPVCHCRAMT")
+                    For Each nodeop6 As XmlNode In nodeop6s
+                        Try
+                            DSPVCHCRAMT = nodeop6.InnerText
+                            DSPVCHCRAMT1.Add(DSPVCHCRAMT)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    For Counter = 0 To nodeop1s.Count - 1
+                        DGV_LedVch_Summary.Rows.Add()
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(0).Value = DSPVCHDATE1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            Ledger = Ledger.Replace("&amp;", "&")
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(2).Value = DSPVCHLEDACCOUNT1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(3).Value = DSPVCHTYPE1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(4).Value = DSPEXPLVCHNUMBER1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(5).Value = DSPVCHDRAMT1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                        Try
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(6).Value = DSPVCHCRAMT1.Item(Counter)
+                        Catch ex As Exception
+                        End Try
+                    Next
+                Next
+            Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+            End Try
+        Next
+        GlobalVariable1.GFName = "SalesTransAccountingJV"
+        If DGV_LedVch_Summary.RowCount = 0 Then
+            Try
+                Dim WShtCompanyName As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Type.Missing, Type.Missing)
+                Dim CoFname9 As String = "SalesTransAccountingJV"
+                Try
+                    SheetFileName = GlobalVariable1.ListOfSheetNames(CoFname9)
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
+                Catch ex As Exception
+                End Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
+                Globals.ThisAddIn.Application.Selection.ClearContents()
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = "No Records Found"
+                Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Exit Sub
+            Catch ex As Exception
+            End Try
+        Else
+            Validation = "No"
+            Dim WShtCompanyName1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Type.Missing, Type.Missing)
+            Dim CoFname9 As String = "SalesTransAccountingJV"
+            Try
+                SheetFileName = GlobalVariable1.ListOfSheetNames(CoFname9)
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
+            Catch ex As Exception
+            End Try
+            Try
+                GlobalVariable1.Delimiters()
+            Catch ex As Exception
+            End Try
+            Dim l As Integer = 0
+            For l = 0 To DGV_LedVch_Summary.Columns.Count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, l + 1) = DGV_LedVch_Summary.Columns(l).HeaderText.ToString
+            Next
+            Dim WSht As Object = Globals.ThisAddIn.Application.ActiveSheet
+            Dim m1 As Object = System.Reflection.Missing.Value
+            Dim rsop9 As Object = WSht
+            Dim dt2 As Object = rsop9.Range("A1", m1)
+            dt2.EntireRow.Font.Bold = True
+            Dim CoLName1 As String = Nothing 'B3-13022024
+            DGV_LedVch_Summary.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableWithoutHeaderText 'B3-13022024
+            DGV_LedVch_Summary.SelectAll()
+            CoLName1 = TryCast(DGV_LedVch_Summary.GetClipboardContent().GetData(DataFormats.UnicodeText), String)
+            Clipboard.SetText(CoLName1, TextDataFormat.UnicodeText)
+            rsop9.Range("A2:" & GlobalVariable1.ConvertToLetter(DGV_LedVch_Summary.ColumnCount) & DGV_LedVch_Summary.RowCount + 1, m1).Select()
+            rsop9.Paste()
+            Clipboard.Clear()
+            rsop9 = Nothing
+            releaseObject1(WSht)
+            Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = XlVAlign.xlVAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
+            Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
+            Dim column As Object
+            For column = 0 To Globals.ThisAddIn.Application.ActiveSheet.UsedRange.columns.count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, column + 1).entirecolumn.select
+                If Globals.ThisAddIn.Application.Selection.ColumnWidth > 80 Then
+                    Globals.ThisAddIn.Application.Selection.ColumnWidth = 80
+                    Globals.ThisAddIn.Application.ActiveSheet.cells(1, column + 1).entirecolumn.WrapText = True
+                End If
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, column + 1).select
+            Next column
+        End If
+        GlobalVariable1.FreezeHeaderRow()
+        If DGV_LedVch_Summary.RowCount = 0 Or Validation = "Yes" Then
+            Try
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
+                Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, _
+                                                                SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, _
+                             SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+            Catch ex As Exception
+            End Try
+        Else
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
+            Globals.ThisAddIn.Application.Selection.Replace(What:="CDate('", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, _
+                                                            SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+            Globals.ThisAddIn.Application.Selection.Replace(What:="')", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, _
+                         SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+            Try
+                GlobalVariable1.HormoniseColName()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.Range("A1").Select()
+                Globals.ThisAddIn.Application.Selection.AutoFilter()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:F2").Select()
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select()
+                Globals.ThisAddIn.Application.Selection.entirecolumn.select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("F:G").EntireColumn.select
+                Globals.ThisAddIn.Application.Selection.Style = "Comma"
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Globals.ThisAddIn.Application.Selection.Entirerow.Select
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("D").SpecialCells(XlCellType.xlCellTypeBlanks).EntireRow.Delete
+                Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
+            Catch ex As Exception
+            End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(LedgerName1).Sort.SortFields.Clear
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(LedgerName1).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(LedgerName1).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("D2:D1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(LedgerName1).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("E2:E1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+                With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(LedgerName1).Sort
+                    .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
+                    .Header = XlYesNoGuess.xlYes
+                    .MatchCase = False
+                    .Orientation = Excel.Constants.xlBoth
+                    .SortMethod = XlSortMethod.xlPinYin
+                    .Apply()
+                End With
+            Catch ex As Exception
+            End Try
+            Try
+                If IO.File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
+                    IO.File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+            End Try
+        End If
+    End Sub
+
 End Class

@@ -98,6 +98,7 @@ Partial Class Frm_LedgerScrutiny_3
         Me.Rb_Vouchers = New System.Windows.Forms.RadioButton()
         Me.RTxt_XML = New System.Windows.Forms.RichTextBox()
         Me.DGV_LedVch_Summary = New System.Windows.Forms.DataGridView()
+        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
         Me.DataGridViewTextBoxColumn34 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn44 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn35 = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -1280,12 +1281,20 @@ Partial Class Frm_LedgerScrutiny_3
         Me.RTxt_XML1.Text = ""
         Me.RTxt_XML1.Visible = False
         '
+        'ProgressBar1
+        '
+        Me.ProgressBar1.Location = New System.Drawing.Point(12, 570)
+        Me.ProgressBar1.Name = "ProgressBar1"
+        Me.ProgressBar1.Size = New System.Drawing.Size(300, 18)
+        Me.ProgressBar1.Visible = False
+        '
         'Frm_LedgerScrutiny_3
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
         Me.ClientSize = New System.Drawing.Size(1014, 600)
+        Me.Controls.Add(Me.ProgressBar1)
         Me.Controls.Add(Me.RTxt_XML1)
         Me.Controls.Add(Me.Chk_SelectLedger1)
         Me.Controls.Add(Me.DGV_LedVch_Summary1)
