@@ -2555,6 +2555,11 @@ Partial Public Class Frm_Audit_Compliances
             If LineName = "No Records Found" Then
                 Exit Sub
             End If
+            ' Only the list sheet carries this header; any other active sheet is left alone.
+            Dim GroupHeader As String = Globals.ThisAddIn.Application.ActiveSheet.Range("C1").Value
+            If GroupHeader <> "PrimaryGroup" Then
+                Exit Sub
+            End If
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             ' Rows are deleted from the bottom up, so the rows still to be read keep their numbers.
