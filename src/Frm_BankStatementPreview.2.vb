@@ -335,4 +335,9 @@ Partial Public Class Frm_BankStatementPreview
         End Try
     End Sub
 
+    ''' <summary>Imports the voucher sheet just written (the active sheet) into the accounting program.</summary>
+    Private Sub ImportAccVouchers_NEw()
+        AccountingVoucherSheets.PostAccountingVoucherSheet(Globals.ThisAddIn.Application.ActiveSheet.Name)
+    End Sub
+
 End Class
