@@ -18,6 +18,7 @@ Partial Class Frm_Audit_Exceptions
     Friend WithEvents Quantity As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Grp_Verf_Chrt_AC As System.Windows.Forms.GroupBox
     Friend WithEvents DGV_CashDetails As System.Windows.Forms.DataGridView
+    Friend WithEvents VoucherlistingDatagrid As System.Windows.Forms.DataGridView
     Friend WithEvents DataGridViewTextBoxColumn17 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn18 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn19 As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -108,6 +108,7 @@ Partial Class Frm_Audit_Exceptions
         Me.DataGridViewTextBoxColumn28 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn29 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DGV_CashDetails = New System.Windows.Forms.DataGridView()
+        Me.VoucherlistingDatagrid = New System.Windows.Forms.DataGridView()
         Me.DataGridViewTextBoxColumn17 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn18 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DataGridViewTextBoxColumn19 = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -1281,6 +1282,19 @@ Partial Class Frm_Audit_Exceptions
         Me.DataGridViewTextBoxColumn22.Name = "DataGridViewTextBoxColumn22"
         Me.DataGridViewTextBoxColumn22.ReadOnly = True
         Me.DataGridViewTextBoxColumn22.Width = 125
+        '
+        'VoucherlistingDatagrid
+        '
+        Me.VoucherlistingDatagrid.AllowUserToAddRows = False
+        Me.VoucherlistingDatagrid.Name = "VoucherlistingDatagrid"
+        Me.VoucherlistingDatagrid.ReadOnly = True
+        Me.VoucherlistingDatagrid.Visible = False
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_Date", .HeaderText = "Date", .Width = 125})
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_Name", .HeaderText = "Name", .Width = 350})
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_VchType", .HeaderText = "VchType", .Width = 150})
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_VchNumber", .HeaderText = "VchNumber", .Width = 125})
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_Debit", .HeaderText = "Debit", .Width = 125})
+        Me.VoucherlistingDatagrid.Columns.Add(New System.Windows.Forms.DataGridViewTextBoxColumn With {.Name = "Vl_Credit", .HeaderText = "Credit", .Width = 125})
         '
         'DGV_Greater
         '
@@ -2875,6 +2889,7 @@ Partial Class Frm_Audit_Exceptions
         Me.Controls.Add(Me.DGV_Voucher)
         Me.Controls.Add(Me.Chk_SelectAll)
         Me.Controls.Add(Me.DGV_CashDetails)
+        Me.Controls.Add(Me.VoucherlistingDatagrid)
         Me.Controls.Add(Me.Btn_Help)
         Me.Controls.Add(Me.DGV_Greater)
         Me.Controls.Add(Me.Btn_Cancel)

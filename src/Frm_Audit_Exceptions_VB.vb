@@ -505,6 +505,11 @@ Partial Public Class Frm_Audit_Exceptions
                                 If (Type_1 = "Attendance") Then
                                     Continue For
                                 End If
+                                ' The journal-only run (ListOfLedgersDetails4VouchersWithJournal) keeps
+                                ' Journal vouchers alone.
+                                If JournalVouchersOnly AndAlso Type_1 <> "Journal" Then
+                                    Continue For
+                                End If
                             Catch ex As Exception
                             End Try
                             VchNumber_1 = xmlNode.SelectSingleNode("VOUCHERNUMBER").InnerText
