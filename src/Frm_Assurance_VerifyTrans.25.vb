@@ -2,7 +2,6 @@ Partial Public Class Frm_Assurance_VerifyTrans
     Inherits System.Windows.Forms.Form
 
     Private StockOpeningQty As Double
-    Private StockClosingQty As Double
 
     ''' <summary>
     ''' Column of the active sheet whose row-1 header, letters and digits alone, matches one of
@@ -20,20 +19,18 @@ Partial Public Class Frm_Assurance_VerifyTrans
     End Function
 
     ''' <summary>
-    ''' Reads the item's opening and closing quantity from the StockItem sheet Inventory_StackItems
+    ''' Reads the item's opening quantity from the StockItem sheet Inventory_StackItems
     ''' wrote (CurrentSheetName), then, on the daily breakup sheet (Act_SheetName), inserts an
     ''' "Opening Balance" row at row 2 with the opening quantity as inward quantity and adds a
     ''' "Closing Balance" row at the end.
     ''' </summary>
     Private Sub Adding_OBCB()
-        StockOpeningQty = 0 : StockClosingQty = 0
+        StockOpeningQty = 0
         Try
             If CurrentSheetName IsNot Nothing Then
                 Dim Item As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(CurrentSheetName)
                 Dim OpCol As Integer = StockColumnOf(Item, "openingbalance")
-                Dim ClCol As Integer = StockColumnOf(Item, "closingbalance")
                 If OpCol > 0 Then StockOpeningQty = Val(CStr(Item.Cells(2, OpCol).Value))
-                If ClCol > 0 Then StockClosingQty = Val(CStr(Item.Cells(2, ClCol).Value))
             End If
         Catch ex As Exception
         End Try
