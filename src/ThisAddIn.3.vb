@@ -170,12 +170,13 @@ Partial Public NotInheritable Class ThisAddIn
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
             Catch ex As Exception
-                Try
-                    Dim cmd4 As OleDbCommand = New OleDbCommand("Alter Table TCAAT_Act_Log ADD WorkbookName varchar(255),WorkSheetName varchar(255),FilePath varchar(255);", connection)
-                    cmd4.ExecuteNonQuery()
-                    cmd4.Cancel()
-                Catch ex4 As Exception
-                End Try
+            End Try
+            ' The workbook columns the activity log writes are added to a new table as well as to an old one.
+            Try
+                Dim cmd4 As OleDbCommand = New OleDbCommand("Alter Table TCAAT_Act_Log ADD WorkbookName varchar(255),WorkSheetName varchar(255),FilePath varchar(255);", connection)
+                cmd4.ExecuteNonQuery()
+                cmd4.Cancel()
+            Catch ex4 As Exception
             End Try
 
             Try

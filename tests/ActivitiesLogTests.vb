@@ -13,14 +13,17 @@ Public Class ActivitiesLogTests
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_Godowns.PerformClick())
         End Using
         Dim logSheet As String = Nothing
-        host.Run(
-            Sub()
-                Dim form As New T_CAAT.Frm_TCAAT_ActivitiesLog()
-                form.Show()
-                form.Btn_ViewInExcel.PerformClick()
-                form.Close()
-                logSheet = host.Excel.ActiveSheet.Name
-            End Sub)
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim form As New T_CAAT.Frm_TCAAT_ActivitiesLog()
+                    form.Show()
+                    form.Btn_ViewInExcel.PerformClick()
+                    form.Close()
+                    logSheet = host.Excel.ActiveSheet.Name
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
         Assert.StartsWith("Activities_Log", logSheet)
         Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         host.Run(Sub() lines = Sheets.Rows(host.Excel, logSheet))

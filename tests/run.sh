@@ -17,6 +17,7 @@ repo=$(pwd)
 # The code's C:\ProgramData\... literals are relative paths under Mono: run where C:/ProgramData is the
 # machine-wide data folder (CommonApplicationData, /usr/share under Mono).
 run=/var/tmp/tcaat-run; mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramData"; cd "$run"
+mkdir -p "$repo/tests/bin/Debug/net48/C:"; ln -sfn /usr/share "$repo/tests/bin/Debug/net48/C:/ProgramData"
 export HOME_FOR_TESTS=$(mktemp -d)
 out=$(mktemp)
 HOME="$HOME_FOR_TESTS" xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow 2>&1 | tee "$out"
