@@ -1,6 +1,7 @@
 ''' <summary>
-''' Answers the message boxes and dialogs a job opens, the way a user would click them: a
-''' WinForms timer on the UI thread closes each new modal window with the answer queued for it.
+''' Answers the message boxes a job shows, the way a user would click them: a WinForms timer on
+''' the UI thread closes each one with the next answer queued for it, or with OK when none is
+''' queued, and keeps the text it showed.
 ''' </summary>
 Public NotInheritable Class Dialogs
     Implements IDisposable
@@ -9,27 +10,40 @@ Public NotInheritable Class Dialogs
     Private ReadOnly timer As New Timer With {.Interval = 200}
     Public ReadOnly Property Texts As New List(Of String)
 
-    Public Sub New(ParamArray answersInOrder As DialogResult())
-        For Each a In answersInOrder
-            answers.Enqueue(a)
-        Next
+    Public Sub New()
         AddHandler timer.Tick, AddressOf Answer
         timer.Start()
     End Sub
 
+    ''' <summary>Starts a new round: these answers in order, and a fresh list of texts.</summary>
+    Public Function Expect(ParamArray answersInOrder As DialogResult()) As Dialogs
+        SyncLock answers
+            answers.Clear()
+            Texts.Clear()
+            For Each a In answersInOrder
+                answers.Enqueue(a)
+            Next
+        End SyncLock
+        Return Me
+    End Function
+
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.Modal AndAlso f.Visible Then
-                Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Texts.Add(f.Text & ": " & If(message IsNot Nothing, CStr(message.GetValue(f)), String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text))))
-                f.DialogResult = If(answers.Count > 0, answers.Dequeue(), DialogResult.OK)
+            Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If message IsNot Nothing AndAlso f.Visible Then
+                SyncLock answers
+                    Texts.Add(f.Text & ": " & CStr(message.GetValue(f)))
+                    f.DialogResult = If(answers.Count > 0, answers.Dequeue(), DialogResult.OK)
+                End SyncLock
                 f.Close()
             End If
         Next
     End Sub
 
+    ''' <summary>Ends the round: answers left over are dropped.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        timer.Stop()
-        timer.Dispose()
+        SyncLock answers
+            answers.Clear()
+        End SyncLock
     End Sub
 End Class

@@ -10,6 +10,7 @@ Public Class HostFixture
     Private ReadOnly uiThread As Thread
     Private marshal As Control
     Private startError As Exception
+    Private dialogs As Dialogs
     Public ReadOnly Property Host As ExcelHost.Host
 
     Public Sub New()
@@ -24,6 +25,7 @@ Public Class HostFixture
                 Try
                     marshal = New Control()
                     marshal.CreateControl()
+                    dialogs = New Dialogs()
                     _Host = ExcelHost.Host.Start()
                 Catch ex As Exception
                     startError = ex
@@ -51,11 +53,9 @@ Public Class HostFixture
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ''' <summary>Answers the dialogs the next steps open, in order (see Dialogs); made on the UI thread, whose timer it uses.</summary>
+    ''' <summary>Answers the dialogs the next steps open with these answers, in order (see Dialogs).</summary>
     Public Function Answering(ParamArray answers As DialogResult()) As Dialogs
-        Dim d As Dialogs = Nothing
-        Run(Sub() d = New Dialogs(answers))
-        Return d
+        Return dialogs.Expect(answers)
     End Function
 
     Public ReadOnly Property Excel As Microsoft.Office.Interop.Excel.Application

@@ -31,12 +31,15 @@ Public Class TrialBalanceTests
 
     <Fact>
     Public Sub GroupWiseBalances()
-        host.Run(
-            Sub()
-                Dim form As New T_CAAT.Frm_TrialOpTrans()
-                form.TransType = "Group"
-                form.Load_Records()
-            End Sub)
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim form As New T_CAAT.Frm_TrialOpTrans()
+                    form.TransType = "Group"
+                    form.Load_Records()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
         Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "TB_Groupwise"))
         Assert.NotEmpty(lines)

@@ -118,6 +118,7 @@ start_xmlserver() {
   ACCT_DB_SOCKET="$SOCK" ACCT_DB_PORT="$DBPORT" ACCT_DB_NAME="$DB" \
     setsid mono "$exe" </dev/null >"$RUN/xmlserver.log" 2>&1 &
   echo $! >"$RUN/xmlserver.pid"
+  for _ in $(seq 1 100); do (exec 3<>"/dev/tcp/127.0.0.1/9000") 2>/dev/null && return; sleep 0.2; done
 }
 
 case "${1:-start}" in
