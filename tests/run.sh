@@ -3,7 +3,7 @@
 # and ends with "N passed, N failed".
 set -uo pipefail
 cd "$(dirname "$0")/.."
-export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all
+export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all TCAAT_LICENSING_URL=http://127.0.0.1:8766
 need=""
 for p in mono-complete xvfb xauth mariadb-server unixodbc odbc-mariadb; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"

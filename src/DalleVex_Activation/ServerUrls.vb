@@ -1,7 +1,7 @@
 Namespace DalleVex_Activation
     Public Class ServerUrls
-        ''' <summary>The licence server: the TCAAT_LICENSING_URL setting, else this machine.</summary>
-        Public Shared BaseUrl As String = If(Environment.GetEnvironmentVariable("TCAAT_LICENSING_URL"), "http://127.0.0.1:8766")
+        ''' <summary>The licence server, unless the TCAAT_LICENSING_URL setting points elsewhere.</summary>
+        Public Shared BaseUrl As String = If(Environment.GetEnvironmentVariable("TCAAT_LICENSING_URL"), "https://licensing.example")
         ''' <summary>
         ''' Each path is joined to BaseUrl once, when the class is first used, so changing BaseUrl
         ''' afterwards leaves these paths unchanged.

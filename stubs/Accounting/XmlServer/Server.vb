@@ -28,6 +28,7 @@ Namespace XmlServer
                 listener.Prefixes.Add("http://" & h & ":" & port & "/")
             Next
             listener.Start()
+            LicenceServer.Start(8766)
             Console.WriteLine("XmlServer listening on " & String.Join(", ", listener.Prefixes))
             Do
                 Dim ctx As HttpListenerContext = listener.GetContext()
