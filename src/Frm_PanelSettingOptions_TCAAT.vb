@@ -32,7 +32,7 @@ Public Class Frm_PanelSettingOptions_TCAAT
             Dim DB_Command = New OleDbCommand
 
             Try
-                DB_con = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+                DB_con = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
                 DB_con.Open()
 
                 'Export From Tally

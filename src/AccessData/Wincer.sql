@@ -5,5 +5,4 @@ CREATE TABLE [eCAATActLog] ([FunctionName] MEMO, [WorksheetName] MEMO, [Workbook
 CREATE TABLE [TCT_WorkNBackground] ([Temp_ID] COUNTER, [TCT_Temp] MEMO, [Function_Name] MEMO, [Condition] MEMO, [Task_Date] DATETIME);
 CREATE TABLE [TCT_Template_Creation] ([Temp_ID] COUNTER, [Template_Name] TEXT(255) NOT NULL, [Test_Type] TEXT(255));
 CREATE TABLE [TC_Auto_SaveTemplate] ([Temp_ID] COUNTER, [Function_Name] MEMO, [CompanyName] MEMO, [Query_SOAP_Req] MEMO, [Cond] MEMO, [CheckOptions] MEMO, [MonthWise] MEMO, [IncrVal] MEMO, [VchType] MEMO, [Task_Date] DATETIME, [StartDate] MEMO, [EndDate] MEMO, [TCT_Temp_ID] INTEGER, [CompanyNumber] MEMO, [SavedTemplateName] TEXT(255));
-CREATE TABLE [TCAATPanel_Details] ([sc_no] COUNTER, [Panel_Name] TEXT(255), [Panel_Status] YESNO);
 CREATE TABLE [Task_Schedular] ([SL_NO] COUNTER, [TaskName] TEXT(255) NOT NULL, [Author] TEXT(255), [Description] MEMO, [Created_Date] DATETIME, [Status] YESNO, [SchedulerType] TEXT(20));
