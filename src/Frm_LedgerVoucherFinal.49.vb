@@ -453,43 +453,5 @@ Partial Public Class Frm_LedgerVoucherFinal
         MonthLedgerVouchers(3)
     End Sub
 
-    ''' <summary>
-    ''' Shows the trend of the two columns read for the trendline in a window: one line per value of
-    ''' the first column, its amounts in sheet order, each with a linear trend line.
-    ''' </summary>
-    Private Sub addTrendlineNewlogic(ByVal dtData As System.Data.DataTable)
-        If dtData Is Nothing OrElse dtData.Columns.Count < 2 Then Exit Sub
-        Dim Chart1 As New Chart With {.Dock = DockStyle.Fill}
-        Chart1.ChartAreas.Add(New ChartArea("Trend"))
-        Chart1.Legends.Add(New Legend("Keys"))
-        For Each Row As System.Data.DataRow In dtData.Rows
-            Dim Key As String = If(IsDBNull(Row(0)), "", Row(0).ToString())
-            If Chart1.Series.IndexOf(Key) < 0 Then
-                Dim Ser As New Series(Key) With {.ChartType = SeriesChartType.Line, .ChartArea = "Trend", .Legend = "Keys"}
-                Chart1.Series.Add(Ser)
-            End If
-            Dim Amt As Double = If(IsDBNull(Row(1)), 0, Val(Row(1).ToString()))
-            Chart1.Series(Key).Points.AddY(Amt)
-        Next
-        For Each Ser As Series In Chart1.Series.ToArray()
-            If Ser.Points.Count < 2 Then Continue For
-            Dim Trend As New Series(Ser.Name & " trend") With {.ChartType = SeriesChartType.Line, .ChartArea = "Trend", .IsVisibleInLegend = False, .BorderDashStyle = ChartDashStyle.Dash}
-            Dim n As Integer = Ser.Points.Count, Sx As Double = 0, Sy As Double = 0, Sxy As Double = 0, Sxx As Double = 0
-            For i As Integer = 0 To n - 1
-                Dim y As Double = Ser.Points(i).YValues(0)
-                Sx += i : Sy += y : Sxy += i * y : Sxx += i * i
-            Next
-            Dim Slope As Double = (n * Sxy - Sx * Sy) / (n * Sxx - Sx * Sx)
-            Dim Icpt As Double = (Sy - Slope * Sx) / n
-            For i As Integer = 0 To n - 1
-                Trend.Points.AddY(Icpt + Slope * i)
-            Next
-            Chart1.Series.Add(Trend)
-        Next
-        Using Frm As New Form With {.Text = "Trendlines", .Width = 900, .Height = 600, .StartPosition = FormStartPosition.CenterScreen}
-            Frm.Controls.Add(Chart1)
-            Frm.ShowDialog()
-        End Using
-    End Sub
 
 End Class
