@@ -835,13 +835,16 @@ Namespace Microsoft.Office.Interop.Excel
 #Region "Insert and delete"
         Public Function Delete(Optional Shift As Object = Nothing) As Object
             Dim all = MergedAreas()
+            ' Whole rows or columns past the last used one hold nothing to shift, so only the used part is deleted.
             If all.All(Function(x) x.IsFullRows) Then
+                Dim lastRow = If(XLs.LastRowUsed(XLCellsUsedOptions.All)?.RowNumber(), 0)
                 For Each a In all.OrderByDescending(Function(x) x.R1)
-                    XLs.Rows(a.R1, a.R2).Delete()
+                    If a.R1 <= lastRow Then XLs.Rows(a.R1, Math.Min(a.R2, lastRow)).Delete()
                 Next
             ElseIf all.All(Function(x) x.IsFullCols) Then
+                Dim lastCol = If(XLs.LastColumnUsed(XLCellsUsedOptions.All)?.ColumnNumber(), 0)
                 For Each a In all.OrderByDescending(Function(x) x.C1)
-                    XLs.Columns(a.C1, a.C2).Delete()
+                    If a.C1 <= lastCol Then XLs.Columns(a.C1, Math.Min(a.C2, lastCol)).Delete()
                 Next
             Else
                 For Each a In all.OrderByDescending(Function(x) x.R1).ThenByDescending(Function(x) x.C1)

@@ -1,0 +1,44 @@
+Imports System.IO
+
+''' <summary>Analyse › Validate › Patterns: the saved sheet's text columns are read and the pattern form opens.</summary>
+<Collection("Host")>
+Public Class PatternsTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    <Fact>
+    Public Sub PatternsReadsTheSavedSheetsTextColumnsAndOpensItsForm()
+        Dim saved = Path.Combine(Path.GetTempPath(), "Patterns_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim opened As Boolean = False
+        host.Run(
+            Sub()
+                Dim wb = host.Excel.Workbooks.Add()
+                Dim ws = wb.ActiveSheet
+                ws.Name = "Parties"
+                ws.Cells(1, 1).Value = "PartyName" : ws.Cells(1, 2).Value = "PAN" : ws.Cells(1, 3).Value = "Amount"
+                ws.Cells(2, 1).Value = "Alpha Retail" : ws.Cells(2, 2).Value = "ABCDE1234F" : ws.Cells(2, 3).Value = 1000
+                ws.Cells(3, 1).Value = "Beta Traders" : ws.Cells(3, 2).Value = "XYZ12" : ws.Cells(3, 3).Value = 2500
+                wb.SaveAs(saved)
+                Dim driver As New Timer With {.Interval = 200}
+                AddHandler driver.Tick,
+                    Sub()
+                        Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = "Frm_PANValidation" AndAlso x.Visible)
+                        If f Is Nothing Then Exit Sub
+                        driver.Stop()
+                        opened = True
+                        f.Close()
+                    End Sub
+                driver.Start()
+                host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick()
+                driver.Dispose()
+            End Sub)
+        Assert.True(opened)
+        Dim textColumns = T_CAAT.GlobalVariable1.gCFStr.Cast(Of Object)().Select(Function(c) CStr(c)).ToList()
+        Assert.Contains("PartyName", textColumns)
+        Assert.Contains("PAN", textColumns)
+        Assert.DoesNotContain("Amount", textColumns)
+    End Sub
+End Class
