@@ -49,6 +49,8 @@ Partial Public Class Ribbon1
                     ' leave visible but disabled items, or enabled items in hidden groups.
                     unHide_TCAAT_Groups()
                     Enable_TCAAT_Menus_on_No_License()
+                    ' The panels the user hid (Tools > Hide/Unhide > By Panel) stay hidden.
+                    TCAAT_PanelEnableDisable()
                 End If
                 ' The key is closed only after both branches have finished setting the ribbon
                 ' state.
