@@ -126,10 +126,9 @@ Public Module GlobalFunctions
         End Try
     End Sub
 
-    ''' <summary>Writes a resource's bytes to a file, as ThisAddIn.SavefromResources does.</summary>
+    ''' <summary>Writes a resource's bytes to a file, through ThisAddIn.SavefromResources.</summary>
     Public Sub SavefromResources(ByVal filepath As String, ByVal file As Object)
-        Dim b As Byte() = CType(file, Byte())
-        My.Computer.FileSystem.WriteAllBytes(filepath, b, True)
+        Globals.ThisAddIn.SavefromResources(filepath, file)
     End Sub
 
     ''' <summary>
