@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class Frm_TransHoliday
     Inherits System.Windows.Forms.Form
 

@@ -25,6 +25,14 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ConnectionCheckSaysTallyIsConnected()
+        Using answers = host.Answering()
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_ConnectionCheck.PerformClick())
+            Assert.Equal({"T-CAAT: Tally is connected."}, answers.Texts)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GodownsWritesTheSampleGodowns()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_Godowns.PerformClick())
@@ -38,6 +46,24 @@ Public Class ExportTests
                     names.Add(CStr(ws.Cells(r, 1).Value))
                 Next
                 Assert.Equal({"Main Location", "Warehouse - Pune"}, names.OrderBy(Function(n) n).ToArray())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())
+            Assert.Single(answers.Texts)
+        End Using
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets("Mst_GroupSummary")
+                Dim closing As New Dictionary(Of String, String)
+                For r As Integer = 2 To ws.UsedRange.Rows.Count
+                    closing(CStr(ws.Cells(r, 1).Value)) = CStr(ws.Cells(r, 2).Value)
+                Next
+                Assert.Equal("555", closing("Accessories"))
+                Assert.Equal("31", closing("Mobile Phones"))
             End Sub)
     End Sub
 End Class

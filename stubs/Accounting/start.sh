@@ -115,8 +115,11 @@ start_xmlserver() {
   log "building the XML server"
   dotnet build "$proj" -c Release -nologo -v q >"$RUN/xmlserver-build.log" 2>&1 || { cat "$RUN/xmlserver-build.log"; exit 1; }
   local exe; exe="$(find "$HERE/XmlServer/bin/Release" -name XmlServer.exe | head -1)"
+  # The add-in looks for the program's process by its name, "tally": the server runs under a copy of
+  # mono with that name.
+  cp -f "$(readlink -f "$(command -v mono)")" "$RUN/tally"
   ACCT_DB_SOCKET="$SOCK" ACCT_DB_PORT="$DBPORT" ACCT_DB_NAME="$DB" \
-    setsid mono "$exe" </dev/null >"$RUN/xmlserver.log" 2>&1 &
+    setsid "$RUN/tally" "$exe" </dev/null >"$RUN/xmlserver.log" 2>&1 &
   echo $! >"$RUN/xmlserver.pid"
   for _ in $(seq 1 100); do (exec 3<>"/dev/tcp/127.0.0.1/9000") 2>/dev/null && return; sleep 0.2; done
 }

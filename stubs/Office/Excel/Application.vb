@@ -211,7 +211,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public ReadOnly Property Name As String = "Microsoft Excel"
         Public ReadOnly Property Version As String = "16.0"
         Public ReadOnly Property Path As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
-        Public ReadOnly Property HinstancePtr As Object = 0
+        Public ReadOnly Property HinstancePtr As Object = IntPtr.Zero
         Public ReadOnly Property Hwnd As Integer = 0
 
         Public Sub Quit()
