@@ -1,0 +1,42 @@
+''' <summary>Statistics jobs whose form is filled in and run as a user does.</summary>
+<Collection("Host")>
+Public Class StatisticsTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    <Fact>
+    Public Sub AllUsersCountsEachUsersVouchersInThePeriod()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_UserStatistics)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            f.Dtp_StartDate.Value = New Date(2023, 4, 1)
+                            f.Dtp_EndDate.Value = New Date(2024, 3, 31)
+                            f.cmdOK.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    host.Ribbon.Mnu_TCAAT_AllUsers.PerformClick()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim added As String = Nothing
+        host.Run(Sub() added = host.SheetNames().Except(before).Single())
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, added))
+        Dim admin = lines.Single(Function(l) l.Values.Any(Function(v) CStr(v) = "admin"))
+        ' The sample company's 43 vouchers of that year were all entered by admin.
+        Assert.Contains(admin.Values, Function(v) CStr(v) = "43")
+    End Sub
+End Class
