@@ -79,4 +79,33 @@ Public Class TrialBalanceTests
             Assert.Equal(item.Value, Amount(line, "OpQty"))
         Next
     End Sub
+
+    <Fact>
+    Public Sub LedgersWithGroupsListsEveryLedgerWithABalance()
+        Dim withBalance = Accounting.Query("Select $Name from Ledger Where $OpeningBalance <> 0 Or $_ClosingBalance <> 0").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim form As New T_CAAT.Frm_TranwithOption()
+                    form.Show()
+                    form.Dtp_StartDate.Value = New Date(2023, 4, 1)
+                    form.Dtp_EndDate.Value = New Date(2024, 3, 31)
+                    form.cmdOK.PerformClick()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim cells As New List(Of String)
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single())
+                For r As Integer = 1 To ws.UsedRange.Rows.Count
+                    For c As Integer = 1 To ws.UsedRange.Columns.Count
+                        cells.Add(CStr(ws.Cells(r, c).Value))
+                    Next
+                Next
+            End Sub)
+        Assert.All(withBalance, Sub(name) Assert.Contains(name, cells))
+    End Sub
 End Class
