@@ -1,0 +1,187 @@
+Imports Microsoft.Office.Interop
+
+Partial Public Class Frm_Ledgers
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' One sheet per ticked box: each box lists the ledgers whose field compares with 0 as its
+    ''' label says (= 0, &lt;&gt; 0, &gt; 0, &lt; 0), and All List of Ledgers lists every ledger,
+    ''' with the default columns or the ones chosen in Display Fields.
+    ''' </summary>
+    Private Sub Btn_OK_Click(sender As Object, e As EventArgs) Handles Btn_OK.Click
+        ' Box, field tested, comparison, sheet name.
+        Dim Filters As Object(,) = {{Chk_OpEqual, "$OpeningBalance", "=", "Led_OpBal_Eq0"}, {Chk_OpGreater, "$OpeningBalance", "<>", "Led_OpBal_NotEq0"},
+                                    {Chk_OPGr0, "$OpeningBalance", ">", "Led_OpBal_Gr0"}, {Chk_OPLT0, "$OpeningBalance", "<", "Led_OpBal_Ls0"},
+                                    {Chk_ClEqual, "$_ClosingBalance", "=", "Led_ClBal_Eq0"}, {Chk_ClGreater, "$_ClosingBalance", "<>", "Led_ClBal_NotEq0"},
+                                    {Chk_CPGr0, "$_ClosingBalance", ">", "Led_ClBal_Gr0"}, {Chk_CPLT0, "$_ClosingBalance", "<", "Led_ClBal_Ls0"},
+                                    {Chk_OAV_Equal, "$_OnAccountValue", "=", "Led_OnAcc_Eq0"}, {Chk_OAV_Greater, "$_OnAccountValue", "<>", "Led_OnAcc_NotEq0"},
+                                    {Chk_CrL_Equal, "$CreditLimit", "=", "Led_CrLimit_Eq0"}, {Chk_CrL_Greater, "$CreditLimit", "<>", "Led_CrLimit_NotEq0"},
+                                    {Chk_CIF_Equal, "$_CashInFlow", "=", "Led_CashIn_Eq0"}, {Chk_CIF_Greater, "$_CashInFlow", "<>", "Led_CashIn_NotEq0"},
+                                    {Chk_COF_Equal, "$_CashOutFlow", "=", "Led_CashOut_Eq0"}, {Chk_COF_Greater, "$_CashOutFlow", "<>", "Led_CashOut_NotEq0"},
+                                    {Chk_TYB_Equal, "$_ThisYearBalance", "=", "Led_ThisYr_Eq0"}, {Chk_TYB_Greater, "$_ThisYearBalance", "<>", "Led_ThisYr_NotEq0"},
+                                    {Chk_PYB_Equal, "$_PrevYearBalance", "=", "Led_PrevYr_Eq0"}, {Chk_PYB_Greater, "$_PrevYearBalance", "<>", "Led_PrevYr_NotEq0"},
+                                    {Chk_AllLedgers, Nothing, Nothing, "Led_All"}}
+        Dim SheetsMade As Integer = 0
+        If Rb_Display_Flds.Checked = True AndAlso TCAAT_DisplayFldList.Count = 0 Then
+            MessageBox.Show("Please select the fields to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        Try
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            For i As Integer = 0 To Filters.GetUpperBound(0)
+                If CType(Filters(i, 0), CheckBox).Checked = False Then Continue For
+                Dim Condition As String = Nothing
+                If Filters(i, 1) IsNot Nothing Then Condition = Filters(i, 1) & " " & Filters(i, 2) & " ?"
+                If List_Of_Ledgers(Condition, Filters(i, 3)) = False Then Exit Sub
+                SheetsMade += 1
+            Next
+            If SheetsMade = 0 Then
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Please select at least one option.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            If Chk_IndexSheet.Checked = True Then
+                Try
+                    IndexSheet()
+                Catch ex As Exception
+                End Try
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End Try
+        If SheetsMade > 0 Then Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Loads the ledgers meeting Condition (all ledgers when Nothing; its one "?" is 0) from the
+    ''' accounting system's ODBC source onto a new sheet named SheetName, balances in Comma style,
+    ''' and logs the run. Returns False when the accounting system cannot be reached.
+    ''' </summary>
+    Private Function List_Of_Ledgers(Condition As String, SheetName As String) As Boolean
+        Dim FieldDetails As String = Nothing
+        If Rb_Display_Flds.Checked = True Then
+            FieldDetails = String.Join(",", TCAAT_DisplayFldList.ToArray())
+        Else
+            FieldDetails = "$Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $OpeningBalance as [Opening Balance], " &
+                           "$_ClosingBalance as [Closing Balance], $_OnAccountValue as [On Account Value], $_CashInFlow as [Cash InFlow], " &
+                           "$_CashOutFlow as [Cash OutFlow], $_ThisYearBalance as [This Year Balance], $_PrevYearBalance as [Previous Year Balance], " &
+                           "$_ThisQuarterBalance as [This Quarter Balance], $_PrevQuarterBalance as [Previous Quarter Balance], $CreditLimit as [Credit Limit], " &
+                           "$CreatedDate as [Created On], $CreatedBy as [Created By], $AlteredOn as [Altered On], $AlteredBy as [Altered By]"
+        End If
+        Dim conXL As Object = Nothing
+        Dim recXL As Object = Nothing
+        STartProgressBar()
+        Try
+            conXL = CreateObject("ADODB.Connection")
+            If IntPtr.Size = 4 Then
+                conXL.Open("DSN=TallyODBC_9000;")
+            Else
+                conXL.Open("DSN=TallyODBC64_9000;")
+            End If
+            Dim Cmd As Object = CreateObject("ADODB.Command")
+            Cmd.ActiveConnection = conXL
+            Cmd.CommandText = "Select " & FieldDetails & " from Ledger" & If(Condition = Nothing, "", " where " & Condition)
+            ' 5 is adDouble: the value the field is compared with.
+            If Condition <> Nothing Then Cmd.Parameters.Append(Cmd.CreateParameter("Value", 5, 1, 0, 0))
+            recXL = CreateObject("ADODB.Recordset")
+            recXL.CursorLocation = 3
+            recXL.Open(Cmd)
+        Catch ex As Exception
+            HttpReplace()
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return False
+        End Try
+        Try
+            HttpReplace()
+        Catch ex As Exception
+        End Try
+
+        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
+        Catch ex As Exception
+        End Try
+        Try
+            Delimiters()
+        Catch ex As Exception
+        End Try
+        Dim QueryTab As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(recXL, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+        QueryTab.Refresh()
+        conXL.Close()
+        conXL = Nothing
+        Format_QueryMasterSheet({"Opening Balance", "Closing Balance", "On Account Value", "Cash InFlow", "Cash OutFlow", "This Year Balance",
+                                 "Previous Year Balance", "This Quarter Balance", "Previous Quarter Balance", "Credit Limit"})
+
+        'TCAAT Activity log code
+        Try
+            EmptyAuditLogVariables()
+            GFName = "List of Ledgers"
+            GetCompanyName()
+            ALgReActualFuncName = "List of Ledgers"
+            ALgReFirstFld = gReFirstFld
+            ALgReSecFld = If(Condition = Nothing, "All", Condition.Replace("?", "0"))
+            ActivityLogWrkBkName = Globals.ThisAddIn.Application.ActiveWorkbook.Name
+            ActivityLogWrkShtName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name)
+            ActivityLogFilePath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
+            ALgReintFld = "List of Ledgers"
+            TCAAT_AddTo_Table(1)
+        Catch ex As Exception
+        End Try
+        'log code ends
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Formats the active sheet the query table has just filled, as the master exports do: "$"
+    ''' stripped from the headers, bold frozen header row, AutoFilter, and the named amount columns
+    ''' right aligned in Comma style. An empty result leaves "No Records Found".
+    ''' </summary>
+    Private Sub Format_QueryMasterSheet(AmountHeaders As String())
+        Dim Sheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+        Dim lCol As Integer = Sheet.UsedRange.Columns.Count
+        For iCol As Integer = 1 To lCol
+            Sheet.Cells(1, iCol).Value = CStr(Sheet.Cells(1, iCol).Value & "").Replace("$", "")
+        Next
+        If Sheet.UsedRange.Rows.Count < 2 OrElse Sheet.Cells(2, 1).Value = Nothing Then
+            Sheet.Cells.ClearContents()
+            Sheet.Cells(1, 1).Value = "No Records Found"
+            Sheet.Columns.AutoFit()
+            Exit Sub
+        End If
+        Sheet.Tab.ColorIndex = 33
+        Sheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+        Sheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+        For iCol As Integer = 1 To lCol
+            If Array.IndexOf(AmountHeaders, CStr(Sheet.Cells(1, iCol).Value)) >= 0 Then
+                Try
+                    Sheet.Columns(iCol).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                    Sheet.Columns(iCol).Style = "Comma"
+                Catch ex As Exception
+                End Try
+            End If
+        Next
+        Sheet.Cells(1, 1).EntireRow.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+        Sheet.Cells(1, 1).EntireRow.Font.Bold = True
+        Sheet.Columns.AutoFit()
+        Try
+            Sheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.Selection.AutoFilter()
+        Catch ex As Exception
+        End Try
+        Try
+            HormoniseColName()
+            HormoniseWorksheetName()
+        Catch ex As Exception
+        End Try
+        FreezeHeaderRow()
+        Sheet.Cells(1, 1).Select()
+    End Sub
+
+End Class
