@@ -1,0 +1,98 @@
+''' <summary>Export › Accounting › Query-Masters jobs: the masters listed by the boxes ticked on the form.</summary>
+<Collection("Host")>
+Public Class QueryMastersTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    ''' <summary>Opens the form through the ribbon button, lets fill tick its boxes and click OK; returns the sheets added.</summary>
+    Private Function RunJob(Of TForm As Form)(button As Func(Of Microsoft.Office.Tools.Ribbon.RibbonButton), fill As Action(Of TForm)) As List(Of String)
+        Dim before As List(Of String) = Nothing
+        Dim added As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            fill(f)
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    button().PerformClick()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        host.Run(Sub() added = host.SheetNames().Except(before).ToList())
+        Return added
+    End Function
+
+    Private Function SheetRows(added As List(Of String), prefix As String) As List(Of Dictionary(Of String, Object))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, added.Single(Function(n) n.StartsWith(prefix))))
+        Return lines
+    End Function
+
+    <Fact>
+    Public Sub ListOfLedgersListsTheLedgersWithAClosingBalance()
+        Dim added = RunJob(Of T_CAAT.Frm_Ledgers)(Function() host.Ribbon.Mnu_TCAAT_ListOfLedgers,
+                                                 Sub(f)
+                                                     f.Chk_ClGreater.Checked = True
+                                                     f.Btn_OK.PerformClick()
+                                                 End Sub)
+        Dim books = Accounting.ClosingBalances()
+        Dim lines = SheetRows(added, "Led_ClBal_NotEq0")
+        Assert.Equal(books.Where(Function(b) b.Value <> 0).Select(Function(b) b.Key).OrderBy(Function(n) n),
+                     lines.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In lines
+            Assert.Equal(books(CStr(l("Name"))), Amount(l, "ClosingBalance"))
+        Next
+        Assert.Equal(books.Count, SheetRows(added, "Led_All").Count)
+    End Sub
+
+    <Fact>
+    Public Sub LedgerGroupsListsTheGroupsWithDebits()
+        Dim added = RunJob(Of T_CAAT.Frm_VoucherGroup)(Function() host.Ribbon.Mnu_TCAAT_LedgerGroups,
+                                                      Sub(f)
+                                                          f.Chk_DR_Greater.Checked = True
+                                                          f.Btn_Ok.PerformClick()
+                                                      End Sub)
+        Dim books = Accounting.Query("Select $Name, $_DebitTotals from Groups").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
+        Dim lines = SheetRows(added, "Grp_DrTotals_NotEq0")
+        Assert.Equal(books.Where(Function(b) b.Value <> 0).Select(Function(b) b.Key).OrderBy(Function(n) n),
+                     lines.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In lines
+            Assert.Equal(books(CStr(l("Name"))), Amount(l, "DebitTotals"))
+        Next
+        Assert.Equal(books.Count, SheetRows(added, "Grp_All").Count)
+    End Sub
+
+    <Fact>
+    Public Sub VoucherTypesListsTheTypesAffectingStockAndThoseInUse()
+        Dim added = RunJob(Of T_CAAT.Frm_VoucherType)(Function() host.Ribbon.Mnu_TCAAT_VoucherTypes,
+                                                     Sub(f)
+                                                         f.Chk_AllVoucherTypes.Checked = False
+                                                         f.Chk_Yes.Checked = True
+                                                         f.Chk_Greater.Checked = True
+                                                         f.Btn_Ok.PerformClick()
+                                                     End Sub)
+        Dim books = Accounting.Query("Select $Name, $AffectsStock, $_TotalVouchers from VoucherType").Rows.Cast(Of DataRow)().ToList()
+        Assert.Equal(books.Where(Function(r) CStr(r(1)) = "Yes").Select(Function(r) CStr(r(0))).OrderBy(Function(n) n),
+                     SheetRows(added, "VchType_AffectsStock").Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        Dim inUse = SheetRows(added, "VchType_Vouchers_NotEq0")
+        Assert.Equal(books.Where(Function(r) CInt(r(2)) <> 0).Select(Function(r) CStr(r(0))).OrderBy(Function(n) n),
+                     inUse.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In inUse
+            Assert.Equal(CDec(books.Single(Function(r) CStr(r(0)) = CStr(l("Name")))(2)), Amount(l, "TotalVouchers"))
+        Next
+        Assert.DoesNotContain(added, Function(n) n.StartsWith("VchType_All"))
+    End Sub
+End Class
