@@ -499,4 +499,50 @@ Public Module GlobalFunctions
     Public Sub T_CAAT_Search_and_Run()
         Globals.Ribbons.Ribbon1.Mnu_TCAAT_SearchAndRun.PerformClick()
     End Sub
+    ''' <summary>
+    ''' Formats the active sheet the query table has just filled, as the master exports do: "$"
+    ''' stripped from the headers, bold frozen header row, AutoFilter, and the named amount columns
+    ''' right aligned in Comma style. An empty result leaves "No Records Found".
+    ''' </summary>
+    Public Sub Format_QueryMasterSheet(AmountHeaders As String())
+        Dim Sheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+        Dim lCol As Integer = Sheet.UsedRange.Columns.Count
+        For iCol As Integer = 1 To lCol
+            Sheet.Cells(1, iCol).Value = CStr(Sheet.Cells(1, iCol).Value & "").Replace("$", "")
+        Next
+        If Sheet.UsedRange.Rows.Count < 2 OrElse Sheet.Cells(2, 1).Value = Nothing Then
+            Sheet.Cells.ClearContents()
+            Sheet.Cells(1, 1).Value = "No Records Found"
+            Sheet.Columns.AutoFit()
+            Exit Sub
+        End If
+        Sheet.Tab.ColorIndex = 33
+        Sheet.UsedRange.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignTop
+        Sheet.UsedRange.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
+        For iCol As Integer = 1 To lCol
+            If Array.IndexOf(AmountHeaders, CStr(Sheet.Cells(1, iCol).Value)) >= 0 Then
+                Try
+                    Sheet.Columns(iCol).HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
+                    Sheet.Columns(iCol).Style = "Comma"
+                Catch ex As Exception
+                End Try
+            End If
+        Next
+        Sheet.Cells(1, 1).EntireRow.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignCenter
+        Sheet.Cells(1, 1).EntireRow.Font.Bold = True
+        Sheet.Columns.AutoFit()
+        Try
+            Sheet.Range("A1").Select()
+            Globals.ThisAddIn.Application.Selection.AutoFilter()
+        Catch ex As Exception
+        End Try
+        Try
+            HormoniseColName()
+            HormoniseWorksheetName()
+        Catch ex As Exception
+        End Try
+        FreezeHeaderRow()
+        Sheet.Cells(1, 1).Select()
+    End Sub
+
 End Module
