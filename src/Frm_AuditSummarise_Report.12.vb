@@ -84,7 +84,7 @@ Partial Public Class Frm_AuditSummarise_Report
 
     End Sub
 
-    Private Sub Chk_TransactionSummary_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Chk_TransactionSummary_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_TransactionSummary.CheckedChanged
         If Chk_TransactionSummary.Checked = True Then
             Chk_TS_MVF.Enabled = True
         ElseIf Chk_TransactionSummary.Checked = False Then

@@ -39,7 +39,7 @@ Partial Public Class Frm_AuditSummarise_Report
         End Try
     End Sub
 
-    Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_Cancel_Click(sender As Object, e As EventArgs) Handles Btn_Cancel.Click
 
         Me.Close()
 

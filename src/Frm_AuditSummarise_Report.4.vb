@@ -9,7 +9,7 @@ Partial Public Class Frm_AuditSummarise_Report
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub Btn_OK_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_OK_Click(sender As Object, e As EventArgs) Handles Btn_OK.Click
         ShtArrangement.Clear()
         Try
             ' At least one of the six report boxes must be checked. Chk_IndexSheet and Chk_TS_MVF
@@ -315,7 +315,7 @@ Partial Public Class Frm_AuditSummarise_Report
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_TallyGateway_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_TallyGateway.CheckedChanged
         If Rb_TallyGateway.Checked = True Then
             Grp_CustomPeriod.Visible = False
         End If
@@ -324,7 +324,7 @@ Partial Public Class Frm_AuditSummarise_Report
     ''' <summary>
     ''' The custom period group is shown only while Rb_Custom is checked.
     ''' </summary>
-    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub Rb_Custom_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Custom.CheckedChanged
         If Rb_Custom.Checked = True Then
             GettingActiveFinYearStart()
             Grp_CustomPeriod.Visible = True
@@ -334,7 +334,7 @@ Partial Public Class Frm_AuditSummarise_Report
     ''' <summary>
     ''' This is handled on Click, so setting Chk_SelectAll in code does not change the report boxes.
     ''' </summary>
-    Private Sub Chk_SelectAll_Click(sender As Object, e As EventArgs)
+    Private Sub Chk_SelectAll_Click(sender As Object, e As EventArgs) Handles Chk_SelectAll.Click
         If Chk_SelectAll.Checked = True Then
             Chk_SummaryofBalances.Checked = True
             Chk_TransactionSummary.Checked = True
@@ -353,7 +353,7 @@ Partial Public Class Frm_AuditSummarise_Report
 
     End Sub
 
-    Private Sub Btn_Help_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
         Try
             ' The help topic depends on TCAAT_Pro_SelectState. Errors from ShowHelp are swallowed.
             If TCAAT_Pro_SelectState = True Then

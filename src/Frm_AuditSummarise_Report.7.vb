@@ -13,7 +13,7 @@ Imports System.Collections.Generic
 Partial Public Class Frm_AuditSummarise_Report
     Inherits System.Windows.Forms.Form
 
-    Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs)
+    Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         Dim Notif As New Frm_TCAAT_TipOftheDay()
         Notif.ShowDialog()
     End Sub

@@ -65,6 +65,21 @@ Partial Public Class Frm_FixedAssets
         End Try
     End Sub
 
+    Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
+        Me.Close()
+        ' Excel alerts and screen updating are restored when the form is cancelled.
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
+
+    Private Sub cmdHelp_Click(sender As Object, e As EventArgs) Handles cmdHelp.Click
+        Try
+            ' The fixed assets register is one of the MIS details, so it shares their topic.
+            Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.Topic, "Mis_details.html")
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Private Function getMonthName(Num As String) As String
         Try
             ' Only exact two-digit values match; "1" or "Jan" falls through and comes back

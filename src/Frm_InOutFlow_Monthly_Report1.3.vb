@@ -3,6 +3,36 @@ Imports System.Drawing
 Partial Public Class Frm_InOutFlow_Monthly_Report1
 	Inherits System.Windows.Forms.Form
 
+	Private Sub Frm_InOutFlow_Monthly_Report1_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
+		' As on the ledger-wise in/out flow form: screen updating and alerts stay off while the form
+		' is open, and each year lookup has its own Try so a failed start still lets the end load.
+		Globals.ThisAddIn.Application.ScreenUpdating = False
+		Globals.ThisAddIn.Application.DisplayAlerts = False
+		DB_PriGrp_Status = "False"
+		Try
+			GettingActiveFinYearStart()
+		Catch ex As Exception
+		End Try
+		Try
+			GettingActiveFinYearEnd()
+		Catch ex As Exception
+		End Try
+		Try
+			If AllGSTTrans_User = True Then
+				If AllGSTTrans_Custom = True Then
+					Ext_StrDate.Text = StartPeriod
+					Ext_EndDate.Text = EndPeriod
+				End If
+				Rb_Containing.Checked = True
+				Txt_Containing.Text = "GST"
+				LoadContainsLedger()
+				Chk_Con_SelectAll.Checked = True
+			End If
+			ListOfCostCategory()
+		Catch ex As Exception
+		End Try
+	End Sub
+
 	Private Sub cmdHelp_Click(sender As System.Object, e As System.EventArgs) Handles cmdHelp.Click
 		Try
 			Help.ShowHelp(Me, TCAAT_gReHelpFile, HelpNavigator.Topic, "TransactionsDB.html")

@@ -1,0 +1,43 @@
+''' <summary>Audit summaries and GST returns run from the worksheet's right-click menu.</summary>
+<Collection("Host")>
+Public Class AuditAndGstTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    <Fact>
+    Public Sub AuditSummariesTrialBalanceCarriesEachLedgersClosingBalance()
+        Dim books = Accounting.ClosingBalances()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_AuditSummarise_Report)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            f.Chk_IndexSheet.Checked = False
+                            f.Chk_TB_LedgersWithGroup.Checked = True
+                            f.Btn_OK.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    T_CAAT.Globals.ThisAddIn.Analyse_Audit_Summaries.Execute()
+                    driver.Dispose()
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.Contains("Successfully Imported the Audit Summarise Records."))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Single(Function(n) n.StartsWith("TB_LedgerWithGroups") AndAlso Not before.Contains(n))))
+        For Each ledger In books.Where(Function(b) b.Value <> 0)
+            Dim line = lines.FirstOrDefault(Function(l) CStr(l("Name")) = ledger.Key)
+            Assert.True(line IsNot Nothing, ledger.Key)
+            Assert.Equal(ledger.Value, Amount(line, "Cls_Credit") - Amount(line, "Cls_Debit"))
+        Next
+    End Sub
+End Class
