@@ -40,4 +40,38 @@ Public Class AuditAndGstTests
             Assert.Equal(ledger.Value, Amount(line, "Cls_Credit") - Amount(line, "Cls_Debit"))
         Next
     End Sub
+
+    <Fact>
+    Public Sub Gstr1WritesTheReturnsSheet()
+        ' The accounting stand-in serves no GSTR-1 report, so the return comes back empty and the
+        ' job writes its sheet with the no-records line.
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_GSTR1)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            f.cmdOK.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR1.Execute()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim first As String = Nothing
+        host.Run(
+            Sub()
+                Dim added = host.SheetNames().Except(before).Single()
+                Assert.StartsWith("GSTR1", added)
+                first = CStr(host.Excel.ActiveWorkbook.Worksheets(added).Cells(1, 1).Value)
+            End Sub)
+        Assert.Equal("No Records Found", first)
+    End Sub
 End Class
