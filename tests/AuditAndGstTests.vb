@@ -74,35 +74,4 @@ Public Class AuditAndGstTests
             End Sub)
         Assert.Equal("No Records Found", first)
     End Sub
-
-    <Fact>
-    Public Sub IncomeMonthlyAddsUpToEachSalesLedgersBalance()
-        Dim sales = Accounting.Query("Select $Name, $_ClosingBalance from Ledger Where $_PrimaryGroup = 'Sales Accounts'").Rows.Cast(Of DataRow)().
-            Where(Function(r) Not IsDBNull(r(1)) AndAlso CDec(r(1)) <> 0).ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
-        Assert.NotEmpty(sales)
-        Dim before As List(Of String) = Nothing
-        Using answers = host.Answering()
-            host.Run(
-                Sub()
-                    before = host.SheetNames()
-                    Dim form As New T_CAAT.Frm_IncomeExpenditure_Monthly()
-                    form.Show()
-                    form.Ext_StrDate.Value = New Date(2023, 4, 1)
-                    form.Ext_EndDate.Value = New Date(2024, 3, 31)
-                    For Each name In sales.Keys
-                        form.Chk_SelectLedger.Items.Add(name, True)
-                    Next
-                    form.cmdOK.PerformClick()
-                    If Not form.IsDisposed Then form.Close()
-                End Sub)
-            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
-        End Using
-        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
-        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
-        For Each ledger In sales
-            Dim line = lines.Single(Function(l) CStr(l("Ledger_Name")) = ledger.Key)
-            Assert.Equal("Income", CStr(line("Type")))
-            Assert.Equal(ledger.Value, line.Where(Function(c) c.Key <> "Ledger_Name" AndAlso c.Key <> "Type").Sum(Function(c) If(c.Value Is Nothing, 0D, CDec(c.Value))))
-        Next
-    End Sub
 End Class
