@@ -886,4 +886,53 @@ Partial Public Class Frm_SalesData
         Catch ex As Exception
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Rows deleted on the Fill Data tab change the totals, so the Statistics tab counts the grid
+    ''' again each time it is chosen, with the same routine Convert Data used for the type.
+    ''' </summary>
+    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        Try
+            If TabControl1.SelectedTab Is Nothing OrElse TabControl1.SelectedTab.Name <> "tab_Statistics" Then Exit Sub
+            If dgv_SalesData.Rows.Count = 0 Then Exit Sub
+            If rb_Sales.Checked = True Or Rb_DeliveryNote.Checked = True Or rb_MultipleTrans.Checked = True Then
+                GetStatistics()
+            Else
+                Call SalesPurchGetStatistics()
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' An IGST amount column means IGST rows, whose ledgers come from the IGST rate-wise grid: in
+    ''' automatic entry that grid is the one shown, and the rate column's error is cleared.
+    ''' </summary>
+    Private Sub cb_IGSTAmt2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_IGSTAmt2.SelectedIndexChanged
+        Try
+            If cb_IGSTAmt2.SelectedItem Is Nothing OrElse cb_IGSTAmt2.SelectedItem.ToString() = "----Select the column----" Then Exit Sub
+            ErrorProvider1.SetError(cb_ColumnToSegragateIGST, "")
+            If rb_AutoEntry.Checked = True Then
+                rb_ParentIGST.Checked = True
+                rb_ParentIGST_Click(rb_ParentIGST, EventArgs.Empty)
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Connected, the rate-wise grids take their ledger columns from the accounting program's
+    ''' ledgers, as Convert Data prepares them, and the parent-tax choices show with them.
+    ''' </summary>
+    Private Sub chk_ConnectToTallyTransType_CheckedChanged(sender As Object, e As EventArgs) Handles chk_ConnectToTallyTransType.CheckedChanged
+        Try
+            rb_ParentIGST.Visible = chk_ConnectToTallyTransType.Checked
+            rb_ParentSGSTCGST.Visible = chk_ConnectToTallyTransType.Checked
+            If chk_ConnectToTallyTransType.Checked = True Then
+                If dgv_SegrgatedDataCGSTSGST.Columns.Contains("GSTSalesLedger") = False Then GetledgersForSegregated("CGSTSGST")
+                If dgv_SegrgatedDataIGST.Columns.Contains("GSTSalesLedger") = False Then GetledgersForSegregated("IGST")
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
 End Class
