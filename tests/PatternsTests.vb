@@ -41,4 +41,48 @@ Public Class PatternsTests
         Assert.Contains("PAN", textColumns)
         Assert.DoesNotContain("Amount", textColumns)
     End Sub
+
+    <Fact>
+    Public Sub PatternsFlagsThePanColumnsRowsThatAreNotPans()
+        Dim saved = Path.Combine(Path.GetTempPath(), "PanCheck_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Add()
+                    Dim ws = wb.ActiveSheet
+                    ws.Name = "Parties"
+                    ws.Cells(1, 1).Value = "PartyName" : ws.Cells(1, 2).Value = "PAN" : ws.Cells(1, 3).Value = "Amount"
+                    ws.Cells(2, 1).Value = "Alpha Retail" : ws.Cells(2, 2).Value = "AAAPL1234C" : ws.Cells(2, 3).Value = 1000
+                    ws.Cells(3, 1).Value = "Beta Traders" : ws.Cells(3, 2).Value = "ABCDE1234F" : ws.Cells(3, 3).Value = 2500
+                    ws.Cells(4, 1).Value = "Gamma Stores" : ws.Cells(4, 2).Value = "XYZ12" : ws.Cells(4, 3).Value = 300
+                    ws.Cells(5, 1).Value = "Delta Mills" : ws.Cells(5, 2).Value = "AABCD5678K" : ws.Cells(5, 3).Value = 700
+                    wb.SaveAs(saved)
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_PANValidation)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            f.Cbo_PanField.SelectedItem = "PAN"
+                            f.Btn_Ok.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Dim status = lines.ToDictionary(Function(l) CStr(l("PartyName")), Function(l) CStr(l("Status")))
+        Assert.Equal(4, status.Count)
+        Assert.Equal("Valid", status("Alpha Retail"))
+        Assert.Equal("Invalid", status("Beta Traders"))
+        Assert.Equal("Invalid", status("Gamma Stores"))
+        Assert.Equal("Valid", status("Delta Mills"))
+        Assert.Equal("AAAPL1234C", CStr(lines.First(Function(l) CStr(l("PartyName")) = "Alpha Retail")("PAN")))
+    End Sub
 End Class
