@@ -57,7 +57,9 @@ Partial Public Class Frm_PANValidation
             Case "PAN"
                 Regx = "^[A-Z]{3}[" & String.Join("", Types) & "][A-Z][0-9]{4}[A-Z]$"
             Case "TAN"
-                Regx = "^" & If(RB2_Specified.Checked And Txt_TanCityState.Text.Trim <> "", Regex.Escape(Txt_TanCityState.Text.Trim.ToUpper), "[A-Z]{3}") & "[A-Z]" &
+                ' A TAN is four letters, five digits and a letter: the city code, then the letter the
+                ' Deductor choice names, which follows it.
+                Regx = "^" & If(RB2_Specified.Checked And Txt_TanCityState.Text.Trim <> "", Regex.Escape(Txt_TanCityState.Text.Trim.ToUpper), "[A-Z]{3}") &
                     If(RBtn2_Specified.Checked And Txt_TanDeductor.Text.Trim <> "", Regex.Escape(Txt_TanDeductor.Text.Trim.ToUpper), "[A-Z]") & "[0-9]{5}[A-Z]$"
             Case "GSTIN"
                 Dim State As String = "[0-9]{2}"
