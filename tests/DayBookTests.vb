@@ -1,0 +1,55 @@
+''' <summary>Export › Accounting › DayBook › Transactions: the day book of the period for the chosen ledgers.</summary>
+<Collection("Host")>
+Public Class DayBookTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    <Fact>
+    Public Sub TransactionsOfOneLedgerAddUpToItsMovementInTheYear()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = "DayBook_Ledger" AndAlso x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            Try
+                                Find(Of DateTimePicker)(f, "Dtp_StartDate").Value = New Date(2023, 4, 1)
+                                Find(Of DateTimePicker)(f, "Dtp_EndDate").Value = New Date(2024, 3, 31)
+                                Dim ledgers = Find(Of CheckedListBox)(f, "Chk_SelectLedger")
+                                ledgers.SetItemChecked(ledgers.Items.IndexOf("Cash"), True)
+                                Find(Of Button)(f, "cmdOK").PerformClick()
+                            Finally
+                                If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                            End Try
+                        End Sub
+                    driver.Start()
+                    host.Ribbon.Mnu_TCAAT_DBTransactions.PerformClick()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim added As String = Nothing
+        host.Run(Sub() added = host.SheetNames().Except(before).Single())
+        Assert.StartsWith("DayBook_Transactions", added)
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, added))
+        Assert.NotEmpty(lines)
+        Assert.All(lines, Sub(l) Assert.Equal("Cash", CStr(l("Ledger Name"))))
+        ' Credit less debit of the year is the ledger's movement (credit positive over ODBC).
+        Dim cash = Accounting.Query("Select $OpeningBalance, $_ClosingBalance from Ledger Where $Name = 'Cash'").Rows(0)
+        Dim movement As Decimal = CDec(cash(1)) - CDec(cash(0))
+        Assert.Equal(movement, lines.Sum(Function(l) Sheets.Amount(l, "Credit") - Sheets.Amount(l, "Debit")))
+    End Sub
+End Class
