@@ -44,6 +44,9 @@ Namespace XmlServer
                 Case "TNETSA FIXEDASSETSREGISTER" : Return Named.FixedAssets(r, db)
                 Case "TNETSA PENDING ADVANCES" : Return Named.PendingAdvances(r, db)
                 Case "TNETSA RELATIVESIZEFACTOR" : Return Named.RelativeSize(r, db)
+                Case "RATIO ANALYSIS" : Return Summaries.RatioAnalysis(r, db)
+                Case "GSTTRGLDOCSUMMARY DRILLDOWN" : Return Summaries.DocSummary(r, db)
+                Case "GST HSNSAC SUMMARY" : Return Summaries.HsnSacSummary(r, db)
                 Case "SALES VOUCHERS", "PURCHASE VOUCHERS", "JOURNAL VOUCHERS", "RECEIPT VOUCHERS", "PAYMENT VOUCHERS", "CONTRA VOUCHERS",
                      "DEBIT NOTE VOUCHERS", "CREDIT NOTE VOUCHERS"
                     Return Vouchers.Export(r, db, r.Id.Trim().Substring(0, r.Id.Trim().Length - " Vouchers".Length))
