@@ -65,12 +65,12 @@ Public Class RatioAndGstSummaryTests
             Sub() T_CAAT.Globals.ThisAddIn.GST_Trans_GSTR1_Doc_Sumy.Execute(),
             Sub(f) f.cmdOK.PerformClick())
         Dim sales = Accounting.Query("Select $_TotalVouchers, $_CancelledVouchers, $LastNumber from VoucherType Where $Name = 'Sales'").Rows(0)
-        Dim invoices = lines.Single(Function(l) CStr(l("Nature Of Document")) = "Invoices for outward supply")
-        Assert.Equal(1D, Amount(invoices, "Vch No From"))
-        Assert.Equal(CDec(sales(2)), Amount(invoices, "Vch No To"))
-        Assert.Equal(CDec(sales(0)), Amount(invoices, "No. of Vouchers"))
-        Assert.Equal(CDec(sales(1)), Amount(invoices, "No. of Cancelled Vouchers"))
-        Assert.Equal(CDec(sales(0)) + CDec(sales(1)), Amount(invoices, "Total No. of Vouchers"))
+        Dim invoices = lines.Single(Function(l) CStr(l("NatureOfDocument")) = "Invoices for outward supply")
+        Assert.Equal(1D, Amount(invoices, "VchNoFrom"))
+        Assert.Equal(CDec(sales(2)), Amount(invoices, "VchNoTo"))
+        Assert.Equal(CDec(sales(0)), Amount(invoices, "NoofVouchers"))
+        Assert.Equal(CDec(sales(1)), Amount(invoices, "NoofCancelledVouchers"))
+        Assert.Equal(CDec(sales(0)) + CDec(sales(1)), Amount(invoices, "TotalNoofVouchers"))
     End Sub
 
     <Fact>
@@ -85,12 +85,12 @@ Public Class RatioAndGstSummaryTests
             End Sub)
         Dim books = Accounting.ClosingBalances()
         Dim purchases = Accounting.Query("Select $_ClosingBalance from Ledger Where $_PrimaryGroup = 'Purchase Accounts'").Rows.Cast(Of DataRow)().Sum(Function(r) CDec(r(0)))
-        Assert.Equal(-purchases, lines.Sum(Function(l) Amount(l, "Taxable Value")))
-        Assert.Equal(-books("Input IGST"), lines.Sum(Function(l) Amount(l, "Integrated Tax Amount")))
-        Assert.Equal(-books("Input CGST"), lines.Sum(Function(l) Amount(l, "Central Tax Amount")))
-        Assert.Equal(-books("Input SGST"), lines.Sum(Function(l) Amount(l, "State Tax Amount")))
+        Assert.Equal(-purchases, lines.Sum(Function(l) Amount(l, "TaxableValue")))
+        Assert.Equal(-books("Input IGST"), lines.Sum(Function(l) Amount(l, "IntegratedTaxAmount")))
+        Assert.Equal(-books("Input CGST"), lines.Sum(Function(l) Amount(l, "CentralTaxAmount")))
+        Assert.Equal(-books("Input SGST"), lines.Sum(Function(l) Amount(l, "StateTaxAmount")))
         ' The USB cables bought, less those returned on the debit note.
         Dim usb = lines.Single(Function(l) CStr(l("HSN_SAC")) = "8544")
-        Assert.Equal(15D, Amount(usb, "Total Quantity"))
+        Assert.Equal(15D, Amount(usb, "TotalQuantity"))
     End Sub
 End Class
