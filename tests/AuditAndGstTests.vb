@@ -42,36 +42,22 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
-    Public Sub Gstr1WritesTheReturnsSheet()
-        ' The accounting stand-in serves no GSTR-1 report, so the return comes back empty and the
-        ' job writes its sheet with the no-records line.
-        Dim before As List(Of String) = Nothing
-        Using answers = host.Answering()
-            host.Run(
-                Sub()
-                    before = host.SheetNames()
-                    Dim driver As New Timer With {.Interval = 200}
-                    AddHandler driver.Tick,
-                        Sub()
-                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_GSTR1)().FirstOrDefault(Function(x) x.Visible)
-                            If f Is Nothing Then Exit Sub
-                            driver.Stop()
-                            f.cmdOK.PerformClick()
-                            If Not f.IsDisposed Then f.Close()
-                        End Sub
-                    driver.Start()
-                    T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR1.Execute()
-                    driver.Dispose()
-                End Sub)
-            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
-        End Using
-        Dim first As String = Nothing
-        host.Run(
-            Sub()
-                Dim added = host.SheetNames().Except(before).Single()
-                Assert.StartsWith("GSTR1", added)
-                first = CStr(host.Excel.ActiveWorkbook.Worksheets(added).Cells(1, 1).Value)
-            End Sub)
-        Assert.Equal("No Records Found", first)
+    Public Sub Gstr1SumsTheSalesAndCreditNotesOfTheYear()
+        Dim rows = GstReturnsTests.RunReturn(Of T_CAAT.Frm_GSTR1)(host, Sub() T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR1.Execute(), "GSTR1", Sub(f) f.cmdOK.PerformClick())
+        ' Columns: table, particulars, count, taxable value, IGST, CGST, SGST, cess, tax, invoice value (unsigned).
+        Dim invoices = rows.Where(Function(r) CStr(r(1)).Contains("Invoices")).ToList()
+        Dim notes = rows.Where(Function(r) CStr(r(1)).Contains("Notes")).ToList()
+        Assert.Equal(rows.Count, invoices.Count + notes.Count)
+        Assert.Equal(GstReturnsTests.VouchersOfType("Sales"), invoices.Sum(Function(r) GstReturnsTests.Num(r(2))))
+        Assert.Equal(GstReturnsTests.VouchersOfType("Credit Note"), notes.Sum(Function(r) GstReturnsTests.Num(r(2))))
+        Dim net = Function(c As Integer) invoices.Sum(Function(r) GstReturnsTests.Num(r(c))) - notes.Sum(Function(r) GstReturnsTests.Num(r(c)))
+        Dim books = GstReturnsTests.GstBooks()
+        Assert.Equal(books("Sales Accounts"), net(3))
+        Assert.Equal(books("Output IGST"), net(4))
+        Assert.Equal(books("Output CGST"), net(5))
+        Assert.Equal(books("Output SGST"), net(6))
+        For Each r In rows
+            Assert.Equal(GstReturnsTests.Num(r(3)) + GstReturnsTests.Num(r(8)), GstReturnsTests.Num(r(9)))
+        Next
     End Sub
 End Class
