@@ -21,7 +21,7 @@ Namespace XmlServer
 
         ''' <summary>One table line: the figures of the vouchers given, summed.</summary>
         Private Class Line
-            Public Table As String, Particulars As String
+            Public Table As String, Particulars As String, Detail As Boolean = True
             Public Vs As New List(Of GstVch)
         End Class
 
@@ -72,7 +72,7 @@ Namespace XmlServer
             For Each l In lines
                 If l.Vs.Count = 0 AndAlso Not showNil Then Continue For
                 row(l.Table, l.Particulars, l.Vs)
-                If explode Then
+                If explode AndAlso l.Detail Then
                     For Each g In l.Vs.Where(Function(x) x.V IsNot Nothing)
                         row("", g.V.F("$PartyLedgerName") & " (" & g.V.F("$VoucherTypeName") & " " & g.V.F("$VoucherNumber") & ", " & DDate(CDate(g.V.Row("$Date"))) & ")", New List(Of GstVch) From {g})
                     Next
@@ -81,8 +81,8 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
-        Private Function Tbl(table As String, particulars As String, vs As IEnumerable(Of GstVch)) As Line
-            Dim x As New Line With {.Table = table, .Particulars = particulars}
+        Private Function Tbl(table As String, particulars As String, vs As IEnumerable(Of GstVch), Optional detail As Boolean = True) As Line
+            Dim x As New Line With {.Table = table, .Particulars = particulars, .Detail = detail}
             x.Vs.AddRange(vs)
             Return x
         End Function
@@ -128,7 +128,7 @@ Namespace XmlServer
                     Tbl("3.1(c)", "Other outward supplies (nil rated, exempted)", outward.Where(Function(g) g.Tax = 0)),
                     Tbl("3.2", "Inter-State supplies made to unregistered persons", outward.Where(Function(g) g.Tax <> 0 AndAlso g.Interstate AndAlso Not g.Registered)),
                     Tbl("4(A)(5)", "All other ITC", inward.Where(Function(g) g.Tax <> 0)),
-                    Tbl("4(C)", "Net ITC available", inward.Where(Function(g) g.Tax <> 0)),
+                    Tbl("4(C)", "Net ITC available", inward.Where(Function(g) g.Tax <> 0), False),
                     Tbl("5", "Inward supplies exempt, nil rated and non-GST", inward.Where(Function(g) g.Tax = 0))},
                     True, False, explode)
             End If
