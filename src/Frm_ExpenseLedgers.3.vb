@@ -72,59 +72,10 @@ Partial Public Class Frm_ExpenseLedgers
         Else
             StrExpFlds = String.Join(",", TCAAT_DisplayFldList.Cast(Of Object).Select(Function(f) f.ToString))
         End If
-        Dim objConn2 As Object = Nothing
-        Dim objRS As Object = Nothing
         WINCER_PF.processThread.Show("Loading Expense Ledgers Results...Please Wait")
-        Try
-            objConn2 = CreateObject("ADODB.Connection")
-            If IntPtr.Size = 4 Then
-                objConn2.Open("DSN=TallyODBC_9000;")
-            Else
-                objConn2.Open("DSN=TallyODBC64_9000;")
-            End If
-            objRS = CreateObject("ADODB.Recordset")
-            ' 3 is adUseClient; in Open, 1 is adOpenKeyset and 3 is adLockOptimistic.
-            objRS.CursorLocation = 3
-            Dim objCmd = CreateObject("ADODB.Command")
-            objCmd.ActiveConnection = objConn2
-            objCmd.CommandText = "Select " & StrExpFlds & " from LedgerUnderExpensesGroup" & If(Condition = Nothing, "", " where " & Condition)
-            If Condition <> Nothing Then
-                For Each Value As Object In Values
-                    ' Type 200 is adVarChar and 5 adDouble; direction 1 is adParamInput.
-                    If TypeOf Value Is String Then
-                        objCmd.Parameters.Append(objCmd.CreateParameter("Value", 200, 1, CStr(Value).Length, Value))
-                    Else
-                        objCmd.Parameters.Append(objCmd.CreateParameter("Value", 5, 1, 8, Value))
-                    End If
-                Next
-            End If
-            objRS.Open(objCmd, Type.Missing, 1, 3)
-        Catch ex As Exception
-            HttpReplace()
-            EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return False
-        End Try
-        Try
-            HttpReplace()
-        Catch ex As Exception
-        End Try
-
         GFName = "Expense Ledgers"
-        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
-        Try
-            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
-        Catch ex As Exception
-        End Try
-        Try
-            Delimiters()
-        Catch ex As Exception
-        End Try
-        Dim TmpQryTbl As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(objRS, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
-        TmpQryTbl.Refresh()
-        objConn2.Close()
-        objConn2 = Nothing
+        If Not QueryMaster_ToNewSheet("Select " & StrExpFlds & " from LedgerUnderExpensesGroup" & If(Condition = Nothing, "", " where " & Condition),
+                                      If(Condition = Nothing, {}, Values), SheetName) Then Return False
 
         Try
             ' Strips "$" from the field names in row 1, so "$$Alias" becomes "Alias".

@@ -68,53 +68,10 @@ Partial Public Class Frm_GroupConfig
         Else
             includedflds = String.Join(",", TCAAT_DisplayFldList.Cast(Of Object).Select(Function(f) f.ToString))
         End If
-        Dim ODBCConn As Object = Nothing
-        Dim ODBCRs As Object = Nothing
         WINCER_PF.processThread.Show("Loading Group Config Results...Please Wait")
-        Try
-            ODBCConn = CreateObject("ADODB.Connection")
-            If IntPtr.Size = 4 Then
-                ODBCConn.Open("DSN=TallyODBC_9000;")
-            Else
-                ODBCConn.Open("DSN=TallyODBC64_9000;")
-            End If
-            ODBCRs = CreateObject("ADODB.Recordset")
-            ' 3 is adUseClient; in Open, 1 is adOpenKeyset and 3 is adLockOptimistic.
-            ODBCRs.CursorLocation = 3
-            Dim ODBCCmd = CreateObject("ADODB.Command")
-            ODBCCmd.ActiveConnection = ODBCConn
-            ODBCCmd.CommandText = "Select " & includedflds & " from Groups" & If(Condition = Nothing, "", " where " & Condition)
-            If Condition <> Nothing Then
-                ' Type 200 is adVarChar and direction 1 is adParamInput.
-                ODBCCmd.Parameters.Append(ODBCCmd.CreateParameter("Value", 200, 1, Value.Length, Value))
-            End If
-            ODBCRs.Open(ODBCCmd, Type.Missing, 1, 3)
-        Catch ex As Exception
-            HttpReplace()
-            EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return False
-        End Try
-        Try
-            HttpReplace()
-        Catch ex As Exception
-        End Try
-
         GFName = "Group Config"
-        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
-        Try
-            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
-        Catch ex As Exception
-        End Try
-        Try
-            Delimiters()
-        Catch ex As Exception
-        End Try
-        Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(ODBCRs, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
-        qt.Refresh()
-        ODBCConn.Close()
-        ODBCConn = Nothing
+        If Not QueryMaster_ToNewSheet("Select " & includedflds & " from Groups" & If(Condition = Nothing, "", " where " & Condition),
+                                      If(Condition = Nothing, {}, {CObj(Value)}), SheetName) Then Return False
 
         Try
             ' Strips "$" from the field names in row 1, so "$$Alias" becomes "Alias".

@@ -72,53 +72,10 @@ Partial Public Class Frm_RevenueLedgers
         Else
             fields = String.Join(",", TCAAT_DisplayFldList.Cast(Of Object).Select(Function(f) f.ToString))
         End If
-        Dim objConnection As Object = Nothing
-        Dim objRecordset As Object = Nothing
         WINCER_PF.processThread.Show("Loading Revenue Ledgers Results...Please Wait")
-        Try
-            objConnection = CreateObject("ADODB.Connection")
-            If IntPtr.Size = 4 Then
-                objConnection.Open("DSN=TallyODBC_9000;")
-            Else
-                objConnection.Open("DSN=TallyODBC64_9000;")
-            End If
-            objRecordset = CreateObject("ADODB.Recordset")
-            ' 3 is adUseClient; in Open, 1 is adOpenKeyset and 3 is adLockOptimistic.
-            objRecordset.CursorLocation = 3
-            Dim objCommand = CreateObject("ADODB.Command")
-            objCommand.ActiveConnection = objConnection
-            objCommand.CommandText = "Select " & fields & " from ListofAllLedgers Where " & FinalCond4RevenueLedgers & If(Condition = Nothing, "", " And " & Condition)
-            If Condition <> Nothing Then
-                ' Type 5 is adDouble and direction 1 is adParamInput.
-                objCommand.Parameters.Append(objCommand.CreateParameter("Zero", 5, 1, 8, 0))
-            End If
-            objRecordset.Open(objCommand, Type.Missing, 1, 3)
-        Catch ex As Exception
-            HttpReplace()
-            EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return False
-        End Try
-        Try
-            HttpReplace()
-        Catch ex As Exception
-        End Try
-
         GFName = "Revenue Ledgers"
-        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
-        Try
-            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
-        Catch ex As Exception
-        End Try
-        Try
-            Delimiters()
-        Catch ex As Exception
-        End Try
-        Dim query As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(objRecordset, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
-        query.Refresh()
-        objConnection.Close()
-        objConnection = Nothing
+        If Not QueryMaster_ToNewSheet("Select " & fields & " from ListofAllLedgers Where " & FinalCond4RevenueLedgers & If(Condition = Nothing, "", " And " & Condition),
+                                      If(Condition = Nothing, {}, {CObj(0)}), SheetName) Then Return False
 
         Try
             ' Strips "$" from the field names in row 1, so "$$Alias" becomes "Alias".

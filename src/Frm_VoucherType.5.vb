@@ -65,49 +65,9 @@ Partial Public Class Frm_VoucherType
                            "$IsTaxInvoice as [Is Tax Invoice], $UseForExciseTraderInvoice as [UseForExciseTraderInvoice], $UseForExcise as [Use For Excise], " &
                            "$BeginningNumber as [Beginning Number], $_TotalVouchers as [Total Vouchers], $_CancelledVouchers as [Cancelled Vouchers]"
         End If
-        Dim conXL As Object = Nothing
-        Dim recXL As Object = Nothing
         STartProgressBar()
-        Try
-            conXL = CreateObject("ADODB.Connection")
-            If IntPtr.Size = 4 Then
-                conXL.Open("DSN=TallyODBC_9000;")
-            Else
-                conXL.Open("DSN=TallyODBC64_9000;")
-            End If
-            Dim Cmd As Object = CreateObject("ADODB.Command")
-            Cmd.ActiveConnection = conXL
-            Cmd.CommandText = "Select " & FieldDetails & " from VoucherType" & If(Condition = Nothing, "", " where " & Condition)
-            ' 200 is adVarChar and 5 adDouble: the value the field is compared with.
-            If Condition <> Nothing Then Cmd.Parameters.Append(Cmd.CreateParameter("Value", If(TypeOf Value Is String, 200, 5), 1, 255, Value))
-            recXL = CreateObject("ADODB.Recordset")
-            recXL.CursorLocation = 3
-            recXL.Open(Cmd)
-        Catch ex As Exception
-            HttpReplace()
-            EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return False
-        End Try
-        Try
-            HttpReplace()
-        Catch ex As Exception
-        End Try
-
-        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
-        Try
-            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
-        Catch ex As Exception
-        End Try
-        Try
-            Delimiters()
-        Catch ex As Exception
-        End Try
-        Dim QueryTab As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(recXL, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
-        QueryTab.Refresh()
-        conXL.Close()
-        conXL = Nothing
+        If Not QueryMaster_ToNewSheet("Select " & FieldDetails & " from VoucherType" & If(Condition = Nothing, "", " where " & Condition),
+                                      If(Condition = Nothing, {}, {Value}), SheetName) Then Return False
         Format_QueryMasterSheet(New String() {})
 
         'TCAAT Activity log code

@@ -500,6 +500,64 @@ Public Module GlobalFunctions
         Globals.Ribbons.Ribbon1.Mnu_TCAAT_SearchAndRun.PerformClick()
     End Sub
     ''' <summary>
+    ''' Runs Sql (each "?" takes the next of Values: strings as text, anything else as a number)
+    ''' against the accounting system's ODBC source and lays the result from A1 of a new sheet
+    ''' named SheetName after the active one. When the accounting system cannot be reached it says
+    ''' so and returns False, adding no sheet.
+    ''' </summary>
+    Public Function QueryMaster_ToNewSheet(Sql As String, Values As Object(), SheetName As String) As Boolean
+        Dim Conn As Object = Nothing
+        Dim Rs As Object = Nothing
+        Try
+            Conn = CreateObject("ADODB.Connection")
+            If IntPtr.Size = 4 Then
+                Conn.Open("DSN=TallyODBC_9000;")
+            Else
+                Conn.Open("DSN=TallyODBC64_9000;")
+            End If
+            Dim Cmd As Object = CreateObject("ADODB.Command")
+            Cmd.ActiveConnection = Conn
+            Cmd.CommandText = Sql
+            For Each Value As Object In Values
+                ' Type 200 is adVarChar and 5 adDouble; direction 1 is adParamInput.
+                If TypeOf Value Is String Then
+                    Cmd.Parameters.Append(Cmd.CreateParameter("Value", 200, 1, CStr(Value).Length, Value))
+                Else
+                    Cmd.Parameters.Append(Cmd.CreateParameter("Value", 5, 1, 8, Value))
+                End If
+            Next
+            Rs = CreateObject("ADODB.Recordset")
+            ' 3 is adUseClient; in Open, 1 is adOpenKeyset and 3 is adLockOptimistic.
+            Rs.CursorLocation = 3
+            Rs.Open(Cmd, Type.Missing, 1, 3)
+        Catch ex As Exception
+            HttpReplace()
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return False
+        End Try
+        Try
+            HttpReplace()
+        Catch ex As Exception
+        End Try
+
+        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(After:=Globals.ThisAddIn.Application.ActiveSheet)
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(SheetName)
+        Catch ex As Exception
+        End Try
+        Try
+            Delimiters()
+        Catch ex As Exception
+        End Try
+        Dim Table As Microsoft.Office.Interop.Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Rs, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+        Table.Refresh()
+        Conn.Close()
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Formats the active sheet the query table has just filled, as the master exports do: "$"
     ''' stripped from the headers, bold frozen header row, AutoFilter, and the named amount columns
     ''' right aligned in Comma style. An empty result leaves "No Records Found".
