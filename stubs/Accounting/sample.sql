@@ -345,3 +345,11 @@ INSERT INTO tl_costentry (`$VoucherID`, `$LedgerName`, `$Category`, `$CostCentre
  (32, 'Basic Pay', 'Primary Cost Category', 'Anil Kumar', -36000),
  (32, 'Basic Pay', 'Primary Cost Category', 'Priya Nair', -26000),
  (36, 'Wages', 'Primary Cost Category', 'Pune Branch', -6000);
+
+-- Professional Tax deducted from each employee in the payroll vouchers (200 a month each).
+UPDATE tl_ledger SET `$IsCostCentresOn` = 'Yes' WHERE `$Name` = 'Professional Tax';
+INSERT INTO tl_costentry (`$VoucherID`, `$LedgerName`, `$Category`, `$CostCentre`, `$Amount`) VALUES
+ (9, 'Professional Tax', 'Primary Cost Category', 'Anil Kumar', 200),
+ (9, 'Professional Tax', 'Primary Cost Category', 'Priya Nair', 200),
+ (32, 'Professional Tax', 'Primary Cost Category', 'Anil Kumar', 200),
+ (32, 'Professional Tax', 'Primary Cost Category', 'Priya Nair', 200);

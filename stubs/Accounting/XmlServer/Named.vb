@@ -63,9 +63,11 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
-        ''' <summary>Receipts and Payments: cash and bank opening, receipts and payments by group, closing.</summary>
+        ''' <summary>Receipts and Payments: cash and bank opening, receipts and payments by group (by ledger
+        ''' with IsLedgerWise), closing.</summary>
         Public Function ReceiptsAndPayments(r As Req, db As Db) As String
             Dim b As New Books(db, r.FromDate, r.ToDate)
+            Dim ledgerWise = r.Flag("IsLedgerWise")
             Dim cb = CashBank(b, {"Cash-in-Hand", "Bank Accounts", "Bank OD A/c"})
             Dim names = cb.Select(Function(l) l.Name).ToList()
             Dim receipts As New Dictionary(Of String, Decimal), payments As New Dictionary(Of String, Decimal)
@@ -73,7 +75,7 @@ Namespace XmlServer
                 If Not v.Ledger.Any(Function(x) names.Contains(Str(x("$LedgerName")))) Then Continue For
                 For Each x In v.Ledger.Where(Function(y) Not names.Contains(Str(y("$LedgerName"))))
                     Dim l = b.Find(Str(x("$LedgerName")))
-                    Dim g = If(l Is Nothing, Str(x("$LedgerName")), l.Primary.Name)
+                    Dim g = If(l Is Nothing OrElse ledgerWise, Str(x("$LedgerName")), l.Primary.Name)
                     Dim target = If(Dec(x("$Amount")) > 0, receipts, payments)
                     target(g) = If(target.ContainsKey(g), target(g), 0D) + Dec(x("$Amount"))
                 Next
@@ -110,28 +112,30 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
-        ''' <summary>Parties with their GST registration, numbered.</summary>
+        ''' <summary>Parties with their GST registration, numbered; each party's fields flat under ENVELOPE,
+        ''' from MULTILEDSLNO to PARTYGSTIN (the add-in wraps each run in its own TITLE).</summary>
         Public Function PartyGstin(r As Req, db As Db) As String
             Dim res As New List(Of XElement)
             Dim n = 0
             For Each l In Parties(db)
                 n += 1
-                res.Add(E("TITLE", E("MULTILEDSLNO", n.ToString(Inv)), E("MULTILEDLEDNAME", Str(l("$Name"))),
+                res.AddRange({E("MULTILEDSLNO", n.ToString(Inv)), E("MULTILEDLEDNAME", Str(l("$Name"))),
                     E("MULTILEDADDRESS", String.Join(", ", {"$Address1", "$Address2", "$Address3"}.Select(Function(a) Str(l(a))).Where(Function(a) a <> ""))),
                     E("COUNTRYNAME", Str(l("$CountryName"))), E("LEDSTATENAME", Str(l("$LedStateName"))),
-                    E("GSTREGISTRATIONTYPE", Str(l("$GSTRegistrationType"))), E("PARTYGSTIN", Str(l("$PartyGSTIN")))))
+                    E("GSTREGISTRATIONTYPE", Str(l("$GSTRegistrationType"))), E("PARTYGSTIN", Str(l("$PartyGSTIN")))})
             Next
             Return Flat(res)
         End Function
 
-        ''' <summary>GST rates set on stock groups and items, with how many items take each rate.</summary>
+        ''' <summary>GST rates set on stock groups and items, each with its own HSN and rates (a group with its item count).</summary>
         Public Function GstRates(r As Req, db As Db) As String
             Dim applFrom = db.Scalar("SELECT `$GSTApplicableDate` FROM tl_company ORDER BY (`$IsCurrent` = 'Yes') DESC LIMIT 1")
             Dim items = db.Query("SELECT * FROM tl_stockitem ORDER BY `$Name`").Rows.Cast(Of DataRow)().ToList()
             Dim res As New List(Of XElement)
-            Dim emit = Sub(x As DataRow, own As Integer, fromGroup As Integer)
-                           res.Add(E("GSTRATENAME", Str(x("$Name"))))
-                           res.Add(E("GSTITEMOFRATECOUNT", own.ToString(Inv)))
+            ' One record each: GSTMASTERITEMSRATE (the add-in adds its empty GSTITEMOFRATECOUNT), the
+            ' record's own details, then GSTITEMOFGRPRATECOUNT (a group's item count).
+            Dim emit = Sub(x As DataRow, count As String)
+                           res.Add(E("GSTMASTERITEMSRATE", Str(x("$Name"))))
                            res.Add(E("GSTAPPLFROM", If(applFrom Is Nothing, "", DDate(CDate(applFrom)))))
                            res.Add(E("GSTHSNCODE", Str(x("$HSNCode"))))
                            res.Add(E("GSTTAXTYPE", If(Dec(x("$IntegratedTax")) = 0, "Exempt", "Taxable")))
@@ -139,14 +143,13 @@ Namespace XmlServer
                            res.Add(E("CGSTRATE", Dec(x("$CentralTax")).ToString("0.##", Inv)))
                            res.Add(E("SGSTRATE", Dec(x("$StateTax")).ToString("0.##", Inv)))
                            res.Add(E("GSTADDITIONALCESS", Dec(x("$Cess")).ToString("0.##", Inv)))
-                           res.Add(E("GSTITEMOFGRPRATECOUNT", fromGroup.ToString(Inv)))
+                           res.Add(E("GSTITEMOFGRPRATECOUNT", count))
                        End Sub
             For Each g As DataRow In db.Query("SELECT * FROM tl_stockgroup WHERE `$IntegratedTax` <> 0 OR `$HSNCode` <> '' ORDER BY `$Name`").Rows
-                Dim mine = items.Where(Function(i) Str(i("$Parent")) = Str(g("$Name"))).ToList()
-                emit(g, mine.Where(Function(i) Dec(i("$IntegratedTax")) <> 0).Count(), mine.Where(Function(i) Dec(i("$IntegratedTax")) = 0).Count())
+                emit(g, items.Where(Function(i) Str(i("$Parent")) = Str(g("$Name"))).Count().ToString(Inv))
             Next
             For Each i In items.Where(Function(x) Dec(x("$IntegratedTax")) <> 0 OrElse Str(x("$HSNCode")) <> "")
-                emit(i, 1, 0)
+                emit(i, "")
             Next
             Return Flat(res)
         End Function

@@ -7,6 +7,7 @@ Namespace XmlServer
     Public Module Reports
         Public Function Answer(r As Req, db As Db) As String
             Dim id = r.Id.Trim().ToUpperInvariant()
+            If r.Flag("ColumnarDayBook") Then Return Vouchers.Columnar(r, db)
             Select Case id
                 Case "TRIAL BALANCE", "TRIALBALANCE" : Return TrialBalance(r, db)
                 Case "NEGATIVE LEDGERS" : Return TrialBalance(r, db, "negative")

@@ -109,15 +109,18 @@ Namespace XmlServer
                         Return s
                     End Function
             Dim emit As Action(Of String) = Nothing
+            ' A group's children, sub-groups and items together, in name order.
             emit = Sub(g As String)
-                       For Each sub_ In groups.Where(Function(x) x.Item2 = g)
-                           Dim s = total(sub_.Item1)
-                           If Not show(s) Then Continue For
-                           res.AddRange(Line(sub_.Item1, s))
-                           If explode Then emit(sub_.Item1)
-                       Next
-                       For Each i In itemList.Where(Function(x) x.Parent = g AndAlso show(x))
-                           If explode OrElse g = "" Then res.AddRange(Line(i.Name, i))
+                       Dim children = groups.Where(Function(x) x.Item2 = g).Select(Function(x) Tuple.Create(x.Item1, total(x.Item1), True)).
+                           Concat(itemList.Where(Function(x) x.Parent = g).Select(Function(x) Tuple.Create(x.Name, x, False)))
+                       For Each c In children.OrderBy(Function(x) x.Item1, StringComparer.OrdinalIgnoreCase)
+                           If Not show(c.Item2) Then Continue For
+                           If c.Item3 Then
+                               res.AddRange(Line(c.Item1, c.Item2))
+                               If explode Then emit(c.Item1)
+                           ElseIf explode OrElse g = "" Then
+                               res.AddRange(Line(c.Item1, c.Item2))
+                           End If
                        Next
                    End Sub
             emit("")
