@@ -1,0 +1,174 @@
+''' <summary>
+''' Jobs whose sheets come from the accounting stand-in's XML reports (registers, cash book, payroll, cost
+''' centres, orders, stock, GST masters, receipts and payments), run from their buttons as a user does.
+''' </summary>
+<Collection("Host")>
+Public Class XmlReportsTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    ''' <summary>Starts the job; when its form is up, fill sets it and presses OK. Returns the rows of the sheet added.</summary>
+    Private Function RunJob(Of TForm As Form)(start As Action, fill As Action(Of TForm), ParamArray answers As DialogResult()) As List(Of Dictionary(Of String, Object))
+        Dim before As List(Of String) = Nothing
+        Using dialogs = host.Answering(answers)
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            fill(f)
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    start()
+                    driver.Dispose()
+                End Sub)
+            Assert.True(dialogs.Texts.Count = answers.Length, String.Join(" | ", dialogs.Texts))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Return lines
+    End Function
+
+    ''' <summary>A columnar sheet's vouchers: each dated row with the ledger and stock rows under it.</summary>
+    Private Shared Function Blocks(lines As List(Of Dictionary(Of String, Object))) As List(Of List(Of Dictionary(Of String, Object)))
+        Dim res As New List(Of List(Of Dictionary(Of String, Object)))
+        For Each l In lines
+            If l("Date") IsNot Nothing Then res.Add(New List(Of Dictionary(Of String, Object))) Else Assert.NotEmpty(res)
+            res.Last().Add(l)
+        Next
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub ContraRegisterListsEachVoucherWithItsLedgers()
+        Dim lines = RunJob(Of T_CAAT.Frm_ContraRegisters)(Sub() host.Ribbon.Mnu_TCAAT_OtherContra.PerformClick(),
+            Sub(f)
+                f.Chk_SelectAll.Checked = True
+                f.cmdOK.PerformClick()
+            End Sub)
+        Dim vouchers = Blocks(lines)
+        Assert.Equal(CDec(Accounting.Query("Select $_TotalVouchers from VoucherType Where $Name = 'Contra'").Rows(0)(0)), vouchers.Count)
+        For Each v In vouchers
+            Assert.Equal("Contra", CStr(v(0)("Vch Type")))
+            ' Its ledger lines balance, and the party's line carries the voucher's amount.
+            Assert.Equal(0D, v.Skip(1).Sum(Function(l) Amount(l, "Gross Total")))
+            Assert.Contains(v.Skip(1), Function(l) CStr(l("Particulars")) = CStr(v(0)("Particulars")) AndAlso Amount(l, "Gross Total") = Amount(v(0), "Gross Total"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CashBookAddsUpToTheCashMovementOfTheYear()
+        Dim lines = RunJob(Of T_CAAT.Frm_CashBookCol)(Sub() T_CAAT.Globals.ThisAddIn.ACC_Daybok_Cash_Trans.Execute(), Sub(f) f.cmdOK.PerformClick())
+        Dim vouchers = Blocks(lines).Select(Function(b) b(0)).ToList()
+        Dim cash = Accounting.Query("Select $OpeningBalance, $_ClosingBalance from Ledger Where $Name = 'Cash'").Rows(0)
+        Assert.Equal(CDec(cash(1)) - CDec(cash(0)), vouchers.Sum(Function(l) Amount(l, "Gross Total")))
+        Assert.DoesNotContain(vouchers, Function(l) CStr(l("Particulars")) = "Cash")
+    End Sub
+
+    <Fact>
+    Public Sub PayrollTransactionsShowEachPayHeadOfTheEmployees()
+        Dim lines = RunJob(Of T_CAAT.Frm_PayRoll_Transactions)(Sub() host.Ribbon.Mnu_TCAAT_PayrollTransaction.PerformClick(), Sub(f) f.cmdOK.PerformClick())
+        Dim books = Accounting.ClosingBalances()
+        Dim total = Function(ledger As String, column As String) lines.Where(Function(l) CStr(l("LedgerName")) = ledger).Sum(Function(l) Amount(l, column))
+        Assert.Equal(-books("Basic Pay"), total("Basic Pay", "Debit"))
+        Assert.Equal(books("Professional Tax"), total("Professional Tax", "Credit"))
+        ' Each voucher balances through its Salary Payable line.
+        For Each v In lines.GroupBy(Function(l) CStr(l("VchNumber")))
+            Assert.Equal(v.Sum(Function(l) Amount(l, "Debit")), v.Sum(Function(l) Amount(l, "Credit")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CostCentreTransactionsCarryTheInvoicesAllocations()
+        Dim lines = RunJob(Of T_CAAT.Frm_CostCentre)(Sub() host.Ribbon.Mnu_TCAAT_CCTransactions.PerformClick(),
+            Sub(f)
+                f.Dtp_StartDate.Value = New Date(2023, 4, 1)
+                f.Dtp_EndDate.Value = New Date(2024, 3, 31)
+                f.cmdOK.PerformClick()
+            End Sub)
+        For Each c As DataRow In Accounting.Query("Select $Name, $_CreditTotals from CostCategory").Rows
+            Assert.Equal(CDec(c(1)), lines.Where(Function(l) CStr(l("Category1")) = CStr(c(0))).Sum(Function(l) Amount(l, "CC_Credit1")))
+        Next
+        Assert.Contains(lines, Function(l) CStr(l("VoucherType")) = "Credit Note" AndAlso CStr(l("LedgerName")) = "Sales - Local" AndAlso Amount(l, "CC_Debit1") > 0)
+    End Sub
+
+    <Fact>
+    Public Sub SalesOrdersShowWhatIsLeftAfterTheInvoicesAgainstThem()
+        Dim lines = RunJob(Of T_CAAT.Frm_SalesRegisters_AllOrders)(Sub() host.Ribbon.Mnu_TCAAT_SalesAllOrders.PerformClick(), Sub(f) f.cmdOK.PerformClick())
+        ' Sales 3 was made against order SO/1 for all of it; SO/2 has no invoice yet.
+        Dim so1 = lines.Single(Function(l) CStr(l("OrderNo")) = "SO/1")
+        Assert.Equal("0 Nos", CStr(so1("BalanceQty")).Trim())
+        Assert.Null(so1("OverDue"))
+        Dim so2 = lines.Single(Function(l) CStr(l("OrderNo")) = "SO/2")
+        Assert.Equal(CStr(so2("OrderedQty")), CStr(so2("BalanceQty")))
+        Assert.NotNull(so2("DueOn"))
+    End Sub
+
+    <Fact>
+    Public Sub StockItemListPutsEachItemUnderItsOwnGroup()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    host.Ribbon.Mnu_TCAAT_StockItemList.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Dim items = Accounting.Query("Select $Name, $Parent from StockItem").Rows.Cast(Of DataRow)().ToList()
+        Assert.Equal(items.Count, lines.Count)
+        For Each i In items
+            Assert.Equal(CStr(i(1)), CStr(lines.Single(Function(l) CStr(l("StockItem")) = CStr(i(0)))("Group")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PartyGstinListsEveryPartyWithItsGstin()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    T_CAAT.Globals.ThisAddIn.GST_Master_Party_GSTIN.Execute()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Dim parties = Accounting.Query("Select $Name, $PartyGSTIN, $_PrimaryGroup from Ledger").Rows.Cast(Of DataRow)().
+            Where(Function(r) CStr(r(2)) = "Sundry Debtors" OrElse CStr(r(2)) = "Sundry Creditors").ToList()
+        Assert.Equal(parties.Count, lines.Count)
+        For Each p In parties
+            Assert.Equal(CStr(p(1)), "" & CStr(lines.Single(Function(l) CStr(l("Particulars")) = CStr(p(0)))("GSTIN_UIN")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GstRatesGiveEachItemAndGroupItsOwnHsn()
+        Dim lines = RunJob(Of T_CAAT.Frm_GSTRates1)(Sub() T_CAAT.Globals.ThisAddIn.GST_Master_GSTRates.Execute(), Sub(f) f.cmdOK.PerformClick())
+        Dim masters = Accounting.Query("Select $Name, $_HSNCode from StockItem").Rows.Cast(Of DataRow)().
+            Concat(Accounting.Query("Select $Name, $_HSNCode from StockGroup").Rows.Cast(Of DataRow)()).ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)))
+        Assert.NotEmpty(lines)
+        For Each l In lines
+            Assert.Equal(masters(CStr(l("Particulars"))), "" & CStr(l("HNS_SAC")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LedgerWiseReceiptsAndPaymentsListTheLedgersWithTheSameTotals()
+        Dim lines = RunJob(Of T_CAAT.Frm_RecPay)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Final_Acs_ReceiptsAndPayment.Execute(), Sub(f) f.cmdOK.PerformClick())
+        Dim amountOf = Function(name As String) Amount(lines.First(Function(l) CStr(l("ReceiptPayment")) = name), "Amount")
+        Dim moves = lines.Where(Function(l) l("Amount") IsNot Nothing AndAlso Not CStr(l("ReceiptPayment")).EndsWith(" Balance")).ToList()
+        Dim ledgers = Accounting.ClosingBalances()
+        Assert.All(moves, Sub(l) Assert.True(ledgers.ContainsKey(CStr(l("ReceiptPayment"))), CStr(l("ReceiptPayment"))))
+        Assert.Equal(amountOf("Closing Balance"), amountOf("Opening Balance") - moves.Sum(Function(l) Amount(l, "Amount")))
+    End Sub
+End Class
