@@ -234,8 +234,9 @@ Namespace XmlServer
                 cond &= " AND v.`$MasterID` IN (SELECT `$VoucherID` FROM tl_ledgerentry WHERE `$LedgerName` = ?)"
                 args.Add(book)
             ElseIf id.EndsWith(" Vouchers", StringComparison.OrdinalIgnoreCase) Then
+                Dim kind = id.Substring(0, id.Length - " Vouchers".Length)
                 cond &= " AND (t.`$Parent` = ? OR v.`$VoucherTypeName` = ?)"
-                args.Add(id.Substring(0, id.Length - " Vouchers".Length)) : args.Add(args.Last())
+                args.Add(kind) : args.Add(kind)
             Else
                 Return Empty
             End If
