@@ -259,6 +259,7 @@ Partial Public Class Frm_CostCentre
 
                                 ' There is one pass per cost category of this entry. The category
                                 ' name is repeated on every cost-centre row under it.
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -275,12 +276,11 @@ Partial Public Class Frm_CostCentre
                                     ' directly under the ledger entry.
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
                                         Dim sAllAmount As String = ""
-                                        ' costCentreRows restarts at 0 for each category. The
+                                        ' costCentreRows counts the rows of this ledger entry. The
                                         ' first cost centre writes into the current last row, and
                                         ' each further one adds a row.
                                         If costCentreRows = 0 Then
@@ -327,7 +327,6 @@ Partial Public Class Frm_CostCentre
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = sCostCentre
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = sAllAmount
                                         End If
-                                        ' This counts per category list, not per ledger entry.
                                         costCentreRows = costCentreRows + 1
                                     Next
 
@@ -355,6 +354,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = xTransEntry.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -367,7 +367,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -466,6 +465,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -477,7 +477,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -548,6 +547,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -560,7 +560,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -637,6 +636,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -648,7 +648,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -714,6 +713,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -726,7 +726,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -807,6 +806,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -818,9 +818,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        ' costCentreRows restarts for each category, as in the
-                                        ' ledger loops.
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -886,6 +883,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -898,7 +896,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -986,6 +983,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -997,7 +995,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -1066,6 +1063,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -1078,7 +1076,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -1153,6 +1150,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1164,7 +1162,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1229,6 +1226,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1241,7 +1239,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1316,6 +1313,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -1327,7 +1325,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -1393,6 +1390,7 @@ Partial Public Class Frm_CostCentre
                                 Dim allallocation As XmlNodeList
                                 allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                Dim costCentreRows As Integer = 0
                                 For Each xTransAll As XmlNode In allallocation
                                     Dim sCostCategory As String = ""
 
@@ -1405,7 +1403,6 @@ Partial Public Class Frm_CostCentre
                                     Dim allCostCentre As XmlNodeList
                                     allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                    Dim costCentreRows As Integer = 0
                                     For Each xTransCostCen As XmlNode In allCostCentre
 
                                         Dim sCostCentre As String = ""
@@ -1494,6 +1491,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1505,7 +1503,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1574,6 +1571,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = allx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1586,7 +1584,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1654,6 +1651,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1665,7 +1663,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1732,6 +1729,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = x0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1744,7 +1742,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1818,6 +1815,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1829,7 +1827,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""
@@ -1895,6 +1892,7 @@ Partial Public Class Frm_CostCentre
                                     Dim allallocation As XmlNodeList
                                     allallocation = inventx0tx.SelectNodes("CATEGORYALLOCATIONS.LIST")     ''-----CostCategory
 
+                                    Dim costCentreRows As Integer = 0
                                     For Each xTransAll As XmlNode In allallocation
                                         Dim sCostCategory As String = ""
 
@@ -1907,7 +1905,6 @@ Partial Public Class Frm_CostCentre
                                         Dim allCostCentre As XmlNodeList
                                         allCostCentre = xTransAll.SelectNodes("COSTCENTREALLOCATIONS.LIST")     '-----CostCategory
 
-                                        Dim costCentreRows As Integer = 0
                                         For Each xTransCostCen As XmlNode In allCostCentre
 
                                             Dim sCostCentre As String = ""

@@ -94,8 +94,9 @@ Public Class XmlReportsTests
                 f.Dtp_EndDate.Value = New Date(2024, 3, 31)
                 f.cmdOK.PerformClick()
             End Sub)
-        For Each c As DataRow In Accounting.Query("Select $Name, $_CreditTotals from CostCategory").Rows
+        For Each c As DataRow In Accounting.Query("Select $Name, $_CreditTotals, $_DebitTotals from CostCategory").Rows
             Assert.Equal(CDec(c(1)), lines.Where(Function(l) CStr(l("Category1")) = CStr(c(0))).Sum(Function(l) Amount(l, "CC_Credit1")))
+            Assert.Equal(Math.Abs(CDec(c(2))), lines.Where(Function(l) CStr(l("Category1")) = CStr(c(0))).Sum(Function(l) Amount(l, "CC_Debit1")))
         Next
         Assert.Contains(lines, Function(l) CStr(l("VoucherType")) = "Credit Note" AndAlso CStr(l("LedgerName")) = "Sales - Local" AndAlso Amount(l, "CC_Debit1") > 0)
     End Sub
