@@ -1,0 +1,141 @@
+Imports System.IO
+
+''' <summary>The data files the add-in ships (My.Resources), each read by its own job.</summary>
+<Collection("Host")>
+Public Class DataFilesTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    ''' <summary>Runs start (a click); when its TForm shows, act fills it in and clicks, then the form is closed.</summary>
+    Private Sub RunJob(Of TForm As Form)(start As Action, act As Action(Of TForm))
+        Dim driver As New Timer With {.Interval = 200}
+        AddHandler driver.Tick,
+            Sub()
+                Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(x) x.Visible)
+                If f Is Nothing Then Exit Sub
+                driver.Stop()
+                act(f)
+                If Not f.IsDisposed Then f.Close()
+            End Sub
+        driver.Start()
+        start()
+        driver.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleIIIWritesTheBalanceSheetFromTheTrialBalance()
+        Dim bs As New Dictionary(Of String, Decimal)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    RunJob(Of T_CAAT.Frm_ScheduleIIIReports)(AddressOf host.Ribbon.Mnu_TCAAT_ScheduleIII.PerformClick, Sub(f) f.Btn_CurrentFinancialYear.PerformClick())
+                    Dim ws = host.Excel.ActiveWorkbook.Worksheets("BS")
+                    For r As Integer = 5 To ws.UsedRange.Rows.Count
+                        If ws.Cells(r, 2).Value IsNot Nothing Then bs(CStr(ws.Cells(r, 1).Value)) = CDec(ws.Cells(r, 2).Value)
+                    Next
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.Contains("Current Year Schedule-III Reports Generated Successfully."))
+        End Using
+        Dim underGroup = Function(groups As String()) -Accounting.Query("Select $Parent, $_ClosingBalance from Ledger").Rows.Cast(Of DataRow)().
+            Where(Function(r) groups.Contains(CStr(r(0))) AndAlso Not IsDBNull(r(1))).Sum(Function(r) CDec(r(1)))
+        Assert.Equal(underGroup({"Cash-in-Hand", "Bank Accounts"}), bs("Cash and cash equivalents"))
+        Assert.Equal(underGroup({"Sundry Debtors"}), bs("Trade receivables"))
+        Assert.NotEqual(0D, bs("Total assets"))
+        Assert.Equal(bs("Total assets"), bs("Total equity and liabilities"))
+    End Sub
+
+    <Fact>
+    Public Sub SearchAndRunListsTheLedgerFunctionsAndRunsTheChosenOne()
+        Dim listed As List(Of String) = Nothing
+        Dim opened As Boolean = False
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    host.Ribbon.Mnu_TCAAT_SearchAndRun.PerformClick()
+                    Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_Search_and_Run_eCAAT_BI_TS)().Single()
+                    f.Txt_FunctionName.Text = "Ledger"
+                    Dim rows = f.DGVResults1.Rows.Cast(Of DataGridViewRow)().ToList()
+                    listed = rows.Select(Function(r) CStr(r.Cells("Function").Value)).ToList()
+                    f.DGVResults1.ClearSelection()
+                    rows.First(Function(r) CStr(r.Cells("Function").Value) = "List of Ledgers").Selected = True
+                    RunJob(Of T_CAAT.Frm_Ledgers)(AddressOf f.Btn_Run.PerformClick, Sub(l) opened = True)
+                End Sub)
+        End Using
+        Assert.True(opened)
+        Assert.Equal(16, listed.Count)
+        Assert.All(listed, Sub(n) Assert.Contains("Ledger", n))
+    End Sub
+
+    <Fact>
+    Public Sub TestDataHoldsValidAndInvalidTansForPatterns()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    host.Ribbon.Mnu_TCAAT_TestData.PerformClick()
+                    before = host.SheetNames()
+                    RunJob(Of T_CAAT.Frm_PANValidation)(AddressOf host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick,
+                        Sub(f)
+                            f.RB_TAN.Checked = True
+                            f.Cbo_TanFields.SelectedItem = "TAN"
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                End Sub)
+            Assert.Single(answers.Texts)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Dim status = lines.ToDictionary(Function(l) CStr(l("Party Name")), Function(l) CStr(l("Status")))
+        Assert.Equal({"Valid", "Valid", "Invalid", "Invalid", "Valid"},
+                     {"Alpha Retail", "Beta Traders", "Gamma Stores", "Delta Mills", "Epsilon Agencies"}.Select(Function(n) status(n)))
+    End Sub
+
+    ''' <summary>Writes the template resource to a file, opens it, fills rows from A2 and saves it, then runs the
+    ''' import job's form with its OK button, answering the job's questions.</summary>
+    Private Sub ImportFilledTemplate(Of TForm As Form)(template As Byte(), rows As Object(,), button As Microsoft.Office.Tools.Ribbon.RibbonButton,
+                                                       ok As Func(Of TForm, Button), ParamArray answers As DialogResult())
+        Dim file = Path.Combine(Path.GetTempPath(), "Template_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        IO.File.WriteAllBytes(file, template)
+        Using host.Answering(answers)
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Open(file)
+                    For r As Integer = 0 To rows.GetUpperBound(0)
+                        For c As Integer = 0 To rows.GetUpperBound(1)
+                            wb.ActiveSheet.Cells(r + 2, c + 1).Value = rows(r, c)
+                        Next
+                    Next
+                    wb.Save()
+                    RunJob(Of TForm)(AddressOf button.PerformClick, Sub(f) ok(f).PerformClick())
+                End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MastersTemplateFilledWithTwoLedgersImportsThem()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+        ImportFilledTemplate(Of T_CAAT.Frm_importIntegratedMasters)(T_CAAT.My.Resources.E2T_Accounting_Masters_Empty_Template,
+            {{"Kappa " & tag, "Sundry Debtors", 700, "Dr"}, {"Lambda " & tag, "Sundry Creditors", 700, "Cr"}},
+            host.Ribbon.Mnu_TCAAT_ImportMasters, Function(f) f.btn_Ok, DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+        Dim made = Accounting.Query("Select $Name, $Parent, $OpeningBalance from Ledger Where $Name Like '%" & tag & "'").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) Tuple.Create(CStr(r(1)), CDec(r(2))))
+        Assert.Equal(2, made.Count)
+        Assert.Equal(Tuple.Create("Sundry Debtors", -700D), made("Kappa " & tag))
+        Assert.Equal(Tuple.Create("Sundry Creditors", 700D), made("Lambda " & tag))
+    End Sub
+
+    <Fact>
+    Public Sub VouchersTemplateFilledWithTwoLinesImportsOneVoucher()
+        Dim before = Accounting.ClosingBalances()
+        ImportFilledTemplate(Of T_CAAT.Frm_ImportIntegratedVouchers)(T_CAAT.My.Resources.E2T_Accounting_Vouchers_Empty_Template,
+            {{1, "01-06-2023", "Journal", "T-1", "Printing & Stationery", 250, Nothing, "Test"}, {1, "01-06-2023", "Journal", "T-1", "Cash", Nothing, 250, "Test"}},
+            host.Ribbon.Mnu_TCAAT_ImportVouchers, Function(f) f.btn_Ok,
+            DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
+        Dim after = Accounting.ClosingBalances()
+        Assert.Equal(-250D, after("Printing & Stationery") - before("Printing & Stationery"))
+        Assert.Equal(250D, after("Cash") - before("Cash"))
+    End Sub
+End Class
