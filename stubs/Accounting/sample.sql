@@ -345,3 +345,81 @@ INSERT INTO tl_costentry (`$VoucherID`, `$LedgerName`, `$Category`, `$CostCentre
  (32, 'Basic Pay', 'Primary Cost Category', 'Anil Kumar', -36000),
  (32, 'Basic Pay', 'Primary Cost Category', 'Priya Nair', -26000),
  (36, 'Wages', 'Primary Cost Category', 'Pune Branch', -6000);
+
+-- The company's currency; the parties' country dialling code and contact person.
+UPDATE tl_company SET `$CurrencyName` = '₹';
+UPDATE tl_ledger SET `$LedgerCountryISDCode` = '+91' WHERE `$Parent` IN ('Sundry Debtors', 'Sundry Creditors');
+UPDATE tl_ledger SET `$LedgerContact` = CASE `$Name` WHEN 'Alpha Retail' THEN 'Meena Joshi' WHEN 'Beta Stores' THEN 'Kiran Patel'
+  WHEN 'Gamma Mart' THEN 'Sunil Deshmukh' WHEN 'Delta Enterprises' THEN 'Ravi Kulkarni' ELSE `$LedgerContact` END;
+
+-- A second company loaded beside the first, not open: it is listed with the loaded companies here and
+-- keeps its books in a database of its own (`company2`, the same tables), which the XML server reads
+-- for the requests naming it (SVCURRENTCOMPANY). A few ledgers, some shared by name with the first
+-- company, and a few vouchers of the same year.
+INSERT INTO tl_company (`$Name`, `$CompanyNumber`, `$IsCurrent`, `$StartingFrom`, `$BooksFrom`, `$CurrentDate`,
+  `$BasicCompanyFormalName`, `$_Name`, `$_DBName`, `$Address`, `$_Address1`, `$_Address2`, `$_Address3`, `$EMail`,
+  `$StateName`, `$CountryName`, `$CurrencyName`, `$PINCode`, `$PhoneNumber`, `$IncomeTaxNumber`, `$GSTRegistrationType`,
+  `$IsInventoryOn`, `$IsPayrollOn`)
+VALUES ('Demo Services LLP', '10002', 'No', '2023-04-01', '2023-04-01', '2024-03-31',
+  'Demo Services LLP', 'Demo Services LLP', '10002', '5 Park Street, Kolkata', '5 Park Street', 'Kolkata', '',
+  'office@demoservices.example', 'West Bengal', 'India', '₹', '700016', '033-22004400', 'AAFFD5678K', 'Unregistered', 'No', 'No');
+
+DROP DATABASE IF EXISTS company2;
+CREATE DATABASE company2 CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
+CREATE TABLE company2.tl_company LIKE tl_company;
+CREATE TABLE company2.tl_group LIKE tl_group;
+CREATE TABLE company2.tl_ledger LIKE tl_ledger;
+CREATE TABLE company2.tl_openingbill LIKE tl_openingbill;
+CREATE TABLE company2.tl_vouchertype LIKE tl_vouchertype;
+CREATE TABLE company2.tl_voucher LIKE tl_voucher;
+CREATE TABLE company2.tl_ledgerentry LIKE tl_ledgerentry;
+CREATE TABLE company2.tl_inventoryentry LIKE tl_inventoryentry;
+CREATE TABLE company2.tl_billentry LIKE tl_billentry;
+CREATE TABLE company2.tl_costentry LIKE tl_costentry;
+CREATE TABLE company2.tl_unit LIKE tl_unit;
+CREATE TABLE company2.tl_stockgroup LIKE tl_stockgroup;
+CREATE TABLE company2.tl_stockcategory LIKE tl_stockcategory;
+CREATE TABLE company2.tl_godown LIKE tl_godown;
+CREATE TABLE company2.tl_stockitem LIKE tl_stockitem;
+CREATE TABLE company2.tl_costcategory LIKE tl_costcategory;
+CREATE TABLE company2.tl_costcentre LIKE tl_costcentre;
+CREATE TABLE company2.tl_taxclassification LIKE tl_taxclassification;
+CREATE TABLE company2.tl_tdsrate LIKE tl_tdsrate;
+
+-- In its own books the second company is the open one.
+INSERT INTO company2.tl_company SELECT * FROM tl_company WHERE `$Name` = 'Demo Services LLP';
+UPDATE company2.tl_company SET `$IsCurrent` = 'Yes';
+INSERT INTO company2.tl_group SELECT * FROM tl_group WHERE `$IsReserved` = 'Yes';
+INSERT INTO company2.tl_vouchertype SELECT * FROM tl_vouchertype WHERE `$Name` IN ('Sales', 'Receipt', 'Payment', 'Contra', 'Journal');
+INSERT INTO company2.tl_godown (`$Name`) VALUES ('Main Location');
+INSERT INTO company2.tl_costcategory (`$Name`) VALUES ('Primary Cost Category');
+
+-- Opening balances; 'Profit & Loss A/c' carries the difference (no stock).
+INSERT INTO company2.tl_ledger (`$Name`, `$Parent`, `$OpeningBalance`, `$IsBillWiseOn`, `$CountryName`) VALUES
+ ('Profit & Loss A/c', '', 20000, 'No', 'India'),
+ ('Cash', 'Cash-in-Hand', -15000, 'No', 'India'),
+ ('ICICI Bank', 'Bank Accounts', -85000, 'No', 'India'),
+ ('Partners Capital', 'Capital Account', 100000, 'No', 'India'),
+ ('Alpha Retail', 'Sundry Debtors', -20000, 'Yes', 'India'),
+ ('Consultancy Income', 'Sales Accounts', 0, 'No', 'India'),
+ ('Rent', 'Indirect Expenses', 0, 'No', 'India'),
+ ('Staff Salary', 'Indirect Expenses', 0, 'No', 'India');
+
+INSERT INTO company2.tl_voucher (`$MasterID`, `$Date`, `$VoucherTypeName`, `$VoucherNumber`, `$PartyLedgerName`, `$Narration`, `$IsInvoice`) VALUES
+ (1, '2023-05-10', 'Sales', '1', 'Alpha Retail', 'Consultancy for May', 'Yes'),
+ (2, '2023-06-15', 'Receipt', '1', 'Alpha Retail', 'Received against invoice 1', 'No'),
+ (3, '2023-07-01', 'Payment', '1', 'Rent', 'Office rent for July', 'No'),
+ (4, '2023-09-30', 'Payment', '2', 'Staff Salary', 'Salaries for September', 'No'),
+ (5, '2024-01-20', 'Contra', '1', 'Cash', 'Cash withdrawn', 'No');
+UPDATE company2.tl_voucher SET `$EnteredBy` = 'admin', `$AlterID` = `$MasterID`, `$GUID` = CONCAT('services-', `$MasterID`);
+
+INSERT INTO company2.tl_ledgerentry (`$VoucherID`, `$LineNo`, `$LedgerName`, `$Amount`) VALUES
+ (1, 1, 'Alpha Retail', -50000), (1, 2, 'Consultancy Income', 50000),
+ (2, 1, 'Alpha Retail', 40000), (2, 2, 'ICICI Bank', -40000),
+ (3, 1, 'Rent', -12000), (3, 2, 'ICICI Bank', 12000),
+ (4, 1, 'Staff Salary', -18000), (4, 2, 'ICICI Bank', 18000),
+ (5, 1, 'Cash', -5000), (5, 2, 'ICICI Bank', 5000);
+
+INSERT INTO company2.tl_billentry (`$VoucherID`, `$LedgerName`, `$BillType`, `$Name`, `$Amount`, `$CreditPeriod`) VALUES
+ (1, 'Alpha Retail', 'New Ref', 'DS/1', -50000, 30),
+ (2, 'Alpha Retail', 'Agst Ref', 'DS/1', 40000, 0);

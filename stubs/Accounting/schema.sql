@@ -22,6 +22,7 @@ CREATE TABLE tl_company (
   `$EMail` VARCHAR(255) NOT NULL DEFAULT '',
   `$StateName` VARCHAR(255) NOT NULL DEFAULT '',
   `$CountryName` VARCHAR(255) NOT NULL DEFAULT '',
+  `$CurrencyName` VARCHAR(50) NOT NULL DEFAULT '',        -- base currency
   `$PINCode` VARCHAR(20) NOT NULL DEFAULT '',
   `$PhoneNumber` VARCHAR(255) NOT NULL DEFAULT '',
   `$MobileNumbers` VARCHAR(255) NOT NULL DEFAULT '',
@@ -194,6 +195,7 @@ CREATE TABLE tl_ledger (
   `$Address3` VARCHAR(255) NOT NULL DEFAULT '',
   `$LedStateName` VARCHAR(255) NOT NULL DEFAULT '',
   `$CountryName` VARCHAR(255) NOT NULL DEFAULT '',
+  `$LedgerCountryISDCode` VARCHAR(10) NOT NULL DEFAULT '',
   `$PINCode` VARCHAR(20) NOT NULL DEFAULT '',
   `$LedgerContact` VARCHAR(255) NOT NULL DEFAULT '',
   `$LedgerPhone` VARCHAR(255) NOT NULL DEFAULT '',

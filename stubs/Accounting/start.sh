@@ -71,7 +71,10 @@ load_db() {
   # proxy logs every ODBC client in as, reads the collections only (so catalog listings show no base table).
   { for u in acct acctodbc; do for h in 127.0.0.1 localhost; do
       echo "DROP USER IF EXISTS '$u'@'$h'; CREATE USER '$u'@'$h';"; done; done
-    echo "GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'127.0.0.1'; GRANT ALL PRIVILEGES ON $DB.* TO 'acct'@'localhost';"
+    # ... and the books of the other companies loaded (sample.sql gives each its own database).
+    for d in $DB $("${MDB[@]}" -N -e "SELECT table_schema FROM information_schema.tables WHERE table_name = 'tl_company' AND table_schema <> '$DB'"); do
+      echo "GRANT ALL PRIVILEGES ON \`$d\`.* TO 'acct'@'127.0.0.1'; GRANT ALL PRIVILEGES ON \`$d\`.* TO 'acct'@'localhost';"
+    done
     "${MDB[@]}" -N -e "SELECT table_name FROM information_schema.tables WHERE table_schema = '$DB' AND table_name NOT LIKE 'tl\\_%'" |
       while read -r t; do echo "GRANT SELECT ON $DB.\`$t\` TO 'acctodbc'@'127.0.0.1'; GRANT SELECT ON $DB.\`$t\` TO 'acctodbc'@'localhost';"; done
   } | "${MDB[@]}"

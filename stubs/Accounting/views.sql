@@ -84,6 +84,7 @@ SELECT l.*,
        b.CashOut AS $_CashOutFlow,
        COALESCE((SELECT SUM(be.$Amount) FROM tl_billentry be WHERE be.$LedgerName = l.$Name AND be.$BillType = 'On Account'), 0) AS $_OnAccountValue,
        l.$Alias AS $$Alias, l.$Alias AS $_FirstAlias,
+       (SELECT c.$CurrencyName FROM tl_company c JOIN tl_period pr ON pr.CompanyName = c.$Name) AS $CurrencyName,
        CONCAT_WS(', ', NULLIF(l.$Address1, ''), NULLIF(l.$Address2, ''), NULLIF(l.$Address3, '')) AS $Address,
        l.$Address1 AS $_Address1, l.$Address2 AS $_Address2, l.$Address3 AS $_Address3, '' AS $_Address4, '' AS $_Address5,
        l.$HSNCode AS $_HSNCode, l.$HSNDescription AS $_HSNDescription, l.$IntegratedTax AS $_IntegratedTax,
@@ -100,8 +101,10 @@ JOIN tl_ledgerbal b ON b.LedgerName = l.$Name
 LEFT JOIN tl_group g ON g.$Name = l.$Parent;
 
 CREATE VIEW ListofAllLedgers AS SELECT * FROM Ledger;
+-- Ledgers under the expense groups (the primary revenue groups of debit nature) and their sub-groups.
 CREATE VIEW LedgerUnderExpensesGroup AS
-SELECT * FROM Ledger WHERE $_PrimaryGroup IN (SELECT $Name FROM tl_group WHERE $IsRevenue = 'Yes' AND $Parent = '');
+SELECT * FROM Ledger WHERE $Parent IN (SELECT ch.GroupName FROM tl_groupchain ch JOIN tl_group g ON g.$Name = ch.Ancestor
+  WHERE g.$Parent = '' AND g.$IsRevenue = 'Yes' AND g.$IsDeemedPositive = 'Yes');
 CREATE VIEW LedgerCostBreakup AS SELECT * FROM Ledger WHERE $IsCostCentresOn = 'Yes';
 CREATE VIEW PayHead AS SELECT * FROM Ledger WHERE $PayType <> '';
 CREATE VIEW PTComputation AS SELECT * FROM Ledger WHERE $PayStatType = 'Professional Tax';
@@ -325,7 +328,7 @@ CREATE VIEW ExciseDutyClassification AS
 SELECT '' AS $Name, '' AS $BasicTypeOfDuty, '' AS $PreviousName, '' AS $DisplayName, '' AS $MethodOfCalculation,
        '' AS $DutyCode, '' AS $DutyCalculationMethod, '' AS $DutyType FROM DUAL WHERE 1 = 0;
 
--- Companies; StatCompanyOperations is the open one (exactly one row).
+-- Companies: every company loaded, the open one last; StatCompanyOperations is the open one (exactly one row).
 CREATE VIEW Company AS
 SELECT c.*,
        c.$StartingFrom AS $_ThisYearBeg,
@@ -336,6 +339,7 @@ SELECT c.*,
        pr.PrevQuarterBeg AS $_PrevQuarterBeg, pr.PrevQuarterEnd AS $_PrevQuarterEnd,
        c.$HSNCode AS $_HSNCode, c.$HSNDescription AS $_HSNDescription, c.$IntegratedTax AS $_IntegratedTax,
        c.$CentralTax AS $_CentralTax, c.$StateTax AS $_StateTax, c.$Cess AS $_Cess
-FROM tl_company c CROSS JOIN tl_period pr;
+FROM tl_company c CROSS JOIN tl_period pr
+ORDER BY c.$Name = pr.CompanyName, c.$Name;
 CREATE VIEW ListOfCompanies AS SELECT * FROM Company;
 CREATE VIEW StatCompanyOperations AS SELECT * FROM Company WHERE $Name = (SELECT CompanyName FROM tl_period);

@@ -70,6 +70,18 @@ Namespace XmlServer
             Return Tuple.Create(f, f.AddYears(1).AddDays(-1))
         End Function
 
+        ''' <summary>Turns to the books of the named company: each loaded company keeps its own database, the one
+        ''' whose tl_company marks it as the open one there. The open company's books are the connection's own.</summary>
+        Public Sub OpenCompany(company As String)
+            If company = "" Then Return
+            For Each s As DataRow In Query("SELECT table_schema FROM information_schema.tables WHERE table_name = 'tl_company'").Rows
+                If CInt(Scalar("SELECT COUNT(*) FROM `" & Str(s(0)) & "`.tl_company WHERE `$Name` = ? AND `$IsCurrent` = 'Yes'", company)) > 0 Then
+                    Cn.ChangeDatabase(Str(s(0)))
+                    Return
+                End If
+            Next
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Cn.Dispose()
         End Sub

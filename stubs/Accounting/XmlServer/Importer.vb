@@ -47,6 +47,7 @@ Namespace XmlServer
                     If err IsNot Nothing Then n.Errors += 1 : n.LineErrors.Add(err)
                 Next
             Next
+            WriteLog(r, n)
             Dim body = "<CREATED>" & n.Created & "</CREATED><ALTERED>" & n.Altered & "</ALTERED><DELETED>" & n.Deleted & "</DELETED><LASTVCHID>" & n.LastVchId &
                 "</LASTVCHID><LASTMID>0</LASTMID><COMBINED>" & n.Combined & "</COMBINED><IGNORED>" & n.Ignored & "</IGNORED><ERRORS>" & n.Errors &
                 "</ERRORS><CANCELLED>0</CANCELLED>"
@@ -57,6 +58,21 @@ Namespace XmlServer
             If n.Errors = 0 Then Return head & "  <DESC></DESC>" & vbCrLf & result & " </BODY>" & vbCrLf & "</ENVELOPE>" & vbCrLf
             Return head & result & "  <DESC></DESC>" & vbCrLf & " </BODY>" & vbCrLf & "</ENVELOPE>" & vbCrLf
         End Function
+
+        ''' <summary>Adds the request's counts and errors to the import log, tally.imp in the program's folder
+        ''' (this server's own, which $$SysInfo reports as ApplicationPath).</summary>
+        Private Sub WriteLog(r As Req, n As Counts)
+            Dim lines As New List(Of String) From {
+                Now.ToString("d-MMM-yyyy HH:mm:ss", Inv) & "  " & r.Kind & " " & r.Id & If(r.Company = "", "", " into " & r.Company),
+                "Created: " & n.Created & "  Altered: " & n.Altered & "  Deleted: " & n.Deleted & "  Combined: " & n.Combined &
+                "  Ignored: " & n.Ignored & "  Errors: " & n.Errors}
+            lines.AddRange(n.LineErrors.Select(Function(e) "Error: " & e))
+            Try
+                IO.File.AppendAllLines(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "tally.imp"), lines)
+            Catch ex As Exception
+                Console.Error.WriteLine("import log: " & ex.Message)
+            End Try
+        End Sub
 
         Public Function Refused(msg As String) As String
             Return "<RESPONSE><CREATED>0</CREATED><ALTERED>0</ALTERED><DELETED>0</DELETED><LASTVCHID>0</LASTVCHID><LASTMID>0</LASTMID><COMBINED>0</COMBINED><IGNORED>0</IGNORED><ERRORS>1</ERRORS><CANCELLED>0</CANCELLED><LINEERROR>" & Security.SecurityElement.Escape(msg) & "</LINEERROR></RESPONSE>"

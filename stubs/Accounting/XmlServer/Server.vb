@@ -1,6 +1,7 @@
 ' Stand-in for the accounting program's XML-over-HTTP interface on port 9000 (the add-in calls the
 ' program Tally). It answers the add-in's export requests (reports, collections, functions, objects)
-' from the sample company kept in MariaDB, and applies its import requests to the same data.
+' from the sample companies kept in MariaDB (the one a request names, else the open one), and applies
+' its import requests to the same data.
 ' Usage: mono XmlServer.exe [odbc-connection-string] [port]  (start.sh sets ACCT_DB_NAME/ACCT_DB_PORT instead)
 Imports System.IO
 Imports System.Net
@@ -97,6 +98,7 @@ Namespace XmlServer
             End Try
             Console.WriteLine(Now.ToString("HH:mm:ss") & " " & r.Kind & "/" & r.Type & "/" & r.Id)
             Using db As New Db(ConnStr)
+                db.OpenCompany(r.Company)
                 r.Bind(db)
                 If r.Kind.StartsWith("IMPORT") Then Return Importer.Apply(r, db)
                 Select Case r.Type
