@@ -50,6 +50,32 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub DebtorFollowUpListsTheDebtorsWithBalancesAndContacts()
+        Dim books = Accounting.Query("Select $Name, $_ClosingBalance, $LedgerContact, $LedgerMobile from Ledger Where $_PrimaryGroup = 'Sundry Debtors'").
+            Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r(0)))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_DebtorFollowUp)(host.Ribbon.Mnu_DebtorsFollowUp,
+                                                             Sub(f)
+                                                                 f.Chk_ShowAsReportFormat.Checked = False
+                                                                 f.Btn_OK.PerformClick()
+                                                             End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single())
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Assert.Equal({"Alpha Retail", "Beta Stores", "Delta Enterprises", "Gamma Mart"}, lines.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In lines
+            Dim b = books(CStr(l("Name")))
+            Assert.Equal(CDec(b(1)), Amount(l, "ClosingBalance"))
+            Assert.Equal({CStr(b(2)), CStr(b(3)), "+91", "₹"}, {CStr(l("ContactPerson")), CStr(l("MobileNumber")), CStr(l("ISDCode")), CStr(l("CurrencyName"))})
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())

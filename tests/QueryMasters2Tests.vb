@@ -91,4 +91,17 @@ Public Class QueryMasters2Tests
         Assert.Equal(expected, tds.Select(Function(l) CStr(l("LedgerName"))).OrderBy(Function(n) n))
         Assert.All(tds, Sub(l) Assert.Equal("Yes", CStr(l("IsTDSExpense"))))
     End Sub
+
+    <Fact>
+    Public Sub ExpenseLedgersListsOnlyTheLedgersOfTheExpenseGroups()
+        Dim added = RunJob(Of T_CAAT.Frm_ExpenseLedgers)(host.Ribbon.Mnu_TCAAT_ExpenseLedgers,
+                                                         Sub(f) f.Chk_AllExpenseLedgers.Checked = True,
+                                                         Function(f) f.Btn_OK)
+        Dim expenseGroups = {"Direct Expenses", "Indirect Expenses", "Purchase Accounts"}
+        Dim expected = Accounting.Query("Select $Name, $_PrimaryGroup from Ledger").Rows.Cast(Of DataRow)().
+            Where(Function(r) expenseGroups.Contains(CStr(r(1)))).Select(Function(r) CStr(r(0))).OrderBy(Function(n) n).ToList()
+        Dim all = SheetRows(added, "Exp_Led_All")
+        Assert.Equal(expected, all.Select(Function(l) CStr(l("LedgerName"))).OrderBy(Function(n) n))
+        Assert.DoesNotContain(all, Function(l) {"Sales - Local", "Interest Received", "Job Work Income"}.Contains(CStr(l("LedgerName"))))
+    End Sub
 End Class

@@ -108,4 +108,39 @@ Public Class TrialBalanceTests
             End Sub)
         Assert.All(withBalance, Sub(name) Assert.Contains(name, cells))
     End Sub
+
+    <Fact>
+    Public Sub ForMultipleCompaniesWritesEachLoadedCompanysTrialBalance()
+        Dim companies = Accounting.Query("Select $Name from ListOfCompanies").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
+        Dim open = CStr(Accounting.Query("Select $Name from StatCompanyOperations").Rows(0)(0))
+        Assert.Equal(2, companies.Count)
+        Dim written As New Dictionary(Of String, List(Of Dictionary(Of String, Object)))
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    ' Each company's own sheet; appending and consolidating them are left out (see README).
+                    Jobs.Click(Of T_CAAT.Frm_MultipleCompanyTB)(host.Ribbon.Mnu_TCAAT_MultipleCompanies,
+                                                                Sub(f)
+                                                                    f.Chk_Append.Checked = False
+                                                                    f.chk_Consolidate.Checked = False
+                                                                    f.cmdOK.PerformClick()
+                                                                End Sub)
+                    Dim added = host.SheetNames().Except(before).ToList()
+                    For Each c In companies
+                        written(c) = Sheets.Rows(host.Excel, added.Single(Function(n) n.StartsWith(c.Replace(" ", ""))))
+                    Next
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Dim books = Accounting.ClosingBalances()
+        For Each line In written(open).Where(Function(l) CStr(l("Ledger_Name")) <> "Stock-in-Hand")
+            Assert.Equal(books(CStr(line("Ledger_Name"))), Amount(line, "Closing_Credit") - Amount(line, "Closing_Debit"))
+        Next
+        ' The other company's sheet holds its own books.
+        Dim other = written(companies.Single(Function(c) c <> open))
+        Assert.Contains(other, Function(l) CStr(l("Ledger_Name")) = "Consultancy Income")
+        Assert.DoesNotContain(other, Function(l) CStr(l("Ledger_Name")) = "Sales - Local")
+        Assert.Equal(other.Sum(Function(l) Amount(l, "Closing_Debit")), other.Sum(Function(l) Amount(l, "Closing_Credit")))
+    End Sub
 End Class
