@@ -17,4 +17,13 @@ Public Module Accounting
         Return Query("Select $Name, $_ClosingBalance from Ledger").Rows.Cast(Of DataRow)().
             ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), 0D, CDec(r(1))))
     End Function
+
+    ''' <summary>Runs the stand-in's start.sh: stop, start, or reset (reloads the sample company after a test imported into it).</summary>
+    Public Sub StandIn(argument As String)
+        Dim script = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "Accounting", "start.sh"))
+        Using p = Process.Start(New ProcessStartInfo("bash", """" & script & """ " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Sub
 End Module

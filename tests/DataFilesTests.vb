@@ -116,26 +116,34 @@ Public Class DataFilesTests
 
     <Fact>
     Public Sub MastersTemplateFilledWithTwoLedgersImportsThem()
-        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
-        ImportFilledTemplate(Of T_CAAT.Frm_importIntegratedMasters)(T_CAAT.My.Resources.E2T_Accounting_Masters_Empty_Template,
-            {{"Kappa " & tag, "Sundry Debtors", 700, "Dr"}, {"Lambda " & tag, "Sundry Creditors", 700, "Cr"}},
-            host.Ribbon.Mnu_TCAAT_ImportMasters, Function(f) f.btn_Ok, DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
-        Dim made = Accounting.Query("Select $Name, $Parent, $OpeningBalance from Ledger Where $Name Like '%" & tag & "'").Rows.Cast(Of DataRow)().
-            ToDictionary(Function(r) CStr(r(0)), Function(r) Tuple.Create(CStr(r(1)), CDec(r(2))))
-        Assert.Equal(2, made.Count)
-        Assert.Equal(Tuple.Create("Sundry Debtors", -700D), made("Kappa " & tag))
-        Assert.Equal(Tuple.Create("Sundry Creditors", 700D), made("Lambda " & tag))
+        Try
+            Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+            ImportFilledTemplate(Of T_CAAT.Frm_importIntegratedMasters)(T_CAAT.My.Resources.E2T_Accounting_Masters_Empty_Template,
+                {{"Kappa " & tag, "Sundry Debtors", 700, "Dr"}, {"Lambda " & tag, "Sundry Creditors", 700, "Cr"}},
+                host.Ribbon.Mnu_TCAAT_ImportMasters, Function(f) f.btn_Ok, DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+            Dim made = Accounting.Query("Select $Name, $Parent, $OpeningBalance from Ledger Where $Name Like '%" & tag & "'").Rows.Cast(Of DataRow)().
+                ToDictionary(Function(r) CStr(r(0)), Function(r) Tuple.Create(CStr(r(1)), CDec(r(2))))
+            Assert.Equal(2, made.Count)
+            Assert.Equal(Tuple.Create("Sundry Debtors", -700D), made("Kappa " & tag))
+            Assert.Equal(Tuple.Create("Sundry Creditors", 700D), made("Lambda " & tag))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
     End Sub
 
     <Fact>
     Public Sub VouchersTemplateFilledWithTwoLinesImportsOneVoucher()
-        Dim before = Accounting.ClosingBalances()
-        ImportFilledTemplate(Of T_CAAT.Frm_ImportIntegratedVouchers)(T_CAAT.My.Resources.E2T_Accounting_Vouchers_Empty_Template,
-            {{1, "01-06-2023", "Journal", "T-1", "Printing & Stationery", 250, Nothing, "Test"}, {1, "01-06-2023", "Journal", "T-1", "Cash", Nothing, 250, "Test"}},
-            host.Ribbon.Mnu_TCAAT_ImportVouchers, Function(f) f.btn_Ok,
-            DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
-        Dim after = Accounting.ClosingBalances()
-        Assert.Equal(-250D, after("Printing & Stationery") - before("Printing & Stationery"))
-        Assert.Equal(250D, after("Cash") - before("Cash"))
+        Try
+            Dim before = Accounting.ClosingBalances()
+            ImportFilledTemplate(Of T_CAAT.Frm_ImportIntegratedVouchers)(T_CAAT.My.Resources.E2T_Accounting_Vouchers_Empty_Template,
+                {{1, "01-06-2023", "Journal", "T-1", "Printing & Stationery", 250, Nothing, "Test"}, {1, "01-06-2023", "Journal", "T-1", "Cash", Nothing, 250, "Test"}},
+                host.Ribbon.Mnu_TCAAT_ImportVouchers, Function(f) f.btn_Ok,
+                DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
+            Dim after = Accounting.ClosingBalances()
+            Assert.Equal(-250D, after("Printing & Stationery") - before("Printing & Stationery"))
+            Assert.Equal(250D, after("Cash") - before("Cash"))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
     End Sub
 End Class

@@ -39,6 +39,7 @@ Public Class ImportTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("PATH", path)
+            Accounting.StandIn("reset")
         End Try
         For i = 1 To 50
             If IO.File.Exists(noted) Then Exit For

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>The jobs' own messages when the accounting program is not running.</summary>
 <Collection("Host")>
 Public Class StandInStoppedTests
@@ -9,18 +7,10 @@ Public Class StandInStoppedTests
         host = fixture
     End Sub
 
-    Private Shared Sub StandIn(argument As String)
-        Dim script = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "Accounting", "start.sh"))
-        Using p = Process.Start(New ProcessStartInfo("bash", """" & script & """ " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub JobsSayTheAccountingProgramIsNotOpen()
         Dim sheetsBefore As Integer = 0
-        StandIn("stop")
+        Accounting.StandIn("stop")
         Try
             host.Run(Sub() sheetsBefore = host.SheetNames().Count)
             Using answers = host.Answering()
@@ -44,7 +34,7 @@ Public Class StandInStoppedTests
             End Using
             host.Run(Sub() Assert.Equal(sheetsBefore, host.SheetNames().Count))
         Finally
-            StandIn("start")
+            Accounting.StandIn("start")
         End Try
     End Sub
 End Class

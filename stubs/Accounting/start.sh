@@ -9,7 +9,7 @@ DB=company
 DBPORT="${ACCT_DB_PORT:-3399}"
 PROXY_ADDR=127.0.0.2
 SOCK="$RUN/mysqld.sock"
-MDB=(mariadb --no-defaults --socket="$SOCK" -uroot)
+MDB=(mariadb --no-defaults --default-character-set=utf8mb4 --socket="$SOCK" -uroot)
 driver_lib() { ls /usr/lib/*/odbc/libmaodbc.so /usr/lib/odbc/libmaodbc.so 2>/dev/null | head -1; }
 
 log() { echo "start.sh: $*"; }
