@@ -87,7 +87,9 @@ Partial Public Class DayBook_Ledger
                     Catch ex As Exception
                         Continue For
                     End Try
-                    For Each Entry As XmlNode In Vch.SelectNodes("ALLLEDGERENTRIES.LIST|LEDGERENTRIES.LIST")
+                    ' An invoice's sales or purchase line sits under its stock items, once for each item.
+                    Dim VchLines As New Dictionary(Of String, Object())
+                    For Each Entry As XmlNode In Vch.SelectNodes("ALLLEDGERENTRIES.LIST|LEDGERENTRIES.LIST|ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
                         Dim LedName As String = DayBook_Text(Entry, "LEDGERNAME")
                         Dim Key As String = LCase(LedName)
                         Dim Taken As Boolean
@@ -107,9 +109,16 @@ Partial Public Class DayBook_Ledger
                         If Taken = False Then Continue For
                         ' Negative amounts are debits, as in every reply of Tally.
                         Dim Amount As Decimal = DayBook_Amount(DayBook_Text(Entry, "AMOUNT"))
+                        If Entry.Name = "ACCOUNTINGALLOCATIONS.LIST" AndAlso VchLines.ContainsKey(Key) Then
+                            Dim Line As Object() = VchLines(Key)
+                            Amount += CDec(If(Line(5), 0D)) - CDec(If(Line(4), 0D))
+                            Line(4) = If(Amount < 0, CObj(-Amount), Nothing) : Line(5) = If(Amount > 0, CObj(Amount), Nothing)
+                            Continue For
+                        End If
                         Lines.Add(New Object() {VchDate.ToOADate, LedName, VchTypeName, DayBook_Text(Vch, "VOUCHERNUMBER"),
                                                If(Amount < 0, CObj(-Amount), Nothing), If(Amount > 0, CObj(Amount), Nothing),
                                                DayBook_Text(Vch, "PARTYNAME"), DayBook_Text(Vch, "NARRATION").Replace("&#13;&#10;", "")})
+                        VchLines(Key) = Lines(Lines.Count - 1)
                     Next
                 Next
             End If
@@ -155,7 +164,7 @@ Partial Public Class DayBook_Ledger
 
     ''' <summary>Asks Tally for every voucher of the period and returns their VOUCHER nodes, or Nothing when there is no reply.</summary>
     Private Function DayBook_GetVouchers(ByVal FromDate As String, ByVal ToDate As String) As XmlNodeList
-        RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Collection</TYPE><ID>Vouchers of Party</ID></HEADER><BODY><DESC><STATICVARIABLES><SVFROMDATE TYPE=""Date"">" + FromDate + "</SVFROMDATE><SVTODATE TYPE=""Date"">" + ToDate + "</SVTODATE><EXPLODEFLAG>Yes</EXPLODEFLAG><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><COLLECTION NAME=""Vouchers of Party"" ISMODIFY=""No""><TYPE>Voucher</TYPE><FETCH>DATE,VOUCHERTYPENAME,VOUCHERNUMBER,PARTYNAME,ALLLEDGERENTRIES.LIST,NARRATION</FETCH></COLLECTION></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
+        RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Collection</TYPE><ID>Vouchers of Party</ID></HEADER><BODY><DESC><STATICVARIABLES><SVFROMDATE TYPE=""Date"">" + FromDate + "</SVFROMDATE><SVTODATE TYPE=""Date"">" + ToDate + "</SVTODATE><EXPLODEFLAG>Yes</EXPLODEFLAG><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><COLLECTION NAME=""Vouchers of Party"" ISMODIFY=""No""><TYPE>Voucher</TYPE><FETCH>DATE,VOUCHERTYPENAME,VOUCHERNUMBER,PARTYNAME,ALLLEDGERENTRIES.LIST,ALLINVENTORYENTRIES.LIST,NARRATION</FETCH></COLLECTION></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
         Dim Reply As String = Response_TallyRequest()
         Try
             HttpReplace()

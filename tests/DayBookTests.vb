@@ -11,8 +11,8 @@ Public Class DayBookTests
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function
 
-    <Fact>
-    Public Sub TransactionsOfOneLedgerAddUpToItsMovementInTheYear()
+    ''' <summary>Runs the job for 2023-24 with this ledger ticked (none: every ledger) and reads its sheet.</summary>
+    Private Function DayBookOf(ledger As String) As List(Of Dictionary(Of String, Object))
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering()
             host.Run(
@@ -28,7 +28,7 @@ Public Class DayBookTests
                                 Find(Of DateTimePicker)(f, "Dtp_StartDate").Value = New Date(2023, 4, 1)
                                 Find(Of DateTimePicker)(f, "Dtp_EndDate").Value = New Date(2024, 3, 31)
                                 Dim ledgers = Find(Of CheckedListBox)(f, "Chk_SelectLedger")
-                                ledgers.SetItemChecked(ledgers.Items.IndexOf("Cash"), True)
+                                If ledger IsNot Nothing Then ledgers.SetItemChecked(ledgers.Items.IndexOf(ledger), True)
                                 Find(Of Button)(f, "cmdOK").PerformClick()
                             Finally
                                 If Not f.IsDisposed AndAlso f.Visible Then f.Close()
@@ -45,11 +45,30 @@ Public Class DayBookTests
         Assert.StartsWith("DayBook_Transactions", added)
         Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         host.Run(Sub() lines = Sheets.Rows(host.Excel, added))
+        Return lines
+    End Function
+
+    <Fact>
+    Public Sub TransactionsOfOneLedgerAddUpToItsMovementInTheYear()
+        Dim lines = DayBookOf("Cash")
         Assert.NotEmpty(lines)
         Assert.All(lines, Sub(l) Assert.Equal("Cash", CStr(l("Ledger Name"))))
         ' Credit less debit of the year is the ledger's movement (credit positive over ODBC).
         Dim cash = Accounting.Query("Select $OpeningBalance, $_ClosingBalance from Ledger Where $Name = 'Cash'").Rows(0)
         Dim movement As Decimal = CDec(cash(1)) - CDec(cash(0))
         Assert.Equal(movement, lines.Sum(Function(l) Sheets.Amount(l, "Credit") - Sheets.Amount(l, "Debit")))
+    End Sub
+
+    <Fact>
+    Public Sub EveryVoucherBalancesWithTheSalesAndPurchaseLinesOfItsStockItems()
+        Dim lines = DayBookOf(Nothing)
+        Dim net = Function(l As Dictionary(Of String, Object)) Sheets.Amount(l, "Credit") - Sheets.Amount(l, "Debit")
+        For Each voucher In lines.GroupBy(Function(l) CStr(l("Vch Type")) & " " & CStr(l("Vch Number")))
+            Assert.True(voucher.Sum(net) = 0, voucher.Key)
+        Next
+        For Each ledger As DataRow In Accounting.Query("Select $Name, $OpeningBalance, $_ClosingBalance from Ledger").Rows
+            Dim movement As Decimal = If(IsDBNull(ledger(2)), 0D, CDec(ledger(2))) - If(IsDBNull(ledger(1)), 0D, CDec(ledger(1)))
+            Assert.True(movement = lines.Where(Function(l) CStr(l("Ledger Name")) = CStr(ledger(0))).Sum(net), CStr(ledger(0)))
+        Next
     End Sub
 End Class
