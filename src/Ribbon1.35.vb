@@ -294,7 +294,7 @@ Partial Public Class Ribbon1
     ''' Requires installed components and no running T-CAAT Suite, then asks to close every Excel
     ''' instance before continuing.
     ''' </summary>
-    Private Sub Mnu_TCAAT_Demo_License_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_FreeLicense.Click
+    Private Sub Mnu_TCAAT_Demo_License_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_FreeLicense.Click, Mnu_WinCAAT_Demo_License.Click
         Try
             ' Only a False result stops here; if the component check throws, the exception is
             ' swallowed and the handler carries on to the instance check.

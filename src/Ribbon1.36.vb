@@ -73,7 +73,7 @@ Again:
         FrmCommingsoon.ShowDialog()
     End Sub
 
-    Private Sub Btn_Update_License_Click(ByVal sender As Object, ByVal e As RibbonControlEventArgs)
+    Private Sub Btn_Update_License_Click(ByVal sender As Object, ByVal e As RibbonControlEventArgs) Handles Btn_Update_License.Click
         Try
             If (Migration_From_eCAAT_to_eCAAT_Family.Check_for_WinCAAT_exe_files_and_Dlls) Then
 
