@@ -178,6 +178,7 @@ Public Class Frm_TransposeSpecial
         End Try
 
         ' Reached once all checks pass, even if storing the values fails.
+        TransposeRows2Columns()
         Me.Close()
 
     End Sub
