@@ -32,7 +32,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim TmpsheetName As String = GlobalVariable1.ListOfSheetNames(key)
 
             ''Rename the temp sheet
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & TmpsheetName
+            Globals.ThisAddIn.Application.ActiveSheet.name = TmpsheetName
             Globals.ThisAddIn.Application.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "CorrLedgerName"
             ''Create an ArrayList to store the sheetNames which is a part of selection

@@ -20,7 +20,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim RsrcShName As String = "CashRctGr2Lakh"
             Dim DesShName As String = ListOfSheetNames(RsrcShName)
             ' Worksheets.Add makes the new sheet active, so this renames the new sheet.
-            Globals.ThisAddIn.Application.ActiveSheet.name = String.Concat("Vch_", DesShName)
+            Globals.ThisAddIn.Application.ActiveSheet.name = DesShName
 
             Globals.ThisAddIn.Application.Range("A1").Select()
 

@@ -37,7 +37,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(sourceSheet), Type.Missing, Type.Missing)
             Dim VchType As String = "CashPymtGr10000"
             Dim targetSheet As String = ListOfSheetNames(VchType)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & targetSheet
+            Globals.ThisAddIn.Application.ActiveSheet.name = targetSheet
 
             Globals.ThisAddIn.Application.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "CorrLedgerName"

@@ -21,7 +21,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim s_masterName As String = "CashPymtGr2Lakh"
             Dim s_defaultSheetName As String = GlobalVariable1.ListOfSheetNames(s_masterName)
 
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & s_defaultSheetName
+            Globals.ThisAddIn.Application.ActiveSheet.name = s_defaultSheetName
             Globals.ThisAddIn.Application.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveCell.formulaR1C1 = "CorrLedgerName"
 
