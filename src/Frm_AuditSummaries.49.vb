@@ -12,8 +12,9 @@ Partial Public Class Frm_AuditSummaries
         ShtArrangement.Clear()
         Dim Reports() As CheckBox = {Chk_TransactionSummary, Chk_LedgerVoucherSummary, Chk_ExpenseLedgerVoucherSummary,
             Chk_ExpLedgerVoucherColumnar, Chk_LedgerVch_Revenue, Chk_LedgerVch_RevenueColumnar, Chk_LS_BankTransactions,
-            Chk_BankTrans_Ledgers, Chk_LS_CashBankTransactions, Chk_CashBankTrans_Ledgers, Chk_LS_PurchaseRegisters,
-            Chk_LS_PurchaseRegistersLedgers, Chk_LS_JournalRegisters, Chk_JournalRegisterColumnar}
+            Chk_BankTrans_Ledgers, Chk_LS_CashTransactions, Chk_CashTrans_Ledgers, Chk_LS_CashBankTransactions, Chk_CashBankTrans_Ledgers,
+            Chk_LS_SalesRegisters, Chk_LS_SalesRegistersLedgers, Chk_LS_PurchaseRegisters, Chk_LS_PurchaseRegistersLedgers, Chk_LS_JournalRegisters,
+            Chk_JournalRegisterColumnar}
         If Not Reports.Any(Function(c) c.Checked) Then
             MessageBox.Show("Please select at least any one to perform this function", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -65,9 +66,17 @@ Partial Public Class Frm_AuditSummaries
                 RunSummary("Loading Bank Transactions...Please Wait", AddressOf BankTransactions)
                 If Chk_BankTrans_Ledgers.Checked = True Then RunSummary("Loading Bank Transactions - Ledgers...Please Wait", AddressOf Extract_BankTransactionSummary)
             End If
+            If Chk_LS_CashTransactions.Checked = True Or Chk_CashTrans_Ledgers.Checked = True Then
+                RunSummary("Loading Cash Transactions...Please Wait", AddressOf CashTransactions)
+                If Chk_CashTrans_Ledgers.Checked = True Then RunSummary("Loading Cash Transactions - Ledgers...Please Wait", AddressOf Extract_CashTransactionSummary)
+            End If
             If Chk_LS_CashBankTransactions.Checked = True Or Chk_CashBankTrans_Ledgers.Checked = True Then
                 RunSummary("Loading Cash & Bank Transactions...Please Wait", AddressOf CashBankTransactions)
                 If Chk_CashBankTrans_Ledgers.Checked = True Then RunSummary("Loading Cash & Bank Transactions - Ledgers...Please Wait", AddressOf Extract_CashBankTransactionSummary)
+            End If
+            If Chk_LS_SalesRegisters.Checked = True Or Chk_LS_SalesRegistersLedgers.Checked = True Then
+                RunSummary("Loading Sales Register...Please Wait", AddressOf Sales_ExtractNewLogic)
+                If Chk_LS_SalesRegistersLedgers.Checked = True Then RunSummary("Loading Sales Register - Ledgers...Please Wait", AddressOf Extract_OnlySales)
             End If
             If Chk_LS_PurchaseRegisters.Checked = True Or Chk_LS_PurchaseRegistersLedgers.Checked = True Then
                 RunSummary("Loading Purchase Register...Please Wait", AddressOf Purchase_ExtractNewLogic)
