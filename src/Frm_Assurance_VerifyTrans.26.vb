@@ -8,7 +8,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
     ''' the form's own reports (Fixed Asset Analysis, related parties, the negative stock and ledger
     ''' daily break-ups) and the reports of the verification forms that stage them (Frm_NotUsed,
     ''' Frm_NegativeLedger, Frm_TopHighLowTrans ... and the MIS summaries), for the active year or the
-    ''' year begun in Txt_YearBegin, each followed by the form's own Parent/PrimaryGroup step for it.
+    ''' year begun in Txt_YearBegin, each followed, where this form has one, by its Parent/PrimaryGroup step.
     ''' The ledger list sheet that the lookups read is made first and removed at the end; the index
     ''' sheet is added when asked for.
     ''' </summary>
