@@ -9,29 +9,13 @@ Public Class DataFilesTests
         host = fixture
     End Sub
 
-    ''' <summary>Runs start (a click); when its TForm shows, act fills it in and clicks, then the form is closed.</summary>
-    Private Sub RunJob(Of TForm As Form)(start As Action, act As Action(Of TForm))
-        Dim driver As New Timer With {.Interval = 200}
-        AddHandler driver.Tick,
-            Sub()
-                Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(x) x.Visible)
-                If f Is Nothing Then Exit Sub
-                driver.Stop()
-                act(f)
-                If Not f.IsDisposed Then f.Close()
-            End Sub
-        driver.Start()
-        start()
-        driver.Dispose()
-    End Sub
-
     <Fact>
     Public Sub ScheduleIIIWritesTheBalanceSheetFromTheTrialBalance()
         Dim bs As New Dictionary(Of String, Decimal)
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
                 Sub()
-                    RunJob(Of T_CAAT.Frm_ScheduleIIIReports)(AddressOf host.Ribbon.Mnu_TCAAT_ScheduleIII.PerformClick, Sub(f) f.Btn_CurrentFinancialYear.PerformClick())
+                    Jobs.Run(Of T_CAAT.Frm_ScheduleIIIReports)(AddressOf host.Ribbon.Mnu_TCAAT_ScheduleIII.PerformClick, Sub(f) f.Btn_CurrentFinancialYear.PerformClick())
                     Dim ws = host.Excel.ActiveWorkbook.Worksheets("BS")
                     For r As Integer = 5 To ws.UsedRange.Rows.Count
                         If ws.Cells(r, 2).Value IsNot Nothing Then bs(CStr(ws.Cells(r, 1).Value)) = CDec(ws.Cells(r, 2).Value)
@@ -61,7 +45,7 @@ Public Class DataFilesTests
                     listed = rows.Select(Function(r) CStr(r.Cells("Function").Value)).ToList()
                     f.DGVResults1.ClearSelection()
                     rows.First(Function(r) CStr(r.Cells("Function").Value) = "List of Ledgers").Selected = True
-                    RunJob(Of T_CAAT.Frm_Ledgers)(AddressOf f.Btn_Run.PerformClick, Sub(l) opened = True)
+                    Jobs.Run(Of T_CAAT.Frm_Ledgers)(AddressOf f.Btn_Run.PerformClick, Sub(l) opened = True)
                 End Sub)
         End Using
         Assert.True(opened)
@@ -77,7 +61,7 @@ Public Class DataFilesTests
                 Sub()
                     host.Ribbon.Mnu_TCAAT_TestData.PerformClick()
                     before = host.SheetNames()
-                    RunJob(Of T_CAAT.Frm_PANValidation)(AddressOf host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick,
+                    Jobs.Run(Of T_CAAT.Frm_PANValidation)(AddressOf host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick,
                         Sub(f)
                             f.RB_TAN.Checked = True
                             f.Cbo_TanFields.SelectedItem = "TAN"
@@ -109,7 +93,7 @@ Public Class DataFilesTests
                         Next
                     Next
                     wb.Save()
-                    RunJob(Of TForm)(AddressOf button.PerformClick, Sub(f) ok(f).PerformClick())
+                    Jobs.Run(Of TForm)(AddressOf button.PerformClick, Sub(f) ok(f).PerformClick())
                 End Sub)
         End Using
     End Sub

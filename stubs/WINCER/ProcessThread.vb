@@ -1,11 +1,11 @@
 ' Stand-in for processThread of the maker's libraries WINCER_PF and PRISAREX_PF: the modeless
-' "please wait" window the add-in shows during long work. Show(message) puts the window up on a UI
-' thread of its own, so it keeps painting while the caller is busy, or changes its message when it
-' is already up; Close() takes it down. Both namespaces share the one window, so a message shown
+' "please wait" window the add-in shows during long work. Show(message) puts the window up on the
+' caller's UI thread (a second UI thread pumping X events lets Mono's WinForms lose the event a text
+' box's scroll waits for, and hang), or changes its message when it is already up; Close() takes it
+' down. Both namespaces share the one window, so a message shown
 ' through either is taken down by either Close. Neither call ever throws: without a display the
 ' window simply does not appear.
 Imports System.Drawing
-Imports System.Threading
 Imports System.Windows.Forms
 
 Namespace WINCER_PF
@@ -25,41 +25,21 @@ Namespace WINCER_PF
 
     End Class
 
-    ''' <summary>The one wait window behind both processThread classes, and its UI thread.</summary>
+    ''' <summary>The one wait window behind both processThread classes.</summary>
     Friend NotInheritable Class WaitWindow
 
         Private Shared ReadOnly Gate As New Object()
-        Private Shared uiThread As Thread
         Private Shared window As WaitForm
 
         Friend Shared Sub ShowMessage(message As String)
             Try
                 SyncLock Gate
-                    If uiThread IsNot Nothing AndAlso uiThread.IsAlive AndAlso window IsNot Nothing AndAlso window.IsHandleCreated Then
+                    If window IsNot Nothing AndAlso Not window.IsDisposed Then
                         window.BeginInvoke(New Action(Of String)(AddressOf window.SetMessage), message)
                         Return
                     End If
-
-                    Dim ready As New ManualResetEvent(False)
-                    Dim form As WaitForm = Nothing
-                    Dim t As New Thread(
-                        Sub()
-                            Try
-                                form = New WaitForm(message)
-                                AddHandler form.Shown, Sub(s, e) ready.Set()
-                                Application.Run(form)
-                            Catch
-                            Finally
-                                ready.Set()
-                            End Try
-                        End Sub)
-                    t.IsBackground = True
-                    t.Name = "processThread"
-                    t.SetApartmentState(ApartmentState.STA)
-                    t.Start()
-                    ready.WaitOne(10000)
-                    uiThread = t
-                    window = form
+                    window = New WaitForm(message)
+                    window.Show()
                 End SyncLock
             Catch
             End Try
@@ -69,14 +49,9 @@ Namespace WINCER_PF
             Try
                 SyncLock Gate
                     Dim form As WaitForm = window
-                    Dim t As Thread = uiThread
                     window = Nothing
-                    uiThread = Nothing
-                    If form Is Nothing OrElse t Is Nothing Then Return
-                    If t.IsAlive AndAlso form.IsHandleCreated Then
-                        form.BeginInvoke(New MethodInvoker(AddressOf form.Close))
-                    End If
-                    t.Join(5000)
+                    If form Is Nothing OrElse form.IsDisposed Then Return
+                    form.BeginInvoke(New MethodInvoker(AddressOf form.Close))
                 End SyncLock
             Catch
             End Try
