@@ -77,15 +77,11 @@ Partial Public Class Frm_MappingUserSheet
     Friend WithEvents Label21 As System.Windows.Forms.Label
     Friend WithEvents cb_VoucherNarration As System.Windows.Forms.ComboBox
 
-    ''' <summary>
-    ''' Fields that are not WithEvents hold Nothing until code assigns them. Any member that reads
-    ''' this one before it is assigned must allow for Nothing.
-    ''' </summary>
-    Private lst1 As List(Of String)
+    Private lst1 As New List(Of String)
     ''' <summary>
     ''' At class level, Dim declares a Private field, the same as lst1. An
     ''' AutoCompleteStringCollection has no effect by itself. It only takes effect once it is set as
     ''' a control's AutoCompleteCustomSource and that control's AutoCompleteSource is CustomSource.
     ''' </summary>
-    Dim MySource1 As AutoCompleteStringCollection
+    Dim MySource1 As New AutoCompleteStringCollection
 End Class

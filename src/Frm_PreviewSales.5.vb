@@ -44,6 +44,10 @@ Partial Public Class Frm_PreviewSales
                     End If
                 ElseIf GlobalVariable1.CheckReturnvalue = "purchasereturn" Then
                     sheetnameSaved = GlobalVariable1.ListOfSheetNames("PurchaseReturnVch")
+                ElseIf GlobalVariable1.CheckReturnvalue = "purchase" Then
+                    sheetnameSaved = GlobalVariable1.ListOfSheetNames("PurchaseVch")
+                ElseIf GlobalVariable1.CheckReturnvalue = "salesreturn" Then
+                    sheetnameSaved = GlobalVariable1.ListOfSheetNames("SalesReturnVch")
                 End If
                 Globals.ThisAddIn.Application.ActiveSheet.Name = sheetnameSaved
                 GlobalVariable1.finalsheetname = sheetnameSaved

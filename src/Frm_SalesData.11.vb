@@ -233,27 +233,11 @@ Partial Public Class Frm_SalesData
                     Catch ex As Exception
 
                     End Try
-                    ' Taken from the selected item when there is one. With nothing selected,
-                    ' SelectedItem is Nothing and the typed text is used instead.
-                    Dim rndoffa1 As String = Nothing
-
-                    Try
-                        rndoffa1 = cb_roundoffLedger.SelectedItem.ToString
-                    Catch ex As Exception
-                        rndoffa1 = cb_roundoffLedger.Text
-                    End Try
+                    ' A voucher starts at the first line of each converted row (one invoice), on
+                    ' whichever side its party stands: debit for sales, credit for purchases.
+                    If i = 0 OrElse dtPreview.Rows(i).Item("SlNo").ToString() <> dtPreview.Rows(i - 1).Item("SlNo").ToString() Then voutcount += 1
                     Try
                         Dim drdccheck = Convert.ToDouble(dtPreview.Rows(i).Item("Debit").ToString())
-                        If dtPreview.Rows(i).Item("LedgerName").ToString() = "RoundOff" Then
-                        ElseIf dtPreview.Rows(i).Item("LedgerName").ToString() = "Round Off" Then
-
-                        ElseIf dtPreview.Rows(i).Item("LedgerName").ToString() = "Round-Off" Then
-
-                        ElseIf dtPreview.Rows(i).Item("LedgerName").ToString = rndoffa1 Then
-
-                        Else
-                            voutcount += 1
-                        End If
                         ' Written here only when Debit converted. The credit block below writes it
                         ' again, so rows with an empty Debit still get the current number.
                         obj.dgv_PreviewData.Rows(i).Cells("SlNo").Value = voutcount

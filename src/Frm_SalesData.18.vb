@@ -78,9 +78,9 @@ Partial Public Class Frm_SalesData
         Try
             If RB_SalesReturn.Checked = True Then
                 Me.Hide()
-                ' The flag is set, and the log names are cleared, before the purchase form is
-                ' built, so it opens in sales-return mode.
-                GlobalVariable1.CheckReturnvalue = "salesreturn"
+                ' The flag is set, and the log names are cleared, before the return form is
+                ' built, so it opens in sales-return mode (purchase-return mode from purchases).
+                GlobalVariable1.CheckReturnvalue = If(GlobalVariable1.CheckReturnvalue = "purchase", "purchasereturn", "salesreturn")
                 GlobalVariable1.ActLogWorkbookName = ""
                 GlobalVariable1.ActLogWorkSheetName = ""
                 GlobalVariable1.ActLogFilePath = ""
@@ -143,9 +143,15 @@ Partial Public Class Frm_SalesData
             If RB_VoucherType.Checked = True Then
                 cb_VchType.Visible = False
                 Cbo_Conect2TallyVchType.Visible = True
-                ' "Sales" is the default voucher type when a fixed type is chosen instead of a
-                ' column.
-                Cbo_Conect2TallyVchType.Text = "Sales"
+                ' The form's own voucher type is the default when a fixed type is chosen instead
+                ' of a column: Sales, or Purchase / Purchase Return when opened for purchases.
+                If GlobalVariable1.CheckReturnvalue = "purchase" Then
+                    Cbo_Conect2TallyVchType.Text = "Purchase"
+                ElseIf GlobalVariable1.CheckReturnvalue = "purchasereturn" Then
+                    Cbo_Conect2TallyVchType.Text = "Purchase Return"
+                Else
+                    Cbo_Conect2TallyVchType.Text = "Sales"
+                End If
             End If
         Catch ex As Exception
 

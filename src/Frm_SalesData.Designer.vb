@@ -1936,8 +1936,10 @@ Partial Class Frm_SalesData
         Me.dgv_SalesData.AllowUserToAddRows = False
         Me.dgv_SalesData.AllowUserToDeleteRows = False
         Me.dgv_SalesData.BackgroundColor = System.Drawing.SystemColors.ButtonHighlight
+        DataGridViewCellStyle11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dgv_SalesData.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle11
         Me.dgv_SalesData.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        DataGridViewCellStyle12.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dgv_SalesData.DefaultCellStyle = DataGridViewCellStyle12
         Me.dgv_SalesData.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgv_SalesData.Location = New System.Drawing.Point(4, 4)

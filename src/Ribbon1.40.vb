@@ -253,6 +253,8 @@ Partial Public Class Ribbon1
 
         ' The line break puts the label on two lines.
         Frm.Label74.Text = "Discount " & vbNewLine & "Received :"
+        Frm.rb_Sales.Text = "Purchase"
+        Frm.RB_SalesReturn.Text = "Purchase Return"
 
         ' The dialog is modal, so the steps below run only after the form is closed.
         Frm.ShowDialog()

@@ -57,6 +57,7 @@ Partial Public Class Ribbon1
         Call IdentifyAndRemove_SpecialCharactersFromWorkSheet()
 
         Dim frm As New Frm_ConvertRcptAndPymtData
+        frm.rb_Activesheet.Checked = True
         ' All three lists are shared state and are cleared before each scan, so duplicates from an
         ' earlier click are not reported again.
         Ary_DuplicateColumnAvailable_Bank.Clear()

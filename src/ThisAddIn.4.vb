@@ -87,6 +87,7 @@ Partial Public NotInheritable Class ThisAddIn
             Else
                 Try
                     Directory.CreateDirectory(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates")
+                    Directory.CreateDirectory(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates")
                 Catch ex As Exception
 
                 End Try

@@ -1,0 +1,163 @@
+Imports System.IO
+
+''' <summary>Data Conversion jobs and Import › Sample Templates, from their ribbon buttons, on a user's own sheet.</summary>
+<Collection("Host")>
+Public Class ConversionTests
+    Private ReadOnly host As HostFixture
+
+    Public Sub New(fixture As HostFixture)
+        host = fixture
+    End Sub
+
+    ''' <summary>A new saved workbook whose active sheet holds these rows (the first is the header), as a user's file.</summary>
+    Private Shared Sub UserSheet(excel As Microsoft.Office.Interop.Excel.Application, ParamArray rows As Object()())
+        Dim wb = excel.Workbooks.Add()
+        Dim ws = wb.ActiveSheet
+        ws.Name = "Data"
+        For r As Integer = 0 To rows.Length - 1
+            For c As Integer = 0 To rows(r).Length - 1
+                ws.Cells(r + 1, c + 1).Value = rows(r)(c)
+            Next
+        Next
+        wb.SaveAs(Path.Combine(Path.GetTempPath(), "Data_" & Guid.NewGuid().ToString("N") & ".xlsx"))
+    End Sub
+
+    ''' <summary>Does the user's steps on the form of type T once it shows.</summary>
+    Private Shared Sub OnForm(Of T As Form)(steps As Action(Of T))
+        Dim driver As New Timer With {.Interval = 200}
+        AddHandler driver.Tick,
+            Sub()
+                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                If f Is Nothing Then Exit Sub
+                driver.Stop()
+                steps(f)
+            End Sub
+        driver.Start()
+    End Sub
+
+    Private Shared ReadOnly Invoices As Object()() = {
+        New Object() {"Date", "InvoiceNo", "Party", "Taxable", "IGST", "CGST", "SGST"},
+        New Object() {New Date(2023, 4, 10), "OS/101", "Omega Suppliers", 1000, 0, 90, 90},
+        New Object() {New Date(2023, 5, 20), "ST/55", "Sigma Traders", 2000, 360, 0, 0}}
+
+    ''' <summary>Maps the sheet's columns on the conversion form as a user does, then converts them.</summary>
+    Private Shared Sub MapAndConvert(f As T_CAAT.Frm_SalesData, ledger As String)
+        f.rb_SingleTrans.Checked = True
+        f.btn_Next.PerformClick()
+        f.cb_LedgerName.SelectedItem = "Party"
+        f.cb_CrAmt.SelectedItem = "Taxable" : f.txt_GSTSales.Text = ledger
+        f.cb_IGSTAmt.SelectedItem = "IGST" : f.txt_IGSTLedger.Text = "Input IGST"
+        f.cb_CGSTAmt.SelectedItem = "CGST" : f.txt_CGSTLedger.Text = "Input CGST"
+        f.cb_SGSTAmt.SelectedItem = "SGST" : f.txt_SGSTLedger.Text = "Input SGST"
+        f.RB_VoucherType.Checked = True
+        f.btn_FillData.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub PurchasesComeOutAsPurchaseVouchersWithOneTransIdPerInvoice()
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, Invoices)
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            MapAndConvert(f, "Purchase - Local")
+                            OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                Sub(p)
+                                    p.RB_Excelsheet.Checked = True
+                                    p.rb_CurrentWorkbook.Checked = True
+                                    p.btn_Edit.PerformClick()
+                                End Sub)
+                            f.btn_FormView.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_PurchaseReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "PurchaseVch"))
+        Assert.Equal(7, lines.Count)
+        Assert.All(lines, Sub(l) Assert.Equal("Purchase", CStr(l("VchType"))))
+        Dim vouchers = lines.GroupBy(Function(l) CStr(l("Trans Id"))).ToList()
+        Assert.Equal({"OS/101", "ST/55"}, vouchers.Select(Function(v) CStr(v.Select(Function(l) l("VchNumber")).Distinct().Single())).ToArray())
+        Assert.All(vouchers, Sub(v) Assert.Equal(v.Sum(Function(l) Amount(l, "Debit")), v.Sum(Function(l) Amount(l, "Credit"))))
+        Assert.Equal(1180D, Amount(lines.Single(Function(l) CStr(l("LedgerName")) = "Omega Suppliers"), "Credit"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesConvertDataPaintsItsGrid()
+        Dim painted As Integer = -1
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, Invoices)
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            MapAndConvert(f, "Sales - Local")
+                            Using bmp As New Drawing.Bitmap(f.dgv_SalesData.Width, f.dgv_SalesData.Height)
+                                f.dgv_SalesData.DrawToBitmap(bmp, New Drawing.Rectangle(Drawing.Point.Empty, bmp.Size))
+                            End Using
+                            painted = f.dgv_SalesData.Rows.Count
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal(2, painted)
+    End Sub
+
+    <Fact>
+    Public Sub BankCashOpensOnTheSheetsDateColumn()
+        Dim dateColumn As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Narration", "Withdrawal", "Deposit"}, {New Date(2023, 4, 5), "Rent", 500, 0})
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            dateColumn = CStr(f.cb_SelectDate.SelectedItem)
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_BankCash.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal("Date", dateColumn)
+    End Sub
+
+    <Fact>
+    Public Sub MapVouchersWritesTheMappedVoucherLines()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "VchNo", "VchType", "Ledger", "Debit", "Credit"},
+                              {New Date(2023, 4, 5), "1", "Journal", "Rent", 500, 0}, {New Date(2023, 4, 5), "1", "Journal", "Cash", 0, 500})
+                    OnForm(Of T_CAAT.Frm_MappingUserSheet)(
+                        Sub(f)
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_VchType.SelectedItem = "VchType" : f.cb_VchNumber.SelectedItem = "VchNo"
+                            f.cb_LedgerName.SelectedItem = "Ledger" : f.cb_Debit.SelectedItem = "Debit" : f.cb_Credit.SelectedItem = "Credit"
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_MapVouchers.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "MappedVouchers"))
+        Assert.Equal({"Rent", "Cash"}, lines.Select(Function(l) CStr(l("LedgerName"))).ToArray())
+        Assert.Equal(500D, Amount(lines(1), "Credit"))
+    End Sub
+
+    <Fact>
+    Public Sub MastersSampleTemplateIsWrittenAndOpened()
+        Dim template = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "WINCER", "T_CAAT", Environment.UserName, "Templates", "E2T_Accounting_Masters_Sample_Data.xlsx")
+        Dim opened As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_SelectIntegrated)(Sub(f) f.btn_OpenTemplates.PerformClick())
+                    host.Ribbon.Mnu_TCAAT_MastersTemplate.PerformClick()
+                    opened = host.Excel.ActiveWorkbook.Name
+                End Sub)
+        End Using
+        Assert.True(File.Exists(template))
+        Assert.Equal("E2T_Accounting_Masters_Sample_Data.xlsx", opened)
+    End Sub
+End Class
