@@ -2,7 +2,7 @@
 ' order, or rows added with Fields.Append/AddNew. Field values keep their database types
 ' (numbers, dates); SQL NULL is DBNull, as in ADO.
 Imports System.Collections.Generic
-Imports System.Data.Odbc
+Imports System.Data.Common
 Imports System.Runtime.InteropServices
 
 Namespace ADODB
@@ -70,13 +70,17 @@ Namespace ADODB
 
         Private Sub Load(sql As String, conn As Connection, parameters As Parameters)
             If conn Is Nothing Then Throw New InvalidOperationException("The connection cannot be used to perform this operation.")
-            Using cmd As New OdbcCommand(sql, conn.OpenConnection())
+            Using cmd As DbCommand = conn.OpenConnection().CreateCommand()
+                cmd.CommandText = sql
                 If parameters IsNot Nothing Then
                     For Each p As Parameter In parameters
-                        cmd.Parameters.AddWithValue(p.Name, If(p.Value, DBNull.Value))
+                        Dim dp As DbParameter = cmd.CreateParameter()
+                        dp.ParameterName = p.Name
+                        dp.Value = If(p.Value, DBNull.Value)
+                        cmd.Parameters.Add(dp)
                     Next
                 End If
-                Using reader As OdbcDataReader = cmd.ExecuteReader()
+                Using reader As DbDataReader = cmd.ExecuteReader()
                     Fields.Clear()
                     For i As Integer = 0 To reader.FieldCount - 1
                         Fields.Add(New Field(Me, i, reader.GetName(i), reader.GetFieldType(i)))
