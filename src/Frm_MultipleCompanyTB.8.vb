@@ -118,7 +118,7 @@ Partial Public Class Frm_MultipleCompanyTB
             ssumflds = ssumflds.TrimEnd(",")
             ' SELECT INTO cannot create a table that already exists, so any earlier Consolidate
             ' table is dropped first.
-            DropIfExists("Consolidate")
+            DropIfExists("Consolidate", "C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb")
             For alfldcon As Integer = 0 To gCFAllFields.Count - 1
                 gCFAllPriField = gCFAllPriField & "[" & gCFAllFields(alfldcon) & "],"
             Next

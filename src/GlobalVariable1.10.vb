@@ -38,9 +38,9 @@ Partial Public Class GlobalVariable1
         Return 0
 
     End Function
-    Public Shared Sub DropIfExists(tblno As String)
+    Public Shared Sub DropIfExists(tblno As String, Optional db As String = "C:\ProgramData\WINCER\T_CAAT\Wincer.mdb")
 
-        Using oRecCon As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
+        Using oRecCon As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & db & ";Jet OLEDB:Database Password=;")
             oRecCon.Open()
             Dim oRecCmd As OleDbCommand = New OleDbCommand("DROP TABLE [" + tblno + "]", oRecCon)
             Try

@@ -9,7 +9,7 @@ Partial Public Class GlobalVariable1
     Public Shared Function FrmResultsEarlyBinding() As Boolean
         ' Names not listed leave QryString as set by an earlier call.
         Select Case GFName
-            Case "E2TallySoft", "RcptCashBankTrans", "MasterInfo_LM_Duplicates"
+            Case "E2TallySoft", "RcptCashBankTrans", "MasterInfo_LM_Duplicates", "Consolidate Report"
                 QryString = gREQryStr
             Case "Verify Pattern"
                 QryString = VerifyPattern()

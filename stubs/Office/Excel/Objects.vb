@@ -240,7 +240,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         Public Function Create(SourceType As Object, Optional SourceData As Object = Nothing, Optional Version As Object = Nothing) As PivotCache
-            Dim pc As New PivotCache With {.SourceType = SourceType, .SourceData = SourceData, .Version = Version}
+            Dim pc As New PivotCache With {.SourceType = SourceType, .SourceData = SourceData, .Version = Version, .wb = wb}
             Items.Add(pc)
             Return pc
         End Function
@@ -272,12 +272,22 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property Version As Object
         Public Property RefreshOnFileOpen As Boolean
         Public Property MissingItemsLimit As Object = XlPivotTableMissingItems.xlMissingItemsDefault
+        Friend wb As _Workbook
 
         Public Function CreatePivotTable(TableDestination As Object, Optional TableName As Object = Nothing, Optional ReadData As Object = Nothing, Optional DefaultVersion As Object = Nothing) As PivotTable
-            Dim dest = CType(TableDestination, Range)
+            Dim dest = If(TypeOf TableDestination Is String, Destination(CStr(TableDestination)), CType(TableDestination, Range))
             Dim pt As New PivotTable(Me, dest) With {.Name = If(IsMissing(TableName), "PivotTable" & (dest.Ws.PivotList.Count + 1), CStr(TableName))}
             dest.Ws.PivotList.Add(pt)
             Return pt
+        End Function
+
+        ' A destination given as text, as Excel takes it: "Sheet!R3C1", "'My Sheet'!A3", or a cell of the active sheet.
+        Private Function Destination(ref As String) As Range
+            Dim bang = ref.LastIndexOf("!"c)
+            Dim ws As Worksheet = If(bang < 0, wb.ActiveSheet, wb.Worksheets(ref.Substring(0, bang).Trim("'"c)))
+            Dim cell = ref.Substring(bang + 1).Trim()
+            Dim m = System.Text.RegularExpressions.Regex.Match(cell, "^R(\d+)C(\d+)$", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Return If(m.Success, ws.Cells(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value)), ws.Range(cell))
         End Function
 
         Public Sub Refresh()
