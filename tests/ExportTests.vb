@@ -58,12 +58,11 @@ Public Class ExportTests
             host.Run(
                 Sub()
                     Dim before = host.SheetNames()
-                    Jobs.Click(Of T_CAAT.Frm_DebtorFollowUp)(host.Ribbon.Mnu_DebtorsFollowUp,
-                                                             Sub(f)
-                                                                 f.Chk_ShowAsReportFormat.Checked = False
-                                                                 f.Btn_OK.PerformClick()
-                                                             End Sub)
-                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single())
+                    ' "Show As Report" stays ticked, as it opens: the list and its report sheet.
+                    Jobs.Click(Of T_CAAT.Frm_DebtorFollowUp)(host.Ribbon.Mnu_DebtorsFollowUp, Sub(f) f.Btn_OK.PerformClick())
+                    Dim added = host.SheetNames().Except(before).ToList()
+                    Assert.Contains("Mst_DebtorFollowUpReport", added)
+                    lines = Sheets.Rows(host.Excel, added.Single(Function(n) n <> "Mst_DebtorFollowUpReport"))
                 End Sub)
             Assert.Empty(answers.Texts)
         End Using

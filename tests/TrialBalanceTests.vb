@@ -110,37 +110,28 @@ Public Class TrialBalanceTests
     End Sub
 
     <Fact>
-    Public Sub ForMultipleCompaniesWritesEachLoadedCompanysTrialBalance()
+    Public Sub ForMultipleCompaniesConsolidatesEachLoadedCompanysTrialBalance()
         Dim companies = Accounting.Query("Select $Name from ListOfCompanies").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
-        Dim open = CStr(Accounting.Query("Select $Name from StatCompanyOperations").Rows(0)(0))
         Assert.Equal(2, companies.Count)
-        Dim written As New Dictionary(Of String, List(Of Dictionary(Of String, Object)))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         Using answers = host.Answering()
             host.Run(
                 Sub()
-                    Dim before = host.SheetNames()
-                    ' Each company's own sheet; appending and consolidating them are left out (see README).
-                    Jobs.Click(Of T_CAAT.Frm_MultipleCompanyTB)(host.Ribbon.Mnu_TCAAT_MultipleCompanies,
-                                                                Sub(f)
-                                                                    f.Chk_Append.Checked = False
-                                                                    f.chk_Consolidate.Checked = False
-                                                                    f.cmdOK.PerformClick()
-                                                                End Sub)
-                    Dim added = host.SheetNames().Except(before).ToList()
-                    For Each c In companies
-                        written(c) = Sheets.Rows(host.Excel, added.Single(Function(n) n.StartsWith(c.Replace(" ", ""))))
-                    Next
+                    ' The job appends and consolidates every sheet of the workbook: a fresh one holds only its own.
+                    host.Excel.Workbooks.Add()
+                    Jobs.Click(Of T_CAAT.Frm_MultipleCompanyTB)(host.Ribbon.Mnu_TCAAT_MultipleCompanies, Sub(f) f.cmdOK.PerformClick())
+                    Assert.Contains(host.SheetNames(), Function(n) n.StartsWith("AppendFiles"))
+                    lines = Sheets.Rows(host.Excel, "Consolidate_Result")
                 End Sub)
             Assert.Empty(answers.Texts)
         End Using
-        Dim books = Accounting.ClosingBalances()
-        For Each line In written(open).Where(Function(l) CStr(l("Ledger_Name")) <> "Stock-in-Hand")
-            Assert.Equal(books(CStr(line("Ledger_Name"))), Amount(line, "Closing_Credit") - Amount(line, "Closing_Debit"))
+        ' Each ledger's consolidated closing balance is the sum of its balances in both companies' books.
+        Dim books = companies.SelectMany(Function(c) Accounting.ClosingBalancesOf(c)).GroupBy(Function(b) b.Key).ToDictionary(Function(g) g.Key, Function(g) g.Sum(Function(b) b.Value))
+        For Each line In lines.Where(Function(l) CStr(l("Ledger_Name")) <> "Stock-in-Hand")
+            Assert.Equal(books(CStr(line("Ledger_Name"))), Amount(line, "Sum_Closing_Credit") - Amount(line, "Sum_Closing_Debit"))
         Next
-        ' The other company's sheet holds its own books.
-        Dim other = written(companies.Single(Function(c) c <> open))
-        Assert.Contains(other, Function(l) CStr(l("Ledger_Name")) = "Consultancy Income")
-        Assert.DoesNotContain(other, Function(l) CStr(l("Ledger_Name")) = "Sales - Local")
-        Assert.Equal(other.Sum(Function(l) Amount(l, "Closing_Debit")), other.Sum(Function(l) Amount(l, "Closing_Credit")))
+        Dim shown = lines.Select(Function(l) CStr(l("Ledger_Name"))).ToList()
+        Assert.All(books.Where(Function(b) b.Value <> 0).Select(Function(b) b.Key), Sub(name) Assert.Contains(name, shown))
+        Assert.Contains("Consultancy Income", shown)
     End Sub
 End Class
