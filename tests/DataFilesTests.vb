@@ -15,7 +15,7 @@ Public Class DataFilesTests
         AddHandler driver.Tick,
             Sub()
                 Dim f = Application.OpenForms.OfType(Of TForm)().FirstOrDefault(Function(x) x.Visible)
-                If f Is Nothing Then Exit Sub
+                If f Is Nothing OrElse Dialogs.Showing() Then Exit Sub
                 driver.Stop()
                 act(f)
                 If Not f.IsDisposed Then f.Close()

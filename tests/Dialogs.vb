@@ -40,6 +40,11 @@ Public NotInheritable Class Dialogs
         Next
     End Sub
 
+    ''' <summary>Whether a message box is open (a form's Load may show one before the form is ready).</summary>
+    Public Shared Function Showing() As Boolean
+        Return Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) IsNot Nothing)
+    End Function
+
     ''' <summary>Ends the round: answers left over are dropped.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         SyncLock answers
