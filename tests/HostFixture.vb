@@ -81,6 +81,9 @@ Public Class HostFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Run(Sub() Host.Shutdown())
+        ' The UI thread's loop ends before the runner unloads the tests' domain.
+        marshal.BeginInvoke(New MethodInvoker(AddressOf Application.ExitThread))
+        uiThread.Join(10000)
     End Sub
 End Class
 
