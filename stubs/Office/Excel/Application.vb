@@ -335,6 +335,7 @@ Namespace Microsoft.Office.Interop.Excel
             For Each open In app.WorkbookList
                 If String.Equals(open.FullName, f, StringComparison.OrdinalIgnoreCase) Then
                     open.Activate()
+                    app.RecentFiles.Add(f, AddToMru)
                     Return open
                 End If
             Next
@@ -342,6 +343,7 @@ Namespace Microsoft.Office.Interop.Excel
             wb.IsReadOnly = OptBool([ReadOnly], False)
             app.WorkbookList.Add(wb)
             app.Activate(wb)
+            app.RecentFiles.Add(f, AddToMru)
             Return wb
         End Function
 
@@ -504,8 +506,32 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property InconsistentFormula As Boolean = True
     End Class
 
+    ''' <summary>The workbooks opened or saved in this Excel, most recent first.</summary>
+    <DefaultMember("Item")>
     Public Class RecentFiles
-        Public ReadOnly Property Count As Integer = 0
+        Private ReadOnly files As New List(Of RecentFile)
+
+        Default Public ReadOnly Property Item(Index As Object) As RecentFile
+            Get
+                Return files(CInt(Index) - 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return files.Count
+            End Get
+        End Property
+
+        Friend Sub Add(path As String, AddToMru As Object)
+            If Not OptBool(AddToMru, True) Then Return
+            files.RemoveAll(Function(f) String.Equals(f.Name, path, StringComparison.OrdinalIgnoreCase))
+            files.Insert(0, New RecentFile With {.Name = path})
+        End Sub
+    End Class
+
+    Public Class RecentFile
+        Public Property Name As String
     End Class
 
 End Namespace

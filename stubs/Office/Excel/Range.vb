@@ -835,6 +835,23 @@ Namespace Microsoft.Office.Interop.Excel
 #Region "Insert and delete"
         Public Function Delete(Optional Shift As Object = Nothing) As Object
             Dim all = MergedAreas()
+            If all.All(Function(x) x.IsFullRows) AndAlso Ws.FilterMode Then
+                ' Under an applied auto filter only the rows it shows go; the rows it hides stay.
+                Dim f = Ws.FilterArea.Value
+                Dim shown As New List(Of Area)
+                For Each a In all
+                    Dim start = a.R1
+                    For r = Math.Max(a.R1, f.R1 + 1) To Math.Min(a.R2, f.R2)
+                        If Not XLs.Row(r).IsHidden Then Continue For
+                        If r > start Then shown.Add(New Area(start, 1, r - 1, MaxCol))
+                        start = r + 1
+                    Next
+                    If start <= a.R2 Then shown.Add(New Area(start, 1, a.R2, MaxCol))
+                Next
+                Dim gone = shown.Sum(Function(x) Math.Max(0, Math.Min(x.R2, f.R2) - Math.Max(x.R1, f.R1 + 1) + 1))
+                Ws.FilterArea = New Area(f.R1, f.C1, f.R2 - gone, f.C2)
+                all = shown
+            End If
             ' Whole rows or columns past the last used one hold nothing to shift, so only the used part is deleted.
             If all.All(Function(x) x.IsFullRows) Then
                 Dim lastRow = If(XLs.LastRowUsed(XLCellsUsedOptions.All)?.RowNumber(), 0)
@@ -874,6 +891,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         Public Function Insert(Optional Shift As Object = Nothing, Optional CopyOrigin As Object = Nothing) As Object
+            Dim app = Ws.Book.AppRef
+            If app.ClipSource IsNot Nothing AndAlso app.ClipIsCut Then
+                InsertCut(app.ClipSource, Shift)
+                Return True
+            End If
             For Each a In Areas_.OrderByDescending(Function(x) x.R1).ThenByDescending(Function(x) x.C1)
                 If a.IsFullRows Then
                     XLs.Row(a.R1).InsertRowsAbove(a.Rows)
@@ -891,6 +913,43 @@ Namespace Microsoft.Office.Interop.Excel
             Next
             Return True
         End Function
+
+        ''' <summary>Insert with a cut pending (Excel's Insert Cut Cells): room of the cut block's size
+        ''' opens here, the block moves into it, and the gap it leaves closes when it lies in the same
+        ''' rows (shift right) or columns (shift down); elsewhere its cells are left empty.</summary>
+        Private Sub InsertCut(src As Range, Shift As Object)
+            Dim s = src.FA, d = FA
+            Dim right As Boolean
+            If s.IsFullCols OrElse s.IsFullRows Then
+                right = s.IsFullCols
+            ElseIf IsMissing(Shift) Then
+                right = s.Rows > s.Cols
+            Else
+                right = (CInt(Shift) = XlDirection.xlToRight)
+            End If
+            Dim room = New Area(If(s.IsFullCols, 1, d.R1), If(s.IsFullRows, 1, d.C1), If(s.IsFullCols, MaxRow, d.R1 + s.Rows - 1), If(s.IsFullRows, MaxCol, d.C1 + s.Cols - 1))
+            Ws.Book.AppRef.CutCopyMode = False
+            Dim target As New Range(Ws, room)
+            target.Insert(If(right, XlDirection.xlToRight, XlDirection.xlDown))
+            ' The cut block shifted with the cells it lay among.
+            Dim band = src.Ws Is Ws AndAlso If(right, s.R1 = room.R1 AndAlso s.R2 = room.R2, s.C1 = room.C1 AndAlso s.C2 = room.C2)
+            Dim moved = s
+            If band AndAlso right AndAlso s.C1 >= room.C1 Then moved = New Area(s.R1, s.C1 + room.Cols, s.R2, s.C2 + room.Cols)
+            If band AndAlso Not right AndAlso s.R1 >= room.R1 Then moved = New Area(s.R1 + room.Rows, s.C1, s.R2 + room.Rows, s.C2)
+            Dim cut As New Range(src.Ws, moved)
+            target.PasteFrom(cut, XlPasteType.xlPasteAll, False)
+            If Not band Then
+                cut.ClearWith(XLClearOptions.All)
+                Return
+            End If
+            cut.Delete(If(right, XlDirection.xlToLeft, XlDirection.xlUp))
+            ' The moved cells end where the room was, less the gap closed before it.
+            Dim back = If(moved.R1 < room.R1 AndAlso Not right, room.Rows, 0) + If(moved.C1 < room.C1 AndAlso right, room.Cols, 0)
+            If back > 0 AndAlso Ws.Book.ActiveWs Is Ws Then
+                Dim final As New Range(Ws, If(right, New Area(room.R1, room.C1 - back, room.R2, room.C2 - back), New Area(room.R1 - back, room.C1, room.R2 - back, room.C2)))
+                final.Select()
+            End If
+        End Sub
 #End Region
 
 #Region "Fill"

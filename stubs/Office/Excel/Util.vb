@@ -163,7 +163,11 @@ Namespace Microsoft.Office.Interop.Excel
             Select Case v.Type
                 Case XLDataType.Blank : Return Nothing
                 Case XLDataType.Boolean : Return v.GetBoolean()
-                Case XLDataType.Number : Return v.GetNumber()
+                Case XLDataType.Number
+                    ' A number in a date-formatted cell is a date, as Excel hands it out through Value.
+                    Dim n = v.GetNumber()
+                    If IsDateFormat(c) AndAlso n >= 0 AndAlso n < 2958466 Then Return Date.FromOADate(n)
+                    Return n
                 Case XLDataType.Text : Return v.GetText()
                 Case XLDataType.DateTime : Return v.GetDateTime()
                 Case XLDataType.TimeSpan : Return v.GetTimeSpan().TotalDays
@@ -176,7 +180,20 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function CellValue2(c As IXLCell) As Object
             Dim v = SafeValue(c)
             If v.Type = XLDataType.DateTime Then Return v.GetDateTime().ToOADate()
+            If v.Type = XLDataType.Number Then Return v.GetNumber()
             Return CellValue(c)
+        End Function
+
+        ''' <summary>A number format that shows a date or time: a built-in date format, or one with
+        ''' d, m, y, h or s outside quoted text, [..] sections and escaped or padding characters.</summary>
+        Public Function IsDateFormat(c As IXLCell) As Boolean
+            Dim nf = c.Style.NumberFormat
+            If String.IsNullOrEmpty(nf.Format) Then
+                Dim id = nf.NumberFormatId
+                Return (id >= 14 AndAlso id <= 22) OrElse (id >= 45 AndAlso id <= 47)
+            End If
+            Dim f = Regex.Replace(nf.Format, "\[[^\]]*\]|""[^""]*""|[\\_*].", "")
+            Return Regex.IsMatch(f.Split(";"c)(0), "[dmyhsDMYHS]")
         End Function
 
         ''' <summary>The text Excel's formula bar shows for a constant (what Find/Replace look at).</summary>

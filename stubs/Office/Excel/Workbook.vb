@@ -243,6 +243,7 @@ Namespace Microsoft.Office.Interop.Excel
             _name = FileNameOf(f)
             IsReadOnly = False
             Saved = True
+            AppRef.RecentFiles.Add(f, AddToMru)
         End Sub
 
         Public Sub SaveCopyAs(Optional Filename As Object = Nothing)
