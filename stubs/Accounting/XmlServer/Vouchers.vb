@@ -340,7 +340,7 @@ Namespace XmlServer
                 res.Add(E("DSPVCHDATE", DDate(CDate(v.Row("$Date")))))
                 res.Add(E("DSPVCHLEDACCOUNT", If(opposite Is Nothing, ledger, Str(opposite("$LedgerName")))))
                 res.Add(E("DSPVCHTYPE", v.F("$VoucherTypeName")))
-                res.Add(E("DSPEXPLVCHNUMBER", "(No. : " & v.F("$VoucherNumber") & ")"))
+                res.Add(E("DSPEXPLVCHNUMBER", "(No. :" & v.F("$VoucherNumber") & ")"))
                 res.Add(E("DSPVCHDRAMT", If(mine < 0, Amt(mine), "")))
                 res.Add(E("DSPVCHCRAMT", If(mine > 0, Amt(mine), "")))
                 If narr Then res.Add(E("VCHLEDNARREXPLOSION", v.F("$Narration")))
