@@ -65,6 +65,7 @@ Public Class AuditFormsTests
             Sub(f)
                 f.Chk_Acs_NotUsed.Checked = True
                 f.Chk_Overdue_Payables_Sum.Checked = True
+                f.Chk_Negativeledger.Checked = True
                 f.Chk_IndexSheet.Checked = False
                 f.Btn_OK.PerformClick()
             End Sub, texts)
@@ -74,6 +75,9 @@ Public Class AuditFormsTests
         Assert.Contains(notUsed, Function(r) CStr(r("Particulars")) = "Discount Received" AndAlso CStr(r("Parent")) = "Indirect Incomes")
         Dim overdue = made.Single(Function(s) s.Key.StartsWith("Overdue_Payables")).Value
         Assert.Contains(overdue, Function(r) CStr(r("Party_Name")) = "Sigma Traders" AndAlso Sheets.Amount(r, "Pending_Amount") = 65000D)
+        ' A ledger of a liability group with a debit balance.
+        Dim negative = made.Single(Function(s) s.Key.StartsWith("NegativeLedgers")).Value
+        Assert.Contains(negative, Function(r) CStr(r("LedgerName")) = "Input IGST" AndAlso CStr(r("PrimaryGroup")) = "Duties & Taxes")
     End Sub
 
     <Fact>
