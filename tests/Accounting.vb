@@ -32,7 +32,7 @@ Public Module Accounting
 
     ''' <summary>Runs the stand-in's start.sh: stop, start, or reset (reloads the sample company after a test imported into it).</summary>
     Public Sub StandIn(argument As String)
-        Dim script = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "Accounting", "start.sh"))
+        Dim script = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Accounting).Assembly.Location), "..", "..", "..", "..", "stubs", "Accounting", "start.sh"))
         Using p = Process.Start(New ProcessStartInfo("bash", """" & script & """ " & argument) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             p.StandardOutput.ReadToEnd()
             p.WaitForExit()

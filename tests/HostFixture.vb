@@ -81,7 +81,7 @@ Public Class HostFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Run(Sub() Host.Shutdown())
-        ' The UI thread's loop ends before the runner unloads the tests' domain.
+        ' The UI thread's loop ends before the runner exits.
         marshal.BeginInvoke(New MethodInvoker(AddressOf Application.ExitThread))
         uiThread.Join(10000)
     End Sub

@@ -20,7 +20,8 @@ run=/var/tmp/tcaat-run; mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramD
 mkdir -p "$repo/tests/bin/Debug/net48/C:"; ln -sfn /usr/share "$repo/tests/bin/Debug/net48/C:/ProgramData"
 export HOME_FOR_TESTS=$(mktemp -d)
 out=$(mktemp)
-HOME="$HOME_FOR_TESTS" LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow 2>&1 | tee "$out"
+# -noappdomain: unloading a test domain under Mono can deadlock when a timer thread is aborted mid-sort.
+HOME="$HOME_FOR_TESTS" LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow -noappdomain 2>&1 | tee "$out"
 total=$(grep -oE "Total: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 errors=$(grep -oE "Errors: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
