@@ -76,7 +76,8 @@ Namespace XmlServer
             If company = "" Then Return
             For Each s As DataRow In Query("SELECT table_schema FROM information_schema.tables WHERE table_name = 'tl_company'").Rows
                 If CInt(Scalar("SELECT COUNT(*) FROM `" & Str(s(0)) & "`.tl_company WHERE `$Name` = ? AND `$IsCurrent` = 'Yes'", company)) > 0 Then
-                    Cn.ChangeDatabase(Str(s(0)))
+                    ' USE rather than ChangeDatabase: Mono's ODBC passes the catalog so that the driver at times fails to allocate it (HY001).
+                    Exec("USE `" & Str(s(0)) & "`")
                     Return
                 End If
             Next
