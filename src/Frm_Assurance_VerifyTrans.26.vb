@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 Partial Public Class Frm_Assurance_VerifyTrans
     Inherits System.Windows.Forms.Form
 
@@ -119,18 +117,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Globals.ThisAddIn.Application.Sheets(Deleted_ShtName1).Delete()
             Catch ex As Exception
             End Try
-            Try
-                If ShtArrangement.Count > 0 Then
-                    Globals.ThisAddIn.Application.Sheets(ShtArrangement(0).ToString).Activate()
-                    If Chk_IndexSheet.Checked = True Then IndexSheet()
-                End If
-            Catch ex As Exception
-            End Try
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            EndProgressBar()
-            If ShtArrangement.Count > 0 Then
-                MessageBox.Show("Successfully Imported the Verification Reports.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            End If
+            ShowReportsMade(ShtArrangement, Chk_IndexSheet.Checked, "Successfully Imported the Verification Reports.")
         Catch ex As Exception
             EndProgressBar()
         End Try
@@ -180,18 +167,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
     Private Function TallyNames(ByVal Query As String, ByVal Taken As Func(Of System.Data.DataRow, Boolean)) As List(Of String)
         Dim Items As New List(Of String)
         Try
-            Dim Con As OdbcConnection
-            If IntPtr.Size = 4 Then
-                Con = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
-            Else
-                Con = New OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
-            End If
-            Dim Dt As New System.Data.DataTable
-            Con.Open()
-            Dim Adapter As New OdbcDataAdapter(Query, Con)
-            Adapter.Fill(Dt)
-            Con.Close()
-            For Each Row As System.Data.DataRow In Dt.Rows
+            For Each Row As System.Data.DataRow In TallyQuery(Query).Rows
                 If Taken(Row) Then Items.Add(Row(0).ToString)
             Next
         Catch ex As Exception

@@ -100,18 +100,7 @@ Partial Public Class Frm_AuditSummaries
                 End Try
             Next
             DeleteSheet("Sheet1")
-            Try
-                If ShtArrangement.Count > 0 Then
-                    Globals.ThisAddIn.Application.Sheets(ShtArrangement(0).ToString).Activate()
-                    If Chk_IndexSheet.Checked = True Then IndexSheet()
-                End If
-            Catch ex As Exception
-            End Try
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            EndProgressBar()
-            If ShtArrangement.Count > 0 Then
-                MessageBox.Show("Successfully Imported the Audit Summarise Records.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            End If
+            ShowReportsMade(ShtArrangement, Chk_IndexSheet.Checked, "Successfully Imported the Audit Summarise Records.")
         Catch ex As Exception
             EndProgressBar()
         End Try

@@ -1,4 +1,3 @@
-Imports System.Data.Odbc
 Imports System.IO
 Imports System.Xml
 
@@ -84,22 +83,7 @@ Partial Public Class Frm_AuditSummaries
 
     ''' <summary>The first column of an ODBC query on the company's collections.</summary>
     Private Function OdbcNames(ByVal Query As String) As List(Of String)
-        Dim Names As New List(Of String)
-        Dim Con As OdbcConnection
-        If IntPtr.Size = 4 Then
-            Con = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
-        Else
-            Con = New OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
-        End If
-        Dim Dt As New DataTable
-        Con.Open()
-        Dim Adapter As New OdbcDataAdapter(Query, Con)
-        Adapter.Fill(Dt)
-        Con.Close()
-        For Each Row As DataRow In Dt.Rows
-            Names.Add(Row(0).ToString)
-        Next
-        Return Names
+        Return TallyQuery(Query).Rows.Cast(Of DataRow)().Select(Function(Row) Row(0).ToString).ToList()
     End Function
 
 End Class

@@ -99,18 +99,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Globals.ThisAddIn.Application.Sheets(Deleted_ShtName1).Delete()
             Catch ex As Exception
             End Try
-            Try
-                If ShtArrangement.Count > 0 Then
-                    Globals.ThisAddIn.Application.Sheets(ShtArrangement(0).ToString).Activate()
-                    If Chk_IndexSheet.Checked = True Then IndexSheet()
-                End If
-            Catch ex As Exception
-            End Try
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            EndProgressBar()
-            If ShtArrangement.Count > 0 Then
-                MessageBox.Show("Successfully Imported the Cash Transactions related Reports.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            End If
+            ShowReportsMade(ShtArrangement, Chk_IndexSheet.Checked, "Successfully Imported the Cash Transactions related Reports.")
         Catch ex As Exception
             EndProgressBar()
         End Try

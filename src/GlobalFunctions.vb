@@ -603,4 +603,39 @@ Public Module GlobalFunctions
         Sheet.Cells(1, 1).Select()
     End Sub
 
+    ''' <summary>The rows of an ODBC query on the company's collections; a failure throws to the caller.</summary>
+    Public Function TallyQuery(Query As String) As System.Data.DataTable
+        Dim Con As System.Data.Odbc.OdbcConnection
+        If IntPtr.Size = 4 Then
+            Con = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+        Else
+            Con = New System.Data.Odbc.OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
+        End If
+        Dim Dt As New System.Data.DataTable
+        Con.Open()
+        Dim Adapter As New System.Data.Odbc.OdbcDataAdapter(Query, Con)
+        Adapter.Fill(Dt)
+        Con.Close()
+        Return Dt
+    End Function
+
+    ''' <summary>
+    ''' Ends an audit form's run of its ticked reports: the first report sheet active, the index
+    ''' sheet added when asked for, and Message shown when any report made a sheet.
+    ''' </summary>
+    Public Sub ShowReportsMade(Sheets As ArrayList, WithIndex As Boolean, Message As String)
+        Try
+            If Sheets.Count > 0 Then
+                Globals.ThisAddIn.Application.Sheets(Sheets(0).ToString).Activate()
+                If WithIndex Then IndexSheet()
+            End If
+        Catch ex As Exception
+        End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        EndProgressBar()
+        If Sheets.Count > 0 Then
+            MessageBox.Show(Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+    End Sub
+
 End Module
