@@ -245,6 +245,8 @@ UPDATE tl_voucher v JOIN tl_ledger l ON l.`$Name` = v.`$PartyLedgerName`
   SET v.`$PartyGSTIN` = l.`$PartyGSTIN`, v.`$PlaceOfSupply` = l.`$LedStateName`
   WHERE v.`$VoucherTypeName` IN ('Sales', 'Purchase', 'Credit Note', 'Debit Note', 'Sales Order', 'Purchase Order');
 UPDATE tl_voucher SET `$EnteredBy` = 'admin', `$AlterID` = `$MasterID`, `$GUID` = CONCAT('demo-', `$MasterID`);
+-- The interstate sale of smartphones moved under an e-way bill; the other invoices have none yet.
+UPDATE tl_voucher SET `$EWayBillNo` = '331001234567' WHERE `$MasterID` = 7;
 
 INSERT INTO tl_ledgerentry (`$VoucherID`, `$LineNo`, `$LedgerName`, `$Amount`) VALUES
  (1, 1, 'Alpha Retail', -35400), (1, 2, 'Sales - Local', 30000), (1, 3, 'Output CGST', 2700), (1, 4, 'Output SGST', 2700),

@@ -314,6 +314,7 @@ CREATE TABLE tl_voucher (
   `$BasicPurchaseOrderNo` VARCHAR(255) NOT NULL DEFAULT '', -- order against which an invoice is made
   `$PartyGSTIN` VARCHAR(20) NOT NULL DEFAULT '',
   `$PlaceOfSupply` VARCHAR(255) NOT NULL DEFAULT '',
+  `$EWayBillNo` VARCHAR(20) NOT NULL DEFAULT '',         -- e-way bill of the goods an invoice moves
   `$IsInvoice` VARCHAR(3) NOT NULL DEFAULT 'No',
   `$IsCancelled` VARCHAR(3) NOT NULL DEFAULT 'No',
   `$IsOptional` VARCHAR(3) NOT NULL DEFAULT 'No',

@@ -115,6 +115,24 @@ Namespace XmlServer
                 r.Flag("GST ShowNilAmmendments"), True, False)
         End Function
 
+        ''' <summary>GSTewaybill: the sales and purchase invoices of goods with their e-way bill numbers (GSTShowAllNumbers No: those
+        ''' still without one): goods' value, taxes (each head apart with GSTeSugamTaxColumnVar), other amounts and invoice value.</summary>
+        Public Function EWayBills(r As Req, db As Db) As String
+            Dim all = r.Flag("GSTShowAllNumbers", True), apart = r.Flag("GSTeSugamTaxColumnVar", True)
+            Dim res As New List(Of XElement)
+            For Each g In Load(r, db).Where(Function(x) (x.Base = "Sales" OrElse x.Base = "Purchase") AndAlso x.V.Inv.Count > 0 AndAlso (all OrElse x.V.F("$EWayBillNo") = ""))
+                Dim v = g.V, goods = g.V.Inv.Sum(Function(i) Dec(i("$Amount")))
+                Dim bought = g.Base = "Purchase" AndAlso Not IsDBNull(v.Row("$ReferenceDate"))
+                res.AddRange({E("GSTEWAYANNEXUREDATE", DDate(CDate(v.Row("$Date")))), E("VATPARTYNAME", v.F("$PartyLedgerName")), E("VATPARTYTIN", v.F("$PartyGSTIN")),
+                    E("GSTEWAYVCHTYPE", v.F("$VoucherTypeName")), E("VATVOUCHERNO", v.F("$VoucherNumber")), E("VATSUPPLIERINVNO", If(g.Base = "Purchase", v.F("$Reference"), "")),
+                    E("GSTSUPPLIERINVDT", If(bought, DDate(CDate(v.Row("$ReferenceDate"))), "")), E("GSTEWAYVALUE", Amt(goods)),
+                    E("GSTEWAYIGSTAMOUNT", If(apart, Amt(g.Igst), "")), E("GSTEWAYCGSTAMOUNT", If(apart, Amt(g.Cgst), "")), E("GSTEWAYSGSTAMOUNT", If(apart, Amt(g.Sgst), "")),
+                    E("GSTEWAYCESSAMOUNT", If(apart, Amt(g.Cess), "")), E("AMOUNTFIELD", Amt(g.Tax)), E("AMOUNTBASEFIELD", Amt(g.Taxable - goods)),
+                    E("VATTOTALVALUE", Amt(g.Taxable + g.Tax)), E("GSTESUGAMNO", v.F("$EWayBillNo"))})
+            Next
+            Return Flat(res)
+        End Function
+
         ''' <summary>GSTR-3B: by table of the return (vIsGSTTableWiseView) or as an outward / inward / net summary;
         ''' ExplodeFlag adds a line per voucher under each line.</summary>
         Public Function Gstr3b(r As Req, db As Db) As String
