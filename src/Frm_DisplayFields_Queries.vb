@@ -274,15 +274,15 @@ Public Class Frm_DisplayFields_Queries
             ElseIf TCAAT_DisplayFlds = "Queries_OP>0AndCB>0" Then
                 For i1 As Integer = 0 To Chk_DisplayFlds.CheckedItems.Count - 1
                     If Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Name" Then
-                        TCAAT_DisplayFldList2.Add("$Name as Name")
+                        TCAAT_DisplayFldList3.Add("$Name as Name")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Parent" Then
-                        TCAAT_DisplayFldList2.Add("$Parent as Parent")
+                        TCAAT_DisplayFldList3.Add("$Parent as Parent")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "PrimaryGroup" Then
-                        TCAAT_DisplayFldList2.Add("$_PrimaryGroup as PrimaryGroup")
+                        TCAAT_DisplayFldList3.Add("$_PrimaryGroup as PrimaryGroup")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Opening Balance" Then
-                        TCAAT_DisplayFldList2.Add("$Openingbalance as Opening Balance")
+                        TCAAT_DisplayFldList3.Add("$Openingbalance as Opening Balance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Closing Balance" Then
-                        TCAAT_DisplayFldList2.Add("$_Closingbalance as Closing Balance")
+                        TCAAT_DisplayFldList3.Add("$_Closingbalance as Closing Balance")
 
                     End If
                 Next
@@ -290,15 +290,15 @@ Public Class Frm_DisplayFields_Queries
             ElseIf TCAAT_DisplayFlds = "Queries_OP>0OrCB>0" Then
                 For i1 As Integer = 0 To Chk_DisplayFlds.CheckedItems.Count - 1
                     If Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Name" Then
-                        TCAAT_DisplayFldList2.Add("$Name as Name")
+                        TCAAT_DisplayFldList4.Add("$Name as Name")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Parent" Then
-                        TCAAT_DisplayFldList2.Add("$Parent as Parent")
+                        TCAAT_DisplayFldList4.Add("$Parent as Parent")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "PrimaryGroup" Then
-                        TCAAT_DisplayFldList2.Add("$_PrimaryGroup as PrimaryGroup")
+                        TCAAT_DisplayFldList4.Add("$_PrimaryGroup as PrimaryGroup")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Opening Balance" Then
-                        TCAAT_DisplayFldList2.Add("$Openingbalance as Opening Balance")
+                        TCAAT_DisplayFldList4.Add("$Openingbalance as Opening Balance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Closing Balance" Then
-                        TCAAT_DisplayFldList2.Add("$_Closingbalance as Closing Balance")
+                        TCAAT_DisplayFldList4.Add("$_Closingbalance as Closing Balance")
 
                     End If
                 Next
@@ -320,11 +320,11 @@ Public Class Frm_DisplayFields_Queries
             ElseIf TCAAT_DisplayFlds = "Queries_OverDue>0" Then
                 For i1 As Integer = 0 To Chk_DisplayFlds.CheckedItems.Count - 1
                     If Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Name" Then
-                        TCAAT_DisplayFldList5.Add("$Name as Name")
+                        TCAAT_DisplayFldList6.Add("$Name as Name")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Parent" Then
-                        TCAAT_DisplayFldList5.Add("$Parent as Parent")
+                        TCAAT_DisplayFldList6.Add("$Parent as Parent")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "PrimaryGroup" Then
-                        TCAAT_DisplayFldList5.Add("$_PrimaryGroup as PrimaryGroup")
+                        TCAAT_DisplayFldList6.Add("$_PrimaryGroup as PrimaryGroup")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Overduebills" Then
                         TCAAT_DisplayFldList6.Add("$Overduebills as Overduebills")
                     End If
@@ -344,9 +344,9 @@ Public Class Frm_DisplayFields_Queries
                         TCAAT_DisplayFldList7.Add("$accountvalue as Account Value")
 
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Opening Balance" Then
-                        TCAAT_DisplayFldList.Add("$Openingbalance as Opening Balance")
+                        TCAAT_DisplayFldList7.Add("$Openingbalance as Opening Balance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Closing Balance" Then
-                        TCAAT_DisplayFldList.Add("$_Closingbalance as Closing Balance")
+                        TCAAT_DisplayFldList7.Add("$_Closingbalance as Closing Balance")
                     End If
                 Next
 
@@ -489,9 +489,9 @@ Public Class Frm_DisplayFields_Queries
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Performance" Then
                         TCAAT_DisplayFldList16.Add("$_Performance as Performance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Opening Balance" Then
-                        TCAAT_DisplayFldList.Add("$Openingbalance as Opening Balance")
+                        TCAAT_DisplayFldList16.Add("$Openingbalance as Opening Balance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Closing Balance" Then
-                        TCAAT_DisplayFldList.Add("$_Closingbalance as Closing Balance")
+                        TCAAT_DisplayFldList16.Add("$_Closingbalance as Closing Balance")
                     End If
                 Next
 
@@ -538,9 +538,9 @@ Public Class Frm_DisplayFields_Queries
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Performance" Then
                         TCAAT_DisplayFldList19.Add("$_Performance as Performance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Opening Balance" Then
-                        TCAAT_DisplayFldList.Add("$Openingbalance as Opening Balance")
+                        TCAAT_DisplayFldList19.Add("$Openingbalance as Opening Balance")
                     ElseIf Chk_DisplayFlds.CheckedItems.Item(i1).ToString = "Closing Balance" Then
-                        TCAAT_DisplayFldList.Add("$_Closingbalance as Closing Balance")
+                        TCAAT_DisplayFldList19.Add("$_Closingbalance as Closing Balance")
                     End If
                 Next
             ElseIf TCAAT_DisplayFlds = "Queries_UnusedLedger" Then

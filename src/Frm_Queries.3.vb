@@ -182,17 +182,101 @@ Partial Public Class Frm_Queries
 
     End Sub
     ''' <summary>
-    ''' Runs the chosen query. The unused-ledgers list is the query this form carries.
+    ''' Runs the query of each ticked box, each to its own sheet, Unused Ledgers last, then the
+    ''' Index Sheet when ticked. Each query lists the company's ledgers that meet its box's label.
     ''' </summary>
     Private Sub Btn_Ok_Click(sender As Object, e As EventArgs) Handles Btn_Ok.Click
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-        Globals.ThisAddIn.Application.ScreenUpdating = False
-        If Chk_Q5_UnusedLed.Checked = True Then
-            UnUsedLedgersList()
-        Else
-            MessageBox.Show("Please select the query to run.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        End If
-        Globals.ThisAddIn.Application.DisplayAlerts = True
-        Globals.ThisAddIn.Application.ScreenUpdating = True
+        ' Box, the fields chosen for it under Display Fields, condition (each "?" takes the next
+        ' value), values, the column it adds to the default ones, sheet name.
+        Dim Queries As Object(,) = {
+            {Chk_Q1_OBACB0, TCAAT_DisplayFldList, "$OpeningBalance = ? And $_ClosingBalance = ?", New Object() {0, 0}, Nothing, "Mst_OB0_And_CB0"},
+            {Chk_Q1_OBOCB0, TCAAT_DisplayFldList1, "$OpeningBalance = ? Or $_ClosingBalance = ?", New Object() {0, 0}, Nothing, "Mst_OB0_Or_CB0"},
+            {Chk_Q2_OBAWCBG0, TCAAT_DisplayFldList2, "$OpeningBalance = $_ClosingBalance And $OpeningBalance > ?", New Object() {0}, Nothing, "Mst_OB_Eq_CB_OBGr0"},
+            {Chk_Q2_OBACBG0, TCAAT_DisplayFldList3, "$OpeningBalance > ? And $_ClosingBalance > ?", New Object() {0, 0}, Nothing, "Mst_OBGr0_And_CBGr0"},
+            {Chk_Q2_OBOCBG0, TCAAT_DisplayFldList4, "$OpeningBalance > ? Or $_ClosingBalance > ?", New Object() {0, 0}, Nothing, "Mst_OBGr0_Or_CBGr0"},
+            {Chk_Q3_CLG0, TCAAT_DisplayFldList5, "$CreditLimit > ?", New Object() {0}, "$CreditLimit as [Credit Limit]", "Mst_CrLimit_Gr0"},
+            {Chk_Q3_OBG0, TCAAT_DisplayFldList6, "$Overduebills > ?", New Object() {0}, "$Overduebills as [Overdue Bills]", "Mst_OverdueBills_Gr0"},
+            {Chk_Q3_OAVG0, TCAAT_DisplayFldList7, "$_OnAccountValue > ?", New Object() {0}, "$_OnAccountValue as [On Account Value]", "Mst_OnAccValue_Gr0"},
+            {Chk_Q4_BWY, TCAAT_DisplayFldList8, "$IsBillWiseOn = ?", New Object() {"Yes"}, "$IsBillWiseOn as [Bill wise On]", "Mst_BillWise_Yes"},
+            {Chk_Q4_BWN, TCAAT_DisplayFldList9, "$IsBillWiseOn = ?", New Object() {"No"}, "$IsBillWiseOn as [Bill wise On]", "Mst_BillWise_No"},
+            {Chk_BillCreditPeriod, TCAAT_DisplayFldList10, "$BillCreditPeriod <> ?", New Object() {""}, "$BillCreditPeriod as [Bill Credit Period]", "Mst_BillCreditPeriod"},
+            {Chk_RelationType, TCAAT_DisplayFldList11, "$RelationType <> ?", New Object() {""}, "$RelationType as [Relation Type]", "Mst_RelationType"},
+            {Chk_Q4_RPY, TCAAT_DisplayFldList12, "$IsRelatedParty = ?", New Object() {"Yes"}, "$IsRelatedParty as [Related Party]", "Mst_RelatedParty_Yes"},
+            {Chk_Q4_CCY, TCAAT_DisplayFldList13, "$IsCostCentresOn = ?", New Object() {"Yes"}, "$IsCostCentresOn as [Cost Centres]", "Mst_CostCentres_Yes"},
+            {Chk_Q4_CCN, TCAAT_DisplayFldList14, "$IsCostCentresOn = ?", New Object() {"No"}, "$IsCostCentresOn as [Cost Centres]", "Mst_CostCentres_No"},
+            {Chk_SunDr_Eql, TCAAT_DisplayFldList15, "$_PrimaryGroup = ? And $_ClosingBalance = ?", New Object() {"Sundry Debtors", 0}, Nothing, "Mst_Debtors_Eq0"},
+            {Chk_SunDr_NotEql, TCAAT_DisplayFldList16, "$_PrimaryGroup = ? And $_ClosingBalance <> ?", New Object() {"Sundry Debtors", 0}, Nothing, "Mst_Debtors_NotEq0"},
+            {Chk_Q5_NPan, TCAAT_DisplayFldList17, "$IncomeTaxNumber <> ?", New Object() {""}, "$NameonPan as [Name on PAN], $IncomeTaxNumber as [PAN]", "Mst_NameOnPAN"},
+            {Chk_SunCr_Eql, TCAAT_DisplayFldList18, "$_PrimaryGroup = ? And $_ClosingBalance = ?", New Object() {"Sundry Creditors", 0}, Nothing, "Mst_Creditors_Eq0"},
+            {Chk_SunCr_NotEql, TCAAT_DisplayFldList19, "$_PrimaryGroup = ? And $_ClosingBalance <> ?", New Object() {"Sundry Creditors", 0}, Nothing, "Mst_Creditors_NotEq0"}}
+        Dim SheetsMade As Integer = 0
+        Try
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = False
+            For i As Integer = 0 To Queries.GetUpperBound(0)
+                If CType(Queries(i, 0), CheckBox).Checked = False Then Continue For
+                If Ledgers_Query(Queries(i, 1), Queries(i, 2), Queries(i, 3), Queries(i, 4), Queries(i, 5)) = False Then Exit Sub
+                SheetsMade += 1
+            Next
+            If Chk_Q5_UnusedLed.Checked = True Then
+                UnUsedLedgersList()
+                SheetsMade += 1
+            End If
+            If SheetsMade = 0 Then
+                MessageBox.Show("Please select the query to run.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            If Chk_IndexSheet.Checked = True Then
+                Try
+                    IndexSheet()
+                Catch ex As Exception
+                End Try
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
+        If SheetsMade > 0 Then Me.Close()
     End Sub
+
+    ''' <summary>
+    ''' Lists the ledgers meeting Condition (each "?" takes the next of Values) from the accounting
+    ''' system's ODBC source on a new sheet: their name, groups and balances and the Extra column,
+    ''' or under Display Fields the fields chosen for the box (Chosen). Returns False when the
+    ''' accounting system cannot be reached.
+    ''' </summary>
+    Private Function Ledgers_Query(Chosen As ArrayList, Condition As String, Values As Object(), Extra As String, SheetName As String) As Boolean
+        Dim selQry As String = Nothing
+        If Rb_Display_Flds.Checked = True AndAlso Chosen.Count > 0 Then
+            For DisplayFldIter As Integer = 0 To Chosen.Count - 1
+                selQry &= Chosen.Item(DisplayFldIter).ToString() & ","
+            Next
+            selQry = selQry.TrimEnd(",")
+        Else
+            selQry = "$Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $OpeningBalance as [Opening Balance], $_ClosingBalance as [Closing Balance]" & If(Extra = Nothing, "", ", " & Extra)
+        End If
+        STartProgressBar()
+        If Not QueryMaster_ToNewSheet("Select " & selQry & " from ListofAllLedgers where " & Condition, Values, SheetName) Then Return False
+        Format_QueryMasterSheet({"Opening Balance", "Closing Balance", "Credit Limit", "Overdue Bills", "On Account Value"})
+
+        'Activity-Log
+        Try
+            EmptyAuditLogVariables()
+            GFName = "Queries_" & SheetName.Substring(4)
+            GetCompanyName()
+            ALgReActualFuncName = GFName
+            ALgReFirstFld = gReFirstFld
+            ALgReSecFld = Condition
+            ActivityLogWrkBkName = Globals.ThisAddIn.Application.ActiveWorkbook.Name
+            ActivityLogWrkShtName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name)
+            ActivityLogFilePath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
+            ALgReintFld = "Queries"
+            TCAAT_AddTo_Table(1)
+        Catch ex As Exception
+        End Try
+        Return True
+    End Function
 End Class

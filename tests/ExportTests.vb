@@ -75,6 +75,77 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub QueriesListTheLedgersOfEachTickedBox()
+        Dim books = Accounting.Query("Select $Name, $_PrimaryGroup, $_ClosingBalance, $IsCostCentresOn, $CreditLimit, $OpeningBalance from Ledger").Rows.Cast(Of DataRow)().ToList()
+        Dim added As List(Of String) = Nothing
+        Dim rows = New Dictionary(Of String, List(Of Dictionary(Of String, Object)))
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_Queries)(host.Ribbon.Mnu_TCAAT_Queries,
+                                                     Sub(f)
+                                                         f.Chk_SunDr_NotEql.Checked = True
+                                                         f.Chk_Q4_CCY.Checked = True
+                                                         f.Chk_Q3_CLG0.Checked = True
+                                                         f.Chk_Q5_UnusedLed.Checked = True
+                                                         f.Btn_Ok.PerformClick()
+                                                     End Sub)
+                    added = host.SheetNames().Except(before).ToList()
+                    ' A sheet name ending in a digit counts up when the name is taken (a second run).
+                    For Each name In {"Mst_Debtors_NotEq", "Mst_CostCentres_Yes", "Mst_CrLimit_Gr", "MstUnusedLedgers"}
+                        rows(name) = Sheets.Rows(host.Excel, added.Single(Function(n) n.StartsWith(name)))
+                    Next
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Assert.Contains("IndexSheet", added)
+        Dim debtors = rows("Mst_Debtors_NotEq")
+        Assert.Contains("Alpha Retail", debtors.Select(Function(l) CStr(l("Name"))))
+        Assert.Equal(books.Where(Function(r) CStr(r(1)) = "Sundry Debtors" AndAlso CDec(r(2)) <> 0).Select(Function(r) CStr(r(0))).OrderBy(Function(n) n),
+                     debtors.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In debtors
+            Assert.Equal(CDec(books.Single(Function(r) CStr(r(0)) = CStr(l("Name")))(2)), Amount(l, "ClosingBalance"))
+        Next
+        Dim costCentres = rows("Mst_CostCentres_Yes").Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n).ToList()
+        Assert.Equal(books.Where(Function(r) CStr(r(3)) = "Yes").Select(Function(r) CStr(r(0))).OrderBy(Function(n) n), costCentres)
+        Assert.Empty({"Rent", "Basic Pay", "Electricity Charges", "Wages"}.Except(costCentres))
+        Assert.Equal(books.Where(Function(r) CDec(r(4)) > 0).Select(Function(r) CStr(r(0))).OrderBy(Function(n) n),
+                     rows("Mst_CrLimit_Gr").Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        ' Unused Ledgers, run with the others: ledgers with no balance at either end.
+        Dim unused = rows("MstUnusedLedgers").Select(Function(l) CStr(l("Name"))).ToList()
+        Assert.NotEmpty(unused)
+        Assert.All(unused, Sub(n) Assert.Contains(books, Function(r) CStr(r(0)) = n AndAlso CDec(r(2)) = 0 AndAlso CDec(r(5)) = 0))
+    End Sub
+
+    <Fact>
+    Public Sub QueriesUnderDisplayFieldsWriteTheFieldsChosenForTheBox()
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_Queries)(host.Ribbon.Mnu_TCAAT_Queries,
+                        Sub(f)
+                            f.Rb_Display_Flds.Checked = True
+                            ' Ticking the box opens the field list for it.
+                            Jobs.Run(Of T_CAAT.Frm_DisplayFields_Queries)(Sub() f.Chk_SunDr_NotEql.Checked = True,
+                                Sub(d)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Name"), True)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Closing Balance"), True)
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_Debtors_NotEq")))
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Assert.All(lines, Sub(l) Assert.Equal({"Name", "ClosingBalance"}, l.Keys))
+        Assert.Contains(lines, Function(l) CStr(l("Name")) = "Alpha Retail" AndAlso Amount(l, "ClosingBalance") <> 0)
+    End Sub
+
+    <Fact>
     Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())

@@ -12,7 +12,8 @@ SELECT c.$Name AS CompanyName, c.$StartingFrom AS YearBeg,
        MAKEDATE(YEAR(d.d), 1) + INTERVAL (QUARTER(d.d) - 1) QUARTER AS QuarterBeg,
        MAKEDATE(YEAR(d.d), 1) + INTERVAL QUARTER(d.d) QUARTER - INTERVAL 1 DAY AS QuarterEnd,
        MAKEDATE(YEAR(d.d), 1) + INTERVAL (QUARTER(d.d) - 2) QUARTER AS PrevQuarterBeg,
-       MAKEDATE(YEAR(d.d), 1) + INTERVAL (QUARTER(d.d) - 1) QUARTER - INTERVAL 1 DAY AS PrevQuarterEnd
+       MAKEDATE(YEAR(d.d), 1) + INTERVAL (QUARTER(d.d) - 1) QUARTER - INTERVAL 1 DAY AS PrevQuarterEnd,
+       d.d AS CurrentDate
 FROM tl_company c
 JOIN (SELECT $Name, COALESCE($CurrentDate, $StartingFrom + INTERVAL 1 YEAR - INTERVAL 1 DAY) AS d FROM tl_company) d ON d.$Name = c.$Name
 WHERE c.$Name = (SELECT $Name FROM tl_company ORDER BY $IsCurrent = 'Yes' DESC, $Name LIMIT 1);
@@ -100,7 +101,24 @@ FROM tl_ledger l
 JOIN tl_ledgerbal b ON b.LedgerName = l.$Name
 LEFT JOIN tl_group g ON g.$Name = l.$Parent;
 
-CREATE VIEW ListofAllLedgers AS SELECT * FROM Ledger;
+-- A ledger's pending bills (opening bills and bill allocations of its posted vouchers) past their due
+-- date (bill date + credit period) at the current date: the amount they leave outstanding, unsigned.
+CREATE VIEW tl_overduebills AS
+SELECT b.LedgerName, ABS(SUM(b.Pending)) AS Overdue
+FROM (SELECT u.LedgerName, SUM(u.Amount) AS Pending, MIN(u.BillDate) + INTERVAL MAX(u.CreditPeriod) DAY AS Due
+      FROM (SELECT $LedgerName AS LedgerName, $Name AS Bill, $Date AS BillDate, $Amount AS Amount, $CreditPeriod AS CreditPeriod FROM tl_openingbill
+            UNION ALL
+            SELECT x.$LedgerName, x.$Name, v.$Date, x.$Amount, x.$CreditPeriod FROM tl_billentry x JOIN tl_voucher v ON v.$MasterID = x.$VoucherID
+            WHERE x.$BillType <> 'On Account' AND x.$VoucherID IN (SELECT VoucherID FROM tl_posting)) u
+      GROUP BY u.LedgerName, u.Bill) b
+CROSS JOIN tl_period pr
+WHERE b.Pending <> 0 AND b.Due < pr.CurrentDate
+GROUP BY b.LedgerName;
+
+-- The ledgers as Profile > Queries reads them: also their on-account value as $accountvalue and their overdue bills.
+CREATE VIEW ListofAllLedgers AS
+SELECT l.*, l.$_OnAccountValue AS $accountvalue, COALESCE(o.Overdue, 0) AS $Overduebills
+FROM Ledger l LEFT JOIN tl_overduebills o ON o.LedgerName = l.$Name;
 -- Ledgers under the expense groups (the primary revenue groups of debit nature) and their sub-groups.
 CREATE VIEW LedgerUnderExpensesGroup AS
 SELECT * FROM Ledger WHERE $Parent IN (SELECT ch.GroupName FROM tl_groupchain ch JOIN tl_group g ON g.$Name = ch.Ancestor

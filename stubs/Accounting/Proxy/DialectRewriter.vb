@@ -21,8 +21,10 @@ Public Module DialectRewriter
         Public Text As String
     End Structure
 
+    ' Words that end an unbracketed alias. ON is not one: the program's selects join no tables, and
+    ' an alias may hold it (AS Name on PAN).
     Private ReadOnly ClauseWords As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "FROM", "WHERE", "ORDER", "GROUP", "HAVING", "LIMIT", "UNION", "AND", "OR", "ON", "JOIN", "INTO", "AS"}
+        "FROM", "WHERE", "ORDER", "GROUP", "HAVING", "LIMIT", "UNION", "AND", "OR", "JOIN", "INTO", "AS"}
 
     Public Function Rewrite(sql As String) As String
         Dim tokens As List(Of Token) = Tokenize(sql)
