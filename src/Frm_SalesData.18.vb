@@ -144,11 +144,13 @@ Partial Public Class Frm_SalesData
                 cb_VchType.Visible = False
                 Cbo_Conect2TallyVchType.Visible = True
                 ' The form's own voucher type is the default when a fixed type is chosen instead
-                ' of a column: Sales, or Purchase / Purchase Return when opened for purchases.
+                ' of a column: Sales or Purchase, and a return's Credit Note or Debit Note.
                 If GlobalVariable1.CheckReturnvalue = "purchase" Then
                     Cbo_Conect2TallyVchType.Text = "Purchase"
                 ElseIf GlobalVariable1.CheckReturnvalue = "purchasereturn" Then
-                    Cbo_Conect2TallyVchType.Text = "Purchase Return"
+                    Cbo_Conect2TallyVchType.Text = "Debit Note"
+                ElseIf GlobalVariable1.CheckReturnvalue = "salesreturn" Then
+                    Cbo_Conect2TallyVchType.Text = "Credit Note"
                 Else
                     Cbo_Conect2TallyVchType.Text = "Sales"
                 End If

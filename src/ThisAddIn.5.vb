@@ -163,6 +163,11 @@ Partial Public NotInheritable Class ThisAddIn
     End Sub
 #End Region
 
+    ''' <summary>The cell menu's "T-CAAT - Search And Run" opens Search & Run as the ribbon's button does.</summary>
+    Private Sub TCAAT_SearchRun_Btn_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles TCAAT_SearchRun_Btn.Click
+        T_CAAT_Search_and_Run()
+    End Sub
+
 #Region "Delete_Menu"
     Public Sub DeleteMenu()
         If RightClick_Status = "Cell" Then

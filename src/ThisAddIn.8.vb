@@ -77,6 +77,7 @@ Partial Public NotInheritable Class ThisAddIn
 
             If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\TCAAT_Sample_Data.xlsx") Then
             Else
+                SavefromResources(pfFolderPath & "\PRISAREX\T_CAAT\TCAAT_Sample_Data.xlsx", My.Resources.TCAAT_Sample_Data)
             End If
             ' The workbook is opened only when the file is present. A missing file opens nothing
             ' and shows no message.
@@ -104,6 +105,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                 If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\Checklist_for_TCAAT.xlsx") Then
                 Else
+                    SavefromResources(pfFolderPath & "\PRISAREX\T_CAAT\Checklist_for_TCAAT.xlsx", My.Resources.Checklist_for_TCAAT)
                 End If
                 ' If the checklist file is missing, nothing opens and no message is shown.
                 If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\Checklist_for_TCAAT.xlsx") Then

@@ -84,6 +84,40 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub SalesReturnImportsAsACreditNote()
+        Dim creditNotes = Function() CInt(Accounting.Query("Select $_TotalVouchers from VoucherType Where $Name = 'Credit Note'").Rows(0)(0))
+        Dim before = creditNotes()
+        Try
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        UserSheet(host.Excel, Invoices(0), {New Date(2023, 8, 25), "SR/9", "Alpha Retail", 1000, 0, 90, 90})
+                        OnForm(Of T_CAAT.Frm_SalesData)(
+                            Sub(sales)
+                                OnForm(Of T_CAAT.Frm_SalesData)(
+                                    Sub(f)
+                                        MapAndConvert(f, "Sales - Local")
+                                        OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                            Sub(p)
+                                                p.RB_XML.Checked = True
+                                                p.btn_Edit.PerformClick()
+                                            End Sub)
+                                        f.btn_FormView.PerformClick()
+                                        f.Close()
+                                    End Sub)
+                                sales.RB_SalesReturn.Checked = True
+                            End Sub)
+                        host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                    End Sub)
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Created : 1"))
+            End Using
+            Assert.Equal(before + 1, creditNotes())
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SalesConvertDataPaintsItsGrid()
         Dim painted As Integer = -1
         Using answers = host.Answering(DialogResult.Yes)

@@ -54,6 +54,39 @@ Public Class DataFilesTests
     End Sub
 
     <Fact>
+    Public Sub CellMenuSearchAndRunOpensTheFunctionList()
+        Dim listed As List(Of String) = Nothing
+        host.Run(
+            Sub()
+                T_CAAT.Globals.ThisAddIn.TCAAT_SearchRun_Btn.Execute()
+                Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_Search_and_Run_eCAAT_BI_TS)().Single()
+                listed = f.DGVResults1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Function").Value)).ToList()
+                f.Close()
+            End Sub)
+        Assert.Contains("List of Ledgers", listed)
+    End Sub
+
+    <Fact>
+    Public Sub CellMenuFreshSampleDataAndChecklistReplaceTheSavedCopies()
+        Dim folder = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "PRISAREX", "T_CAAT")
+        ' Saved copies that differ from the shipped ones: each holds the other's workbook.
+        File.WriteAllBytes(Path.Combine(folder, "TCAAT_Sample_Data.xlsx"), T_CAAT.My.Resources.Checklist_for_TCAAT)
+        File.WriteAllBytes(Path.Combine(folder, "Checklist_for_TCAAT.xlsx"), T_CAAT.My.Resources.TCAAT_Sample_Data)
+        Dim firstCells As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    host.Excel.Workbooks.Add()
+                    For Each item In {T_CAAT.Globals.ThisAddIn.Doc_SampleData, T_CAAT.Globals.ThisAddIn.Doc_Checklist}
+                        item.Execute()
+                        firstCells.Add(host.Excel.ActiveWorkbook.Name & "!" & host.Excel.ActiveSheet.Name & "!" & CStr(host.Excel.ActiveSheet.Cells(1, 1).Value))
+                    Next
+                End Sub)
+        End Using
+        Assert.Equal({"TCAAT_Sample_Data.xlsx!Sample Data!Party Name", "Checklist_for_TCAAT.xlsx!Checklist!Sl. No."}, firstCells.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TestDataHoldsValidAndInvalidTansForPatterns()
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.Yes)

@@ -273,6 +273,13 @@ Namespace My.Resources
             End Get
         End Property
         
+        Friend ReadOnly Property Checklist_for_TCAAT() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Checklist_for_TCAAT", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
         Friend ReadOnly Property Classification() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Classification", resourceCulture)
