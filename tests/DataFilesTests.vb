@@ -76,6 +76,10 @@ Public Class DataFilesTests
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
             host.Run(
                 Sub()
+                    ' Closed first, as a user does: Excel brings an open copy forward rather than reading the file again.
+                    For Each wb In host.Excel.Workbooks
+                        If {"TCAAT_Sample_Data.xlsx", "Checklist_for_TCAAT.xlsx"}.Contains(CStr(wb.Name)) Then wb.Close(False)
+                    Next
                     host.Excel.Workbooks.Add()
                     For Each item In {T_CAAT.Globals.ThisAddIn.Doc_SampleData, T_CAAT.Globals.ThisAddIn.Doc_Checklist}
                         item.Execute()
