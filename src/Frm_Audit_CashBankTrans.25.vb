@@ -1025,9 +1025,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                     End Try
                     Try
+                        ' Only when the OB row now heads the data (type "OB" in C2) do the labels "OB"
+                        ' and "CB" go into column B of the first and last data rows, and their G and
+                        ' H cells are cleared; otherwise those rows are vouchers and stay as they are.
+                        If ThisAddIn.Application.ActiveSheet.Range("C2").Value <> "OB" Then Exit Try
                         ThisAddIn.Application.ActiveSheet.Range("B2").Select()
-                        ' The labels "OB" and "CB" go into column B of the first and last data
-                        ' rows, and their G and H cells are cleared.
                         ThisAddIn.Application.ActiveCell.FormulaR1C1 = "OB"
                         ThisAddIn.Application.ActiveSheet.Range("B2").HorizontalAlignment = XlHAlign.xlHAlignLeft
                         ThisAddIn.Application.ActiveSheet.Range("G2").Select()

@@ -281,9 +281,9 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             Dim LstrwID As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & LstrwID & "").Select
-            ' Field 6 is column F of A:H. With the filter on, deleting the selected rows removes
-            ' only the rows the filter leaves visible.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & LstrwID & "").AutoFilter(Field:=6, Criteria1:="<>", Operator:=Excel.XlAutoFilterOperator.xlAnd)
+            ' Field 7 is column G (Credit) of A:H: a cash receipt is the cash ledger's debit. With
+            ' the filter on, deleting the selected rows removes only the rows the filter leaves visible.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & LstrwID & "").AutoFilter(Field:=7, Criteria1:="<>", Operator:=Excel.XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData
@@ -291,8 +291,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             ''Delete <10000 Records
             Dim LastRowID As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & LastRowID & "").Select
-            ' Field 7 is column G. A value of 9,999.50 is removed and 10,000 is kept.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & LastRowID & "").AutoFilter(Field:=7, Criteria1:="<10000", Operator:=Excel.XlAutoFilterOperator.xlAnd)
+            ' Field 6 is column F (Debit). A value of 9,999.50 is removed and 10,000 is kept.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & LastRowID & "").AutoFilter(Field:=6, Criteria1:="<10000", Operator:=Excel.XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData

@@ -1174,9 +1174,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                     End Try
 
                     Try
+                        ' When the OB row now heads the data (type "OB" in C2), rows 2 and LstrowNo
+                        ' are labelled OB and CB in column B, and their G and H cells are cleared;
+                        ' otherwise those rows are vouchers and stay as they are.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Value <> "OB" Then Exit Try
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select
-                        ' Rows 2 and LstrowNo are labelled OB and CB in column B, and their G and
-                        ' H cells are cleared.
                         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "OB"
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                         Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select

@@ -289,18 +289,18 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             Dim rowcount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & rowcount & "").Select()
-            ' Range A:H makes field 7 column G. The rows the filter shows are deleted, so only
-            ' rows with a blank column G remain.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & rowcount & "").AutoFilter(Field:=7, Criteria1:="<>",
+            ' Range A:H makes field 6 column F (Debit): a cash payment is the cash ledger's credit.
+            ' The rows the filter shows are deleted, so only rows with a blank column F remain.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & rowcount & "").AutoFilter(Field:=6, Criteria1:="<>",
                                                                           Operator:=Excel.XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
             rowcount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & rowcount & "").Select()
-            ' Row count is read again because the previous delete shortened the sheet. Field 6 is
-            ' column F: 9,999.99 is removed and 10,000 is kept.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & rowcount & "").AutoFilter(Field:=6, Criteria1:="<10000",
+            ' Row count is read again because the previous delete shortened the sheet. Field 7 is
+            ' column G (Credit): 9,999.99 is removed and 10,000 is kept.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & rowcount & "").AutoFilter(Field:=7, Criteria1:="<10000",
                                                                               Operator:=Excel.XlAutoFilterOperator.xlAnd)
 
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)

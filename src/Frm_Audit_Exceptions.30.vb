@@ -7,6 +7,7 @@ Partial Public Class Frm_Audit_Exceptions
         ' Screen updating stays off for the whole run. Only the connection-failure path below
         ' sets it back to True.
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        DGV_OverDue.Rows.Clear()
 
         Dim i As Integer
 

@@ -12,6 +12,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' </summary>
     Private Sub OverDue_CreditorsGreaterThen180Days()
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        DGV_OverDue.Rows.Clear()
 
         Dim ik_rows As Integer
 
@@ -227,7 +228,7 @@ Partial Public Class Frm_Audit_Exceptions
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, i_Loop + 1) = DGV_OverDue.Columns(i_Loop).HeaderText.ToString
                 Next
                 Dim wsActive3 As Object = Globals.ThisAddIn.Application.ActiveSheet
-                Dim missing As Object = Missing.Value
+                Dim missing As Object = System.Reflection.Missing.Value
                 With wsActive3
                     .Range("A1", missing).EntireRow.Font.Bold = True
 

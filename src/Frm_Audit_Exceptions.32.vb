@@ -27,6 +27,7 @@ Partial Public Class Frm_Audit_Exceptions
     ''' </summary>
     Private Sub OverDue_DebtorsGreaterThen45Days()
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        DGV_OverDue.Rows.Clear()
 
         Dim tErrBal As Integer
         Dim tSelectedVAls As String

@@ -20,6 +20,7 @@ Partial Public Class Frm_Audit_Exceptions
     Private Sub OverDue_DebtorsGreaterThen180Days()
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        DGV_OverDue.Rows.Clear()
 
         Dim TotalRows As Integer
         Dim sFmt As String

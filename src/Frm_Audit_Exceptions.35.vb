@@ -18,7 +18,7 @@ Partial Public Class Frm_Audit_Exceptions
         Try
 
             If Me.Rb_TallyGateway.Checked = True Then
-                ' The period runs from 01-Apr of GReMaxVal to 31-Mar of GReMinVal. For example,
+                ' The period runs from 01-Apr of GReMinVal to 31-Mar of GReMaxVal. For example,
                 ' 2023 and 2024 give 01-Apr-2023 to 31-Mar-2024. Opening and transaction amounts
                 ' are requested separately, not netted, because the loop reads the opening, debit,
                 ' credit and closing nodes on their own.
@@ -41,8 +41,8 @@ Partial Public Class Frm_Audit_Exceptions
                                   "<TDLMESSAGE>" & _
                                   "<REPORT NAME=""TrialBalance"" ISMODIFY=""Yes"">" & _
                                   "<ADD>  SET: IsLedgerWise :""Yes""</ADD>" & _
-                                   "<ADD> SET: SVFROMDATE :""01-Apr-" & GReMaxVal & """</ADD>" & _
-                                  "<ADD> SET: SVTODATE :""31-Mar-" & GReMinVal & """</ADD>" & _
+                                   "<ADD> SET: SVFROMDATE :""01-Apr-" & GReMinVal & """</ADD>" & _
+                                  "<ADD> SET: SVTODATE :""31-Mar-" & GReMaxVal & """</ADD>" & _
                                   "</REPORT>" & _
                                   "</TDLMESSAGE>" & _
                                   "</TDL>" & _
@@ -72,8 +72,8 @@ Partial Public Class Frm_Audit_Exceptions
                              "<TDLMESSAGE>" & _
                              "<REPORT NAME=""TrialBalance"" ISMODIFY=""Yes"">" & _
                              "<ADD>  SET: IsLedgerWise :""Yes""</ADD>" & _
-                              "<ADD> SET: SVFROMDATE :""01-Apr-" & GReMaxVal & """</ADD>" & _
-                             "<ADD> SET: SVTODATE :""31-Mar-" & GReMinVal & """</ADD>" & _
+                              "<ADD> SET: SVFROMDATE :""01-Apr-" & GReMinVal & """</ADD>" & _
+                             "<ADD> SET: SVTODATE :""31-Mar-" & GReMaxVal & """</ADD>" & _
                              "</REPORT>" & _
                              "</TDLMESSAGE>" & _
                              "</TDL>" & _

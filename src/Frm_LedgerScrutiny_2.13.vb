@@ -1248,9 +1248,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                     End Try
 
                     ' B2 and B at RowCount are relabelled OB and CB, and columns G and H are
-                    ' cleared on both rows. This relies on the OB and CB moves above having
-                    ' succeeded. If they did not, these cells belong to ordinary voucher rows.
+                    ' cleared on both rows, when the OB move above put the OB row at row 2. If
+                    ' it did not, these cells belong to ordinary voucher rows and stay.
                     Try
+                        If Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Value <> "OB" Then Exit Try
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select
                         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "OB"
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").HorizontalAlignment = XlHAlign.xlHAlignLeft

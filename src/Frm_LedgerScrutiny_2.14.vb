@@ -1059,9 +1059,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                     End Try
 
                     Try
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
                         ' The OB and CB rows get their labels in column B, and their G and H cells
-                        ' are cleared.
+                        ' are cleared, when the OB row heads the data; otherwise rows 2 and the last
+                        ' are vouchers and stay as they are.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Value <> "OB" Then Exit Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
                         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "OB"
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
                         Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select()

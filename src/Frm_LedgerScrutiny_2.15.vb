@@ -301,18 +301,19 @@ Partial Class Frm_LedgerScrutiny_2
             Dim usedRangeRowCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & usedRangeRowCount & "").Select()
             ' Rows 2 onward are selected before the filter is applied; deleting them removes
-            ' only the visible rows, which here are those with a value in column F. Field
-            ' numbers count from A within A1:H, after column H was removed.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & usedRangeRowCount & "").AutoFilter(Field:=6, Criteria1:="<>", Operator:=Excel.XlAutoFilterOperator.xlAnd)
+            ' only the visible rows, which here are those with a value in column G (Credit): a
+            ' cash receipt is the cash ledger's debit. Field numbers count from A within A1:H,
+            ' after column H was removed.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & usedRangeRowCount & "").AutoFilter(Field:=7, Criteria1:="<>", Operator:=Excel.XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
 
             Dim usedRangeRowCount1 As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & usedRangeRowCount1 & "").Select()
-            ' Rows whose column G is under 10000 are deleted, so the rows kept have G of at
+            ' Rows whose column F is under 10000 are deleted, so the rows kept have F of at
             ' least 10000.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & usedRangeRowCount1 & "").AutoFilter(Field:=7, Criteria1:="<10000", Operator:=Excel.XlAutoFilterOperator.xlAnd)
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & usedRangeRowCount1 & "").AutoFilter(Field:=6, Criteria1:="<10000", Operator:=Excel.XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()

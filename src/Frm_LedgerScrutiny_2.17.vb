@@ -230,8 +230,9 @@ Partial Public Class Frm_LedgerScrutiny_2
             Dim CountofRowsused As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count()
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & CountofRowsused & "").Select()
             ' Rows 2 to the last row are selected before filtering, so the delete removes only the
-            ' rows still visible: those with column G not blank. Row 1 keeps the headers.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & CountofRowsused & "").AutoFilter(Field:=7, Criteria1:="<>", Operator:=XlAutoFilterOperator.xlAnd)
+            ' rows still visible: those with column F (Debit) not blank, as a cash payment is the
+            ' cash ledger's credit. Row 1 keeps the headers.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & CountofRowsused & "").AutoFilter(Field:=6, Criteria1:="<>", Operator:=XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData
@@ -239,8 +240,8 @@ Partial Public Class Frm_LedgerScrutiny_2
             ' The used range is counted again because the first delete has made it shorter.
             Dim CountofRowsusedAfterFilter As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count()
             Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & CountofRowsusedAfterFilter & "").Select()
-            ' The same steps then delete the rows whose column F is below 10000.
-            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & CountofRowsusedAfterFilter & "").AutoFilter(Field:=6, Criteria1:="<10000", Operator:=XlAutoFilterOperator.xlAnd)
+            ' The same steps then delete the rows whose column G is below 10000.
+            Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$H$" & CountofRowsusedAfterFilter & "").AutoFilter(Field:=7, Criteria1:="<10000", Operator:=XlAutoFilterOperator.xlAnd)
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveSheet.ShowAllData

@@ -16,6 +16,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     Private Sub OverDue_PayablesGreaterThen180Days()
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dgv_Display.Rows.Clear()
         Dim filename As String = Nothing
         Try
             Dim XMLResponseString As String = Nothing

@@ -7,8 +7,8 @@ Public Class AuditFormsTests
         host = fixture
     End Sub
 
-    ''' <summary>Clicks the button, answers its prompt Yes, ticks the form's boxes, presses OK; returns the new sheets' rows by sheet and the messages.</summary>
-    Private Function RunForm(Of T As Form)(button As Microsoft.Office.Tools.Ribbon.RibbonButton, tick As Action(Of T), ByRef texts As List(Of String)) As Dictionary(Of String, List(Of Dictionary(Of String, Object)))
+    ''' <summary>Clicks the button or menu item, answers its prompt Yes, ticks the form's boxes, presses OK; returns the new sheets' rows by sheet and the messages.</summary>
+    Private Function RunForm(Of T As Form)(click As Action, tick As Action(Of T), ByRef texts As List(Of String)) As Dictionary(Of String, List(Of Dictionary(Of String, Object)))
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
@@ -24,7 +24,7 @@ Public Class AuditFormsTests
                             If Not f.IsDisposed Then f.Close()
                         End Sub
                     driver.Start()
-                    button.PerformClick()
+                    click()
                     driver.Dispose()
                 End Sub)
             texts = answers.Texts.ToList()
@@ -40,28 +40,41 @@ Public Class AuditFormsTests
 
     <Fact>
     Public Sub CashTransAboveTenThousandListTheCashPaymentAndReceiptOfTheYear()
+        ' A cash receipt is the cash ledger's debit; each voucher keeps the ledger on its other side.
+        Dim check = Sub(made As Dictionary(Of String, List(Of Dictionary(Of String, Object))))
+                        Dim receipts = made.Single(Function(s) s.Key.StartsWith("CashRctGr100")).Value
+                        Dim payments = made.Single(Function(s) s.Key.StartsWith("CashPymtGr100")).Value
+                        Dim listed = Function(rows As List(Of Dictionary(Of String, Object)), vch As String, ledger As String, side As String, amount As Decimal) _
+                            rows.Any(Function(r) r("VchType") & " " & r("VchNumber") = vch AndAlso CStr(r("LedgerName")) = ledger AndAlso Sheets.Amount(r, side) = amount)
+                        Assert.True(listed(receipts, "Contra 1", "HDFC Bank", "Debit", 20000D), "cash withdrawn, 03-05-2023")
+                        Assert.True(listed(receipts, "Receipt 6", "Job Work Income", "Debit", 12000D), "cash receipt of 12,000")
+                        Assert.All(receipts, Sub(r) Assert.Equal(0D, Sheets.Amount(r, "Credit")))
+                        Assert.True(listed(payments, "Payment 9", "Wages", "Credit", 10200D), "cash payment of 10,200")
+                        Assert.All(payments, Sub(r) Assert.Equal(0D, Sheets.Amount(r, "Debit")))
+                    End Sub
         Dim texts As List(Of String) = Nothing
-        Dim made = RunForm(Of T_CAAT.Frm_Audit_CashBankTrans)(host.Ribbon.Mnu_TCAAT_CashTransactions,
+        check(RunForm(Of T_CAAT.Frm_Audit_CashBankTrans)(AddressOf host.Ribbon.Mnu_TCAAT_CashTransactions.PerformClick,
             Sub(f)
                 f.Chk_CashReceiptsMoreThan10K.Checked = True
                 f.Chk_CashPaymentsMoreThan10K.Checked = True
                 f.Chk_IndexSheet.Checked = False
                 f.Btn_OK.PerformClick()
-            End Sub, texts)
+            End Sub, texts))
         Assert.Contains(texts, Function(t) t.Contains("Successfully Imported the Cash Transactions related Reports."))
-        Assert.Contains("CashRctGr10000", made.Keys)
-        Assert.Contains("CashPymtGr10000", made.Keys)
-        Dim rows = made.Values.SelectMany(Function(s) s).ToList()
-        Dim listed = Function(day As Date, amount As Decimal) rows.Any(Function(r) r.Values.Any(Function(v) IsDate(v) AndAlso CDate(v).Date = day) AndAlso
-                                                                             r.Values.Any(Function(v) IsNumeric(v) AndAlso CDec(v) = amount))
-        Assert.True(listed(New Date(2024, 2, 28), 10200D), "cash payment of 10,200")
-        Assert.True(listed(New Date(2024, 3, 20), 12000D), "cash receipt of 12,000")
+        ' Cell menu › Analyse › Audit Ledger Scrytiny 2 runs its own copy of these steps.
+        check(RunForm(Of T_CAAT.Frm_LedgerScrutiny_2)(AddressOf T_CAAT.Globals.ThisAddIn.Analyse_Audit_Ledger_Scrytiny_2.Execute,
+            Sub(f)
+                f.Chk_CashRctGr10k.Checked = True
+                f.Chk_CashPymtGr10k.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts))
     End Sub
 
     <Fact>
     Public Sub ExceptionsRunTheStagedVerificationsOfTheTickedBoxes()
         Dim texts As List(Of String) = Nothing
-        Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans,
+        Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
             Sub(f)
                 f.Chk_Acs_NotUsed.Checked = True
                 f.Chk_Overdue_Payables_Sum.Checked = True
@@ -81,9 +94,47 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsOverdueReportsEachListOnlyTheirOwnBills()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
+            Sub(f)
+                f.Chk_DebtorsBillWiseOSGr45Days.Checked = True
+                f.Chk_DebtorsBillWiseOSLT180Days.Checked = True
+                f.Chk_CreditorsBillWiseOSGr45Days.Checked = True
+                f.Chk_CreditorsBillWiseOSLT180Days.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim bills = Function(name As String) made.Single(Function(s) s.Key.StartsWith("Vch_LL_" & name)).Value.Select(Function(r) r("Party_Name") & " " & r("Ref_No")).ToList()
+        Dim debtors = bills("DebtOutstandingGr45days"), debtors180 = bills("DebtOutstandingGr180days")
+        Dim creditors = bills("CredOutstandingGr45days"), creditors180 = bills("CredOutstandingGr180days")
+        Assert.Contains("Beta Stores OB-B1", debtors180)
+        Assert.Equal(debtors180.Distinct().Count(), debtors180.Count)
+        Assert.Contains("Sigma Traders OB-S1", creditors)
+        Assert.Empty(creditors.Intersect(debtors))
+        Assert.Contains("Sigma Traders OB-S1", creditors180)
+        Assert.Empty(creditors180.Intersect(debtors))
+    End Sub
+
+    <Fact>
+    Public Sub ExceptionsAccountsWithNoTransactionsAreThoseWithNoVoucherInTheYear()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
+            Sub(f)
+                f.Chk_AcsWithNoTransactions.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim ledgers = made.Single(Function(s) s.Key.StartsWith("Vch_LL_AccountWithNoTrans")).Value.Select(Function(r) CStr(r("Particulars"))).ToList()
+        Assert.Contains("Proprietor Capital", ledgers)
+        Assert.DoesNotContain("Cash", ledgers)
+        Assert.DoesNotContain("Rent", ledgers)
+    End Sub
+
+    <Fact>
     Public Sub SummariesListTheCashAndSalesVouchersOfTheYear()
         Dim texts As List(Of String) = Nothing
-        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(host.Ribbon.Mnu_TCAAT_AuditSummaries,
+        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
             Sub(f)
                 f.Chk_LS_CashTransactions.Checked = True
                 f.Chk_LS_SalesRegisters.Checked = True
