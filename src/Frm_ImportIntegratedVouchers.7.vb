@@ -445,9 +445,10 @@ Partial Public Class Frm_ImportIntegratedVouchers
     ''' Turns the voucher sheet into one Import envelope. Rows with the same Trans Id (or, without
     ''' one, VchNumber), VchType and Date make one voucher; a row naming a ledger adds a ledger entry
     ''' (Debit as negative, Credit as positive amounts), a row naming an item adds an inventory entry
-    ''' allocated to "Ledger(For Stock Item)", and the cost-centre and bill columns add allocations to
-    ''' the ledger entry of the row, or of the row above when the row names no ledger. The envelope is
-    ''' posted to the accounting program, or saved as an XML file when rb_XML is chosen.
+    ''' allocated to "Ledger(For Stock Item)" (with the row's cost centre), and the cost-centre and bill
+    ''' columns add allocations to the ledger entry of the row, or of the row above when the row names no
+    ''' ledger. The envelope is posted to the accounting program, or saved as an XML file when rb_XML
+    ''' is chosen.
     ''' </summary>
     Private Sub ImportVouchersFromSheet(ByVal SheetName As String, ByVal WithInventory As Boolean, ByVal WithCostCentres As Boolean, ByVal WithBillWise As Boolean, ByVal WithAttendance As Boolean)
         Dim title As String = If(WithAttendance, "Attendance", "Vouchers")
@@ -525,7 +526,9 @@ Partial Public Class Frm_ImportIntegratedVouchers
                     Dim godown As String = CellOf(ws, heads, r, "Godown")
                     If godown <> "" Then xml.Append("<BATCHALLOCATIONS.LIST>" & vbCrLf & "<GODOWNNAME>" & godown & "</GODOWNNAME>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "<ACTUALQTY>" & qty & "</ACTUALQTY>" & vbCrLf & "</BATCHALLOCATIONS.LIST>" & vbCrLf)
                     xml.Append("<ACCOUNTINGALLOCATIONS.LIST>" & vbCrLf & "<LEDGERNAME>" & stockLedger & "</LEDGERNAME>" & vbCrLf)
-                    xml.Append("<ISDEEMEDPOSITIVE>" & deemed & "</ISDEEMEDPOSITIVE>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf & "</ACCOUNTINGALLOCATIONS.LIST>" & vbCrLf)
+                    xml.Append("<ISDEEMEDPOSITIVE>" & deemed & "</ISDEEMEDPOSITIVE>" & vbCrLf & "<AMOUNT>" & AmtText(amount) & "</AMOUNT>" & vbCrLf)
+                    If WithCostCentres Then xml.Append(CostCentreXml(ws, heads, r, amount))
+                    xml.Append("</ACCOUNTINGALLOCATIONS.LIST>" & vbCrLf)
                     xml.Append("</ALLINVENTORYENTRIES.LIST>" & vbCrLf)
                     Continue For
                 End If
@@ -560,15 +563,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         xml.Append("<AMOUNT>" & AmtText(If(billAmt = 0, amount, billAmt)) & "</AMOUNT>" & vbCrLf & "</BILLALLOCATIONS.LIST>" & vbCrLf)
                     End If
                 End If
-                If WithCostCentres Then
-                    Dim centre As String = CellOf(ws, heads, r, "Cost Centre")
-                    If centre <> "" Then
-                        Dim ccAmt As Decimal = Amt(CellOf(ws, heads, r, "CC Credit")) - Amt(CellOf(ws, heads, r, "CC Debit"))
-                        xml.Append("<CATEGORYALLOCATIONS.LIST>" & vbCrLf & "<CATEGORY>" & CellOf(ws, heads, r, "Cost Category") & "</CATEGORY>" & vbCrLf)
-                        xml.Append("<COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "<NAME>" & centre & "</NAME>" & vbCrLf & "<AMOUNT>" & AmtText(If(ccAmt = 0, amount, ccAmt)) & "</AMOUNT>" & vbCrLf)
-                        xml.Append("</COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "</CATEGORYALLOCATIONS.LIST>" & vbCrLf)
-                    End If
-                End If
+                If WithCostCentres Then xml.Append(CostCentreXml(ws, heads, r, amount))
             Next
             xml.Append("</DATA>" & vbCrLf & "</BODY>" & vbCrLf & "</ENVELOPE>")
             undo_change_symbol(SheetName)
@@ -602,6 +597,17 @@ Partial Public Class Frm_ImportIntegratedVouchers
             MessageBox.Show(Me, ex.Message, title, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
+
+    ''' <summary>The cost-centre allocation of the row's Cost Centre, Cost Category, CC Debit and CC Credit
+    ''' columns (the entry's amount when both are empty); "" when the row names no cost centre.</summary>
+    Private Function CostCentreXml(ByVal ws As Object, ByVal heads As Dictionary(Of String, Integer), ByVal r As Integer, ByVal amount As Decimal) As String
+        Dim centre As String = CellOf(ws, heads, r, "Cost Centre")
+        If centre = "" Then Return ""
+        Dim ccAmt As Decimal = Amt(CellOf(ws, heads, r, "CC Credit")) - Amt(CellOf(ws, heads, r, "CC Debit"))
+        Return "<CATEGORYALLOCATIONS.LIST>" & vbCrLf & "<CATEGORY>" & CellOf(ws, heads, r, "Cost Category") & "</CATEGORY>" & vbCrLf &
+            "<COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "<NAME>" & centre & "</NAME>" & vbCrLf & "<AMOUNT>" & AmtText(If(ccAmt = 0, amount, ccAmt)) & "</AMOUNT>" & vbCrLf &
+            "</COSTCENTREALLOCATIONS.LIST>" & vbCrLf & "</CATEGORYALLOCATIONS.LIST>" & vbCrLf
+    End Function
 
     Protected Sub ImportAccVouchers_NEw(ByVal SheetName As String)
         ImportVouchersFromSheet(SheetName, False, False, False, False)

@@ -189,6 +189,9 @@ INSERT INTO tl_costcentre (`$Name`, `$Parent`, `$Category`, `$ForPayroll`, `$IsE
  ('Anil Kumar', 'Staff', 'Primary Cost Category', 'Yes', 'No', 'Anil Kumar', 'E001', '1988-06-14', '2019-07-01', '2019-07-01', 'Accountant', 'Accounts', 'Mumbai', 'Male', 'anil@demotrading.example', 'ABCPK1234A', 'MH/BOM/12345/001', 'FPF001', 'HDFC Bank', '50100099887766', 'Fort'),
  ('Priya Nair', 'Staff', 'Primary Cost Category', 'Yes', 'No', 'Priya Nair', 'E002', '1992-11-03', '2021-01-15', '2021-01-15', 'Sales Executive', 'Sales', 'Pune', 'Female', 'priya@demotrading.example', 'ABCPN5678B', 'MH/BOM/12345/002', 'FPF002', 'HDFC Bank', '50100055443322', 'Pune');
 
+INSERT INTO tl_attendancetype (`$Name`, `$AttendanceProductionType`, `$AttendancePeriod`) VALUES
+ ('Present', 'Attendance / Leave with Pay', 'Days'), ('Absent', 'Leave without Pay', 'Days');
+
 INSERT INTO tl_taxclassification (`$Name`, `$Category`, `$TaxType`, `$Section`, `$ExemptionSection`, `$DeductionSection`, `$IsITExempted`) VALUES
  ('Basic Salary', 'Salary', 'Income Tax', '17(1)', '', '', 'No'),
  ('House Rent Allowance', 'Salary', 'Income Tax', '17(1)', '10(13A)', '', 'Yes');

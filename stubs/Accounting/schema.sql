@@ -367,6 +367,14 @@ CREATE TABLE tl_costentry (
   `$Amount` DECIMAL(18,2) NOT NULL DEFAULT 0
 );
 
+-- Attendance of employees (cost centres) in attendance vouchers, by attendance type.
+CREATE TABLE tl_attendanceentry (
+  `$VoucherID` INT NOT NULL,
+  `$Name` VARCHAR(255) NOT NULL,
+  `$AttendanceType` VARCHAR(255) NOT NULL,
+  `$Value` DECIMAL(18,2) NOT NULL DEFAULT 0
+);
+
 -- Inventory masters.
 CREATE TABLE tl_unit (
   `$Name` VARCHAR(50) NOT NULL PRIMARY KEY,
@@ -472,6 +480,15 @@ CREATE TABLE tl_costcentre (
   `$BankDetails` VARCHAR(255) NOT NULL DEFAULT '',
   `$BankAccountNumber` VARCHAR(50) NOT NULL DEFAULT '',
   `$BankBranch` VARCHAR(255) NOT NULL DEFAULT ''
+);
+
+-- Attendance and production types (payroll).
+CREATE TABLE tl_attendancetype (
+  `$Name` VARCHAR(255) NOT NULL PRIMARY KEY,
+  `$Parent` VARCHAR(255) NOT NULL DEFAULT '',
+  `$AttendanceProductionType` VARCHAR(50) NOT NULL DEFAULT '',
+  `$AttendancePeriod` VARCHAR(20) NOT NULL DEFAULT '',
+  `$BaseUnits` VARCHAR(50) NOT NULL DEFAULT ''
 );
 
 -- Statutory masters (income-tax classifications, TDS rates).

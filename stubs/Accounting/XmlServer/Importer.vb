@@ -12,13 +12,14 @@ Namespace XmlServer
         Private ReadOnly Tables As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
             {"LEDGER", "tl_ledger"}, {"GROUP", "tl_group"}, {"STOCKITEM", "tl_stockitem"}, {"STOCKGROUP", "tl_stockgroup"},
             {"STOCKCATEGORY", "tl_stockcategory"}, {"COSTCENTRE", "tl_costcentre"}, {"COSTCATEGORY", "tl_costcategory"},
-            {"VOUCHERTYPE", "tl_vouchertype"}, {"UNIT", "tl_unit"}, {"GODOWN", "tl_godown"}}
+            {"VOUCHERTYPE", "tl_vouchertype"}, {"UNIT", "tl_unit"}, {"GODOWN", "tl_godown"}, {"ATTENDANCETYPE", "tl_attendancetype"}}
 
         ''' <summary>Where a master's PARENT (or other field) must name an existing master.</summary>
         Private ReadOnly Refs As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
             {"LEDGER.$Parent", "tl_group"}, {"GROUP.$Parent", "tl_group"}, {"STOCKITEM.$Parent", "tl_stockgroup"},
             {"STOCKGROUP.$Parent", "tl_stockgroup"}, {"COSTCENTRE.$Parent", "tl_costcentre"}, {"COSTCENTRE.$Category", "tl_costcategory"},
-            {"STOCKITEM.$BaseUnits", "tl_unit"}, {"VOUCHERTYPE.$Parent", "tl_vouchertype"}, {"GODOWN.$Parent", "tl_godown"}}
+            {"STOCKITEM.$BaseUnits", "tl_unit"}, {"VOUCHERTYPE.$Parent", "tl_vouchertype"}, {"GODOWN.$Parent", "tl_godown"},
+            {"ATTENDANCETYPE.$Parent", "tl_attendancetype"}}
 
         Private Class Counts
             Public Created, Altered, Deleted, Combined, Ignored, Errors, LastVchId As Integer
@@ -183,8 +184,8 @@ Namespace XmlServer
             Return CInt(db.Scalar("SELECT COUNT(*) FROM " & table & " WHERE `$Name` = ?", name)) > 0
         End Function
 
-        ''' <summary>A voucher with its ledger, bill, cost-centre and stock lines; refused unless its ledgers,
-        ''' items and voucher type exist and its lines add up to zero.</summary>
+        ''' <summary>A voucher with its ledger, bill, cost-centre, stock and attendance lines; refused unless its
+        ''' ledgers, items, employees, attendance types and voucher type exist and its lines add up to zero.</summary>
         Private Function Voucher(o As XmlElement, db As Db, n As Counts) As String
             Dim vtype = Clean(Req.T(o, "VOUCHERTYPENAME"))
             Dim d = ParseDate(Req.T(o, "DATE"))
@@ -195,7 +196,7 @@ Namespace XmlServer
             If action = "DELETE" OrElse action = "ALTER" Then
                 Dim id = db.Scalar("SELECT `$MasterID` FROM tl_voucher WHERE `$VoucherTypeName` = ? AND `$VoucherNumber` = ? AND `$Date` = ?", vtype, number, d)
                 If id Is Nothing Then Return "Voucher " & vtype & " No. " & number & " does not exist!"
-                For Each t In {"tl_ledgerentry", "tl_inventoryentry", "tl_billentry", "tl_costentry"}
+                For Each t In {"tl_ledgerentry", "tl_inventoryentry", "tl_billentry", "tl_costentry", "tl_attendanceentry"}
                     db.Exec("DELETE FROM " & t & " WHERE `$VoucherID` = ?", id)
                 Next
                 db.Exec("DELETE FROM tl_voucher WHERE `$MasterID` = ?", id)
@@ -212,7 +213,12 @@ Namespace XmlServer
                 stock.Add(Tuple.Create(i, led, ParseAmount(Req.T(i, "AMOUNT"))))
                 If alloc IsNot Nothing Then lines.Add(Tuple.Create(led, ParseAmount(Req.T(alloc, "AMOUNT")), alloc))
             Next
-            If lines.Count = 0 AndAlso stock.Count = 0 Then Return "Voucher " & vtype & " No. " & number & ": no entries"
+            Dim attendance = o.SelectNodes("ATTENDANCEENTRIES.LIST").Cast(Of XmlElement)().ToList()
+            If lines.Count = 0 AndAlso stock.Count = 0 AndAlso attendance.Count = 0 Then Return "Voucher " & vtype & " No. " & number & ": no entries"
+            For Each a In attendance
+                If Not Exists(db, "tl_costcentre", Clean(Req.T(a, "NAME"))) Then Return "Employee '" & Clean(Req.T(a, "NAME")) & "' does not exist!"
+                If Not Exists(db, "tl_attendancetype", Clean(Req.T(a, "ATTENDANCETYPE"))) Then Return "Attendance Type '" & Clean(Req.T(a, "ATTENDANCETYPE")) & "' does not exist!"
+            Next
             For Each l In lines
                 If l.Item1 = "" OrElse Not Exists(db, "tl_ledger", l.Item1) Then Return "Ledger '" & l.Item1 & "' does not exist!"
             Next
@@ -257,6 +263,10 @@ Namespace XmlServer
                 db.Exec("INSERT INTO tl_inventoryentry (`$VoucherID`, `$LineNo`, `$StockItemName`, `$GodownName`, `$LedgerName`, `$IsDeemedPositive`, `$ActualQty`, `$BilledQty`, `$Rate`, `$Amount`)" &
                     " VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)", vid, no, Clean(Req.T(i, "STOCKITEMNAME")), Clean(Req.T(i, "BATCHALLOCATIONS.LIST/GODOWNNAME")).IfEmpty("Main Location"),
                     s.Item2, deemed, Math.Abs(q), Math.Abs(bq), Math.Abs(ParseAmount(Req.T(i, "RATE"))), s.Item3)
+            Next
+            For Each a In attendance
+                db.Exec("INSERT INTO tl_attendanceentry (`$VoucherID`, `$Name`, `$AttendanceType`, `$Value`) VALUES (?, ?, ?, ?)",
+                    vid, Clean(Req.T(a, "NAME")), Clean(Req.T(a, "ATTENDANCETYPE")), ParseAmount(Req.T(a, "ATTDTYPETIMEVALUE")))
             Next
             If action = "ALTER" Then n.Altered += 1 Else n.Created += 1
             n.LastVchId = vid

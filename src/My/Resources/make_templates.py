@@ -1,0 +1,180 @@
+#!/usr/bin/env python3
+"""Makes the import and conversion templates of My.Resources (run from this folder).
+
+Each workbook holds the sheets and heading row that its job reads: the Import > Masters and
+Vouchers templates the headings Frm_importIntegratedMasters and Frm_ImportIntegratedVouchers
+look for (mandatory headings in red, the colour their checks read), the Data Conversion formats
+the columns their conversion form maps. A sample-data workbook adds rows that import into the
+sample company (or convert with their job); ready-to-fill and empty templates hold the headings.
+"""
+import zipfile
+from xml.sax.saxutils import escape
+
+RED = object()  # marks a mandatory heading
+
+
+def cell(ref, value, style=0):
+    s = ' s="%d"' % style if style else ''
+    if value is None or value == '':
+        return ''
+    if isinstance(value, (int, float)):
+        return '<c r="%s"%s><v>%s</v></c>' % (ref, s, value)
+    return '<c r="%s"%s t="inlineStr"><is><t>%s</t></is></c>' % (ref, s, escape(value))
+
+
+def col(i):
+    name = ''
+    while i:
+        i, r = divmod(i - 1, 26)
+        name = chr(65 + r) + name
+    return name
+
+
+def sheet_xml(heads, rows):
+    out = []
+    for r, values in enumerate([heads] + rows, 1):
+        cells = []
+        for c, v in enumerate(values, 1):
+            style = 0
+            if r == 1 and isinstance(v, tuple):
+                v, style = v[0], 1
+            cells.append(cell(col(c) + str(r), v, style))
+        out.append('<row r="%d">%s</row>' % (r, ''.join(cells)))
+    return ('<?xml version="1.0" encoding="UTF-8" standalone="yes"?><worksheet xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main">'
+            '<sheetData>%s</sheetData></worksheet>' % ''.join(out))
+
+
+def write(name, sheets, sample):
+    decl = '<?xml version="1.0" encoding="UTF-8" standalone="yes"?>'
+    n = len(sheets)
+    files = {
+        '[Content_Types].xml': decl + '<Types xmlns="http://schemas.openxmlformats.org/package/2006/content-types"><Default Extension="rels" ContentType="application/vnd.openxmlformats-package.relationships+xml"/><Default Extension="xml" ContentType="application/xml"/><Override PartName="/xl/workbook.xml" ContentType="application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml"/><Override PartName="/xl/styles.xml" ContentType="application/vnd.openxmlformats-officedocument.spreadsheetml.styles+xml"/>'
+        + ''.join('<Override PartName="/xl/worksheets/sheet%d.xml" ContentType="application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml"/>' % i for i in range(1, n + 1)) + '</Types>',
+        '_rels/.rels': decl + '<Relationships xmlns="http://schemas.openxmlformats.org/package/2006/relationships"><Relationship Id="rId1" Type="http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument" Target="xl/workbook.xml"/></Relationships>',
+    }
+    for i, (_, heads, rows) in enumerate(sheets, 1):
+        files['xl/worksheets/sheet%d.xml' % i] = sheet_xml(heads, rows if sample else [])
+    files['xl/workbook.xml'] = decl + '<workbook xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main" xmlns:r="http://schemas.openxmlformats.org/officeDocument/2006/relationships"><sheets>' + ''.join(
+        '<sheet name="%s" sheetId="%d" r:id="rId%d"/>' % (escape(s[0]), i, i) for i, s in enumerate(sheets, 1)) + '</sheets></workbook>'
+    files['xl/_rels/workbook.xml.rels'] = decl + '<Relationships xmlns="http://schemas.openxmlformats.org/package/2006/relationships">' + ''.join(
+        '<Relationship Id="rId%d" Type="http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet" Target="worksheets/sheet%d.xml"/>' % (i, i) for i in range(1, n + 1)) + (
+        '<Relationship Id="rId%d" Type="http://schemas.openxmlformats.org/officeDocument/2006/relationships/styles" Target="styles.xml"/></Relationships>' % (n + 1))
+    files['xl/styles.xml'] = decl + '<styleSheet xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main"><fonts count="2"><font><sz val="11"/><name val="Calibri"/></font><font><sz val="11"/><color rgb="FFFF0000"/><name val="Calibri"/></font></fonts><fills count="2"><fill><patternFill patternType="none"/></fill><fill><patternFill patternType="gray125"/></fill></fills><borders count="1"><border/></borders><cellStyleXfs count="1"><xf/></cellStyleXfs><cellXfs count="2"><xf/><xf fontId="1" applyFont="1"/></cellXfs></styleSheet>'
+    with zipfile.ZipFile(name + '.xlsx', 'w', zipfile.ZIP_DEFLATED) as z:
+        for path, text in files.items():
+            info = zipfile.ZipInfo(path, (2026, 12, 16, 2, 28, 10))
+            info.external_attr = 0o600 << 16
+            z.writestr(info, text, zipfile.ZIP_DEFLATED)
+
+
+def m(h):
+    """A mandatory (red) heading."""
+    return (h,)
+
+
+def both(sample, blank, sheets):
+    """A sample-data workbook and its ready-to-fill twin (headings only)."""
+    write(sample, sheets, True)
+    write(blank, sheets, False)
+
+
+# ---- Import > Masters (Frm_importIntegratedMasters and the forms it hands each sheet to) ----
+LEDGERS = ('Ledgers', [m('Ledger Name'), m('Parent'), 'Opening Balance', 'Dr/Cr'],
+           [['Kappa Traders', 'Sundry Debtors', 5000, 'Dr'], ['Lambda Supplies', 'Sundry Creditors', 5000, 'Cr']])
+# Frm_ImportCostCentres: name, parent ("Primary" at the top), category, alias.
+COSTCENTRES = ('CostCentre', [m('Cost Centre Name'), m('Parent'), m('Category'), 'Alias'],
+               [['Mumbai Depot', 'Primary', 'Primary Cost Category', ''], ['Marketing Dept', 'Primary', 'Departments', '']])
+# Frm_BillWiseUpdateLedgers: C1 must read IsBillWiseOn; credit period in days.
+BILLWISE = ('BillWise', [m('Ledger Name'), m('Parent'), m('IsBillWiseOn'), 'Credit Period'],
+            [['Loan from Director', 'Unsecured Loans', 'Yes', 90], ['Security Deposit - Rent', 'Deposits (Asset)', 'Yes', 30]])
+# Frm_Stock_Items: name, stock group, category, unit, alias, godown, opening quantity, rate and value.
+STOCKITEMS = ('StockItems', [m('Stock Item Name'), m('Stock Group'), 'Category', m('Unit'), 'Alias', 'Godown', 'Opening Qty', 'Opening Rate', 'Opening Value'],
+              [['Wireless Mouse', 'Accessories', 'Standard', 'Nos', '', 'Main Location', 40, 350, ''],
+               ['Bluetooth Speaker', 'Electronics', 'Premium', 'Nos', '', 'Main Location', 10, 2500, '']])
+# Frm_ImportCostCategory: attendance types (name, parent, type, period, unit) and employees
+# (name, employee group, cost category, mailing name, display name).
+ATTENDANCETYPES = ('AttendanceTypes', [m('Attendance Type Name'), m('Parent'), 'Attendance Type', 'Period', 'Unit'],
+                   [['Sick Leave', 'Primary', 'Attendance / Leave with Pay', 'Days', ''], ['Overtime Hours', 'Primary', 'Production', '', 'Hrs']])
+EMPLOYEES = ('Employees', [m('Employee Name'), m('Under'), m('Category'), 'Mailing Name', 'Display Name'],
+             [['Ravi Shah', 'Staff', 'Primary Cost Category', 'Ravi Shah', 'Ravi Shah'], ['Meena Iyer', 'Staff', 'Primary Cost Category', 'Meena Iyer', 'Meena Iyer']])
+
+for name, sheets in [('Accounting', [LEDGERS]), ('Accounting_CostCentre', [LEDGERS, COSTCENTRES]),
+                     ('Accounting_BillWise', [LEDGERS, BILLWISE]), ('Accounting_CostCentre_BillWise', [LEDGERS, COSTCENTRES, BILLWISE]),
+                     ('Inventories', [STOCKITEMS]), ('Inventories_CostCentres', [STOCKITEMS, COSTCENTRES]),
+                     ('Inventories_BillWise', [STOCKITEMS, BILLWISE]), ('Inventories_CostCentres_BillWise', [STOCKITEMS, COSTCENTRES, BILLWISE]),
+                     ('Attendance', [ATTENDANCETYPES, EMPLOYEES])]:
+    both('E2T_%s_Masters_Sample_Data' % name, 'E2T_%s_Masters_Empty_Template' % name, sheets)
+
+# Alter: column 2 holds the new name (B1 starting "New" selects Alter), the rest as the import.
+LEDGERS_ALTER = ('Ledgers', [m('Ledger Name'), m('New Ledger Name'), m('Parent'), 'Opening Balance', 'Dr/Cr'],
+                 [['Discount Received', 'Discounts Received', 'Indirect Incomes', '', ''], ['Bad Debts', 'Bad Debts Written Off', 'Indirect Expenses', '', '']])
+COSTCENTRES_ALTER = ('CostCentre', [m('Cost Centre Name'), m('New Cost Centre Name'), m('Parent'), m('Category')],
+                     [['Admin Dept', 'Administration', 'Primary', 'Departments'], ['Sales Dept', 'Sales Dept', 'Primary', 'Departments']])
+STOCKITEMS_ALTER = ('StockItems', [m('Stock Item Name'), m('New Stock Item Name'), m('Stock Group'), 'Category', m('Unit')],
+                    [['USB Cable', 'USB Cable', 'Accessories', 'Premium', 'Box'], ['Screen Guard', 'Screen Guard', 'Accessories', 'Premium', 'Nos']])
+ATTENDANCETYPES_ALTER = ('AttendanceTypes', [m('Attendance Type Name'), m('New Attendance Type Name'), m('Parent'), 'Attendance Type', 'Period', 'Unit'],
+                         [['Present', 'Present', 'Primary', 'Attendance / Leave with Pay', 'Days', ''], ['Absent', 'Absent', 'Primary', 'Leave without Pay', 'Days', '']])
+both('E2T_Accounting_Masters_Update_SampleData', 'E2T_Accounting_Masters_Update_Empty_Template', [LEDGERS_ALTER])
+both('E2T_Accounting_CostCentres_Masters_Update_SampleData', 'E2T_Accounting_CostCentres_Masters_Update_Empty_Template', [LEDGERS_ALTER, COSTCENTRES_ALTER])
+both('E2T_Inventories_Masters_Update_SampleData', 'E2T_Inventories_Masters_Update_Empty_Template', [STOCKITEMS_ALTER])
+both('E2T_Inventories_CostCentres_Masters_Update_SampleData', 'E2T_Inventories_CostCentres_Masters_Update_Empty_Template', [STOCKITEMS_ALTER, COSTCENTRES_ALTER])
+both('E2T_Attendance_Masters_Update_Sample_Data', 'E2T_Attendance_Masters_Update_Empty_Template', [ATTENDANCETYPES_ALTER])
+
+# The four master tasks of Import > Masters: the sheet name says which task lists it.
+both('E2T_Accounting_Masters_DeleteLedgers', 'E2T_Accounting_Masters_DeleteLedgers_ReadyToFill',
+     [('Ledgers', [m('Ledger Name')], [['Bad Debts'], ['Audit Fee']])])
+both('E2T_Accounting_Masters_ParentsOfLedgers', 'E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill',
+     [('Ledgers', [m('Ledger Name'), m('New ParentName')], [['Discount Received', 'Direct Incomes'], ['Job Work Income', 'Indirect Incomes']])])
+both('E2T_Accounting_DeleteStockItems', 'E2T_Accounting_DeleteStockItems_ReadyToFill',
+     [('StockItems', [m('Stock Item Name')], [['USB Cable'], ['Screen Guard']])])
+both('E2T_Accounting_Masters_StockGrp4StockItems', 'E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill',
+     [('StockGroup', [m('Stock Item Name'), m('New Stock Group Name')], [['USB Cable', 'Electronics'], ['Screen Guard', 'Mobile Phones']])])
+
+# ---- Import > Vouchers (Frm_ImportIntegratedVouchers): rows of one Trans Id, VchType and Date make a voucher ----
+VCH = [m('Trans Id'), m('Date'), m('VchType'), 'VchNumber', m('LedgerName'), 'Debit', 'Credit']
+CC = ['Cost Category', 'Cost Centre', 'CC Debit', 'CC Credit']
+BW = ['BillType', 'Ref. Name', 'Bill Debit', 'Bill Credit', 'CreditPeriod']
+INV = ['Item Name', 'Quantity', 'UOM', 'Rate/ Tax Rate', 'Godown']
+
+
+def vouchers(name, heads, rows):
+    both('E2T_%s_Vouchers_Sample_Data' % name, 'E2T_%s_Vouchers_Empty_Template' % name, [('Vouchers', heads + ['Narration'], rows)])
+
+
+def line(heads, **values):
+    return [values.get(h[0] if isinstance(h, tuple) else h, '') for h in heads + ['Narration']]
+
+
+def journal(heads, first, second, narration):
+    """Two lines of one voucher; first and second hold the line's own columns."""
+    head = {'Trans Id': 1, 'Date': '01-06-2023', 'Narration': narration}
+    return [line(heads, **dict(head, **first)), line(heads, **dict(head, **second))]
+
+
+acc = dict(VchType='Journal', VchNumber='J-1')
+vouchers('Accounting', VCH, journal(VCH, dict(acc, LedgerName='Printing & Stationery', Debit=500), dict(acc, LedgerName='Cash', Credit=500), 'Stationery bought for cash'))
+h = VCH + CC
+vouchers('Accounting_CostCentre', h, journal(h, dict(acc, LedgerName='Electricity Charges', Debit=1200, **{'Cost Category': 'Primary Cost Category', 'Cost Centre': 'Head Office', 'CC Debit': 1200}),
+                                            dict(acc, LedgerName='Cash', Credit=1200), 'Electricity bill of the head office'))
+rct = dict(VchType='Receipt', VchNumber='R-1')
+h = VCH + BW
+vouchers('Accounting_BillWise', h, journal(h, dict(rct, LedgerName='HDFC Bank', Debit=20000),
+                                          dict(rct, LedgerName='Alpha Retail', Credit=20000, BillType='Agst Ref', **{'Ref. Name': 'OB-A1', 'Bill Credit': 20000}), 'Part payment of the opening bill'))
+sal = dict(VchType='Sales', VchNumber='S-1')
+h = VCH + CC + BW
+vouchers('Accounting_CostCentre_BillWise', h, journal(h, dict(sal, LedgerName='Alpha Retail', Debit=10000, BillType='New Ref', CreditPeriod=30, **{'Ref. Name': 'S-1', 'Bill Debit': 10000}),
+                                                     dict(sal, LedgerName='Sales - Local', Credit=10000, **{'Cost Category': 'Primary Cost Category', 'Cost Centre': 'Head Office', 'CC Credit': 10000}), 'Services billed'))
+item = {'Item Name': 'USB Cable', 'Quantity': 4, 'UOM': 'Box', 'Rate/ Tax Rate': 500, 'Godown': 'Main Location'}
+ccSales = {'Cost Category': 'Primary Cost Category', 'Cost Centre': 'Head Office', 'CC Credit': 2000}
+bwParty = {'BillType': 'New Ref', 'Ref. Name': 'S-2', 'Bill Debit': 2000, 'CreditPeriod': 30}
+sal = dict(VchType='Sales', VchNumber='S-2')
+for name, extra, party, stock in [('Inventories', [], {}, {}), ('Inventories_CostCentres', CC, {}, ccSales),
+                                  ('Inventories_BillWise', BW, bwParty, {}), ('Inventories_CostCentres_BillWise', CC + BW, bwParty, ccSales)]:
+    h = VCH + INV + extra
+    vouchers(name, h, journal(h, dict(sal, LedgerName='Alpha Retail', Debit=2000, **party), dict(sal, LedgerName='Sales - Local', Credit=2000, **dict(item, **stock)), 'USB cables sold'))
+h = [m('Trans Id'), m('Date'), m('VchType'), 'VchNumber', m('Employee Name'), m('Attendance Type'), m('Attendance Type Time Value')]
+att = dict(VchType='Attendance', VchNumber='A-1', Date='31-05-2023', **{'Attendance Type': 'Present'})
+vouchers('Attendance', h, [line(h, **dict(att, **{'Trans Id': 1, 'Employee Name': 'Anil Kumar', 'Attendance Type Time Value': 26, 'Narration': 'Days present in May'})),
+                           line(h, **dict(att, **{'Trans Id': 1, 'Employee Name': 'Priya Nair', 'Attendance Type Time Value': 25, 'Narration': 'Days present in May'}))])
+pay = dict(VchType='Payment', VchNumber='P-1')
+write('E2T_All_Vouchers_Mandatory_Fields_Sample_Data', [('Vouchers', VCH + ['Narration'], journal(VCH, dict(pay, LedgerName='Bank Charges', Debit=250), dict(pay, LedgerName='HDFC Bank', Credit=250), 'Bank charges for June'))], True)
