@@ -314,6 +314,7 @@ Partial Public Class Frm_SalesData
             cb_Qty.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))
             cb_Rate.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))
             cb_UOM.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))
+            cb_LedgerItem.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))
             cb_Godown.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))
 
             cb_GSTSales.Items.Add(gCFOrderFields(i).ToString.Replace("#", "."))

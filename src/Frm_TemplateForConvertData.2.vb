@@ -133,7 +133,7 @@ Partial Public Class Frm_TemplateForConvertData
 
         ' Sales: rb_SingleRateCol with rb_MultiRows gives the Sales_SingleRateCol workbooks.
         ' rb_SingleRateCol with Rb_MultiCols gives the Sales_SingleRate_WithColumnLedgerName
-        ' workbooks. The same row and column controls are tested again inside the Rb_MultiCols
+        ' workbooks. The same row and column controls are tested again inside the rb_MultuRateCol
         ' branch.
         If rb_Sales.Checked = True Then
             If rb_SingleRateCol.Checked = True Then
@@ -200,7 +200,7 @@ Partial Public Class Frm_TemplateForConvertData
                     End If
 
                 End If
-            ElseIf Rb_MultiCols.Checked = True Then
+            ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
                     If ReadytoFill = True Then
                         Try
@@ -334,7 +334,7 @@ Partial Public Class Frm_TemplateForConvertData
                     End If
 
                 End If
-            ElseIf Rb_MultiCols.Checked = True Then
+            ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
                     If ReadytoFill = True Then
                         Try
@@ -397,9 +397,9 @@ Partial Public Class Frm_TemplateForConvertData
             End If
         End If
 
-        ' Receipts and payments combined. The outer test and the inner test read the same control.
+        ' Receipts and payments: combined, payments only or receipts only.
         If rb_RctPmt.Checked = True Then
-            If rb_RctPmt.Checked = True Then
+            If rb_RctPymt.Checked = True Then
                 If ReadytoFill = True Then
                     Try
                         GlobalVariable1.openfilenametoactivate = "ReceiptsAndPayments_ReadytoFill"

@@ -124,6 +124,40 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub BankStatementFormatWithDebitAndCreditColumnsConvertsInBankCash()
+        Dim opened As String = Nothing
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_TemplateForConvertData)(
+                        Sub(f)
+                            f.rb_Bank.Checked = True : f.rb_DebitCreditCol.Checked = True : f.rb_SampleData.Checked = True
+                            f.Btn_Open.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
+                    opened = host.Excel.ActiveWorkbook.Name
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
+                            f.rb_MultipleCredit.Checked = True
+                            f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal"
+                            f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
+                            f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchType").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_BankCash.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal("BankStatement_DebitAndCreditAmountColumn.xlsx", opened)
+        Assert.Equal({"Receipt|HDFC Bank|25000|0", "Receipt|Alpha Retail|0|25000", "Payment|Rent|15000|0", "Payment|HDFC Bank|0|15000"}, lines.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MapVouchersWritesTheMappedVoucherLines()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(

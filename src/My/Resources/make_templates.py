@@ -7,6 +7,7 @@ look for (mandatory headings in red, the colour their checks read), the Data Con
 the columns their conversion form maps. A sample-data workbook adds rows that import into the
 sample company (or convert with their job); ready-to-fill and empty templates hold the headings.
 """
+import datetime
 import zipfile
 from xml.sax.saxutils import escape
 
@@ -17,6 +18,8 @@ def cell(ref, value, style=0):
     s = ' s="%d"' % style if style else ''
     if value is None or value == '':
         return ''
+    if isinstance(value, datetime.date):
+        return '<c r="%s" s="2"><v>%d</v></c>' % (ref, (value - datetime.date(1899, 12, 30)).days)
     if isinstance(value, (int, float)):
         return '<c r="%s"%s><v>%s</v></c>' % (ref, s, value)
     return '<c r="%s"%s t="inlineStr"><is><t>%s</t></is></c>' % (ref, s, escape(value))
@@ -59,7 +62,10 @@ def write(name, sheets, sample):
     files['xl/_rels/workbook.xml.rels'] = decl + '<Relationships xmlns="http://schemas.openxmlformats.org/package/2006/relationships">' + ''.join(
         '<Relationship Id="rId%d" Type="http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet" Target="worksheets/sheet%d.xml"/>' % (i, i) for i in range(1, n + 1)) + (
         '<Relationship Id="rId%d" Type="http://schemas.openxmlformats.org/officeDocument/2006/relationships/styles" Target="styles.xml"/></Relationships>' % (n + 1))
-    files['xl/styles.xml'] = decl + '<styleSheet xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main"><fonts count="2"><font><sz val="11"/><name val="Calibri"/></font><font><sz val="11"/><color rgb="FFFF0000"/><name val="Calibri"/></font></fonts><fills count="2"><fill><patternFill patternType="none"/></fill><fill><patternFill patternType="gray125"/></fill></fills><borders count="1"><border/></borders><cellStyleXfs count="1"><xf/></cellStyleXfs><cellXfs count="2"><xf/><xf fontId="1" applyFont="1"/></cellXfs></styleSheet>'
+    # Style 1: a mandatory heading (red); style 2, in workbooks with dates: a date (format 14).
+    dates = sample and any(isinstance(v, datetime.date) for _, _, rows in sheets for row in rows for v in row)
+    xfs = '<cellXfs count="3"><xf/><xf fontId="1" applyFont="1"/><xf numFmtId="14" applyNumberFormat="1"/></cellXfs>' if dates else '<cellXfs count="2"><xf/><xf fontId="1" applyFont="1"/></cellXfs>'
+    files['xl/styles.xml'] = decl + '<styleSheet xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main"><fonts count="2"><font><sz val="11"/><name val="Calibri"/></font><font><sz val="11"/><color rgb="FFFF0000"/><name val="Calibri"/></font></fonts><fills count="2"><fill><patternFill patternType="none"/></fill><fill><patternFill patternType="gray125"/></fill></fills><borders count="1"><border/></borders><cellStyleXfs count="1"><xf/></cellStyleXfs>' + xfs + '</styleSheet>'
     with zipfile.ZipFile(name + '.xlsx', 'w', zipfile.ZIP_DEFLATED) as z:
         for path, text in files.items():
             info = zipfile.ZipInfo(path, (2026, 12, 16, 2, 28, 10))
@@ -178,3 +184,69 @@ vouchers('Attendance', h, [line(h, **dict(att, **{'Trans Id': 1, 'Employee Name'
                            line(h, **dict(att, **{'Trans Id': 1, 'Employee Name': 'Priya Nair', 'Attendance Type Time Value': 25, 'Narration': 'Days present in May'}))])
 pay = dict(VchType='Payment', VchNumber='P-1')
 write('E2T_All_Vouchers_Mandatory_Fields_Sample_Data', [('Vouchers', VCH + ['Narration'], journal(VCH, dict(pay, LedgerName='Bank Charges', Debit=250), dict(pay, LedgerName='HDFC Bank', Credit=250), 'Bank charges for June'))], True)
+
+# ---- Data Conversion formats (Frm_TemplateForConvertData): the columns each conversion form maps ----
+D = datetime.date
+
+
+def fmt(sample, blank, sheet, heads, rows):
+    both(sample, blank, [(sheet, heads, rows)])
+
+
+# Bank / Cash (Frm_ConvertRcptAndPymtData): receipts in one amount column and payments in the other,
+# or one amount column whose voucher type column tells them apart; the ledger is the other side.
+fmt('BankStatement_DebitAndCreditAmountColumn', 'BankStatement_DebitAndCreditAmountColumn_ReadytoFill', 'BankStatement',
+    ['Date', 'Vch No', 'Ledger Name', 'Narration', 'Cheque No', 'Withdrawal', 'Deposit'],
+    [[D(2023, 7, 1), 1, 'Alpha Retail', 'Received from Alpha Retail', '', '', 25000], [D(2023, 7, 2), 2, 'Rent', 'Rent for July', 456123, 15000, '']])
+fmt('BankStatement_SingleAmountColumn', 'BankStatement_SingleAmountColumn_ReadytoFill', 'BankStatement',
+    ['Date', 'Vch No', 'Ledger Name', 'Narration', 'Vch Type', 'Amount'],
+    [[D(2023, 7, 1), 1, 'Alpha Retail', 'Received from Alpha Retail', 'Receipt', 25000], [D(2023, 7, 2), 2, 'Rent', 'Rent for July', 'Payment', 15000]])
+# Rct / Pymt (the same form): the bank or cash ledger in a column of its own.
+fmt('ReceiptsAndPayments', 'ReceiptsAndPayments_ReadytoFill', 'ReceiptsAndPayments',
+    ['Date', 'Vch No', 'Vch Type', 'Ledger Name', 'Bank / Cash', 'Amount', 'Narration'],
+    [[D(2023, 8, 1), 'R-1', 'Receipt', 'Beta Stores', 'HDFC Bank', 30000, 'Received from Beta Stores'],
+     [D(2023, 8, 2), 'P-1', 'Payment', 'Electricity Charges', 'Cash', 2500, 'Electricity bill for July']])
+fmt('Receipts', 'Receipts_ReadytoFill', 'Receipts', ['Date', 'Vch No', 'Ledger Name', 'Bank / Cash', 'Amount', 'Narration'],
+    [[D(2023, 8, 1), 'R-1', 'Beta Stores', 'HDFC Bank', 30000, 'Received from Beta Stores'], [D(2023, 8, 31), 'R-2', 'Gamma Mart', 'Cash', 5000, 'Received from Gamma Mart']])
+fmt('Payments', 'Payments_Readytofill', 'Payments', ['Date', 'Vch No', 'Ledger Name', 'Bank / Cash', 'Amount', 'Narration'],
+    [[D(2023, 8, 1), 'P-1', 'Electricity Charges', 'HDFC Bank', 2500, 'Electricity bill for July'], [D(2023, 8, 2), 'P-2', 'Printing & Stationery', 'Cash', 750, 'Stationery']])
+# Salaries (Frm_ConvertSalariesData): each pay head column is headed by its ledger.
+fmt('Salaries', 'Salaries_ReadytoFill', 'Salaries', ['Date', 'Employee Name', 'Basic Pay', 'Professional Tax', 'Salaries Payable A/c'],
+    [[D(2023, 7, 31), 'Anil Kumar', 30000, 200, 29800], [D(2023, 7, 31), 'Priya Nair', 25000, 200, 24800]])
+# Services / JV(s) (Frm_ServicesConvertData): one side in a ledger and amount column, the other in
+# amount columns headed by their ledgers.
+fmt('Services_Format1', 'Services_Format1_ReadyToFill', 'Services', ['Date', 'Vch No', 'Debit Ledger', 'Debit Amount', 'HDFC Bank', 'TDS Payable', 'Narration'],
+    [[D(2023, 9, 1), 'JV-1', 'Rent', 15000, 13500, 1500, 'Rent for September'], [D(2023, 10, 1), 'JV-2', 'Rent', 15000, 13500, 1500, 'Rent for October']])
+fmt('Services_Format2', 'Services_Format2_ReadyToFill', 'Services', ['Date', 'Invoice No', 'Party Name', 'Invoice Value', 'Job Work Income', 'Output CGST', 'Output SGST'],
+    [[D(2023, 9, 1), 'JW-1', 'Alpha Retail', 11800, 10000, 900, 900], [D(2023, 9, 2), 'JW-2', 'Delta Enterprises', 5900, 5000, 450, 450]])
+fmt('Services_Format3', 'Services_Format3_ReadyToFill', 'Services', ['Date', 'Bill No', 'Party Name', 'Bill Amount', 'Printing & Stationery', 'Electricity Charges'],
+    [[D(2023, 9, 1), 'EB-1', 'Omega Suppliers', 2000, 1200, 800], [D(2023, 9, 2), 'EB-2', 'Zeta Industries', 1000, 600, 400]])
+# Sales and Purchases (Frm_SalesData): one invoice a row with its tax amounts (the headers the
+# ledgers, or a ledger column), or a row for each GST rate, or columns for each rate.
+for kind, party, local, inter, tax, vch in [('Sales', ['Alpha Retail', 'Beta Stores', 'Gamma Mart'], 'Sales - Local', 'Sales - Interstate', 'Output', 'S'),
+                                            ('Purchases', ['Omega Suppliers', 'Sigma Traders', 'Zeta Industries'], 'Purchase - Local', 'Purchase - Interstate', 'Input', 'P')]:
+    fmt(kind + '_SingleRateCol', kind + '_SingleRateCol_ReadytoFill', kind, ['Date', 'Invoice No', 'Party Name', local, tax + ' CGST', tax + ' SGST'],
+        [[D(2023, 10, 1), vch + '-101', party[0], 10000, 900, 900], [D(2023, 10, 2), vch + '-102', party[2], 5000, 450, 450]])
+    fmt(kind + '_SingleRate_WithColumnLedgerName', kind + '_SingleRate_WithColumnLedgerName_ReadyToFill', kind,
+        ['Date', 'Invoice No', 'Party Name', 'Ledger Name', 'Taxable Value', 'CGST', 'SGST', 'IGST'],
+        [[D(2023, 10, 1), vch + '-101', party[0], local, 10000, 900, 900, 0], [D(2023, 10, 2), vch + '-102', party[1], inter, 20000, 0, 0, 3600]])
+    fmt(kind + '_MultipleRateInRows', kind + '_MultipleRateInRows_ReadytoFill', kind,
+        ['Date', 'Invoice No', 'Party Name', 'GST Rate', 'Taxable Value', 'CGST', 'SGST', 'IGST'],
+        [[D(2023, 10, 1), vch + '-103', party[0], 18, 10000, 900, 900, 0], [D(2023, 10, 1), vch + '-103', party[0], 12, 5000, 300, 300, 0]])
+    fmt(kind + '_MultipleRateInColumns', kind + '_MultipleRateInColumns_ReadytoFill', kind,
+        ['Date', 'Invoice No', 'Party Name', 'Taxable 12%', 'CGST 6%', 'SGST 6%', 'Taxable 18%', 'CGST 9%', 'SGST 9%'],
+        [[D(2023, 10, 1), vch + '-104', party[0], 5000, 300, 300, 10000, 900, 900], [D(2023, 10, 2), vch + '-105', party[2], 2000, 120, 120, '', '', '']])
+# Delivery and receipt notes (Frm_SalesData's delivery-note mode): one item a row, with its ledger.
+NOTE = ['Date', 'Note No', 'Party Name', 'Item Name', 'Quantity', 'UOM', 'Rate', 'Amount', 'Item Ledger', 'Godown']
+fmt('E2T_DeliveryNote_Sample_Data', 'E2T_DeliveryNote_Ready2Fill', 'DeliveryNote', NOTE,
+    [[D(2023, 11, 1), 'DN-1', 'Alpha Retail', 'LED TV 32 inch', 2, 'Nos', 15000, 30000, 'Sales - Local', 'Main Location'],
+     [D(2023, 11, 2), 'DN-2', 'Delta Enterprises', 'USB Cable', 5, 'Box', 500, 2500, 'Sales - Local', 'Main Location']])
+fmt('E2T_ReceiptNote_Sample_Data', 'E2T_ReceiptNote_Ready2Fill', 'ReceiptNote', NOTE,
+    [[D(2023, 11, 1), 'RN-1', 'Omega Suppliers', 'Screen Guard', 100, 'Nos', 50, 5000, 'Purchase - Local', 'Main Location'],
+     [D(2023, 11, 2), 'RN-2', 'Zeta Industries', 'USB Cable', 10, 'Box', 400, 4000, 'Purchase - Local', 'Main Location']])
+# Debit and credit notes (Frm_ServicesConvertData's note modes): the party with the note's amount,
+# and the purchase or sales ledger as the header of the other side's amount.
+fmt('E2T_DebitNote_Sample_Data', 'E2T_DebitNote_Ready2Fill', 'DebitNote', ['Date', 'Note No', 'Party Name', 'Note Amount', 'Purchase - Local', 'Narration'],
+    [[D(2023, 11, 1), 'DR-1', 'Omega Suppliers', 1000, 1000, 'Short supply returned'], [D(2023, 11, 2), 'DR-2', 'Zeta Industries', 500, 500, 'Rate difference']])
+fmt('E2T_CreditNote_Sample_Data', 'E2T_CreditNote_Ready2Fill_Data', 'CreditNote', ['Date', 'Note No', 'Party Name', 'Note Amount', 'Sales - Local', 'Narration'],
+    [[D(2023, 11, 1), 'CR-1', 'Alpha Retail', 1000, 1000, 'Goods returned'], [D(2023, 11, 2), 'CR-2', 'Gamma Mart', 400, 400, 'Discount allowed']])
