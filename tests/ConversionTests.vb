@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>Data Conversion jobs and Import › Sample Templates, from their ribbon buttons, on a user's own sheet.</summary>
+''' <summary>Data Conversion jobs and Import › Sample Templates › Data Conversion, from their ribbon buttons, on a user's own sheet.</summary>
 <Collection("Host")>
 Public Class ConversionTests
     Private ReadOnly host As HostFixture
@@ -177,21 +177,5 @@ Public Class ConversionTests
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "MappedVouchers"))
         Assert.Equal({"Rent", "Cash"}, lines.Select(Function(l) CStr(l("LedgerName"))).ToArray())
         Assert.Equal(500D, Amount(lines(1), "Credit"))
-    End Sub
-
-    <Fact>
-    Public Sub MastersSampleTemplateIsWrittenAndOpened()
-        Dim template = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "WINCER", "T_CAAT", Environment.UserName, "Templates", "E2T_Accounting_Masters_Sample_Data.xlsx")
-        Dim opened As String = Nothing
-        Using answers = host.Answering(DialogResult.Yes)
-            host.Run(
-                Sub()
-                    OnForm(Of T_CAAT.Frm_SelectIntegrated)(Sub(f) f.btn_OpenTemplates.PerformClick())
-                    host.Ribbon.Mnu_TCAAT_MastersTemplate.PerformClick()
-                    opened = host.Excel.ActiveWorkbook.Name
-                End Sub)
-        End Using
-        Assert.True(File.Exists(template))
-        Assert.Equal("E2T_Accounting_Masters_Sample_Data.xlsx", opened)
     End Sub
 End Class

@@ -1,4 +1,5 @@
-''' <summary>Import › Vouchers into the open company, then Tools › Import Log on the log the import left.</summary>
+''' <summary>Import › Sample Templates (Masters, Vouchers) imported into the open company with Import › Masters and
+''' Vouchers; Tools › Import Log on the log a voucher import left.</summary>
 <Collection("Host")>
 Public Class ImportTests
     Private ReadOnly host As HostFixture
@@ -7,16 +8,89 @@ Public Class ImportTests
         host = fixture
     End Sub
 
+    ''' <summary>Opens a sample-data template from its Sample Templates button (choose sets the modules on the
+    ''' form) and imports it with the import button's form.</summary>
+    Private Function OpenAndImport(Of TForm As Form)(template As Microsoft.Office.Tools.Ribbon.RibbonButton, choose As Action(Of T_CAAT.Frm_SelectIntegrated),
+                                                     import As Microsoft.Office.Tools.Ribbon.RibbonButton, ok As Func(Of TForm, Button), ParamArray answers As DialogResult()) As String
+        Dim opened As String = Nothing
+        Using host.Answering({DialogResult.Yes}.Concat(answers).ToArray())
+            host.Run(
+                Sub()
+                    Jobs.Run(Of T_CAAT.Frm_SelectIntegrated)(AddressOf template.PerformClick,
+                        Sub(f)
+                            choose(f)
+                            f.rb_SampleData.Checked = True
+                            f.btn_OpenTemplates.PerformClick()
+                        End Sub)
+                    opened = host.Excel.ActiveWorkbook.Name
+                    Jobs.Run(Of TForm)(AddressOf import.PerformClick, Sub(f) ok(f).PerformClick())
+                End Sub)
+        End Using
+        Return opened
+    End Function
+
+    <Fact>
+    Public Sub MastersInventoriesSampleDataImportsItsStockItems()
+        Try
+            Dim opened = OpenAndImport(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_MastersTemplate, Sub(f) f.rb_Inventories.Checked = True,
+                host.Ribbon.Mnu_TCAAT_ImportMasters, Function(f) f.btn_Ok, DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+            Assert.Equal("E2T_Inventories_Masters_Sample_Data.xlsx", opened)
+            Dim made = Accounting.Query("Select $Name, $Parent, $BaseUnits from StockItem Where $Name In ('Wireless Mouse', 'Bluetooth Speaker')").Rows.Cast(Of DataRow)().
+                ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)) & "/" & CStr(r(2)))
+            Assert.Equal(2, made.Count)
+            Assert.Equal("Accessories/Nos", made("Wireless Mouse"))
+            Assert.Equal("Electronics/Nos", made("Bluetooth Speaker"))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VouchersInventoriesCostCentresSampleDataImportsItsSale()
+        Dim stock = Function() CDec(Accounting.Query("Select $_ClosingBalance from StockItem Where $Name = 'USB Cable'").Rows(0)(0))
+        Dim centres = Function() CDec(Accounting.Query("Select $_ClosingBalance from CostCategory Where $Name = 'Primary Cost Category'").Rows(0)(0))
+        Try
+            Dim before = Accounting.ClosingBalances(), stockBefore = stock(), centresBefore = centres()
+            Dim opened = OpenAndImport(Of T_CAAT.Frm_ImportIntegratedVouchers)(host.Ribbon.Mnu_TCAAT_VouchersTemplate,
+                Sub(f)
+                    f.rb_Inventories.Checked = True : f.chk_CostCentres.Checked = True
+                End Sub,
+                host.Ribbon.Mnu_TCAAT_ImportVouchers, Function(f) f.btn_Ok, DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
+            Assert.Equal("E2T_Inventories_CostCentres_Vouchers_Sample_Data.xlsx", opened)
+            Dim after = Accounting.ClosingBalances()
+            Assert.Equal(-2000D, after("Alpha Retail") - before("Alpha Retail"))
+            Assert.Equal(2000D, after("Sales - Local") - before("Sales - Local"))
+            Assert.Equal(-4D, stock() - stockBefore)
+            ' The item row's cost centre goes with the sales ledger's allocation.
+            Assert.Equal(2000D, centres() - centresBefore)
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    ''' <summary>The file each running window of the Notepad stand-in shows, by its process id.</summary>
+    Private Shared Function Viewers() As Dictionary(Of Integer, String)
+        Dim shown As New Dictionary(Of Integer, String)
+        For Each folder In IO.Directory.GetDirectories("/proc")
+            Dim id As Integer
+            If Not Integer.TryParse(IO.Path.GetFileName(folder), id) Then Continue For
+            Try
+                Dim args = IO.File.ReadAllText(folder & "/cmdline").Split(ChrW(0))
+                If args(0).EndsWith("xmessage") AndAlso args.Contains("-file") Then shown(id) = args(Array.IndexOf(args, "-file") + 1)
+            Catch ex As IO.IOException
+            End Try
+        Next
+        Return shown
+    End Function
+
     <Fact>
     Public Sub ImportLogOpensTheLogOfTheVoucherImport()
-        ' The viewer Import Log starts is not on this machine: one put on the PATH notes the file it is given.
-        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "import-log-viewer")).FullName
-        Dim viewer = IO.Path.Combine(folder, "notepad.exe"), noted = IO.Path.Combine(folder, "opened")
-        IO.File.Delete(noted)
-        IO.File.WriteAllText(viewer, "#!/bin/sh" & vbLf & "printf '%s' ""$*"" > '" & noted & "'" & vbLf)
-        Process.Start("chmod", "+x " & viewer).WaitForExit()
-        Dim path = Environment.GetEnvironmentVariable("PATH"), started = Now.AddSeconds(-1)
-        Environment.SetEnvironmentVariable("PATH", folder & IO.Path.PathSeparator & path)
+        ' The Notepad stand-in, on the PATH as tests/run.sh and the start command put it.
+        Dim notepad = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ImportTests).Assembly.Location), "..", "..", "..", "..", "stubs", "Notepad"))
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        If Not path.Split(IO.Path.PathSeparator).Contains(notepad) Then Environment.SetEnvironmentVariable("PATH", notepad & IO.Path.PathSeparator & path)
+        Dim viewersBefore = Viewers().Keys.ToList()
+        Dim started = Now.AddSeconds(-1)
         Try
             Using answers = host.Answering()
                 host.Run(
@@ -41,14 +115,20 @@ Public Class ImportTests
             Environment.SetEnvironmentVariable("PATH", path)
             Accounting.StandIn("reset")
         End Try
+        ' The stand-in shows the file it was given in a window of its own.
+        Dim shown As String = Nothing
         For i = 1 To 50
-            If IO.File.Exists(noted) Then Exit For
+            Dim viewer = Viewers().FirstOrDefault(Function(v) Not viewersBefore.Contains(v.Key))
+            If viewer.Value IsNot Nothing Then
+                shown = viewer.Value
+                Process.GetProcessById(viewer.Key).Kill()
+                Exit For
+            End If
             Threading.Thread.Sleep(100)
         Next
-        Dim opened = IO.File.ReadAllText(noted)
-        Assert.EndsWith("tally.imp", opened)
+        Assert.EndsWith("/tally.imp", shown)
         ' The log's last entry is this import's: its time, then its counts.
-        Dim log = IO.File.ReadAllLines(opened)
+        Dim log = IO.File.ReadAllLines(shown)
         Assert.StartsWith("Created: 1 ", log.Last())
         Assert.True(Date.ParseExact(log(log.Length - 2).Split({"  "}, StringSplitOptions.None)(0), "d-MMM-yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) >= started)
     End Sub

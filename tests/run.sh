@@ -4,8 +4,10 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all TCAAT_LICENSING_URL=http://127.0.0.1:8766
+# Tools > Import Log starts notepad.exe: the Notepad stand-in (stubs/Notepad) is found on the PATH.
+export PATH="$(pwd)/stubs/Notepad:$PATH"
 need=""
-for p in mono-complete xvfb xauth mariadb-server unixodbc odbc-mariadb; do
+for p in mono-complete xvfb xauth x11-utils mariadb-server unixodbc odbc-mariadb; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then apt-get update -qq && apt-get install -y -qq $need >/dev/null || exit 1; fi

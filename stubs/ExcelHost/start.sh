@@ -7,5 +7,6 @@ cd "$(dirname "$0")/../.."
 bash stubs/Accounting/start.sh
 dotnet build stubs/ExcelHost/ExcelHost.vbproj -nologo -v q
 repo=$(pwd); run=/var/tmp/tcaat-run
+export PATH="$repo/stubs/Notepad:$PATH"  # the Notepad stand-in Tools > Import Log starts
 mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramData"; cd "$run"
 TCAAT_LICENSING_URL=http://127.0.0.1:8766 MONO_IOMAP=all LC_ALL=en_IN.UTF-8 exec mono "$repo/stubs/ExcelHost/bin/Debug/net48/ExcelHost.exe"

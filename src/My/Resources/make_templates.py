@@ -95,8 +95,8 @@ BILLWISE = ('BillWise', [m('Ledger Name'), m('Parent'), m('IsBillWiseOn'), 'Cred
             [['Loan from Director', 'Unsecured Loans', 'Yes', 90], ['Security Deposit - Rent', 'Deposits (Asset)', 'Yes', 30]])
 # Frm_Stock_Items: name, stock group, category, unit, alias, godown, opening quantity, rate and value.
 STOCKITEMS = ('StockItems', [m('Stock Item Name'), m('Stock Group'), 'Category', m('Unit'), 'Alias', 'Godown', 'Opening Qty', 'Opening Rate', 'Opening Value'],
-              [['Wireless Mouse', 'Accessories', 'Standard', 'Nos', '', 'Main Location', 40, 350, ''],
-               ['Bluetooth Speaker', 'Electronics', 'Premium', 'Nos', '', 'Main Location', 10, 2500, '']])
+              [['Wireless Mouse', 'Accessories', 'Standard', 'Nos', '', 'Main Location', '', '', ''],
+               ['Bluetooth Speaker', 'Electronics', 'Premium', 'Nos', '', 'Main Location', '', '', '']])
 # Frm_ImportCostCategory: attendance types (name, parent, type, period, unit) and employees
 # (name, employee group, cost category, mailing name, display name).
 ATTENDANCETYPES = ('AttendanceTypes', [m('Attendance Type Name'), m('Parent'), 'Attendance Type', 'Period', 'Unit'],
@@ -126,13 +126,14 @@ both('E2T_Inventories_Masters_Update_SampleData', 'E2T_Inventories_Masters_Updat
 both('E2T_Inventories_CostCentres_Masters_Update_SampleData', 'E2T_Inventories_CostCentres_Masters_Update_Empty_Template', [STOCKITEMS_ALTER, COSTCENTRES_ALTER])
 both('E2T_Attendance_Masters_Update_Sample_Data', 'E2T_Attendance_Masters_Update_Empty_Template', [ATTENDANCETYPES_ALTER])
 
-# The four master tasks of Import > Masters: the sheet name says which task lists it.
+# The four master tasks of Import > Masters: the sheet name says which task lists it. Deleting takes
+# masters without a balance: two ledgers of the sample company, the two items the sample above makes.
 both('E2T_Accounting_Masters_DeleteLedgers', 'E2T_Accounting_Masters_DeleteLedgers_ReadyToFill',
      [('Ledgers', [m('Ledger Name')], [['Bad Debts'], ['Audit Fee']])])
 both('E2T_Accounting_Masters_ParentsOfLedgers', 'E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill',
      [('Ledgers', [m('Ledger Name'), m('New ParentName')], [['Discount Received', 'Direct Incomes'], ['Job Work Income', 'Indirect Incomes']])])
 both('E2T_Accounting_DeleteStockItems', 'E2T_Accounting_DeleteStockItems_ReadyToFill',
-     [('StockItems', [m('Stock Item Name')], [['USB Cable'], ['Screen Guard']])])
+     [('StockItems', [m('Stock Item Name')], [['Wireless Mouse'], ['Bluetooth Speaker']])])
 both('E2T_Accounting_Masters_StockGrp4StockItems', 'E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill',
      [('StockGroup', [m('Stock Item Name'), m('New Stock Group Name')], [['USB Cable', 'Electronics'], ['Screen Guard', 'Mobile Phones']])])
 
