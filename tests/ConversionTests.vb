@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>Data Conversion jobs and Import › Sample Templates, from their ribbon buttons, on a user's own sheet.</summary>
+''' <summary>Data Conversion jobs and Import › Sample Templates › Data Conversion, from their ribbon buttons, on a user's own sheet.</summary>
 <Collection("Host")>
 Public Class ConversionTests
     Private ReadOnly host As HostFixture
@@ -158,6 +158,40 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub BankStatementFormatWithDebitAndCreditColumnsConvertsInBankCash()
+        Dim opened As String = Nothing
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_TemplateForConvertData)(
+                        Sub(f)
+                            f.rb_Bank.Checked = True : f.rb_DebitCreditCol.Checked = True : f.rb_SampleData.Checked = True
+                            f.Btn_Open.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
+                    opened = host.Excel.ActiveWorkbook.Name
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
+                            f.rb_MultipleCredit.Checked = True
+                            f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal"
+                            f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
+                            f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchType").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_BankCash.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal("BankStatement_DebitAndCreditAmountColumn.xlsx", opened)
+        Assert.Equal({"Receipt|HDFC Bank|25000|0", "Receipt|Alpha Retail|0|25000", "Payment|Rent|15000|0", "Payment|HDFC Bank|0|15000"}, lines.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MapVouchersWritesTheMappedVoucherLines()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
@@ -177,21 +211,5 @@ Public Class ConversionTests
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "MappedVouchers"))
         Assert.Equal({"Rent", "Cash"}, lines.Select(Function(l) CStr(l("LedgerName"))).ToArray())
         Assert.Equal(500D, Amount(lines(1), "Credit"))
-    End Sub
-
-    <Fact>
-    Public Sub MastersSampleTemplateIsWrittenAndOpened()
-        Dim template = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "WINCER", "T_CAAT", Environment.UserName, "Templates", "E2T_Accounting_Masters_Sample_Data.xlsx")
-        Dim opened As String = Nothing
-        Using answers = host.Answering(DialogResult.Yes)
-            host.Run(
-                Sub()
-                    OnForm(Of T_CAAT.Frm_SelectIntegrated)(Sub(f) f.btn_OpenTemplates.PerformClick())
-                    host.Ribbon.Mnu_TCAAT_MastersTemplate.PerformClick()
-                    opened = host.Excel.ActiveWorkbook.Name
-                End Sub)
-        End Using
-        Assert.True(File.Exists(template))
-        Assert.Equal("E2T_Accounting_Masters_Sample_Data.xlsx", opened)
     End Sub
 End Class
