@@ -85,7 +85,7 @@ Namespace XmlServer
         ''' its date, type and number on the first line only, and the cheque's date.</summary>
         Public Function InterBank(r As Req, db As Db) As String
             Dim b As New Books(db, r.FromDate, r.ToDate)
-            Dim banks = b.LedgersInOrder().Where(Function(l) Books.Reserved(l) = "Bank Accounts" OrElse Books.Reserved(l) = "Bank OD A/c").Select(Function(l) l.Name).ToList()
+            Dim banks = Named.CashBank(b, {"Bank Accounts", "Bank OD A/c"}).Select(Function(l) l.Name).ToList()
             Dim res As New List(Of XElement)
             For Each v In Vouchers.Load(db, "v.`$Date` >= ? AND v.`$Date` <= ? AND " & Books.InBooks, r.FromDate, r.ToDate)
                 Dim bankLines = v.Ledger.Where(Function(x) banks.Contains(Str(x("$LedgerName")))).ToList()

@@ -37,7 +37,7 @@ Namespace XmlServer
             Return Flat(res)
         End Function
 
-        Private Function CashBank(b As Books, reserved As String()) As List(Of Acct)
+        Friend Function CashBank(b As Books, reserved As String()) As List(Of Acct)
             Return b.LedgersInOrder().Where(Function(l) reserved.Contains(Books.Reserved(l))).ToList()
         End Function
 
