@@ -224,7 +224,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                                 If rb_Accounting.Checked = True Then
 
 
-                                    ValidateAccountingVouchers(valdSheetName)
+                                    If ValidateAccountingVouchers(valdSheetName) > 0 Then AddSummaryRow("Accounting Vouchers", valdSheetName)
 
                                     Try
                                         If DateLimitation_Validation = "Cancel" Then
@@ -250,7 +250,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
 
                                     ' The inventory path runs the accounting validation first,
                                     ' then the inventory one.
-                                    ValidateAccountingVouchers(valdSheetName)
+                                    If ValidateAccountingVouchers(valdSheetName) > 0 Then AddSummaryRow("Accounting Vouchers", valdSheetName)
                                     Try
                                         If DateLimitation_Validation = "Cancel" Then
                                             EndProgressBar()
@@ -725,7 +725,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         If rb_Accounting.Checked = True Then
 
 
-                            ValidateAccountingVouchers(valdSheetName)
+                            If ValidateAccountingVouchers(valdSheetName) > 0 Then AddSummaryRow("Accounting Vouchers", valdSheetName)
 
                             Try
                                 If DateLimitation_Validation = "Cancel" Then
@@ -738,7 +738,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                             End Try
                         End If
                         If rb_Inventories.Checked = True Then
-                            ValidateAccountingVouchers(valdSheetName)
+                            If ValidateAccountingVouchers(valdSheetName) > 0 Then AddSummaryRow("Accounting Vouchers", valdSheetName)
                             Try
                                 If DateLimitation_Validation = "Cancel" Then
                                     EndProgressBar()

@@ -44,9 +44,10 @@ Public Module GlobalFunctions
     ''' Checks the accounting vouchers of a voucher sheet against the accounting program: a valid
     ''' date, a known voucher type, known ledgers and debits equal to credits for each voucher
     ''' (only the type in Validate_VchType unless it is "All VchType"). Faulty cells are coloured
-    ''' and each row gets its remarks in a "Validation Remarks" column after the data.
+    ''' and each row gets its remarks in a "Validation Remarks" column after the data. Returns the
+    ''' number of faulty vouchers.
     ''' </summary>
-    Public Sub ValidateAccountingVouchers(ByVal sheetName As String)
+    Public Function ValidateAccountingVouchers(ByVal sheetName As String) As Integer
         Try
             Dim columnOf As Dictionary(Of String, Integer) = Nothing
             Dim dt As DataTable = AccountingVoucherSheets.ReadVoucherSheet(sheetName, columnOf)
@@ -113,9 +114,10 @@ Public Module GlobalFunctions
             Next
             MessageBox.Show("Vouchers validated : " & checkedCount & vbNewLine & "Vouchers with errors : " & faultyCount, "T-CAAT", MessageBoxButtons.OK,
                             If(faultyCount = 0, MessageBoxIcon.Information, MessageBoxIcon.Warning))
+            Return faultyCount
         Catch ex As Exception
         End Try
-    End Sub
+    End Function
 
     ''' <summary>Sets workSheetNotEmpty: True when the active sheet holds any value.</summary>
     Public Sub ValidateWorksheetIsNotEmpty()

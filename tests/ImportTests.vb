@@ -68,6 +68,40 @@ Public Class ImportTests
         End Try
     End Sub
 
+    ''' <summary>Writes the rows under the Vouchers template's headings on a new sheet, saves the workbook and
+    ''' imports the sheet with Import › Vouchers (Accounting).</summary>
+    Private Sub ImportVoucherSheet(ParamArray rows As String()())
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                Dim cells = {({"Trans Id", "Date", "VchType", "VchNumber", "LedgerName", "Debit", "Credit"})}.Concat(rows).ToArray()
+                For r = 0 To cells.Length - 1
+                    For c = 0 To cells(r).Length - 1
+                        If cells(r)(c) <> "" Then ws.Cells(r + 1, c + 1).Value = cells(r)(c)
+                    Next
+                Next
+                host.Excel.ActiveWorkbook.SaveAs(IO.Path.Combine(IO.Path.GetTempPath(), "Vouchers.xlsx"))
+                Jobs.Click(Of T_CAAT.Frm_ImportIntegratedVouchers)(host.Ribbon.Mnu_TCAAT_ImportVouchers, Sub(f) f.btn_Ok.PerformClick())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub UnbalancedJournalStopsTheImportAtTheValidationSummary()
+        Try
+            Dim before = Accounting.ClosingBalances()
+            Using answers = host.Answering()
+                ImportVoucherSheet({"1", "31-01-2024", "Journal", "C4J-X1", "Printing & Stationery", "500", ""}, {"1", "31-01-2024", "Journal", "C4J-X1", "Cash", "", "400"})
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Some of the voucher data is invalid"))
+            End Using
+            Dim summary As List(Of Dictionary(Of String, Object)) = Nothing
+            host.Run(Sub() summary = Sheets.Rows(host.Excel, host.SheetNames().Last(Function(n) n.StartsWith("Validation_Summary"))))
+            Assert.Equal("Invalid. Please check the link.", summary.Single(Function(l) CStr(l("Validation")) = "Accounting Vouchers")("Remarks"))
+            Assert.Equal(before, Accounting.ClosingBalances())
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
     ''' <summary>The file each running window of the Notepad stand-in shows, by its process id.</summary>
     Private Shared Function Viewers() As Dictionary(Of Integer, String)
         Dim shown As New Dictionary(Of Integer, String)
@@ -93,22 +127,9 @@ Public Class ImportTests
         Dim started = Now.AddSeconds(-1)
         Try
             Using answers = host.Answering()
-                host.Run(
-                    Sub()
-                        ' A contra voucher on the 31st (the program's educational mode takes the 1st, 2nd and 31st).
-                        Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
-                        Dim cells = {({"Trans Id", "Date", "VchType", "VchNumber", "LedgerName", "Debit", "Credit"}),
-                                     ({"1", "31-01-2024", "Contra", "101", "Cash", "2500", ""}),
-                                     ({"1", "31-01-2024", "Contra", "101", "HDFC Bank", "", "2500"})}
-                        For r = 0 To cells.Length - 1
-                            For c = 0 To cells(r).Length - 1
-                                If cells(r)(c) <> "" Then ws.Cells(r + 1, c + 1).Value = cells(r)(c)
-                            Next
-                        Next
-                        host.Excel.ActiveWorkbook.SaveAs(IO.Path.Combine(IO.Path.GetTempPath(), "Vouchers.xlsx"))
-                        Jobs.Click(Of T_CAAT.Frm_ImportIntegratedVouchers)(host.Ribbon.Mnu_TCAAT_ImportVouchers, Sub(f) f.btn_Ok.PerformClick())
-                        host.Ribbon.Mnu_TCAAT_ImportLog.PerformClick()
-                    End Sub)
+                ' A contra voucher on the 31st (the program's educational mode takes the 1st, 2nd and 31st).
+                ImportVoucherSheet({"1", "31-01-2024", "Contra", "101", "Cash", "2500", ""}, {"1", "31-01-2024", "Contra", "101", "HDFC Bank", "", "2500"})
+                host.Run(AddressOf host.Ribbon.Mnu_TCAAT_ImportLog.PerformClick)
                 Assert.Contains(answers.Texts, Function(t) t.Contains("Created :1"))
             End Using
         Finally
