@@ -270,6 +270,130 @@ Partial Public Class Frm_TemplateForConvertData
             End If
 
         End If
+        ' Sales returns: the same layouts as sales, in the SalesReturns_ workbooks.
+        If rb_SalesReturns.Checked = True Then
+            If rb_SingleRateCol.Checked = True Then
+                If rb_MultiRows.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRateCol_ReadytoFill"
+                            If System.IO.File.Exists(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
+                                SavefromResources(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.SalesReturns_SingleRateCol_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.SalesReturns_SingleRateCol_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRateCol"
+                        Try
+                            If System.IO.File.Exists(path & "\SalesReturns_SingleRateCol.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_SingleRateCol.xlsx")
+                                SavefromResources(path & "\SalesReturns_SingleRateCol.xlsx", My.Resources.SalesReturns_SingleRateCol)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_SingleRateCol.xlsx", My.Resources.SalesReturns_SingleRateCol)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                ElseIf Rb_MultiCols.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill"
+                            If System.IO.File.Exists(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRate_WithColumnLedgerName"
+                        Try
+                            If System.IO.File.Exists(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
+                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                End If
+            ElseIf rb_MultuRateCol.Checked = True Then
+                If rb_MultiRows.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInRows_ReadytoFill"
+                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                                SavefromResources(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInRows_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInRows_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInRows"
+                        Try
+                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInRows.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInRows.xlsx")
+                                SavefromResources(path & "\SalesReturns_MultipleRateInRows.xlsx", My.Resources.SalesReturns_MultipleRateInRows)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_MultipleRateInRows.xlsx", My.Resources.SalesReturns_MultipleRateInRows)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                ElseIf Rb_MultiCols.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInColumns_ReadytoFill"
+                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInColumns_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInColumns_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInColumns"
+                        Try
+                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInColumns.xlsx") = True Then
+                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInColumns.xlsx")
+                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns.xlsx", My.Resources.SalesReturns_MultipleRateInColumns)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns.xlsx")
+                            Else
+                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns.xlsx", My.Resources.SalesReturns_MultipleRateInColumns)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                End If
+            End If
+        End If
         ' Purchases use the same control tests as sales. File names and resources begin with
         ' "Purchases_" (plural), while the control is rb_Purchase.
         If rb_Purchase.Checked = True Then
@@ -389,6 +513,130 @@ Partial Public Class Frm_TemplateForConvertData
                             Else
                                 SavefromResources(path & "\Purchases_MultipleRateInColumns.xlsx", My.Resources.Purchases_MultipleRateInColumns)
                                 Globals.ThisAddIn.Application.Workbooks.Open(path & "\Purchases_MultipleRateInColumns.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                End If
+            End If
+        End If
+        ' Purchase returns: the same layouts as purchases, in the PurchaseReturns_ workbooks.
+        If rb_Purchase_Returns.Checked = True Then
+            If rb_SingleRateCol.Checked = True Then
+                If rb_MultiRows.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRateCol_ReadytoFill"
+                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.PurchaseReturns_SingleRateCol_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.PurchaseReturns_SingleRateCol_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRateCol"
+                        Try
+                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRateCol.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRateCol.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_SingleRateCol.xlsx", My.Resources.PurchaseReturns_SingleRateCol)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_SingleRateCol.xlsx", My.Resources.PurchaseReturns_SingleRateCol)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                ElseIf Rb_MultiCols.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill"
+                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRate_WithColumnLedgerName"
+                        Try
+                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                End If
+            ElseIf rb_MultuRateCol.Checked = True Then
+                If rb_MultiRows.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInRows_ReadytoFill"
+                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInRows"
+                        Try
+                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInRows.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                ElseIf Rb_MultiCols.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInColumns_ReadytoFill"
+                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInColumns"
+                        Try
+                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInColumns.xlsx") = True Then
+                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
+                            Else
+                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
                             End If
                         Catch ex As Exception
                         End Try

@@ -192,6 +192,54 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub SalesReturnsFormatConvertsAsCreditNotes()
+        Dim opened As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_TemplateForConvertData)(
+                        Sub(f)
+                            f.rb_SalesReturns.Checked = True : f.rb_SingleRateCol.Checked = True : f.rb_MultiRows.Checked = True : f.rb_SampleData.Checked = True
+                            f.Btn_Open.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
+                    opened = host.Excel.ActiveWorkbook.Name
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(sales)
+                            OnForm(Of T_CAAT.Frm_SalesData)(
+                                Sub(f)
+                                    f.rb_SingleTrans.Checked = True
+                                    f.btn_Next.PerformClick()
+                                    f.cb_SelectDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Credit Note No" : f.cb_LedgerName.SelectedItem = "Party Name"
+                                    f.cb_CrAmt.SelectedItem = "Sales - Local" : f.chk_GSTSalesasHeader.Checked = True
+                                    f.cb_CGSTAmt.SelectedItem = "Output CGST" : f.chk_CGSTasHeader.Checked = True
+                                    f.cb_SGSTAmt.SelectedItem = "Output SGST" : f.chk_SGSTAsLedger.Checked = True
+                                    f.RB_VoucherType.Checked = True
+                                    f.btn_FillData.PerformClick()
+                                    OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                        Sub(p)
+                                            p.RB_Excelsheet.Checked = True
+                                            p.rb_CurrentWorkbook.Checked = True
+                                            p.btn_Edit.PerformClick()
+                                        End Sub)
+                                    f.btn_FormView.PerformClick()
+                                    f.Close()
+                                End Sub)
+                            sales.RB_SalesReturn.Checked = True
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "SalesReturnVch"))
+        Assert.Equal("SalesReturns_SingleRateCol.xlsx", opened)
+        Assert.All(lines, Sub(l) Assert.Equal("Credit Note", CStr(l("VchType"))))
+        Assert.Equal({"CN-11|Alpha Retail|2360", "CN-12|Gamma Mart|1180"},
+                     lines.Where(Function(l) Amount(l, "Credit") <> 0).Select(Function(l) l("VchNumber") & "|" & l("LedgerName") & "|" & Amount(l, "Credit")).ToArray())
+        Assert.Equal({"Sales - Local", "Output CGST", "Output SGST"}, lines.Where(Function(l) CStr(l("VchNumber")) = "CN-11" AndAlso Amount(l, "Debit") <> 0).Select(Function(l) CStr(l("LedgerName"))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MapVouchersWritesTheMappedVoucherLines()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(

@@ -237,6 +237,22 @@ for kind, party, local, inter, tax, vch in [('Sales', ['Alpha Retail', 'Beta Sto
     fmt(kind + '_MultipleRateInColumns', kind + '_MultipleRateInColumns_ReadytoFill', kind,
         ['Date', 'Invoice No', 'Party Name', 'Taxable 12%', 'CGST 6%', 'SGST 6%', 'Taxable 18%', 'CGST 9%', 'SGST 9%'],
         [[D(2023, 10, 1), vch + '-104', party[0], 5000, 300, 300, 10000, 900, 900], [D(2023, 10, 2), vch + '-105', party[2], 2000, 120, 120, '', '', '']])
+# Sales and purchase returns (Frm_SalesData with its return option: Credit Note, Debit Note): the same
+# four layouts, a note a row (or a row for each rate), on the ledgers the sample company's notes use.
+for kind, party, local, inter, tax, no in [('SalesReturns', ['Alpha Retail', 'Beta Stores', 'Gamma Mart'], 'Sales - Local', 'Sales - Interstate', 'Output', 'Credit Note No'),
+                                           ('PurchaseReturns', ['Omega Suppliers', 'Sigma Traders', 'Zeta Industries'], 'Purchase - Local', 'Purchase - Interstate', 'Input', 'Debit Note No')]:
+    n = no[0] + 'N'
+    fmt(kind + '_SingleRateCol', kind + '_SingleRateCol_ReadytoFill', kind, ['Date', no, 'Party Name', local, tax + ' CGST', tax + ' SGST'],
+        [[D(2023, 12, 1), n + '-11', party[0], 2000, 180, 180], [D(2023, 12, 2), n + '-12', party[2], 1000, 90, 90]])
+    fmt(kind + '_SingleRate_WithColumnLedgerName', kind + '_SingleRate_WithColumnLedgerName_ReadyToFill', kind,
+        ['Date', no, 'Party Name', 'Ledger Name', 'Taxable Value', 'CGST', 'SGST', 'IGST'],
+        [[D(2023, 12, 1), n + '-11', party[0], local, 2000, 180, 180, 0], [D(2023, 12, 2), n + '-12', party[1], inter, 5000, 0, 0, 900]])
+    fmt(kind + '_MultipleRateInRows', kind + '_MultipleRateInRows_ReadytoFill', kind,
+        ['Date', no, 'Party Name', 'GST Rate', 'Taxable Value', 'CGST', 'SGST', 'IGST'],
+        [[D(2023, 12, 1), n + '-13', party[0], 18, 2000, 180, 180, 0], [D(2023, 12, 1), n + '-13', party[0], 12, 1000, 60, 60, 0]])
+    fmt(kind + '_MultipleRateInColumns', kind + '_MultipleRateInColumns_ReadytoFill', kind,
+        ['Date', no, 'Party Name', 'Taxable 12%', 'CGST 6%', 'SGST 6%', 'Taxable 18%', 'CGST 9%', 'SGST 9%'],
+        [[D(2023, 12, 1), n + '-14', party[0], 1000, 60, 60, 2000, 180, 180], [D(2023, 12, 2), n + '-15', party[2], 500, 30, 30, '', '', '']])
 # Delivery and receipt notes (Frm_SalesData's delivery-note mode): one item a row, with its ledger.
 NOTE = ['Date', 'Note No', 'Party Name', 'Item Name', 'Quantity', 'UOM', 'Rate', 'Amount', 'Item Ledger', 'Godown']
 fmt('E2T_DeliveryNote_Sample_Data', 'E2T_DeliveryNote_Ready2Fill', 'DeliveryNote', NOTE,
