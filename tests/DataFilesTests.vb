@@ -31,6 +31,47 @@ Public Class DataFilesTests
         Assert.Equal(bs("Total assets"), bs("Total equity and liabilities"))
     End Sub
 
+    ''' <summary>Runs Schedule-III on a fresh copy of the template chosen, with the year's button; gives the BS
+    ''' lines of the column (2 the current year, 3 the previous year).</summary>
+    Private Function ScheduleIII(template As String, year As Func(Of T_CAAT.Frm_ScheduleIIIReports, Button), column As Integer) As Dictionary(Of String, Decimal)
+        Dim bs As New Dictionary(Of String, Decimal)
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    Jobs.Run(Of T_CAAT.Frm_ScheduleIIIReports)(AddressOf host.Ribbon.Mnu_TCAAT_ScheduleIII.PerformClick,
+                        Sub(f)
+                            f.Cbo_SelectTemplates.SelectedItem = template
+                            year(f).PerformClick()
+                        End Sub)
+                    Dim ws = host.Excel.ActiveWorkbook.Worksheets("BS")
+                    For r As Integer = 5 To ws.UsedRange.Rows.Count
+                        If ws.Cells(r, column).Value IsNot Nothing Then bs(CStr(ws.Cells(r, 1).Value)) = CDec(ws.Cells(r, column).Value)
+                    Next
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.Contains("Year Schedule-III Reports Generated Successfully."))
+        End Using
+        Return bs
+    End Function
+
+    <Fact>
+    Public Sub ScheduleIIIPreviousYearFillsThePreviousYearColumnFromItsTrialBalance()
+        Dim bs = ScheduleIII("Format 1", Function(f) f.Btn_PreviousFinancialYear, 3)
+        ' The sample company's books begin in the current year: the previous year closes at the opening balances.
+        Dim opening = -Accounting.Query("Select $Parent, $OpeningBalance from Ledger").Rows.Cast(Of DataRow)().
+            Where(Function(r) {"Cash-in-Hand", "Bank Accounts"}.Contains(CStr(r(0)))).Sum(Function(r) CDec(r(1)))
+        Assert.Equal(opening, bs("Cash and cash equivalents"))
+        Assert.NotEqual(0D, bs("Total assets"))
+        Assert.Equal(bs("Total assets"), bs("Total equity and liabilities"))
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleIIIFormat3GivesFormat1sCurrentYearBalanceSheet()
+        Dim format1 = ScheduleIII("Format 1", Function(f) f.Btn_CurrentFinancialYear, 2)
+        Dim format3 = ScheduleIII("Format 3", Function(f) f.Btn_CurrentFinancialYear, 2)
+        Assert.NotEqual(0D, format3("Total assets"))
+        Assert.Equal(format1, format3)
+    End Sub
+
     <Fact>
     Public Sub SearchAndRunListsTheLedgerFunctionsAndRunsTheChosenOne()
         Dim listed As List(Of String) = Nothing

@@ -1,5 +1,5 @@
 #!/usr/bin/env python3
-"""Makes the import and conversion templates of My.Resources (run from this folder).
+"""Makes the import, conversion and Schedule-III templates of My.Resources (run from this folder).
 
 Each workbook holds the sheets and heading row that its job reads: the Import > Masters and
 Vouchers templates the headings Frm_importIntegratedMasters and Frm_ImportIntegratedVouchers
@@ -14,10 +14,16 @@ from xml.sax.saxutils import escape
 RED = object()  # marks a mandatory heading
 
 
+class F(str):
+    """A formula cell."""
+
+
 def cell(ref, value, style=0):
     s = ' s="%d"' % style if style else ''
     if value is None or value == '':
         return ''
+    if isinstance(value, F):
+        return '<c r="%s"%s><f>%s</f></c>' % (ref, s, escape(value))
     if isinstance(value, datetime.date):
         return '<c r="%s" s="2"><v>%d</v></c>' % (ref, (value - datetime.date(1899, 12, 30)).days)
     if isinstance(value, (int, float)):
@@ -42,7 +48,8 @@ def sheet_xml(heads, rows):
             if r == 1 and isinstance(v, tuple):
                 v, style = v[0], 1
             cells.append(cell(col(c) + str(r), v, style))
-        out.append('<row r="%d">%s</row>' % (r, ''.join(cells)))
+        if ''.join(cells):
+            out.append('<row r="%d">%s</row>' % (r, ''.join(cells)))
     return ('<?xml version="1.0" encoding="UTF-8" standalone="yes"?><worksheet xmlns="http://schemas.openxmlformats.org/spreadsheetml/2006/main">'
             '<sheetData>%s</sheetData></worksheet>' % ''.join(out))
 
@@ -251,3 +258,89 @@ fmt('E2T_DebitNote_Sample_Data', 'E2T_DebitNote_Ready2Fill', 'DebitNote', ['Date
     [[D(2023, 11, 1), 'DR-1', 'Omega Suppliers', 1000, 1000, 'Short supply returned'], [D(2023, 11, 2), 'DR-2', 'Zeta Industries', 500, 500, 'Rate difference']])
 fmt('E2T_CreditNote_Sample_Data', 'E2T_CreditNote_Ready2Fill_Data', 'CreditNote', ['Date', 'Note No', 'Party Name', 'Note Amount', 'Sales - Local', 'Narration'],
     [[D(2023, 11, 1), 'CR-1', 'Alpha Retail', 1000, 1000, 'Goods returned'], [D(2023, 11, 2), 'CR-2', 'Gamma Mart', 400, 400, 'Discount allowed']])
+
+# ---- Schedule-III (Frm_ScheduleIIIReports): Format 1 Schedule3Reports, Format 2 ScheduleIII_LatestTemplates,
+# Format 3 ScheduleIII_LatestTemplates1. Every run writes Company Details B1:B7. Formats 1 and 2 write
+# MasterData D4:D9 and paste the trial balance (ledger, parent, primary group, closing Dr, closing Cr, the
+# balance; Dr < 0) into TB_CY or TB_PY from C3, the bills into BillsOutstanding_CY or _PY from A3. Format 3
+# pastes the current year's ledgers into TrialBalances B5 and their opening, debit, credit and closing
+# into D5, then fills C5 (the ledger's group, from Ledgers) and H5 (its line, from Groups) down.
+# Each BS totals the trial balances by formula: the current year in B, the previous year in C.
+# A line: its label and the figures it adds (a column taking one off starts with "-"), picked by
+# TB column C (ledger), D (parent) or E (primary group). Assets are the debit balances, negated.
+EQUITY = [('Share capital', [('E', 'Capital Account')]),
+          ('Reserves and surplus', [('E', 'Reserves & Surplus'), ('C', 'Profit & Loss A/c')] + [('E', g) for g in (
+              'Sales Accounts', 'Purchase Accounts', 'Direct Incomes', 'Direct Expenses', 'Indirect Incomes', 'Indirect Expenses')]),
+          ('Long-term borrowings', [('E', 'Loans (Liability)'), ('E', 'Secured Loans'), ('E', 'Unsecured Loans')]),
+          ('Short-term borrowings', [('E', 'Bank OD A/c')]),
+          ('Trade payables', [('E', 'Sundry Creditors')]),
+          ('Short-term provisions', [('E', 'Provisions')]),
+          ('Other current liabilities', [('E', g) for g in ('Current Liabilities', 'Duties & Taxes', 'Suspense A/c', 'Branch / Divisions')])]
+ASSETS = [('Property, plant and equipment', [('E', 'Fixed Assets'), ('-D', 'Capital Work in Progress')]),
+          ('Capital work-in-progress', [('D', 'Capital Work in Progress')]),
+          ('Non-current investments', [('E', 'Investments')]),
+          ('Inventories', [('C', 'Stock-in-Hand'), ('E', 'Stock-in-Hand')]),
+          ('Trade receivables', [('E', 'Sundry Debtors')]),
+          ('Cash and cash equivalents', [('E', 'Cash-in-Hand'), ('E', 'Bank Accounts')]),
+          ('Short-term loans and advances', [('E', 'Loans & Advances (Asset)'), ('E', 'Deposits (Asset)')]),
+          ('Other current assets', [('E', 'Current Assets'), ('E', 'Misc. Expenses (ASSET)')])]
+SIDES = [('EQUITY AND LIABILITIES', 1, EQUITY, 'Total equity and liabilities'), ('ASSETS', -1, ASSETS, 'Total assets')]
+# Format 2 sets the lines under the headings of the amended schedule.
+LATEST = [('EQUITY AND LIABILITIES', 1, ['Equity'] + EQUITY[:2] + ['Non-current liabilities', EQUITY[2], 'Current liabilities'] + EQUITY[3:],
+           'Total equity and liabilities'),
+          ('ASSETS', -1, ['Non-current assets'] + ASSETS[:3] + ['Current assets'] + ASSETS[3:], 'Total assets')]
+
+
+def balance_sheet(title, sides, figure):
+    """The BS sheet; figure(label, terms, year) gives a line's formula, year 0 current and 1 previous."""
+    rows = [[title], [], ['Particulars', 'Current Year', 'Previous Year']]
+    for heading, sign, lines, total in sides:
+        rows.append([heading])
+        first = len(rows) + 2
+        for line in lines:
+            rows.append([line] if isinstance(line, str) else
+                        [line[0]] + [F(('%s' if sign > 0 else '-(%s)') % figure(line[0], line[1], y)) for y in (0, 1)])
+        rows.append([total] + [F('SUM(%s%d:%s%d)' % (c, first, c, len(rows) + 1)) for c in 'BC'])
+    return ('BS', [F("'Company Details'!B1")], rows)
+
+
+def tb_figure(label, terms, year):
+    tb = ('TB_CY', 'TB_PY')[year]
+    return ''.join(('-' if c[0] == '-' else '+') + 'SUMIF(%s!$%s$3:$%s$5000,"%s",%s!$H$3:$H$5000)' % (tb, c[-1], c[-1], n, tb)
+                   for c, n in terms).lstrip('+')
+
+
+COMPANY = ('Company Details', ['Company Name'], [['Address'], ['PIN Code'], ['E-Mail'], ['State'], ['Country'], ['Declaration']])
+for name, sides in [('Schedule3Reports', SIDES), ('ScheduleIII_LatestTemplates', LATEST)]:
+    write(name, [balance_sheet(F('"Balance Sheet (Schedule III), year "&MasterData!D9'), sides, tb_figure), COMPANY,
+                 ('MasterData', [], [[], [], ['', '', 'Address 1'], ['', '', 'Address 2'], ['', '', 'Address 3'], ['', '', 'State - PIN'], [], ['', '', 'Financial Year']])]
+          + [('TB_' + y, ['Trial Balance (%s year)' % t], [['', '', 'Ledger Name', 'Parent', 'Primary Group', 'Closing Debit', 'Closing Credit', 'Closing Balance']])
+             for y, t in (('CY', 'current'), ('PY', 'previous'))]
+          + [('BillsOutstanding_' + y, ['Bills Outstanding (%s year)' % t], [['Bill Date', 'Reference', 'Party', 'Closing Value', 'Due On', 'Bill Type', '', 'Year']])
+             for y, t in (('CY', 'current'), ('PY', 'previous'))], True)
+# Format 3: the previous year's figures are the ledgers' opening balances. Ledgers lists the company's
+# ledgers (here the sample company's, and the trial balance's opening-stock line) with their group.
+LEDGERS3 = {'Capital Account': ['Proprietor Capital'], 'Reserves & Surplus': ['General Reserve', 'Profit & Loss A/c'],
+            'Bank OD A/c': ['SBI Overdraft'], 'Secured Loans': ['Term Loan - SBI'], 'Unsecured Loans': ['Loan from Director'],
+            'Sundry Creditors': ['Omega Suppliers', 'Sigma Traders', 'Zeta Industries'], 'Provisions': ['Provision for Audit Fee'],
+            'Duties & Taxes': ['Input CGST', 'Input SGST', 'Input IGST', 'Output CGST', 'Output SGST', 'Output IGST', 'TDS Payable', 'Professional Tax'],
+            'Current Liabilities': ['Salaries Payable A/c'], 'Suspense A/c': ['Suspense'],
+            'Fixed Assets': ['Furniture and Fixtures', 'Computers', 'Small Tools'], 'Capital Work in Progress': ['Building Under Construction'],
+            'Investments': ['Fixed Deposit - HDFC'], 'Stock-in-Hand': ['Stock-in-Hand'], 'Deposits (Asset)': ['Security Deposit - Rent'],
+            'Loans & Advances (Asset)': ['Staff Advance - Anil'], 'Current Assets': ['Prepaid Insurance'],
+            'Sundry Debtors': ['Alpha Retail', 'Beta Stores', 'Gamma Mart', 'Delta Enterprises'], 'Cash-in-Hand': ['Cash'], 'Bank Accounts': ['HDFC Bank'],
+            'Sales Accounts': ['Sales - Local', 'Sales - Interstate'], 'Purchase Accounts': ['Purchase - Local', 'Purchase - Interstate'],
+            'Direct Incomes': ['Job Work Income'], 'Direct Expenses': ['Freight Inward', 'Wages'],
+            'Indirect Incomes': ['Interest Received', 'Discount Received'],
+            'Indirect Expenses': ['Rent', 'Electricity Charges', 'Printing & Stationery', 'Audit Fee', 'Bank Charges', 'Interest on Loan',
+                                  'Bad Debts', 'Insurance', 'Depreciation', 'Basic Pay']}
+GROUPS3 = [[n, label] for label, terms in EQUITY + ASSETS for c, n in terms if c in ('D', 'E')]
+write('ScheduleIII_LatestTemplates1', [
+    balance_sheet('Balance Sheet (Schedule III)', SIDES,
+                  lambda label, terms, year: 'SUMIF(TrialBalances!$H$5:$H$5000,"%s",TrialBalances!$%s$5:$%s$5000)' % (label, 'GD'[year], 'GD'[year])),
+    COMPANY,
+    ('TrialBalances', ['Trial Balance (current year)'], [[], [], ['', 'Ledger Name', 'Group', 'Opening', 'Debit', 'Credit', 'Closing', 'Schedule III line'],
+                                                          ['', '', F('IFERROR(VLOOKUP(B5,Ledgers!$A$2:$B$5000,2,FALSE),"")'), '', '', '', '',
+                                                           F('IFERROR(VLOOKUP(C5,Groups!$A$2:$B$100,2,FALSE),"")')]]),
+    ('Ledgers', ['Ledger Name', 'Group'], [[n, g] for g, names in LEDGERS3.items() for n in names]),
+    ('Groups', ['Group', 'Schedule III line'], GROUPS3)], True)
