@@ -51,8 +51,8 @@ Partial Public Class Frm_TemplateForConvertData
         ' through automation. It stays in force for every Workbooks.Open below.
         Globals.ThisAddIn.Application.AutomationSecurity = Microsoft.Office.Core.MsoAutomationSecurity.msoAutomationSecurityLow
 
-        ' Bank statements: the amount layout comes from rb_SingleAmountCol or rb_DebitCreditCol.
-        ' With neither checked, this block writes nothing.
+        ' Bank statements: the amount layout comes from rb_SingleAmountCol, rb_DebitCreditCol or
+        ' RB_BnkStmt_MultipleOpt. With none checked, this block writes nothing.
         If rb_Bank.Checked = True Then
             If rb_SingleAmountCol.Checked = True Then
                 If ReadytoFill = True Then
@@ -128,13 +128,43 @@ Partial Public Class Frm_TemplateForConvertData
                     End Try
                 End If
 
+            ElseIf RB_BnkStmt_MultipleOpt.Checked = True Then
+                ' One statement a sheet, each with the same headings.
+                If ReadytoFill = True Then
+                    Try
+                        GlobalVariable1.openfilenametoactivate = "BankStatement_DebitAndCreditAmountMultiple_ReadytoFill"
+                        If System.IO.File.Exists(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx") = True Then
+                            System.IO.File.Delete(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
+                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
+                        Else
+                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+                If SampleData = True Then
+                    GlobalVariable1.openfilenametoactivate = "BankStatement_DebitAndCreditAmountMultiple"
+                    Try
+                        If System.IO.File.Exists(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx") = True Then
+                            System.IO.File.Delete(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
+                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
+                        Else
+                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
             End If
         End If
 
         ' Sales: rb_SingleRateCol with rb_MultiRows gives the Sales_SingleRateCol workbooks.
         ' rb_SingleRateCol with Rb_MultiCols gives the Sales_SingleRate_WithColumnLedgerName
-        ' workbooks. The same row and column controls are tested again inside the rb_MultuRateCol
-        ' branch.
+        ' workbooks, RB_Sales_Purchase and RB_Sales_Return the single-sheet ones. The same row and
+        ' column controls are tested again inside the rb_MultuRateCol branch.
         If rb_Sales.Checked = True Then
             If rb_SingleRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
@@ -199,6 +229,64 @@ Partial Public Class Frm_TemplateForConvertData
                         End Try
                     End If
 
+                ElseIf RB_Sales_Purchase.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "Sales_PurchasesinSingleSheet_ReadytoFill"
+                            If System.IO.File.Exists(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
+                                SavefromResources(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_PurchasesinSingleSheet_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_PurchasesinSingleSheet_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "Sales_PurchasesinSingleSheet"
+                        Try
+                            If System.IO.File.Exists(path & "\Sales_PurchasesinSingleSheet.xlsx") = True Then
+                                System.IO.File.Delete(path & "\Sales_PurchasesinSingleSheet.xlsx")
+                                SavefromResources(path & "\Sales_PurchasesinSingleSheet.xlsx", My.Resources.Sales_PurchasesinSingleSheet)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet.xlsx")
+                            Else
+                                SavefromResources(path & "\Sales_PurchasesinSingleSheet.xlsx", My.Resources.Sales_PurchasesinSingleSheet)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                ElseIf RB_Sales_Return.Checked = True Then
+                    If ReadytoFill = True Then
+                        Try
+                            GlobalVariable1.openfilenametoactivate = "Sales_SalesReturnsinSingleSheet_ReadytoFill"
+                            If System.IO.File.Exists(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx") = True Then
+                                System.IO.File.Delete(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
+                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
+                            Else
+                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet_ReadytoFill)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    If SampleData = True Then
+                        GlobalVariable1.openfilenametoactivate = "Sales_SalesReturnsinSingleSheet"
+                        Try
+                            If System.IO.File.Exists(path & "\Sales_SalesReturnsinSingleSheet.xlsx") = True Then
+                                System.IO.File.Delete(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
+                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
+                            Else
+                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet)
+                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
+                            End If
+                        Catch ex As Exception
+                        End Try
+                    End If
                 End If
             ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
@@ -526,7 +614,8 @@ Partial Public Class Frm_TemplateForConvertData
             End If
         End If
 
-        ' Services layout comes from rb_Format1, rb_Format2 or rb_Format3, tested in that order.
+        ' Services layout comes from rb_Format1, rb_Format2, rb_Format3, RB_JVwithAddLedger or
+        ' RB_Dr_Cr_InSingleRow, tested in that order.
         ' Only the first checked format is used.
         If rb_Services.Checked = True Then
             If rb_Format1.Checked = True Then
@@ -619,6 +708,64 @@ Partial Public Class Frm_TemplateForConvertData
                         Else
                             SavefromResources(path & "\Services_Format3.xlsx", My.Resources.Services_Format3)
                             Globals.ThisAddIn.Application.Workbooks.Open(path & "\Services_Format3.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+            ElseIf RB_JVwithAddLedger.Checked = True Then
+                If ReadytoFill = True Then
+                    Try
+                        GlobalVariable1.openfilenametoactivate = "SalesJV_with_AdditionalLedgers_ReadytoFill"
+                        If System.IO.File.Exists(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx") = True Then
+                            System.IO.File.Delete(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
+                            SavefromResources(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx", My.Resources.SalesJV_with_AdditionalLedgers_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
+                        Else
+                            SavefromResources(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx", My.Resources.SalesJV_with_AdditionalLedgers_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+                If SampleData = True Then
+                    GlobalVariable1.openfilenametoactivate = "SaleswithAdditionalLedger"
+                    Try
+                        If System.IO.File.Exists(path & "\SaleswithAdditionalLedger.xlsx") = True Then
+                            System.IO.File.Delete(path & "\SaleswithAdditionalLedger.xlsx")
+                            SavefromResources(path & "\SaleswithAdditionalLedger.xlsx", My.Resources.SaleswithAdditionalLedger)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SaleswithAdditionalLedger.xlsx")
+                        Else
+                            SavefromResources(path & "\SaleswithAdditionalLedger.xlsx", My.Resources.SaleswithAdditionalLedger)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SaleswithAdditionalLedger.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+            ElseIf RB_Dr_Cr_InSingleRow.Checked = True Then
+                If ReadytoFill = True Then
+                    Try
+                        GlobalVariable1.openfilenametoactivate = "Debit_Credit_in_Single_Rows_ReadytoFill"
+                        If System.IO.File.Exists(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx") = True Then
+                            System.IO.File.Delete(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
+                            SavefromResources(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx", My.Resources.Debit_Credit_in_Single_Rows_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
+                        Else
+                            SavefromResources(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx", My.Resources.Debit_Credit_in_Single_Rows_ReadytoFill)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
+                        End If
+                    Catch ex As Exception
+                    End Try
+                End If
+                If SampleData = True Then
+                    GlobalVariable1.openfilenametoactivate = "Debit_Credit_in_Single_Rows"
+                    Try
+                        If System.IO.File.Exists(path & "\Debit_Credit_in_Single_Rows.xlsx") = True Then
+                            System.IO.File.Delete(path & "\Debit_Credit_in_Single_Rows.xlsx")
+                            SavefromResources(path & "\Debit_Credit_in_Single_Rows.xlsx", My.Resources.Debit_Credit_in_Single_Rows)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows.xlsx")
+                        Else
+                            SavefromResources(path & "\Debit_Credit_in_Single_Rows.xlsx", My.Resources.Debit_Credit_in_Single_Rows)
+                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows.xlsx")
                         End If
                     Catch ex As Exception
                     End Try
@@ -763,6 +910,22 @@ Partial Public Class Frm_TemplateForConvertData
                 Catch ex As Exception
                 End Try
             End If
+        End If
+
+        ' Map Vouchers has only a sample workbook, written for either choice.
+        If rb_MapData.Checked = True Then
+            GlobalVariable1.openfilenametoactivate = "Map_Vouchers_Sample_data"
+            Try
+                If System.IO.File.Exists(path & "\Map_Vouchers_Sample_data.xlsx") = True Then
+                    System.IO.File.Delete(path & "\Map_Vouchers_Sample_data.xlsx")
+                    SavefromResources(path & "\Map_Vouchers_Sample_data.xlsx", My.Resources.Map_Vouchers_Sample_data)
+                    Globals.ThisAddIn.Application.Workbooks.Open(path & "\Map_Vouchers_Sample_data.xlsx")
+                Else
+                    SavefromResources(path & "\Map_Vouchers_Sample_data.xlsx", My.Resources.Map_Vouchers_Sample_data)
+                    Globals.ThisAddIn.Application.Workbooks.Open(path & "\Map_Vouchers_Sample_data.xlsx")
+                End If
+            Catch ex As Exception
+            End Try
         End If
 
         ' These three are re-asserted after all the opens and left True. They are not returned to

@@ -251,3 +251,35 @@ fmt('E2T_DebitNote_Sample_Data', 'E2T_DebitNote_Ready2Fill', 'DebitNote', ['Date
     [[D(2023, 11, 1), 'DR-1', 'Omega Suppliers', 1000, 1000, 'Short supply returned'], [D(2023, 11, 2), 'DR-2', 'Zeta Industries', 500, 500, 'Rate difference']])
 fmt('E2T_CreditNote_Sample_Data', 'E2T_CreditNote_Ready2Fill_Data', 'CreditNote', ['Date', 'Note No', 'Party Name', 'Note Amount', 'Sales - Local', 'Narration'],
     [[D(2023, 11, 1), 'CR-1', 'Alpha Retail', 1000, 1000, 'Goods returned'], [D(2023, 11, 2), 'CR-2', 'Gamma Mart', 400, 400, 'Discount allowed']])
+
+# ---- Data Conversion formats of the single-sheet, multiple-statement, JV and map options ----
+# Sales & Purchase / Sales & Returns in one sheet (Frm_SalesData, single trans): the Vch Type
+# column gives each row's voucher type; the purchase rows name their own ledgers in columns.
+fmt('Sales_PurchasesinSingleSheet', 'Sales_PurchasesinSingleSheet_ReadytoFill', 'SalesPurchases',
+    ['Date', 'Vch Type', 'Invoice No', 'Party Name', 'Ledger Name', 'Taxable Value', 'CGST', 'SGST', 'CGST Ledger', 'SGST Ledger'],
+    [[D(2023, 10, 3), 'Sales', 'S-106', 'Alpha Retail', 'Sales - Local', 10000, 900, 900, 'Output CGST', 'Output SGST'],
+     [D(2023, 10, 4), 'Purchase', 'P-106', 'Omega Suppliers', 'Purchase - Local', 8000, 720, 720, 'Input CGST', 'Input SGST']])
+fmt('Sales_SalesReturnsinSingleSheet', 'Sales_SalesReturnsinSingleSheet_ReadytoFill', 'SalesReturns',
+    ['Date', 'Vch Type', 'Invoice No', 'Party Name', 'Sales - Local', 'Output CGST', 'Output SGST'],
+    [[D(2023, 10, 5), 'Sales', 'S-107', 'Alpha Retail', 10000, 900, 900], [D(2023, 10, 9), 'Credit Note', 'SR-2', 'Alpha Retail', 2000, 180, 180]])
+# Bank / Cash with Multiple (Frm_SelectMultipleBankstatements): one sheet a statement, the same
+# headings in each, the bank named in its own column.
+BANKS = ['Date', 'Vch No', 'Ledger Name', 'Narration', 'Cheque No', 'Withdrawal', 'Deposit', 'Bank']
+both('BankStatement_DebitAndCreditAmountMultiple', 'BankStatement_DebitAndCreditAmountMultiple_ReadytoFill',
+     [('HDFC Bank', BANKS, [[D(2023, 7, 1), 1, 'Alpha Retail', 'Received from Alpha Retail', '', '', 25000, 'HDFC Bank']]),
+      ('SBI Overdraft', BANKS, [[D(2023, 7, 2), 2, 'Rent', 'Rent for July', 456123, 15000, '', 'SBI Overdraft']])])
+# Services / JV(s), Gn/Jv with Additional Ledgers: the party's debit, the sales ledger and its
+# amount on the credit side, the additional ledgers' amounts headed by their ledgers.
+fmt('SaleswithAdditionalLedger', 'SalesJV_with_AdditionalLedgers_ReadytoFill', 'SalesJV',
+    ['Date', 'Vch No', 'Party Name', 'Invoice Value', 'Sales Ledger', 'Taxable Value', 'Output CGST', 'Output SGST', 'Narration'],
+    [[D(2023, 9, 5), 'JV-3', 'Alpha Retail', 11800, 'Sales - Local', 10000, 900, 900, 'Sales booked by journal'],
+     [D(2023, 9, 6), 'JV-4', 'Gamma Mart', 5900, 'Sales - Local', 5000, 450, 450, 'Sales booked by journal']])
+# Services / JV(s), Dr/Cr (Single Row) (Frm_ServiceConvertData_SingleRow): each row a voucher.
+fmt('Debit_Credit_in_Single_Rows', 'Debit_Credit_in_Single_Rows_ReadytoFill', 'JV',
+    ['Date', 'Vch No', 'Vch Type', 'Dr Ledger', 'Debit Amount', 'Cr Ledger', 'Credit Amount', 'Narration'],
+    [[D(2023, 9, 10), 'JV-5', 'Journal', 'Rent', 15000, 'Security Deposit - Rent', 15000, 'Rent adjusted against deposit'],
+     [D(2023, 9, 30), 'JV-6', 'Journal', 'Depreciation', 2000, 'Computers', 2000, 'Depreciation on computers']])
+# Map Vouchers (Frm_MappingUserSheet, single ledger column, two amount columns): sample only.
+write('Map_Vouchers_Sample_data', [('Vouchers', ['Date', 'Vch No', 'Vch Type', 'Ledger Name', 'Debit', 'Credit', 'Narration'],
+                                    [[D(2023, 6, 5), 'J-2', 'Journal', 'Printing & Stationery', 500, '', 'Stationery bought for cash'],
+                                     [D(2023, 6, 5), 'J-2', 'Journal', 'Cash', '', 500, 'Stationery bought for cash']])], True)
