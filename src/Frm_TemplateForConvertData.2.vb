@@ -130,34 +130,8 @@ Partial Public Class Frm_TemplateForConvertData
 
             ElseIf RB_BnkStmt_MultipleOpt.Checked = True Then
                 ' One statement a sheet, each with the same headings.
-                If ReadytoFill = True Then
-                    Try
-                        GlobalVariable1.openfilenametoactivate = "BankStatement_DebitAndCreditAmountMultiple_ReadytoFill"
-                        If System.IO.File.Exists(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx") = True Then
-                            System.IO.File.Delete(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
-                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
-                        Else
-                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple_ReadytoFill.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
-                If SampleData = True Then
-                    GlobalVariable1.openfilenametoactivate = "BankStatement_DebitAndCreditAmountMultiple"
-                    Try
-                        If System.IO.File.Exists(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx") = True Then
-                            System.IO.File.Delete(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
-                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
-                        Else
-                            SavefromResources(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx", My.Resources.BankStatement_DebitAndCreditAmountMultiple)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\BankStatement_DebitAndCreditAmountMultiple.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
+                If ReadytoFill = True Then OpenTemplate(path, "BankStatement_DebitAndCreditAmountMultiple_ReadytoFill", My.Resources.BankStatement_DebitAndCreditAmountMultiple_ReadytoFill)
+                If SampleData = True Then OpenTemplate(path, "BankStatement_DebitAndCreditAmountMultiple", My.Resources.BankStatement_DebitAndCreditAmountMultiple)
             End If
         End If
 
@@ -230,63 +204,11 @@ Partial Public Class Frm_TemplateForConvertData
                     End If
 
                 ElseIf RB_Sales_Purchase.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "Sales_PurchasesinSingleSheet_ReadytoFill"
-                            If System.IO.File.Exists(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
-                                SavefromResources(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_PurchasesinSingleSheet_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_PurchasesinSingleSheet_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "Sales_PurchasesinSingleSheet"
-                        Try
-                            If System.IO.File.Exists(path & "\Sales_PurchasesinSingleSheet.xlsx") = True Then
-                                System.IO.File.Delete(path & "\Sales_PurchasesinSingleSheet.xlsx")
-                                SavefromResources(path & "\Sales_PurchasesinSingleSheet.xlsx", My.Resources.Sales_PurchasesinSingleSheet)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet.xlsx")
-                            Else
-                                SavefromResources(path & "\Sales_PurchasesinSingleSheet.xlsx", My.Resources.Sales_PurchasesinSingleSheet)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_PurchasesinSingleSheet.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "Sales_PurchasesinSingleSheet_ReadytoFill", My.Resources.Sales_PurchasesinSingleSheet_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "Sales_PurchasesinSingleSheet", My.Resources.Sales_PurchasesinSingleSheet)
                 ElseIf RB_Sales_Return.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "Sales_SalesReturnsinSingleSheet_ReadytoFill"
-                            If System.IO.File.Exists(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
-                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "Sales_SalesReturnsinSingleSheet"
-                        Try
-                            If System.IO.File.Exists(path & "\Sales_SalesReturnsinSingleSheet.xlsx") = True Then
-                                System.IO.File.Delete(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
-                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
-                            Else
-                                SavefromResources(path & "\Sales_SalesReturnsinSingleSheet.xlsx", My.Resources.Sales_SalesReturnsinSingleSheet)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\Sales_SalesReturnsinSingleSheet.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "Sales_SalesReturnsinSingleSheet_ReadytoFill", My.Resources.Sales_SalesReturnsinSingleSheet_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "Sales_SalesReturnsinSingleSheet", My.Resources.Sales_SalesReturnsinSingleSheet)
                 End If
             ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
@@ -362,123 +284,19 @@ Partial Public Class Frm_TemplateForConvertData
         If rb_SalesReturns.Checked = True Then
             If rb_SingleRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRateCol_ReadytoFill"
-                            If System.IO.File.Exists(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
-                                SavefromResources(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.SalesReturns_SingleRateCol_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.SalesReturns_SingleRateCol_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRateCol"
-                        Try
-                            If System.IO.File.Exists(path & "\SalesReturns_SingleRateCol.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_SingleRateCol.xlsx")
-                                SavefromResources(path & "\SalesReturns_SingleRateCol.xlsx", My.Resources.SalesReturns_SingleRateCol)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_SingleRateCol.xlsx", My.Resources.SalesReturns_SingleRateCol)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRateCol.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "SalesReturns_SingleRateCol_ReadytoFill", My.Resources.SalesReturns_SingleRateCol_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "SalesReturns_SingleRateCol", My.Resources.SalesReturns_SingleRateCol)
                 ElseIf Rb_MultiCols.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill"
-                            If System.IO.File.Exists(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "SalesReturns_SingleRate_WithColumnLedgerName"
-                        Try
-                            If System.IO.File.Exists(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
-                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_SingleRate_WithColumnLedgerName.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                    If SampleData = True Then OpenTemplate(path, "SalesReturns_SingleRate_WithColumnLedgerName", My.Resources.SalesReturns_SingleRate_WithColumnLedgerName)
                 End If
             ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInRows_ReadytoFill"
-                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                                SavefromResources(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInRows_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInRows_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInRows"
-                        Try
-                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInRows.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInRows.xlsx")
-                                SavefromResources(path & "\SalesReturns_MultipleRateInRows.xlsx", My.Resources.SalesReturns_MultipleRateInRows)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_MultipleRateInRows.xlsx", My.Resources.SalesReturns_MultipleRateInRows)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInRows.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "SalesReturns_MultipleRateInRows_ReadytoFill", My.Resources.SalesReturns_MultipleRateInRows_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "SalesReturns_MultipleRateInRows", My.Resources.SalesReturns_MultipleRateInRows)
                 ElseIf Rb_MultiCols.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInColumns_ReadytoFill"
-                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInColumns_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.SalesReturns_MultipleRateInColumns_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "SalesReturns_MultipleRateInColumns"
-                        Try
-                            If System.IO.File.Exists(path & "\SalesReturns_MultipleRateInColumns.xlsx") = True Then
-                                System.IO.File.Delete(path & "\SalesReturns_MultipleRateInColumns.xlsx")
-                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns.xlsx", My.Resources.SalesReturns_MultipleRateInColumns)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns.xlsx")
-                            Else
-                                SavefromResources(path & "\SalesReturns_MultipleRateInColumns.xlsx", My.Resources.SalesReturns_MultipleRateInColumns)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesReturns_MultipleRateInColumns.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "SalesReturns_MultipleRateInColumns_ReadytoFill", My.Resources.SalesReturns_MultipleRateInColumns_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "SalesReturns_MultipleRateInColumns", My.Resources.SalesReturns_MultipleRateInColumns)
                 End If
             End If
         End If
@@ -612,123 +430,19 @@ Partial Public Class Frm_TemplateForConvertData
         If rb_Purchase_Returns.Checked = True Then
             If rb_SingleRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRateCol_ReadytoFill"
-                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.PurchaseReturns_SingleRateCol_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx", My.Resources.PurchaseReturns_SingleRateCol_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRateCol"
-                        Try
-                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRateCol.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRateCol.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_SingleRateCol.xlsx", My.Resources.PurchaseReturns_SingleRateCol)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_SingleRateCol.xlsx", My.Resources.PurchaseReturns_SingleRateCol)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRateCol.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "PurchaseReturns_SingleRateCol_ReadytoFill", My.Resources.PurchaseReturns_SingleRateCol_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "PurchaseReturns_SingleRateCol", My.Resources.PurchaseReturns_SingleRateCol)
                 ElseIf Rb_MultiCols.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill"
-                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_SingleRate_WithColumnLedgerName"
-                        Try
-                            If System.IO.File.Exists(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_SingleRate_WithColumnLedgerName.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName_ReadyToFill)
+                    If SampleData = True Then OpenTemplate(path, "PurchaseReturns_SingleRate_WithColumnLedgerName", My.Resources.PurchaseReturns_SingleRate_WithColumnLedgerName)
                 End If
             ElseIf rb_MultuRateCol.Checked = True Then
                 If rb_MultiRows.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInRows_ReadytoFill"
-                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInRows"
-                        Try
-                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInRows.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInRows.xlsx", My.Resources.PurchaseReturns_MultipleRateInRows)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInRows.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "PurchaseReturns_MultipleRateInRows_ReadytoFill", My.Resources.PurchaseReturns_MultipleRateInRows_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "PurchaseReturns_MultipleRateInRows", My.Resources.PurchaseReturns_MultipleRateInRows)
                 ElseIf Rb_MultiCols.Checked = True Then
-                    If ReadytoFill = True Then
-                        Try
-                            GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInColumns_ReadytoFill"
-                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns_ReadytoFill)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns_ReadytoFill.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
-                    If SampleData = True Then
-                        GlobalVariable1.openfilenametoactivate = "PurchaseReturns_MultipleRateInColumns"
-                        Try
-                            If System.IO.File.Exists(path & "\PurchaseReturns_MultipleRateInColumns.xlsx") = True Then
-                                System.IO.File.Delete(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
-                            Else
-                                SavefromResources(path & "\PurchaseReturns_MultipleRateInColumns.xlsx", My.Resources.PurchaseReturns_MultipleRateInColumns)
-                                Globals.ThisAddIn.Application.Workbooks.Open(path & "\PurchaseReturns_MultipleRateInColumns.xlsx")
-                            End If
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    If ReadytoFill = True Then OpenTemplate(path, "PurchaseReturns_MultipleRateInColumns_ReadytoFill", My.Resources.PurchaseReturns_MultipleRateInColumns_ReadytoFill)
+                    If SampleData = True Then OpenTemplate(path, "PurchaseReturns_MultipleRateInColumns", My.Resources.PurchaseReturns_MultipleRateInColumns)
                 End If
             End If
         End If
@@ -961,63 +675,11 @@ Partial Public Class Frm_TemplateForConvertData
                     End Try
                 End If
             ElseIf RB_JVwithAddLedger.Checked = True Then
-                If ReadytoFill = True Then
-                    Try
-                        GlobalVariable1.openfilenametoactivate = "SalesJV_with_AdditionalLedgers_ReadytoFill"
-                        If System.IO.File.Exists(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx") = True Then
-                            System.IO.File.Delete(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
-                            SavefromResources(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx", My.Resources.SalesJV_with_AdditionalLedgers_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
-                        Else
-                            SavefromResources(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx", My.Resources.SalesJV_with_AdditionalLedgers_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SalesJV_with_AdditionalLedgers_ReadytoFill.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
-                If SampleData = True Then
-                    GlobalVariable1.openfilenametoactivate = "SaleswithAdditionalLedger"
-                    Try
-                        If System.IO.File.Exists(path & "\SaleswithAdditionalLedger.xlsx") = True Then
-                            System.IO.File.Delete(path & "\SaleswithAdditionalLedger.xlsx")
-                            SavefromResources(path & "\SaleswithAdditionalLedger.xlsx", My.Resources.SaleswithAdditionalLedger)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SaleswithAdditionalLedger.xlsx")
-                        Else
-                            SavefromResources(path & "\SaleswithAdditionalLedger.xlsx", My.Resources.SaleswithAdditionalLedger)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\SaleswithAdditionalLedger.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
+                If ReadytoFill = True Then OpenTemplate(path, "SalesJV_with_AdditionalLedgers_ReadytoFill", My.Resources.SalesJV_with_AdditionalLedgers_ReadytoFill)
+                If SampleData = True Then OpenTemplate(path, "SaleswithAdditionalLedger", My.Resources.SaleswithAdditionalLedger)
             ElseIf RB_Dr_Cr_InSingleRow.Checked = True Then
-                If ReadytoFill = True Then
-                    Try
-                        GlobalVariable1.openfilenametoactivate = "Debit_Credit_in_Single_Rows_ReadytoFill"
-                        If System.IO.File.Exists(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx") = True Then
-                            System.IO.File.Delete(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
-                            SavefromResources(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx", My.Resources.Debit_Credit_in_Single_Rows_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
-                        Else
-                            SavefromResources(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx", My.Resources.Debit_Credit_in_Single_Rows_ReadytoFill)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows_ReadytoFill.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
-                If SampleData = True Then
-                    GlobalVariable1.openfilenametoactivate = "Debit_Credit_in_Single_Rows"
-                    Try
-                        If System.IO.File.Exists(path & "\Debit_Credit_in_Single_Rows.xlsx") = True Then
-                            System.IO.File.Delete(path & "\Debit_Credit_in_Single_Rows.xlsx")
-                            SavefromResources(path & "\Debit_Credit_in_Single_Rows.xlsx", My.Resources.Debit_Credit_in_Single_Rows)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows.xlsx")
-                        Else
-                            SavefromResources(path & "\Debit_Credit_in_Single_Rows.xlsx", My.Resources.Debit_Credit_in_Single_Rows)
-                            Globals.ThisAddIn.Application.Workbooks.Open(path & "\Debit_Credit_in_Single_Rows.xlsx")
-                        End If
-                    Catch ex As Exception
-                    End Try
-                End If
+                If ReadytoFill = True Then OpenTemplate(path, "Debit_Credit_in_Single_Rows_ReadytoFill", My.Resources.Debit_Credit_in_Single_Rows_ReadytoFill)
+                If SampleData = True Then OpenTemplate(path, "Debit_Credit_in_Single_Rows", My.Resources.Debit_Credit_in_Single_Rows)
             End If
         End If
 
@@ -1161,20 +823,7 @@ Partial Public Class Frm_TemplateForConvertData
         End If
 
         ' Map Vouchers has only a sample workbook, written for either choice.
-        If rb_MapData.Checked = True Then
-            GlobalVariable1.openfilenametoactivate = "Map_Vouchers_Sample_data"
-            Try
-                If System.IO.File.Exists(path & "\Map_Vouchers_Sample_data.xlsx") = True Then
-                    System.IO.File.Delete(path & "\Map_Vouchers_Sample_data.xlsx")
-                    SavefromResources(path & "\Map_Vouchers_Sample_data.xlsx", My.Resources.Map_Vouchers_Sample_data)
-                    Globals.ThisAddIn.Application.Workbooks.Open(path & "\Map_Vouchers_Sample_data.xlsx")
-                Else
-                    SavefromResources(path & "\Map_Vouchers_Sample_data.xlsx", My.Resources.Map_Vouchers_Sample_data)
-                    Globals.ThisAddIn.Application.Workbooks.Open(path & "\Map_Vouchers_Sample_data.xlsx")
-                End If
-            Catch ex As Exception
-            End Try
-        End If
+        If rb_MapData.Checked = True Then OpenTemplate(path, "Map_Vouchers_Sample_data", My.Resources.Map_Vouchers_Sample_data)
 
         ' These three are re-asserted after all the opens and left True. They are not returned to
         ' the values held before this method ran.
@@ -1184,6 +833,20 @@ Partial Public Class Frm_TemplateForConvertData
         ' Puts back the automation security captured before the downloads. Only the file blocks
         ' are inside Try, so this line is reached only when no exception escapes outside them.
         Globals.ThisAddIn.Application.AutomationSecurity = securitySettings
+    End Sub
+
+    ''' <summary>
+    ''' Writes the template resource to name.xlsx in the folder, over an earlier copy, opens it and
+    ''' names it in openfilenametoactivate, as each layout's block above does.
+    ''' </summary>
+    Private Sub OpenTemplate(path As String, name As String, resource As Object)
+        GlobalVariable1.openfilenametoactivate = name
+        Try
+            If System.IO.File.Exists(path & "\" & name & ".xlsx") = True Then System.IO.File.Delete(path & "\" & name & ".xlsx")
+            SavefromResources(path & "\" & name & ".xlsx", resource)
+            Globals.ThisAddIn.Application.Workbooks.Open(path & "\" & name & ".xlsx")
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private OpenInTempFolder As Boolean = False
