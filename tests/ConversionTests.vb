@@ -22,12 +22,12 @@ Public Class ConversionTests
         wb.SaveAs(Path.Combine(Path.GetTempPath(), "Data_" & Guid.NewGuid().ToString("N") & ".xlsx"))
     End Sub
 
-    ''' <summary>Does the user's steps on the form of type T once it shows.</summary>
-    Private Shared Sub OnForm(Of T As Form)(steps As Action(Of T))
+    ''' <summary>Does the user's steps on the form of type T (with this title, if given) once it shows.</summary>
+    Private Shared Sub OnForm(Of T As Form)(steps As Action(Of T), Optional title As String = Nothing)
         Dim driver As New Timer With {.Interval = 200}
         AddHandler driver.Tick,
             Sub()
-                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (title Is Nothing OrElse x.Text = title))
                 If f Is Nothing Then Exit Sub
                 driver.Stop()
                 steps(f)
@@ -259,5 +259,30 @@ Public Class ConversionTests
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "MappedVouchers"))
         Assert.Equal({"Rent", "Cash"}, lines.Select(Function(l) CStr(l("LedgerName"))).ToArray())
         Assert.Equal(500D, Amount(lines(1), "Credit"))
+    End Sub
+
+    <Fact>
+    Public Sub DebitCreditSingleRowTakesItsHeaderRowFromTheInputBox()
+        Dim address As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Party", "Debit", "Credit"}, {New Date(2023, 4, 5), "Rent", 500, 0})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(Sub(f) f.Rb_ServiceJV_SingleRow.Checked = True)
+                    OnForm(Of T_CAAT.Frm_ServiceConvertData_SingleRow)(
+                        Sub(f)
+                            OnForm(Of Form)(
+                                Sub(box)
+                                    box.Controls.OfType(Of TextBox)().Single().Text = "$A$1:$D$1"
+                                    box.AcceptButton.PerformClick()
+                                End Sub, "SPECIFY RANGE")
+                            f.txt_CellAddress.Focus()
+                            address = f.txt_CellAddress.Text
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal("A1:D1", address)
     End Sub
 End Class

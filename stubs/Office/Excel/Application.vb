@@ -223,9 +223,16 @@ Namespace Microsoft.Office.Interop.Excel
         Public Sub Calculate()
         End Sub
 
-        ''' <summary>No one types into a stand-in dialog: the box is cancelled (False).</summary>
+        ''' <summary>Shows the prompt in the Visual Basic runtime's input box, the selection's address as its
+        ''' default. Type 8 gives the range typed (of the active sheet, or of the sheet named before "!"),
+        ''' any other type the text; Cancel or an empty box gives False.</summary>
         Public Function InputBox(Prompt As Object, Optional Title As Object = Nothing, Optional [Default] As Object = Nothing, Optional Left As Object = Nothing, Optional Top As Object = Nothing, Optional HelpFile As Object = Nothing, Optional HelpContextID As Object = Nothing, Optional Type As Object = Nothing) As Object
-            Return False
+            Dim text = Microsoft.VisualBasic.Interaction.InputBox(CStr(Prompt), If(IsMissing(Title), "Input", CStr(Title)), ActiveWs.SelectionRange.Address())
+            If text = "" Then Return False
+            If Opt(Type, 2) <> 8 Then Return text
+            Dim bang = text.LastIndexOf("!"c)
+            Dim ws As Worksheet = If(bang < 0, ActiveWs, ActiveBook.Worksheets(text.Substring(0, bang).Trim("'"c)))
+            Return ws.Range(text.Substring(bang + 1))
         End Function
 
         Public Function Union(Arg1 As Range, Arg2 As Range, ParamArray Args As Object()) As Range
