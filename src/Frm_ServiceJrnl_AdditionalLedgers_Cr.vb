@@ -69,7 +69,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
     ''' AutoCompleteCustomSource and AutoCompleteSource is set to CustomSource.
     ''' </summary>
     Private MySource As AutoCompleteStringCollection
-    Private lst1 As List(Of String)
-    Private MySource1 As AutoCompleteStringCollection
+    Private lst1 As New List(Of String)()
+    Private MySource1 As New AutoCompleteStringCollection()
 
 End Class

@@ -260,4 +260,44 @@ Public Class ConversionTests
         Assert.Equal({"Rent", "Cash"}, lines.Select(Function(l) CStr(l("LedgerName"))).ToArray())
         Assert.Equal(500D, Amount(lines(1), "Credit"))
     End Sub
+
+    <Fact>
+    Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
+        Dim lines As New List(Of String)
+        Dim debits As String = Nothing, credits As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_TemplateForConvertData)(
+                        Sub(f)
+                            f.rb_Services.Checked = True : f.RB_JVwithAddLedger.Checked = True : f.rb_SampleData.Checked = True
+                            f.Btn_Open.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            f.cb_SelectJVDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Vch No" : f.RB_VoucherType.Checked = True
+                            f.cb_DrPartyName.SelectedItem = "Party Name" : f.cb_DrAmt.SelectedItem = "Invoice Value"
+                            f.cb_CrPartyName.SelectedItem = "Sales Ledger" : f.cb_CrAmt.SelectedItem = "Taxable Value"
+                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
+                                Sub(d)
+                                    d.cb_CGSTAmt_AdLeg.SelectedItem = "Output CGST" : d.txt_CGSTLedger.Text = "Output CGST"
+                                    d.cb_SGSTAmt_AdLeg.SelectedItem = "Output SGST" : d.txt_SGSTLedger.Text = "Output SGST"
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Chk_AdditionalLedgers_Cr.Checked = True
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            debits = CStr(f.dgv_Statistics.Rows(4).Cells("Col2").Value) : credits = CStr(f.dgv_Statistics.Rows(6).Cells("Col2").Value)
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal({"JV-3|Alpha Retail|11800|0", "JV-3|Sales - Local|0|10000", "JV-3|Output CGST|0|900", "JV-3|Output SGST|0|900",
+                      "JV-4|Gamma Mart|5900|0", "JV-4|Sales - Local|0|5000", "JV-4|Output CGST|0|450", "JV-4|Output SGST|0|450"}, lines.ToArray())
+        Assert.Equal(debits, credits)
+    End Sub
 End Class
