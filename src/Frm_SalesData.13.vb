@@ -169,11 +169,11 @@ Partial Public Class Frm_SalesData
                 'Below Code replaced from Dt to DGV - NEW CODE 20/09/2023
                 Try
                     Try 'Function Lambda Expression added for extracting Count from DGV
-                        ' With RB_Sales_Purchase checked this counts Purchases rows, otherwise
-                        ' Sales Returns rows. The same variable holds either.
-                        NumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("DebitAmt").Value) <> 0).Count
+                        ' With RB_Sales_Purchase checked this counts Purchase rows, otherwise
+                        ' Credit Note rows. The same variable holds either.
+                        NumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("DebitAmt").Value) <> 0).Count
                     Catch ex As Exception
-                        NumSalesRet = Convert.ToInt32(dt1.Compute("COUNT([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Purchases' "))
+                        NumSalesRet = Convert.ToInt32(dt1.Compute("COUNT([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Purchase' "))
                     End Try
                 Catch ex As Exception
                 End Try
@@ -182,9 +182,9 @@ Partial Public Class Frm_SalesData
                 'Below Code replaced from Dt to DGV - NEW CODE 20/09/2023
                 Try
                     Try 'Function Lambda Expression added for extracting Count from DGV
-                        NumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("DebitAmt").Value) <> 0).Count
+                        NumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("DebitAmt").Value) <> 0).Count
                     Catch ex As Exception
-                        NumSalesRet = Convert.ToInt32(dt1.Compute("COUNT([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Sales Returns' "))
+                        NumSalesRet = Convert.ToInt32(dt1.Compute("COUNT([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Credit Note' "))
                     End Try
                 Catch ex As Exception
                 End Try
@@ -208,11 +208,11 @@ Partial Public Class Frm_SalesData
                 'Below Code replaced from Dt to DGV - NEW CODE 20/09/2023
                 Try
                     Try 'Function Lambda Expression added for extracting Sum from DGV
-                        ' SumPurchRet holds the DebitAmt total of Purchases rows. This is the
+                        ' SumPurchRet holds the DebitAmt total of Purchase rows. This is the
                         ' value shown as "Sum of Purchases".
-                        SumPurchRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
+                        SumPurchRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                     Catch ex As Exception
-                        SumPurchRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Purchases' "))
+                        SumPurchRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Purchase' "))
                     End Try
                 Catch ex As Exception
                 End Try
@@ -221,11 +221,11 @@ Partial Public Class Frm_SalesData
                 'Below Code replaced from Dt to DGV - NEW CODE 20/09/2023
                 Try
                     Try 'Function Lambda Expression added for extracting Sum from DGV
-                        ' SumSalesRet holds the DebitAmt total of Sales Returns rows. This is the
+                        ' SumSalesRet holds the DebitAmt total of Credit Note rows. This is the
                         ' value shown as "Sum of Sales Return".
-                        SumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
+                        SumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                     Catch ex As Exception
-                        SumSalesRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Sales Returns' "))
+                        SumSalesRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Credit Note' "))
                     End Try
                 Catch ex As Exception
                 End Try
@@ -286,17 +286,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV 
-                    NumPurchases = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("CreditAmount").Value) <> 0).Count
+                    NumPurchases = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("CreditAmount").Value) <> 0).Count
                 Catch ex As Exception
-                    NumPurchases = Convert.ToInt32(dt1.Compute("COUNT([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Purchases' "))
+                    NumPurchases = Convert.ToInt32(dt1.Compute("COUNT([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumPurchases = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
+                    SumPurchases = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
                 Catch ex As Exception
-                    SumPurchases = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Purchases' "))
+                    SumPurchases = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -305,17 +305,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumSalesReturn = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("CreditAmount").Value) <> 0).Count
+                    NumSalesReturn = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("CreditAmount").Value) <> 0).Count
                 Catch ex As Exception
-                    NumSalesReturn = Convert.ToInt32(dt1.Compute("COUNT([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Sales Returns' "))
+                    NumSalesReturn = Convert.ToInt32(dt1.Compute("COUNT([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumSalesReturn = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
+                    SumSalesReturn = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
                 Catch ex As Exception
-                    SumSalesReturn = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Sales Returns' "))
+                    SumSalesReturn = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -325,7 +325,7 @@ Partial Public Class Frm_SalesData
         'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
         Try
             ' Tax and cess figures in this block are read from Sales rows only. The second section
-            ' takes the same columns from Purchases or Sales Returns rows, using the same
+            ' takes the same columns from Purchase or Credit Note rows, using the same
             ' RB_Sales_Purchase switch.
             Try 'Function Lambda Expression added for extracting counts from DGV
                 NumIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales" AndAlso Convert.ToDouble(r.Cells("IGST").Value) <> 0).Count
@@ -348,17 +348,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumPurchIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("IGST").Value) <> 0).Count
+                    NumPurchIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("IGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumPurchIGST = Convert.ToInt32(dt1.Compute("COUNT([IGST])", "[IGST] <> '' and [VchType] = 'Purchases' "))
+                    NumPurchIGST = Convert.ToInt32(dt1.Compute("COUNT([IGST])", "[IGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV 
-                    SumPurchIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("IGST").Value)).Sum
+                    SumPurchIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("IGST").Value)).Sum
                 Catch ex As Exception
-                    SumPurchIGST = Convert.ToInt32(dt1.Compute("SUM([IGST])", "[IGST] <> '' and [VchType] = 'Purchases' "))
+                    SumPurchIGST = Convert.ToInt32(dt1.Compute("SUM([IGST])", "[IGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -367,17 +367,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumSalesRetIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("IGST").Value) <> 0).Count
+                    NumSalesRetIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("IGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumSalesRetIGST = Convert.ToInt32(dt1.Compute("COUNT([IGST])", "[IGST] <> '' and [VchType] = 'Sales Returns' "))
+                    NumSalesRetIGST = Convert.ToInt32(dt1.Compute("COUNT([IGST])", "[IGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumSalesRetIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("IGST").Value)).Sum
+                    SumSalesRetIGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("IGST").Value)).Sum
                 Catch ex As Exception
-                    SumSalesRetIGST = Convert.ToInt32(dt1.Compute("SUM([IGST])", "[IGST] <> '' and [VchType] = 'Sales Returns' "))
+                    SumSalesRetIGST = Convert.ToInt32(dt1.Compute("SUM([IGST])", "[IGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -407,17 +407,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumPurchSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("SGST").Value) <> 0).Count
+                    NumPurchSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("SGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumPurchSGST = Convert.ToInt32(dt1.Compute("COUNT([SGST])", "[SGST] <> '' and [VchType] = 'Purchases' "))
+                    NumPurchSGST = Convert.ToInt32(dt1.Compute("COUNT([SGST])", "[SGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumPurchSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("SGST").Value)).Sum
+                    SumPurchSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("SGST").Value)).Sum
                 Catch ex As Exception
-                    SumPurchSGST = Convert.ToInt32(dt1.Compute("SUM([SGST])", "[SGST] <> '' and [VchType] = 'Purchases' "))
+                    SumPurchSGST = Convert.ToInt32(dt1.Compute("SUM([SGST])", "[SGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -426,17 +426,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumSalesRetSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("SGST").Value) <> 0).Count
+                    NumSalesRetSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("SGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumSalesRetSGST = Convert.ToInt32(dt1.Compute("COUNT([SGST])", "[SGST] <> '' and [VchType] = 'Sales Returns' "))
+                    NumSalesRetSGST = Convert.ToInt32(dt1.Compute("COUNT([SGST])", "[SGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumSalesRetSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("SGST").Value)).Sum
+                    SumSalesRetSGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("SGST").Value)).Sum
                 Catch ex As Exception
-                    SumSalesRetSGST = Convert.ToInt32(dt1.Compute("SUM([SGST])", "[SGST] <> '' and [VchType] = 'Sales Returns' "))
+                    SumSalesRetSGST = Convert.ToInt32(dt1.Compute("SUM([SGST])", "[SGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -466,17 +466,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumPurchCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("CGST").Value) <> 0).Count
+                    NumPurchCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("CGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumPurchCGST = Convert.ToInt32(dt1.Compute("COUNT([CGST])", "[CGST] <> '' and [VchType] = 'Purchases' "))
+                    NumPurchCGST = Convert.ToInt32(dt1.Compute("COUNT([CGST])", "[CGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV 
-                    SumPurchCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("CGST").Value)).Sum
+                    SumPurchCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("CGST").Value)).Sum
                 Catch ex As Exception
-                    SumPurchCGST = Convert.ToInt32(dt1.Compute("SUM([CGST])", "[CGST] <> '' and [VchType] = 'Purchases' "))
+                    SumPurchCGST = Convert.ToInt32(dt1.Compute("SUM([CGST])", "[CGST] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -485,17 +485,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumSalesRetCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("CGST").Value) <> 0).Count
+                    NumSalesRetCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("CGST").Value) <> 0).Count
                 Catch ex As Exception
-                    NumSalesRetCGST = Convert.ToInt32(dt1.Compute("COUNT([CGST])", "[CGST] <> '' and [VchType] = 'Sales Returns' "))
+                    NumSalesRetCGST = Convert.ToInt32(dt1.Compute("COUNT([CGST])", "[CGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumSalesRetCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("CGST").Value)).Sum
+                    SumSalesRetCGST = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("CGST").Value)).Sum
                 Catch ex As Exception
-                    SumSalesRetCGST = Convert.ToInt32(dt1.Compute("SUM([CGST])", "[CGST] <> '' and [VchType] = 'Sales Returns' "))
+                    SumSalesRetCGST = Convert.ToInt32(dt1.Compute("SUM([CGST])", "[CGST] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -525,17 +525,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumPurchCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("Cess").Value) <> 0).Count
+                    NumPurchCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("Cess").Value) <> 0).Count
                 Catch ex As Exception
-                    NumPurchCess = Convert.ToInt32(dt1.Compute("COUNT([Cess])", "[Cess] <> '' and [VchType] = 'Purchases' "))
+                    NumPurchCess = Convert.ToInt32(dt1.Compute("COUNT([Cess])", "[Cess] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumPurchCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("Cess").Value)).Sum
+                    SumPurchCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("Cess").Value)).Sum
                 Catch ex As Exception
-                    SumPurchCess = Convert.ToInt32(dt1.Compute("SUM([Cess])", "[Cess] <> '' and [VchType] = 'Purchases' "))
+                    SumPurchCess = Convert.ToInt32(dt1.Compute("SUM([Cess])", "[Cess] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -544,17 +544,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV
-                    NumSalesRetCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("Cess").Value) <> 0).Count
+                    NumSalesRetCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("Cess").Value) <> 0).Count
                 Catch ex As Exception
-                    NumSalesRetCess = Convert.ToInt32(dt1.Compute("COUNT([Cess])", "[Cess] <> '' and [VchType] = 'Sales Returns' "))
+                    NumSalesRetCess = Convert.ToInt32(dt1.Compute("COUNT([Cess])", "[Cess] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum from DGV
-                    SumSalesRetCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("Cess").Value)).Sum
+                    SumSalesRetCess = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("Cess").Value)).Sum
                 Catch ex As Exception
-                    SumSalesRetCess = Convert.ToInt32(dt1.Compute("SUM([Cess])", "[Cess] <> '' and [VchType] = 'Sales Returns' "))
+                    SumSalesRetCess = Convert.ToInt32(dt1.Compute("SUM([Cess])", "[Cess] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -586,17 +586,17 @@ Partial Public Class Frm_SalesData
             'Below Code is changed/divided from dt code to Summary DGV-NEW CODE 06/07/2023''
             Try
                 Try 'Function Lambda Expression added for extracting counts from DGV 
-                    DvNum2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" AndAlso Convert.ToDouble(r.Cells("Discount").Value) <> 0).Count
+                    DvNum2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" AndAlso Convert.ToDouble(r.Cells("Discount").Value) <> 0).Count
                 Catch ex As Exception
-                    DvNum2 = Convert.ToInt32(dt1.Compute("COUNT([Discount])", "[Discount] <> '' and [VchType] = 'Purchases' "))
+                    DvNum2 = Convert.ToInt32(dt1.Compute("COUNT([Discount])", "[Discount] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum of discount from DGV
-                    SumDisc2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchases" Select Convert.ToDouble(r.Cells("Discount").Value)).Sum
+                    SumDisc2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("Discount").Value)).Sum
                 Catch ex As Exception
-                    SumDisc2 = Convert.ToInt32(dt1.Compute("SUM([Discount])", "[Discount] <> '' and [VchType] = 'Purchases' "))
+                    SumDisc2 = Convert.ToInt32(dt1.Compute("SUM([Discount])", "[Discount] <> '' and [VchType] = 'Purchase' "))
                 End Try
             Catch ex As Exception
             End Try
@@ -607,17 +607,17 @@ Partial Public Class Frm_SalesData
                 Try 'Function Lambda Expression added for extracting counts from DGV 
                     ' DvNum2 and SumDisc2 hold the Purchases discount or the Sales Returns
                     ' discount, depending on which section is active.
-                    DvNum2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" AndAlso Convert.ToDouble(r.Cells("Discount").Value) <> 0).Count
+                    DvNum2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" AndAlso Convert.ToDouble(r.Cells("Discount").Value) <> 0).Count
                 Catch ex As Exception
-                    DvNum2 = Convert.ToInt32(dt1.Compute("COUNT([Discount])", "[Discount] <> '' and [VchType] = 'Sales Returns' "))
+                    DvNum2 = Convert.ToInt32(dt1.Compute("COUNT([Discount])", "[Discount] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try
             Try
                 Try 'Function Lambda Expression added for extracting sum of discount from DGV
-                    SumDisc2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales Returns" Select Convert.ToDouble(r.Cells("Discount").Value)).Sum
+                    SumDisc2 = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("Discount").Value)).Sum
                 Catch ex As Exception
-                    SumDisc2 = Convert.ToInt32(dt1.Compute("SUM([Discount])", "[Discount] <> '' and [VchType] = 'Sales Returns' "))
+                    SumDisc2 = Convert.ToInt32(dt1.Compute("SUM([Discount])", "[Discount] <> '' and [VchType] = 'Credit Note' "))
                 End Try
             Catch ex As Exception
             End Try

@@ -463,6 +463,8 @@ Partial Public Class Frm_SalesData
             For Each row As DataGridViewRow In dgv_SalesData.Rows
                 If row.IsNewRow Then Continue For
                 Dim cell = Function(name As String) If(row.Cells(name).Value, "").ToString()
+                ' In the single-sheet modes a Purchase or Credit Note row posts the other way round too.
+                Dim rowReturn As Boolean = isReturn OrElse (RB_Sales_Purchase.Checked AndAlso cell("VchType") = "Purchase") OrElse (RB_Sales_Return.Checked AndAlso cell("VchType") = "Credit Note")
                 ' debitSide True posts the amount as a debit; a negative amount goes to the other side.
                 Dim addLine = Sub(ledger As String, amt As Double, debitSide As Boolean, isParty As Boolean)
                                   If ledger = "" OrElse amt = 0 Then Return
@@ -470,7 +472,7 @@ Partial Public Class Frm_SalesData
                                       amt = -amt
                                       debitSide = Not debitSide
                                   End If
-                                  If isReturn Then debitSide = Not debitSide
+                                  If rowReturn Then debitSide = Not debitSide
                                   Dim dtr As DataRow = dtPreview.NewRow()
                                   dtr("SlNo") = cell("SlNo") : dtr("Date") = cell("TrDate") : dtr("VchType") = cell("VchType")
                                   dtr("VchNumber") = cell("VchNumber") : dtr("LedgerName") = ledger

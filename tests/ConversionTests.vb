@@ -240,6 +240,49 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub SalesAndPurchasesInOneSheetPostsThePurchaseRowAsAPurchase()
+        Dim purchases As Object = Nothing
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    OnForm(Of T_CAAT.Frm_TemplateForConvertData)(
+                        Sub(f)
+                            f.rb_Sales.Checked = True : f.rb_SingleRateCol.Checked = True : f.RB_Sales_Purchase.Checked = True : f.rb_SampleData.Checked = True
+                            f.Btn_Open.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            f.RB_Sales_Purchase.Checked = True : f.rb_SingleTrans.Checked = True
+                            f.btn_Next.PerformClick()
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Invoice No" : f.cb_LedgerName.SelectedItem = "Party Name"
+                            f.RB_VoucherType_Column.Checked = True : f.cb_VchType.SelectedItem = "Vch Type"
+                            f.cb_CrAmt.SelectedItem = "Taxable Value" : f.chk_GSTSalesOPtion.Checked = True : f.cb_GSTSales.SelectedItem = "Ledger Name"
+                            f.cb_CGSTAmt.SelectedItem = "CGST" : f.chk_CGSTOption.Checked = True : f.cb_CGSTLedger.SelectedItem = "CGST Ledger"
+                            f.cb_SGSTAmt.SelectedItem = "SGST" : f.chk_SGSTOption.Checked = True : f.cb_SGSTLedger.SelectedItem = "SGST Ledger"
+                            f.btn_FillData.PerformClick()
+                            purchases = f.dgv_Statistics.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("Col1").Value) = "No. of Purchases").Cells("Col2").Value
+                            OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                Sub(p)
+                                    p.RB_Excelsheet.Checked = True
+                                    p.rb_CurrentWorkbook.Checked = True
+                                    p.btn_Edit.PerformClick()
+                                End Sub)
+                            f.btn_FormView.PerformClick()
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "Sales&PurchaseVchr"))
+        Assert.Equal(1, CInt(purchases))
+        Assert.Equal({"S-106|Alpha Retail|11800|0", "S-106|Sales - Local|0|10000", "S-106|Output CGST|0|900", "S-106|Output SGST|0|900",
+                      "P-106|Omega Suppliers|0|9440", "P-106|Purchase - Local|8000|0", "P-106|Input CGST|720|0", "P-106|Input SGST|720|0"},
+                     lines.Select(Function(l) l("VchNumber") & "|" & l("LedgerName") & "|" & Amount(l, "Debit") & "|" & Amount(l, "Credit")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub MapVouchersWritesTheMappedVoucherLines()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
