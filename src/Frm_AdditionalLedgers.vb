@@ -77,13 +77,6 @@ Partial Public Class Frm_AdditionalLedgers
     ''' </summary>
     Dim MySource As AutoCompleteStringCollection
 
-    ''' <summary>
-    ''' This list follows the same rule as lst. It is Private and Nothing until it is assigned.
-    ''' </summary>
-    Dim lst1 As List(Of String)
-
-    ''' <summary>
-    ''' This collection follows the same rule as MySource. It stays Nothing until it is assigned.
-    ''' </summary>
-    Dim MySource1 As AutoCompleteStringCollection
+    Dim lst1 As New List(Of String)()
+    Dim MySource1 As New AutoCompleteStringCollection()
 End Class

@@ -283,6 +283,18 @@ Partial Public Class Frm_SalesData
         Try
             dgv_SalesData.Rows.Clear()
             Dim slNo As Integer = 0
+            ' Amount column, "cr"/"dr", ledger name and where the name comes from, as Frm_AdditionalLedgers stores them.
+            Dim slots As String()() = {
+                New String() {GlobalVariable1.LedgerAmount1, GlobalVariable1.ledgerAmountType1, GlobalVariable1.ledgerName1, GlobalVariable1.LedgerNameType1},
+                New String() {GlobalVariable1.LedgerAmount2, GlobalVariable1.ledgerAmountType2, GlobalVariable1.ledgerName2, GlobalVariable1.LedgerNameType2},
+                New String() {GlobalVariable1.LedgerAmount3, GlobalVariable1.ledgerAmountType3, GlobalVariable1.ledgerName3, GlobalVariable1.LedgerNameType3},
+                New String() {GlobalVariable1.LedgerAmount4, GlobalVariable1.ledgerAmountType4, GlobalVariable1.ledgerName4, GlobalVariable1.LedgerNameType4},
+                New String() {GlobalVariable1.LedgerAmount5, GlobalVariable1.ledgerAmountType5, GlobalVariable1.ledgerName5, GlobalVariable1.LedgerNameType5},
+                New String() {GlobalVariable1.LedgerAmount6, GlobalVariable1.ledgerAmountType6, GlobalVariable1.ledgerName6, GlobalVariable1.LedgerNameType6},
+                New String() {GlobalVariable1.LedgerAmount7, GlobalVariable1.ledgerAmountType7, GlobalVariable1.ledgerName7, GlobalVariable1.LedgerNameType7},
+                New String() {GlobalVariable1.LedgerAmount8, GlobalVariable1.ledgerAmountType8, GlobalVariable1.ledgerName8, GlobalVariable1.LedgerNameType8},
+                New String() {GlobalVariable1.LedgerAmount9, GlobalVariable1.ledgerAmountType9, GlobalVariable1.ledgerName9, GlobalVariable1.LedgerNameType9},
+                New String() {GlobalVariable1.LedgerAmount10, GlobalVariable1.ledgerAmountType10, GlobalVariable1.ledgerName10, GlobalVariable1.LedgerNameType10}}
             For Each dr As DataRow In dtSource.Rows
                 Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
                 slNo += 1
@@ -305,6 +317,16 @@ Partial Public Class Frm_SalesData
                     row.Cells(t(1)).Value = amt
                     ' A discount lowers what the party owes; every other line adds to it.
                     total += If(t(1) = "Discount", -amt, amt)
+                Next
+                ' The ten additional ledgers the dialog stored: a Cr ledger adds to what the party owes, a Dr one takes off.
+                For n As Integer = 1 To 10
+                    Dim s As String() = slots(n - 1)
+                    If s(0) = "" OrElse Not dtSource.Columns.Contains(s(0)) Then Continue For
+                    Dim amt As Double = AmountOf(dr(s(0)).ToString())
+                    If amt = 0 Then Continue For
+                    row.Cells("Ledger" & n).Value = If(s(3) = "columnwithledgernames", dr(s(2)).ToString().Trim(), s(2))
+                    row.Cells("LedgerAmt" & n).Value = amt
+                    total += If(s(1) = "dr", -amt, amt)
                 Next
                 row.Cells("DebitAmt").Value = total
                 Try
@@ -457,8 +479,11 @@ Partial Public Class Frm_SalesData
                 New String() {"CGSTLedger", "CGST"}, New String() {"SGSTLedger", "SGST"}, New String() {"CessLedger", "Cess"},
                 New String() {"RoundOffLedger", "RoundOff"}, New String() {"DiscountLedger", "Discount"},
                 New String() {"PackingChargesLedger", "PackingCharges"}}
+            Dim ledgerTypes As String() = {GlobalVariable1.ledgerAmountType1, GlobalVariable1.ledgerAmountType2, GlobalVariable1.ledgerAmountType3,
+                GlobalVariable1.ledgerAmountType4, GlobalVariable1.ledgerAmountType5, GlobalVariable1.ledgerAmountType6, GlobalVariable1.ledgerAmountType7,
+                GlobalVariable1.ledgerAmountType8, GlobalVariable1.ledgerAmountType9, GlobalVariable1.ledgerAmountType10}
             For n As Integer = 1 To 10
-                pairs.Add(New String() {"Ledger" & n, "LedgerAmt" & n})
+                pairs.Add(New String() {"Ledger" & n, "LedgerAmt" & n, ledgerTypes(n - 1)})
             Next
             For Each row As DataGridViewRow In dgv_SalesData.Rows
                 If row.IsNewRow Then Continue For
@@ -499,8 +524,8 @@ Partial Public Class Frm_SalesData
                               End Sub
                 addLine(cell("PartyName"), AmountOf(cell("DebitAmt")), True, True)
                 For Each p As String() In pairs
-                    ' A discount is posted against the sales, on the party's side.
-                    addLine(cell(p(0)), AmountOf(cell(p(1))), p(1) = "Discount", False)
+                    ' A discount, and an additional ledger stored as "dr", is posted against the sales, on the party's side.
+                    addLine(cell(p(0)), AmountOf(cell(p(1))), p(1) = "Discount" OrElse p.Length = 3 AndAlso p(2) = "dr", False)
                 Next
             Next
         Catch ex As Exception

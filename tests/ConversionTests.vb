@@ -84,6 +84,39 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub AdditionalLedgerFreightIsCreditedAndAddedToThePartysDebit()
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "InvoiceNo", "Party", "Taxable", "IGST", "CGST", "SGST", "Freight"},
+                              {New Date(2023, 6, 5), "W5S-1", "Alpha Retail", 10000, 0, 900, 900, 500})
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            OnForm(Of T_CAAT.Frm_AdditionalLedgers)(
+                                Sub(d)
+                                    d.Cbo_LedgerNameAmt1.SelectedItem = "Freight" : d.Txt_LedgerName1.Text = "Freight Inward" : d.RB_Ledger7_Cr.Checked = True
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Chk_AdditionalLedgers.Checked = True
+                            MapAndConvert(f, "Sales - Local")
+                            OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                Sub(p)
+                                    p.RB_Excelsheet.Checked = True
+                                    p.rb_CurrentWorkbook.Checked = True
+                                    p.btn_Edit.PerformClick()
+                                End Sub)
+                            f.btn_FormView.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "SalesVch"))
+        Assert.Equal(500D, Amount(lines.Single(Function(l) CStr(l("LedgerName")) = "Freight Inward"), "Credit"))
+        Assert.Equal(12300D, Amount(lines.Single(Function(l) CStr(l("LedgerName")) = "Alpha Retail"), "Debit"))
+    End Sub
+
+    <Fact>
     Public Sub SalesReturnImportsAsACreditNote()
         Dim creditNotes = Function() CInt(Accounting.Query("Select $_TotalVouchers from VoucherType Where $Name = 'Credit Note'").Rows(0)(0))
         Dim before = creditNotes()
