@@ -464,17 +464,21 @@ Partial Public Class Frm_SalesData
         Catch ex As Exception
         End Try
 
-        Dim Ledger_7_CountUsingLINQ As Integer
-        Dim Ledger_7_AmountUsingLINQ As Double
+        ' Ledgers 7 to 10, the dialog's four free ledgers, are counted and summed as ledgers 1 to 6.
+        Dim ledgerAmounts = Function(col As String) (From r As DataGridViewRow In dgv_SalesData.Rows
+                                                     Where Convert.ToDouble(r.Cells(col).Value) <> 0.0
+                                                     Select Convert.ToDouble(r.Cells(col).Value)).ToList()
+        Dim Ledger_7_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt7").Count
+        Dim Ledger_7_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt7").Sum
 
-        Dim Ledger_8_CountUsingLINQ As Integer
-        Dim Ledger_8_AmountUsingLINQ As Double
+        Dim Ledger_8_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt8").Count
+        Dim Ledger_8_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt8").Sum
 
-        Dim Ledger_9_CountUsingLINQ As Integer
-        Dim Ledger_9_AmountUsingLINQ As Double
+        Dim Ledger_9_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt9").Count
+        Dim Ledger_9_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt9").Sum
 
-        Dim Ledger_10_CountUsingLINQ As Integer
-        Dim Ledger_10_AmountUsingLINQ As Double
+        Dim Ledger_10_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt10").Count
+        Dim Ledger_10_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt10").Sum
 
         Dim Ledger_dr_Amount As Double = 0
         Dim Ledger_cr_Amount As Double = 0

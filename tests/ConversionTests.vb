@@ -85,6 +85,7 @@ Public Class ConversionTests
 
     <Fact>
     Public Sub AdditionalLedgerFreightIsCreditedAndAddedToThePartysDebit()
+        Dim stats As String = Nothing
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
             host.Run(
                 Sub()
@@ -99,6 +100,7 @@ Public Class ConversionTests
                                 End Sub)
                             f.Chk_AdditionalLedgers.Checked = True
                             MapAndConvert(f, "Sales - Local")
+                            stats = String.Join(";", f.dgv_Statistics.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Col1").Value & "=" & r.Cells("Col2").Value))
                             OnForm(Of T_CAAT.Frm_PreviewSales)(
                                 Sub(p)
                                     p.RB_Excelsheet.Checked = True
@@ -112,6 +114,7 @@ Public Class ConversionTests
         End Using
         Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "SalesVch"))
+        Assert.Contains("Sum of Freight Inward=500.00", stats)
         Assert.Equal(500D, Amount(lines.Single(Function(l) CStr(l("LedgerName")) = "Freight Inward"), "Credit"))
         Assert.Equal(12300D, Amount(lines.Single(Function(l) CStr(l("LedgerName")) = "Alpha Retail"), "Debit"))
     End Sub
