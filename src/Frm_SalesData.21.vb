@@ -283,18 +283,7 @@ Partial Public Class Frm_SalesData
         Try
             dgv_SalesData.Rows.Clear()
             Dim slNo As Integer = 0
-            ' Amount column, "cr"/"dr", ledger name and where the name comes from, as Frm_AdditionalLedgers stores them.
-            Dim slots As String()() = {
-                New String() {GlobalVariable1.LedgerAmount1, GlobalVariable1.ledgerAmountType1, GlobalVariable1.ledgerName1, GlobalVariable1.LedgerNameType1},
-                New String() {GlobalVariable1.LedgerAmount2, GlobalVariable1.ledgerAmountType2, GlobalVariable1.ledgerName2, GlobalVariable1.LedgerNameType2},
-                New String() {GlobalVariable1.LedgerAmount3, GlobalVariable1.ledgerAmountType3, GlobalVariable1.ledgerName3, GlobalVariable1.LedgerNameType3},
-                New String() {GlobalVariable1.LedgerAmount4, GlobalVariable1.ledgerAmountType4, GlobalVariable1.ledgerName4, GlobalVariable1.LedgerNameType4},
-                New String() {GlobalVariable1.LedgerAmount5, GlobalVariable1.ledgerAmountType5, GlobalVariable1.ledgerName5, GlobalVariable1.LedgerNameType5},
-                New String() {GlobalVariable1.LedgerAmount6, GlobalVariable1.ledgerAmountType6, GlobalVariable1.ledgerName6, GlobalVariable1.LedgerNameType6},
-                New String() {GlobalVariable1.LedgerAmount7, GlobalVariable1.ledgerAmountType7, GlobalVariable1.ledgerName7, GlobalVariable1.LedgerNameType7},
-                New String() {GlobalVariable1.LedgerAmount8, GlobalVariable1.ledgerAmountType8, GlobalVariable1.ledgerName8, GlobalVariable1.LedgerNameType8},
-                New String() {GlobalVariable1.LedgerAmount9, GlobalVariable1.ledgerAmountType9, GlobalVariable1.ledgerName9, GlobalVariable1.LedgerNameType9},
-                New String() {GlobalVariable1.LedgerAmount10, GlobalVariable1.ledgerAmountType10, GlobalVariable1.ledgerName10, GlobalVariable1.LedgerNameType10}}
+            Dim slots As String()() = GlobalVariable1.AdditionalLedgerSlots()
             For Each dr As DataRow In dtSource.Rows
                 Dim row As DataGridViewRow = dgv_SalesData.Rows(dgv_SalesData.Rows.Add())
                 slNo += 1
@@ -479,11 +468,9 @@ Partial Public Class Frm_SalesData
                 New String() {"CGSTLedger", "CGST"}, New String() {"SGSTLedger", "SGST"}, New String() {"CessLedger", "Cess"},
                 New String() {"RoundOffLedger", "RoundOff"}, New String() {"DiscountLedger", "Discount"},
                 New String() {"PackingChargesLedger", "PackingCharges"}}
-            Dim ledgerTypes As String() = {GlobalVariable1.ledgerAmountType1, GlobalVariable1.ledgerAmountType2, GlobalVariable1.ledgerAmountType3,
-                GlobalVariable1.ledgerAmountType4, GlobalVariable1.ledgerAmountType5, GlobalVariable1.ledgerAmountType6, GlobalVariable1.ledgerAmountType7,
-                GlobalVariable1.ledgerAmountType8, GlobalVariable1.ledgerAmountType9, GlobalVariable1.ledgerAmountType10}
+            Dim slots As String()() = GlobalVariable1.AdditionalLedgerSlots()
             For n As Integer = 1 To 10
-                pairs.Add(New String() {"Ledger" & n, "LedgerAmt" & n, ledgerTypes(n - 1)})
+                pairs.Add(New String() {"Ledger" & n, "LedgerAmt" & n, slots(n - 1)(1)})
             Next
             For Each row As DataGridViewRow In dgv_SalesData.Rows
                 If row.IsNewRow Then Continue For

@@ -380,12 +380,7 @@ End Try
                 ' The ten slots the additional ledgers dialogs' OK stores: amount column, side, ledger
                 ' and where the ledger comes from (a column's cell, the amount header or typed text).
                 If Chk_AdditionalLedgers_Dr.Checked Or Chk_AdditionalLedgers_Cr.Checked Then
-                    For Each s As String() In New String()() {
-                        New String() {LedgerAmount1, ledgerAmountType1, ledgerName1, LedgerNameType1}, New String() {LedgerAmount2, ledgerAmountType2, ledgerName2, LedgerNameType2},
-                        New String() {LedgerAmount3, ledgerAmountType3, ledgerName3, LedgerNameType3}, New String() {LedgerAmount4, ledgerAmountType4, ledgerName4, LedgerNameType4},
-                        New String() {LedgerAmount5, ledgerAmountType5, ledgerName5, LedgerNameType5}, New String() {LedgerAmount6, ledgerAmountType6, ledgerName6, LedgerNameType6},
-                        New String() {LedgerAmount7, ledgerAmountType7, ledgerName7, LedgerNameType7}, New String() {LedgerAmount8, ledgerAmountType8, ledgerName8, LedgerNameType8},
-                        New String() {LedgerAmount9, ledgerAmountType9, ledgerName9, LedgerNameType9}, New String() {LedgerAmount10, ledgerAmountType10, ledgerName10, LedgerNameType10}}
+                    For Each s As String() In AdditionalLedgerSlots()
                         If s(0) Is Nothing OrElse Not dtSource.Columns.Contains(s(0)) Then Continue For
                         Dim ledger As String = If(s(3) = "columnwithledgernames", If(dtSource.Columns.Contains(s(2)), dr(s(2)).ToString().Trim(), ""), s(2))
                         lines.Add(New Object() {ledger, AmountOf(dr(s(0)).ToString()), s(1) = "dr"})

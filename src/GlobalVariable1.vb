@@ -312,6 +312,18 @@ Partial Public Class GlobalVariable1
     End Sub
 
     ''' <summary>
+    ''' The ten additional ledgers as the dialogs' OK stores them: amount column, "cr"/"dr", ledger
+    ''' name and where the name comes from (LedgerNameTypeN).
+    ''' </summary>
+    Public Shared Function AdditionalLedgerSlots() As String()()
+        Return {New String() {LedgerAmount1, ledgerAmountType1, ledgerName1, LedgerNameType1}, New String() {LedgerAmount2, ledgerAmountType2, ledgerName2, LedgerNameType2},
+                New String() {LedgerAmount3, ledgerAmountType3, ledgerName3, LedgerNameType3}, New String() {LedgerAmount4, ledgerAmountType4, ledgerName4, LedgerNameType4},
+                New String() {LedgerAmount5, ledgerAmountType5, ledgerName5, LedgerNameType5}, New String() {LedgerAmount6, ledgerAmountType6, ledgerName6, LedgerNameType6},
+                New String() {LedgerAmount7, ledgerAmountType7, ledgerName7, LedgerNameType7}, New String() {LedgerAmount8, ledgerAmountType8, ledgerName8, LedgerNameType8},
+                New String() {LedgerAmount9, ledgerAmountType9, ledgerName9, LedgerNameType9}, New String() {LedgerAmount10, ledgerAmountType10, ledgerName10, LedgerNameType10}}
+    End Function
+
+    ''' <summary>
     ''' Keeps CRM_Connection_String when its server answers; otherwise switches to the alternate
     ''' customer database, when one is set.
     ''' </summary>
