@@ -53,6 +53,17 @@ Public Class ConversionTests
         f.btn_FillData.PerformClick()
     End Sub
 
+    ''' <summary>Opens the converted vouchers in Form View and writes them to a sheet of the current workbook.</summary>
+    Private Shared Sub WriteToCurrentWorkbook(f As T_CAAT.Frm_SalesData)
+        OnForm(Of T_CAAT.Frm_PreviewSales)(
+            Sub(p)
+                p.RB_Excelsheet.Checked = True
+                p.rb_CurrentWorkbook.Checked = True
+                p.btn_Edit.PerformClick()
+            End Sub)
+        f.btn_FormView.PerformClick()
+    End Sub
+
     <Fact>
     Public Sub PurchasesComeOutAsPurchaseVouchersWithOneTransIdPerInvoice()
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
@@ -62,13 +73,7 @@ Public Class ConversionTests
                     OnForm(Of T_CAAT.Frm_SalesData)(
                         Sub(f)
                             MapAndConvert(f, "Purchase - Local")
-                            OnForm(Of T_CAAT.Frm_PreviewSales)(
-                                Sub(p)
-                                    p.RB_Excelsheet.Checked = True
-                                    p.rb_CurrentWorkbook.Checked = True
-                                    p.btn_Edit.PerformClick()
-                                End Sub)
-                            f.btn_FormView.PerformClick()
+                            WriteToCurrentWorkbook(f)
                         End Sub)
                     host.Ribbon.Mnu_TCAAT_PurchaseReturns.PerformClick()
                 End Sub)
@@ -101,13 +106,7 @@ Public Class ConversionTests
                             f.Chk_AdditionalLedgers.Checked = True
                             MapAndConvert(f, "Sales - Local")
                             stats = String.Join(";", f.dgv_Statistics.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Col1").Value & "=" & r.Cells("Col2").Value))
-                            OnForm(Of T_CAAT.Frm_PreviewSales)(
-                                Sub(p)
-                                    p.RB_Excelsheet.Checked = True
-                                    p.rb_CurrentWorkbook.Checked = True
-                                    p.btn_Edit.PerformClick()
-                                End Sub)
-                            f.btn_FormView.PerformClick()
+                            WriteToCurrentWorkbook(f)
                         End Sub)
                     host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
                 End Sub)
@@ -252,13 +251,7 @@ Public Class ConversionTests
                                     f.cb_SGSTAmt.SelectedItem = "Output SGST" : f.chk_SGSTAsLedger.Checked = True
                                     f.RB_VoucherType.Checked = True
                                     f.btn_FillData.PerformClick()
-                                    OnForm(Of T_CAAT.Frm_PreviewSales)(
-                                        Sub(p)
-                                            p.RB_Excelsheet.Checked = True
-                                            p.rb_CurrentWorkbook.Checked = True
-                                            p.btn_Edit.PerformClick()
-                                        End Sub)
-                                    f.btn_FormView.PerformClick()
+                                    WriteToCurrentWorkbook(f)
                                     f.Close()
                                 End Sub)
                             sales.RB_SalesReturn.Checked = True
@@ -298,13 +291,7 @@ Public Class ConversionTests
                             f.cb_SGSTAmt.SelectedItem = "SGST" : f.chk_SGSTOption.Checked = True : f.cb_SGSTLedger.SelectedItem = "SGST Ledger"
                             f.btn_FillData.PerformClick()
                             purchases = f.dgv_Statistics.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("Col1").Value) = "No. of Purchases").Cells("Col2").Value
-                            OnForm(Of T_CAAT.Frm_PreviewSales)(
-                                Sub(p)
-                                    p.RB_Excelsheet.Checked = True
-                                    p.rb_CurrentWorkbook.Checked = True
-                                    p.btn_Edit.PerformClick()
-                                End Sub)
-                            f.btn_FormView.PerformClick()
+                            WriteToCurrentWorkbook(f)
                             f.Close()
                         End Sub)
                     host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
