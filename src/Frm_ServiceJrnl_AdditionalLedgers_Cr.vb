@@ -60,15 +60,12 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
     Friend WithEvents dgv_MutlipleColumnsEntry As Windows.Forms.DataGridView
     Friend WithEvents Label21 As Windows.Forms.Label
 
-    ''' <summary>
-    ''' These private fields start as Nothing and must be created before use.
-    ''' </summary>
-    Private lst As List(Of String)
+    Private lst As New List(Of String)()
     ''' <summary>
     ''' An AutoCompleteStringCollection has no effect on a control until it is set as that control's
     ''' AutoCompleteCustomSource and AutoCompleteSource is set to CustomSource.
     ''' </summary>
-    Private MySource As AutoCompleteStringCollection
+    Private MySource As New AutoCompleteStringCollection()
     Private lst1 As New List(Of String)()
     Private MySource1 As New AutoCompleteStringCollection()
 

@@ -391,4 +391,39 @@ Public Class ConversionTests
                       "JV-4|Gamma Mart|5900|0", "JV-4|Sales - Local|0|5000", "JV-4|Output CGST|0|450", "JV-4|Output SGST|0|450"}, lines.ToArray())
         Assert.Equal(debits, credits)
     End Sub
+
+    <Fact>
+    Public Sub ServicesJvCreditLedgersPickedFromTheBooksLedgersGiveTheCreditLines()
+        Dim offered As New List(Of String), lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "Output CGST"},
+                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 10900, "Sales - Local", 10000, 900})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            f.chk_LoadTallyData.Checked = True
+                            f.cb_SelectJVDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Vch No" : f.RB_VoucherType.Checked = True
+                            f.cb_DrPartyName.SelectedItem = "Party Name" : f.cb_DrAmt.SelectedItem = "Invoice Value"
+                            f.cb_CrPartyName.SelectedItem = "Sales Ledger" : f.cb_CrAmt.SelectedItem = "Taxable Value"
+                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
+                                Sub(d)
+                                    offered.AddRange(d.cb_CGSTLedger.Items.Cast(Of Object)().Select(Function(i) CStr(i)))
+                                    d.cb_CGSTAmt_AdLeg.SelectedItem = "Output CGST" : d.cb_CGSTLedger.SelectedItem = "Output CGST"
+                                    d.Btn_OK.PerformClick()
+                                    If d.Visible Then d.Close()
+                                End Sub)
+                            f.Chk_AdditionalLedgers_Cr.Checked = True
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Contains("Output CGST", offered)
+        Assert.Contains("JV-3|Output CGST|900", lines)
+    End Sub
 End Class
