@@ -468,17 +468,21 @@ Partial Public Class Frm_SalesData
         Dim ledgerAmounts = Function(col As String) (From r As DataGridViewRow In dgv_SalesData.Rows
                                                      Where Convert.ToDouble(r.Cells(col).Value) <> 0.0
                                                      Select Convert.ToDouble(r.Cells(col).Value)).ToList()
-        Dim Ledger_7_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt7").Count
-        Dim Ledger_7_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt7").Sum
+        Dim ledger7Amounts = ledgerAmounts("LedgerAmt7")
+        Dim Ledger_7_CountUsingLINQ As Integer = ledger7Amounts.Count
+        Dim Ledger_7_AmountUsingLINQ As Double = ledger7Amounts.Sum
 
-        Dim Ledger_8_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt8").Count
-        Dim Ledger_8_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt8").Sum
+        Dim ledger8Amounts = ledgerAmounts("LedgerAmt8")
+        Dim Ledger_8_CountUsingLINQ As Integer = ledger8Amounts.Count
+        Dim Ledger_8_AmountUsingLINQ As Double = ledger8Amounts.Sum
 
-        Dim Ledger_9_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt9").Count
-        Dim Ledger_9_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt9").Sum
+        Dim ledger9Amounts = ledgerAmounts("LedgerAmt9")
+        Dim Ledger_9_CountUsingLINQ As Integer = ledger9Amounts.Count
+        Dim Ledger_9_AmountUsingLINQ As Double = ledger9Amounts.Sum
 
-        Dim Ledger_10_CountUsingLINQ As Integer = ledgerAmounts("LedgerAmt10").Count
-        Dim Ledger_10_AmountUsingLINQ As Double = ledgerAmounts("LedgerAmt10").Sum
+        Dim ledger10Amounts = ledgerAmounts("LedgerAmt10")
+        Dim Ledger_10_CountUsingLINQ As Integer = ledger10Amounts.Count
+        Dim Ledger_10_AmountUsingLINQ As Double = ledger10Amounts.Sum
 
         Dim Ledger_dr_Amount As Double = 0
         Dim Ledger_cr_Amount As Double = 0
