@@ -64,6 +64,13 @@ Public Class ConversionTests
         f.btn_FormView.PerformClick()
     End Sub
 
+    ''' <summary>Maps a JV sheet's Date, Vch No, Party Name (Dr) and Sales Ledger (Cr) columns on the journal form, as a user does.</summary>
+    Private Shared Sub MapJournal(f As T_CAAT.Frm_ServicesConvertData)
+        f.cb_SelectJVDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Vch No" : f.RB_VoucherType.Checked = True
+        f.cb_DrPartyName.SelectedItem = "Party Name" : f.cb_DrAmt.SelectedItem = "Invoice Value"
+        f.cb_CrPartyName.SelectedItem = "Sales Ledger" : f.cb_CrAmt.SelectedItem = "Taxable Value"
+    End Sub
+
     <Fact>
     Public Sub PurchasesComeOutAsPurchaseVouchersWithOneTransIdPerInvoice()
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
@@ -367,9 +374,7 @@ Public Class ConversionTests
                     host.Ribbon.Mnu_TCAAT_DataConversion.PerformClick()
                     OnForm(Of T_CAAT.Frm_ServicesConvertData)(
                         Sub(f)
-                            f.cb_SelectJVDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Vch No" : f.RB_VoucherType.Checked = True
-                            f.cb_DrPartyName.SelectedItem = "Party Name" : f.cb_DrAmt.SelectedItem = "Invoice Value"
-                            f.cb_CrPartyName.SelectedItem = "Sales Ledger" : f.cb_CrAmt.SelectedItem = "Taxable Value"
+                            MapJournal(f)
                             OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
                                 Sub(d)
                                     d.cb_CGSTAmt_AdLeg.SelectedItem = "Output CGST" : d.txt_CGSTLedger.Text = "Output CGST"
@@ -403,9 +408,7 @@ Public Class ConversionTests
                     OnForm(Of T_CAAT.Frm_ServicesConvertData)(
                         Sub(f)
                             f.chk_LoadTallyData.Checked = True
-                            f.cb_SelectJVDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "Vch No" : f.RB_VoucherType.Checked = True
-                            f.cb_DrPartyName.SelectedItem = "Party Name" : f.cb_DrAmt.SelectedItem = "Invoice Value"
-                            f.cb_CrPartyName.SelectedItem = "Sales Ledger" : f.cb_CrAmt.SelectedItem = "Taxable Value"
+                            MapJournal(f)
                             OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
                                 Sub(d)
                                     offered.AddRange(d.cb_CGSTLedger.Items.Cast(Of Object)().Select(Function(i) CStr(i)))
