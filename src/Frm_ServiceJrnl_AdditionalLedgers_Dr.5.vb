@@ -11,6 +11,15 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
     ''' errors. Nothing is saved unless all the checks pass.
     ''' </summary>
     Private Sub Btn_OK_Click(sender As Object, e As EventArgs) Handles Btn_OK.Click
+        ' Once the ledgers are read from the package, Load hides the text boxes. The ledgers
+        ' picked in the dropdowns then stand as the typed names for the checks and the slots.
+        If ConnectTally_Status = "Yes" AndAlso Not txt_GSTSales.Visible Then
+            txt_GSTSales.Text = cb_GSTSales.Text : txt_IGSTLedger.Text = cb_IGSTLedger.Text
+            txt_CGSTLedger.Text = cb_CGSTLedger.Text : txt_SGSTLedger.Text = cb_SGSTLedger.Text
+            txt_CessLedger.Text = cb_CessLedger.Text : txt_DiscountLedger.Text = cb_discountLedger.Text
+            Txt_LedgerName1.Text = Cbo_LedgerName1.Text : Txt_LedgerName2.Text = Cbo_LedgerName2.Text
+            Txt_LedgerName3.Text = Cbo_LedgerName3.Text : Txt_LedgerName4.Text = Cbo_LedgerName4.Text
+        End If
         Try
 
             ' The list is cleared on every press so that repeated OK clicks do not pile up

@@ -397,36 +397,41 @@ Public Class ConversionTests
         Assert.Equal(debits, credits)
     End Sub
 
-    <Fact>
-    Public Sub ServicesJvCreditLedgersPickedFromTheBooksLedgersGiveTheCreditLines()
+    <Theory, InlineData("Dr", "JV-3|TDS Payable|200|0"), InlineData("Cr", "JV-3|TDS Payable|0|200")>
+    Public Sub ServicesJvLedgersPickedFromTheBooksLedgersGiveTheirLinesOnTheDialogsSide(side As String, expected As String)
         Dim offered As New List(Of String), lines As New List(Of String)
+        Dim pick As Action(Of Form) =
+            Sub(d)
+                Dim ledger = DirectCast(d.Controls.Find("Cbo_LedgerName1", True)(0), ComboBox)
+                offered.AddRange(ledger.Items.Cast(Of Object)().Select(Function(i) CStr(i)))
+                DirectCast(d.Controls.Find("Cbo_LedgerNameAmt1", True)(0), ComboBox).SelectedItem = "TDS" : ledger.SelectedItem = "TDS Payable"
+                DirectCast(d.Controls.Find("Btn_OK", True)(0), Button).PerformClick()
+                If d.Visible Then d.Close()
+            End Sub
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
                 Sub()
-                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "Output CGST"},
-                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 10900, "Sales - Local", 10000, 900})
+                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "TDS"},
+                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 9800, "Sales - Local", 10000, 200})
                     OnForm(Of T_CAAT.Frm_ServicesConvertData)(
                         Sub(f)
                             f.chk_LoadTallyData.Checked = True
                             MapJournal(f)
-                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
-                                Sub(d)
-                                    offered.AddRange(d.cb_CGSTLedger.Items.Cast(Of Object)().Select(Function(i) CStr(i)))
-                                    d.cb_CGSTAmt_AdLeg.SelectedItem = "Output CGST" : d.cb_CGSTLedger.SelectedItem = "Output CGST"
-                                    d.Btn_OK.PerformClick()
-                                    If d.Visible Then d.Close()
-                                End Sub)
-                            f.Chk_AdditionalLedgers_Cr.Checked = True
+                            If side = "Dr" Then
+                                OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Dr)(pick) : f.Chk_AdditionalLedgers_Dr.Checked = True
+                            Else
+                                OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(pick) : f.Chk_AdditionalLedgers_Cr.Checked = True
+                            End If
                             f.btn_FillData.PerformClick()
                             For Each r As DataGridViewRow In f.dgv_SalesData.Rows
-                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("CreditAmount").Value))
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
                             Next
                             f.Close()
                         End Sub)
                     host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
                 End Sub)
         End Using
-        Assert.Contains("Output CGST", offered)
-        Assert.Contains("JV-3|Output CGST|900", lines)
+        Assert.Contains("TDS Payable", offered)
+        Assert.Contains(expected, lines)
     End Sub
 End Class
