@@ -14,6 +14,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         ' DataSource is cleared first because Rows.Clear raises an exception on a data-bound grid.
         DGV_CashDetails.DataSource = Nothing
         DGV_CashDetails.Rows.Clear()
+        Dim SheetAdded As Boolean = False
         Try
             StartProgressBar1()
             Dim CashText As String = Nothing
@@ -24,172 +25,199 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' Ledger goes between quotes inside CHILDOF, so "&" must become "&amp;" for the
                 ' request to be valid XML. A double quote is dropped because it would close the
                 ' quoted name. Accented letters are sent as decimal references, e.g. "â" (U+00E2 =
-                ' 226) becomes "&#226;". The branches are exclusive: only the first character
-                ' found in this chain is replaced in a given name.
+                ' 226) becomes "&#226;". Each check below runs in turn, so every listed
+                ' character found in a given name is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) Then
+                End If
+                If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
                     Catch ex As Exception
 
                     End Try
 
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")
                     Catch ex As Exception
@@ -587,6 +615,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndProgressBar()
                     MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -603,6 +632,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' is written.
                 If CashText = Nothing Then
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -957,7 +988,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Transactions of " & Ledger & " could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
@@ -1047,11 +1078,14 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                 End Try
 
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
 
             Else
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                SheetAdded = True
                 Dim Name As String = GFName
                 Try
                     SheetFileName = ListOfSheetNames(Name)
@@ -1179,9 +1213,10 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             End If
         Catch ex As Exception
-            ' The steps after this handler still run on whatever sheet is active at that point.
+            ' The steps after this handler run only when the new sheet was added before the failure.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then Exit Sub
         End Try
 
         Try
@@ -1235,6 +1270,8 @@ Partial Public Class Frm_Audit_CashBankTrans
 
         End Try
 
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
 End Class
