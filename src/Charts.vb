@@ -50,11 +50,11 @@ Public Class Charts
                     Next
                 End If
             End If
-            cb_xAxis.SelectedIndex = 0
-            ' Needs at least two fields. With fewer, this throws, the empty Catch swallows it, and
-            ' AddchartTypes is never reached, so the chart type list stays empty.
-            cb_yAxis.SelectedIndex = 1
             AddchartTypes()
+            cb_xAxis.SelectedIndex = 0
+            ' Needs at least two fields. With fewer, this throws and the empty Catch swallows it;
+            ' the chart type list has already been filled by then.
+            cb_yAxis.SelectedIndex = 1
         Catch ex As Exception
 
         End Try
@@ -218,6 +218,8 @@ Public Class Charts
                     AppXlChart.ChartType = Excel.XlChartType.xlBarStacked
                 Case "3D Stacked Bar"
                     AppXlChart.ChartType = Excel.XlChartType.xl3DBarStacked
+                Case "100% Stacked Bar"
+                    AppXlChart.ChartType = Excel.XlChartType.xlBarStacked100
                 Case "3D 100% Stacked Bar"
                     AppXlChart.ChartType = Excel.XlChartType.xl3DBarStacked100
                 Case "Stacked Line"
@@ -327,9 +329,9 @@ Public Class Charts
             xlSheets(sheetname).ChartObjects(1).Left = xlSheets(sheetname).Columns(8).Left
             xlSheets(sheetname).ChartObjects(1).Top = xlSheets(sheetname).Rows(6).Top
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
-        ' Runs whether or not anything above failed; all errors are dropped without a message.
+        ' Runs whether or not anything above failed; any error is shown in a message first.
         Me.Close()
 
     End Sub
@@ -359,9 +361,13 @@ Public Class Charts
             Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname
         Catch ex As Exception
             ' A taken or rejected name gets "_" and the current second (0–59) appended, e.g.
-            ' "Date_Amount_42". This second rename is not caught here.
+            ' "Date_Amount_42". If that is also rejected, the new sheet keeps its default name.
             sheetname = sheetname & "_" & Now.Second
-            Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname
+            Catch ex2 As Exception
+                sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
+            End Try
         End Try
         ' sheetname must already hold the new sheet's final name, because the paste selects the
         ' sheet by that name.
