@@ -106,7 +106,7 @@ Partial Public Class DayBook_Ledger
     End Sub
 
     ''' <summary>
-    ''' Same steps as LoadLedger, plus focusing the dropdown; keep the two in step.
+    ''' Same steps as LoadLedger, plus clearing earlier entries and focusing the dropdown; keep the two in step.
     ''' </summary>
     Private Sub Btn_Load_Click(sender As Object, e As EventArgs) Handles Btn_Load.Click
         STartProgressBar()
@@ -143,6 +143,10 @@ Partial Public Class DayBook_Ledger
                 End Try
 
                 Dim LedgerNameList As XmlNodeList = AllLedgerXml.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/TALLYMESSAGE/LEDGER/LANGUAGENAME.LIST/NAME.LIST")
+                Chk_SelectLedger.Items.Clear()
+                Cbo_LedgerName.Items.Clear()
+                MySource.Clear()
+                lst.Clear()
                 For Each LedgerXMLNode As XmlNode In LedgerNameList
                     LedgerName = LedgerXMLNode.SelectSingleNode("NAME").InnerText
                     Chk_SelectLedger.Items.Add(LedgerName)
