@@ -29,6 +29,7 @@ Partial Public Class DayBook_Ledger
             Globals.ThisAddIn.Application.DisplayAlerts = True
             EndPrb()
         Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndPrb()
         End Try
     End Sub
@@ -194,11 +195,12 @@ Partial Public Class DayBook_Ledger
             ' Each NAME.LIST under a group's LANGUAGENAME.LIST gives one entry, and only its first
             ' NAME child is used.
             Dim colllist As XmlNodeList = TallResp.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/TALLYMESSAGE/GROUP/LANGUAGENAME.LIST/NAME.LIST")
+            ComboBox1.Items.Clear()
             For Each x As XmlNode In colllist
                 Dim ledge As XmlNode
                 ledge = x.SelectSingleNode("NAME")
                 LedgerName = ledge.InnerText
-                ' Items are appended and never cleared, so each load adds every name again.
+                ' Items are cleared before the loop, so each load lists every name once.
                 ComboBox1.Items.Add(LedgerName)
             Next
             EndProgressBar()
