@@ -19,7 +19,9 @@ Module ExtensionMethods
 
         Dim dgvType As Type = dgv.[GetType]()
         Dim pi As PropertyInfo = dgvType.GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic)
-        pi.SetValue(dgv, setting, Nothing)
+        If pi IsNot Nothing Then
+            pi.SetValue(dgv, setting, Nothing)
+        End If
     End Sub
 
 
