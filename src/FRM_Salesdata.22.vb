@@ -107,9 +107,11 @@ Partial Public Class Frm_SalesData
                     Catch ex As Exception
 
                     End Try
-                    ' If the company combo has no items, this throws into the outer handler, and
-                    ' the invoice label text below is not set.
-                    Me.cb_CompanyName.SelectedIndex = 0
+                    ' If the company combo has no items, no company is selected, and the invoice
+                    ' label text below is still set.
+                    If Me.cb_CompanyName.Items.Count > 0 Then
+                        Me.cb_CompanyName.SelectedIndex = 0
+                    End If
                 End If
                 Me.Label46.Text = "Inv. No :"
                 Me.Label43.Text = "Inv. Date :"
@@ -272,6 +274,7 @@ Partial Public Class Frm_SalesData
             da.Fill(dtbl)
             Conect2Tally.Close()
             Cbo_Conect2TallyVchType.Items.Clear()
+            lst.Clear()
             For Each row As DataRow In dtbl.Rows
                 ' Duplicate names and names equal to Nothing are skipped, so each voucher type
                 ' appears only once in the combo and in lst.
@@ -286,6 +289,7 @@ Partial Public Class Frm_SalesData
                 End If
             Next
             Try
+                MySource.Clear()
                 MySource.AddRange(lst.ToArray)
                 Cbo_Conect2TallyVchType.AutoCompleteCustomSource = MySource
                 Cbo_Conect2TallyVchType.AutoCompleteMode = AutoCompleteMode.SuggestAppend
@@ -319,12 +323,15 @@ Partial Public Class Frm_SalesData
     End Sub
     Private Sub RoundingOff()
         Dim sheet As String
+        Dim copied As Boolean = False
+        Dim prevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             sheet = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.Sheets(sheet).Select()
             ' The copy is placed after the current sheet and becomes the active sheet. The rename
             ' and all rounding below act on the copy, and the source sheet is left as it was.
             Globals.ThisAddIn.Application.Sheets(sheet).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+            copied = True
             ' If the name with "_Copy" cannot be used, this throws. The save is then skipped, but
             ' rounding still runs on the active sheet.
             Globals.ThisAddIn.Application.ActiveSheet.Name = sheet + "_Copy"
@@ -332,7 +339,12 @@ Partial Public Class Frm_SalesData
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
-
+            If Not copied Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevAlerts
         End Try
         Try
             Dim Round As String = Trim(Txt_RoundOff.Text)
