@@ -50,22 +50,22 @@ Partial Public Class FrmAnaliticalFilter
             Case ChrW(160) & "last" & ChrW(160) & "week"
                 Return ">= " & lastWeek & " > " & currentWeek & ""
             Case ChrW(160) & "next" & ChrW(160) & "month"
-                Return "=month(getdate()+1)"
+                Return "=month(DATEADD(month,1,getdate()))"
             Case ChrW(160) & "this" & ChrW(160) & "month"
                 Return "=month(getdate())"
             Case ChrW(160) & "last" & ChrW(160) & "month"
 
-                Return "=month(getdate()-1)"
+                Return "=month(DATEADD(month,-1,getdate()))"
 
             Case ChrW(160) & "next" & ChrW(160) & "quarter"
 
-                Return "=DatePart(q,getdate()+1)"
+                Return "=DatePart(q,DATEADD(quarter,1,getdate()))"
             Case ChrW(160) & "this" & ChrW(160) & "quarter"
                 Return "=DatePart(q,getdate())"
 
             Case ChrW(160) & "last" & ChrW(160) & "quarter"
 
-                Return "=DatePart(q,getdate()-1)"
+                Return "=DatePart(q,DATEADD(quarter,-1,getdate()))"
 
             Case ChrW(160) & "next" & ChrW(160) & "year"
                 Return "=DatePart(year,getdate())+1"
