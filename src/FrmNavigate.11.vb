@@ -274,19 +274,19 @@ Partial Public Class FrmNavigate
 
         If saveFileDialog1.ShowDialog() = DialogResult.OK Then
             ' Set image format based on file extension
-            If saveFileDialog1.FileName.EndsWith("bmp") Then
+            If saveFileDialog1.FileName.EndsWith("bmp", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Bmp
-            ElseIf saveFileDialog1.FileName.EndsWith("jpg") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("jpg", StringComparison.OrdinalIgnoreCase) OrElse saveFileDialog1.FileName.EndsWith("jpeg", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Jpeg
-            ElseIf saveFileDialog1.FileName.EndsWith("emf") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("emf", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Emf
-            ElseIf saveFileDialog1.FileName.EndsWith("gif") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("gif", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Gif
-            ElseIf saveFileDialog1.FileName.EndsWith("png") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("png", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Png
-            ElseIf saveFileDialog1.FileName.EndsWith("tif") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("tif", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Tiff
-            ElseIf saveFileDialog1.FileName.EndsWith("svg") Then
+            ElseIf saveFileDialog1.FileName.EndsWith("svg", StringComparison.OrdinalIgnoreCase) Then
                 ChartImageType = ChartImageFormat.Jpeg
             End If
 
@@ -306,6 +306,7 @@ Partial Public Class FrmNavigate
         Dim MyImage As New Bitmap(MyMemoryStream)
         ' Passing True keeps the image on the clipboard after the application exits.
         Clipboard.SetDataObject(MyImage, True)
+        MyImage.Dispose()
     End Sub
 
 
