@@ -51,7 +51,7 @@ Partial Public Class FrmNavigate
                 ' Else branch. The inner Try swallows a failed removal so the form stays open.
                 If GlobalVariable1.GFName = "SNumeric" Or GlobalVariable1.GFName = "SCharacter" Or GlobalVariable1.GFName = "SDate" Or GlobalVariable1.GFName = "SKeyfield" _
                    Or GlobalVariable1.GFName = "QuickSummarise" Or GlobalVariable1.GFName = "KeySummarise" Or GlobalVariable1.GFName = "Count" Or GlobalVariable1.GFName = "Total" _
-                   Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "Aging" Or GlobalVariable1.GFName = "TopLastRecord" _
+                   Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "Aging" Or GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "TopLastRecords" _
                    Or GlobalVariable1.GFName = "SummarizeDuplicatesSingle" Or GlobalVariable1.GFName = "Duplicates In Same Rows" Or GlobalVariable1.GFName = "Outliers" Or GlobalVariable1.GFName = "MVF" Or GlobalVariable1.GFName = "RSF" Or GlobalVariable1.GFName = "MIS" Or GlobalVariable1.GFName = "Benfords Law" Or GlobalVariable1.GFName = "AuthenticationCheck" Or GlobalVariable1.GFName = "AnalyticalReview" Or GlobalVariable1.GFName = "ListToFind" Or GlobalVariable1.GFName = "SoundEx" Then
                     If GlobalVariable1.GFName = "TopLastRecord" Then
                         If GlobalVariable1.gCFTopLastOptions <> "Summary" Then
