@@ -600,9 +600,9 @@ Partial Public Class FrmNavigate
             Try
                 Clipboard.Clear()
             Catch ex As Exception
-                ' newThread is only assigned when the SetText fallback above ran, so this STA
-                ' retry of Clear depends on that earlier failure.
-                If newThread.IsAlive = False Then
+                ' newThread is only assigned when the SetText fallback above ran; when it is
+                ' Nothing, or has finished, Clear is retried on a new STA thread.
+                If newThread Is Nothing OrElse newThread.IsAlive = False Then
                     newThread = New Thread(Sub() System.Windows.Forms.Clipboard.Clear())
                     newThread.SetApartmentState(ApartmentState.STA)
                     newThread.Start()
@@ -690,7 +690,7 @@ Partial Public Class FrmNavigate
                                 Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
                                 Globals.ThisAddIn.Application.Selection.TextToColumns(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("" & Address1 & ""), DataType:=Excel.XlTextParsingType.xlDelimited,
                                 TextQualifier:=Excel.XlTextQualifier.xlTextQualifierDoubleQuote, ConsecutiveDelimiter:=False, Tab:=True, Semicolon:=False, Comma:=False, Space:=False, Other:=False,
-                                FieldInfo:=New Integer() {h, 4},
+                                FieldInfo:=New Integer() {1, 4},
                                 TrailingMinusNumbers:=True)
                                 Globals.ThisAddIn.Application.Cells(1, 1).Select()
 
