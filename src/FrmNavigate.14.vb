@@ -49,6 +49,7 @@ Partial Public Class FrmNavigate
     Private Sub Mnu_Excel_Chart_Click(sender As System.Object, e As System.EventArgs) Handles Mnu_Excel_Chart.Click
         Try
             Load_to_Excel_Sheet()
+            If Not Me.IsDisposed AndAlso Me.DataGridView1.RowCount = 0 Then Exit Sub
             LoadGlobalVariables()
             Dim dialog As New Charts
             ' The form is hidden while the chart dialog is shown modally. A failed save, or any
@@ -75,6 +76,8 @@ Partial Public Class FrmNavigate
 
         If Me.DataGridView1.RowCount = 0 Then
             MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         Else
 
             ' The result sheet goes right after the active sheet, unlike the empty case, which
@@ -96,7 +99,7 @@ Partial Public Class FrmNavigate
 
             For r = 0 To Me.DataGridView1.Rows.Count - 1
                 Dim sItem As String = Nothing
-                Dim sItemRev As String
+                Dim sItemRev As Decimal
                 Try
                     For c = 0 To Me.DataGridView1.Columns.Count - 1
 
