@@ -145,10 +145,9 @@ Partial Public Class FrmNavigate
                 Dim j As Integer
                 Dim IntegerTagColumns As New ArrayList
                 Try
-                    ' The loop variable is typed as DataGridViewTextBoxColumn. A column of any
-                    ' other type ends the loop in the catch, so later columns get no tag and
-                    ' DateSettings is not called.
-                    For Each dataColumn As DataGridViewTextBoxColumn In DataGridView1.Columns
+                    ' The loop variable is typed as DataGridViewColumn, so every column type,
+                    ' including check box columns, gets a tag before DateSettings is called.
+                    For Each dataColumn As DataGridViewColumn In DataGridView1.Columns
                         Select Case dataColumn.ValueType.FullName
                             ' Tags mean S for text, c for numeric and D for date or time. The D
                             ' and c tags are read back below to right-align those columns.
@@ -182,7 +181,7 @@ Partial Public Class FrmNavigate
 
                 ' Excel cells are 1-based, so grid column j goes to sheet column j + 1 in row 1.
                 For j = 0 To DataGridView1.Columns.Count - 1         'Setting Column headers in Excel
-                    If DataGridView1.Columns.Item(j).HeaderText.ToString().Contains("PercentageOf") Then
+                    If DataGridView1.Columns.Item(j).HeaderText.ToString().Contains("%") Then
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1) = DataGridView1.Columns.Item(j).HeaderText.ToString().Replace("%", "PerCentageOf")
                     Else
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, j + 1) = DataGridView1.Columns.Item(j).HeaderText.ToString()
