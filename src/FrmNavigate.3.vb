@@ -47,13 +47,13 @@ Partial Public Class FrmNavigate
             DataGridView1.ForeColor = gOptionsResultsGrid_ForeColor           'V153B V203F
             DataGridView1.Font = gOptionsResultsGrid_Font                   'V153B V164
 
-            ' Values "0" to "2" all give Raised. Any other value, including an unset option, gives
-            ' Custom.
+            ' Values "1" to "10" follow the cell border style values. "0" (Custom, which the grid
+            ' refuses) gives Raised. Any other value, including an unset option, gives Custom.
             Select Case gOptionsMainGrid_GridLines
                 Case "0"
                     DataGridView1.CellBorderStyle = DataGridViewCellBorderStyle.Raised
                 Case "1"
-                    DataGridView1.CellBorderStyle = DataGridViewCellBorderStyle.Raised
+                    DataGridView1.CellBorderStyle = DataGridViewCellBorderStyle.Single
                 Case "2"
                     DataGridView1.CellBorderStyle = DataGridViewCellBorderStyle.Raised
                 Case "3"
@@ -77,9 +77,11 @@ Partial Public Class FrmNavigate
             End Select
 
             For Each Col As Object In DataGridView1.Columns
-                ' A column that is not a DataGridViewTextBoxColumn throws here. The Catch then
-                ' ends the whole method, so later columns are left unformatted and sortable.
-                Select Case CType(Col, DataGridViewTextBoxColumn).ValueType.FullName
+                ' A column that is not a DataGridViewTextBoxColumn, or has no value type, gets no
+                ' tag and is skipped here.
+                Dim TextCol As DataGridViewTextBoxColumn = TryCast(Col, DataGridViewTextBoxColumn)
+                If TextCol Is Nothing OrElse TextCol.ValueType Is Nothing Then Continue For
+                Select Case TextCol.ValueType.FullName
 
                     Case _
                         "System.String", "System.Boolean", "System.Byte", "System.Char", "S"
@@ -123,9 +125,6 @@ Partial Public Class FrmNavigate
 
 
                     DataGridView1.Columns(Col.Index).DefaultCellStyle.Format = gOptionsMainGrid_Numeric
-                    ' This runs after the option-based choice, so numeric cells always end up
-                    ' right-aligned.
-                    Col.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 ElseIf Col.Tag = "S" Then
                     'Version 3.7.3 Start
 
@@ -151,8 +150,6 @@ Partial Public Class FrmNavigate
                     End Select
 
                     'V161 END
-
-                    Col.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
                 ElseIf Col.Tag = "D" Then
                     'Version 3.7.3 Start
