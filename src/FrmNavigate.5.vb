@@ -165,7 +165,7 @@ Partial Public Class FrmNavigate
         tblStores.Rows.Add(rowStores)
 
         Try
-            For j As Integer = 1 To ds.Tables(0).Rows.Count - 1
+            For j As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 rowStores = tblStores.NewRow()
 
                 With rowStores
@@ -338,7 +338,13 @@ Partial Public Class FrmNavigate
                         Catch xcp As Exception
                             myDate = Today
                             myRows = 0
+                            Continue For
                         End Try
+
+                        If myAverage = 0 Then
+                            minDate = myDate
+                            maxDate = myDate
+                        End If
 
                         ' Month names follow the current culture, so these English names only
                         ' match under an English culture. The "dd" and "yyyy" parts are digits and
@@ -427,7 +433,13 @@ Partial Public Class FrmNavigate
                     Catch xcp As Exception
                         x = 0
                         y = 0
+                        Continue For
                     End Try
+
+                    If mySum = 0 Then
+                        SVariable = x
+                        rVariable = x
+                    End If
 
                     myYVariable += x
                     mySum += y
