@@ -117,14 +117,17 @@ Partial Public Class FrmNavigate
         _FrmSaveAs.ShowDialog()
         Dim vSavaasName As String = GlobalVariable1.SavaAsFilename
         Dim vSaveAsExt As String = GlobalVariable1.SaveAsFileExt
+        ' Cancel leaves the file name empty, and nothing is exported.
+        If vSavaasName = "" Then Exit Sub
         ' The extension "txt" (any case) gives tab-delimited output, and any other extension gives
-        ' commas. An export failure is swallowed, so no success message appears.
+        ' commas. An export failure is reported in an error message instead of the success message.
         If LCase(vSaveAsExt) = "txt" Then
             Try
                 ' Then call the function to do the actual writing to the disk.
                 ExportCSV(GlobalVariable1.cDs.Tables(0).AsDataView.Table, GlobalVariable1.SavaAsFilename, vbTab)
                 MessageBox.Show("File Saved Successfully", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Else
             Try
@@ -133,6 +136,7 @@ Partial Public Class FrmNavigate
                 MessageBox.Show("File Saved Successfully", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
 
@@ -163,16 +167,17 @@ Partial Public Class FrmNavigate
 
                     Else
                         ' Dates are written as a two-digit day, the full month name and a
-                        ' four-digit year. Only values holding a carriage return are quoted, and
-                        ' everything else is written unquoted.
+                        ' four-digit year. Only values holding a carriage return, the delimiter or a
+                        ' double quote are quoted (inner quotes doubled), and everything else is
+                        ' written unquoted.
                         If Row(Field).GetType Is GetType(DateTime) Then
                             _StreamWriter.Write(CDate(Row(Field)).ToString("dd MMMM yyyy"))
                         Else
                             Dim resultstring As String
                             resultstring = Row(Field).ToString()
                             ' check for new line chars
-                            If resultstring.Contains(Chr(13)) Then
-                                _StreamWriter.Write("""" + Row(Field).ToString() + """")
+                            If resultstring.Contains(Chr(13)) Or (Delemeter <> "" AndAlso resultstring.Contains(Delemeter)) Or resultstring.Contains("""") Then
+                                _StreamWriter.Write("""" + resultstring.Replace("""", """""") + """")
                             Else
                                 _StreamWriter.Write(Row(Field).ToString())
                             End If
