@@ -15,6 +15,8 @@ Partial Public Class FrmNavigate
         Globals.ThisAddIn.Application.ScreenUpdating = False
         If DataGridView1.RowCount = 0 Then
             MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         Else
         End If
@@ -181,7 +183,7 @@ Partial Public Class FrmNavigate
                     ' also written back into the grid. A null cell or an unparsable value falls to
                     ' the catch, which writes the raw value.
                     If sTempstr.Contains(".") Then
-                        Dim dTemp As String = CDec(sTempstr)
+                        Dim dTemp As Decimal = CDec(sTempstr)
                         DataGridView1.Rows(j).Cells(i).Value = String.Format("{0:n}", dTemp)
                         Globals.ThisAddIn.Application.ActiveSheet.cells(j + 2, i + 1) = DataGridView1.Rows(j).Cells(i).Value
 
