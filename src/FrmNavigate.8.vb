@@ -56,6 +56,7 @@ Partial Public Class FrmNavigate
         Catch ex As Exception
             ' The progress bar is also ended when copying fails, so it does not stay running.
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -233,6 +234,7 @@ Partial Public Class FrmNavigate
             MyPrintPreviewDialog.Document = MyPrintDocument
 
             MyPrintPreviewDialog.ShowDialog()
+            MyPrintPreviewDialog.Dispose()
 
         End If
     End Sub
@@ -314,6 +316,7 @@ Partial Public Class FrmNavigate
             Me.Close()
             GlobalVariable1.EnableDisableMenuAfterExcelView()
         End If
+        GlobalVariable1.EndProgressBar()
 
     End Sub
 
@@ -352,6 +355,10 @@ Partial Public Class FrmNavigate
     Public Sub ChartInitialize()
 
         Try
+            If Chart1 IsNot Nothing Then
+                Chart1.Titles.Clear()
+                Chart1.Dispose()
+            End If
             Chart1 = New System.Windows.Forms.DataVisualization.Charting.Chart
             Chart1.Legends.Clear()
             Chart1.Series.Clear()
@@ -409,6 +416,7 @@ Partial Public Class FrmNavigate
             Chart1.Titles.Add(title1)
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
