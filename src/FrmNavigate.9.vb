@@ -153,7 +153,7 @@ Partial Class FrmNavigate
                     Chart1.Series("Series1")("LineTension") = "0.6"
                     Chart1.ChartAreas("Default").AxisX.IsMarginVisible = False
                     Chart1.ChartAreas("Default").Area3DStyle.Enable3D = True
-                    Chart1.Series("Series1").CustomProperties = "ShowMarkerLines=true"
+                    Chart1.Series("Series1")("ShowMarkerLines") = "true"
                     title1.Text = "3D SplineArea chart."
 
                 Case "Doughnut"
