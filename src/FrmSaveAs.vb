@@ -67,7 +67,7 @@ Partial Public Class FrmSaveAs
                         ElseIf LCase$(CboFileExt.Text) = "csv" Then
                             .Filter = "Text files (*.csv)|*.csv|All files|*.*"
                         ElseIf LCase$(CboFileExt.Text) = "html" Then
-                            .Filter = "HTML files (*.html)|*.htm|All files|*.*"
+                            .Filter = "HTML files (*.html)|*.html|All files|*.*"
                         ElseIf LCase$(CboFileExt.Text) = "ms access" Then
                             .Filter = "HTML files (*.mdb)|*.mdb|All files|*.*"
                         ElseIf LCase$(CboFileExt.Text) = "ms excel" Then
