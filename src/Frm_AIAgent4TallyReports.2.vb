@@ -105,9 +105,12 @@ L0:
             _SQL = Trim(Txt_ResponseText.Text)
 
             _Conn.Open()
-            Dim _DA As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(_SQL, _Conn)
-            _DA.Fill(_DS)
-            _Conn.Close()
+            Try
+                Dim _DA As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(_SQL, _Conn)
+                _DA.Fill(_DS)
+            Finally
+                _Conn.Close()
+            End Try
 
             Dim _PreviewResult As New Frm_PreviewResult
             _PreviewResult.DGV_PreviewResult.DataSource = Nothing
@@ -173,7 +176,7 @@ L0:
 
             If ss.Contains("<REPORTNAME>Daybook</REPORTNAME>") = True Or ss.Contains("<ID>List of All Sales Vouchers</ID>") Then
                 AIXMLStatus = "True"
-                AIXMLRequest = ss
+                AIXMLRequest = ss.Replace("<FILTERS>IsSalesVoucher</FILTERS>", "<FILTERS></FILTERS>")
             ElseIf ss.Contains("<REPORTNAME>Ledger Vouchers</REPORTNAME>") = True Or ss.Contains("<ID>Ledger Vouchers</ID>") Then
                 AIXMLStatus = "LedgerWise"
                 AIXMLRequest = ss
