@@ -20,10 +20,10 @@ Partial Public Class Frm_AIAgent4TallyReports
     Private Sub MasterDetailsByAIgeneratedQuery()
         Dim strQuery As String = Nothing
         strQuery = Trim(Txt_ResponseText.Text)
+        Dim cnTally As Object = Nothing
+        Dim rsTally As Object = Nothing
         Try
             Dim QT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim cnTally As Object = Nothing
-            Dim rsTally As Object = Nothing
             Try
                 ' Picks the DSN that matches the bitness of the host process, since a 32-bit
                 ' process cannot load a 64-bit ODBC driver and the reverse.
@@ -60,6 +60,8 @@ Partial Public Class Frm_AIAgent4TallyReports
 
                 End Try
             Catch ex As Exception
+                cnTally.Close()
+                cnTally = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 With Globals.ThisAddIn.Application
@@ -94,6 +96,8 @@ Partial Public Class Frm_AIAgent4TallyReports
 
             ' Refresh reads through cnTally, so the connection can only be closed after it.
             QT.Refresh()
+            rsTally.Close()
+            rsTally = Nothing
             cnTally.Close()
             cnTally = Nothing
             Try
@@ -156,12 +160,16 @@ Partial Public Class Frm_AIAgent4TallyReports
 
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
+            If rsTally IsNot Nothing AndAlso rsTally.State = 1 Then rsTally.Close()
+            If cnTally IsNot Nothing AndAlso cnTally.State = 1 Then cnTally.Close()
             EndProgressBar()
+            MessageBox.Show("The report could not be created. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
