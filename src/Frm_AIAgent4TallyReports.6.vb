@@ -114,14 +114,14 @@ Partial Public Class Frm_AIAgent4TallyReports
                 Dim DspVDateNodes As XmlNodeList = DspEInnernodes.SelectNodes("DSPVCHDATE")
                 For Each DspVDate As XmlNode In DspVDateNodes
                     Try
-                        ' An empty date is not added to VnoList, unlike the other fields, so that
-                        ' list can be shorter than the number of rows.
+                        ' An empty date is added to VnoList as "-", like the other fields, so that
+                        ' list has one entry per date node.
                         If DspVDate.InnerText <> "" Then
                             Vno = DspVDate.InnerText
-                            VnoList.Add(Vno)
                         Else
                             Vno = "-"
                         End If
+                        VnoList.Add(Vno)
                     Catch ex As Exception
                     End Try
                 Next
@@ -154,7 +154,7 @@ Partial Public Class Frm_AIAgent4TallyReports
                             ' For example, 10 characters keep positions 6 to 8. Text shorter than
                             ' six characters throws, and no entry is added.
                             VNarr = VNarr.Remove(0, 6)
-                            VNarr = VNarr.Trim.Remove(VNarr.Length - 1)
+                            VNarr = VNarr.Trim.Remove(VNarr.Trim.Length - 1)
 
                         Else
                             VNarr = "-"
