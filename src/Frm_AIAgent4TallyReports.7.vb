@@ -63,6 +63,7 @@ Partial Public Class Frm_AIAgent4TallyReports
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -601,6 +602,9 @@ Partial Public Class Frm_AIAgent4TallyReports
 
 
         End If
+
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
 
     End Sub
 
