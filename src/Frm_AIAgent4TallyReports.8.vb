@@ -14,8 +14,10 @@ Partial Public Class Frm_AIAgent4TallyReports
     Private Async Sub Frm_AIAgent4TallyReports_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             Dim keyData = Await GetOpenAIKeyAsync()
-            GlobalVariable1.OpenAIAPIKey = keyData.Item1
-            GlobalVariable1.OpenAIAPIAuthKey = keyData.Item2
+            If Not String.IsNullOrEmpty(keyData.Item1) Then
+                GlobalVariable1.OpenAIAPIKey = keyData.Item1
+                GlobalVariable1.OpenAIAPIAuthKey = keyData.Item2
+            End If
 
         Catch ex As Exception
         End Try
@@ -29,6 +31,10 @@ Partial Public Class Frm_AIAgent4TallyReports
         Btn_PreviewResponse.Enabled = False
         Btn_PreviewReport.Enabled = False
         Btn_SaveInExcel.Enabled = False
+        If String.IsNullOrEmpty(GlobalVariable1.OpenAIAPIKey) Then
+            Lbl_ResponseText.Text = "     ✖ Unable to retrieve the AI key. Please reopen this window and try again."
+            Btn_GenerateResponse.Enabled = False
+        End If
 
     End Sub
 
@@ -67,17 +73,22 @@ Partial Public Class Frm_AIAgent4TallyReports
             Btn_SaveInExcel.Enabled = False
 
             PRISAREX_PF.processThread.Show("Getting Response from AI Agent. Please wait for 10-15 seconds...")
-            Dim assistantClient As New OpenAIAssistantClient()
-            Await assistantClient.InteractWithAssistantAsync(Txt_NaturalLang2SQL.Text)
-            ResponseText = assistantClient.ResponseAsText
-            Txt_ResponseText.Text = ResponseText
+            Try
+                Dim assistantClient As New OpenAIAssistantClient()
+                Await assistantClient.InteractWithAssistantAsync(Txt_NaturalLang2SQL.Text)
+                ResponseText = assistantClient.ResponseAsText
+                Txt_ResponseText.Text = ResponseText
 
-            Lbl_ResponseText.Text = "     ✔ Your report is ready. You can export or preview the report."
-            Timer1.Start()
-            Btn_PreviewResponse.Enabled = True
-            Btn_PreviewReport.Enabled = True
-            Btn_SaveInExcel.Enabled = True
-            PRISAREX_PF.processThread.Close()
+                Lbl_ResponseText.Text = "     ✔ Your report is ready. You can export or preview the report."
+                Timer1.Start()
+                Btn_PreviewResponse.Enabled = True
+                Btn_PreviewReport.Enabled = True
+                Btn_SaveInExcel.Enabled = True
+            Catch ex As Exception
+                MessageBox.Show("Failed to get response from AI Agent: " & ex.Message)
+            Finally
+                PRISAREX_PF.processThread.Close()
+            End Try
         End If
 
     End Sub
