@@ -157,6 +157,7 @@ ValueOver:
                                 i += 1
                             Next
                         Catch ex As Exception
+                            If i = accNo Then Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ""
                         End Try
                         accNo += 1
                     Next
@@ -210,6 +211,8 @@ ValueOver:
                         Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit
                         Globals.ThisAddIn.Application.Range("A1").Select()
                         Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Return
                     Catch ex As Exception
                     End Try
