@@ -120,7 +120,7 @@ Partial Public Class Frm_AccSquared
                                 ' A negative opening amount goes to column 1 without its minus
                                 ' sign, and any other amount goes to column 2. The closing amount
                                 ' is split the same way into columns 5 and 6.
-                                If OpAMT.Contains("-") Then
+                                If OpAMT IsNot Nothing AndAlso OpAMT.Contains("-") Then
                                     .Rows(.RowCount - 1).Cells(1).Value = OpAMT.Replace("-", "")
                                 Else
                                     .Rows(.RowCount - 1).Cells(2).Value = OpAMT
@@ -366,6 +366,10 @@ Partial Public Class Frm_AccSquared
                 Catch ex As Exception
 
                 End Try
+                With Globals.ThisAddIn.Application
+                    .DisplayAlerts = True
+                    .ScreenUpdating = True
+                End With
 
             Catch ex As Exception
                 Call EndProgressBar()
