@@ -111,7 +111,7 @@ Partial Public Class Frm_AccSquared
                                     ' to column 1 without its minus, and any other value goes to
                                     ' column 2. The closing amount is split the same way into
                                     ' columns 5 and 6.
-                                    If DsPOPAmt.Contains("-") = True Then
+                                    If DsPOPAmt IsNot Nothing AndAlso DsPOPAmt.Contains("-") = True Then
                                         Dgv_Display.Rows.Item(Dgv_Display.RowCount - 1).Cells(1).Value = DsPOPAmt.Replace("-", "")
                                     Else
                                         Dgv_Display.Rows.Item(Dgv_Display.RowCount - 1).Cells(2).Value = DsPOPAmt
@@ -296,14 +296,16 @@ Partial Public Class Frm_AccSquared
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Try
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                            Globals.ThisAddIn.Application.Worksheets(GFName).Delete
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Delete
                             EndProgressBar()
                             MessageBox.Show("A/cs Squard off during year: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                         End If
                     Catch ex As Exception
                     End Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
