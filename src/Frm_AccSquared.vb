@@ -166,7 +166,7 @@ Partial Public Class Frm_AccSquared
 
             End Try
 
-            Dim array As String() = XmlStr.Split(Environment.NewLine)
+            Dim array As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             '' create extra lines list form orig array
             Dim newlist As New List(Of String)(array)
             '' loop trough array backwards
