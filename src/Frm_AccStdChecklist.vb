@@ -128,8 +128,8 @@ Public Class Frm_AccStdChecklist
                     doc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
                 Dim ds = New DataSet()
-                ' The DataSet always reads the unfiltered response.
-                ds.ReadXml(New StringReader(Response))
+                ' The DataSet reads whichever document was loaded above.
+                ds.ReadXml(New XmlNodeReader(doc))
                 Dim dc As New DataTable
                 dc = ds.Tables(0)
                 Dim i As Integer
