@@ -8,13 +8,13 @@ Partial Public Class Frm_AdditionalLedgers
     ''' </summary>
     Private Sub AdditionalLedger_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            ' Any exception from this call or from loadcolumndetails is swallowed. The form still
-            ' opens, and the later steps still run.
+            ' Any exception from this call or from loadcolumndetails is shown to the user. The form
+            ' still opens, and the later steps still run.
             GlobalVariable1.ClearAdditionalLedgerValues()
 
             loadcolumndetails()
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
         ' The exact string "Yes" is required. When it holds, every option and header checkbox is
         ' hidden, so the user can no longer switch an entry between the typed box and the list.
