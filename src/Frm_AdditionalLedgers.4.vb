@@ -502,6 +502,11 @@ Partial Public Class Frm_AdditionalLedgers
         ' selected, this first line throws, and none of the slot's globals are written. They keep
         ' whatever they held from before.
         Try
+            ' A ticked ledger-name column option needs a selected column before anything is stored.
+            If chk_GSTSalesOPtion.Checked = True AndAlso cb_CrAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_GSTSales.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_GSTSales, "Select column with ledgernames")
+                Exit Sub
+            End If
             GlobalVariable1.LedgerAmount1 = cb_CrAmt_AdLeg.SelectedItem.ToString()
             ' If neither radio button is checked, ledgerAmountType1 is left unchanged rather than
             ' cleared.
@@ -513,8 +518,8 @@ Partial Public Class Frm_AdditionalLedgers
             ' Name source priority: ledger-name column first, then the amount header, then the
             ' Tally combo or the text box. If both check boxes are ticked, the column option wins.
             If chk_GSTSalesOPtion.Checked = True Then
-                ' If no column is selected, this throws after the amount and side are already
-                ' stored. The name and its type then keep their old values.
+                ' A column is always selected here; the check at the top of this slot stops
+                ' the click otherwise.
                 GlobalVariable1.ledgerName1 = cb_GSTSales.SelectedItem.ToString()
                 GlobalVariable1.LedgerNameType1 = "columnwithledgernames"
             ElseIf chk_GSTSalesasHeader.Checked = True Then
