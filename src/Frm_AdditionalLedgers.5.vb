@@ -7,6 +7,9 @@ Partial Class Frm_AdditionalLedgers
     Protected Sub GetSalesLedgers()
         Dim lsr As New List(Of String)
         Dim ldata As New AutoCompleteStringCollection
+        Dim objCmdSelect As OdbcCommand = Nothing
+        Dim objCnAccess As OdbcConnection = Nothing
+        Dim drLedgers1 As OdbcDataReader = Nothing
 
         ' Every exception from here on is swallowed with no message. Because the items are cleared
         ' first, a failed read leaves all the pickers empty.
@@ -43,9 +46,6 @@ Partial Class Frm_AdditionalLedgers
             Cbo_LedgerName3.Items.Clear()
             Cbo_LedgerName4.Items.Clear()
 
-            Dim objCmdSelect As OdbcCommand
-            Dim objCnAccess As OdbcConnection
-
             objCnAccess = Nothing
             ' The DSN is chosen by process bitness, because an ODBC DSN is registered for either
             ' 32-bit or 64-bit use. If IntPtr.Size were neither 4 nor 8, the connection would stay
@@ -60,7 +60,6 @@ Partial Class Frm_AdditionalLedgers
 
             Dim Ledgers1 = New List(Of String)
             Dim sqlStr1 As String
-            Dim drLedgers1 As OdbcDataReader
             'SQL statement to extract data
             sqlStr1 = "Select $Name From ListofAllLedgers"
 
@@ -186,6 +185,10 @@ Partial Class Frm_AdditionalLedgers
 
         Catch objException As Exception
 
+        Finally
+            If drLedgers1 IsNot Nothing AndAlso Not drLedgers1.IsClosed Then drLedgers1.Close()
+            If objCmdSelect IsNot Nothing Then objCmdSelect.Dispose()
+            If objCnAccess IsNot Nothing Then objCnAccess.Close()
         End Try
     End Sub
 
