@@ -174,13 +174,15 @@ Public Class Frm_AlterLedgersNew
                 End If
             End While
             BWsortedList.AddRange(sortedList.Distinct())
+            odrD.Close()
+            odcnT_CAAT.Close()
         Catch ex As Exception
 
         End Try
     End Sub
     Protected Sub LoadLedgerDetails()
+        Dim odcnT_CAAT As OdbcConnection = Nothing
         Try
-            Dim odcnT_CAAT As OdbcConnection = Nothing
             If IntPtr.Size = 4 Then
                 odcnT_CAAT = New OdbcConnection("DSN=TallyODBC_9000;" & _
                                  "PORT=9000;" & _
@@ -193,9 +195,8 @@ Public Class Frm_AlterLedgersNew
                                 "DRIVER=Tally ODBC Driver;" & _
                                 "SERVER={(local)}")
             End If
-            ' Dots are removed from the name and single quotes are doubled for the SQL literal, so
-            ' a name containing dots is looked up without them.
-            Dim strSQL As String = "Select $Name,$PArent,$OpeningBAlance,$Address,$CountryName,$LedStateName,$PINCode,$LedgerContact,$LedgerPhone,$LedgerMobile,$LedgerFax,$Email,$EmailCC,$Website,$INCOMETAXNUMBER,$PARTYGSTIN,$GSTREgisterationType,$REGISTRATIONNUMBER,$INTERSTATESTNUMBER,$VATTINNumber,$VATDEALERTYPE,$IsCostCentresOn,$IsBillWiseOn from Ledger where $Name = '" + LedgerName.Replace(".", "").Replace("'", "''") + "'"
+            ' Single quotes in the name are doubled for the SQL literal.
+            Dim strSQL As String = "Select $Name,$PArent,$OpeningBAlance,$Address,$CountryName,$LedStateName,$PINCode,$LedgerContact,$LedgerPhone,$LedgerMobile,$LedgerFax,$Email,$EmailCC,$Website,$INCOMETAXNUMBER,$PARTYGSTIN,$GSTREgisterationType,$REGISTRATIONNUMBER,$INTERSTATESTNUMBER,$VATTINNumber,$VATDEALERTYPE,$IsCostCentresOn,$IsBillWiseOn from Ledger where $Name = '" + LedgerName.Replace("'", "''") + "'"
 
             Dim odcmD As New OdbcCommand(strSQL)
             odcnT_CAAT.Open()
@@ -262,6 +263,8 @@ Public Class Frm_AlterLedgersNew
             odcnT_CAAT.Close()
         Catch ex As Exception
 
+        Finally
+            If odcnT_CAAT IsNot Nothing Then odcnT_CAAT.Close()
         End Try
     End Sub
     Private Sub Btn_Ok_Click(sender As Object, e As EventArgs) Handles btn_Ok.Click
@@ -280,7 +283,7 @@ Public Class Frm_AlterLedgersNew
                 Exit Sub
             End If
             If Not Me.txt_GSTIN.Text = "" Then
-                If Not ValidateGSTIN(txt_GSTIN.Text) Then
+                If txt_GSTIN.TextLength <> 15 OrElse Not ValidateGSTIN(txt_GSTIN.Text) Then
                     ErrorProvider1.SetError(txt_GSTIN, "GSTIN is Invalid")
                     Exit Sub
                 End If
@@ -346,26 +349,26 @@ Public Class Frm_AlterLedgersNew
             Dim GstRegsType As String
             Dim VatDealerType As String = Nothing
             Dim PArentGst As String = Nothing
-            Dim OpenBal As Long = 1
+            Dim OpenBal As Decimal = 1
             Dim DrCr As String = Nothing
             Dim strXMLData As String = ""
-            LedgerName = Me.txt_LedgerName.Text
+            LedgerName = XmlText(Me.txt_LedgerName.Text)
             ' Set before anything is built or sent, so it holds the name even when the write or
             ' push later fails.
             GlobalVariable1.CreatedLedgerNameBank = Me.txt_LedgerName.Text
-            GroupName = Me.cb_Parent.SelectedItem.ToString
+            GroupName = XmlText(Me.cb_Parent.SelectedItem.ToString)
 
-            Address = Me.txt_Address.Text
-            Country = Me.txt_Country.Text
-            State = Me.txt_State.Text
-            Pincode = Me.txt_Pincode.Text
-            Contact = Me.txt_ContactPerson.Text
-            Phone1 = Me.txt_phNo.Text
-            Mobile = Me.txt_MobNo.Text
-            Email = Me.txt_EmailId.Text
-            Website = Me.txt_website.Text
-            Incometaxnumber = Me.txt_PanNo.Text
-            PArentGst = Me.txt_GSTIN.Text
+            Address = XmlText(Me.txt_Address.Text)
+            Country = XmlText(Me.txt_Country.Text)
+            State = XmlText(Me.txt_State.Text)
+            Pincode = XmlText(Me.txt_Pincode.Text)
+            Contact = XmlText(Me.txt_ContactPerson.Text)
+            Phone1 = XmlText(Me.txt_phNo.Text)
+            Mobile = XmlText(Me.txt_MobNo.Text)
+            Email = XmlText(Me.txt_EmailId.Text)
+            Website = XmlText(Me.txt_website.Text)
+            Incometaxnumber = XmlText(Me.txt_PanNo.Text)
+            PArentGst = XmlText(Me.txt_GSTIN.Text)
             Try
                 GstRegsType = Me.cb_GstRegType.SelectedItem.ToString
             Catch ex As Exception
@@ -373,18 +376,17 @@ Public Class Frm_AlterLedgersNew
 
             End Try
 
-            VatNumber1 = Me.txt_VatTinNo.Text
-            VatDealerType = Me.txt_VatRegType.Text
+            VatNumber1 = XmlText(Me.txt_VatTinNo.Text)
+            VatDealerType = XmlText(Me.txt_VatRegType.Text)
             Dim OpeningBal As String = Me.txt_OPeningBal.Text
             If OpeningBal = "" Then
                 OpenBal = 0
                 DrCr = ""
             Else
 
-                ' The text converts implicitly to Long, so only whole units are kept, rounded to
-                ' nearest with ties to even. For example, "1500.75" becomes 1501 and "1500.5"
-                ' becomes 1500. Non-numeric text throws into the outer Catch, which ends the
-                ' progress display and closes the dialog.
+                ' The text converts implicitly to Decimal, so a fractional part such as "1500.75"
+                ' is kept. Non-numeric text throws into the outer Catch, which ends the
+                ' progress display, shows the error and closes the dialog.
                 OpenBal = txt_OPeningBal.Text
                 DrCr = Me.cb_DrCr.SelectedItem.ToString
             End If
@@ -498,10 +500,14 @@ Public Class Frm_AlterLedgersNew
 
         Catch ex As Exception
             GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
 
         End Try
     End Sub
+    Private Function XmlText(ByVal value As String) As String
+        Return System.Security.SecurityElement.Escape(value)
+    End Function
     Private Sub AlterXMLParty()
         Try
             Dim LedgerName As String = Nothing
@@ -561,9 +567,9 @@ Public Class Frm_AlterLedgersNew
                 DrCr = Me.cb_DrCr.SelectedItem.ToString
             End If
             If LCase(DrCr) = "dr" Then
-                OpenBal = -OpenBal
+                OpenBal = -Math.Abs(OpenBal)
             ElseIf LCase(DrCr) = "cr" Then
-                OpenBal = OpenBal
+                OpenBal = Math.Abs(OpenBal)
             End If
 
             strXMLData = "<ENVELOPE>" & vbNewLine
@@ -592,6 +598,11 @@ Public Class Frm_AlterLedgersNew
             strXMLData += "<LEDGERPHONE>" & Phone1 & "</LEDGERPHONE>" & vbNewLine
             strXMLData += "<LEDGERFAX>" & Fax & "</LEDGERFAX>" & vbNewLine
             strXMLData += "<EMAILCC>" & Email1 & "</EMAILCC>" & vbNewLine
+            strXMLData += "<LEDGERMOBILE>" & Mobile & "</LEDGERMOBILE>" & vbNewLine
+            strXMLData += "<WEBSITE>" & Website & "</WEBSITE>" & vbNewLine
+            strXMLData += "<COUNTRYNAME>" & Country & "</COUNTRYNAME>" & vbNewLine
+            strXMLData += "<GSTREGISTRATIONTYPE>" & GstRegsType & "</GSTREGISTRATIONTYPE>" & vbNewLine
+            strXMLData += "<PARTYGSTIN>" & ParentGst & "</PARTYGSTIN>" & vbNewLine
 
 
             strXMLData += "<INCOMETAXNUMBER>" & Incometaxnumber & "</INCOMETAXNUMBER>" & vbNewLine
@@ -614,7 +625,8 @@ Public Class Frm_AlterLedgersNew
 
             GlobalFunctions.TallyPushData_Masters(strXMLData, "Ledgers", all)
         Catch ex As Exception
-
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -949,8 +961,7 @@ Public Class Frm_AlterLedgersNew
         CheckSumVal = 0
         Dim inputString As String
         ' Expects at least 15 characters; a shorter string makes Substring throw. The LostFocus
-        ' handler tests the length first. Btn_Ok only tests for an empty box, so there the
-        ' exception ends in its outer Catch and the dialog stays open.
+        ' handler and Btn_Ok test the length first.
         inputString = GSTIN.Substring(0, 14)
         CalStrLen = 14
 
