@@ -118,7 +118,7 @@ Public Class Frm_AnnexureAudit
                 End Try
                 Dim ds As DataSet
                 ds = New DataSet
-                ds.ReadXml(New StringReader(ResponsXML))
+                ds.ReadXml(New StringReader(xdoc.OuterXml))
                 Dim dt As DataTable
                 dt = New DataTable
                 dt = ds.Tables(0)
