@@ -42,7 +42,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             Dim gRQr As String = Nothing
             ' MVF is (Max - Min) * 100 / Max per ledger, e.g. max 500, min 100 gives 80. The "$"
             ' suffix addresses the worksheet as a table.
-            gRQr = "Select [" & "LedgerName" & "],Count(isnull([" & "LedgerName" & "])) as CountOfLedgerName,Round(Sum([" & "Debit" & "]),2) as [" & "SumOfDebit" & "],Avg([" & "Debit" & "]) as [" & "AvgOfDebit" & "],Min([" & "Debit" & "]) as [" & "MinOfDebit" & "],Max([" & "Debit" & "]) as [" & "MaxOfDebit" & "],((Max([" & "Debit" & "]) - Min([" & "Debit" & "])) * 100 / Max([" & "Debit" & "])) as [" & "MVF_Debit" & "],Round(Sum([" & "Credit" & "]),2) as [" & "SumOfCredit" & "],Avg([" & "Credit" & "]) as [" & "AvgOfCredit" & "],Min([" & "Credit" & "]) as [" & "MinOfCredit" & "],Max([" & "Credit" & "]) as [" & "MaxOfCredit" & "],((Max([" & "Credit" & "]) - Min([" & "Credit" & "])) * 100 / Max([" & "Credit" & "])) as [" & "MVF_Credit" & "] From [" & Br_Org_SN & "$" & "] Group By [" & "LedgerName" & "] Order By [" & "LedgerName" & "] Asc"
+            gRQr = "Select [" & "LedgerName" & "],Count(isnull([" & "LedgerName" & "])) as CountOfLedgerName,Round(Sum([" & "Debit" & "]),2) as [" & "SumOfDebit" & "],Avg([" & "Debit" & "]) as [" & "AvgOfDebit" & "],Min([" & "Debit" & "]) as [" & "MinOfDebit" & "],Max([" & "Debit" & "]) as [" & "MaxOfDebit" & "],((Max([" & "Debit" & "]) - Min([" & "Debit" & "])) * 100 / IIf(Max([" & "Debit" & "]) = 0, Null, Max([" & "Debit" & "]))) as [" & "MVF_Debit" & "],Round(Sum([" & "Credit" & "]),2) as [" & "SumOfCredit" & "],Avg([" & "Credit" & "]) as [" & "AvgOfCredit" & "],Min([" & "Credit" & "]) as [" & "MinOfCredit" & "],Max([" & "Credit" & "]) as [" & "MaxOfCredit" & "],((Max([" & "Credit" & "]) - Min([" & "Credit" & "])) * 100 / IIf(Max([" & "Credit" & "]) = 0, Null, Max([" & "Credit" & "]))) as [" & "MVF_Credit" & "] From [" & Br_Org_SN & "$" & "] Group By [" & "LedgerName" & "] Order By [" & "LedgerName" & "] Asc"
 
             gREQryStr = gRQr
             Dim FFg As String = ""
@@ -62,12 +62,15 @@ Partial Public Class Frm_Assurance_MasterInfo
                     .LoadClassify()
                     .ExportToExcel()
                     FFg = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
 
             Try
-                ' FFg stays empty when binding returns False, so this select fails and the inner
-                ' Catch skips the renaming and formatting.
+                ' If this select fails, the inner Catch stops before the renaming and
+                ' formatting.
                 Globals.ThisAddIn.Application.Sheets(FFg).Select()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary"
@@ -84,10 +87,14 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Try
@@ -122,7 +129,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             ' 750.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=RC[-10]-RC[-5]"
             Globals.ThisAddIn.Application.ActiveSheet.Range("M2").Select()
-            Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("M2:" & "M" & Rws_Cnt_D & ""))
+            If Rws_Cnt_D > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("M2:" & "M" & Rws_Cnt_D & ""))
             Globals.ThisAddIn.Application.ActiveSheet.Range("M2:" & "M" & Rws_Cnt_D & "").Select()
             ' Pasting values replaces the formulas with fixed numbers.
             Globals.ThisAddIn.Application.Selection.Copy()
