@@ -7,8 +7,9 @@ Partial Public Class Frm_Assurance_MasterInfo
     Inherits System.Windows.Forms.Form
 
     Private Sub ListOfLedgers()
+        Dim cn As Object = Nothing
         Try
-            Dim cn, rs As Object
+            Dim rs As Object
             Dim qt As Excel.QueryTable
             Dim C1 As Integer
             cn = Nothing : rs = Nothing
@@ -43,6 +44,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 rs.CursorLocation = 3
                 rs.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group], $_ClosingBalance as [ClosingBalance] From  ListofAllLedgers", cn, 1, 3)
             Catch ex As Exception
+                If cn IsNot Nothing Then cn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -135,7 +137,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
         Catch ex As Exception
-
+            If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
         End Try
 
     End Sub
