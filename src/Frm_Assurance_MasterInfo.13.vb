@@ -86,8 +86,9 @@ Partial Public Class Frm_Assurance_MasterInfo
             .SortMethod = Excel.XlSortMethod.xlPinYin
             .Apply()
         End With
+        Dim prevDisplayAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
-            ' Stops Excel's dialog when no #N/A is found. Alerts stay off after this method.
+            ' Stops Excel's dialog when no #N/A is found. Alerts are restored after the replace.
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveSheet.Columns("D:E").Select
             ' Whole-cell matching blanks only cells that are exactly #N/A.
@@ -95,6 +96,8 @@ Partial Public Class Frm_Assurance_MasterInfo
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
         Catch ex As Exception
 
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevDisplayAlerts
         End Try
         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
     End Sub
