@@ -96,6 +96,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                 .Apply()
             End With
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("Account for Periodic could not be completed: " & ex.Message, "Account for Periodic", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+            If Not String.Equals(CStr(Globals.ThisAddIn.Application.ActiveSheet.Name), Act_ShtName, StringComparison.OrdinalIgnoreCase) Then Exit Sub
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").Select()
             ' xlWhole clears only cells that are exactly the error, not text that contains it.
