@@ -55,6 +55,8 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                 End Try
             Catch ex As Exception
+                If xcon IsNot Nothing Then xcon.Close()
+                xcon = Nothing
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -87,10 +89,13 @@ Partial Public Class Frm_Assurance_MasterInfo
             qy = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             cDs = New DataSet
-            qy.Refresh()
-            ' The connection stays open until Refresh has copied the rows onto the sheet.
-            xcon.Close()
-            xcon = Nothing
+            Try
+                qy.Refresh()
+            Finally
+                ' The connection stays open until Refresh has copied the rows onto the sheet.
+                xcon.Close()
+                xcon = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -245,6 +250,7 @@ SelectFirstCell:
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
