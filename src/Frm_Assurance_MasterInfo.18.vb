@@ -64,6 +64,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                 End Try
             Catch ex As Exception
+                If dbConnection IsNot Nothing Then dbConnection.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -96,9 +97,17 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             ' The query table is bound to the recordset at A1. The connection is closed only after
             ' Refresh has pulled the rows.
-            QryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            QryTbl.Refresh()
+            Try
+                QryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                QryTbl.Refresh()
+            Catch
+                recordset.Close()
+                dbConnection.Close()
+                Throw
+            End Try
+            recordset.Close()
+            recordset = Nothing
             dbConnection.Close()
             dbConnection = Nothing
 
@@ -255,9 +264,11 @@ SkipNegativeRows:
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("The report could not be completed. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show("The report could not be completed. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
