@@ -4,8 +4,8 @@ Partial Public Class Frm_Assurance_MasterInfo
     Inherits System.Windows.Forms.Form
 
     Private Sub CurrentAssetsCrBal()
+        Dim co1 As Object = Nothing
         Try
-            Dim co1 As Object
             Dim readerEx As Object
             Dim qt As QueryTable
 
@@ -46,6 +46,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                 End Try
             Catch exRs As Exception
+                If co1 IsNot Nothing Then co1.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -255,7 +256,9 @@ NoNegativeBalances:
 
 
         Catch ex As Exception
+            If co1 IsNot Nothing Then co1.Close()
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
