@@ -62,6 +62,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If con1 IsNot Nothing Then con1.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -88,11 +89,15 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
             ' The query table reads straight from the open recordset, so the connection is closed
             ' only after Refresh.
-            objqt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet()
-            objqt.Refresh()
-            con1.Close()
-            con1 = Nothing
+            Try
+                objqt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet()
+                objqt.Refresh()
+            Finally
+                oRs.Close()
+                con1.Close()
+                con1 = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -227,6 +232,7 @@ MinskipCleDelete:
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
