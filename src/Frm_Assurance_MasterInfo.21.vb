@@ -20,9 +20,9 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' </summary>
     Private Sub SundryDebtorsCrBal()
 
+        Dim adCon As Object = Nothing
         Try
             Dim objqt As QueryTable
-            Dim adCon As Object = Nothing
             Dim adRec As Object = Nothing
             Dim i As Integer
 
@@ -273,6 +273,10 @@ SelectFirstCell:
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If adCon IsNot Nothing Then
+                adCon.Close()
+                adCon = Nothing
+            End If
         End Try
 
     End Sub
