@@ -15,10 +15,10 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' </summary>
     Private Sub BankAccCrBal()
 
+        Dim cn As Object = Nothing
         Try
             Dim QT As Excel.QueryTable
             'recordset code
-            Dim cn As Object = Nothing
             Dim rs As Object = Nothing
             Try
                 ' The DSN must match the bitness of the host Excel process: 4-byte pointers mean
@@ -68,6 +68,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                 '-------------------------------
 
             Catch ex As Exception
+                Try
+                    If cn IsNot Nothing Then cn.Close()
+                Catch
+                End Try
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -252,6 +256,10 @@ extends:
 
 
         Catch ex As Exception
+            Try
+                If cn IsNot Nothing Then cn.Close()
+            Catch
+            End Try
             EndProgressBar()
 
         End Try
