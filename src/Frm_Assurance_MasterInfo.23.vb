@@ -64,13 +64,15 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' ADO constants: 3 is adUseClient. In the Open call, 1 is adOpenKeyset and 3 is
                 ' adLockOptimistic.
                 rs.CursorLocation = 3
-                rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Capital Account' And $_ClosingBalance > 0", conn, 1, 3)
+                rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Capital Account' And $_ClosingBalance < 0", conn, 1, 3)
                 Try
                     Call HttpReplace()
                 Catch ex As Exception
 
                 End Try
             Catch ex As Exception
+                conn.Close()
+                conn = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -108,6 +110,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             ' Refresh copies the recordset into the sheet, so it has to run before the connection
             ' is closed.
             QT.Refresh()
+            rs.Close()
             conn.Close()
             conn = Nothing
 
@@ -294,6 +297,7 @@ over4:
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
