@@ -21,11 +21,11 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' Primary Group are kept only when their boxes are checked.
     ''' </summary>
     Private Sub LoadLiabtDrBal()
+        Dim CnTallyError, cn, WaitFor1 As Object
+        Dim rs As Object
 
         Try
-            Dim CnTallyError, cn, WaitFor1 As Object
             Dim qt As QueryTable
-            Dim rs As Object
             Dim g As Integer
 
             Try
@@ -59,7 +59,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' 3 is a client-side cursor, and the open uses a keyset cursor (1) with optimistic
                 ' locking (3), so the query table can read the whole result.
                 rs.CursorLocation = 3
-                rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Loans (Liability)' And $_ClosingBalance > 0", cn, 1, 3)
+                rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Loans (Liability)' And $_ClosingBalance < 0", cn, 1, 3)
                 Try
                     GlobalVariable1.HttpReplace()
                 Catch ex As Exception
@@ -68,6 +68,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If cn IsNot Nothing Then cn.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -262,11 +263,22 @@ SkipDelete:
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Catch ex As Exception
-            ' Any other failure only ends the progress bar and shows no message.
+            ' Any other failure ends the progress bar, releases the Tally connection and shows
+            ' the error.
             GlobalVariable1.EndProgressBar()
+            Try
+                If rs IsNot Nothing Then rs.Close()
+            Catch
+            End Try
+            Try
+                If cn IsNot Nothing Then cn.Close()
+            Catch
+            End Try
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
