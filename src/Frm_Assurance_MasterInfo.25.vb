@@ -41,7 +41,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' 3 is the ADO client-side cursor. The open arguments 1 and 3 are a keyset cursor
                 ' and optimistic locking.
                 Obj_Rs.CursorLocation = 3
-                Obj_Rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Secured Loans' And $_ClosingBalance > 0", obj_Conn, 1, 3)
+                Obj_Rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Secured Loans' And $_ClosingBalance < 0", obj_Conn, 1, 3)
                 Try
                     GlobalVariable1.HttpReplace()
                 Catch ex As Exception
@@ -57,6 +57,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 GlobalVariable1.HttpReplace()
             Catch ex As Exception
             End Try
+            Try
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' A sheet of this name left from an earlier run makes the rename fail. The
@@ -72,13 +73,16 @@ Partial Public Class Frm_Assurance_MasterInfo
             Catch ex As Exception
 
             End Try
-            ' The query table writes the recordset starting at A1. The connection is closed only
-            ' after Refresh has copied the data onto the sheet.
+            ' The query table writes the recordset starting at A1. The recordset and connection are
+            ' closed once Refresh has copied the data onto the sheet, or when an earlier step fails.
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Obj_Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
             qt.Refresh()
+            Finally
+            Obj_Rs.Close()
             obj_Conn.Close()
             obj_Conn = Nothing
+            End Try
 
             Try
                 '  Cell A1 selection
