@@ -16,11 +16,11 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' order of the selects matters.
     ''' </summary>
     Private Sub UnsecureLoadDrBal()
+        Dim TallyConnection = Nothing
+        Dim DBAAdodbRecordset = Nothing
         Try
             'Load only customer with having dr balance
             Dim DBAQueryTable As Excel.QueryTable 'unsecured loans with Dr balance
-            Dim TallyConnection = Nothing
-            Dim DBAAdodbRecordset = Nothing
             Try
                 ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one; the DSN must match
                 ' because ODBC drivers are registered separately for each bitness.
@@ -55,7 +55,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' filled.
                 DBAAdodbRecordset.CursorLocation = 3
                 ' 1 and 3 are adOpenKeyset and adLockOptimistic.
-                DBAAdodbRecordset.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Unsecured Loans' And $_ClosingBalance > 0", TallyConnection, 1, 3)
+                DBAAdodbRecordset.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Unsecured Loans' And $_ClosingBalance < 0", TallyConnection, 1, 3)
                 Try
                     Call HttpReplace()
                 Catch ex As Exception
@@ -65,6 +65,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                CloseAdoObject(DBAAdodbRecordset)
+                CloseAdoObject(TallyConnection)
                 Exit Sub
             End Try
             Try
@@ -96,6 +98,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             DBAQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=DBAAdodbRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New System.Data.DataSet
             DBAQueryTable.Refresh()
+            CloseAdoObject(DBAAdodbRecordset)
             ' The connection is closed only after Refresh has written the rows.
             TallyConnection.Close()
             TallyConnection = Nothing
@@ -246,11 +249,23 @@ SkipDeleteRows:
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Catch ex As Exception
             EndProgressBar()
+            CloseAdoObject(DBAAdodbRecordset)
+            CloseAdoObject(TallyConnection)
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    Private Sub CloseAdoObject(ByRef obj As Object)
+        Try
+            If obj IsNot Nothing Then obj.Close()
+        Catch
+        End Try
+        obj = Nothing
     End Sub
 
 End Class
