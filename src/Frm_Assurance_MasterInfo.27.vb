@@ -11,7 +11,7 @@ Partial Public Class Frm_Assurance_MasterInfo
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Builds the current-liability sheet. Only ledgers with a closing balance above zero are
+    ''' Builds the current-liability sheet. Only ledgers with a closing balance below zero are
     ''' fetched, and rows are then dropped by sign. Columns stay fixed as A Name, B Parent, C
     ''' Primary Group and D Closing Balance until the optional columns are removed.
     ''' </summary>
@@ -51,7 +51,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' be closed after the query table refresh.
                 cRs.CursorLocation = 3
 
-                cRs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Current Liabilities' And $_ClosingBalance > 0", cCnt, 1, 3)
+                cRs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Current Liabilities' And $_ClosingBalance < 0", cCnt, 1, 3)
                 Try
                     HttpReplace()
                 Catch ex As Exception
@@ -59,6 +59,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
 
             Catch ex As Exception
+                cCnt.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -88,9 +89,15 @@ Partial Public Class Frm_Assurance_MasterInfo
             Catch ex As Exception
 
             End Try
-            QueryTable1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            QueryTable1.Refresh()
+            Try
+                QueryTable1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                QueryTable1.Refresh()
+            Catch ex As Exception
+                cRs.Close()
+                cCnt.Close()
+                Throw
+            End Try
             ' Closed only after Refresh has copied the recordset onto the sheet.
             cCnt.Close()
             cCnt = Nothing
@@ -262,6 +269,7 @@ SkipRowDelete:
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
