@@ -28,9 +28,9 @@ Partial Public Class Frm_Assurance_MasterInfo
 
     'Ledger
     Private Sub DutiesAndTaxesWithDrBal()
+        Dim Conn As Object = Nothing
         Try
 
-            Dim Conn As Object = Nothing
             Dim rs As Object = Nothing
 
             Try
@@ -80,10 +80,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                     ' adOpenKeyset and adLockOptimistic.
                     rs.CursorLocation = 3
 
-                    ' Only Duties & Taxes ledgers with a closing balance above zero are fetched.
+                    ' Only Duties & Taxes ledgers with a closing balance below zero are fetched.
                     ' The column order here fixes the A to D layout that the rest of the method
                     ' relies on.
-                    rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Duties & Taxes' And $_ClosingBalance > 0", Conn, 1, 3)
+                    rs.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Duties & Taxes' And $_ClosingBalance < 0", Conn, 1, 3)
 
                     Try
                         HttpReplace()
@@ -97,6 +97,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    If Conn IsNot Nothing AndAlso Conn.State <> 0 Then Conn.Close()
                     Exit Sub
 
                 End Try
@@ -342,6 +343,8 @@ SelectFirstCell:
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If Conn IsNot Nothing AndAlso Conn.State <> 0 Then Conn.Close()
+            MessageBox.Show("Unable to generate the report: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
