@@ -17,16 +17,17 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Partial Public Class Frm_Assurance_MasterInfo
 
     ''' <summary>
-    ''' Reads ledgers under Provisions with a positive closing balance into a new sheet. It then
+    ''' Reads ledgers under Provisions with a negative closing balance into a new sheet. It then
     ''' formats and filters the rows, drops unticked optional columns, and writes "No Records Found"
     ''' when nothing remains.
     ''' </summary>
     Private Sub ProvisionsWithDrBal()
+        Dim CnTally As Object = Nothing
 
         Try
 
 
-            Dim CnTally, cRst As Object
+            Dim cRst As Object
             Dim conn1 As Excel.QueryTable
 
 
@@ -66,7 +67,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' adLockOptimistic.
                 cRst.CursorLocation = 3
                 'Report Query
-                cRst.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where ($_PrimaryGroup = 'Provisions' Or $Parent = 'Provisions') And $_ClosingBalance > 0", CnTally, 1, 3)
+                cRst.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where ($_PrimaryGroup = 'Provisions' Or $Parent = 'Provisions') And $_ClosingBalance < 0", CnTally, 1, 3)
 
                 Try
                     HttpReplace()
@@ -76,6 +77,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             Catch ex As Exception
 
+                If CnTally IsNot Nothing AndAlso CnTally.State = 1 Then CnTally.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -307,7 +309,9 @@ SelectFirstCell:
 
         Catch ex As Exception
 
+            If CnTally IsNot Nothing AndAlso CnTally.State = 1 Then CnTally.Close()
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
     End Sub
