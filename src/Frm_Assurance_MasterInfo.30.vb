@@ -54,7 +54,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 orecordset2.CursorLocation = 3
                 ' 1 and 3 are adOpenKeyset and adLockOptimistic. Tally field names carry a "$"
                 ' prefix, which shows up in the returned headers.
-                orecordset2.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance > 0", oconnection, 1, 3)
+                orecordset2.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance < 0", oconnection, 1, 3)
 
                 Try
                     HttpReplace()
@@ -63,6 +63,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If oconnection IsNot Nothing Then oconnection.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -98,7 +99,12 @@ Partial Public Class Frm_Assurance_MasterInfo
             cDs = New System.Data.DataSet
             ' Refresh must run before the connection is closed, because the query table reads from
             ' the recordset opened on it.
-            ochapter.Refresh()
+            Try
+                ochapter.Refresh()
+            Catch
+                oconnection.Close()
+                Throw
+            End Try
             oconnection.Close()
             oconnection = Nothing
             Try
