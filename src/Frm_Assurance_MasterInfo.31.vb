@@ -21,9 +21,8 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' restores screen updating and returns without adding a sheet.
     ''' </summary>
     Private Sub Dir_InDirIncomesDrBal()
+        Dim objTallyConn, cRst As Object
         Try
-
-            Dim objTallyConn, cRst As Object
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
             Dim iRowCnt As Integer
             ' The DSN is chosen by process bitness: IntPtr.Size is 4 in 32-bit Excel and 8 in
@@ -62,7 +61,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' are the ADO values 1 and 3.
                 cRst.CursorLocation = 3
                 [cRst].Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers " & _
-                        "Where ($_PrimaryGroup = 'Direct Incomes' Or  $_PrimaryGroup = 'Indirect Incomes') And $_ClosingBalance > 0", _
+                        "Where ($_PrimaryGroup = 'Direct Incomes' Or  $_PrimaryGroup = 'Indirect Incomes') And $_ClosingBalance < 0", _
                         objTallyConn, 1, 3)
                 Try
                     GlobalVariable1.HttpReplace()
@@ -70,6 +69,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
 
             Catch ex As Exception
+                objTallyConn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -269,7 +269,13 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
         Catch ex As Exception
+            Try
+                If objTallyConn IsNot Nothing Then objTallyConn.Close()
+            Catch
+            End Try
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
