@@ -26,8 +26,9 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' no rows remain.
     ''' </summary>
     Private Sub Dir_InDirExpensesCrBal()
+        Dim objconnection As Object = Nothing
+        Dim objrs As Object = Nothing
         Try
-            Dim objconnection As Object
             Dim objcmd As Object
             Dim Qt As Excel.QueryTable
             objconnection = Nothing
@@ -59,7 +60,6 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
             Dim cnt As Integer = 1
-            Dim objrs As Object
             objrs = Nothing
             Try
                 objrs = CreateObject("ADODB.Recordset")
@@ -74,6 +74,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
 
             Catch ex As Exception
+                Try
+                    objconnection.Close()
+                Catch
+                End Try
                 Call EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -110,6 +114,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             cDs = New DataSet
             Qt.Refresh()
             ' The connection is closed only after Refresh has pulled the rows.
+            Call objrs.Close()
             Call objconnection.Close()
 
             objconnection = Nothing
@@ -260,7 +265,17 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
         Catch ex As Exception
+            Try
+                If objrs IsNot Nothing Then objrs.Close()
+            Catch
+            End Try
+            Try
+                If objconnection IsNot Nothing Then objconnection.Close()
+            Catch
+            End Try
             Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
