@@ -17,9 +17,9 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' caller.
     ''' </summary>
     Private Sub PrepaidExpensesWithCrBal()
+        Dim ODBCCon As Object = Nothing
         Try
             Dim QT As Excel.QueryTable
-            Dim ODBCCon As Object = Nothing
             Dim rsODBC As Object = Nothing
             Try
                 ' The DSN must match the bitness of the Excel process: 32-bit Excel uses the
@@ -65,6 +65,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Call EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    ODBCCon.Close()
                     Exit Sub
                 End Try
             End With
@@ -280,6 +281,10 @@ SkipNegativeRows:
             End Try
         Catch ex As Exception
             Call EndProgressBar()
+            Try
+                If ODBCCon IsNot Nothing Then ODBCCon.Close()
+            Catch
+            End Try
 
         End Try
     End Sub
