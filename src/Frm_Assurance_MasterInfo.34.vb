@@ -28,8 +28,8 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' data row remains. Every failure path calls EndProgressBar before leaving.
     ''' </summary>
     Private Sub StockOBCBWithZeroBalances_Old()
+        Dim Conn, rs As Object
         Try
-            Dim Conn, rs As Object
             Dim i, r As Integer
             Dim Queries As Excel.QueryTable
 
@@ -76,6 +76,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End Try
 
             Catch ex As Exception
+                If Conn IsNot Nothing Then Conn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -292,6 +293,11 @@ Jump:
             End Try
 
         Catch ip As Exception
+            Try
+                If rs IsNot Nothing Then rs.Close()
+                If Conn IsNot Nothing Then Conn.Close()
+            Catch
+            End Try
             EndProgressBar()
         End Try
     End Sub
