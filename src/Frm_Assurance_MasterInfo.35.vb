@@ -66,6 +66,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                odbcConnection.Close
+                odbcConnection = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -89,13 +91,18 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Delimiters()
             Catch ex As Exception
             End Try
-            NewQryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New Data.DataSet
-            ' Refresh copies the recordset onto the sheet from A1, with headers in row 1. Only
-            ' after this can the connection be closed.
-            NewQryTable.Refresh()
-            odbcConnection.Close
-            odbcConnection = Nothing
+            Try
+                NewQryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New Data.DataSet
+                ' Refresh copies the recordset onto the sheet from A1, with headers in row 1. Only
+                ' after this can the connection be closed.
+                NewQryTable.Refresh()
+            Finally
+                RecordSet.Close
+                RecordSet = Nothing
+                odbcConnection.Close
+                odbcConnection = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -188,6 +195,8 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
