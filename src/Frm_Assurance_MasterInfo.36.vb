@@ -41,9 +41,12 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
             Dim sql As String = "Select $Name from StockGroup"
             cnODB.Open()
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(sql, cnODB)
-            da.Fill(dt)
-            cnODB.Close()
+            Try
+                Dim da As OdbcDataAdapter = New OdbcDataAdapter(sql, cnODB)
+                da.Fill(dt)
+            Finally
+                cnODB.Close()
+            End Try
             ' If the ODBC step fails, this list stays empty. Every name, groups included, is then
             ' written as an item row.
             ArrLst_Items.Clear()
@@ -190,13 +193,13 @@ Partial Public Class Frm_Assurance_MasterInfo
             If Dgv_StockSummary.RowCount = 0 Then
                 ' The first argument is omitted and the second is After, so the new sheet goes
                 ' right after the current one and becomes the active sheet.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+                Dim NewSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Dim WorksheetNAME = GFName
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = WorksheetNAME
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(WorksheetNAME).Select()
+                NewSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
