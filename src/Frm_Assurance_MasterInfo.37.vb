@@ -68,6 +68,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                     Catch ex As Exception
 
+                        If Conn IsNot Nothing Then Conn.Close()
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -109,6 +110,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     ' field names, such as "$Name". After this the connection is no longer needed.
                     QT.Refresh()
 
+                    Rs.Close()
                     Conn.Close()
                     Conn = Nothing
 
