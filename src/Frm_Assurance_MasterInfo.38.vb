@@ -27,6 +27,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
     Private Sub RevenueLedgers()
         Try
+            Dim TallyRunningObj = Nothing
             Try
                 Dim xyFindQry As String = Nothing
                 Dim xyFalseIsAtTheEndOftheList As String = Nothing
@@ -34,7 +35,6 @@ Partial Public Class Frm_Assurance_MasterInfo
                 processThread.Show("Loading Revenue Ledgers Results...Please Wait")
                 Dim MyQt2 As Excel.QueryTable
 
-                Dim TallyRunningObj = Nothing
                 Dim MyRs As Object = Nothing
 
                 Try
@@ -83,6 +83,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Try
+                        TallyRunningObj.Close()
+                    Catch
+                    End Try
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -269,6 +273,10 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    If TallyRunningObj IsNot Nothing Then TallyRunningObj.Close()
+                Catch
+                End Try
             End Try
         Catch ex As Exception
 
