@@ -100,6 +100,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
@@ -122,10 +123,13 @@ Partial Public Class Frm_Assurance_MasterInfo
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
                 End Try
+                rsAdoRes.Close()
+                cnAdoCon.Close()
             Catch ex As Exception
             End Try
             ' The year text is read whether or not Rb_Custom is checked. For example, "2023" gives
@@ -1073,11 +1077,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Catch ex As Exception
                     End Try
                 Next
-                ' The save runs before entry 0 is moved to the front, so the saved file does not
-                ' yet have that final move. With an empty list, the Item(0) on the next line
-                ' throws into the Catch after this save has already run. With one entry, the loop
-                ' above does nothing.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                ' With an empty list, the Item(0) on the next line throws into the Catch. With one
+                ' entry, the loop above does nothing.
                 Globals.ThisAddIn.Application.Sheets(lb_ArrangeSheets.Items.Item(0).ToString).Activate
                 Globals.ThisAddIn.Application.Sheets(lb_ArrangeSheets.Items.Item(0).ToString).Move(Before:=Globals.ThisAddIn.Application.Sheets(1))
             Catch ex As Exception
@@ -1111,6 +1112,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End If
             Catch ex As Exception
             End Try
+            Try
+                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+            Catch ex As Exception
+            End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
@@ -1140,10 +1145,12 @@ Partial Public Class Frm_Assurance_MasterInfo
             EndProgressBar()
 
         Catch ex As Exception
-            ' Any unexpected error lands here, and Excel's display flags are switched back on
-            ' before the form closes.
+            ' Any unexpected error lands here, Excel's display flags are switched back on, and
+            ' the error is shown before the form closes.
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' Close does not end the method, so the two lines after it still run and restore alerts
         ' and screen updating.
