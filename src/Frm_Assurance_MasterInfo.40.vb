@@ -93,8 +93,8 @@ Partial Public Class Frm_Assurance_MasterInfo
     ''' corresponding ledger (columns F:G), keeping values only.
     ''' </summary>
     Private Sub AddingParentAndPrimaryGroup()
-        ' Any failure here silently skips the remaining lookup steps. The formatting blocks below
-        ' each have their own Try and still run.
+        ' Any failure here is reported and ends this procedure, so the formatting blocks below
+        ' do not run.
         Try
             ' Every step after this works on ActiveSheet and Selection, so this sheet must be
             ' selected first.
@@ -180,12 +180,14 @@ Partial Public Class Frm_Assurance_MasterInfo
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
 
         Try
-            ' Formatting is applied to whole columns, header included, and does not depend on the
-            ' lookup having succeeded.
+            ' Formatting is applied to whole columns, header included, and runs only after the
+            ' lookup steps above have completed.
             Globals.ThisAddIn.Application.ActiveSheet.Columns("C:D").Select()
 
             With Globals.ThisAddIn.Application.Selection
