@@ -12,7 +12,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' CountA of 1 means the column holds a single non-blank cell; row 1 is then read
                 ' as its header, so only columns with a header and no data are removed.
                 If (Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1) Then
-                    If Not (Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is System.DBNull.Value) Then
+                    If Not (Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is Nothing) Then
                         Dim colref As String = Nothing
                         colref = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value
                         ' Headers containing "Category" or "CostCentre" match anywhere in the
@@ -31,6 +31,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -41,7 +42,7 @@ Partial Public Class Frm_Assurance_MasterInfo
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Dim xls As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
         ' Runs right to left so a deletion never moves a column the loop has yet to visit.
-        For i As Integer = xls - 1 To 1 Step -1
+        For i As Integer = xls To 1 Step -1
             ' A blank header in row 1 marks the column for deletion, whatever the rows below it
             ' hold.
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value = "" Then
@@ -69,7 +70,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             Dim dt_Ledger As New DataTable
             ' HDR=YES makes row 1 the field names, so [Name] refers to the column whose header is
             ' "Name".
-            Dim OleCon As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            Using OleCon As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             OleCon.Open()
             ' A worksheet is addressed as its sheet name followed by "$". Group By returns each
             ' ledger name once, so the list has no duplicates.
@@ -80,6 +81,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             dt_Ledger = ds_getsheet.Tables(0)
             cmd.Cancel()
             OleCon.Close()
+            End Using
             For Each dr As DataRow In dt_Ledger.Rows
                 ' Values go in as read, so a row with no name can appear as an empty entry.
                 Chk_ListOfLedgers.Items.Add(dr(0))
