@@ -50,8 +50,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' below.
                 Tr_Led = Ledger
 
-                ' Only the first matching branch runs, so at most one kind of character is
-                ' rewritten per name. A name holding both "&" and "ô" gets only "&amp;". "&"
+                ' "&" and double quotes are each handled on their own first. Among accented
+                ' letters only the first matching branch runs, so at most one is rewritten. "&"
                 ' must be escaped because the name is placed as text inside the request XML.
                 ' Double quotes are dropped because the name sits between quote marks in
                 ' CHILDOF. Accented letters are sent as numeric character references, e.g. "ô"
@@ -61,12 +61,14 @@ Partial Public Class Frm_Assurance_MasterInfo
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) Then
+                End If
+                If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
                     Catch ex As Exception
@@ -540,11 +542,10 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' The message shows the escaped name, e.g. "A &amp; B".
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' Comparing a string to Nothing with "=" treats Nothing as "", so an empty
-                ' response also ends here. This leaves the whole method: later ledgers are not
-                ' fetched and no sheet is written.
+                ' response is also skipped here. The loop moves on to the next ledger.
                 If Source_Comp = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = Source_Comp
@@ -921,11 +922,14 @@ Partial Public Class Frm_Assurance_MasterInfo
                     query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     con1.Open()
-                    Dim sda As New Odbc.OdbcDataAdapter(query, con1)
+                    Try
+                        Dim sda As New Odbc.OdbcDataAdapter(query, con1)
 
-                    sda.Fill(table)
-
-                    con1.Close()
+                        sda.Fill(table)
+                    Finally
+                        con1.Close()
+                        con1.Dispose()
+                    End Try
 
                     For Each row As DataRow In table.Rows
                         ' Every ledger row in the table scans the whole grid, so the work is
