@@ -571,8 +571,10 @@ Partial Public Class Frm_Assurance_MasterInfo
 
 
         Catch ex As Exception
-            ' Any other failure only stops the progress bar. No message is shown.
+            ' Any other failure stops the progress bar, restores screen updating and shows the error.
             Call GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
         End Try
 #End Region
