@@ -50,7 +50,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
                     "<SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" & gReMinVal & Chr(34) & "</SVFROMDATE>" &
 "<SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" & gReMaxVal & Chr(34) & "</SVTODATE>" &
-                    "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                    "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
 "</STATICVARIABLES>" &
 "<REPORTNAME>Ledger Daily</REPORTNAME>" &
 "</REQUESTDESC>" &
@@ -77,7 +77,7 @@ Partial Public Class Frm_Assurance_MasterInfo
         "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
         "<SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" & gReMinVal & Chr(34) & "</SVFROMDATE>" &
 "<SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" & gReMaxVal & Chr(34) & "</SVTODATE>" &
-        "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+        "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
 "</STATICVARIABLES>" &
 "<REPORTNAME>Ledger Daily</REPORTNAME>" &
 "</REQUESTDESC>" &
@@ -258,6 +258,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             Catch exx As Exception
                 ' This runs when the rename is rejected, for example when the name is a duplicate.
                 ' "_" and the current second are appended, so "Cash" becomes "Cash_42".
+                If WorkSheetName1.Length > 28 Then WorkSheetName1 = WorkSheetName1.Substring(0, 28)
                 Globals.ThisAddIn.Application.ActiveSheet.Name = WorkSheetName1 & "_" & Now.Second
             End Try
             WorksheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -391,6 +392,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         ' This also runs after the outer catch. Early exits call EndProgressBar themselves before
         ' leaving.
