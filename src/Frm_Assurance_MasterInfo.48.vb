@@ -37,6 +37,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                    Call EndProgressBar()
                     Exit Sub
                 End If
             Catch ex As Exception
