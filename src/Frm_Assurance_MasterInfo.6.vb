@@ -79,6 +79,7 @@ Partial Class Frm_Assurance_MasterInfo
                 End Try
 
             Catch er As Exception
+                cnADO.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -100,6 +101,7 @@ Partial Class Frm_Assurance_MasterInfo
                 ' name unique.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Call GlobalVariable1.Delimiters()
@@ -110,10 +112,13 @@ Partial Class Frm_Assurance_MasterInfo
             GlobalVariable1.cDs = New System.Data.DataSet
             ' Refresh must finish before the connection is closed, because the sheet is filled
             ' from the open recordset.
-            objStartQuery.Refresh()
-
-            cnADO.Close()
-            cnADO = Nothing
+            Try
+                objStartQuery.Refresh()
+            Finally
+                rsADO.Close()
+                cnADO.Close()
+                cnADO = Nothing
+            End Try
 
             Try
 
@@ -312,9 +317,9 @@ Partial Class Frm_Assurance_MasterInfo
                 Try
                     ' The sheet is deleted under whichever name it was given above. Alerts are off
                     ' so Excel does not ask for confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
@@ -328,6 +333,9 @@ Partial Class Frm_Assurance_MasterInfo
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
