@@ -14,6 +14,8 @@ Partial Public Class Frm_Assurance_MasterInfo
         ' later sheet delete happen without prompts or flicker.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cnn As Object = Nothing
+        Dim recSet As Object = Nothing
         Try
             Dim querry As String = Nothing
             Dim cpy As String = Nothing
@@ -78,8 +80,6 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             cpy = "StatCompanyOperations"
 
-            Dim cnn As Object = Nothing
-            Dim recSet As Object = Nothing
             Dim qt As Excel.QueryTable
             Try
                 ' ODBC data sources are registered per bitness, so a 32-bit Excel process (pointer
@@ -138,7 +138,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' A workbook cannot hold two sheets with the same name, so if "EndYear" already
                 ' exists the millisecond of the current time is appended.
@@ -347,11 +347,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' Alerts are kept off so that Excel does not ask for confirmation before deleting
                 ' the sheet.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
-                Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete()
-                End Try
+                tmpSheet.delete()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 ' A failure while building or reading the sheet ends the progress bar and turns
@@ -362,6 +358,13 @@ Partial Public Class Frm_Assurance_MasterInfo
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Try
+                If recSet IsNot Nothing AndAlso recSet.State <> 0 Then recSet.Close()
+                If cnn IsNot Nothing AndAlso cnn.State <> 0 Then cnn.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
