@@ -49,7 +49,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Next
                 File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", list) ' Here you can write to file 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
 
@@ -131,9 +131,12 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     .LoadClassify()
                     .ExportToExcel()
-                    ' If FrmResultsEarlyBinding returns False, nSheetName stays empty, Sheets("")
-                    ' fails, and the Catch skips renaming and formatting.
+                    ' If FrmResultsEarlyBinding returns False, the Else below stops before any
+                    ' renaming or formatting.
                     nSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    GlobalVariable1.EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
@@ -143,7 +146,11 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Catch ex As Exception
                     ' The suffix is the current second (0–59), for example
                     ' "Transaction_Summary37", so it can still clash.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 ' Given the query's column order, C and D hold SumOfDebit and SumOfCredit.
@@ -153,10 +160,14 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
-
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
-
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
