@@ -238,13 +238,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        ' Only the first run of digits is kept, and the unit
-                                        ' is what remains after every number is stripped. For
-                                        ' example, ACTUALQTY "10 Nos" gives IE_Num "10" and
-                                        ' Qty " Nos", and a rate of "150.00/Nos" gives "150".
-                                        IE_Num = Regex.Match(IE_Qty, "\d+").Value.ToString
+                                        ' Only the first number is kept, with its decimal part,
+                                        ' and the unit is what remains after every number is
+                                        ' stripped. For example, ACTUALQTY "10 Nos" gives IE_Num
+                                        ' "10" and Qty " Nos", and a rate of "150.00/Nos" gives "150.00".
+                                        IE_Num = Regex.Match(IE_Qty, "\d+(?:\.\d+)?").Value.ToString
                                         Qty = Regex.Replace(IE_Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        IE_Price = Regex.Match(IE_Price, "\d+").Value.ToString
+                                        IE_Price = Regex.Match(IE_Price, "\d+(?:\.\d+)?").Value.ToString
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -325,9 +325,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        IE_Num = Regex.Match(IE_Qty, "\d+").Value.ToString
+                                        IE_Num = Regex.Match(IE_Qty, "\d+(?:\.\d+)?").Value.ToString
                                         Qty = Regex.Replace(IE_Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        IE_Price = Regex.Match(IE_Price, "\d+").Value.ToString
+                                        IE_Price = Regex.Match(IE_Price, "\d+(?:\.\d+)?").Value.ToString
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -503,9 +503,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                 End Try
                                 'quantity       
                                 Try
-                                    Num = Regex.Match(Qty, "\d+").Value.ToString
+                                    Num = Regex.Match(Qty, "\d+(?:\.\d+)?").Value.ToString
                                     UOM = Regex.Replace(Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Prc = Regex.Match(Prc, "\d+").Value.ToString
+                                    Prc = Regex.Match(Prc, "\d+(?:\.\d+)?").Value.ToString
 
                                 Catch ex As Exception
                                 End Try
@@ -596,9 +596,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                 End Try
                                 'quantity       
                                 Try
-                                    Num = Regex.Match(Qty, "\d+").Value.ToString
+                                    Num = Regex.Match(Qty, "\d+(?:\.\d+)?").Value.ToString
                                     UOM = Regex.Replace(Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Prc = Regex.Match(Prc, "\d+").Value.ToString
+                                    Prc = Regex.Match(Prc, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
@@ -662,9 +662,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    Mfg_Num = Regex.Match(Mfg_Qty, "\d+").Value.ToString
+                                    Mfg_Num = Regex.Match(Mfg_Qty, "\d+(?:\.\d+)?").Value.ToString
                                     Mfg_UntQty = Regex.Replace(Mfg_Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Mfg_CstPrcNum = Regex.Match(Mfg_CstPrcNum, "\d+").Value.ToString
+                                    Mfg_CstPrcNum = Regex.Match(Mfg_CstPrcNum, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
@@ -856,9 +856,12 @@ gt:
                     SQL_Query1 = ""
                     SQL_Query1 = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     Odbccon.Open()
-                    Dim dAdapter1 As New Odbc.OdbcDataAdapter(SQL_Query1, Odbccon)
-                    dAdapter1.Fill(dTable1)
-                    Odbccon.Close()
+                    Try
+                        Dim dAdapter1 As New Odbc.OdbcDataAdapter(SQL_Query1, Odbccon)
+                        dAdapter1.Fill(dTable1)
+                    Finally
+                        Odbccon.Close()
+                    End Try
 
                     ' Ledger names are compared case-insensitively with grid column 1. Each
                     ' match gets Parent in column 16 and the primary group in column 17. A
@@ -1385,6 +1388,7 @@ gt:
                         ' automatic font color because it is part of the colored range.
                         Globals.ThisAddIn.Application.ActiveSheet.Range("" & "" & "" & Rng & "").AutoFilter(Field:=13, Criteria1:="<0", Operator:=Excel.XlAutoFilterOperator.xlAnd)
                         Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                        Globals.ThisAddIn.Application.Selection.SpecialCells(Excel.XlCellType.xlCellTypeVisible).Select()
                         Globals.ThisAddIn.Application.Selection.Font.Color = -16776961
                         Globals.ThisAddIn.Application.Selection.Font.TintAndShade = 0
                         Globals.ThisAddIn.Application.ActiveSheet.Range("M1").Select()
