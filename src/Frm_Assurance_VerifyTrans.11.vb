@@ -91,6 +91,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT",
                             MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+                    cn.Close()
                     Exit Sub
                 End Try
 
@@ -153,6 +154,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
                 End Try
 
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
@@ -161,7 +163,10 @@ Partial Public Class Frm_Assurance_VerifyTrans
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItem"
                     CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItem_" & Now.Millisecond
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItem_" & Now.Millisecond
+                    Catch ex2 As Exception
+                    End Try
                     CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 End Try
 
@@ -180,8 +185,11 @@ Partial Public Class Frm_Assurance_VerifyTrans
                     .Refresh()
                 End With
 
-                'Closing Connection
-                cn.Close()
+                Finally
+                    'Closing Connection
+                    rs.Close()
+                    cn.Close()
+                End Try
                 ' The rows are already on the sheet after Refresh, so the connection is no longer
                 ' needed.
                 cn = Nothing
@@ -205,12 +213,12 @@ Partial Public Class Frm_Assurance_VerifyTrans
                     Globals.ThisAddIn.Application.Cells(1, 3).value = "Category"
 
 
-                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Opening Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 10).value = "Opening Rate"
-                    Globals.ThisAddIn.Application.Cells(1, 14).value = "Opening Value"
-                    Globals.ThisAddIn.Application.Cells(1, 13).value = "Closing Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 18).value = "Closing Rate"
-                    Globals.ThisAddIn.Application.Cells(1, 17).value = "Closing Value"
+                    Globals.ThisAddIn.Application.Cells(1, 4).value = "Opening Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Opening Rate"
+                    Globals.ThisAddIn.Application.Cells(1, 6).value = "Opening Value"
+                    Globals.ThisAddIn.Application.Cells(1, 7).value = "Closing Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 8).value = "Closing Rate"
+                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Closing Value"
 
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
 
@@ -236,14 +244,14 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
                     Try
 
-                        ' Selecting D2:F2 and then the entire columns right-aligns columns D to F.
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("D2:F2").Select()
+                        ' Selecting D2:I2 and then the entire columns right-aligns columns D to I.
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("D2:I2").Select()
 
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select()
 
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                         Try
-                            Globals.ThisAddIn.Application.ActiveSheet.Columns("D:H").EntireColumn.Select()
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns("D:I").EntireColumn.Select()
                             ' "Comma" is Excel's built-in thousands-separator number style.
                             Globals.ThisAddIn.Application.Selection.Style = "Comma"
                         Catch ex As Exception
