@@ -36,6 +36,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 rs.CursorLocation = 3
                 rs.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", cn, 1, 3)
             Catch ex As Exception
+                cn.Close()
+                cn = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -67,13 +69,18 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Catch ex As Exception
 
             End Try
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            qt.Refresh()
-            ' Refresh has already copied the rows into the sheet, so the connection is no longer
-            ' needed.
-            cn.Close()
-            cn = Nothing
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                qt.Refresh()
+            Finally
+                ' Refresh has already copied the rows into the sheet, so the recordset and
+                ' connection are no longer needed.
+                rs.Close()
+                rs = Nothing
+                cn.Close()
+                cn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
