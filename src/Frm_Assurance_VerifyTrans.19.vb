@@ -30,29 +30,26 @@ Partial Public Class Frm_Assurance_VerifyTrans
             For Each Item In Chk_SelectLedger.CheckedItems
                 LedgerName = Item.ToString
 
-                ' Only the first matching branch runs, so one kind of character is rewritten per
-                ' name. Example: "A & Â" becomes "A &amp; Â" with the Â left as typed. "&" is
-                ' escaped because the name is placed in XML text. Quote marks are dropped because
-                ' CHILDOF wraps the name in double quotes. Each accented letter becomes its
+                ' Ampersands, angle brackets and double quotes are each handled, plus the first
+                ' accented letter found. Example: "A & Â" becomes "A &amp; &#194;". "&" is
+                ' escaped because the name is placed in XML text. Double quotes are dropped because
+                ' CHILDOF wraps the name in them. Each accented letter becomes its
                 ' decimal character reference, e.g. Â, code point 194, becomes "&#194;".
                 If LedgerName.Contains("&") = True Then
                     Try
                         LedgerName = LedgerName.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
-                ElseIf LedgerName.Contains("'") = True Then
-                    Try
-                        LedgerName = LedgerName.Replace("'", "")
-                    Catch ex As Exception
-
-                    End Try
-                ElseIf LedgerName.Contains(ChrW(34)) = True Then
+                End If
+                LedgerName = LedgerName.Replace("<", "&lt;").Replace(">", "&gt;")
+                If LedgerName.Contains(ChrW(34)) = True Then
                     Try
                         LedgerName = LedgerName.Replace(ChrW(34), "")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Â") = True Then
+                End If
+                If LedgerName.Contains("Â") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Â", "&#194;")
                     Catch ex As Exception
@@ -965,14 +962,19 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
                         SqlQuery4 = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                         MyCon4.Open()
-                        Dim MyAdapter18 = New OdbcDataAdapter(SqlQuery4, MyCon4)
-                        MyAdapter18.Fill(MyDataTab4)
-                        MyCon4.Close()
+                        Try
+                            Dim MyAdapter18 = New OdbcDataAdapter(SqlQuery4, MyCon4)
+                            MyAdapter18.Fill(MyDataTab4)
+                        Finally
+                            MyCon4.Close()
+                            MyCon4.Dispose()
+                        End Try
 
                         ' Matching is by exact ledger name ignoring case, comparing $Name with
                         ' grid column 1. It walks every grid row for each returned ledger. Any
                         ' failure, such as an unreachable ODBC source, is swallowed, and columns 6
                         ' and 7 stay empty.
+                        If DGV_DisplayExt.ColumnCount < 8 Then DGV_DisplayExt.Columns.AddRange(DataGridViewParent, PrimaryGroup)
                         For Each row As DataRow In MyDataTab4.Rows
                             For i = 0 To (DGV_DisplayExt.RowCount - 1) Step +1
                                 If LCase(row(0)) = LCase(DGV_DisplayExt.Rows(i).Cells(1).Value) Then
@@ -1043,7 +1045,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                         Dim DeleteExistingSheet As String = GlobalVariable1.ListOfSheetNames(SheetName2)
                         Try
                             LedgerName1 = LedgerName.Replace("&amp;", "&")
-                            LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName)
+                            LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
                             LedgerName1 = LedgerName1.Replace(" ", "_")
 
                             Try
@@ -1061,7 +1063,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                             Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                         Catch ex As Exception
                             LedgerName2 = LedgerName.Replace("&amp;", "&")
-                            LedgerName2 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName)
+                            LedgerName2 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName2)
                             LedgerName2 = LedgerName2.Replace(" ", "_")
                             Try
                                 LedgerName2 = LedgerName2.Substring(0, 20)
@@ -1090,7 +1092,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                         Dim SheetFileName As String = GlobalVariable1.ListOfSheetNames(SheetName2)
                         Try
                             LedgerName1 = LedgerName.Replace("&amp;", "&")
-                            LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName)
+                            LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
                             LedgerName1 = LedgerName1.Replace(" ", "_")
                             Try
                                 LedgerName1 = LedgerName1.Substring(0, 31)
@@ -1100,7 +1102,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                             Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                         Catch ex As Exception
                             LedgerName2 = LedgerName.Replace("&amp;", "&")
-                            LedgerName2 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName)
+                            LedgerName2 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName2)
                             LedgerName2 = LedgerName2.Replace(" ", "_")
                             Try
                                 LedgerName2 = LedgerName2.Substring(0, 20)
