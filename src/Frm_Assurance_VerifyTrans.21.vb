@@ -16,9 +16,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
     ''' left.
     ''' </summary>
     Private Sub FixedAssetsDrBal()
+        Dim obj As Object = Nothing
         Try
 
-            Dim obj As Object = Nothing
             Dim objCmd As Object = Nothing
 
             Try
@@ -193,6 +193,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
             End Try
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            If obj IsNot Nothing Then
+                Try
+                    obj.Close()
+                Catch
+                End Try
+            End If
         End Try
     End Sub
 
