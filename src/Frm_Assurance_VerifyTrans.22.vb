@@ -18,7 +18,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
             ' HDR=YES treats the first sheet row as column headers, which lets the query select
             ' the [Name] column.
-            Dim oledbConn As OleDb.OleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & GlobalVariable1.s & ";Extended Properties=" & ControlChars.Quote & "Excel 12.0;HDR=YES;" & ControlChars.Quote)
+            Using oledbConn As OleDb.OleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & GlobalVariable1.s & ";Extended Properties=" & ControlChars.Quote & "Excel 12.0;HDR=YES;" & ControlChars.Quote)
             oledbConn.Open()
             ' Appending "$" addresses the whole worksheet as a table.
             Dim sql As String = ("Select [Name] From [" & Sh & "$]")
@@ -31,8 +31,10 @@ Partial Public Class Frm_Assurance_VerifyTrans
             For Each rw As DataRow In dt.Rows
                 Chk_ListOfLedgers.Items.Add(rw(0))
             Next
+            End Using
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
