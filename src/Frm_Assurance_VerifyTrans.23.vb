@@ -48,13 +48,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 ' The unescaped name is kept for column B of the result sheet.
                 LedName4FixedAssets = Ledger
 
-                ' Only one branch runs: the first character found in this order is rewritten, and
-                ' the rest of the name is left as it is. For example, "A & B" becomes "A &amp; B",
+                ' The first branch rewrites every special character of the name at once. For
+                ' example, "A & B" becomes "A &amp; B",
                 ' and "Ĉ" becomes "&#264;". Double quotes are dropped rather than escaped. Ledger
                 ' is placed into LEDGERNAME unescaped, so this is the only escaping it gets.
-                If Ledger.Contains("&") Then
+                If Ledger <> EscapeLedgerForRequest(Ledger) Then
                     Try
-                        Ledger = Ledger.Replace("&", "&amp;")
+                        Ledger = EscapeLedgerForRequest(Ledger)
                     Catch esemp1 As Exception
 
                     End Try
@@ -806,13 +806,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
                             Try
                                 If Transp.InnerText <> "" Then
                                     Trans(0) = Transp.InnerText
-                                    ' The first six characters are dropped, then the last
+                                    ' The first six characters of the trimmed text are dropped, then the last
                                     ' character of the trimmed text. For example, "abcdefghijkl"
                                     ' becomes "ghijk". Text of six characters or fewer makes
                                     ' Remove throw, so nothing is added for that voucher, and the
                                     ' later rows of this list move up by one.
-                                    Trans(0) = Trans(0).Remove(0, 6)
-                                    Trans(0) = Trans(0).Trim.Remove(Trans(0).Length - 1)
+                                    Trans(0) = Trans(0).Trim.Remove(0, 6)
+                                    Trans(0) = Trans(0).Trim.Remove(Trans(0).Trim.Length - 1)
                                 Else
                                     Trans(0) = "-"
                                 End If
@@ -892,7 +892,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Catch ex As Exception
                     ' If the reply cannot be read as XML, the ledger is listed as having no
                     ' records.
-                    NoRecord_All.Add(Ledger)
+                    If DGV_FixedAssets.RowCount > 0 Then NoRecord_All.Add(Ledger)
                     EndProgressBar()
                 End Try
                 ' The ledger is recorded in NoRecord_All and no result sheet is added.
@@ -1120,6 +1120,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
                 End If
 
+                If DGV_FixedAssets.RowCount = 0 Then GoTo donothing
                 Try
 
                     ' Empty voucher types are written as "-", so a blank in column C means the row
@@ -1275,11 +1276,21 @@ donothing:
             Me.Close()
 
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
         End Try
-        ' This runs even when the outer catch has swallowed an error.
+        ' This runs also after the outer catch has handled an error.
         EndProgressBar()
 
     End Sub
+
+    Private Function EscapeLedgerForRequest(ByVal name As String) As String
+        Dim result As String = name.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("'", "&apos;").Replace("""", "")
+        For Each c As Char In "ÂĈÊĜĤÎĴÔŜÛŴŶẐâĉêĝĥîĵôŝûŵŷẑ"
+            result = result.Replace(c.ToString(), "&#" & AscW(c) & ";")
+        Next
+        Return result
+    End Function
 
 End Class
