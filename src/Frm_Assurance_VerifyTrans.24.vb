@@ -84,7 +84,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
         Dim ColIndex As Integer
         ColCnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
         ' Runs right to left so each deletion shifts only columns already checked.
-        For ColIndex = ColCnt - 1 To 1 Step -1
+        For ColIndex = ColCnt To 1 Step -1
             ' An empty header deletes the whole column, including its data.
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColIndex).Value = "" Then
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColIndex).EntireColumn.Delete
