@@ -16,6 +16,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
         ' the user.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim oCompany As Object = Nothing
+        Dim TempSheet As Object = Nothing
 
         Try
             Dim TlyFields As String
@@ -37,7 +39,6 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
             TlyTable = "StatCompanyOperations"
 
-            Dim oCompany As Object
             Dim oCommand As Object
             Dim CompanyQt As Excel.QueryTable
             oCompany = Nothing
@@ -82,6 +83,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Catch ex As Exception
                 ' An exception from HttpReplace here is not caught locally. It reaches the outer
                 ' handler, which also ends the progress bar.
+                If oCompany IsNot Nothing Then oCompany.Close()
+                oCompany = Nothing
                 HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -91,7 +94,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             ' The name is kept in TempSheetName because the sheet is deleted by this name at the
             ' end.
@@ -342,6 +345,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete()
+                TempSheet = Nothing
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
@@ -352,6 +356,14 @@ Partial Public Class Frm_Assurance_VerifyTrans
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            If TempSheet IsNot Nothing Then TempSheet.Delete()
+            TempSheet = Nothing
+            If oCompany IsNot Nothing Then oCompany.Close()
+            oCompany = Nothing
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
