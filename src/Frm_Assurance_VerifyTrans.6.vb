@@ -96,6 +96,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If cn IsNot Nothing Then cn.Close()
+                cn = Nothing
                 Me.Close()
                 Exit Sub
             End Try
@@ -118,6 +120,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim sTempSheet As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             Try
                 Delimiters()
             Catch ex As Exception
@@ -336,10 +339,10 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 ' DisplayAlerts is set to False just above, so this delete runs without a
                 ' confirmation prompt.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sTempSheet).delete()
                 Catch ex As Exception
                     '(7/3/2019) start
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sTempSheet).delete()
                     '(7/3/2019) end
                 End Try
 
@@ -354,6 +357,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
 
