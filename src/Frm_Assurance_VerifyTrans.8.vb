@@ -31,9 +31,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Ledger = Selected_StockItem
 
             ' This is an ElseIf chain, so only the first character kind found, in this order, is
-            ' rewritten. A name holding both "&" and "Â" gets only the "&" escaped. The name goes
-            ' into element text at LEDGERNAME, so "&" has to become "&amp;". Each accented letter
-            ' is sent as a numeric character reference.
+            ' rewritten. A name holding both "&" and "Â" gets only the "&" escaped. Ledger is used
+            ' to pick the letter that repairs the reply below; the request at LEDGERNAME escapes
+            ' the name itself, with every non-ASCII letter as a numeric character reference.
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -221,7 +221,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 RequestXML = RequestXML + "<STATICVARIABLES>"
 
                 RequestXML = RequestXML + "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>"
-                RequestXML = RequestXML + "<LEDGERNAME>" & Ledger & "</LEDGERNAME>"
+                RequestXML = RequestXML + "<LEDGERNAME>" & EscapeLedgerName(Selected_StockItem) & "</LEDGERNAME>"
 
 
                 RequestXML = RequestXML + "</STATICVARIABLES>"
@@ -528,7 +528,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
             NewXML3 = NewXML
 
             ' Clipboard.SetText throws on a null or empty string. The outer Catch then ends the
-            ' main Try, and execution resumes at Del_EmpCol.
+            ' main Try, and execution resumes after it.
             Clipboard.SetText(NewXML3)
 
             Dim newwsWorksheet As Object
@@ -733,8 +733,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
                                 ' This drops the first six characters, trims, then drops the last
                                 ' character. Text shorter than six characters throws at Remove(0,
                                 ' 6). Exactly six characters, or a remainder of only spaces,
-                                ' leaves an empty string, so Remove(-1) throws. In both cases no
-                                ' entry is added for that voucher.
+                                ' leaves an empty string, so Remove(-1) throws. In both cases "-"
+                                ' is added for that voucher.
                                 VchNumValue = VchNumValue.Remove(0, 6)
                                 VchNumValue = VchNumValue.Trim()
                                 VchNumValue = VchNumValue.Remove(VchNumValue.Length - 1)
@@ -744,6 +744,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                             VchNumArraylist.Add(VchNumValue)
 
                         Catch ex As Exception
+                            VchNumArraylist.Add("-")
 
                         End Try
                     Next
@@ -809,7 +810,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                         End Try
 
                         Try
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Selected_StockItem
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
 
                         Catch ex As Exception
@@ -1090,6 +1091,11 @@ Ending:
             End Try
 
 CheckColumnName:
+            If DGV_LedVch_Summary.RowCount = 0 Then
+                GlobalVariable1.EndProgressBar()
+                Me.Close()
+                Exit Sub
+            End If
             Try
                 GlobalVariable1.EndProgressBar()
 
@@ -1133,6 +1139,11 @@ CheckColumnName:
         Catch ex As Exception
 
         End Try
+
+        If DGV_LedVch_Summary.RowCount = 0 Then
+            GlobalVariable1.EndProgressBar()
+            Exit Sub
+        End If
 
         Del_EmpCol()
 
@@ -1248,14 +1259,36 @@ CheckColumnName:
             Globals.ThisAddIn.Application.ActiveSheet.Name = strName
         Catch ex As Exception
             ' The retry appends the current second, 0 to 59; for example, "Cash" taken at second 7
-            ' becomes "Cash_7". This attempt has no Catch of its own, so a failure here leaves the
-            ' method.
+            ' becomes "Cash_7". If this attempt also fails, the sheet keeps its current name.
             strName = strName.Replace(" ", "_")
-            Globals.ThisAddIn.Application.ActiveSheet.Name = strName & "_" & DateAndTime.Now.Second
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = strName & "_" & DateAndTime.Now.Second
+            Catch ex2 As Exception
+
+            End Try
         End Try
 
         Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
         GlobalVariable1.EndProgressBar()
 
     End Sub
+
+    Private Function EscapeLedgerName(ByVal name As String) As String
+        Dim s As String = SecurityElement.Escape(name)
+        Dim sb As New StringBuilder()
+        Dim i As Integer = 0
+        Do While i < s.Length
+            If Char.IsSurrogatePair(s, i) Then
+                sb.Append("&#" & Char.ConvertToUtf32(s, i) & ";")
+                i += 2
+            ElseIf Convert.ToInt32(s.Chars(i)) > 127 Then
+                sb.Append("&#" & Convert.ToInt32(s.Chars(i)) & ";")
+                i += 1
+            Else
+                sb.Append(s.Chars(i))
+                i += 1
+            End If
+        Loop
+        Return sb.ToString()
+    End Function
 End Class
