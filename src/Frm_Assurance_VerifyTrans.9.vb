@@ -30,9 +30,9 @@ Partial Public Class Frm_Assurance_VerifyTrans
         sql = "'" & EscapeSqlLiteral(Txt_StartingPeriod.Text) & "' as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
         sql1 = "'" & EscapeSqlLiteral(Txt_EndingPeriod.Text) & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
 
+        Dim objCon As Object = Nothing
         Try
             Call STartProgressBar()
-            Dim objCon As Object = Nothing
             Dim objrs As Object = Nothing
             Dim QT As Excel.QueryTable
             ' Open Connection and select records
@@ -76,6 +76,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 End Try
             Catch ex As Exception
                 Call EndProgressBar()
+                objCon.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -93,8 +94,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
                 TblName = "TrailBalance"
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
                 TblName = "TrailBalance" & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = TblName
             End Try
 
             Try
@@ -119,7 +120,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 End Try
             Catch ex As Exception
                 Call EndProgressBar()
-
+                objCon.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -293,6 +294,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 ' The temporary sheet is removed only after its rows were pasted onto the original
                 ' sheet.
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TblName).delete
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.Sheets(Org_ShtName).Select
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
                 Try
@@ -316,7 +318,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
                 End Try
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Columns("F:G").EntireColumn.Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("E:F").EntireColumn.Select()
                     Globals.ThisAddIn.Application.Selection.Style = "Comma"
                 Catch ex As Exception
 
@@ -325,9 +327,11 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
                 Call EndProgressBar()
-
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
+            If objCon IsNot Nothing Then objCon.Close()
             Call EndProgressBar()
 
         End Try
