@@ -80,7 +80,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
             Catch ex As Exception
             End Try
 
-            Dim strArr = XmlStr.Split(Environment.NewLine)
+            Dim strArr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines As New List(Of String)(strArr)
 
             ' Walks backwards so RemoveAt does not shift lines that are still to be checked.
@@ -91,6 +91,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
 
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\" & "test_Db.XML", lines)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
