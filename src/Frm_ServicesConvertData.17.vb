@@ -125,21 +125,29 @@ Partial Public Class Frm_ServicesConvertData
     ''' digit count in Txt_RoundOff.
     ''' </summary>
     Private Sub RoundingOff()
+        Dim copied As Boolean = False
+        Dim prevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             Dim currentSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.Sheets(If(currentSheetName, "")).Select()
             ' Excel makes the new copy the active sheet, so the copy is what gets renamed and what
             ' the steps below round, while the original sheet keeps its values.
             Globals.ThisAddIn.Application.Sheets(If(currentSheetName, "")).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+            copied = True
             ' If a sheet with this name already exists, Excel refuses the rename, and the Catch
             ' skips the selection, alert and save steps below.
             Globals.ThisAddIn.Application.ActiveSheet.Name = currentSheetName & "_Copy"
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-            ' Alerts stay off after this point, because this method does not turn them back on.
+            ' Alerts are off only for the save; the Finally below restores them.
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
-
+            If Not copied Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevAlerts
         End Try
 
 
