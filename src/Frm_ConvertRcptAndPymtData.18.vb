@@ -182,10 +182,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     ''' values.
     ''' </summary>
     Private Sub RoundingOff()
+        Dim copied As Boolean = False
+        Dim prevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             Dim Ac_SheetName As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name)
             Globals.ThisAddIn.Application.Sheets(Ac_SheetName).Select()
             Globals.ThisAddIn.Application.Sheets(Ac_SheetName).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+            copied = True
             ' If a sheet with this name already exists, the rename fails and is caught, and
             ' rounding goes ahead on the copy under its default name.
             Globals.ThisAddIn.Application.ActiveSheet.Name = Ac_SheetName & "_Copy"
@@ -193,7 +196,12 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
-
+            If Not copied Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevAlerts
         End Try
         'This adding arraylist not in check box change event.. problem arising because frequent change of checkbox change event
         If rb_SingleCredit.Checked = True Then
