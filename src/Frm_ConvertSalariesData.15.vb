@@ -50,6 +50,8 @@ Partial Public Class Frm_ConvertSalariesData
 
 
         Dim ActiveSheet As String
+        Dim copied As Boolean = False
+        Dim prevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
 
         Try
 
@@ -60,16 +62,21 @@ Partial Public Class Frm_ConvertSalariesData
             ' The copy is placed after the source and becomes the active sheet, so every later
             ' step edits the copy and leaves the source sheet unchanged.
             Globals.ThisAddIn.Application.Sheets(ActiveSheet).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
+            copied = True
             Globals.ThisAddIn.Application.ActiveSheet.Name = (ActiveSheet & "_Copy")
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-            ' Excel alerts stay off for the rest of the run, so the save and later edits raise no
-            ' prompts.
+            ' Excel alerts are off only for the save; the Finally below restores them.
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
         Catch ex As Exception
-
+            If Not copied Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevAlerts
         End Try
 
         Try
