@@ -48,6 +48,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                 End Try
             Catch ex As Exception
+                If obj_Conn IsNot Nothing Then obj_Conn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
