@@ -278,6 +278,7 @@ SelectFirstCell:
                 adCon.Close()
                 adCon = Nothing
             End If
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
