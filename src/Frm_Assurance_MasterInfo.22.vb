@@ -11,7 +11,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
     ''' <summary>
     ''' Builds the LL_BankAccountWithCrBal sheet from Tally ledgers over ODBC. Any unexpected error
-    ''' ends the progress bar without a message.
+    ''' ends the progress bar and shows the error.
     ''' </summary>
     Private Sub BankAccCrBal()
 
@@ -261,7 +261,7 @@ extends:
             Catch
             End Try
             EndProgressBar()
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
