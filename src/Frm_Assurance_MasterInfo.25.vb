@@ -239,6 +239,7 @@ Skip_Delete:
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
