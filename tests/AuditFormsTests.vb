@@ -72,6 +72,22 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ContraBalancesListTheDutiesAndTaxesLedgersWithADebitBalance()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Assurance_MasterInfo)(AddressOf host.Ribbon.Mnu_TCAAT_ContraBalance.PerformClick,
+            Sub(f)
+                f.Chk_DutiesTaxesDrBal.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Assert.Contains(texts, Function(t) t.Contains("Successfully Imported the Contra Balances related Reports."))
+        ' The input tax ledgers carry debit balances; the output tax ledgers, credit ones, stay off.
+        Dim duties = made.Single(Function(s) s.Key.StartsWith("LL_DutiesTaxesWithDrBal")).Value
+        Assert.Contains(duties, Function(r) CStr(r("Name")) = "Input IGST" AndAlso Sheets.Amount(r, "ClosingBalance") = -15840D)
+        Assert.All(duties, Sub(r) Assert.True(Sheets.Amount(r, "ClosingBalance") < 0D, CStr(r("Name"))))
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsRunTheStagedVerificationsOfTheTickedBoxes()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
