@@ -110,6 +110,24 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsLeaveTheUsersOwnEndYearSheet()
+        ' Opening the form reads the year's end through a sheet of its own, named EndYear_... when the user already has an EndYear.
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     ws.Name = "EndYear"
+                     ws.Range("A1").Value = "Budget"
+                 End Sub)
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick, Sub(f) f.Btn_Cancel.PerformClick(), texts)
+        host.Run(Sub()
+                     Assert.Equal("Budget", CStr(host.Excel.ActiveWorkbook.Worksheets("EndYear").Range("A1").Value))
+                     host.Excel.DisplayAlerts = False
+                     host.Excel.ActiveWorkbook.Worksheets("EndYear").Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsOverdueReportsEachListOnlyTheirOwnBills()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
