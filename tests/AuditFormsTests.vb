@@ -128,6 +128,24 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsDailyBreakUpsLeaveTheSheetBeforeALedgerWithoutVouchers()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
+            Sub(f)
+                f.Chk_Negativeledger.Checked = True
+                f.Chk_NegLedgerDlyBrkUps.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' Zeta Industries, a creditor with a debit opening balance, has no vouchers in the year: it gets no
+        ' sheet, and the Input SGST break-up made just before it keeps its name and its four lines.
+        Dim sgst = made.Single(Function(s) s.Key.StartsWith("InputSGST")).Value
+        Assert.Equal(4, sgst.Count)
+        Assert.All(sgst, Sub(r) Assert.Equal("Input SGST", CStr(r("LedgerName"))))
+        Assert.DoesNotContain(made.Keys, Function(k) k.StartsWith("Zeta"))
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsOverdueReportsEachListOnlyTheirOwnBills()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
