@@ -146,6 +146,21 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsRelatedPartyLinesCarryTheirLedgersParent()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
+            Sub(f)
+                f.Chk_RelatedParty.Checked = True
+                f.Chk_Parent.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' Delta Enterprises, the one related party, bought in Sales 5; its own line is under Sundry Debtors.
+        Dim lines = made.Single(Function(s) s.Key.StartsWith("DeltaEnterprises")).Value
+        Assert.Equal("Sundry Debtors", CStr(lines.Single(Function(r) CStr(r("LedgerName")) = "Delta Enterprises")("Parent")))
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsOverdueReportsEachListOnlyTheirOwnBills()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
