@@ -17,8 +17,7 @@ Partial Public Class Frm_AuditSummaries
         Dim LastRow As Integer
         For Each Ln In Chk_SelectLedger1.CheckedItems
             Ledger = Ln.ToString
-            ' Only the first matching branch runs, so a name holding both '&' and a quote is only
-            ' escaped for '&'.
+            ' Each check below runs in turn, so a name with both '&' and a quote has both handled.
             If Ledger.Contains("&") Then
                 Try
                     ' The name goes straight into the XML request, so a bare '&' would make it
@@ -26,11 +25,13 @@ Partial Public Class Frm_AuditSummaries
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("'") Then
+            End If
+            If Ledger.Contains("'") Then
                 Try
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("""") Then
+            End If
+            If Ledger.Contains("""") Then
                 Try
                     ' Double quotes are stripped from the name, not escaped, so the name that is
                     ' requested differs from the one shown in the list.

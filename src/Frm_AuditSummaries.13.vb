@@ -34,19 +34,21 @@ Partial Public Class Frm_AuditSummaries
 
             Ledger = Item.ToString()
 
-            ' Only the first matching case is applied: a name containing both & and a double quote
-            ' gets & escaped but keeps the quote. The & must become &amp; because the name is
+            ' Each check below runs in turn: a name containing both & and a double quote gets &
+            ' escaped and the quote dropped. The & must become &amp; because the name is
             ' concatenated into the request XML.
             If (Ledger.Contains("&")) Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
-            ElseIf (Ledger.Contains("'")) Then
+            End If
+            If (Ledger.Contains("'")) Then
                 Try
                 Catch ex As Exception
                 End Try
-            ElseIf (Ledger.Contains("""")) Then
+            End If
+            If (Ledger.Contains("""")) Then
                 Try
                     Ledger = Ledger.Replace("""", "")
                 Catch ex As Exception

@@ -48,20 +48,22 @@ Partial Public Class Frm_AuditSummaries
         For Each chk In Chk_RevSelectLedgers.CheckedItems
             Ledger = chk.ToString
             ' The ledger name goes straight into the request XML, so a bare "&" would make the
-            ' request malformed. Only the first matching branch runs: a name holding both "&" and
-            ' a double quote keeps the quote.
+            ' request malformed. Each check below runs in turn, so every listed character is
+            ' handled.
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("'") Then
+            End If
+            If Ledger.Contains("'") Then
                 Try
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains(Chr(34)) Then
+            End If
+            If Ledger.Contains(Chr(34)) Then
                 Try
                     ' Double quotes are dropped, not escaped. The grid and NoRecord_All then show
                     ' the name without them.

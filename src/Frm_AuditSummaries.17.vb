@@ -52,22 +52,23 @@ Partial Public Class Frm_AuditSummaries
 
 
                 ' The name is placed inside LEDGERNAME in the XML request at 236, so "&" must
-                ' become "&amp;" for the request to be well-formed. The branches form one ElseIf
-                ' chain, so only the first matching character is handled per name. For example,
-                ' "Côté & Co" gets only "&amp;" and keeps the "ô" raw, while "Côté" becomes
-                ' "C&#244;té". Characters not listed here pass through unchanged.
+                ' become "&amp;" for the request to be well-formed. Each check below runs in turn,
+                ' so every listed character is handled: "Côté & Co" becomes "C&#244;té &amp; Co".
+                ' Characters not listed here pass through unchanged.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("'") Then
+                End If
+                If Ledger.Contains("'") Then
                     Try
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("""") Then
+                End If
+                If Ledger.Contains("""") Then
                     Try
                         ' Double quotes are dropped from the name rather than escaped, so the
                         ' request asks for the name without them.
@@ -75,157 +76,183 @@ Partial Public Class Frm_AuditSummaries
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Â") Then'#194;
+                End If
+                If Ledger.Contains("Â") Then'#194;
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then'#264;
+                End If
+                If Ledger.Contains("Ĉ") Then'#264;
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") Then'#202;
+                End If
+                If Ledger.Contains("Ê") Then'#202;
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then'#284;
+                End If
+                If Ledger.Contains("Ĝ") Then'#284;
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then'#292;
+                End If
+                If Ledger.Contains("Ĥ") Then'#292;
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") Then'#206;
+                End If
+                If Ledger.Contains("Î") Then'#206;
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then'#308;
+                End If
+                If Ledger.Contains("Ĵ") Then'#308;
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") Then'#212;
+                End If
+                If Ledger.Contains("Ô") Then'#212;
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then'#348;
+                End If
+                If Ledger.Contains("Ŝ") Then'#348;
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") Then'#219;
+                End If
+                If Ledger.Contains("Û") Then'#219;
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then'#372;
+                End If
+                If Ledger.Contains("Ŵ") Then'#372;
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then'#374;
+                End If
+                If Ledger.Contains("Ŷ") Then'#374;
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then'#7824;
+                End If
+                If Ledger.Contains("Ẑ") Then'#7824;
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("â") Then'#226;
+                End If
+                If Ledger.Contains("â") Then'#226;
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then'#265;
+                End If
+                If Ledger.Contains("ĉ") Then'#265;
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") Then'#234;
+                End If
+                If Ledger.Contains("ê") Then'#234;
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then'#285;
+                End If
+                If Ledger.Contains("ĝ") Then'#285;
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then'#293;
+                End If
+                If Ledger.Contains("ĥ") Then'#293;
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") Then'#238;
+                End If
+                If Ledger.Contains("î") Then'#238;
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then'#309;
+                End If
+                If Ledger.Contains("ĵ") Then'#309;
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") Then'#244;
+                End If
+                If Ledger.Contains("ô") Then'#244;
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then'#349;
+                End If
+                If Ledger.Contains("ŝ") Then'#349;
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") Then'#251;
+                End If
+                If Ledger.Contains("û") Then'#251;
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then'#373;
+                End If
+                If Ledger.Contains("ŵ") Then'#373;
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then'#375;
+                End If
+                If Ledger.Contains("ŷ") Then'#375;
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then'#7825;
+                End If
+                If Ledger.Contains("ẑ") Then'#7825;
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")
                     Catch ex As Exception
@@ -246,9 +273,8 @@ Partial Public Class Frm_AuditSummaries
 
                     ' The response is decoded with the same character that was escaped into the
                     ' request. Every "?" and every U+FFFD replacement character anywhere in the
-                    ' response becomes that character, not only those within the ledger name. The
-                    ' escape chain handles one character class per name, so only that one is
-                    ' restored.
+                    ' response becomes that character, not only those within the ledger name. Only
+                    ' the first one found is restored.
                     If Ledger.Contains("&#194;") Then
                         Try
                             output = output.Replace("?", "Â")

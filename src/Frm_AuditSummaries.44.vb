@@ -53,22 +53,24 @@ Partial Public Class Frm_AuditSummaries
 
                 ' The name is placed as element text inside the XML request, so "&" must become
                 ' "&amp;" for the request to be well formed. The listed accented characters are
-                ' sent as numeric character references. Each name goes through at most one branch,
-                ' and the first character found in the order listed decides which one.
+                ' sent as numeric character references. Each check below runs in turn, so every
+                ' listed character found is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("'") Then
+                End If
+                If Ledger.Contains("'") Then
                     Try
 
                     Catch ex As Exception
 
                     End Try
 
-                ElseIf Ledger.Contains("""") Then
+                End If
+                If Ledger.Contains("""") Then
 
                     Try
                         ' Double quotes are dropped from the name rather than escaped.
@@ -79,7 +81,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     Try
 
                         ' The reference holds the character's Unicode code point in decimal. Â is
@@ -91,7 +94,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
 
                     Try
 
@@ -102,7 +106,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
 
                     Try
 
@@ -112,7 +117,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
 
                     Try
 
@@ -122,7 +128,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
 
                     Try
 
@@ -132,7 +139,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
 
                     Try
 
@@ -143,7 +151,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
 
                     Try
 
@@ -154,7 +163,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
 
                     Try
 
@@ -164,7 +174,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
 
                     Try
 
@@ -174,7 +185,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
 
                     Try
 
@@ -184,7 +196,8 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
 
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
 
                     Try
 
@@ -195,7 +208,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
 
                     Try
 
@@ -206,7 +220,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
 
                     Try
 
@@ -217,7 +232,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
 
                     Try
 
@@ -228,7 +244,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
 
                     Try
 
@@ -239,7 +256,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
 
                     Try
 
@@ -250,7 +268,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
 
                     Try
 
@@ -261,7 +280,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
 
                     Try
 
@@ -272,7 +292,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
 
                     Try
 
@@ -283,7 +304,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
 
                     Try
 
@@ -294,7 +316,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
 
                     Try
 
@@ -305,7 +328,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
 
                     Try
 
@@ -316,7 +340,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
 
                     Try
 
@@ -327,7 +352,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
 
                     Try
 
@@ -338,7 +364,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
 
                     Try
 
@@ -349,7 +376,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
 
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
 
                     Try
 

@@ -46,12 +46,14 @@ Partial Public Class Frm_AuditSummarise_Report
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("'") Then
+            End If
+            If Ledger.Contains("'") Then
                 Try
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("""") Then
+            End If
+            If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")
                 Catch ex As Exception

@@ -45,20 +45,22 @@ Partial Public Class Frm_AuditSummarise_Report
         Globals.ThisAddIn.Application.ScreenUpdating = False
         For Each items In Chk_SelectLedger.CheckedItems
             Ledger = items.ToString
-            ' The branches are exclusive. A name holding both & and a double quote only has the &
-            ' escaped.
+            ' Each check below runs in turn, so a name holding both & and a double quote has both
+            ' handled.
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("'") Then
+            End If
+            If Ledger.Contains("'") Then
                 Try
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains(Chr(34)) Then
+            End If
+            If Ledger.Contains(Chr(34)) Then
                 Try
                     ' Double quotes are dropped from the name that is sent.
                     Ledger = Ledger.Replace(Chr(34), "")

@@ -31,9 +31,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' Ledger is a field and keeps the escaped form, so the progress message below
                 ' shows "&amp;" for "&".
                 Ledger = Ledger_Name.ToString
-                ' Only the first matching branch runs. A name holding both "&" and "ê" gets only
-                ' its "&" escaped, and a name with two different circumflex letters gets only the
-                ' first one in this list replaced.
+                ' Each check below runs in turn, so every listed character found is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         ' The name is placed as text inside CHILDOF in the request XML, where an
@@ -42,7 +40,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("""") Then
+                End If
+                If Ledger.Contains("""") Then
                     Try
                         ' The name is wrapped in double quotes inside CHILDOF, so any quotes
                         ' within it are dropped rather than escaped. The request then names the
@@ -52,7 +51,8 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
 
-                ElseIf Ledger.Contains("Â") Then 'A WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Â") Then 'A WITH CIRCUMFLEX ACCENT
                     Try
                         ' &#194; is the decimal Unicode character reference for this letter, and
                         ' an XML reader resolves it back to the same letter. The reference also
@@ -62,151 +62,176 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then 'C WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ĉ") Then 'C WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") Then 'E WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ê") Then 'E WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then 'G WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ĝ") Then 'G WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then 'H WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ĥ") Then 'H WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") Then 'I WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Î") Then 'I WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then 'J WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ĵ") Then 'J WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") Then 'O WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ô") Then 'O WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then 'S WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ŝ") Then 'S WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") Then 'U WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Û") Then 'U WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then 'W WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ŵ") Then 'W WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then 'Y WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ŷ") Then 'Y WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then 'Z WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("Ẑ") Then 'Z WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("â") Then 'a WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("â") Then 'a WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then 'c WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ĉ") Then 'c WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") Then 'e WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ê") Then 'e WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then 'g WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ĝ") Then 'g WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then 'h WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ĥ") Then 'h WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") Then 'i WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("î") Then 'i WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then 'j WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ĵ") Then 'j WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") Then 'o WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ô") Then 'o WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then 's WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ŝ") Then 's WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") Then 'u WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("û") Then 'u WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then 'w WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ŵ") Then 'w WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then 'y WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ŷ") Then 'y WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then 'z WITH CIRCUMFLEX ACCENT
+                End If
+                If Ledger.Contains("ẑ") Then 'z WITH CIRCUMFLEX ACCENT
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")
                     Catch ex As Exception

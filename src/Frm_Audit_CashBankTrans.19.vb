@@ -35,8 +35,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' grid, and the sheet is written once after the loop.
             For Each Item In Chk_SelectLedger.CheckedItems
                 Ledger = Item.ToString
-                ' Only the first branch whose character is present runs, so each name gets a
-                ' single kind of substitution, tested in this order.
+                ' Each check below runs in turn, so every listed character found is replaced.
                 If Ledger.Contains("&") = True Then
                     Try
                         ' Ledger goes into the request as element text, where a bare "&" makes the
@@ -45,7 +44,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) = True Then
+                End If
+                If Ledger.Contains(Chr(34)) = True Then
                     Try
                         ' The name sits inside double quotes in CHILDOF, so an embedded quote
                         ' would end the value early. Quotes are removed rather than escaped, so
@@ -54,7 +54,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Â") = True Then
+                End If
+                If Ledger.Contains("Â") = True Then
                     Try
                         ' Accented letters are sent as decimal character references, so Â becomes
                         ' &#194;. The same entity text is tested again after the response arrives.
@@ -62,152 +63,177 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") = True Then
+                End If
+                If Ledger.Contains("Ĉ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") = True Then
+                End If
+                If Ledger.Contains("Ê") = True Then
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") = True Then 'Ĝ 284 & #2 8 4; 
+                End If
+                If Ledger.Contains("Ĝ") = True Then 'Ĝ 284 & #2 8 4; 
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") = True Then
+                End If
+                If Ledger.Contains("Ĥ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") = True Then
+                End If
+                If Ledger.Contains("Î") = True Then
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") = True Then
+                End If
+                If Ledger.Contains("Ĵ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") = True Then
+                End If
+                If Ledger.Contains("Ô") = True Then
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") = True Then
+                End If
+                If Ledger.Contains("Ŝ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") = True Then
+                End If
+                If Ledger.Contains("Û") = True Then
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") = True Then
+                End If
+                If Ledger.Contains("Ŵ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") = True Then
+                End If
+                If Ledger.Contains("Ŷ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") = True Then
+                End If
+                If Ledger.Contains("Ẑ") = True Then
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
 
-                ElseIf Ledger.Contains("â") = True Then
+                End If
+                If Ledger.Contains("â") = True Then
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") = True Then 'ĉ 265 & #2 6 5; 
+                End If
+                If Ledger.Contains("ĉ") = True Then 'ĉ 265 & #2 6 5; 
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") = True Then 'ê 234 & #2 3 4; 
+                End If
+                If Ledger.Contains("ê") = True Then 'ê 234 & #2 3 4; 
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") = True Then 'ĝ 285 & #2 8 5; 
+                End If
+                If Ledger.Contains("ĝ") = True Then 'ĝ 285 & #2 8 5; 
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") = True Then
+                End If
+                If Ledger.Contains("ĥ") = True Then
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") = True Then
+                End If
+                If Ledger.Contains("î") = True Then
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") = True Then
+                End If
+                If Ledger.Contains("ĵ") = True Then
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") = True Then
+                End If
+                If Ledger.Contains("ô") = True Then
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") = True Then
+                End If
+                If Ledger.Contains("ŝ") = True Then
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") = True Then
+                End If
+                If Ledger.Contains("û") = True Then
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") = True Then
+                End If
+                If Ledger.Contains("ŵ") = True Then
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") = True Then
+                End If
+                If Ledger.Contains("ŷ") = True Then
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") = True Then
+                End If
+                If Ledger.Contains("ẑ") = True Then
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")
                     Catch ex As Exception

@@ -47,137 +47,164 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) Then
+                End If
+                If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(194)) Then
+                End If
+                If Ledger.Contains(ChrW(194)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(194), "&#194;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(264)) Then
+                End If
+                If Ledger.Contains(ChrW(264)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(264), "&#264;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(202)) Then
+                End If
+                If Ledger.Contains(ChrW(202)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(202), "&#202;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(284)) Then
+                End If
+                If Ledger.Contains(ChrW(284)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(284), "&#284;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(292)) Then
+                End If
+                If Ledger.Contains(ChrW(292)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(292), "&#292;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(206)) Then
+                End If
+                If Ledger.Contains(ChrW(206)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(206), "&#206;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(308)) Then
+                End If
+                If Ledger.Contains(ChrW(308)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(308), "&#308;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(212)) Then
+                End If
+                If Ledger.Contains(ChrW(212)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(212), "&#212;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(348)) Then
+                End If
+                If Ledger.Contains(ChrW(348)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(348), "&#348;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(219)) Then
+                End If
+                If Ledger.Contains(ChrW(219)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(219), "&#219;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(372)) Then
+                End If
+                If Ledger.Contains(ChrW(372)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(372), "&#372;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(374)) Then
+                End If
+                If Ledger.Contains(ChrW(374)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(374), "&#374;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(7824)) Then
+                End If
+                If Ledger.Contains(ChrW(7824)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(7824), "&#7824;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(226)) Then
+                End If
+                If Ledger.Contains(ChrW(226)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(226), "&#226;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(265)) Then
+                End If
+                If Ledger.Contains(ChrW(265)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(265), "&#265;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(234)) Then
+                End If
+                If Ledger.Contains(ChrW(234)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(234), "&#234;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(285)) Then
+                End If
+                If Ledger.Contains(ChrW(285)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(285), "&#285;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(293)) Then
+                End If
+                If Ledger.Contains(ChrW(293)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(293), "&#293;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(238)) Then
+                End If
+                If Ledger.Contains(ChrW(238)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(238), "&#238;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(309)) Then
+                End If
+                If Ledger.Contains(ChrW(309)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(309), "&#309;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(244)) Then
+                End If
+                If Ledger.Contains(ChrW(244)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(244), "&#244;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(349)) Then
+                End If
+                If Ledger.Contains(ChrW(349)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(349), "&#349;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(251)) Then
+                End If
+                If Ledger.Contains(ChrW(251)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(251), "&#251;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(373)) Then
+                End If
+                If Ledger.Contains(ChrW(373)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(373), "&#373;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(375)) Then
+                End If
+                If Ledger.Contains(ChrW(375)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(375), "&#375;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(ChrW(7825)) Then
+                End If
+                If Ledger.Contains(ChrW(7825)) Then
                     Try
                         Ledger = Ledger.Replace(ChrW(7825), "&#7825;")
                     Catch ex As Exception

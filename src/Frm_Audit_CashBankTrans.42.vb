@@ -33,8 +33,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' both in the request and in the progress message.
                 Ledger = item.ToString()
                 Tr_Led = Ledger
-                ' The branches are exclusive, so only the first listed character found in the name
-                ' is rewritten. '&' must become "&amp;" because the name is placed inside an XML
+                ' Each check below runs in turn, so every listed character found in the name is
+                ' rewritten. '&' must become "&amp;" because the name is placed inside an XML
                 ' element. Double quotes are dropped because the name is wrapped in quotes inside
                 ' CHILDOF.
                 If Ledger.Contains("&") Then
@@ -43,13 +43,15 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) Then
+                End If
+                If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Replace(Ledger, Chr(34), "")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     Try
                         ' The accented letters are sent as decimal character references. For
                         ' example, "Â" is U+00C2, which is 194, so it is sent as "&#194;". The
@@ -59,151 +61,176 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
                     Try
                         Ledger = Replace(Ledger, "Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
                     Try
                         Ledger = Replace(Ledger, "Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
                     Try
                         Ledger = Replace(Ledger, "Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
                     Try
                         Ledger = Replace(Ledger, "Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
                     Try
                         Ledger = Replace(Ledger, "Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
                     Try
                         Ledger = Replace(Ledger, "Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
                     Try
                         Ledger = Replace(Ledger, "Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
                     Try
                         Ledger = Replace(Ledger, "Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
                     Try
                         Ledger = Replace(Ledger, "Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
                     Try
                         Ledger = Replace(Ledger, "Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
                     Try
                         Ledger = Replace(Ledger, "Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
                     Try
                         Ledger = Replace(Ledger, "Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
                     Try
                         Ledger = Replace(Ledger, "â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
                     Try
                         Ledger = Replace(Ledger, "ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
                     Try
                         Ledger = Replace(Ledger, "ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
                     Try
                         Ledger = Replace(Ledger, "ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
                     Try
                         Ledger = Replace(Ledger, "ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
                     Try
                         Ledger = Replace(Ledger, "î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
                     Try
                         Ledger = Replace(Ledger, "ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
                     Try
                         Ledger = Replace(Ledger, "ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
                     Try
                         Ledger = Replace(Ledger, "ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
                     Try
                         Ledger = Replace(Ledger, "û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
                     Try
                         Ledger = Replace(Ledger, "ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
                     Try
                         Ledger = Replace(Ledger, "ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
                     Try
                         Ledger = Replace(Ledger, "ẑ", "&#7825;")
                     Catch ex As Exception

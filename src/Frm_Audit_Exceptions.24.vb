@@ -25,8 +25,8 @@ Partial Public Class Frm_Audit_Exceptions
 
             Ledger = st
 
-            ' Only one branch runs. A name with both & and a double quote has its & escaped and
-            ' keeps its quote.
+            ' Each check below runs in turn, so a name with both & and a double quote has its &
+            ' escaped and its quote dropped.
             If Ledger.Contains("&") Then
                 Try
                     ' The name is spliced into the XML request as element text, where a bare &
@@ -35,7 +35,8 @@ Partial Public Class Frm_Audit_Exceptions
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains(Chr(34)) Then
+            End If
+            If Ledger.Contains(Chr(34)) Then
                 Try
                     Ledger = Ledger.Replace(Chr(34), "")
                 Catch ex As Exception

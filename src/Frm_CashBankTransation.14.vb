@@ -52,143 +52,171 @@ Partial Class Frm_CashBankTransation
                     PGrp_Name = PGrp_Name.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("'") Then
+            End If
+            If PGrp_Name.Contains("'") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("'", "")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains(ChrW(34)) Then
+            End If
+            If PGrp_Name.Contains(ChrW(34)) Then
                 Try
                     PGrp_Name = PGrp_Name.Replace(ChrW(34), "")
                 Catch ex As Exception
                 End Try
 
-            ElseIf PGrp_Name.Contains("Â") Then
+            End If
+            If PGrp_Name.Contains("Â") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Â", "&#194;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ĉ") Then
+            End If
+            If PGrp_Name.Contains("Ĉ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ĉ", "&#264;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ê") Then
+            End If
+            If PGrp_Name.Contains("Ê") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ê", "&#202;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ĝ") Then
+            End If
+            If PGrp_Name.Contains("Ĝ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ĝ", "&#284;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ĥ") Then
+            End If
+            If PGrp_Name.Contains("Ĥ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ĥ", "&#292;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Î") Then
+            End If
+            If PGrp_Name.Contains("Î") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Î", "&#206;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ĵ") Then
+            End If
+            If PGrp_Name.Contains("Ĵ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ĵ", "&#308;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ô") Then
+            End If
+            If PGrp_Name.Contains("Ô") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ô", "&#212;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ŝ") Then
+            End If
+            If PGrp_Name.Contains("Ŝ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ŝ", "&#348;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Û") Then
+            End If
+            If PGrp_Name.Contains("Û") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Û", "&#219;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ŵ") Then
+            End If
+            If PGrp_Name.Contains("Ŵ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ŵ", "&#372;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ŷ") Then
+            End If
+            If PGrp_Name.Contains("Ŷ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ŷ", "&#374;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("Ẑ") Then
+            End If
+            If PGrp_Name.Contains("Ẑ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("Ẑ", "&#7824;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("â") Then
+            End If
+            If PGrp_Name.Contains("â") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("â", "&#226;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ĉ") Then
+            End If
+            If PGrp_Name.Contains("ĉ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ĉ", "&#265;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ê") Then
+            End If
+            If PGrp_Name.Contains("ê") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ê", "&#234;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ĝ") Then
+            End If
+            If PGrp_Name.Contains("ĝ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ĝ", "&#285;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ĥ") Then
+            End If
+            If PGrp_Name.Contains("ĥ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ĥ", "&#293;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("î") Then
+            End If
+            If PGrp_Name.Contains("î") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("î", "&#238;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ĵ") Then
+            End If
+            If PGrp_Name.Contains("ĵ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ĵ", "&#309;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ô") Then
+            End If
+            If PGrp_Name.Contains("ô") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ô", "&#244;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ŝ") Then
+            End If
+            If PGrp_Name.Contains("ŝ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ŝ", "&#349;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("û") Then
+            End If
+            If PGrp_Name.Contains("û") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("û", "&#251;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ŵ") Then
+            End If
+            If PGrp_Name.Contains("ŵ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ŵ", "&#373;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ŷ") Then
+            End If
+            If PGrp_Name.Contains("ŷ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ŷ", "&#375;")
                 Catch ex As Exception
                 End Try
-            ElseIf PGrp_Name.Contains("ẑ") Then
+            End If
+            If PGrp_Name.Contains("ẑ") Then
                 Try
                     PGrp_Name = PGrp_Name.Replace("ẑ", "&#7825;")
                 Catch ex As Exception

@@ -34,7 +34,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' worksheet once, after the loop.
         For Each lrf4_Ledger In Ary_LoansRepaymentsLedgers
             Ledger = lrf4_Ledger.ToString
-            ' The branches are exclusive, so at most one kind of character is rewritten in each
+            ' Each check below runs in turn, so every listed character found is rewritten in each
             ' ledger name. The & check comes first because the name is placed inside an XML
             ' element at 216. A bare & would make the request unparsable.
             If Ledger.Contains("&") Then
@@ -43,14 +43,16 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("""") Then
+            End If
+            If Ledger.Contains("""") Then
                 ' Double quotes are dropped from the name rather than escaped.
                 Try
                     Ledger = Ledger.Replace("""", "")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Â") Then
+            End If
+            If Ledger.Contains("Â") Then
                 ' Each accented letter is sent as its numeric character reference. For example, Â
                 ' is U+00C2, which is 194, so it is sent as &#194;.
                 Try
@@ -58,151 +60,176 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ĉ") Then
+            End If
+            If Ledger.Contains("Ĉ") Then
                 Try
                     Ledger = Ledger.Replace("Ĉ", "&#264;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ê") Then
+            End If
+            If Ledger.Contains("Ê") Then
                 Try
                     Ledger = Ledger.Replace("Ê", "&#202;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ĝ") Then
+            End If
+            If Ledger.Contains("Ĝ") Then
                 Try
                     Ledger = Ledger.Replace("Ĝ", "&#284;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ĥ") Then
+            End If
+            If Ledger.Contains("Ĥ") Then
                 Try
                     Ledger = Ledger.Replace("Ĥ", "&#292;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Î") Then
+            End If
+            If Ledger.Contains("Î") Then
                 Try
                     Ledger = Ledger.Replace("Î", "&#206;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ĵ") Then
+            End If
+            If Ledger.Contains("Ĵ") Then
                 Try
                     Ledger = Ledger.Replace("Ĵ", "&#308;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ô") Then
+            End If
+            If Ledger.Contains("Ô") Then
                 Try
                     Ledger = Ledger.Replace("Ô", "&#212;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ŝ") Then
+            End If
+            If Ledger.Contains("Ŝ") Then
                 Try
                     Ledger = Ledger.Replace("Ŝ", "&#348;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Û") Then
+            End If
+            If Ledger.Contains("Û") Then
                 Try
                     Ledger = Ledger.Replace("Û", "&#219;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ŵ") Then
+            End If
+            If Ledger.Contains("Ŵ") Then
                 Try
                     Ledger = Ledger.Replace("Ŵ", "&#372;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ŷ") Then
+            End If
+            If Ledger.Contains("Ŷ") Then
                 Try
                     Ledger = Ledger.Replace("Ŷ", "&#374;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("Ẑ") Then
+            End If
+            If Ledger.Contains("Ẑ") Then
                 Try
                     Ledger = Ledger.Replace("Ẑ", "&#7824;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("â") Then
+            End If
+            If Ledger.Contains("â") Then
                 Try
                     Ledger = Ledger.Replace("â", "&#226;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ĉ") Then
+            End If
+            If Ledger.Contains("ĉ") Then
                 Try
                     Ledger = Ledger.Replace("ĉ", "&#265;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ê") Then
+            End If
+            If Ledger.Contains("ê") Then
                 Try
                     Ledger = Ledger.Replace("ê", "&#234;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ĝ") Then
+            End If
+            If Ledger.Contains("ĝ") Then
                 Try
                     Ledger = Ledger.Replace("ĝ", "&#285;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ĥ") Then
+            End If
+            If Ledger.Contains("ĥ") Then
                 Try
                     Ledger = Ledger.Replace("ĥ", "&#293;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("î") Then
+            End If
+            If Ledger.Contains("î") Then
                 Try
                     Ledger = Ledger.Replace("î", "&#238;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ĵ") Then
+            End If
+            If Ledger.Contains("ĵ") Then
                 Try
                     Ledger = Ledger.Replace("ĵ", "&#309;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ô") Then
+            End If
+            If Ledger.Contains("ô") Then
                 Try
                     Ledger = Ledger.Replace("ô", "&#244;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ŝ") Then
+            End If
+            If Ledger.Contains("ŝ") Then
                 Try
                     Ledger = Ledger.Replace("ŝ", "&#349;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("û") Then
+            End If
+            If Ledger.Contains("û") Then
                 Try
                     Ledger = Ledger.Replace("û", "&#251;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ŵ") Then
+            End If
+            If Ledger.Contains("ŵ") Then
                 Try
                     Ledger = Ledger.Replace("ŵ", "&#373;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ŷ") Then
+            End If
+            If Ledger.Contains("ŷ") Then
                 Try
                     Ledger = Ledger.Replace("ŷ", "&#375;")
                 Catch ex As Exception
 
                 End Try
-            ElseIf Ledger.Contains("ẑ") Then
+            End If
+            If Ledger.Contains("ẑ") Then
                 Try
                     Ledger = Ledger.Replace("ẑ", "&#7825;")
                 Catch ex As Exception
@@ -246,8 +273,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 MydataXml = Response_TallyRequest()
                 ' The ledger name still holds the numeric reference written in the branches above.
                 ' That tells which accented character was sent, so "?" and U+FFFD in the response
-                ' are mapped back to it. Only one character is handled per ledger, matching the
-                ' single branch taken above.
+                ' are mapped back to it. Only one character is handled per ledger.
                 If Ledger.Contains("&#194;") Then
                     Try
                         MydataXml = MydataXml.Replace("?", "Â")

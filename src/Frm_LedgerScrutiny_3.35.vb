@@ -31,13 +31,14 @@ Partial Public Class Frm_LedgerScrutiny_3
         For Each Ledger_ In Chk_SelectLedger1.CheckedItems
             Ledger = Ledger_.ToString
             ' The ledger name is placed inside LEDGERNAME, so "&" is escaped and double quotes are
-            ' removed. The branches are exclusive, so only one of the two is handled per name.
+            ' removed. Each check below runs in turn, so a name holding both gets both handled.
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains(Chr(34)) Then
+            End If
+            If Ledger.Contains(Chr(34)) Then
                 Try
                     Ledger = Ledger.Replace(Chr(34), "")
                 Catch ex As Exception

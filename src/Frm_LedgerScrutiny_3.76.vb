@@ -45,9 +45,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                 ' Ledger is spliced straight into the request XML, so characters that would break
-                ' it are rewritten first. The branches form one ElseIf chain, so only the first
-                ' matching character is handled. For example, a name containing both & and Â gets
-                ' only the & escaped.
+                ' it are rewritten first. Each check below runs in turn, so every listed character
+                ' found is handled.
                 If Ledger.Contains("&") Then
 
                     Try
@@ -58,7 +57,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("""") Then
+                End If
+                If Ledger.Contains("""") Then
 
                     Try
                         ' The name is wrapped in literal double quotes inside CHILDOF, so a quote
@@ -69,18 +69,20 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
 
                     Try
                         ' From here on, accented capitals and lowercase letters are sent as
-                        ' numeric character references rather than raw characters. The same ElseIf
-                        ' order is mirrored when the response is patched below.
+                        ' numeric character references rather than raw characters. The same order
+                        ' is mirrored when the response is patched below.
                         Ledger = Ledger.Replace("Â", "&#194;")
                     Catch ex As Exception
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
@@ -88,7 +90,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
 
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
@@ -96,7 +99,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
@@ -104,7 +108,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
@@ -112,7 +117,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
 
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
@@ -120,7 +126,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
@@ -128,7 +135,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
 
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
@@ -136,7 +144,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
@@ -144,7 +153,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
 
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
@@ -152,7 +162,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
@@ -160,7 +171,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
@@ -168,7 +180,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
 
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
@@ -176,7 +189,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
 
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
@@ -184,7 +198,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
 
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
@@ -192,7 +207,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
 
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
@@ -200,7 +216,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
 
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
@@ -208,7 +225,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
 
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
@@ -216,7 +234,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
 
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
@@ -224,7 +243,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
 
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
@@ -232,7 +252,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
 
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
@@ -240,7 +261,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
 
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
@@ -248,7 +270,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
 
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
@@ -256,7 +279,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
 
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
@@ -264,7 +288,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
 
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
@@ -272,7 +297,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     End Try
 
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
 
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")

@@ -39,9 +39,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             If Ledger.Contains("&") Then
 
-                ' The branches are exclusive, so only the first listed character found in a name
-                ' is replaced. A name holding both & and another listed character gets only the &
-                ' escaped. The escaped form is required because Ledger is pasted as-is into
+                ' Each check below runs in turn, so every listed character found in a name is
+                ' replaced. The escaped form is required because Ledger is pasted as-is into
                 ' LEDGERNAME in the request XML below.
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -49,7 +48,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("""") Then
+            End If
+            If Ledger.Contains("""") Then
 
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -57,7 +57,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Â") Then
+            End If
+            If Ledger.Contains("Â") Then
 
                 Try
                     Ledger = Ledger.Replace("Â", "&#194;")
@@ -65,7 +66,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ĉ") Then
+            End If
+            If Ledger.Contains("Ĉ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ĉ", "&#264;")
@@ -73,7 +75,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ê") Then
+            End If
+            If Ledger.Contains("Ê") Then
 
                 Try
                     Ledger = Ledger.Replace("Ê", "&#202;")
@@ -81,7 +84,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ĝ") Then
+            End If
+            If Ledger.Contains("Ĝ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ĝ", "&#284;")
@@ -89,7 +93,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ĥ") Then
+            End If
+            If Ledger.Contains("Ĥ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ĥ", "&#292;")
@@ -97,7 +102,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Î") Then
+            End If
+            If Ledger.Contains("Î") Then
 
                 Try
                     Ledger = Ledger.Replace("Î", "&#206;")
@@ -105,7 +111,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ĵ") Then
+            End If
+            If Ledger.Contains("Ĵ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ĵ", "&#308;")
@@ -113,7 +120,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ô") Then
+            End If
+            If Ledger.Contains("Ô") Then
 
                 Try
                     Ledger = Ledger.Replace("Ô", "&#212;")
@@ -121,7 +129,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ŝ") Then
+            End If
+            If Ledger.Contains("Ŝ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ŝ", "&#348;")
@@ -129,7 +138,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Û") Then
+            End If
+            If Ledger.Contains("Û") Then
 
                 Try
                     Ledger = Ledger.Replace("Û", "&#219;")
@@ -137,7 +147,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ŵ") Then
+            End If
+            If Ledger.Contains("Ŵ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ŵ", "&#372;")
@@ -145,7 +156,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ŷ") Then
+            End If
+            If Ledger.Contains("Ŷ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ŷ", "&#374;")
@@ -153,7 +165,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("Ẑ") Then
+            End If
+            If Ledger.Contains("Ẑ") Then
 
                 Try
                     Ledger = Ledger.Replace("Ẑ", "&#7824;")
@@ -161,7 +174,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("â") Then
+            End If
+            If Ledger.Contains("â") Then
 
                 Try
                     Ledger = Ledger.Replace("â", "&#226;")
@@ -169,7 +183,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ĉ") Then
+            End If
+            If Ledger.Contains("ĉ") Then
 
                 Try
                     Ledger = Ledger.Replace("ĉ", "&#265;")
@@ -177,7 +192,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ê") Then
+            End If
+            If Ledger.Contains("ê") Then
 
                 Try
                     Ledger = Ledger.Replace("ê", "&#234;")
@@ -185,7 +201,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ĝ") Then
+            End If
+            If Ledger.Contains("ĝ") Then
 
                 Try
                     Ledger = Ledger.Replace("ĝ", "&#285;")
@@ -193,7 +210,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ĥ") Then
+            End If
+            If Ledger.Contains("ĥ") Then
 
                 Try
                     Ledger = Ledger.Replace("ĥ", "&#293;")
@@ -201,7 +219,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("î") Then
+            End If
+            If Ledger.Contains("î") Then
 
                 Try
                     Ledger = Ledger.Replace("î", "&#238;")
@@ -209,7 +228,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ĵ") Then
+            End If
+            If Ledger.Contains("ĵ") Then
 
                 Try
                     Ledger = Ledger.Replace("ĵ", "&#309;")
@@ -217,7 +237,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ô") Then
+            End If
+            If Ledger.Contains("ô") Then
 
                 Try
                     Ledger = Ledger.Replace("ô", "&#244;")
@@ -225,7 +246,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ŝ") Then
+            End If
+            If Ledger.Contains("ŝ") Then
 
                 Try
                     Ledger = Ledger.Replace("ŝ", "&#349;")
@@ -233,7 +255,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("û") Then
+            End If
+            If Ledger.Contains("û") Then
 
                 Try
                     Ledger = Ledger.Replace("û", "&#251;")
@@ -241,7 +264,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ŵ") Then
+            End If
+            If Ledger.Contains("ŵ") Then
 
                 Try
                     Ledger = Ledger.Replace("ŵ", "&#373;")
@@ -249,7 +273,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ŷ") Then
+            End If
+            If Ledger.Contains("ŷ") Then
 
                 Try
                     Ledger = Ledger.Replace("ŷ", "&#375;")
@@ -257,7 +282,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
 
-            ElseIf Ledger.Contains("ẑ") Then
+            End If
+            If Ledger.Contains("ẑ") Then
 
                 Try
                     Ledger = Ledger.Replace("ẑ", "&#7825;")

@@ -24,8 +24,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' ledgers are processed.
         For Each Item In Ary_CrCapitalAcct4Ledegrs
             Ledger = Item.ToString
-            ' Only the first matching branch runs, so each name gets at most one kind of
-            ' substitution. For example, a name holding both "&" and "Â" has only the "&" escaped.
+            ' Each check below runs in turn, so every listed character found is replaced.
             ' The name is placed inside XML element text, so a bare "&" would make the request
             ' invalid.
             If Ledger.Contains("&") = True Then
@@ -33,137 +32,164 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("""") = True Then
+            End If
+            If Ledger.Contains("""") = True Then
                 Try
                     Ledger = Ledger.Replace("""", "")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Â") = True Then
+            End If
+            If Ledger.Contains("Â") = True Then
                 Try
                     Ledger = Ledger.Replace("Â", "&#194;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ĉ") = True Then
+            End If
+            If Ledger.Contains("Ĉ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ĉ", "&#264;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ê") = True Then
+            End If
+            If Ledger.Contains("Ê") = True Then
                 Try
                     Ledger = Ledger.Replace("Ê", "&#202;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ĝ") = True Then
+            End If
+            If Ledger.Contains("Ĝ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ĝ", "&#284;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ĥ") = True Then
+            End If
+            If Ledger.Contains("Ĥ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ĥ", "&#292;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Î") = True Then
+            End If
+            If Ledger.Contains("Î") = True Then
                 Try
                     Ledger = Ledger.Replace("Î", "&#206;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ĵ") = True Then
+            End If
+            If Ledger.Contains("Ĵ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ĵ", "&#308;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ô") = True Then
+            End If
+            If Ledger.Contains("Ô") = True Then
                 Try
                     Ledger = Ledger.Replace("Ô", "&#212;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ŝ") = True Then
+            End If
+            If Ledger.Contains("Ŝ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ŝ", "&#348;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Û") = True Then
+            End If
+            If Ledger.Contains("Û") = True Then
                 Try
                     Ledger = Ledger.Replace("Û", "&#219;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ŵ") = True Then
+            End If
+            If Ledger.Contains("Ŵ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ŵ", "&#372;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ŷ") = True Then
+            End If
+            If Ledger.Contains("Ŷ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ŷ", "&#374;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("Ẑ") = True Then
+            End If
+            If Ledger.Contains("Ẑ") = True Then
                 Try
                     Ledger = Ledger.Replace("Ẑ", "&#7824;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("â") = True Then
+            End If
+            If Ledger.Contains("â") = True Then
                 Try
                     Ledger = Ledger.Replace("â", "&#226;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ĉ") = True Then
+            End If
+            If Ledger.Contains("ĉ") = True Then
                 Try
                     Ledger = Ledger.Replace("ĉ", "&#265;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ê") = True Then
+            End If
+            If Ledger.Contains("ê") = True Then
                 Try
                     Ledger = Ledger.Replace("ê", "&#234;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ĝ") = True Then
+            End If
+            If Ledger.Contains("ĝ") = True Then
                 Try
                     Ledger = Ledger.Replace("ĝ", "&#285;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ĥ") = True Then
+            End If
+            If Ledger.Contains("ĥ") = True Then
                 Try
                     Ledger = Ledger.Replace("ĥ", "&#293;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("î") = True Then
+            End If
+            If Ledger.Contains("î") = True Then
                 Try
                     Ledger = Ledger.Replace("î", "&#238;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ĵ") = True Then
+            End If
+            If Ledger.Contains("ĵ") = True Then
                 Try
                     Ledger = Ledger.Replace("ĵ", "&#309;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ô") = True Then
+            End If
+            If Ledger.Contains("ô") = True Then
                 Try
                     Ledger = Ledger.Replace("ô", "&#244;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ŝ") = True Then
+            End If
+            If Ledger.Contains("ŝ") = True Then
                 Try
                     Ledger = Ledger.Replace("ŝ", "&#349;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("û") = True Then
+            End If
+            If Ledger.Contains("û") = True Then
                 Try
                     Ledger = Ledger.Replace("û", "&#251;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ŵ") = True Then
+            End If
+            If Ledger.Contains("ŵ") = True Then
                 Try
                     Ledger = Ledger.Replace("ŵ", "&#373;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ŷ") = True Then
+            End If
+            If Ledger.Contains("ŷ") = True Then
                 Try
                     Ledger = Ledger.Replace("ŷ", "&#375;")
                 Catch ex As Exception
                 End Try
-            ElseIf Ledger.Contains("ẑ") = True Then
+            End If
+            If Ledger.Contains("ẑ") = True Then
                 Try
                     Ledger = Ledger.Replace("ẑ", "&#7825;")
                 Catch ex As Exception

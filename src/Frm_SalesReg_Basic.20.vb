@@ -51,11 +51,10 @@ Partial Public Class Frm_SalesReg_Basic
             For Each ItmchkItems In Chk_SelectLedger1.CheckedItems
                 Ledger = ItmchkItems.ToString
 
-                ' Only the first branch whose character occurs is applied. A name holding both "&"
-                ' and "Â" gets only "&" escaped. "&" has to become "&amp;" because Ledger is
-                ' pasted raw into the CHILDOF element of the XML request below. Apostrophes and
-                ' double quotes are removed rather than escaped, so the name sent no longer
-                ' contains them.
+                ' Each check below runs in turn, so every listed character found is handled. "&"
+                ' has to become "&amp;" because Ledger is pasted raw into the CHILDOF element of
+                ' the XML request below. Apostrophes and double quotes are removed rather than
+                ' escaped, so the name sent no longer contains them.
                 If Ledger.Contains("&") Then
                     Try
                         Dim SQry As String = Ledger.Replace("&", "&amp;")
@@ -63,200 +62,228 @@ Partial Public Class Frm_SalesReg_Basic
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("'") Then
+                End If
+                If Ledger.Contains("'") Then
                     Try
                         Dim SQry As String = Ledger.Replace("'", "")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("""") Then
+                End If
+                If Ledger.Contains("""") Then
                     Try
                         Dim SQry As String = Ledger.Replace("""", "")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     ' Accented letters are sent as decimal numeric character references. For
                     ' example, "Â" is code point 194, so it goes out as "&#194;". The "&" of such
-                    ' a reference must not pass through the "&amp;" branch, which the ElseIf order
-                    ' guarantees.
+                    ' a reference must not pass through the "&amp;" branch, which running that
+                    ' branch first guarantees.
                     Try
                         Dim SQry As String = Ledger.Replace("Â", "&#194;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ĉ", "&#264;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ê", "&#202;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ĝ", "&#284;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ĥ", "&#292;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Î", "&#206;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ĵ", "&#308;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ô", "&#212;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ŝ", "&#348;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Û", "&#219;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ŵ", "&#372;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ŷ", "&#374;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("Ẑ", "&#7824;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
                     Try
                         Dim SQry As String = Ledger.Replace("â", "&#226;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ĉ", "&#265;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ê", "&#234;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ĝ", "&#285;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ĥ", "&#293;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
                     Try
                         Dim SQry As String = Ledger.Replace("î", "&#238;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ĵ", "&#309;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ô", "&#244;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ŝ", "&#349;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
                     Try
                         Dim SQry As String = Ledger.Replace("û", "&#251;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ŵ", "&#373;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ŷ", "&#375;")
                         Ledger = SQry
                     Catch ex As Exception
 
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
                     Try
                         Dim SQry As String = Ledger.Replace("ẑ", "&#7825;")
                         Ledger = SQry

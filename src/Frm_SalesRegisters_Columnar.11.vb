@@ -50,145 +50,171 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 ' The ledger name is placed inside the XML request, so "&" must become "&amp;" or
                 ' the envelope would not parse. A double quote is removed because the name is
                 ' wrapped in quotes inside CHILDOF. Accented capitals and small letters become
-                ' numeric character references, for example "ê" becomes "&#234;". This is an
-                ' ElseIf chain, so only the first matching character kind is converted. A name
-                ' holding both "&" and "ê" gets only the "&" replaced.
+                ' numeric character references, for example "ê" becomes "&#234;". Each check below
+                ' runs in turn, so every listed character found is converted.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains(Chr(34)) Then
+                End If
+                If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Â") Then
+                End If
+                If Ledger.Contains("Â") Then
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ĉ") Then
+                End If
+                If Ledger.Contains("Ĉ") Then
                     Try
                         Ledger = Ledger.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ê") Then
+                End If
+                If Ledger.Contains("Ê") Then
                     Try
                         Ledger = Ledger.Replace("Ê", "&#202;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ĝ") Then
+                End If
+                If Ledger.Contains("Ĝ") Then
                     Try
                         Ledger = Ledger.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ĥ") Then
+                End If
+                If Ledger.Contains("Ĥ") Then
                     Try
                         Ledger = Ledger.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Î") Then
+                End If
+                If Ledger.Contains("Î") Then
                     Try
                         Ledger = Ledger.Replace("Î", "&#206;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ĵ") Then
+                End If
+                If Ledger.Contains("Ĵ") Then
                     Try
                         Ledger = Ledger.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ô") Then
+                End If
+                If Ledger.Contains("Ô") Then
                     Try
                         Ledger = Ledger.Replace("Ô", "&#212;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ŝ") Then
+                End If
+                If Ledger.Contains("Ŝ") Then
                     Try
                         Ledger = Ledger.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Û") Then
+                End If
+                If Ledger.Contains("Û") Then
                     Try
                         Ledger = Ledger.Replace("Û", "&#219;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ŵ") Then
+                End If
+                If Ledger.Contains("Ŵ") Then
                     Try
                         Ledger = Ledger.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ŷ") Then
+                End If
+                If Ledger.Contains("Ŷ") Then
                     Try
                         Ledger = Ledger.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("Ẑ") Then
+                End If
+                If Ledger.Contains("Ẑ") Then
                     Try
                         Ledger = Ledger.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("â") Then
+                End If
+                If Ledger.Contains("â") Then
                     Try
                         Ledger = Ledger.Replace("â", "&#226;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ĉ") Then
+                End If
+                If Ledger.Contains("ĉ") Then
                     Try
                         Ledger = Ledger.Replace("ĉ", "&#265;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ê") Then
+                End If
+                If Ledger.Contains("ê") Then
                     Try
                         Ledger = Ledger.Replace("ê", "&#234;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ĝ") Then
+                End If
+                If Ledger.Contains("ĝ") Then
                     Try
                         Ledger = Ledger.Replace("ĝ", "&#285;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ĥ") Then
+                End If
+                If Ledger.Contains("ĥ") Then
                     Try
                         Ledger = Ledger.Replace("ĥ", "&#293;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("î") Then
+                End If
+                If Ledger.Contains("î") Then
                     Try
                         Ledger = Ledger.Replace("î", "&#238;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ĵ") Then
+                End If
+                If Ledger.Contains("ĵ") Then
                     Try
                         Ledger = Ledger.Replace("ĵ", "&#309;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ô") Then
+                End If
+                If Ledger.Contains("ô") Then
                     Try
                         Ledger = Ledger.Replace("ô", "&#244;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ŝ") Then
+                End If
+                If Ledger.Contains("ŝ") Then
                     Try
                         Ledger = Ledger.Replace("ŝ", "&#349;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("û") Then
+                End If
+                If Ledger.Contains("û") Then
                     Try
                         Ledger = Ledger.Replace("û", "&#251;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ŵ") Then
+                End If
+                If Ledger.Contains("ŵ") Then
                     Try
                         Ledger = Ledger.Replace("ŵ", "&#373;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ŷ") Then
+                End If
+                If Ledger.Contains("ŷ") Then
                     Try
                         Ledger = Ledger.Replace("ŷ", "&#375;")
                     Catch ex As Exception
                     End Try
-                ElseIf Ledger.Contains("ẑ") Then
+                End If
+                If Ledger.Contains("ẑ") Then
                     Try
                         Ledger = Ledger.Replace("ẑ", "&#7825;")
                     Catch ex As Exception
@@ -237,12 +263,11 @@ Partial Public Class Frm_SalesRegisters_Columnar
                     aString = GlobalVariable1.Response_TallyRequest()
 
                     Try
-                        ' The reply is repaired using the escaped name that was sent, since only
-                        ' the first matching branch above ran. For example, if "&#202;" was sent,
-                        ' every "?" and every U+FFFD replacement character anywhere in the reply
-                        ' becomes "Ê", not just those inside the ledger name. When no accented
-                        ' reference was sent, the Else branch deletes every "?" in the whole
-                        ' reply.
+                        ' The reply is repaired using the escaped name that was sent. For example,
+                        ' if "&#202;" was sent, every "?" and every U+FFFD replacement character
+                        ' anywhere in the reply becomes "Ê", not just those inside the ledger
+                        ' name. When no accented reference was sent, the Else branch deletes every
+                        ' "?" in the whole reply.
                         If Ledger.Contains("&#194;") Then
                             Try
                                 aString = aString.Replace("?", "Â")
