@@ -38,7 +38,7 @@ Partial Public Class FrmNavigate
             If GlobalVariable1.GFName = "SNumeric" Or GlobalVariable1.GFName = "SCharacter" Or GlobalVariable1.GFName = "SDate" Or
               GlobalVariable1.GFName = "QuickSummarise" Or GlobalVariable1.GFName = "KeySummarise" Or GlobalVariable1.GFName = "Count" Or
               GlobalVariable1.GFName = "Total" Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "Aging" Or
-              GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "MVF" Or GlobalVariable1.GFName = "RSF" Or
+              GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "TopLastRecords" Or GlobalVariable1.GFName = "MVF" Or GlobalVariable1.GFName = "RSF" Or
               GlobalVariable1.GFName = "MIS" Or GlobalVariable1.GFName = "Benfords Law" Or GlobalVariable1.GFName = "ListToFind" Or
               GlobalVariable1.GFName = "SameSimilarity" Or GlobalVariable1.GFName = "SummarizeDuplicates" Then
                 Mnu_Excel_Chart.Enabled = True
@@ -90,7 +90,7 @@ Partial Public Class FrmNavigate
                 If GlobalVariable1.TrendChartDisplayForm = True Or GlobalVariable1.GFName = "SNumeric" Or GlobalVariable1.GFName = "SCharacter" Or GlobalVariable1.GFName = "SDate" Or GlobalVariable1.GFName = "SKeyfield" Or
              GlobalVariable1.GFName = "QuickSummarise" Or GlobalVariable1.GFName = "KeySummarise" Or GlobalVariable1.GFName = "Count" Or
              GlobalVariable1.GFName = "Total" Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "Aging" Or
-             GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "SummarizeDuplicatesSingle" Or
+             GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "TopLastRecords" Or GlobalVariable1.GFName = "SummarizeDuplicatesSingle" Or
              GlobalVariable1.GFName = "Duplicates In Same Rows" Or GlobalVariable1.GFName = "Outliers" Or
              GlobalVariable1.GFName = "MVF" Or GlobalVariable1.GFName = "RSF" Or GlobalVariable1.GFName = "MIS" Or
              GlobalVariable1.GFName = "Benfords Law" Or GlobalVariable1.GFName = "AuthenticationCheck" Or GlobalVariable1.GFName = "AnalyticalReview" Or GlobalVariable1.GFName = "ListToFind" Or GlobalVariable1.GFName = "SoundEx" Then
@@ -336,7 +336,7 @@ Partial Public Class FrmNavigate
               GlobalVariable1.GFName = "Total" Or GlobalVariable1.GFName = "Count" Or GlobalVariable1.GFName = "KeySummarise" Or GlobalVariable1.GFName = "QuickSummarise" Or
               GlobalVariable1.GFName = "MIS" Or GlobalVariable1.GFName = "Aging" Or GlobalVariable1.GFName = "Aging_TwoFld" Or
               GlobalVariable1.GFName = "SDate" Or GlobalVariable1.GFName = "SCharacter" Or GlobalVariable1.GFName = "SNumeric" Or
-              GlobalVariable1.GFName = "SKeyfield" Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "TopLastRecord" Or
+              GlobalVariable1.GFName = "SKeyfield" Or GlobalVariable1.GFName = "Classify" Or GlobalVariable1.GFName = "TopLastRecord" Or GlobalVariable1.GFName = "TopLastRecords" Or
               GlobalVariable1.GFName = "MVF" Or GlobalVariable1.GFName = "RSF" Or GlobalVariable1.GFName = "Duplicates In Same Rows" Or
              GlobalVariable1.GFName = "SameSimilarity" Or GlobalVariable1.GFName = "SoundEx" Or GlobalVariable1.GFName = "ListToFind" Or
              GlobalVariable1.GFName = "Compute_Compare" Then
