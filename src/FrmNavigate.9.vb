@@ -304,7 +304,7 @@ Partial Class FrmNavigate
                     Chart1.Series("Series1")("LineTension") = "0.5"
                     Chart1.ChartAreas("Default").AxisX.IsMarginVisible = False
                     ' Show lines on markers.
-                    Chart1.Series("Series1").CustomProperties = "ShowMarkerLines = true"
+                    Chart1.Series("Series1")("ShowMarkerLines") = "true"
                     Chart1.ChartAreas("Default").Area3DStyle.Enable3D = True
                     Chart1.ChartAreas("Default").Area3DStyle.LightStyle = DataVisualization.Charting.LightStyle.Simplistic
                     Chart1.ChartAreas("Default").Area3DStyle.Perspective = 10
