@@ -551,11 +551,11 @@ Partial Public Class FrmNavigate
                             ' Any text containing a dot is tried as a decimal with CDec. Text that
                             ' is not a number, such as an e-mail address, throws and the catch
                             ' writes it unchanged. The same happens for a cell whose Value is
-                            ' Nothing, where ToString throws. The converted value is also stored
-                            ' back in the grid cell, which changes what the clipboard copy below
-                            ' picks up.
+                            ' Nothing, where ToString throws. The value, formatted with "{0:n}", is
+                            ' also stored back in the grid cell, which changes what the clipboard
+                            ' copy below picks up.
                             If v.Contains(".") Then
-                                Dim Val As String = CDec(v)
+                                Dim Val As Decimal = CDec(v)
                                 DataGridView1.Rows(m).Cells(k).Value = String.Format("{0:n}", Val)
                                 Globals.ThisAddIn.Application.ActiveSheet.cells(m + 2, k + 1) = DataGridView1.Rows(m).Cells(k).Value
                             Else
