@@ -867,10 +867,10 @@ Public Class Frm_PreviewResult
                     Try
                         If Not node1.InnerText = "" Then
                             DARALLVoucherDate = node1.InnerText
-                            DARALLVoucherDateArray.Add(DARALLVoucherDate)
                         Else
                             DARALLVoucherDate = "-"
                         End If
+                        DARALLVoucherDateArray.Add(DARALLVoucherDate)
                     Catch ex As Exception
                     End Try
                 Next
@@ -907,7 +907,7 @@ Public Class Frm_PreviewResult
                             ' to 9. A value shorter than six characters throws, and that number is
                             ' not stored.
                             DARALLVchNumber = DARALLVchNumber.Remove(0, 6)
-                            DARALLVchNumber = DARALLVchNumber.Trim.Remove(DARALLVchNumber.Length - 1)
+                            DARALLVchNumber = DARALLVchNumber.Trim.Remove(DARALLVchNumber.Trim.Length - 1)
                         Else
                             DARALLVchNumber = "-"
                         End If
