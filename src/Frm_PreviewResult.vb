@@ -1569,11 +1569,11 @@ Public Class Frm_PreviewResult
         Dim myQuery As String = Nothing
 
         myQuery = AISQLQuery
+        Dim Conn As Object = Nothing
+        Dim Rs As Object = Nothing
 
         Try
             Dim qTable As Excel.QueryTable
-            Dim Conn As Object = Nothing
-            Dim Rs As Object = Nothing
             Dim excelSheet As Excel.Worksheet
             Dim i As Integer
 
@@ -1616,6 +1616,8 @@ Public Class Frm_PreviewResult
 
                 End Try
             Catch ex As Exception
+                Conn.Close()
+                Conn = Nothing
                 ' A query that fails to execute, for example with a syntax error, gets the same
                 ' "not opened" message.
                 EndProgressBar()
@@ -1661,6 +1663,8 @@ Public Class Frm_PreviewResult
 
             qTable.Refresh
 
+            Rs.Close()
+            Rs = Nothing
             Conn.Close()
             Conn = Nothing
             Try
@@ -1720,7 +1724,10 @@ Public Class Frm_PreviewResult
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
+            If Rs IsNot Nothing AndAlso Rs.State = 1 Then Rs.Close()
+            If Conn IsNot Nothing AndAlso Conn.State = 1 Then Conn.Close()
             EndProgressBar()
+            MessageBox.Show("The report could not be created. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
