@@ -92,10 +92,7 @@ Public Class Frm_AttendenceSheet
             End Try
 
             Dim arrLineToExclude As String()
-            ' The String Environment.NewLine converts to a single Char here, its first character
-            ' (carriage return on Windows), so every piece after the first keeps its leading line
-            ' feed; WriteAllLines then adds its own line breaks.
-            arrLineToExclude = XmlStr.Split(New Char() {Environment.NewLine})
+            arrLineToExclude = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim lstToWrite As New List(Of String)(arrLineToExclude)
 

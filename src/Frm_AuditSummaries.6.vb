@@ -33,7 +33,7 @@ Partial Public Class Frm_AuditSummaries
 
             ' Lines are filtered one at a time, so a line holding an opening or closing UDF tag is
             ' dropped whole, along with anything else on that line.
-            Dim words As String() = XmlStr.Split(System.Environment.NewLine)
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
 
             Try

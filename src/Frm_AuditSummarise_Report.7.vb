@@ -33,7 +33,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Dim strVoucher() As String
             ' Lines that hold a UDF tag are dropped whole, not just the tag, so any other text
             ' sharing such a line is lost as well.
-            strVoucher = XmlStr.Split(Environment.NewLine)
+            strVoucher = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
             ''Check and Remove all UDF in Strings
             Try

@@ -41,7 +41,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             End Try
 
             Dim NewString() As String
-            NewString = XmlStr.Split(Environment.NewLine)
+            NewString = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
 
             Try

@@ -36,7 +36,7 @@ Partial Public Class Frm_Audit_Compliances
 
             ' Only whole lines containing a UDF opening or closing tag are dropped, so any other
             ' content on such a line is lost with it.
-            Dim arr As [String]() = XmlStr.Split(Environment.NewLine)
+            Dim arr As [String]() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Thread.Sleep(3000)
             Try
                 Dim sourceLines As New List(Of String)(arr)

@@ -36,7 +36,7 @@ Partial Public Class Frm_Audit_Exceptions
 
             End Try
 
-            Dim strs() As String = XmlStr.Split(Environment.NewLine)
+            Dim strs() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
             Try
                 Dim l As New List(Of String)(strs)

@@ -19,7 +19,7 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Catch ex As Exception
             End Try
-            Dim words() As String = XmlStr.Split(Environment.NewLine)
+            Dim words() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Threading.Thread.Sleep(3000)
             Try
                 Dim LstLines As New List(Of String)(words)

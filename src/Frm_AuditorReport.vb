@@ -53,7 +53,7 @@ Public Class Frm_AuditorReport
                 End If
             Catch ex As Exception
             End Try
-            Dim Lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim Lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lst As New List(Of String)(Lines)
             ' Runs backwards so that RemoveAt never shifts an index that has not yet been checked.
             For i As Integer = lst.Count - 1 To 0 Step -1

@@ -646,7 +646,7 @@ Public Class Frm_BalSheetSchedule
 
             End Try
 
-            Dim splArray() As String = XmlStr.Split(Environment.NewLine)
+            Dim splArray() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim myList As List(Of String) = New List(Of String)(splArray)
             Dim Count As Integer = myList.Count - 1

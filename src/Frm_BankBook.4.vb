@@ -60,7 +60,7 @@ Partial Public Class Frm_BankBook
             Catch ex As Exception
 
             End Try
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim xmlString As List(Of String) = New List(Of String)(lines)
             ' Iterating backwards keeps RemoveAt from shifting lines that have not been checked
             ' yet.

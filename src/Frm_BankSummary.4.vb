@@ -110,7 +110,7 @@ Partial Public Class Frm_BankSummary
             ' Split lines are matched one by one, and any line holding a UDF opening or closing
             ' tag is dropped whole, so a UDF element must sit on its own lines for the rest of the
             ' XML to stay well formed.
-            Dim content As String() = XmlStr.Split(Environment.NewLine)
+            Dim content As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim contentList As List(Of String) = New List(Of String)(content)
             ' Walks backwards so RemoveAt does not shift the lines not yet checked.
             For i As Integer = contentList.Count - 1 To 0 Step -1

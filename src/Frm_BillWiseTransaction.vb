@@ -391,7 +391,7 @@ Partial Public Class Frm_BillWiseTrans
 
             End Try
 
-            Dim arrStrings As String() = XmlStr.Split(Environment.NewLine)
+            Dim arrStrings As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim myList As List(Of String) = New List(Of String)(arrStrings)
 
             ' Walking backwards keeps RemoveAt from shifting lines not yet checked.

@@ -61,7 +61,7 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
 
             End Try
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim myList As List(Of String) = New List(Of String)(lines)
             ' Walking the list backwards keeps RemoveAt from shifting the indexes of lines not yet

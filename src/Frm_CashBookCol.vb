@@ -851,7 +851,7 @@ Public Class Frm_CashBookCol
             Catch ex As Exception
 
             End Try
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList = New List(Of String)(lines)
 
             ' Walks backwards so RemoveAt does not shift lines that are not yet checked. A line

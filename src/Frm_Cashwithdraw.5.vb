@@ -43,7 +43,7 @@ Partial Public Class Frm_Cashwithdraw
             End Try
 
             'split the string into array
-            arrLines = XmlStr.Split(Environment.NewLine)
+            arrLines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             'convert array to list
             listLines = New List(Of String)(arrLines)
 

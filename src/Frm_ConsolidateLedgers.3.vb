@@ -269,9 +269,7 @@ Partial Public Class Frm_ConsolidateLedgers
             Catch ex As Exception
 
             End Try
-            ' With a String argument, this Split uses only its first character, the carriage
-            ' return, so each later piece keeps its leading line feed.
-            Dim arrLine() As String = XmlStr.Split(Environment.NewLine)
+            Dim arrLine() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             ' Blocks the calling thread for three seconds each time the fallback path runs.
             Thread.Sleep(3000)
             Try

@@ -850,7 +850,7 @@ Public Class Frm_ContraRegisters
 
             End Try
 
-            Dim myStrings() As String = XmlStr.Split(Environment.NewLine)
+            Dim myStrings() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim myList As New List(Of String)(myStrings)
 

@@ -568,7 +568,7 @@ Public Class Frm_CostCategorySummary
             End Try
 
 
-            Dim Xmls() As String = XmlStr.Split(Environment.NewLine)
+            Dim Xmls() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim list As New List(Of String)(Xmls)
 

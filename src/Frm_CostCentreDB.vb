@@ -258,7 +258,7 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
 
             End Try
-            Dim Lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim Lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim Lis As List(Of String) = New List(Of String)(Lines)
 
 

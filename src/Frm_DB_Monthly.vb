@@ -362,9 +362,7 @@ Public Class Frm_DB_Monthly
                 End If
             Catch ex As Exception
             End Try
-            ' Environment.NewLine is converted here to its first character, so the split is on
-            ' carriage return only. Each later line keeps its leading line feed.
-            Lines = XmlStr.Split(Environment.NewLine)
+            Lines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             newLines = New List(Of String)(Lines)
             ' Walks backwards so RemoveAt does not shift lines not yet checked.
             For I = newLines.Count - 1 To 0 Step -1

@@ -52,7 +52,7 @@ Partial Public Class Frm_DailyBreakup
             Catch ex As Exception
             End Try
 
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Threading.Thread.Sleep(3000)
             Try
                 Dim lst1 As New List(Of String)(lines)

@@ -250,7 +250,7 @@ Partial Public Class Frm_DayBookFilter
 
             End Try
 
-            Dim txt1 = XmlStr.Split(Environment.NewLine)
+            Dim txt1 = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines = New List(Of String)(txt1)
             ' The loop walks backwards so RemoveAt does not shift the indexes that are still to be
             ' checked.

@@ -130,9 +130,7 @@ Partial Public Class Frm_DebtorFollowUp
             Catch ex As Exception
             End Try
 
-            ' CChar keeps only the first character of NewLine, a carriage return, so any line feed
-            ' stays at the start of the next piece.
-            Dim words As String() = XmlStr.Split(New [Char]() {CChar(Environment.NewLine)})
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim listA As New List(Of String)(words)
             ' Walking backwards keeps RemoveAt from shifting items not yet checked.
             For ctr = listA.Count - 1 To 0 Step -1

@@ -84,7 +84,7 @@ Public Class Frm_EmailID
             Catch ex As Exception
             End Try
 
-            Dim str As String() = XmlStr.Split(Environment.NewLine)
+            Dim str As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines As New List(Of String)(str)
 
             For i = (lines.Count - 1) To 0 Step -1

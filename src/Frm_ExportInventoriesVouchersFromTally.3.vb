@@ -76,7 +76,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
             End Try
             Dim fileName As [String] = XmlStr
 
-            Dim CombinedLines As [String]() = fileName.Split(New [Char]() {Environment.NewLine})
+            Dim CombinedLines As [String]() = fileName.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim MyList As New List(Of String)(CombinedLines)
             ' Walk backwards so that RemoveAt does not shift entries that have not been checked

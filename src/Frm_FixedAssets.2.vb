@@ -114,9 +114,7 @@ Partial Public Class Frm_FixedAssets
 
             End Try
             Dim rows() As String
-            ' On .NET Framework this string argument becomes a single Char, the carriage return,
-            ' so each later row keeps its leading line feed.
-            rows = XmlStr.Split(Environment.NewLine)
+            rows = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim RcdLst As New List(Of String)(rows)
 
             ' Walking backwards keeps RemoveAt from shifting lines not yet checked.

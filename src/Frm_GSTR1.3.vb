@@ -90,7 +90,7 @@ Partial Public Class Frm_GSTR1
 
             ' Splitting, filtering and writing all sit inside one Try, so any failure leaves no
             ' output file and raises no error.
-            Dim NewArr As String() = XmlStr.Split(Environment.NewLine)
+            Dim NewArr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim listStr As List(Of String) = New List(Of String)(NewArr)
             ' The loop runs backwards so that RemoveAt does not shift the indexes still to be
             ' visited.

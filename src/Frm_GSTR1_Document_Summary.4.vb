@@ -81,7 +81,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
             End Try
 
 
-            Dim linesList() As String = XmlStr.Split(Environment.NewLine)
+            Dim linesList() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim LineList As New List(Of String)(linesList)
 
             ' Walk backwards so RemoveAt does not shift lines that are still to be checked.

@@ -79,7 +79,7 @@ Partial Public Class Frm_GSTR2
 
             End Try
 
-            Dim lineArray() As String = XmlStr.Split(Environment.NewLine)
+            Dim lineArray() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList As New List(Of String)(lineArray)
 
             ' Walk backwards so RemoveAt does not shift the indexes still to be checked.

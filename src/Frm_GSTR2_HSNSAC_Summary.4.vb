@@ -86,7 +86,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             End Try
 
 
-            Dim Strings() As String = XmlStr.Split(Environment.NewLine)
+            Dim Strings() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim MyList = New List(Of String)(Strings)
 
             ' Walk backwards so RemoveAt does not shift lines that are still to be checked.

@@ -74,7 +74,7 @@ Partial Public Class Frm_GSTR3B
             Catch ex As Exception
             End Try
 
-            Dim words As String() = XmlStr.Split(Environment.NewLine)
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim wordList As List(Of String) = New List(Of String)(words)
 
             ' Walk backwards so RemoveAt never shifts a line that has not been checked yet.

@@ -83,7 +83,7 @@ Partial Public Class Frm_GSTRates1
             Catch ex As Exception
 
             End Try
-            Dim StrArr As String() = XmlStr.Split(Environment.NewLine)
+            Dim StrArr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim buffer As List(Of String) = New List(Of String)(StrArr)
             ' Runs backwards because RemoveAt shifts later items down. Only lines holding a UDF
             ' tag are dropped, so text on its own line between tags stays.

@@ -89,7 +89,7 @@ Partial Public Class Frm_GSTUQC
             Catch ex As Exception
 
             End Try
-            Dim lst = XmlStr.Split(Environment.NewLine)
+            Dim lst = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim l As New List(Of String)(lst)
             ' Walk backwards so RemoveAt does not shift lines that are still to be checked.
             For i As Integer = l.Count - 1 To 0 Step -1

@@ -98,7 +98,7 @@ Partial Public Class Frm_GST_eSugam
 
             ' Each remaining line is checked whole, so a custom-field tag is removed only together
             ' with everything else on its line.
-            Dim strArr As String() = XmlStr.Split(Environment.NewLine)
+            Dim strArr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lstStr As New List(Of String)(strArr)
             ' Walks backwards so RemoveAt does not shift the indexes still to be visited.
             For I As Integer = lstStr.Count - 1 To 0 Step -1

@@ -35,9 +35,7 @@ Partial Public Class Frm_GeneralInfo
             Catch ex As Exception
 
             End Try
-            ' CChar keeps only the first character of the newline sequence, so pieces split on the
-            ' carriage return.
-            Dim lines() As String = XmlStr.Split(CChar(Environment.NewLine))
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim result As List(Of String) = New List(Of String)(lines)
 
             ' Walking backwards lets RemoveAt shift only entries already visited.

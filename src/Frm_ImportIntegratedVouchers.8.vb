@@ -339,7 +339,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
 
             ' Any line holding a UDF opening or closing tag is dropped. The rest are written
             ' unchanged.
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(lines)
             ' Walks backwards so that RemoveAt does not shift indices that have not been visited
             ' yet.

@@ -53,9 +53,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Catch ex As Exception
             End Try
             Dim vstrs As String()
-            ' The separator string converts to its first character, a carriage return, so each
-            ' later piece keeps its leading line feed.
-            vstrs = XmlStr.Split(Environment.NewLine)
+            vstrs = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim strList As New List(Of String)(vstrs)
 
             '//Cleaning Up The XML

@@ -42,7 +42,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             End Try
 
-            Dim separators() As String = XmlStr.Split(System.Environment.NewLine)
+            Dim separators() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines As List(Of String) = New List(Of String)(separators)
 
             ' Removes lines from the end so that RemoveAt does not skip the line after a removed

@@ -54,7 +54,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
 
             End Try
-            Dim lines() As String = XmlStr.Split(System.Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim listOfLines As New List(Of String)(lines)
             ' Iterates backwards so RemoveAt does not shift lines that are still to be checked.

@@ -36,7 +36,7 @@ Partial Public Class Frm_IncomeExpenditure
                 End If
             Catch ex As Exception
             End Try
-            strIn = XmlStr.Split(Environment.NewLine)
+            strIn = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim MyList As List(Of String) = New List(Of String)(strIn)
             ' Runs backwards so RemoveAt does not skip the item that slides into the removed slot.
             For i As Integer = (MyList.Count - 1) To 0 Step -1

@@ -54,7 +54,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             End Try
 
 
-            Dim linePerLine As String() = XmlStr.Split(Environment.NewLine)
+            Dim linePerLine As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim abc As List(Of String) = New List(Of String)(linePerLine)
             ' Walking backwards keeps the indices of unvisited lines valid after RemoveAt.
             For i = abc.Count - 1 To 0 Step -1

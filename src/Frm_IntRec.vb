@@ -251,7 +251,7 @@ Public Class Frm_IntRec
             Catch ex As Exception
             End Try
 
-            Dim split() As String = XmlStr.Split(Environment.NewLine)
+            Dim split() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim strList = New List(Of String)(split)
             Dim texts As Integer = strList.Count - 1
             ' Walks backwards so that RemoveAt does not shift the indices still to be checked.

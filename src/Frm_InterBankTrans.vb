@@ -97,7 +97,7 @@ Public Class Frm_InterBankTrans
             End Try
 
 
-            Dim strArr As String() = XmlStr.Split(Environment.NewLine)
+            Dim strArr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim newList As List(Of String) = New List(Of String)(strArr)
 
             ' Walks backwards so RemoveAt does not shift entries not yet visited.

@@ -123,7 +123,7 @@ Partial Public Class Frm_JournalReg_Basic
                 End If
             Catch ex As Exception
             End Try
-            Dim split As String() = XmlStr.Split(Environment.NewLine)
+            Dim split As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim ListO As List(Of String) = New List(Of String)(split)
             ' Walks backwards so RemoveAt does not shift entries that are still to be checked.
             For i As Integer = ListO.Count - 1 To 0 Step -1

@@ -55,7 +55,7 @@ Partial Public Class Frm_JournalRegisterColumnar
 
             End Try
 
-            Dim linesOfXML() As String = XmlStr.Split(Environment.NewLine)
+            Dim linesOfXML() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(linesOfXML)
             ' Walks backwards so RemoveAt does not shift lines that are still to be checked.
             For i = list.Count - 1 To 0 Step -1

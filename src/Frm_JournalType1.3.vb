@@ -55,7 +55,7 @@ Partial Public Class Frm_JournalType1
                 End If
             Catch ex As Exception
             End Try
-            Dim separatingStrings As String() = XmlStr.Split(Environment.NewLine)
+            Dim separatingStrings As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim lines As List(Of String) = New List(Of String)(separatingStrings)
             ' Walk backwards so that RemoveAt never shifts a line that has not been checked yet.

@@ -333,7 +333,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
 
 
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
 
             Try

@@ -591,7 +591,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
         Dim lines As String()
-        lines = XmlStr.Split(Environment.NewLine)
+        lines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
         System.Threading.Thread.Sleep(3000)
         Try
             Dim linesCol As List(Of String)

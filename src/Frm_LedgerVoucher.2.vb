@@ -84,7 +84,7 @@ Partial Public Class Frm_LedgerVoucher
 
             End Try
 
-            Dim lines As String() = XmlStr.Split(New Char() {Environment.NewLine})
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
 
             Dim filtered = New List(Of String)(lines)

@@ -332,9 +332,7 @@ abs:
                 End If
             Catch ex As Exception
             End Try
-            ' Split receives only the first character of Environment.NewLine (the carriage
-            ' return), so each later line keeps its leading line feed.
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim listCont As List(Of String) = New List(Of String)(lines)
             ' The loop walks backwards so that RemoveAt does not shift entries that are still to
             ' be checked.

@@ -61,7 +61,7 @@ Partial Public Class Frm_LedgerVoucherNew
             Catch ex As Exception
 
             End Try
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList As New List(Of String)(lines)
 
             ' Walks backwards so RemoveAt does not shift lines that have not been checked yet.

@@ -26,7 +26,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
                 End If
             Catch ex As Exception
             End Try
-            Arr_XmlStr = XmlStr.Split(Environment.NewLine)
+            Arr_XmlStr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Thread.Sleep(3000)
             Try
                 Dim ListData = New List(Of String)(Arr_XmlStr)

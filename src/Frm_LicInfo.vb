@@ -1061,9 +1061,7 @@ Public Class Frm_LicInfo
             Catch ex As Exception
 
             End Try
-            ' Visual Basic converts the NewLine string to its first character here. Lines split on
-            ' the carriage return only, and each later line keeps its leading line feed.
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines1 As New List(Of String)(lines)
             ' The loop runs backwards so that RemoveAt does not shift lines not yet checked. A
             ' matching line is dropped whole, including any other content on it.

@@ -56,7 +56,7 @@ Partial Public Class Frm_MasterInfo
             End Try
             ' An empty XmlStr yields one empty element, so the file is still written with a single
             ' empty line.
-            Dim XmlLines As String() = XmlStr.Split(Environment.NewLine)
+            Dim XmlLines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim SavedLines As New List(Of String)(XmlLines)
             For i As Integer = SavedLines.Count - 1 To 0 Step -1
                 ' A match anywhere in the line drops the whole line, including any other markup on

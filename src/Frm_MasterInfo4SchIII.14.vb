@@ -49,7 +49,7 @@ Partial Public Class Frm_MasterInfo4SchIII
 
             End Try
             Dim xml_Data = XmlStr
-            Dim temparr() As String = xml_Data.Split(Environment.NewLine)
+            Dim temparr() As String = xml_Data.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim tempList As List(Of String) = New List(Of String)(temparr)
             ' Walk backwards so RemoveAt never shifts a line that has not been checked yet.
             For i = tempList.Count - 1 To 0 Step -1

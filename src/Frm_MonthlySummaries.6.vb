@@ -25,7 +25,7 @@ Partial Public Class Frm_MonthlySummaries
 
             End Try
 
-            Dim lines As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Thread.Sleep(3000)
             Try
                 Dim filteredLines As New List(Of String)(lines)

@@ -97,10 +97,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
             End Try
 
-            ' A String passed where Char is expected becomes its first character, so this splits
-            ' on the carriage return only. Every piece after the first keeps its leading line
-            ' feed.
-            Dim theArray() As String = XmlStr.Split(Environment.NewLine)
+            Dim theArray() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim toList As New List(Of String)(theArray)
 

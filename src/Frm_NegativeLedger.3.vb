@@ -54,7 +54,7 @@ Partial Public Class Frm_NegativeLedger
 
             End Try
 
-            Dim arr As String() = XmlStr.Split(Environment.NewLine)
+            Dim arr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim XmlList As List(Of String) = New List(Of String)(arr)
 
             ' Walks backwards so RemoveAt shifts only entries already checked.

@@ -65,7 +65,7 @@ Partial Public Class Frm_NegativeStock
                 End If
             Catch ex As Exception
             End Try
-            Dim xmlline As String() = XmlStr.Split(Environment.NewLine)
+            Dim xmlline As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lines As New List(Of String)(xmlline)
             ' Walks backwards so RemoveAt does not shift the indexes of lines still to be checked.
             For i = lines.Count - 1 To 0 Step -1

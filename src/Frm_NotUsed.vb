@@ -65,7 +65,7 @@ Public Class Frm_NotUsed
             Catch ex As Exception
 
             End Try
-            Dim s As String() = XmlStr.Split(Environment.NewLine)
+            Dim s As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim aList As List(Of String) = New List(Of String)(s)
             ' Walks backwards so that RemoveAt does not shift items that have not been checked
             ' yet.

@@ -224,7 +224,7 @@ Partial Public Class Frm_OnlyBalNoTrans
             End Try
 
             'CONVERT THE MAIN XML STRING TO ARRAY AND GET NEW LIST
-            Dim Arr_XML() As String = XmlStr.Split(Environment.NewLine)
+            Dim Arr_XML() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(Arr_XML)
             ' Removing by index from the end leaves the indexes of lines not yet visited
             ' unchanged.

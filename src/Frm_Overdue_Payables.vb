@@ -102,10 +102,7 @@ Public Class Frm_Overdue_Payables
 
             End Try
 
-            ' Under implicit conversion only the first character of Environment.NewLine, the
-            ' carriage return, is passed as the separator. Every piece after the first keeps its
-            ' leading line feed, and WriteAllLines then ends each piece with a new line.
-            Dim line() As String = XmlStr.Split(Environment.NewLine)
+            Dim line() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim list As List(Of String) = New List(Of String)(line)
 

@@ -87,7 +87,7 @@ Public Class Frm_Overdue_Receivables
             Catch ex As Exception
 
             End Try
-            Dim _string() As String = XmlStr.Split(Environment.NewLine)
+            Dim _string() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(_string)
 
             'remove  UDF tags 

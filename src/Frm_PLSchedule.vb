@@ -390,7 +390,7 @@ Public Class Frm_PLSchedule
 
             ' The cleanup works line by line, so any line holding a UDF tag is dropped along with
             ' everything else on that line.
-            Dim myFile() As String = XmlStr.Split(Environment.NewLine)
+            Dim myFile() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim myLines As List(Of String) = New List(Of String)(myFile)
             ' Walks backwards so that RemoveAt does not shift lines that have not been checked
             ' yet.

@@ -937,7 +937,7 @@ Public Class Frm_PartyGSTIN
             Catch ex As Exception
             End Try
 
-            Dim words As String() = XmlStr.Split(New [Char]() {Environment.NewLine})
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lstline As List(Of String) = New List(Of String)(words)
 
             ' Walking backwards lets RemoveAt drop a line without shifting the lines not yet

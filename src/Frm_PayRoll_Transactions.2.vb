@@ -105,7 +105,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
             End Try
 
-            Dim xmlArr() As String = XmlStr.Split(Environment.NewLine)
+            Dim xmlArr() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(xmlArr)
             ' Walks backwards so RemoveAt does not shift lines not yet checked.
             For i As Integer = list.Count - 1 To 0 Step -1

@@ -78,7 +78,7 @@ Public Class Frm_Payable
                 End If
             Catch ex As Exception
             End Try
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim MyArray As New List(Of String)(lines)
             ' Walks backwards so RemoveAt only shifts entries already visited and no line is
             ' skipped.

@@ -86,9 +86,7 @@ Partial Public Class Frm_PendingAdvances
             Catch ex As Exception
             End Try
 
-            ' Only the first character of the separator string is used, so each piece after the
-            ' first keeps its line feed at the start.
-            Dim XmlAr() As String = XmlStr.Split(Environment.NewLine)
+            Dim XmlAr() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim sList As List(Of String) = New List(Of String)(XmlAr)
             ' Walks backwards so RemoveAt does not shift the indexes still to be checked.

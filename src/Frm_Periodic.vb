@@ -47,7 +47,7 @@ Partial Public Class Frm_Periodic
                 End If
             Catch ex As Exception
             End Try
-            strArr = XmlStr.Split(Environment.NewLine)
+            strArr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim elenco As New List(Of String)(strArr)
             'loop trought the list containing the rows of the text file 
             For i = elenco.Count - 1 To 0 Step -1

@@ -1453,11 +1453,7 @@ Public Class Frm_PreviewResult
             Catch ex As Exception
             End Try
 
-            ' The newline string is passed where Split expects characters, so only its first
-            ' character, the carriage return, acts as a separator. Each piece after the first
-            ' keeps any line feed that followed. A response with no carriage returns stays one
-            ' single line, and then any UDF tag in it drops the whole text.
-            Dim arr() As String = XmlStr.Split(Environment.NewLine)
+            Dim arr() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             ' This blocks the UI thread for three seconds on every fallback parse.
             System.Threading.Thread.Sleep(3000)
             Try

@@ -43,7 +43,7 @@ Partial Public Class Frm_PurcReg_Basic
             Catch ex As Exception
             End Try
 
-            Dim Arr() As String = XmlStr.Split(Environment.NewLine)
+            Dim Arr() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim XmlList As New List(Of String)(Arr)
 

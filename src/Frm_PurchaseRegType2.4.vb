@@ -62,7 +62,7 @@ Partial Public Class Frm_PurchaseRegType2
                 End If
             Catch ex As Exception
             End Try
-            Dim XmlLines As String() = XmlStr.Split(Environment.NewLine)
+            Dim XmlLines As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim Lines As New List(Of String)(XmlLines)
 
             ' Walks backwards so that RemoveAt does not shift lines still waiting to be checked.

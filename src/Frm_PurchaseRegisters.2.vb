@@ -59,7 +59,7 @@ Partial Public Class Frm_PurchaseRegisters
             Catch ex As Exception
 
             End Try
-            lines = XmlStr.Split(Environment.NewLine)
+            lines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             linesList = New List(Of String)(lines)
             ' Walks backwards so RemoveAt never shifts a line that is still to be checked.
             For i As Integer = linesList.Count - 1 To 0 Step -1

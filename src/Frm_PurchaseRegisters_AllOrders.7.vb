@@ -48,7 +48,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
         Catch ex As Exception
         End Try
         Try
-            XmlLines = XmlStr.Split(System.Environment.NewLine)
+            XmlLines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             XmlList = New List(Of String)(XmlLines)
             ' Walk backwards so RemoveAt does not shift the lines still waiting to be checked.
             For i As Integer = XmlList.Count() - 1 To 0 Step -1

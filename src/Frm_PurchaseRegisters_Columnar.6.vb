@@ -48,7 +48,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
             ' Any line holding a UDF opening or closing tag is dropped whole, so the rest of that
             ' line is lost too.
-            Dim splitStr = XmlStr.Split(Environment.NewLine)
+            Dim splitStr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim docline = New List(Of String)(splitStr)
             ' Walks backwards because RemoveAt shifts later items down, and a forward loop would
             ' skip the line after each removed one.

@@ -132,7 +132,7 @@ Partial Public Class Frm_RatioAnalysis
             End Try
 
             Dim Str() As String
-            Str = XmlStr.Split(Environment.NewLine)
+            Str = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lstStr As List(Of String)
             lstStr = New List(Of String)(Str)
 

@@ -55,7 +55,7 @@ Partial Public Class Frm_RecPay
 
             End Try
 
-            Dim scope As String() = XmlStr.Split(Environment.NewLine)
+            Dim scope As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim result As New List(Of String)(scope)
 
             ' Walks backwards so RemoveAt does not shift lines that are still to be checked.

@@ -75,9 +75,7 @@ Public Class Frm_Receivable
             End Try
 
             Dim TextArr() As String
-            ' Environment.NewLine is narrowed to a single Char here, so the text is split on
-            ' carriage returns only and each following line keeps its leading line feed.
-            TextArr = XmlStr.Split(New Char() {Environment.NewLine})
+            TextArr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim TextList As New List(Of String)(TextArr)
             ' Walking backwards keeps the indices of lines not yet checked valid after RemoveAt.
             For i As Integer = TextList.Count - 1 To 0 Step -1

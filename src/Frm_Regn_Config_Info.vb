@@ -513,9 +513,7 @@ Public Class Frm_Regn_Config_Info
 
 
             Dim str As String = XmlStr
-            ' Passing a String where a Char separator is expected converts it to its first
-            ' character. Lines are therefore split on the carriage return only.
-            Dim strArray As String() = str.Split(System.Environment.NewLine)
+            Dim strArray As String() = str.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim StrList As New List(Of String)(strArray)
             ' The list is walked from the end so that RemoveAt does not shift items not yet
             ' visited.

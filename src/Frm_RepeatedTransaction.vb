@@ -105,7 +105,7 @@ Partial Public Class Frm_RepeatedTrans
             Catch ex As Exception
             End Try
 
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim data As New List(Of String)(lines)
             Dim i As Integer
             ' Walking backwards keeps RemoveAt from shifting the indexes still to be visited.

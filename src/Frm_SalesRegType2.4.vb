@@ -45,7 +45,7 @@ Partial Public Class Frm_SalesRegType2
             End Try
 
 
-            Dim Lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim Lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim LineList As List(Of String) = New List(Of String)(Lines)
 
             ' Walk backwards so that RemoveAt does not shift lines that are still to be checked.

@@ -37,7 +37,7 @@ Partial Public Class Frm_SalesReg_Basic
             Catch ex As Exception
             End Try
 
-            Dim lines = XmlStr.Split(Environment.NewLine)
+            Dim lines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim templist As New List(Of String)(lines)
 
             ' Walk backwards so RemoveAt does not shift lines that are still to be checked.

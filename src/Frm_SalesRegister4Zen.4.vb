@@ -93,7 +93,7 @@ Partial Public Class Frm_SalesRegister4Zen
 
             End Try
 
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim allLinesList As New List(Of String)(lines)
             ' Walks backwards because RemoveAt shifts every later index down by one.
             For i As Int32 = allLinesList.Count - 1 To 0 Step -1

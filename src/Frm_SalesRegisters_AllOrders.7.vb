@@ -61,7 +61,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
         End Try
 
         Try
-            Dim words As String() = XmlStr.Split(CChar(System.Environment.NewLine))
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim sList As List(Of String) = New List(Of String)(words)
 
             ' Walking backwards keeps the indexes of lines not yet checked valid after RemoveAt.

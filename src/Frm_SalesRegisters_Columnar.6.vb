@@ -32,7 +32,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Catch ex As Exception
             End Try
 
-            Dim strArray As String() = XmlStr.Split(Environment.NewLine)
+            Dim strArray As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             ' Initialize a List using the strArray
             Dim lines As New List(Of String)(strArray)

@@ -71,7 +71,7 @@ Partial Public Class Frm_ScheduleIIIReports
 
       End Try
 
-      Dim rawStr() As String = XmlStr.Split(Environment.NewLine)
+      Dim rawStr() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
       Dim lineList As List(Of String) = New List(Of String)(rawStr)
       ' Walks backwards so RemoveAt does not shift the lines still to be checked.
       For i As Integer = lineList.Count - 1 To 0 Step -1

@@ -107,7 +107,7 @@ Partial Public Class Frm_SpecificLedgers
                 End If
             Catch ex As Exception
             End Try
-            Dim xmlstrResponse() As String = XmlStr.Split(Environment.NewLine)
+            Dim xmlstrResponse() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim newxml As New List(Of String)(xmlstrResponse)
             Dim i As Integer
             ' Walks backwards so that RemoveAt does not shift the lines still to be checked.

@@ -100,7 +100,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 End If
             Catch ex As Exception
             End Try
-            Dim lines1 As String() = XmlStr.Split(Environment.NewLine)
+            Dim lines1 As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim AllLines As List(Of String) = New List(Of String)(lines1)
             ' Removal runs backwards so RemoveAt does not shift lines that have not been checked
             ' yet.

@@ -77,7 +77,7 @@ Public Class Frm_StaleCheque
             Catch ex As Exception
             End Try
 
-            Dim temps() As String = XmlStr.Split(Environment.NewLine)
+            Dim temps() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim temps2 As New List(Of String)(temps)
             ' The loop walks backwards so RemoveAt does not shift the indexes still to be visited.
             ' A whole line is dropped whenever it holds a UDF open or close tag, along with any

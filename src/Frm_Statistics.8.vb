@@ -71,7 +71,7 @@ Partial Public Class Frm_Statistics
             Catch ex As Exception
                 ''CRASH SO USED TRY CATCH HERE
             End Try
-            Dim strArray() = XmlStr.Split(Environment.NewLine)
+            Dim strArray() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList = New List(Of String)(strArray)
             ' Walk backwards so RemoveAt does not shift lines that are still to be checked.
             For i As Integer = linesList.Count - 1 To 0 Step -1

@@ -43,10 +43,7 @@ Public Class Frm_StdAuditing
 
             End Try
 
-            ' Environment.NewLine is passed where a Char is expected, so only its first character
-            ' (CR) splits the text and each piece keeps its leading LF; the UDF check still
-            ' matches and WriteAllLines adds its own line breaks.
-            Dim splitResult() As String = XmlStr.Split(Environment.NewLine)
+            Dim splitResult() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(splitResult)
             ' Walks backwards so RemoveAt never shifts an entry that has not been checked yet.
             For c As Integer = list.Count - 1 To 0 Step -1

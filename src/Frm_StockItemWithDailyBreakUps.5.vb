@@ -26,7 +26,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             End Try
 
             ' Lines holding UDF tags are dropped before the file is written.
-            Dim words As String() = XmlStr.Split(Environment.NewLine)
+            Dim words As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim lst As List(Of String) = New List(Of String)(words)
             ' Walking backwards keeps RemoveAt from shifting entries that have not been visited
             ' yet.

@@ -61,9 +61,7 @@ Partial Public Class Frm_StockSummary
             Catch ex As Exception
 
             End Try
-            ' CChar keeps only the first character of NewLine, so the text is split on carriage
-            ' return alone and later pieces keep their leading line feed.
-            Dim myArr As String() = XmlStr.Split(CChar(Environment.NewLine))
+            Dim myArr As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim theList As List(Of String) = New List(Of String)(myArr)
             ' Walks backwards so RemoveAt never shifts an index the loop has yet to visit.
             For j As Integer = theList.Count - 1 To 0 Step -1

@@ -94,7 +94,7 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 End If
             Catch ex As Exception
             End Try
-            Dim lines = XmlStr.Split(Environment.NewLine)
+            Dim lines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim sublist As New List(Of String)(lines)
             ' Walk backwards so RemoveAt does not shift lines that have not yet been checked.
             For i As Integer = sublist.Count - 1 To 0 Step -1

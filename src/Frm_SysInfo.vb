@@ -631,7 +631,7 @@ Public Class Frm_SysInfo
             Catch ex As Exception
             End Try
             Dim strArr() As String
-            strArr = XmlStr.Split(Environment.NewLine)
+            strArr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim myList As List(Of String) = New List(Of String)(strArr)
             ' The loop walks backwards so that RemoveAt does not shift the indexes still to be
             ' visited. A line is dropped whole if it contains a UDF opening or closing tag

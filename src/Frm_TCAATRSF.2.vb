@@ -91,7 +91,7 @@ Partial Class Frm_TCAATRSF
 
             End Try
 
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim Ls As New List(Of String)(lines)
 
 

@@ -312,7 +312,7 @@ Public Class Frm_TCAAT_ActivitiesLog
             Catch ex As Exception
             End Try
 
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As List(Of String) = New List(Of String)(lines)
             ' This walks backwards so RemoveAt does not shift lines that have not been checked
             ' yet.

@@ -222,7 +222,7 @@ Partial Public Class Frm_Tally2Excel
 
 
             Dim input As String = XmlStr
-            Dim lines As String() = input.Split(Environment.NewLine)
+            Dim lines As String() = input.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(lines)
 
             ' The loop runs backwards so RemoveAt does not shift the index of lines not yet

@@ -28,7 +28,7 @@ Partial Public Class Frm_TallyBalanceSheet
 
             End Try
 
-            Dim array As String() = XmlStr.Split(Environment.NewLine)
+            Dim array As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(array)
             ' Walk backwards so RemoveAt does not shift lines that have not been checked yet.
             For i As Integer = (list.Count - 1) To 0 Step -1

@@ -729,12 +729,7 @@ Public Class Frm_TopHighLowTrans
             Catch ex As Exception
 
             End Try
-            ' On .NET Framework, String.Split has no overload that takes a single string.
-            ' Environment.NewLine is therefore converted to its first character, and the text is
-            ' split on carriage returns only. Each later line keeps its leading line feed, which
-            ' the Contains checks below do not care about. A reply that uses bare line feeds stays
-            ' one line, so a single UDF tag anywhere removes the whole reply.
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList = New List(Of String)(lines)
             ' Walks backwards so RemoveAt does not shift lines that have not been visited yet. Any
             ' line holding a UDF opening or closing tag is dropped whole, together with anything

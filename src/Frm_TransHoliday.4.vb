@@ -97,7 +97,7 @@ Partial Public Class Frm_TransHoliday
             End Try
             Dim textLines As String()
             Dim oString As List(Of String)
-            textLines = XmlStr.Split(Environment.NewLine)
+            textLines = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             oString = New List(Of String)(textLines)
             ' Walk backwards so RemoveAt doesn't shift lines that haven't been checked yet.
             For i As Integer = oString.Count - 1 To 0 Step -1

@@ -111,7 +111,7 @@ Partial Public Class Frm_TranwithOption
             Catch ex As Exception
 
             End Try
-            Dim str As String() = XmlStr.Split(Environment.NewLine)
+            Dim str As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim ItemList1 As New List(Of String)(str)
             ' Iterates backwards so that RemoveAt does not skip the item that slides into the

@@ -169,7 +169,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
             End Try
             Dim arrXmlStr As String()
-            arrXmlStr = XmlStr.Split(Environment.NewLine)
+            arrXmlStr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim list_xml1 As List(Of String) = New List(Of String)(arrXmlStr)
             ' Walks backwards so that RemoveAt does not shift lines that have not been checked

@@ -158,7 +158,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                 End If
             Catch ex As Exception
             End Try
-            Dim str() As String = XmlStr.Split(Environment.NewLine)
+            Dim str() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim newXmlStr As New List(Of String)(str)
             ' Walk backwards so that RemoveAt does not shift the lines still to be checked.
             For Lp As Integer = newXmlStr.Count - 1 To 0 Step -1

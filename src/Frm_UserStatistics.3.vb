@@ -63,7 +63,7 @@ Partial Public Class Frm_UserStatistics
                 End If
             Catch ex As Exception
             End Try
-            Dim words = XmlStr.Split(Environment.NewLine)
+            Dim words = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(words)
             ' The loop walks backwards so that RemoveAt never shifts an entry that has not yet
             ' been checked.

@@ -169,7 +169,7 @@ Partial Public Class Frm_ValidateTemplate
 
             End Try
 
-            Dim ds As String() = XmlStr.Split(Environment.NewLine)
+            Dim ds As String() = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
 
             Dim linesList As New List(Of String)(ds)
             ' Runs backwards so RemoveAt does not shift lines still to be checked.

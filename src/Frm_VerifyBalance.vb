@@ -64,7 +64,7 @@ Partial Public Class Frm_VerifyBalance
             Catch ex As Exception
             End Try
 
-            Dim testLines() As String = XmlStr.Split(Environment.NewLine)
+            Dim testLines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim myList As List(Of String) = New List(Of String)(testLines)
             ' Walks from the last line to the first so RemoveAt does not shift lines that have not
             ' been checked yet.
