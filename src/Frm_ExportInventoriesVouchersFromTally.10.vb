@@ -659,13 +659,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                     End Try
                                     Try
-                                        ' Quantity is the first run of digits, so "12.5 Box" gives
-                                        ' "12". The unit is what remains after all numbers are
-                                        ' removed, so "12.5 Box" gives " Box". The rate keeps its
-                                        ' first run of digits, so "250.75/Box" gives "250".
-                                        ClosingQty = Regex.Match(OnlyClosUnit, "\d+").Value.ToString()
+                                        ' Quantity is the first number, so "12.5 Box" gives "12.5".
+                                        ' The unit is what remains after all numbers are removed, so
+                                        ' "12.5 Box" gives " Box". The rate keeps its first number,
+                                        ' so "250.75/Box" gives "250.75".
+                                        ClosingQty = Regex.Match(OnlyClosUnit, "\d+(?:\.\d+)?").Value.ToString()
                                         CloseUnit = Regex.Replace(OnlyClosUnit, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        Rate = Regex.Match(Rate, "\d+").Value.ToString()
+                                        Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString()
 
                                     Catch ex As Exception
 
@@ -748,9 +748,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                     End Try
                                     Try
-                                        ClosingQty = Regex.Match(OnlyClosUnit, "\d+").Value.ToString()
+                                        ClosingQty = Regex.Match(OnlyClosUnit, "\d+(?:\.\d+)?").Value.ToString()
                                         CloseUnit = Regex.Replace(OnlyClosUnit, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        Rate = Regex.Match(Rate, "\d+").Value.ToString()
+                                        Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString()
 
                                     Catch ex As Exception
 
@@ -813,9 +813,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                     End Try
                                     Try
-                                        ItemClosUnit = Regex.Match(ItemUnit, "\d+").Value.ToString()
+                                        ItemClosUnit = Regex.Match(ItemUnit, "\d+(?:\.\d+)?").Value.ToString()
                                         ItemCloseUnit = Regex.Replace(ItemUnit, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        ItemRate = Regex.Match(ItemRate, "\d+").Value.ToString()
+                                        ItemRate = Regex.Match(ItemRate, "\d+(?:\.\d+)?").Value.ToString()
 
                                     Catch ex As Exception
 

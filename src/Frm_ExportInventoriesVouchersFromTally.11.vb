@@ -329,14 +329,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     End Try
 
                                     Try
-                                        ' Example: quantity "12.5 Nos" gives SItemNo "12", because
-                                        ' only the first run of digits is kept and the fraction is
-                                        ' dropped. It gives SItemUnit " Nos", because the number
-                                        ' is removed and surrounding spaces stay. Rate
-                                        ' "250.75/Nos" gives "250".
-                                        SItemNo = Regex.Match(SItemQty, "\d+").Value.ToString
+                                        ' Example: quantity "12.5 Nos" gives SItemNo "12.5", because
+                                        ' the first number is kept with its fraction. It gives
+                                        ' SItemUnit " Nos", because the number is removed and
+                                        ' surrounding spaces stay. Rate "250.75/Nos" gives "250.75".
+                                        SItemNo = Regex.Match(SItemQty, "\d+(?:\.\d+)?").Value.ToString
                                         SItemUnit = Regex.Replace(SItemQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        SItemRate = Regex.Match(SItemRate, "\d+").Value.ToString
+                                        SItemRate = Regex.Match(SItemRate, "\d+(?:\.\d+)?").Value.ToString
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -410,9 +409,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     End Try
 
                                     Try
-                                        SItemNo = Regex.Match(SItemQty, "\d+").Value.ToString
+                                        SItemNo = Regex.Match(SItemQty, "\d+(?:\.\d+)?").Value.ToString
                                         SItemUnit = Regex.Replace(SItemQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        SItemRate = Regex.Match(SItemRate, "\d+").Value.ToString
+                                        SItemRate = Regex.Match(SItemRate, "\d+(?:\.\d+)?").Value.ToString
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -469,9 +468,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        SItemNo = Regex.Match(SItemQty, "\d+").Value.ToString
+                                        SItemNo = Regex.Match(SItemQty, "\d+(?:\.\d+)?").Value.ToString
                                         SItemUnit = Regex.Replace(SItemQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        SItemRate = Regex.Match(SItemRate, "\d+").Value.ToString
+                                        SItemRate = Regex.Match(SItemRate, "\d+(?:\.\d+)?").Value.ToString
                                     Catch ex As Exception
                                     End Try
                                     Try

@@ -379,13 +379,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Try
 
 
-                                    ' "\d+" keeps only the first run of digits. A quantity of
-                                    ' "12.5 Nos" gives 12, and a rate of "250.75/Nos" gives 250.
-                                    ' The unit is what is left after every number is removed, here
-                                    ' " Nos".
-                                    actualQty_New = System.Text.RegularExpressions.Regex.Match(actualQty, "\d+").Value.ToString
+                                    ' Only the first number is kept, with its decimal part. A
+                                    ' quantity of "12.5 Nos" gives 12.5, and a rate of "250.75/Nos"
+                                    ' gives 250.75. The unit is what is left after every number is
+                                    ' removed, here " Nos".
+                                    actualQty_New = System.Text.RegularExpressions.Regex.Match(actualQty, "\d+(?:\.\d+)?").Value.ToString
                                     Units = System.Text.RegularExpressions.Regex.Replace(actualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    rate = System.Text.RegularExpressions.Regex.Match(rate, "\d+").Value.ToString
+                                    rate = System.Text.RegularExpressions.Regex.Match(rate, "\d+(?:\.\d+)?").Value.ToString
 
                                 Catch ex As Exception
                                 End Try
@@ -462,9 +462,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Try
 
 
-                                    actualQty_New = System.Text.RegularExpressions.Regex.Match(actualQty, "\d+").Value.ToString
+                                    actualQty_New = System.Text.RegularExpressions.Regex.Match(actualQty, "\d+(?:\.\d+)?").Value.ToString
                                     Units = System.Text.RegularExpressions.Regex.Replace(actualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    rate = System.Text.RegularExpressions.Regex.Match(rate, "\d+").Value.ToString
+                                    rate = System.Text.RegularExpressions.Regex.Match(rate, "\d+(?:\.\d+)?").Value.ToString
 
                                 Catch ex As Exception
                                 End Try
@@ -536,9 +536,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                 End Try
                                 Try
-                                    TrExpActQty_New = System.Text.RegularExpressions.Regex.Match(TrExpActQty, "\d+").Value.ToString
+                                    TrExpActQty_New = System.Text.RegularExpressions.Regex.Match(TrExpActQty, "\d+(?:\.\d+)?").Value.ToString
                                     TrExpUnit = System.Text.RegularExpressions.Regex.Replace(TrExpActQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    TrExpRate = System.Text.RegularExpressions.Regex.Match(TrExpRate, "\d+").Value.ToString
+                                    TrExpRate = System.Text.RegularExpressions.Regex.Match(TrExpRate, "\d+(?:\.\d+)?").Value.ToString
 
                                 Catch ex As Exception
                                 End Try

@@ -325,13 +325,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 End Try
 
                                 Try
-                                    ' Only the first run of digits is kept, so a quantity of " 10
-                                    ' Box" gives "10" and a rate of "250.00/Box" gives "250". The
-                                    ' unit is the quantity text with every number removed, " 10
-                                    ' Box" giving "  Box".
-                                    Qty_Value = Regex.Match(Quantity, "\d+").Value.ToString
+                                    ' Only the first number is kept, with its decimal part, so a
+                                    ' quantity of " 10 Box" gives "10" and a rate of "250.00/Box"
+                                    ' gives "250.00". The unit is the quantity text with every
+                                    ' number removed, " 10 Box" giving "  Box".
+                                    Qty_Value = Regex.Match(Quantity, "\d+(?:\.\d+)?").Value.ToString
                                     Qty_Unit = Regex.Replace(Quantity, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
 
@@ -398,9 +398,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 End Try
 
                                 Try
-                                    Qty_Value = Regex.Match(Quantity, "\d+").Value.ToString
+                                    Qty_Value = Regex.Match(Quantity, "\d+(?:\.\d+)?").Value.ToString
                                     Qty_Unit = Regex.Replace(Quantity, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
 
@@ -452,9 +452,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                 End Try
                                 Try
-                                    Qty_Value = Regex.Match(Quantity, "\d+").Value.ToString
+                                    Qty_Value = Regex.Match(Quantity, "\d+(?:\.\d+)?").Value.ToString
                                     Qty_Unit = Regex.Replace(Quantity, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
 
                                 End Try

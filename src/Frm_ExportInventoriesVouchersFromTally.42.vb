@@ -307,14 +307,14 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     LedgAmount = ""
                                 End Try
                                 Try
-                                    ' Quantity keeps only its first run of digits and the unit
-                                    ' keeps the text with all numbers removed. E.g. "12.50 Nos"
-                                    ' gives "12" and " Nos", and "1,200 Nos" gives just "1". The
-                                    ' rate keeps only its first digit run, e.g. "150.00/Nos" gives
-                                    ' "150".
-                                    ActUQC = Regex.Match(ActualQty, "\d+").Value.ToString
+                                    ' Quantity keeps only its first number, with its decimal part,
+                                    ' and the unit keeps the text with all numbers removed. E.g.
+                                    ' "12.50 Nos" gives "12.50" and " Nos", and "1,200 Nos" gives
+                                    ' just "1". The rate keeps only its first number, e.g.
+                                    ' "150.00/Nos" gives "150.00".
+                                    ActUQC = Regex.Match(ActualQty, "\d+(?:\.\d+)?").Value.ToString
                                     UQC = Regex.Replace(ActualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
 
                                 End Try
@@ -379,9 +379,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     LedgAmount = ""
                                 End Try
                                 Try
-                                    ActUQC = Regex.Match(ActualQty, "\d+").Value.ToString
+                                    ActUQC = Regex.Match(ActualQty, "\d+(?:\.\d+)?").Value.ToString
                                     UQC = Regex.Replace(ActualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
 
                                 End Try
@@ -433,9 +433,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                                 End Try
                                 Try
-                                    ActUQC2 = Regex.Match(ActQty1, "\d+").Value.ToString
+                                    ActUQC2 = Regex.Match(ActQty1, "\d+(?:\.\d+)?").Value.ToString
                                     UQC2 = Regex.Replace(ActQty1, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    AmtVal1 = Regex.Match(AmtVal1, "\d+").Value.ToString
+                                    AmtVal1 = Regex.Match(AmtVal1, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
 
                                 End Try

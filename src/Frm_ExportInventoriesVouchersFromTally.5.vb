@@ -323,15 +323,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    ' Quantity keeps only the first run of digits, and the
-                                    ' unit is whatever remains after the numbers are removed.
-                                    ' For example, " 12.50 Box" gives "12" and "  Box", which
-                                    ' the next check turns into "Box". Other units keep their
-                                    ' surrounding spaces. A rate of "150.00/Box" gives "150".
+                                    ' Quantity keeps only the first number, with its decimal part,
+                                    ' and the unit is whatever remains after the numbers are
+                                    ' removed. For example, " 12.50 Box" gives "12.50" and "  Box",
+                                    ' which the next check turns into "Box". Other units keep their
+                                    ' surrounding spaces. A rate of "150.00/Box" gives "150.00".
                                     ' Empty inputs give empty strings.
-                                    tdinvaqgst = Regex.Match(tdinvaquty, "\d+").Value.ToString
+                                    tdinvaqgst = Regex.Match(tdinvaquty, "\d+(?:\.\d+)?").Value.ToString
                                     tdinvaqty = Regex.Replace(tdinvaquty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    tdrat = Regex.Match(tdrat, "\d+").Value.ToString
+                                    tdrat = Regex.Match(tdrat, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
@@ -393,9 +393,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    tdinvaqgst = Regex.Match(tdinvaquty, "\d+").Value.ToString
+                                    tdinvaqgst = Regex.Match(tdinvaquty, "\d+(?:\.\d+)?").Value.ToString
                                     tdinvaqty = Regex.Replace(tdinvaquty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    tdrat = Regex.Match(tdrat, "\d+").Value.ToString
+                                    tdrat = Regex.Match(tdrat, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
@@ -449,9 +449,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    tdstkqtry_box = Regex.Match(tdstkqty, "\d+").Value.ToString
+                                    tdstkqtry_box = Regex.Match(tdstkqty, "\d+(?:\.\d+)?").Value.ToString
                                     tdstkunit = Regex.Replace(tdstkqty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    tdstkrath = Regex.Match(tdstkrath, "\d+").Value.ToString
+                                    tdstkrath = Regex.Match(tdstkrath, "\d+(?:\.\d+)?").Value.ToString
                                 Catch ex As Exception
                                 End Try
                                 Try

@@ -643,14 +643,14 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        ' A quantity such as "12 Box" gives StkUnit "12" (the
-                                        ' first run of digits) and StkDesc " Box" (every number
-                                        ' removed). Any description containing "Box" then becomes
-                                        ' exactly "Box". The rate keeps only its first digit run,
-                                        ' for example "250/Box" gives "250".
-                                        StkUnit = Regex.Match(StkQty, "\d+").Value.ToString()
+                                        ' A quantity such as "12 Box" gives StkUnit "12" (the first
+                                        ' number, with its decimal part) and StkDesc " Box" (every
+                                        ' number removed). Any description containing "Box" then
+                                        ' becomes exactly "Box". The rate keeps only its first
+                                        ' number, for example "250/Box" gives "250".
+                                        StkUnit = Regex.Match(StkQty, "\d+(?:\.\d+)?").Value.ToString()
                                         StkDesc = Regex.Replace(StkQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        StkRate = Regex.Match(StkRate, "\d+").Value.ToString()
+                                        StkRate = Regex.Match(StkRate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
 
@@ -719,9 +719,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        StkUnit = Regex.Match(StkQty, "\d+").Value.ToString()
+                                        StkUnit = Regex.Match(StkQty, "\d+(?:\.\d+)?").Value.ToString()
                                         StkDesc = Regex.Replace(StkQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        StkRate = Regex.Match(StkRate, "\d+").Value.ToString()
+                                        StkRate = Regex.Match(StkRate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
 
@@ -777,9 +777,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     End Try
 
                                     Try
-                                        Unt = Regex.Match(Qty, "\d+").Value.ToString()
+                                        Unt = Regex.Match(Qty, "\d+(?:\.\d+)?").Value.ToString()
                                         Dep = Regex.Replace(Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        Rt = Regex.Match(Rt, "\d+").Value.ToString()
+                                        Rt = Regex.Match(Rt, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
 

@@ -577,14 +577,14 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        ' "\d+" takes the first run of digits, so a quantity of
-                                        ' "12.5 Nos" gives "12" and a rate of "100.50" gives
-                                        ' "100". Units are whatever remains after the numbers are
-                                        ' removed, here " Nos" with its leading space. Any unit
-                                        ' containing "Box" is shortened to "Box".
-                                        VL_ActualQty1 = Regex.Match(VL_ActualQty, "\d+").Value.ToString()
+                                        ' The first number is taken with its decimal part, so a
+                                        ' quantity of "12.5 Nos" gives "12.5" and a rate of "100.50"
+                                        ' gives "100.50". Units are whatever remains after the
+                                        ' numbers are removed, here " Nos" with its leading space.
+                                        ' Any unit containing "Box" is shortened to "Box".
+                                        VL_ActualQty1 = Regex.Match(VL_ActualQty, "\d+(?:\.\d+)?").Value.ToString()
                                         VL_Units = Regex.Replace(VL_ActualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        VL_Rate = Regex.Match(VL_Rate, "\d+").Value.ToString()
+                                        VL_Rate = Regex.Match(VL_Rate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -647,9 +647,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        VL_ActualQty1 = Regex.Match(VL_ActualQty, "\d+").Value.ToString()
+                                        VL_ActualQty1 = Regex.Match(VL_ActualQty, "\d+(?:\.\d+)?").Value.ToString()
                                         VL_Units = Regex.Replace(VL_ActualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        VL_Rate = Regex.Match(VL_Rate, "\d+").Value.ToString()
+                                        VL_Rate = Regex.Match(VL_Rate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -703,9 +703,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        VL_ActualQty1 = Regex.Match(ActualQty, "\d+").Value.ToString()
+                                        VL_ActualQty1 = Regex.Match(ActualQty, "\d+(?:\.\d+)?").Value.ToString()
                                         Units = Regex.Replace(ActualQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        VL_Rate = Regex.Match(VL_Rate, "\d+").Value.ToString()
+                                        VL_Rate = Regex.Match(VL_Rate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
                                     End Try
                                     Try

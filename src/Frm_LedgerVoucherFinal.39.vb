@@ -390,14 +390,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                                 End Try
 
                                 Try
-                                    ' Quantity keeps only the first run of digits. The unit is
-                                    ' whatever remains after every number is removed, so "12.50
-                                    ' Nos" gives "12" and " Nos" with its leading space. Rate also
-                                    ' keeps its first run of digits, so "450.00/Nos" gives "450".
-                                    ' Empty input gives empty strings.
-                                    InvActQty1 = Regex.Match(ActQty, "\d+").Value.ToString()
+                                    ' Quantity keeps only the first number, with its decimal part.
+                                    ' The unit is whatever remains after every number is removed, so
+                                    ' "12.50 Nos" gives "12.50" and " Nos" with its leading space.
+                                    ' Rate also keeps its first number, so "450.00/Nos" gives
+                                    ' "450.00". Empty input gives empty strings.
+                                    InvActQty1 = Regex.Match(ActQty, "\d+(?:\.\d+)?").Value.ToString()
                                     InvUnit1 = Regex.Replace(ActQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString()
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString()
                                 Catch ex As Exception
 
                                 End Try
@@ -473,9 +473,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                                 End Try
 
                                 Try
-                                    InvActQty1 = Regex.Match(ActQty, "\d+").Value.ToString()
+                                    InvActQty1 = Regex.Match(ActQty, "\d+(?:\.\d+)?").Value.ToString()
                                     InvUnit1 = Regex.Replace(ActQty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate = Regex.Match(Rate, "\d+").Value.ToString()
+                                    Rate = Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString()
                                 Catch ex As Exception
 
                                 End Try
@@ -542,9 +542,9 @@ Partial Public Class Frm_LedgerVoucherFinal
 
 
                                 Try
-                                    InvActQty11 = Regex.Match(ActQty1, "\d+").Value.ToString()
+                                    InvActQty11 = Regex.Match(ActQty1, "\d+(?:\.\d+)?").Value.ToString()
                                     InvUnit11 = Regex.Replace(ActQty1, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                    Rate1 = Regex.Match(Rate1, "\d+").Value.ToString()
+                                    Rate1 = Regex.Match(Rate1, "\d+(?:\.\d+)?").Value.ToString()
                                 Catch ex As Exception
 
                                 End Try

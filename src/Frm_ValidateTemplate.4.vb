@@ -351,13 +351,14 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Try
-                                        ' Quantity and rate keep only the first run of digits,
-                                        ' while the unit is the quantity text with every number
-                                        ' removed. For example, "12.5 Nos" gives quantity "12" and
-                                        ' unit " Nos", and rate "150.00/Nos" gives "150".
-                                        UQty = System.Text.RegularExpressions.Regex.Match(Qty, "\d+").Value.ToString()
+                                        ' Quantity and rate keep only the first number, with its
+                                        ' decimal part, while the unit is the quantity text with
+                                        ' every number removed. For example, "12.5 Nos" gives
+                                        ' quantity "12.5" and unit " Nos", and rate "150.00/Nos"
+                                        ' gives "150.00".
+                                        UQty = System.Text.RegularExpressions.Regex.Match(Qty, "\d+(?:\.\d+)?").Value.ToString()
                                         Uom = System.Text.RegularExpressions.Regex.Replace(Qty, "(?:[0-9]+\.?[0-9]*|\.[0-9]+)", "")
-                                        Rate = System.Text.RegularExpressions.Regex.Match(Rate, "\d+").Value.ToString()
+                                        Rate = System.Text.RegularExpressions.Regex.Match(Rate, "\d+(?:\.\d+)?").Value.ToString()
                                     Catch ex As Exception
 
                                     End Try
