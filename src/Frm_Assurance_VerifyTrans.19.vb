@@ -30,8 +30,8 @@ Partial Public Class Frm_Assurance_VerifyTrans
             For Each Item In Chk_SelectLedger.CheckedItems
                 LedgerName = Item.ToString
 
-                ' Ampersands, angle brackets and double quotes are each handled, plus the first
-                ' accented letter found. Example: "A & Â" becomes "A &amp; &#194;". "&" is
+                ' Ampersands, angle brackets, double quotes and each listed accented letter are
+                ' handled. Example: "A & Â" becomes "A &amp; &#194;". "&" is
                 ' escaped because the name is placed in XML text. Double quotes are dropped because
                 ' CHILDOF wraps the name in them. Each accented letter becomes its
                 ' decimal character reference, e.g. Â, code point 194, becomes "&#194;".
@@ -54,151 +54,176 @@ Partial Public Class Frm_Assurance_VerifyTrans
                         LedgerName = LedgerName.Replace("Â", "&#194;")
                     Catch ex As Exception
                     End Try
-                ElseIf LedgerName.Contains("Ĉ") = True Then
+                End If
+                If LedgerName.Contains("Ĉ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ĉ", "&#264;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ê") = True Then
+                End If
+                If LedgerName.Contains("Ê") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ê", "&#202;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ĝ") = True Then
+                End If
+                If LedgerName.Contains("Ĝ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ĝ", "&#284;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ĥ") = True Then
+                End If
+                If LedgerName.Contains("Ĥ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ĥ", "&#292;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Î") = True Then
+                End If
+                If LedgerName.Contains("Î") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Î", "&#206;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ĵ") = True Then
+                End If
+                If LedgerName.Contains("Ĵ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ĵ", "&#308;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ô") = True Then
+                End If
+                If LedgerName.Contains("Ô") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ô", "&#212;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ŝ") = True Then
+                End If
+                If LedgerName.Contains("Ŝ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ŝ", "&#348;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Û") = True Then
+                End If
+                If LedgerName.Contains("Û") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Û", "&#219;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ŵ") = True Then
+                End If
+                If LedgerName.Contains("Ŵ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ŵ", "&#372;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ŷ") = True Then
+                End If
+                If LedgerName.Contains("Ŷ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ŷ", "&#374;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("Ẑ") = True Then
+                End If
+                If LedgerName.Contains("Ẑ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("Ẑ", "&#7824;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("â") = True Then
+                End If
+                If LedgerName.Contains("â") = True Then
                     Try
                         LedgerName = LedgerName.Replace("â", "&#226;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ĉ") = True Then
+                End If
+                If LedgerName.Contains("ĉ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ĉ", "&#265;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ê") = True Then
+                End If
+                If LedgerName.Contains("ê") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ê", "&#234;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ĝ") = True Then
+                End If
+                If LedgerName.Contains("ĝ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ĝ", "&#285;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ĥ") = True Then
+                End If
+                If LedgerName.Contains("ĥ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ĥ", "&#293;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("î") = True Then
+                End If
+                If LedgerName.Contains("î") = True Then
                     Try
                         LedgerName = LedgerName.Replace("î", "&#238;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ĵ") = True Then
+                End If
+                If LedgerName.Contains("ĵ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ĵ", "&#309;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ô") = True Then
+                End If
+                If LedgerName.Contains("ô") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ô", "&#244;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ŝ") = True Then
+                End If
+                If LedgerName.Contains("ŝ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ŝ", "&#349;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("û") = True Then
+                End If
+                If LedgerName.Contains("û") = True Then
                     Try
                         LedgerName = LedgerName.Replace("û", "&#251;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ŵ") = True Then
+                End If
+                If LedgerName.Contains("ŵ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ŵ", "&#373;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ŷ") = True Then
+                End If
+                If LedgerName.Contains("ŷ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ŷ", "&#375;")
                     Catch ex As Exception
 
                     End Try
-                ElseIf LedgerName.Contains("ẑ") = True Then
+                End If
+                If LedgerName.Contains("ẑ") = True Then
                     Try
                         LedgerName = LedgerName.Replace("ẑ", "&#7825;")
                     Catch ex As Exception
