@@ -17,7 +17,7 @@ Partial Public Class DayBook_Ledger
 
             End Try
 
-            Dim lines() As String = XmlStr.Split(Environment.NewLine)
+            Dim lines() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim list As New List(Of String)(lines)
 
             ' Walks backwards so RemoveAt does not shift lines not yet checked.
