@@ -72,9 +72,11 @@ Partial Public Class Frm_Audit_MISDetails
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
-        ' Formatting runs even when the fill above failed.
+        ' Formatting runs only after the lookup steps above have completed.
         Try
             ''Formatting Columns
             Globals.ThisAddIn.Application.ActiveSheet.Columns("C:D").Select()
