@@ -102,13 +102,15 @@ Partial Public Class Frm_Audit_Exceptions
             Globals.ThisAddIn.Application.CutCopyMode = False
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
 
         'Text aligning of LN_Parnt & LN_PrmGrp
 
         Try
-            ' Kept in its own Try so alignment runs even when the fill above failed.
+            ' Runs only after the lookup steps above have completed.
             Globals.ThisAddIn.Application.ActiveSheet.Columns("C:D").Select
             With Globals.ThisAddIn.Application.Selection
                 .HorizontalAlignment = Excel.Constants.xlLeft
