@@ -87,9 +87,11 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
 
         End Try
-        ' Formatting sits in its own Try blocks, so it still runs if the lookup steps failed.
+        ' Formatting runs only after the lookup steps above have completed.
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Columns("C:D").Select
             With Globals.ThisAddIn.Application.Selection
