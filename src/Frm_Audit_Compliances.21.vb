@@ -81,10 +81,12 @@ Partial Public Class Frm_Audit_Compliances
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
 
-        Catch
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
-        ' A separate Try lets the formatting run even when the lookup steps fail.
+        ' Formatting runs only after the lookup steps above have completed.
         Try
             'Formatting Parent and Primary Group Column
             Globals.ThisAddIn.Application.ActiveSheet.Columns("C:D").Select()
