@@ -5,8 +5,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
     ''' <summary>
     ''' Inserts the parent and primary group columns for the ledger in B and the ledger in original
-    ''' column C, fills them from the lookup sheet, then keeps only the ticked ones. Each stage has
-    ''' its own Try, so a failure in one stage does not stop the later ones.
+    ''' column C, fills them from the lookup sheet, then keeps only the ticked ones. A failure while
+    ''' filling them is reported and ends the procedure; each later stage has its own Try.
     ''' </summary>
     Private Sub AddingParentAndPrimaryGroup()
         Try
@@ -87,6 +87,8 @@ Partial Public Class Frm_LedgerVoucherFinal
             Globals.ThisAddIn.Application.CutCopyMode = False
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
+            Exit Sub
 
         End Try
         Try
