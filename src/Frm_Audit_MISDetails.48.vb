@@ -43,7 +43,7 @@ Partial Public Class Frm_Audit_MISDetails
                 ' 3 is adUseClient, a client-side cursor; the 1 and 3 below are adOpenKeyset and
                 ' adLockOptimistic.
                 oRecsetAdvancesToSuppliers.CursorLocation = 3
-                oRecsetAdvancesToSuppliers.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance > 0", oConvAdvancesToSuppliers, 1, 3)
+                oRecsetAdvancesToSuppliers.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance < 0", oConvAdvancesToSuppliers, 1, 3)
                 Try
                     HttpReplace()
                 Catch ex As Exception
