@@ -1,4 +1,4 @@
-''' <summary>Export › Analyse › Audit: Cash Trans., Exceptions (Document Assurance) and Summaries, run from their buttons.</summary>
+''' <summary>Export › Analyse › Audit: Cash Trans., Contra Bal., Exceptions (Document Assurance) and Summaries, run from their buttons.</summary>
 <Collection("Host")>
 Public Class AuditFormsTests
     Private ReadOnly host As HostFixture
@@ -72,11 +72,12 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
-    Public Sub ContraBalancesListTheDutiesAndTaxesLedgersWithADebitBalance()
+    Public Sub ContraBalancesListTheLedgersWithADebitBalance()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_MasterInfo)(AddressOf host.Ribbon.Mnu_TCAAT_ContraBalance.PerformClick,
             Sub(f)
                 f.Chk_DutiesTaxesDrBal.Checked = True
+                f.Chk_SundryCreditorsDrBal.Checked = True
                 f.Chk_IndexSheet.Checked = False
                 f.Btn_OK.PerformClick()
             End Sub, texts)
@@ -85,6 +86,10 @@ Public Class AuditFormsTests
         Dim duties = made.Single(Function(s) s.Key.StartsWith("LL_DutiesTaxesWithDrBal")).Value
         Assert.Contains(duties, Function(r) CStr(r("Name")) = "Input IGST" AndAlso Sheets.Amount(r, "ClosingBalance") = -15840D)
         Assert.All(duties, Sub(r) Assert.True(Sheets.Amount(r, "ClosingBalance") < 0D, CStr(r("Name"))))
+        ' Zeta Industries, a creditor, was paid 8,000 in advance: a debit balance, shown as negative.
+        Dim creditors = made.Single(Function(s) s.Key.StartsWith("LL_SundryCreditorsWithDrBal")).Value
+        Assert.Equal({"Zeta Industries"}, creditors.Select(Function(r) CStr(r("Name"))).ToArray())
+        Assert.Equal(-8000D, Sheets.Amount(creditors(0), "ClosingBalance"))
     End Sub
 
     <Fact>
