@@ -1,4 +1,4 @@
-''' <summary>Export › Analyse › Audit: Cash Trans., Contra Bal., Exceptions (Document Assurance) and Summaries, run from their buttons.</summary>
+''' <summary>Export › Analyse › Audit: Cash Trans., Contra Bal., Exceptions (Document Assurance), MIS Details and Summaries, run from their buttons.</summary>
 <Collection("Host")>
 Public Class AuditFormsTests
     Private ReadOnly host As HostFixture
@@ -90,6 +90,19 @@ Public Class AuditFormsTests
         Dim creditors = made.Single(Function(s) s.Key.StartsWith("LL_SundryCreditorsWithDrBal")).Value
         Assert.Equal({"Zeta Industries"}, creditors.Select(Function(r) CStr(r("Name"))).ToArray())
         Assert.Equal(-8000D, Sheets.Amount(creditors(0), "ClosingBalance"))
+    End Sub
+
+    <Fact>
+    Public Sub MisDetailsAdvancesToSuppliersAreTheCreditorsWithADebitBalance()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_MISDetails)(AddressOf host.Ribbon.Mnu_TCAAT_MISDetails.PerformClick,
+            Sub(f)
+                f.Chk_AdvancesToSuppliers.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim advances = made.Single(Function(s) s.Key.StartsWith("LL_AdvancesToSuppliers")).Value
+        Assert.Equal({"Zeta Industries"}, advances.Select(Function(r) CStr(r("Name"))).ToArray())
     End Sub
 
     <Fact>
