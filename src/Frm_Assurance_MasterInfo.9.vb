@@ -197,7 +197,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             ' Net is debit minus credit, for example 1500 − 400 = 1100.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=RC[-2]-RC[-1]"
             Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select()
-            Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & ur & ""))
+            If ur > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & ur & ""))
             Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & ur & "").Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select()
