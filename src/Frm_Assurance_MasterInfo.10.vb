@@ -77,7 +77,11 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Catch ex As Exception
                     ' Used when the name already exists; the suffix is the current second, 0 to
                     ' 59.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 ' C:L hold the debit and credit figures; A is the ledger and B the count.
