@@ -349,10 +349,10 @@ Partial Public Class Frm_AccSquared
                     .ScreenUpdating = False
                 End With
                 Try
-                    ' An empty A1 after formatting means nothing usable was written, so the report
-                    ' sheet named GFName is deleted.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                        Globals.ThisAddIn.Application.Worksheets(GFName).Delete()
+                    ' An empty A2 after the blank rows are removed means no account qualified, so
+                    ' the report sheet is deleted.
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Delete()
 
                         Call EndProgressBar()
                         MessageBox.Show("A/cs Squard off during year: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
