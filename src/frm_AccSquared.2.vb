@@ -87,7 +87,7 @@ Partial Public Class Frm_AccSquared
                         Dim Info_Count = 0
                         ' A missing amount element leaves its variable Nothing. The string calls
                         ' below then throw, and this catch ends the info scan for the current
-                        ' ledger.
+                        ' ledger and blanks the row already added for it.
                         Try
                             For Each node12 As XmlNode In Node.SelectNodes("DSPACCINFO")
                                 ' DSPACCNAME and DSPACCINFO are sibling lists under ENVELOPE and
@@ -183,7 +183,7 @@ Partial Public Class Frm_AccSquared
                                 Info_Count += 1
                             Next
                         Catch ex As Exception
-
+                            If Info_Count = Node_Count Then Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ""
                         End Try
 
                         Node_Count += 1
@@ -248,6 +248,8 @@ Partial Public Class Frm_AccSquared
                         Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
                         Globals.ThisAddIn.Application.Range("A1").Select()
                         Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Exit Sub
                     Catch
 
@@ -414,8 +416,8 @@ Partial Public Class Frm_AccSquared
 
 
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
-                        Globals.ThisAddIn.Application.DisplayAlerts = False
-                        Globals.ThisAddIn.Application.ScreenUpdating = False
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                     Catch ex As Exception
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
