@@ -530,23 +530,23 @@ Public Class Frm_AlterLedgersNew
             Dim GstRegsType As String
             Dim VatDealerType As String = Nothing
             Dim ParentGst As String = Nothing
-            Dim OpenBal As Long = 1
+            Dim OpenBal As Decimal = 1
             Dim DrCr As String = Nothing
             Dim strXMLData As String = ""
-            LedgerName = Me.txt_LedgerName.Text
+            LedgerName = XmlText(Me.txt_LedgerName.Text)
 
-            GroupName = Me.cb_Parent.SelectedItem.ToString
-            Address = Me.txt_Address.Text
-            Country = Me.txt_Country.Text
-            State = Me.txt_State.Text
-            Pincode = Me.txt_Pincode.Text
-            Contact = Me.txt_ContactPerson.Text
-            Phone1 = Me.txt_phNo.Text
-            Mobile = Me.txt_MobNo.Text
-            Email = Me.txt_EmailId.Text
-            Website = Me.txt_website.Text
-            Incometaxnumber = Me.txt_PanNo.Text
-            ParentGst = Me.txt_GSTIN.Text
+            GroupName = XmlText(Me.cb_Parent.SelectedItem.ToString)
+            Address = XmlText(Me.txt_Address.Text)
+            Country = XmlText(Me.txt_Country.Text)
+            State = XmlText(Me.txt_State.Text)
+            Pincode = XmlText(Me.txt_Pincode.Text)
+            Contact = XmlText(Me.txt_ContactPerson.Text)
+            Phone1 = XmlText(Me.txt_phNo.Text)
+            Mobile = XmlText(Me.txt_MobNo.Text)
+            Email = XmlText(Me.txt_EmailId.Text)
+            Website = XmlText(Me.txt_website.Text)
+            Incometaxnumber = XmlText(Me.txt_PanNo.Text)
+            ParentGst = XmlText(Me.txt_GSTIN.Text)
             Try
                 GstRegsType = Me.cb_GstRegType.SelectedItem.ToString
 
@@ -554,8 +554,8 @@ Public Class Frm_AlterLedgersNew
 
             End Try
 
-            VatNumber1 = Me.txt_VatTinNo.Text
-            VatDealerType = Me.txt_VatRegType.Text
+            VatNumber1 = XmlText(Me.txt_VatTinNo.Text)
+            VatDealerType = XmlText(Me.txt_VatRegType.Text)
 
             Dim OpeningBal As String = Me.txt_OPeningBal.Text
             If OpeningBal = "" Then
@@ -582,7 +582,7 @@ Public Class Frm_AlterLedgersNew
             ' existing record. The NAME element below carries the text box value, which lets an
             ' alter rename the ledger. If LoadLedgerDetails found no row, oldLedgerName stays
             ' Nothing.
-            strXMLData += " <LEDGER NAME=""" & oldLedgerName & """ ACTION=""Alter"">" & vbNewLine
+            strXMLData += " <LEDGER NAME=""" & XmlText(oldLedgerName) & """ ACTION=""Alter"">" & vbNewLine
             strXMLData += "<NAME>" & LedgerName & "</NAME>" & vbNewLine
 
             strXMLData += "<MAILINGNAME.LIST>" & vbNewLine
