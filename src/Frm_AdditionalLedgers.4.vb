@@ -502,9 +502,46 @@ Partial Public Class Frm_AdditionalLedgers
         ' selected, this first line throws, and none of the slot's globals are written. They keep
         ' whatever they held from before.
         Try
-            ' A ticked ledger-name column option needs a selected column before anything is stored.
+            ' A ticked ledger-name column option, in this slot or a later one, needs a selected
+            ' column before anything is stored.
             If chk_GSTSalesOPtion.Checked = True AndAlso cb_CrAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_GSTSales.SelectedItem Is Nothing Then
                 ErrorProvider1.SetError(cb_GSTSales, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If chk_IGSTOPtion.Checked = True AndAlso cb_IGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_IGSTLedger.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_IGSTLedger, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If chk_CGSTOption.Checked = True AndAlso cb_CGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_CGSTLedger.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_CGSTLedger, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If chk_SGSTOption.Checked = True AndAlso cb_SGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_SGSTLedger.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_SGSTLedger, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If chk_OthersOption.Checked = True AndAlso cb_CessAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_CessLedger.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_CessLedger, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If chk_discountOption.Checked = True AndAlso cb_discountAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_discountLedger.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(cb_discountLedger, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If Chk_LedgerName1.Checked = True AndAlso Cbo_LedgerNameAmt1.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName1.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(Cbo_LedgerName1, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If Chk_LedgerName2.Checked = True AndAlso Cbo_LedgerNameAmt2.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName2.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(Cbo_LedgerName2, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If Chk_LedgerName3.Checked = True AndAlso Cbo_LedgerNameAmt3.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName3.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(Cbo_LedgerName3, "Select column with ledgernames")
+                Exit Sub
+            End If
+            If Chk_LedgerName4.Checked = True AndAlso Cbo_LedgerNameAmt4.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName4.SelectedItem Is Nothing Then
+                ErrorProvider1.SetError(Cbo_LedgerName4, "Select column with ledgernames")
                 Exit Sub
             End If
             GlobalVariable1.LedgerAmount1 = cb_CrAmt_AdLeg.SelectedItem.ToString()
