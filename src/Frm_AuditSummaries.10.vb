@@ -28,9 +28,9 @@ Partial Public Class Frm_AuditSummaries
             ' each count includes rows with a blank ledger name. MVF is the range as a percentage
             ' of the maximum: max 500 and min 100 give (500-100)*100/500 = 80.
             sql = "Select [LedgerName],Count(isnull([LedgerName])) as CountOfLedgerName,Round(Sum([Debit]),2) as [SumOfDebit]," &
-                    "Avg([Debit]) as [AvgOfDebit],Min([Debit]) as [MinOfDebit],Max([Debit]) as [MaxOfDebit],((Max([Debit]) - Min([Debit])) * 100 / Max([Debit])) as [MVF_Debit]," &
+                    "Avg([Debit]) as [AvgOfDebit],Min([Debit]) as [MinOfDebit],Max([Debit]) as [MaxOfDebit],((Max([Debit]) - Min([Debit])) * 100 / IIf(Max([Debit]) = 0, Null, Max([Debit]))) as [MVF_Debit]," &
                     "Round(Sum([Credit]),2) as [SumOfCredit],Avg([Credit]) as [AvgOfCredit],Min([Credit]) as [MinOfCredit],Max([Credit]) as [MaxOfCredit]," &
-                    "((Max([Credit]) - Min([Credit])) * 100 / Max([Credit])) as [MVF_Credit] From [" & strActiveSheetName & "$] Group By [LedgerName] Order By [LedgerName] Asc"
+                    "((Max([Credit]) - Min([Credit])) * 100 / IIf(Max([Credit]) = 0, Null, Max([Credit]))) as [MVF_Credit] From [" & strActiveSheetName & "$] Group By [LedgerName] Order By [LedgerName] Asc"
 
             gREQryStr = sql
 
@@ -54,6 +54,9 @@ Partial Public Class Frm_AuditSummaries
                     ' The sheet left active after export is treated as the summary sheet.
                     strSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
 
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             myFsl = Nothing
@@ -65,7 +68,11 @@ Partial Public Class Frm_AuditSummaries
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary"
                 Catch ex As Exception
                     ' If the name is taken, the current second (0 to 59) is appended.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
 
                 '#Save this Sheet Name
@@ -80,11 +87,15 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         'Set Cell Range A1 and select it
         Try
