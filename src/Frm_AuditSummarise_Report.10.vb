@@ -26,12 +26,12 @@ Partial Public Class Frm_AuditSummarise_Report
                 "Avg([Debit]) as [AvgOfDebit]," &
                 "Min([Debit]) as [MinOfDebit]," &
                 "Max([Debit]) as [MaxOfDebit]," &
-                "((Max([Debit]) - Min([Debit])) * 100 / Max([Debit])) as [MVF_Debit]," &
+                "((Max([Debit]) - Min([Debit])) * 100 / IIf(Max([Debit]) = 0, Null, Max([Debit]))) as [MVF_Debit]," &
                 "Round(Sum([Credit]),2) as [SumOfCredit]," &
                 "Avg([Credit]) as [AvgOfCredit]," &
                 "Min([Credit]) as [MinOfCredit]," &
                 "Max([Credit]) as [MaxOfCredit]," &
-                "((Max([Credit]) - Min([Credit])) * 100 / Max([Credit])) as [MVF_Credit]" &
+                "((Max([Credit]) - Min([Credit])) * 100 / IIf(Max([Credit]) = 0, Null, Max([Credit]))) as [MVF_Credit]" &
                 " From [" & sheetname & "$] Group By [LedgerName]" &
                 " Order By [LedgerName] Asc"
             '=================================
@@ -52,9 +52,11 @@ Partial Public Class Frm_AuditSummarise_Report
                     .LoadClassify()
                     '===================================
                     .ExportToExcel()
-                    ' The export leaves the new report sheet active. If the results step fails,
-                    ' this stays empty.
+                    ' The export leaves the new report sheet active.
                     ReportSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             '-------------------------------------------------
@@ -65,7 +67,11 @@ Partial Public Class Frm_AuditSummarise_Report
                 Catch ex As Exception
                     ' Sheet names must be unique in the workbook, so the fallback appends the
                     ' current second.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now().Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now().Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 ' Columns C to L hold the ten numeric result columns after LedgerName and the
@@ -76,12 +82,17 @@ Partial Public Class Frm_AuditSummarise_Report
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 Globals.ThisAddIn.Application.Range("A1").Select
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             '=============================================
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
-        ' This runs even when the earlier steps failed, on whichever sheet is active.
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
             With Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight))
@@ -117,7 +128,7 @@ Partial Public Class Frm_AuditSummarise_Report
             ' query's column order is kept and output starts in column A.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=RC[-10]-RC[-5]"
             Globals.ThisAddIn.Application.ActiveSheet.Range("M2").Select
-            Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("M2:M" & CStr(RowCount) & ""))
+            If RowCount > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("M2:M" & CStr(RowCount) & ""))
             Globals.ThisAddIn.Application.ActiveSheet.Range("M2:M" & CStr(RowCount) & "").Select
             ' The copy and paste-values step turns the filled formulas into fixed numbers, so the
             ' net stays correct if columns are later moved or deleted.
