@@ -55,6 +55,9 @@ Partial Public Class Frm_AuditSummaries
                     ' The exported results are taken to be on whichever sheet is active after the
                     ' export.
                     qrySheet = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
@@ -66,7 +69,11 @@ Partial Public Class Frm_AuditSummaries
                 Catch ex As Exception
                     ' Falls back to a name with the current second (0–59) added, for when
                     ' "Transaction_Summary" is already taken, e.g. "Transaction_Summary37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
                 ' This keeps the name actually given, including any suffix.
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -79,10 +86,14 @@ Partial Public Class Frm_AuditSummaries
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
