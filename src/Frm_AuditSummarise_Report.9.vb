@@ -52,19 +52,24 @@ Partial Public Class Frm_AuditSummarise_Report
                     .LoadClassify()
                     .ExportToExcel()
                     ActiveWorkSheet = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    Call EndProgressBar()
+                    Exit Sub
                 End If
             End With
 
             Try
-                ' ActiveWorkSheet stays empty when no results were produced. Selecting it then
-                ' throws, and all formatting in this block is skipped.
                 Globals.ThisAddIn.Application.Sheets(ActiveWorkSheet).Select()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary"
                 Catch ex As Exception
                     ' Renaming fails when a "Transaction_Summary" sheet already exists. The
                     ' current second (0 to 59) is appended to get another name.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Transaction_Summary" & Now.Second
+                    Catch ex1 As Exception
+
+                    End Try
                 End Try
 
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -78,11 +83,15 @@ Partial Public Class Frm_AuditSummarise_Report
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
             Catch ex As Exception
-
+                Call EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
         Catch ex As Exception
-
+            Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
 
@@ -119,7 +128,7 @@ Partial Public Class Frm_AuditSummarise_Report
             ' example, 500 debit and 200 credit give 300.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=RC[-2]-RC[-1]"
             Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select()
-            Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & LastRowNo))
+            If LastRowNo > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & LastRowNo))
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("E2:E" & LastRowNo).Select()
             ' Pasting the filled range over itself as values leaves plain numbers in NetAmount
