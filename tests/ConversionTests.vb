@@ -160,6 +160,41 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub PreviewCreatesAMissingPartyWithThePaiseOfItsOpeningBalance()
+        Try
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        UserSheet(host.Excel, Invoices(0), {New Date(2023, 6, 5), "RD/1", "R & D Traders", 1000, 0, 90, 90})
+                        OnForm(Of T_CAAT.Frm_SalesData)(
+                            Sub(f)
+                                MapAndConvert(f, "Sales - Local")
+                                OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                    Sub(p)
+                                        p.rb_LoadTallyData.Checked = True
+                                        OnForm(Of T_CAAT.Frm_AlterLedgersNew)(
+                                            Sub(l)
+                                                l.txt_LedgerName.Text = "R & D Traders" : l.cb_Parent.SelectedItem = "Sundry Debtors"
+                                                l.txt_OPeningBal.Text = "1500.75" : l.cb_DrCr.SelectedItem = "Dr"
+                                                l.btn_Ok.PerformClick()
+                                            End Sub)
+                                        p.btn_CreateLedgers.PerformClick()
+                                        p.Close()
+                                    End Sub)
+                                f.btn_FormView.PerformClick()
+                                f.Close()
+                            End Sub)
+                        host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                    End Sub)
+            End Using
+            ' A debit opening balance is stored negative.
+            Assert.Equal(-1500.75D, CDec(Accounting.Query("Select $OpeningBalance from Ledger Where $Name = 'R & D Traders'").Rows(0)(0)))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SalesConvertDataPaintsItsGrid()
         Dim painted As Integer = -1
         Using answers = host.Answering(DialogResult.Yes)
