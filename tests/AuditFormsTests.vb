@@ -236,4 +236,20 @@ Public Class AuditFormsTests
         Assert.Equal(sales.Sum(Function(l) Sheets.Amount(l, "DebitAmount")), sales.Sum(Function(l) Sheets.Amount(l, "CreditAmount")))
         Assert.Contains(sales, Function(l) CStr(l("VchNo")) = "1" AndAlso CStr(l("Particulars")) = "Sales - Local" AndAlso Sheets.Amount(l, "CreditAmount") = 30000D)
     End Sub
+
+    <Fact>
+    Public Sub SummariesTransactionSummaryWithMvfLeavesTheVouchersItReadsAsTheyWere()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_TransactionSummary.Checked = True
+                f.Chk_TS_MVF.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' The summary's NetAmount column goes on the summary's own sheet, never on the vouchers it reads.
+        Dim vouchers = made.Single(Function(s) s.Key.StartsWith("Vch_All_Transactions")).Value
+        Assert.NotEmpty(vouchers)
+        Assert.DoesNotContain("NetAmount", vouchers(0).Keys)
+    End Sub
 End Class
