@@ -56,7 +56,7 @@ Public Class Frm_AccStdChecklist
             End Try
             ' Whole lines holding a UDF open or close tag are dropped, so anything else on such a
             ' line is lost too.
-            Dim sArr = XmlStr.Split(Environment.NewLine) 'convert string to list of strings each time new line is encountered 
+            Dim sArr = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None) 'convert string to list of strings each time new line is encountered 
             Dim list = New List(Of String)(sArr) 'converting array to list 
             ' Walks backwards so RemoveAt does not shift items not yet checked.
             For i = list.Count - 1 To 0 Step -1 'iterate over the list backwards

@@ -46,9 +46,7 @@ Public Class Frm_AnnexureAudit
                 End If
             Catch ex1 As Exception
             End Try
-            ' The string separator narrows to its first character, carriage return, so each piece
-            ' keeps a leading line feed. Contains still matches.
-            Dim Strings() As String = XmlStr.Split(Environment.NewLine)
+            Dim Strings() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             Dim linesList As List(Of String) = New List(Of String)(Strings)
             ' Walking backwards keeps RemoveAt from shifting indices not yet visited. Whole lines
             ' go, including any other markup on them.

@@ -35,7 +35,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             Catch ex As Exception
 
             End Try
-            Dim newText() As String = XmlStr.Split(Environment.NewLine)
+            Dim newText() As String = XmlStr.Split({vbCrLf, vbLf, vbCr}, StringSplitOptions.None)
             System.Threading.Thread.Sleep(3000)
             Try
                 Dim list As List(Of String) = New List(Of String)(newText)
