@@ -75,6 +75,7 @@ Partial Class Frm_AuditSummaries
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 GlobalVariable1.Delimiters()
@@ -302,9 +303,9 @@ Partial Class Frm_AuditSummaries
                 ' Alerts are off here so that Excel deletes the sheet without asking for
                 ' confirmation.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

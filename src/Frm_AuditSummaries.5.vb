@@ -148,6 +148,7 @@ Partial Public Class Frm_AuditSummaries
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -384,9 +385,9 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch exR As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

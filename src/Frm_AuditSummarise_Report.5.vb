@@ -93,6 +93,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -295,9 +296,9 @@ Partial Public Class Frm_AuditSummarise_Report
                 Try
                     ' Deleting a sheet normally asks for confirmation. DisplayAlerts is off so the
                     ' temporary sheet is removed without a prompt.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

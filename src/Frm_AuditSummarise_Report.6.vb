@@ -88,6 +88,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 ' current millisecond (0 to 999), for example "EndYear_347".
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" + "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 GlobalVariable1.Delimiters()
@@ -289,9 +290,9 @@ Partial Public Class Frm_AuditSummarise_Report
                 ' With alerts off, Delete removes the sheet without a confirmation prompt.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" + "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

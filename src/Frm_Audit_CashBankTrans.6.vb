@@ -117,6 +117,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & CStr(Now.Millisecond)
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -339,10 +340,10 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                 Try
                     ' The temporary sheet is removed whether or not the end date could be read.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As System.Exception
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & CStr(Now.Millisecond)).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

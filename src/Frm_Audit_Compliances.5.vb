@@ -102,6 +102,7 @@ Partial Public Class Frm_Audit_Compliances
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Call Delimiters()
@@ -394,9 +395,9 @@ Partial Public Class Frm_Audit_Compliances
 
                     ' The sheet is only a scratch area. The values the form needs have already
                     ' been copied into the text fields and variables above.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

@@ -87,6 +87,7 @@ Partial Public Class Frm_Audit_Exceptions
             Catch ex2 As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -320,9 +321,9 @@ Partial Public Class Frm_Audit_Exceptions
                 Try
                     ' DisplayAlerts is off, so Excel deletes the sheet without asking for
                     ' confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex5 As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 ' Alerts are turned back on only on this path and in the catch below.
                 Globals.ThisAddIn.Application.DisplayAlerts = True

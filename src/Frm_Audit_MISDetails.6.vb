@@ -82,6 +82,7 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -267,9 +268,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
                     ' The temporary sheet is removed once the form fields have been filled.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

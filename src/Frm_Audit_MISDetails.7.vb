@@ -96,6 +96,7 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Call Delimiters()
@@ -310,10 +311,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Try
                     ' The temporary sheet is removed once the year end has been read.
                     ' DisplayAlerts is off so that Delete does not ask for confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    ' Tried only when no sheet named EndYear can be deleted.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

@@ -92,6 +92,7 @@ Partial Public Class Frm_BankSummary
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -290,9 +291,9 @@ Partial Public Class Frm_BankSummary
                 ' Alerts are off so that deleting the sheet does not ask the user to confirm.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -79,6 +79,7 @@ Partial Public Class Frm_BillWiseTrans
             Catch exc As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
 
@@ -301,10 +302,10 @@ Partial Public Class Frm_BillWiseTrans
                 Try
                     ' DisplayAlerts is False so Excel deletes the sheet without asking for
                     ' confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
 
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
 
                 End Try
 

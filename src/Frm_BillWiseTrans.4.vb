@@ -89,6 +89,7 @@ Partial Public Class Frm_BillWiseTrans
                 ' suffix instead.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -299,10 +300,10 @@ Partial Public Class Frm_BillWiseTrans
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
 
 
                 End Try

@@ -95,6 +95,7 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -321,11 +322,9 @@ Partial Public Class Frm_CashBankTransation
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The fallback name is rebuilt from the current millisecond, so it matches the
-                    ' renamed sheet only if the millisecond is the same.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

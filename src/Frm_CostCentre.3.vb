@@ -104,6 +104,7 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
 
@@ -316,9 +317,9 @@ Partial Public Class Frm_CostCentre
                 Try
                     ' Alerts are off so that Excel deletes the sheet without asking for
                     ' confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -96,6 +96,7 @@ Partial Public Class Frm_CostCentre
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
 
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
 
             Try
@@ -187,9 +188,9 @@ Partial Public Class Frm_CostCentre
 
                 ' Alerts are off so the delete runs without a confirmation prompt.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

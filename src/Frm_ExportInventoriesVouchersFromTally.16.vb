@@ -94,6 +94,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -302,9 +303,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Try
                     ' DisplayAlerts is False here so Excel deletes the temporary sheet without
                     ' asking for confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -92,6 +92,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Catch
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch
@@ -290,9 +291,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' The sheet exists only to carry the query result, so it is deleted once the end
                 ' date has been read. With DisplayAlerts off, Excel does not ask for confirmation.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

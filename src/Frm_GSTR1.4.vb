@@ -92,6 +92,7 @@ Partial Public Class Frm_GSTR1
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Call Delimiters()
             Catch ex As Exception
@@ -307,9 +308,9 @@ Partial Public Class Frm_GSTR1
 
                 Try
                     ' The sheet is removed only after its value has been read into the picker.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -84,6 +84,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -285,9 +286,9 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 ' Worksheet.Delete would otherwise ask for confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

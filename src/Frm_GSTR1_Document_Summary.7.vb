@@ -90,6 +90,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
             Catch ex2 As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -267,11 +268,9 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The sheet is deleted by its base name first; the second name is tried only
-                    ' when that delete throws.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -87,6 +87,7 @@ Partial Public Class Frm_GSTR2
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -319,9 +320,9 @@ Partial Public Class Frm_GSTR2
                 ' confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkBook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkBook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkBook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

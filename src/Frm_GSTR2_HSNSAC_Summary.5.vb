@@ -72,6 +72,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -247,9 +248,9 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                 ' Alerts are turned off again so the sheet delete does not ask for confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 ' Alerts are restored only on this path and in the catch below.

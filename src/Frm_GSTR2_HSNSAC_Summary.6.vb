@@ -113,6 +113,7 @@ Partial Class Frm_GSTR2_HSNSAC_Summary
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
 
             Try
@@ -312,9 +313,9 @@ Partial Class Frm_GSTR2_HSNSAC_Summary
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -98,6 +98,7 @@ Partial Public Class Frm_GSTR3B
         ' rename can succeed.
         Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
       End Try
+      Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
 
       Try
@@ -313,9 +314,9 @@ Partial Public Class Frm_GSTR3B
         ' Alerts stay off so that Excel deletes the sheet without asking for confirmation.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
-          Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+          Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
         Catch ex As Exception
-          Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete()
+          objTempSheet.delete()
         End Try
         Globals.ThisAddIn.Application.DisplayAlerts = True
 

@@ -100,6 +100,7 @@ Partial Public Class Frm_GSTRates1
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -265,9 +266,9 @@ Partial Public Class Frm_GSTRates1
                 ' Alerts stay off so Excel deletes the sheet without asking for confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 ' Alerts are turned back on only once the temporary sheet has been removed.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -361,6 +362,7 @@ Partial Public Class Frm_GSTRates1
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -539,9 +541,9 @@ Partial Public Class Frm_GSTRates1
                 ' The temporary sheet is removed once the date has been read, because its only use
                 ' is as a staging area.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").Delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).Delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).Delete
+                    objTempSheet.Delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -91,6 +91,7 @@ Partial Public Class Frm_GSTUQC
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
 
             Try
@@ -327,9 +328,9 @@ Partial Public Class Frm_GSTUQC
                 ' With alerts off, Excel deletes the sheet without asking for confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 ' Alerts are turned back on here on the normal path, and in the catch below when
                 ' something earlier in this block fails.

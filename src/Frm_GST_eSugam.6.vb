@@ -87,6 +87,7 @@ Partial Public Class Frm_GST_eSugam
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -267,9 +268,9 @@ Partial Public Class Frm_GST_eSugam
                 Try
                     ' The temporary sheet is deleted once the start date is read; alerts are off
                     ' so Excel shows no confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 ' Alerts are turned back on only after the delete.
@@ -341,6 +342,7 @@ Partial Public Class Frm_GST_eSugam
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -488,9 +490,9 @@ Partial Public Class Frm_GST_eSugam
 
 
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

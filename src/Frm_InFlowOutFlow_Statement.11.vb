@@ -121,6 +121,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
 
@@ -345,9 +346,9 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

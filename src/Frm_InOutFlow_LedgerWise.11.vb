@@ -141,6 +141,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 ' from 0 to 999.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" + Now().Millisecond.ToString
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
 
@@ -369,9 +370,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Try
                     ' The temporary sheet is removed once the date has been read. Only the form
                     ' controls keep the result.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" + Now().Millisecond.ToString).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

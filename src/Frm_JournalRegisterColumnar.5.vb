@@ -102,6 +102,7 @@ Partial Public Class Frm_JournalRegisterColumnar
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 GlobalVariable1.Delimiters()
@@ -304,10 +305,10 @@ Partial Public Class Frm_JournalRegisterColumnar
                 ' Alerts are off so that deleting the temporary sheet does not raise a
                 ' confirmation prompt.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
 
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True

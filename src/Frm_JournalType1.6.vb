@@ -132,6 +132,7 @@ Partial Public Class Frm_JournalType1
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 GlobalVariable1.Delimiters()
@@ -329,9 +330,9 @@ Partial Public Class Frm_JournalType1
                 Try
                     ' The temporary sheet is removed once the end date has been read. Alerts are
                     ' off so Excel does not ask for confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

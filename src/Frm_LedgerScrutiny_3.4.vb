@@ -87,6 +87,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Call GlobalVariable1.Delimiters()
             Catch EX As Exception
@@ -290,9 +291,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Try
                     ' DisplayAlerts is False here, so Excel deletes the temporary sheet without
                     ' asking for confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
@@ -366,6 +367,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Call GlobalVariable1.Delimiters()
             Catch EX As Exception
@@ -534,9 +536,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -308,10 +308,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 ' Alerts stay off so deleting the sheet doesn't show a confirmation prompt.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                ' The method tries the fixed name first and falls back to the suffixed name used
-                ' when the rename failed.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
                 End Try

@@ -92,6 +92,7 @@ Partial Public Class Frm_LedgerVoucherNew
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -325,11 +326,9 @@ Partial Public Class Frm_LedgerVoucherNew
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Try
-                    ' The fallback tries the suffixed name used when the rename failed.
-                    ' Now.Millisecond is read again here, at deletion time.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -95,6 +95,7 @@ Partial Public Class Frm_PayRoll_Transactions
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Reuse.Delimiters()
@@ -295,11 +296,9 @@ Partial Public Class Frm_PayRoll_Transactions
                 ' With alerts off, Excel does not ask for confirmation before deleting the sheet.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The plain name is tried first. The suffixed name is built again from
-                    ' Now.Millisecond at the moment of deletion.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -96,6 +96,7 @@ Partial Public Class Frm_PurchaseRegisters
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -298,10 +299,10 @@ Partial Public Class Frm_PurchaseRegisters
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
                     ' DisplayAlerts is off, so Excel does not ask before deleting the temporary
-                    ' sheet. The plain name is tried first.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    ' sheet.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 ' Alerts are turned back on once the temporary sheet is gone.
                 Globals.ThisAddIn.Application.DisplayAlerts = True

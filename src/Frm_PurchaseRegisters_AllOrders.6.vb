@@ -99,6 +99,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 ' millisecond, which ranges from 0 to 999.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -266,11 +267,10 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The plain name is tried first, then the suffixed name. DisplayAlerts is off
-                    ' so that Excel does not ask for confirmation before deleting.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").Delete()
+                    ' DisplayAlerts is off so that Excel does not ask for confirmation before deleting.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).Delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).Delete()
+                    objTempSheet.Delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

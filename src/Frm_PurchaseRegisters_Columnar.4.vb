@@ -98,6 +98,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Call Delimiters()
             Catch ex As Exception
@@ -328,9 +329,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                     ' The temporary sheet is removed once the date has been read. Alerts are
                     ' switched off again just above so that Excel does not ask for
                     ' confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -298,10 +298,8 @@ Partial Public Class Frm_RecPay
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The fixed name is tried first. If that delete throws, the sheet was given
-                    ' the suffixed name, so tmpSheetName is deleted instead. DisplayAlerts is off
-                    ' so Excel asks no confirmation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    ' DisplayAlerts is off so Excel asks no confirmation.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tmpSheetName).delete()
                 Catch ex As Exception
 
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tmpSheetName).delete()

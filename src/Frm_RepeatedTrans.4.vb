@@ -107,6 +107,7 @@ Partial Public Class Frm_RepeatedTrans
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -303,11 +304,11 @@ Partial Public Class Frm_RepeatedTrans
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 ' DisplayAlerts is off so the delete goes ahead without Excel's confirmation
-                ' prompt. The suffixed name is only tried if "StartYear" cannot be deleted.
+                ' prompt.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

@@ -92,6 +92,7 @@ Partial Public Class Frm_RepeatedTrans
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Call GlobalVariable1.Delimiters()
@@ -301,11 +302,10 @@ Partial Public Class Frm_RepeatedTrans
                 ' With alerts off, Excel deletes the sheet without asking the user to confirm.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
 
                 Catch ex As Exception
-                    ' This fallback builds the suffixed name from a fresh Now.Millisecond reading.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

@@ -90,6 +90,7 @@ Partial Public Class Frm_SalesReg_Basic
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 GlobalVariable1.Delimiters()
@@ -287,11 +288,10 @@ Partial Public Class Frm_SalesReg_Basic
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    ' The sheet is deleted by name. The fallback uses a new millisecond value, not
-                    ' the suffix chosen at creation.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    ' The sheet is deleted by name.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ess As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -97,6 +97,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" + "_" + Now.Millisecond.ToString
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 Delimiters()
             Catch ex As Exception
@@ -292,9 +293,9 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                 ' deleted.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" + "_" + Now.Millisecond.ToString).delete()
+                    objTempSheet.delete()
                 End Try
                 ' Alerts are restored here and in the catch below. ScreenUpdating is not restored
                 ' anywhere on the success path of this method.

@@ -86,6 +86,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -274,9 +275,9 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("EndYear" & "_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
 
                 ' Alerts are turned back on only here and in the catch below. Screen updating is

@@ -103,6 +103,7 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
             Catch
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now().Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch
@@ -408,10 +409,10 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
 
                     ' The scratch sheet is removed, so the only lasting result of this method is
                     ' the date placed on the form.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
 
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now().Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -97,6 +97,7 @@ Partial Public Class Frm_TCAATRSF
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -310,10 +311,9 @@ Partial Public Class Frm_TCAATRSF
                 ' delete goes ahead without one.
                 Globals.ThisAddIn.Application.DisplayAlerts = False  ' Setting AlertBeforeOverwriting Property of Excel to false for quiting the pop-up while overwriting the saved file
                 Try
-                    ' The fallback deletes the suffixed name in case the rename above used it.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -121,6 +121,7 @@ Partial Public Class Frm_TCAATRSF
                 Globals.ThisAddIn.Application.ActiveSheet.name = "StartYear_" & Now.Millisecond
 
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -221,9 +222,9 @@ Partial Public Class Frm_TCAATRSF
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
 
                 End Try
 

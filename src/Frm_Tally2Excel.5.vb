@@ -91,6 +91,7 @@ Partial Public Class Frm_Tally2Excel
                 ' the current millisecond (0-999) is tried instead.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             'Replace Existing Named Delimiters from Excel Work Book with Dollor Sign For Manual Input ----- Starts
             Try
@@ -288,9 +289,9 @@ Partial Public Class Frm_Tally2Excel
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
                     ' With DisplayAlerts off, the delete runs without the confirmation prompt.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 ' Alerts are turned back on only after the temporary sheet is gone.
                 Globals.ThisAddIn.Application.DisplayAlerts = True

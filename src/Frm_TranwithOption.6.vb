@@ -145,11 +145,12 @@ Partial Public Class Frm_TranwithOption
 
             Try
                 ' Setting the name fails if a "StartYear" sheet already exists. In that case a
-                ' millisecond suffix is added. The delete at the end tries the plain name first.
+                ' millisecond suffix is added.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear"
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             ' A failure here does not stop the import.
             Try
@@ -355,9 +356,9 @@ Partial Public Class Frm_TranwithOption
                 ' They are turned back on straight after.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete()
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete()
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear_" & Now.Millisecond).delete()
+                    objTempSheet.delete()
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 

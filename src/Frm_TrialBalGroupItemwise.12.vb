@@ -75,6 +75,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -255,11 +256,10 @@ Partial Public Class Frm_TrialBalGroupItemwise
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Try
                     ' DisplayAlerts is False so Excel deletes the sheet without a confirmation
-                    ' prompt. The fallback deletes a name built from the millisecond at this
-                    ' moment.
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    ' prompt.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & Now.Millisecond).delete
+                    objTempSheet.delete
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception

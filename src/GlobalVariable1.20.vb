@@ -119,6 +119,7 @@ Partial Public Class GlobalVariable1
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & DateTime.Now.Millisecond
             End Try
+            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -197,9 +198,9 @@ Partial Public Class GlobalVariable1
 
                 ' Alerts are off so that deleting the sheet does not ask for confirmation.
                 Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear").delete
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objTempSheet.Name).delete
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("StartYear" & "_" & DateTime.Now.Millisecond).delete
+                    objTempSheet.delete
 
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
