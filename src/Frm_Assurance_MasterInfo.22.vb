@@ -68,10 +68,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 '-------------------------------
 
             Catch ex As Exception
-                Try
-                    If cn IsNot Nothing Then cn.Close()
-                Catch
-                End Try
+                CloseAdoObject(cn)
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -256,10 +253,7 @@ extends:
 
 
         Catch ex As Exception
-            Try
-                If cn IsNot Nothing Then cn.Close()
-            Catch
-            End Try
+            CloseAdoObject(cn)
             EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -270,14 +270,8 @@ SkipDelete:
             ' Any other failure ends the progress bar, releases the Tally connection and shows
             ' the error.
             GlobalVariable1.EndProgressBar()
-            Try
-                If rs IsNot Nothing Then rs.Close()
-            Catch
-            End Try
-            Try
-                If cn IsNot Nothing Then cn.Close()
-            Catch
-            End Try
+            CloseAdoObject(rs)
+            CloseAdoObject(cn)
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 

@@ -269,10 +269,7 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
         Catch ex As Exception
-            Try
-                If objTallyConn IsNot Nothing Then objTallyConn.Close()
-            Catch
-            End Try
+            CloseAdoObject(objTallyConn)
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)

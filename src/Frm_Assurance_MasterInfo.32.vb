@@ -265,14 +265,8 @@ Partial Public Class Frm_Assurance_MasterInfo
             End Try
 
         Catch ex As Exception
-            Try
-                If objrs IsNot Nothing Then objrs.Close()
-            Catch
-            End Try
-            Try
-                If objconnection IsNot Nothing Then objconnection.Close()
-            Catch
-            End Try
+            CloseAdoObject(objrs)
+            CloseAdoObject(objconnection)
             Call EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -281,10 +281,7 @@ SkipNegativeRows:
             End Try
         Catch ex As Exception
             Call EndProgressBar()
-            Try
-                If ODBCCon IsNot Nothing Then ODBCCon.Close()
-            Catch
-            End Try
+            CloseAdoObject(ODBCCon)
 
         End Try
     End Sub

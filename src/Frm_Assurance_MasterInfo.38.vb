@@ -273,10 +273,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
-                Try
-                    If TallyRunningObj IsNot Nothing Then TallyRunningObj.Close()
-                Catch
-                End Try
+                CloseAdoObject(TallyRunningObj)
             End Try
         Catch ex As Exception
 
