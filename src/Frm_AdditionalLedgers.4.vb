@@ -504,46 +504,15 @@ Partial Public Class Frm_AdditionalLedgers
         Try
             ' A ticked ledger-name column option, in this slot or a later one, needs a selected
             ' column before anything is stored.
-            If chk_GSTSalesOPtion.Checked = True AndAlso cb_CrAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_GSTSales.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_GSTSales, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If chk_IGSTOPtion.Checked = True AndAlso cb_IGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_IGSTLedger.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_IGSTLedger, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If chk_CGSTOption.Checked = True AndAlso cb_CGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_CGSTLedger.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_CGSTLedger, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If chk_SGSTOption.Checked = True AndAlso cb_SGSTAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_SGSTLedger.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_SGSTLedger, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If chk_OthersOption.Checked = True AndAlso cb_CessAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_CessLedger.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_CessLedger, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If chk_discountOption.Checked = True AndAlso cb_discountAmt_AdLeg.SelectedItem IsNot Nothing AndAlso cb_discountLedger.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(cb_discountLedger, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If Chk_LedgerName1.Checked = True AndAlso Cbo_LedgerNameAmt1.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName1.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(Cbo_LedgerName1, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If Chk_LedgerName2.Checked = True AndAlso Cbo_LedgerNameAmt2.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName2.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(Cbo_LedgerName2, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If Chk_LedgerName3.Checked = True AndAlso Cbo_LedgerNameAmt3.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName3.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(Cbo_LedgerName3, "Select column with ledgernames")
-                Exit Sub
-            End If
-            If Chk_LedgerName4.Checked = True AndAlso Cbo_LedgerNameAmt4.SelectedItem IsNot Nothing AndAlso Cbo_LedgerName4.SelectedItem Is Nothing Then
-                ErrorProvider1.SetError(Cbo_LedgerName4, "Select column with ledgernames")
-                Exit Sub
-            End If
+            Dim options As CheckBox() = {chk_GSTSalesOPtion, chk_IGSTOPtion, chk_CGSTOption, chk_SGSTOption, chk_OthersOption, chk_discountOption, Chk_LedgerName1, Chk_LedgerName2, Chk_LedgerName3, Chk_LedgerName4}
+            Dim amounts As ComboBox() = {cb_CrAmt_AdLeg, cb_IGSTAmt_AdLeg, cb_CGSTAmt_AdLeg, cb_SGSTAmt_AdLeg, cb_CessAmt_AdLeg, cb_discountAmt_AdLeg, Cbo_LedgerNameAmt1, Cbo_LedgerNameAmt2, Cbo_LedgerNameAmt3, Cbo_LedgerNameAmt4}
+            Dim columns As ComboBox() = {cb_GSTSales, cb_IGSTLedger, cb_CGSTLedger, cb_SGSTLedger, cb_CessLedger, cb_discountLedger, Cbo_LedgerName1, Cbo_LedgerName2, Cbo_LedgerName3, Cbo_LedgerName4}
+            For i As Integer = 0 To options.Length - 1
+                If options(i).Checked = True AndAlso amounts(i).SelectedItem IsNot Nothing AndAlso columns(i).SelectedItem Is Nothing Then
+                    ErrorProvider1.SetError(columns(i), "Select column with ledgernames")
+                    Exit Sub
+                End If
+            Next
             GlobalVariable1.LedgerAmount1 = cb_CrAmt_AdLeg.SelectedItem.ToString()
             ' If neither radio button is checked, ledgerAmountType1 is left unchanged rather than
             ' cleared.
