@@ -86,6 +86,7 @@ Partial Public Class Frm_JournalType1
                     Dim xnList As XmlNodeList = xn.SelectNodes("DSPACCNAME")
                     For Each xnKm As XmlNode In xnList
 
+                        vendornameGet = Nothing
                         Try
                             vendornameGet = xnKm.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
@@ -116,8 +117,10 @@ Partial Public Class Frm_JournalType1
                                 End If
                             End If
 
-                            ' VouchDr and VouchCr are declared outside the loops, so an amount
-                            ' node without this child keeps the previous account's value.
+                            ' VouchDr and VouchCr are declared outside the loops, so they are
+                            ' cleared first and an amount node without this child leaves Nothing.
+                            VouchDr = Nothing
+                            VouchCr = Nothing
                             Try
                                 VouchDr = xnKm1.SelectSingleNode("EXTRACTDRAMT").InnerText
                             Catch ex As Exception
@@ -134,17 +137,19 @@ Partial Public Class Frm_JournalType1
 
                                 Try
 
-                                    ' The row is added before the cells are filled, so if a value
-                                    ' is still Nothing the row stays with only the name set.
+                                    ' The amounts are read before the row is added, so if a value
+                                    ' is still Nothing no row is added.
+                                    ' Minus signs are removed, so amounts show unsigned and only
+                                    ' the column tells debit from credit.
+                                    Dim drAmount As String = VouchDr.Replace("-", "")
+                                    Dim crAmount As String = VouchCr.Replace("-", "")
                                     DGV_Display_Ext.Rows.Add()
 
                                     DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = vendornameGet
 
-                                    ' Minus signs are removed, so amounts show unsigned and only
-                                    ' the column tells debit from credit.
-                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = VouchDr.Replace("-", "")
+                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = drAmount
 
-                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = VouchCr.Replace("-", "")
+                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = crAmount
 
                                 Catch ex As Exception
 
@@ -162,13 +167,15 @@ CheckSummary:
 
                                 Try
 
+                                    Dim drAmount As String = VouchDr.Replace("-", "")
+                                    Dim crAmount As String = VouchCr.Replace("-", "")
                                     DGV_Display_Ext.Rows.Add()
 
                                     DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = vendornameGet
 
-                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = VouchDr.Replace("-", "")
+                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = drAmount
 
-                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = VouchCr.Replace("-", "")
+                                    DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = crAmount
 
                                 Catch ex As Exception
 
