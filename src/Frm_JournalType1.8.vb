@@ -88,10 +88,11 @@ Partial Public Class Frm_JournalType1
         End Try
 
 
-        ' A Nothing response only stops the progress bar. No sheet is created and nothing is
-        ' logged.
+        ' A Nothing response stops the progress bar and informs the user. No sheet is created and
+        ' nothing is logged.
         If TextResponse = Nothing Then
             EndProgressBar()
+            MessageBox.Show("No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
 
             Try
@@ -345,9 +346,13 @@ Partial Public Class Frm_JournalType1
                 strQuery = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                 cn.Open()
-                Dim da As New System.Data.Odbc.OdbcDataAdapter(strQuery, cn)
-                da.Fill(dtProp)
-                cn.Close()
+                Try
+                    Dim da As New System.Data.Odbc.OdbcDataAdapter(strQuery, cn)
+                    da.Fill(dtProp)
+                Finally
+                    cn.Close()
+                    cn.Dispose()
+                End Try
 
                 For Each row As DataRow In dtProp.Rows
                     ' Ledger names are matched case-insensitively against column 1, and every grid
