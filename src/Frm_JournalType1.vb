@@ -125,14 +125,20 @@ Partial Public Class Frm_JournalType1
 
         ' The working sheet is kept and shown only when the user asks to keep it.
         If Chk_JournalVoucher.Checked = True Then
-            Globals.ThisAddIn.Application.Sheets.Item(Deleted_ShtName & "").Select()
+            Try
+                Globals.ThisAddIn.Application.Sheets.Item(Deleted_ShtName & "").Select()
+            Catch ex As Exception
+            End Try
         Else
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Sheets.Item(Deleted_ShtName & "").Delete()
             Catch ex As Exception
-                Globals.ThisAddIn.Application.Sheets.Item(Deleted_ShtName & "").Select()
-                Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                Try
+                    Globals.ThisAddIn.Application.Sheets.Item(Deleted_ShtName & "").Select()
+                    Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                Catch ex2 As Exception
+                End Try
             End Try
         End If
         Me.Close()
