@@ -519,11 +519,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' Ledger still holds the encoded form here, so a name with '&' is shown with
                 ' "&amp;".
                 Call processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' A reply of Nothing ends the whole method. Ledgers after this one are not
-                ' fetched, and no worksheet is written.
+                ' A reply of Nothing skips this ledger, and the next checked ledger is fetched.
                 If (Response_ = Nothing) Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = Response_
@@ -888,12 +887,12 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                         Try
                             ' A voucher keeps its number only if the joined names of its ledger
-                            ' lines contain IGST, CGST or SGST in all-upper or all-lower case.
-                            ' Mixed-case forms such as "Cgst" do not match. If no match is found,
+                            ' lines contain IGST, CGST or SGST in any letter case, so mixed-case
+                            ' forms such as "Cgst" also match. If no match is found,
                             ' the number is blanked on the last LedgerNameContainsGST_Count rows.
                             ' Those are the rows this voucher just added, so the filter-and-delete
                             ' step further down removes the whole voucher.
-                            If ((LedgerNameContainsGST.Contains("IGST") = True) Or (LedgerNameContainsGST.Contains("igst") = True) Or (LedgerNameContainsGST.Contains("CGST") = True) Or (LedgerNameContainsGST.Contains("cgst") = True) Or (LedgerNameContainsGST.Contains("SGST") = True) Or (LedgerNameContainsGST.Contains("sgst") = True)) Then
+                            If ((LedgerNameContainsGST.ToUpper().Contains("IGST") = True) Or (LedgerNameContainsGST.ToUpper().Contains("CGST") = True) Or (LedgerNameContainsGST.ToUpper().Contains("SGST") = True)) Then
 
                             Else
                                 For i1 As Integer = 1 To LedgerNameContainsGST_Count
@@ -1129,11 +1128,14 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
 
         Catch ex As Exception
-            ' After an error, the tidy steps below still run on whichever sheet is active at that
-            ' point.
+            ' After an error, the method stops here, so the tidy steps below do not run on
+            ' whichever sheet is active at that point.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Dim Err_ = ex
+            EndProgressBar()
+            MessageBox.Show("Error in Extraction: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
