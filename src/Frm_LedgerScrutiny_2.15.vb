@@ -15,7 +15,8 @@ Partial Class Frm_LedgerScrutiny_2
     ''' <summary>
     ''' Merges the ledger sheets named in Ary_PaymentAndReceiptShtNames into one new sheet
     ''' placed after the first of them. Each block is tagged in column A with its sheet name.
-    ''' Errors in each step are swallowed and the following steps still run.
+    ''' A failed merge ends the routine; errors in each later step are swallowed and the
+    ''' following steps still run.
     ''' </summary>
     Private Sub AppendFiles_UsingMacro4Receipt()
         Globals.ThisAddIn.Application.Sheets(Ary_PaymentAndReceiptShtNames(0).ToString()).Select()
@@ -253,7 +254,7 @@ Partial Class Frm_LedgerScrutiny_2
             ' end with the merged sheet active.
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
         Catch ex As Exception
-
+            Exit Sub
         End Try
         ''***********************************************************************************************************************************************************
 
