@@ -219,7 +219,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             Globals.ThisAddIn.Application.Cells.EntireColumn.AutoFit()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
         Catch ex As Exception
-
+            Exit Sub
         End Try
         Try
             Dim TotalRows As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
