@@ -39,11 +39,13 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' The used range address looks like "$A$1:$H$50", so ar(1) is its bottom-right
                 ' cell. The copy assumes each sheet's data starts at A1.
                 Dim ar() As String = Address.Split(":")
+                If ar.Length = 1 Then ar = New String() {ar(0), ar(0)}
                 ar(1) = ar(1).Replace("$", "")
                 ' Only the first sheet keeps its header row; later sheets are copied from row 2.
                 If i = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1" & ":" & ar(1) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2" & ":" & ar(1) & "").Select()
                 End If
 
@@ -192,7 +194,8 @@ Partial Public Class Frm_LedgerScrutiny_2
             Globals.ThisAddIn.Application.Cells.EntireColumn.AutoFit()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
