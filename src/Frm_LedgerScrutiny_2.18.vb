@@ -43,6 +43,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Globals.ThisAddIn.Application.Sheets(ShtName1).Select()
                 Dim UsedRng As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim CellAdd() As String = UsedRng.Split(":")
+                If CellAdd.Length = 1 Then CellAdd = New String() {UsedRng, UsedRng}
                 ' A used range such as "$A$1:$H$120" gives "H120" as the bottom-right cell.
                 CellAdd(1) = CellAdd(1).Replace("$", "")
                 ' The first sheet keeps its header row; later sheets start at row 2 so their
@@ -217,7 +218,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
         Try
