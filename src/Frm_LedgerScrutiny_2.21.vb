@@ -10,10 +10,10 @@ Partial Public Class Frm_LedgerScrutiny_2
             .ScreenUpdating = False
             .DisplayAlerts = False
         End With
+        Dim connection As Object = Nothing, recordset As Object = Nothing
         Try
             Try
                 WINCER_PF.processThread.Show("Extracting Customer & Supplier With Duplicate GST Numbers...Please Wait")
-                Dim connection As Object = Nothing, recordset As Object = Nothing
                 Dim fldCount As Integer
                 Dim querytable As Excel.QueryTable
                 Try
@@ -71,6 +71,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     With Globals.ThisAddIn.Application
                         .ScreenUpdating = True
                     End With
+                    connection.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -138,6 +139,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 cDs = New DataSet()
 
                 querytable.Refresh()
+                recordset.Close()
                 connection.Close()
                 connection = Nothing
                 Try
@@ -223,6 +225,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
             Catch ex As Exception
                 EndProgressBar()
+                If recordset IsNot Nothing AndAlso recordset.State <> 0 Then recordset.Close()
+                If connection IsNot Nothing AndAlso connection.State <> 0 Then connection.Close()
+                Exit Sub
             End Try
 
             Try
@@ -330,12 +335,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Dim Af, Af1 As String
                     Af = ""
                     ' Each row gets its position within its run of equal GSTINs. For example, X,
-                    ' X, Y gets 1, 2, 1. Af starts empty, so blank GSTINs at the top also count as
-                    ' one run.
+                    ' X, Y gets 1, 2, 1. Blank GSTINs are always numbered 1.
                     For rowIndex As Integer = 2 To usr1
                         Af1 = Globals.ThisAddIn.Application.Range("" & a12 & "" & rowIndex & "").Value
 
-                        If Af = Af1 Then
+                        If Af = Af1 AndAlso Af1 <> "" Then
                             Ab = Ab + 1
 
                         Else
@@ -361,8 +365,8 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
                         Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
-                        ' Columns B and C are removed from the sheet.
-                        Globals.ThisAddIn.Application.ActiveSheet.Columns("B:C").Delete
+                        ' Column B, the sequence column, is removed from the sheet.
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Delete
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     Catch ex As Exception
 
