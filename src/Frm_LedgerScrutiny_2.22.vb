@@ -48,7 +48,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                                                          "<SVPERIODICITY>Month</SVPERIODICITY>" & _
                                                          "<DSPSHOWMONTHLY>Yes</DSPSHOWMONTHLY>" & _
                                                          "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" & _
-                                                         "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" & _
+                                                         "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" & _
                                                     "</STATICVARIABLES>" & _
                                          "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" & _
                                              "</REQUESTDESC>" & _
@@ -77,7 +77,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                                                          "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" & _
                                                         "<SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & Dtp_StartDate_Ext.Value.Day & "/" & Dtp_StartDate_Ext.Value.Month & "/" & Dtp_StartDate_Ext.Value.Year & Chr(34) & "</SVFROMDATE>" & _
                                                         "<SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & Dtp_EndDate_Ext.Value.Day & "/" & Dtp_EndDate_Ext.Value.Month & "/" & Dtp_EndDate_Ext.Value.Year & Chr(34) & "</SVTODATE>" & _
-                                                         "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" & _
+                                                         "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" & _
                                                     "</STATICVARIABLES>" & _
                                          "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" & _
                                              "</REQUESTDESC>" & _
@@ -413,15 +413,14 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select ()
 
                 Try
-                    ' The fill range is fixed at D2:D13, twelve rows. Month rows past row 13 get
-                    ' no percentage. If there are fewer months, the extra rows compute over blank
-                    ' B and C cells.
-                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13"))
+                    ' The fill range runs from D2 down to the last pasted month row, one row per
+                    ' month.
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)))
                 Catch ex As Exception
 
                 End Try
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13").Select ()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)).Select ()
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select ()
                 ' Pasting over the range as values makes the percentages constants, so the later
@@ -521,6 +520,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
