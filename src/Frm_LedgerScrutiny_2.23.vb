@@ -44,7 +44,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                            "<EXPORTDATA>" &
                             "<REQUESTDESC>" &
                              "<STATICVARIABLES>" & "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & "<DSPSHOWOPENING>NO</DSPSHOWOPENING>" & "<DSPSHOWNETT>" & NettAmount & "</DSPSHOWNETT>" & "<DSPSHOWTRANS>YES</DSPSHOWTRANS>" & "<DSPSHOWPERC>YES</DSPSHOWPERC>" & "<SVPERIODICITY>Month</SVPERIODICITY>" & "<DSPSHOWMONTHLY>Yes</DSPSHOWMONTHLY>" & "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
-                              "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                              "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                              "</STATICVARIABLES>" &
                              "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" &
                             "</REQUESTDESC>" &
@@ -65,7 +65,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                              "<STATICVARIABLES>" & "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & "<DSPSHOWOPENING>NO</DSPSHOWOPENING>" & "<DSPSHOWNETT>" & NettAmount & "</DSPSHOWNETT>" & "<DSPSHOWTRANS>YES</DSPSHOWTRANS>" & "<DSPSHOWPERC>YES</DSPSHOWPERC>" & "<SVPERIODICITY>Month</SVPERIODICITY>" & "<DSPSHOWMONTHLY>Yes</DSPSHOWMONTHLY>" & "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
                              "<SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & Dtp_StartDate_Ext.Value.Day & "/" & Dtp_StartDate_Ext.Value.Month & "/" & Dtp_StartDate_Ext.Value.Year & Chr(34) & "</SVFROMDATE>" &
                              "<SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & Dtp_EndDate_Ext.Value.Day & "/" & Dtp_EndDate_Ext.Value.Month & "/" & Dtp_EndDate_Ext.Value.Year & Chr(34) & "</SVTODATE>" &
-                             "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                             "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                              "</STATICVARIABLES>" &
                              "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" &
                             "</REQUESTDESC>" &
@@ -182,11 +182,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Try
                             NettDebit = dispdebitamt_Node.InnerText
                             NettDebit_List.Add(NettDebit)
-                            ' The debit text is added to NettDebit_List before CInt runs, so grid
-                            ' rows stay aligned by index even when conversion fails. If CInt
-                            ' throws on an empty, non-numeric or out-of-Integer-range value, the
+                            ' The debit text is added to NettDebit_List before CDec runs, so grid
+                            ' rows stay aligned by index even when conversion fails. If CDec
+                            ' throws on an empty or non-numeric value, the
                             ' amount is left out of CalcPerc and is not added to ListPlaceholder.
-                            CalcPerc = CalcPerc + CInt(NettDebit)
+                            CalcPerc = CalcPerc + CDec(NettDebit)
 
                             If NettDebit = "" Then
                             Else
@@ -430,14 +430,14 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=(RC[-1]-RC[-2])/" & CalcPerc & "*100"
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select
                 Try
-                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13"))
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)))
                 Catch ex As Exception
                 End Try
 
                 ' Pasting as values turns the formulas into plain numbers before row 2 is inserted
-                ' and before the #DIV/0! replace runs. The fill always covers D2:D13, twelve rows,
-                ' whatever the number of months.
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13").Select
+                ' and before the #DIV/0! replace runs. The fill covers one row per month,
+                ' from D2 down.
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)).Select
                 Globals.ThisAddIn.Application.Selection.Copy
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select
                 Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)
@@ -532,6 +532,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
