@@ -68,7 +68,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                                       "<EXPORTDATA>" &
                                       "<REQUESTDESC>" &
                                       "<STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>NO</DSPSHOWOPENING><DSPSHOWNETT>" & DisShOp & "</DSPSHOWNETT><DSPSHOWTRANS>YES</DSPSHOWTRANS><DSPSHOWPERC>YES</DSPSHOWPERC><SVPERIODICITY>Month</SVPERIODICITY><DSPSHOWMONTHLY>Yes</DSPSHOWMONTHLY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
-                                      "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                                      "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                                       "</STATICVARIABLES>" &
                                       "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" &
                                       "</REQUESTDESC>" &
@@ -84,7 +84,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                                       "<EXPORTDATA>" &
                                       "<REQUESTDESC>" &
                                       "<STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>NO</DSPSHOWOPENING><DSPSHOWNETT>" & DisShOp & "</DSPSHOWNETT><DSPSHOWTRANS>YES</DSPSHOWTRANS><DSPSHOWPERC>YES</DSPSHOWPERC><SVPERIODICITY>Month</SVPERIODICITY><DSPSHOWMONTHLY>Yes</DSPSHOWMONTHLY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate_Ext.Value.Day & "/" & Dtp_StartDate_Ext.Value.Month & "/" & Dtp_StartDate_Ext.Value.Year & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & Dtp_EndDate_Ext.Value.Day & "/" & Dtp_EndDate_Ext.Value.Month & "/" & Dtp_EndDate_Ext.Value.Year & """</SVTODATE>" &
-                                      "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                                      "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                                       "</STATICVARIABLES>" &
                                       "<REPORTNAME>Ledger Monthly Summary</REPORTNAME>" &
                                       "</REQUESTDESC>" &
@@ -426,12 +426,12 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=(RC[-1]-RC[-2])/" & CalcPerc & "*100"
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select()
                 Try
-                    ' The fill covers rows 2 to 13, which is twelve rows below the header.
-                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13"))
+                    ' The fill covers row 2 down to the last pasted data row below the header.
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)))
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)).Select()
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select()
                 ' Pasting as values leaves constants in D, so the later column delete and row
@@ -523,6 +523,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
         Catch ex As Exception
             Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         Call EndProgressBar()
     End Sub
