@@ -15,6 +15,8 @@ Partial Public Class Frm_LedgerScrutiny_2
         ' selections neither prompt nor flicker.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Oconn = Nothing, ORcdSet = Nothing
+        Dim TempSheet = Nothing
 
 
         Try
@@ -23,7 +25,6 @@ Partial Public Class Frm_LedgerScrutiny_2
             ' For Getting the year ranges
             TallyFields = "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3"
             TallyCollection = "StatCompanyOperations"
-            Dim Oconn = Nothing, ORcdSet = Nothing
             Dim qt As Excel.QueryTable
             Dim ColNo As Integer
 
@@ -80,7 +81,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
 
             'creating the instance of worksheet
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' Adding a sheet activates it, so the rename applies to the new sheet. If "StartYear"
             ' already exists the rename throws, and the fallback adds the current millisecond (0
             ' to 999) to the name.
@@ -348,6 +349,10 @@ Partial Public Class Frm_LedgerScrutiny_2
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -356,7 +361,18 @@ Partial Public Class Frm_LedgerScrutiny_2
 
         Catch ex As Exception
             EndProgressBar()
-
+            If TempSheet IsNot Nothing Then
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
+            End If
+        Finally
+            Try
+                If Oconn IsNot Nothing Then Oconn.Close()
+            Catch
+            End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
