@@ -9,13 +9,13 @@ Partial Public Class Frm_LedgerScrutiny_2
 
     ''' <summary>
     ''' Runs every checked report one after another in this fixed order. Each report sits in its own
-    ''' Try, so a failure in one only calls EndProgressBar and the remaining reports still run.
-    ''' Exceptions are swallowed and never shown to the user.
+    ''' Try, so a failure in one ends the progress bar and the remaining reports still run.
+    ''' Most exceptions are swallowed; a few failures are shown to the user.
     ''' </summary>
     Private Sub Btn_OK_Click(sender As Object, e As EventArgs) Handles Btn_OK.Click
 
-        ' Screen updating and alerts stay off for the whole batch. They are turned back on only at
-        ' the end of the run below.
+        ' Screen updating and alerts stay off for the whole batch. They are turned back on at
+        ' the end of the run below, or before the exit on a wrong period.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -24,6 +24,8 @@ Partial Public Class Frm_LedgerScrutiny_2
             ' to the end date is accepted.
             If Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
         End If
@@ -81,9 +83,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                 End If
 
             Catch ex As Exception
-                ' Only the progress bar is ended here. Execution continues with the next report
-                ' block.
+                ' The progress bar is ended and the failure is shown. Execution continues with the
+                ' next report block.
                 Call EndProgressBar()
+                MessageBox.Show("The report could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
 
             Try
@@ -347,12 +350,13 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                     Try
 
-                        ' A failure while appending is ignored. The intermediate sheets are still
-                        ' deleted afterwards.
+                        ' A failure while appending is reported and the intermediate sheets are
+                        ' kept.
                         AppendFiles_UsingMacro4PaymentGr2L()
 
                     Catch ex As Exception
-
+                        MessageBox.Show("The extracted sheets could not be appended: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Throw
                     End Try
 
                     ' Excel asks for confirmation on Sheet.Delete unless DisplayAlerts is False.
@@ -705,7 +709,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     End If
                 End If
             Catch ex As Exception
-
+                MessageBox.Show("The index sheet could not be built: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
 
 
