@@ -68,6 +68,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    If conTally IsNot Nothing AndAlso conTally.State <> 0 Then conTally.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -116,6 +117,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 End Try
                 ' The new sheet becomes the active sheet, and every later ActiveSheet call relies
                 ' on that.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Sellers_WithoutGSTNo"
@@ -137,6 +139,12 @@ Partial Public Class Frm_LedgerScrutiny_2
                 QTable.Refresh(BackgroundQuery:=False)
                 conTally.Close()
                 conTally = Nothing
+                Finally
+                    If rstTally IsNot Nothing AndAlso rstTally.State <> 0 Then rstTally.Close()
+                    rstTally = Nothing
+                    If conTally IsNot Nothing AndAlso conTally.State <> 0 Then conTally.Close()
+                    conTally = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -210,6 +218,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Call EndProgressBar()
             Catch ex As Exception
                 Call EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
         End Try
