@@ -626,7 +626,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 If responseStr = Nothing Then
                     'Progress Bar End
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -723,7 +723,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If DateOfVch IsNot Nothing Or DateOfVch <> "" Then
+                            If DateOfVch IsNot Nothing AndAlso DateOfVch <> "" Then
                                 ' DATE is read as yyyyMMdd: characters 6-7 give the day, 4-5 the
                                 ' month and 0-3 the year. Both this path and the catch end with
                                 ' "dd " & getMonthName(MM) & " yyyy".
