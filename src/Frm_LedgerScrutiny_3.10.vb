@@ -59,6 +59,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                comConnection.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -88,7 +89,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 .FillAdjacentFormulas = False
                 .PreserveFormatting = True
                 .RefreshOnFileOpen = False
-                .BackgroundQuery = True
+                .BackgroundQuery = False
                 ' Incoming rows insert cells instead of overwriting what is below.
                 .RefreshStyle = Microsoft.Office.Interop.Excel.XlCellInsertionMode.xlInsertDeleteCells
                 .SavePassword = False
@@ -100,6 +101,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 .Refresh()
             End With
             ' Closed only after Refresh, which reads the recordset opened on this connection.
+            oRcdSet.Close()
             comConnection.Close()
             comConnection = Nothing
             Try
@@ -171,9 +173,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("The result sheet could not be fully formatted.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
+            If oRcdSet IsNot Nothing AndAlso oRcdSet.State = 1 Then oRcdSet.Close()
+            If comConnection IsNot Nothing Then comConnection.Close()
             EndProgressBar()
+            MessageBox.Show("The results could not be loaded. Please try again.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' Reached on normal completion and after caught errors. The early exits close progress
         ' through EndProgressBar instead.
