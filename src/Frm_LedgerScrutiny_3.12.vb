@@ -15,9 +15,9 @@ Partial Public Class Frm_LedgerScrutiny_3
     ''' no rows.
     ''' </summary>
     Private Sub BalanceInCWIP()
+        Dim objConnection As Object = Nothing
         Try
             processThread.Show("Loading Balance In Capital Work In Progress Results...Please Wait")
-            Dim objConnection As Object = Nothing
             Dim objRecordSet As Object = Nothing
             Dim objCmd As Microsoft.Office.Interop.Excel.QueryTable
             Dim n As Integer
@@ -60,6 +60,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If objConnection IsNot Nothing Then objConnection.Close()
+                objConnection = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -160,6 +162,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If objConnection IsNot Nothing Then objConnection.Close()
+            objConnection = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The exits taken when the connection or the query fails return before this line and
         ' call EndProgressBar instead.
