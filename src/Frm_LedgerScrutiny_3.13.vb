@@ -114,8 +114,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Try
                     ' When the text does not parse, GetNewXMLFile gets the raw response and the
                     ' document is read from a fixed file under pfFolderPath instead. If that load
-                    ' also fails, the outer Catch ends the progress bar and the code goes on with
-                    ' whatever rows the grid already holds.
+                    ' also fails, the outer Catch ends the progress bar, shows the error and ends
+                    ' the method.
                     xmlDocument.Load(New StringReader(HttpResult))
 
                 Catch ex As Exception
@@ -241,6 +241,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Next
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Error reading Tally response: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             If Dgv_Display.RowCount = 0 Then
                 ' The Before argument is omitted and After is the active sheet, so the new sheet
