@@ -187,6 +187,8 @@ Load(New StringReader(XMLResponseString))
                 Next
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Error in reading Tally response: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return
             End Try
             If Dgv_Display.RowCount = 0 Then
                 Dim WS As Object
@@ -206,6 +208,7 @@ Load(New StringReader(XMLResponseString))
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     ' Exit Sub sits inside the Try. If any step above throws, the run continues
                     ' into the shared formatting and filtering below.
+                    GlobalVariable1.EndProgressBar()
                     Exit Sub
                 Catch ex As Exception
                 End Try
