@@ -16,6 +16,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             GST4Duplicates()
         Catch ex As Exception
         End Try
+        ' GST4Duplicates reports its own failures; without its sheet there is nothing to query.
+        If ActShtName4GSTIN = vbNullString Then Exit Sub
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -73,6 +75,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End If
             End With
         Catch exp As Exception
+            MsgBox(exp.Message)
         End Try
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
