@@ -63,6 +63,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If cnSteel IsNot Nothing Then cnSteel.Close()
                     Exit Sub
                 End Try
                 Try
@@ -75,8 +76,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "GSTIN_Org"
                 Catch ex As Exception
                     ' If a sheet named GSTIN_Org already exists, the current second is appended,
-                    ' for example GSTIN_Org_37.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "GSTIN_Org_" & Now.Second
+                    ' for example GSTIN_Org_37; when that is taken too, ListOfSheetNames counts on.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("GSTIN_Org_" & Now.Second)
                 End Try
                 ' The sheet name is kept at form level so later steps can find this sheet.
                 ActShtName4GSTIN = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -90,9 +91,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 ' The rows are pulled here, while the connection is still open, and the connection
                 ' is closed only afterwards.
-                qt.Refresh()
-                cnSteel.Close()
-                cnSteel = Nothing
+                Try
+                    qt.Refresh()
+                Finally
+                    cnSteel.Close()
+                    cnSteel = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -150,6 +154,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
