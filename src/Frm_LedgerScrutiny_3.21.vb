@@ -27,15 +27,18 @@ Partial Public Class Frm_LedgerScrutiny_3
             qry = ""
             qry = "Select $Name From Ledger Where $Parent = 'Staff Advances'"
             ODBC_Connect.Open()
-            Dim da As New OdbcDataAdapter(qry, ODBC_Connect)
-            da.Fill(dt)
-            ODBC_Connect.Close()
+            Try
+                Dim da As New OdbcDataAdapter(qry, ODBC_Connect)
+                da.Fill(dt)
+            Finally
+                ODBC_Connect.Close()
+            End Try
             For Each dr As DataRow In dt.Rows
                 ' Column 0 is $Name, the only selected field.
                 Ary_LongPendingStaffAdvancesLedgers.Add(dr(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
