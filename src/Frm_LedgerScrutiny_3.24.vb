@@ -39,10 +39,13 @@ Partial Class Frm_LedgerScrutiny_3
             ReportQuery = "Select $Name From Ledger Where $Parent = 'Loans (Liability)'"
 
 
-            objConnection.Open()
-            objAdapter1 = New Odbc.OdbcDataAdapter(ReportQuery, objConnection)
-            objAdapter1.Fill(objDataTable)
-            objConnection.Close()
+            Try
+                objConnection.Open()
+                objAdapter1 = New Odbc.OdbcDataAdapter(ReportQuery, objConnection)
+                objAdapter1.Fill(objDataTable)
+            Finally
+                objConnection.Close()
+            End Try
 
             For Each objDataRow As DataRow In objDataTable.Rows
                 ' Column 0 is $Name, the only selected field.
