@@ -30,13 +30,17 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Contains matches substrings, so names like "Late Fees" qualify.
             Sql_Text = "Select $Name From Ledger Where $Name Contains 'Interest' Or $Name Contains 'Fee'"
             Tally_Odbc.Open()
-            Dim Tly_Da As New OdbcDataAdapter(Sql_Text, Tally_Odbc)
-            Tly_Da.Fill(Tly_dt)
-            Tally_Odbc.Close()
+            Try
+                Dim Tly_Da As New OdbcDataAdapter(Sql_Text, Tally_Odbc)
+                Tly_Da.Fill(Tly_dt)
+            Finally
+                Tally_Odbc.Close()
+            End Try
             For Each Tly_Dr As DataRow In Tly_dt.Rows
                 Ary_InterestLateFeeLedgers.Add(Tly_Dr(0))
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
