@@ -25,10 +25,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim MysqlQuery As String = ""
             MysqlQuery = ""
             MysqlQuery = "Select $Name From Ledger Where $Name Contains 'TDS'"
-            Mydatasource.Open()
-            Dim da As New Odbc.OdbcDataAdapter(MysqlQuery, Mydatasource)
-            da.Fill(MyTable)
-            Mydatasource.Close()
+            Try
+                Mydatasource.Open()
+                Dim da As New Odbc.OdbcDataAdapter(MysqlQuery, Mydatasource)
+                da.Fill(MyTable)
+            Finally
+                Mydatasource.Close()
+            End Try
             For Each r As DataRow In MyTable.Rows
                 ' Column 0 is $Name, the only selected field.
                 Ary_TDSLiabilityDuringYearLedgers.Add(r(0))
