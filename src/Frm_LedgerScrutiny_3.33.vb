@@ -94,7 +94,13 @@ Partial Public Class Frm_LedgerScrutiny_3
                     ' GetNewXMLFile and loaded from that path instead. Deletion of that file
                     ' comes later, after the sheet has been formatted.
                     GetNewXMLFile(response)
-                    objXmlDocument.Load(pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")
+                    Try
+                        objXmlDocument.Load(pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")
+                    Catch ex1 As Exception
+                        EndProgressBar()
+                        MessageBox.Show("Error in reading Tally data: " & ex1.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End Try
                 End Try
 
                 Dim xnList1 As XmlNodeList
@@ -141,7 +147,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     End Try
 
                     Try
-                        If vchdate IsNot Nothing Or vchdate <> "" Then
+                        If vchdate IsNot Nothing AndAlso vchdate <> "" Then
                             ' DATE arrives as yyyyMMdd. CType parses "dd/MM/yyyy" under the
                             ' current culture and may throw. The next line and the Catch build
                             ' the same text either way, for example "20230405" gives "05 " &
@@ -318,24 +324,24 @@ Partial Public Class Frm_LedgerScrutiny_3
                                                 If ledamt.Contains("=") Then
                                                     Dim strArr() As String
                                                     strArr = ledamt.Split(CChar("="))
-                                                    ' Merged amounts are added as Integer, so any
-                                                    ' decimal part is rounded away. A value that won't
+                                                    ' Merged amounts are added as Decimal, so any
+                                                    ' decimal part is kept. A value that won't
                                                     ' convert throws to the Catch around this voucher.
                                                     ' That skips its remaining pay heads and the Salary
                                                     ' Payable row.
-                                                    DGV_Voucher.Rows(Rowexistindex).Cells(4).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(4).Value, Integer) + CType(strArr(1).Replace("-₹ ", ""), Integer)
+                                                    DGV_Voucher.Rows(Rowexistindex).Cells(4).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(4).Value, Decimal) + CType(strArr(1).Replace("-₹ ", ""), Decimal)
                                                 Else
-                                                    DGV_Voucher.Rows(Rowexistindex).Cells(4).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(4).Value, Integer) + CType(ledamt.Replace("-", ""), Integer)
+                                                    DGV_Voucher.Rows(Rowexistindex).Cells(4).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(4).Value, Decimal) + CType(ledamt.Replace("-", ""), Decimal)
                                                 End If
 
                                             Else
                                                 If ledamt.Contains("=") Then
                                                     Dim strArr1() As String
                                                     strArr1 = ledamt.Split(CChar("="))
-                                                    DGV_Voucher.Rows(Rowexistindex).Cells(5).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(5).Value, Integer) + CType(strArr1(1).Replace(" ₹ ", ""), Integer)
+                                                    DGV_Voucher.Rows(Rowexistindex).Cells(5).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(5).Value, Decimal) + CType(strArr1(1).Replace(" ₹ ", ""), Decimal)
 
                                                 Else
-                                                    DGV_Voucher.Rows(Rowexistindex).Cells(5).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(5).Value, Integer) + CType(ledamt, Integer)
+                                                    DGV_Voucher.Rows(Rowexistindex).Cells(5).Value = CType(DGV_Voucher.Rows(Rowexistindex).Cells(5).Value, Decimal) + CType(ledamt, Decimal)
 
                                                 End If
                                             End If
@@ -411,10 +417,13 @@ Partial Public Class Frm_LedgerScrutiny_3
                                     creditsum = creditsum + CDec(DGV_Voucher.Rows(firstpayheadAllocListIn).Cells(5).Value)
                                 Next
                                 DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                ' A negative difference loses its sign later: the cleaning
-                                ' pass keeps only digits and ".", so -5000 shows as 5000 in
-                                ' this column.
-                                DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(5).Value = debitsum - creditsum
+                                ' A negative difference is placed in the debit column as a
+                                ' positive amount, so -5000 shows as 5000 in column 4.
+                                If debitsum - creditsum >= 0 Then
+                                    DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(5).Value = debitsum - creditsum
+                                Else
+                                    DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(4).Value = creditsum - debitsum
+                                End If
                                 ' A voucher whose pay heads already balance gets no Salary
                                 ' Payable line. The row was added only to be summed over, so
                                 ' it is removed again here.
@@ -924,6 +933,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
 
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ' Screen updating and alerts are switched back on here only when an exception
             ' escapes the main block.
             Globals.ThisAddIn.Application.ScreenUpdating = True
