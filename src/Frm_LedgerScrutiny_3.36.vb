@@ -43,10 +43,14 @@ Partial Public Class Frm_LedgerScrutiny_3 'Dt 04-03-09
 
             Tally_CompConnection.Open()
 
-            Dim Tally_Comp_Adp As New OdbcDataAdapter(sSQL, Tally_CompConnection)
-            Tally_Comp_Adp.Fill(Tally_Comp_Data)
-            ' The DataTable already holds the rows, so the connection can close before the loop.
-            Tally_CompConnection.Close()
+            Try
+                Dim Tally_Comp_Adp As New OdbcDataAdapter(sSQL, Tally_CompConnection)
+                Tally_Comp_Adp.Fill(Tally_Comp_Data)
+            Finally
+                ' The DataTable already holds the rows, so the connection can close before the loop.
+                Tally_CompConnection.Close()
+                Tally_CompConnection.Dispose()
+            End Try
 
             For Each Tally_Comp_Row As DataRow In Tally_Comp_Data.Rows
 
