@@ -28,6 +28,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' first.
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
+        Dim bSheetAdded As Boolean = False
         Try
             StartProgressBar1()
             Dim xmlres As String = vbNullString
@@ -461,8 +462,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
                         Else
                             ' If the response is Nothing, this Replace throws and the Catch below
-                            ' swallows it. The Nothing check after the request then ends the
-                            ' method.
+                            ' swallows it. The Nothing check after the request then skips this
+                            ' ledger.
                             xmlres = xmlres.Replace("?", "")
                         End If
                     Catch ex As Exception
@@ -489,12 +490,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' The message shows Ledger in its escaped form, such as "&amp;" in place of "&".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' Under VB string comparison an empty response also equals Nothing, so both end
-                ' the whole run. Rows already gathered for earlier ledgers are not written to a
+                ' Under VB string comparison an empty response also equals Nothing, so both skip
+                ' this ledger. Rows already gathered for earlier ledgers are still written to a
                 ' sheet.
                 If xmlres = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -865,6 +866,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             'Code For Creating a New Sheet and Paste The Content:
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            bSheetAdded = True
 
 
             Dim sheetname As String = "FixedAssetsSoldDuringYear"
@@ -977,6 +979,11 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not bSheetAdded Then
+                EndProgressBar()
+                MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
         End Try
         Try
             EmpRow()
