@@ -27,9 +27,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             Query = "Select $Name From Ledger Where $_PrimaryGroup = 'Fixed Assets'"
 
             odbcCon.Open()
-            Dim adapter As New OdbcDataAdapter(Query, odbcCon)
-            adapter.Fill(dt)
-            odbcCon.Close()
+            Try
+                Dim adapter As New OdbcDataAdapter(Query, odbcCon)
+                adapter.Fill(dt)
+            Finally
+                odbcCon.Close()
+            End Try
             For Each dr As DataRow In dt.Rows
                 ' Column 0 is $Name.
                 Ary_FixedAssetsPurchasedDuringYearLedgers.Add(dr(0))
