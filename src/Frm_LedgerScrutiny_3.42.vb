@@ -43,10 +43,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Contains also matches parent names that only include this text.
             Str_Qry = "Select $Name From Ledger Where $Parent Contains 'Salary Payable'"
 
-            Con1.Open()
-            Dim da As New Odbc.OdbcDataAdapter(Str_Qry, Con1)
-            da.Fill(Dt_Ledger)
-            Con1.Close()
+            Try
+                Con1.Open()
+                Dim da As New Odbc.OdbcDataAdapter(Str_Qry, Con1)
+                da.Fill(Dt_Ledger)
+            Finally
+                Con1.Close()
+            End Try
 
             For Each ro As DataRow In Dt_Ledger.Rows
                 Ary_SalaryPayableLedgers.Add(ro(0))
