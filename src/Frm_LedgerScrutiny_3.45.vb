@@ -27,15 +27,19 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
             strsql = ""
             strsql = "Select $Name From Ledger Where $_PrimaryGroup = 'Bad Debts'"
-            OdbcConn.Open()
-            AdpTemp = New Odbc.OdbcDataAdapter(strsql, OdbcConn)
-            AdpTemp.Fill(DtTemp)
-            OdbcConn.Close()
+            Try
+                OdbcConn.Open()
+                AdpTemp = New Odbc.OdbcDataAdapter(strsql, OdbcConn)
+                AdpTemp.Fill(DtTemp)
+            Finally
+                OdbcConn.Close()
+            End Try
             For Each DrowTemp As DataRow In DtTemp.Rows
                 ' Column 0 is $Name, the only field selected.
                 Ary_BadDebtorsLedgers.Add(DrowTemp(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
