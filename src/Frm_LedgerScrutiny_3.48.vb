@@ -38,9 +38,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                         "Select $Name From Ledger Where $_PrimaryGroup = 'Sales Accounts'"
 
             ODBC_Connection.Open()
-            Dim da As New Odbc.OdbcDataAdapter(Sqlstr, ODBC_Connection)
-            da.Fill(ODBCDt)
-            ODBC_Connection.Close()
+            Try
+                Dim da As New Odbc.OdbcDataAdapter(Sqlstr, ODBC_Connection)
+                da.Fill(ODBCDt)
+            Finally
+                ODBC_Connection.Close()
+            End Try
 
             For Each dr As DataRow In ODBCDt.Rows
                 ' Item(0) is the $Name column, the only one selected.
