@@ -22,10 +22,14 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
             Dim TQuery As String = ""
             TQuery = "Select $Name From Ledger Where $Parent = 'Suspense A/c'"
-            tallyODBCConnection.Open()
-            Dim Da As OdbcDataAdapter = New OdbcDataAdapter(TQuery, tallyODBCConnection)
-            Da.Fill(dt)
-            tallyODBCConnection.Close()
+            Try
+                tallyODBCConnection.Open()
+                Dim Da As OdbcDataAdapter = New OdbcDataAdapter(TQuery, tallyODBCConnection)
+                Da.Fill(dt)
+            Finally
+                tallyODBCConnection.Close()
+                tallyODBCConnection.Dispose()
+            End Try
             For Each row As DataRow In dt.Rows
                 ' Column 0 is $Name, the only selected field.
                 Ary_SuspenseAccountLedgers.Add(row.Item(0))
