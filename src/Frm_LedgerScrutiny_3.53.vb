@@ -41,11 +41,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' which the outer Catch absorbs.
             TallyConnection.Open()
 
-            Dim da As OdbcDataAdapter
-            da = New OdbcDataAdapter(strQuery, TallyConnection)
-            da.Fill(dtTallrecords)
-
-            TallyConnection.Close()
+            Try
+                Dim da As OdbcDataAdapter
+                da = New OdbcDataAdapter(strQuery, TallyConnection)
+                da.Fill(dtTallrecords)
+            Finally
+                TallyConnection.Close()
+            End Try
 
             For Each row As DataRow In dtTallrecords.Rows
                 ' $Name is the only selected column, so row(0) is the ledger name.
@@ -85,11 +87,13 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             TallyConnection.Open()
 
-            Dim da As OdbcDataAdapter
-            da = New OdbcDataAdapter(strQuery, TallyConnection)
-            da.Fill(dtTallrecords)
-
-            TallyConnection.Close()
+            Try
+                Dim da As OdbcDataAdapter
+                da = New OdbcDataAdapter(strQuery, TallyConnection)
+                da.Fill(dtTallrecords)
+            Finally
+                TallyConnection.Close()
+            End Try
 
             For Each row As DataRow In dtTallrecords.Rows
                 Ary_SundryCreditorsLedgers.Add(row(0))
@@ -128,11 +132,13 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             TallyConnection.Open()
 
-            Dim da As OdbcDataAdapter
-            da = New OdbcDataAdapter(strQuery, TallyConnection)
-            da.Fill(dtTallrecords)
-
-            TallyConnection.Close()
+            Try
+                Dim da As OdbcDataAdapter
+                da = New OdbcDataAdapter(strQuery, TallyConnection)
+                da.Fill(dtTallrecords)
+            Finally
+                TallyConnection.Close()
+            End Try
 
             For Each row As DataRow In dtTallrecords.Rows
                 Ary_FixedAssetsLedgers.Add(row(0))
