@@ -22,9 +22,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim sSQL1 As String = ""
             sSQL1 = "Select $Name From Ledger Where $_PrimaryGroup = 'Bank Accounts' Or $_PrimaryGroup = 'Bank OD A/c' And $_ThisYearBalance > 0"
             odbcCon.Open()
-            Dim odbcCmd As New OdbcDataAdapter(sSQL1, odbcCon)
-            odbcCmd.Fill(dtTallyLedger)
-            odbcCon.Close()
+            Try
+                Dim odbcCmd As New OdbcDataAdapter(sSQL1, odbcCon)
+                odbcCmd.Fill(dtTallyLedger)
+            Finally
+                odbcCon.Close()
+            End Try
             For Each dtLedger As DataRow In dtTallyLedger.Rows
                 Ary_RcptPymtsCashBankLedgers.Add(dtLedger.Item(0))
             Next
