@@ -17,6 +17,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' inside the Try, leaves them off.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim NewSheetAdded As Boolean = False
 
         Try
             StartProgressBar1()
@@ -29,18 +30,19 @@ Partial Public Class Frm_LedgerScrutiny_3
             For Each Entries In Ary_RcptPymtsCashBankLedgers
                 Ledger = Entries.ToString
                 ' "&" is escaped because the name goes straight into the request XML.
-                ' Apostrophes and double quotes are dropped only on this branch, so a name
-                ' without "&" is sent with them.
+                ' Double quotes are dropped, and "<" and ">" escaped, on both branches.
+                ' Apostrophes are dropped only on the first.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                         Ledger = Ledger.Replace("'", "")
                         Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                     Catch ex As Exception
 
                     End Try
                 Else
-                    Ledger = Ledger
+                    Ledger = Ledger.Replace("""", "").Replace("<", "&lt;").Replace(">", "&gt;")
                 End If
                 Try
                     ' Dates are sent as day/month/year without zero padding and wrapped in
@@ -74,12 +76,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End Try
                 STartProgressBar()
                 ' In Visual Basic a String compared with = Nothing is also True for an empty
-                ' string. An empty reply therefore ends the whole method here, not just this
-                ' ledger, and rows already collected for earlier ledgers are never written to
-                ' a sheet.
+                ' string. An empty reply therefore skips only this ledger, and rows already
+                ' collected for earlier ledgers stay in the grid.
                 If Result = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = Result
@@ -297,28 +298,27 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                                             If IsSame = True Then
 
-                                                ' Merging converts both sides with CInt, which
-                                                ' rounds to a whole number (halves go to even) and
-                                                ' stores an Integer. For example, "1200.50" plus
-                                                ' "300.25" gives 1200 + 300 = 1500. A cell never set
-                                                ' reads as 0. An empty-string cell, text CInt cannot
-                                                ' read, or a total past the Integer range throws.
+                                                ' Merging converts both sides with CDec, which
+                                                ' keeps the paise and stores a Decimal. For example,
+                                                ' "1200.50" plus "300.25" gives 1500.75. A cell never
+                                                ' set reads as 0. An empty-string cell or text CDec
+                                                ' cannot read throws.
                                                 ' The Try around this payroll voucher catches that,
                                                 ' and the rest of the voucher, including its Salary
                                                 ' Payable row, is skipped.
                                                 If AmountEntry.Contains("-") Then
                                                     If AmountEntry.Contains("=") Then
                                                         Dim Splits1() As String = AmountEntry.Split("=")
-                                                        DGV_DisplayExt.Rows(row_Number).Cells(4).Value = CInt(DGV_DisplayExt.Rows(row_Number).Cells(4).Value) + CInt(Splits1(1).Replace("-₹ ", ""))
+                                                        DGV_DisplayExt.Rows(row_Number).Cells(4).Value = CDec(DGV_DisplayExt.Rows(row_Number).Cells(4).Value) + CDec(Splits1(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_DisplayExt.Rows(row_Number).Cells(4).Value = CInt(DGV_DisplayExt.Rows(row_Number).Cells(4).Value) + CInt(AmountEntry.Replace("-", ""))
+                                                        DGV_DisplayExt.Rows(row_Number).Cells(4).Value = CDec(DGV_DisplayExt.Rows(row_Number).Cells(4).Value) + CDec(AmountEntry.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If AmountEntry.Contains("=") Then
                                                         Dim Splits1() As String = AmountEntry.Split("=")
-                                                        DGV_DisplayExt.Rows(row_Number).Cells(5).Value = CInt(DGV_DisplayExt.Rows(row_Number).Cells(5).Value) + CInt(Splits1(1).Replace(" ₹ ", ""))
+                                                        DGV_DisplayExt.Rows(row_Number).Cells(5).Value = CDec(DGV_DisplayExt.Rows(row_Number).Cells(5).Value) + CDec(Splits1(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_DisplayExt.Rows(row_Number).Cells(5).Value = CInt(DGV_DisplayExt.Rows(row_Number).Cells(5).Value) + CInt(AmountEntry)
+                                                        DGV_DisplayExt.Rows(row_Number).Cells(5).Value = CDec(DGV_DisplayExt.Rows(row_Number).Cells(5).Value) + CDec(AmountEntry)
                                                     End If
                                                 End If
 
@@ -747,6 +747,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            NewSheetAdded = True
 
             Dim sheetName1 As String = "PymtCashBankTrans"
 
@@ -760,7 +761,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' example, a second of 7 adds "7".
                 Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                 SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                Org_SheetName = SheetFileName & Now.Second
+                Org_SheetName = SheetFileName
             End Try
 
             Try
@@ -865,9 +866,13 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not NewSheetAdded Then
+                EndProgressBar()
+                Exit Sub
+            End If
         End Try
-        ' This runs whether the main Try completed or was caught, and acts on whichever sheet
-        ' is active at that time.
+        ' This runs when the main Try completed or was caught after the new sheet was added,
+        ' and acts on whichever sheet is active at that time.
         Try
             Add_Filter()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
