@@ -30,10 +30,14 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             strSQLQuery = "Select $Name From Ledger Where $_PrimaryGroup Contains 'Capital Account'"
 
-            MyConnection.Open()
-            Dim MyAdapter As New OdbcDataAdapter(strSQLQuery, MyConnection)
-            MyAdapter.Fill(dt)
-            MyConnection.Close()
+            Try
+                MyConnection.Open()
+                Dim MyAdapter As New OdbcDataAdapter(strSQLQuery, MyConnection)
+                MyAdapter.Fill(dt)
+            Finally
+                MyConnection.Close()
+                MyConnection.Dispose()
+            End Try
 
             For Each row As DataRow In dt.Rows
                 ' Column 0 is $Name, the only field selected.
@@ -41,6 +45,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
