@@ -28,9 +28,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             sql = "Select $Name From Ledger Where $Parent Contains 'Unsecured Loan'"
             ' If the connection fails, the outer Catch swallows it.
             conn.Open()
-            adp = New Odbc.OdbcDataAdapter(sql, conn)
-            adp.Fill(dt)
-            conn.Close()
+            Try
+                adp = New Odbc.OdbcDataAdapter(sql, conn)
+                adp.Fill(dt)
+            Finally
+                conn.Close()
+                conn.Dispose()
+            End Try
 
             For Each dr In dt.Rows
                 Ary_CashTransUnsecuredLoan4Ledgers.Add(dr(0))
