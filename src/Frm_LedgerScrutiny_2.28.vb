@@ -47,6 +47,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         ' This sits outside the Try so the progress bar is always ended, even when the connection,
         ' query or fill fails and the checklist stays empty or partly filled.
