@@ -410,7 +410,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                         AppendFiles_UsingMacro4Payment()
 
                     Catch ex As Exception
-
+                        MessageBox.Show("The extracted sheets could not be appended: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Throw
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
