@@ -92,6 +92,8 @@ Partial Public Class Frm_JournalType1
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
             Try
@@ -115,6 +117,9 @@ Partial Public Class Frm_JournalType1
                 GlobalVariable1.httpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                cnADO.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Me.Close()
                 Exit Sub
             End Try
