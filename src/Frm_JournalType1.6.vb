@@ -11,8 +11,8 @@ Partial Public Class Frm_JournalType1
     ''' the sheet.
     ''' </summary>
     Private Sub GettingActiveFinYearEnd()
-        ' Alerts stay off until the temporary sheet has been deleted. On the normal path, screen
-        ' updating is not turned back on in this method.
+        ' Alerts stay off until the temporary sheet has been deleted. Screen updating is turned
+        ' back on at the end.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -348,6 +348,7 @@ Partial Public Class Frm_JournalType1
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 End Class
