@@ -76,7 +76,7 @@ Partial Public Class Frm_JournalType1
                 End Try
             Catch ex As Exception
                 HttpReplace()
-
+                ocn1.Close()
                 EndProgressBar()
                 Exit Sub
             End Try
