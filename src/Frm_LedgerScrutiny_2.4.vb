@@ -11,8 +11,8 @@ Partial Public Class Frm_LedgerScrutiny_2
     ''' </summary>
     Private Sub GettingActiveFinYearEnd()
 
-        ' Both are turned off while the temporary sheet is built. DisplayAlerts is turned back on
-        ' at the end of the sheet work.
+        ' Both are turned off while the temporary sheet is built, and turned back on on every way
+        ' out.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -60,6 +60,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                oconn1.Close()
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -99,8 +100,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
             qt.Refresh()
 
-            ' Refresh has already copied the rows into the sheet, so the connection is no longer
-            ' needed.
+            ' Refresh has already copied the rows into the sheet, so the recordset and the
+            ' connection are no longer needed.
+            rs1.Close()
             oconn1.Close()
 
             oconn1 = Nothing
@@ -306,6 +308,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
