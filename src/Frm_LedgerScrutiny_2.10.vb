@@ -43,11 +43,11 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                 Ledger = lvItem3.ToString
 
-                ' The name goes inside the CHILDOF element of an XML request, so "&" must become
-                ' "&amp;" for the request to be well-formed. Double quotes are removed because the
-                ' name is wrapped in quotes there. The listed accented letters become numeric
-                ' character references. Each check below runs in turn, so every listed character
-                ' found is replaced.
+                ' The name goes inside the CHILDOF element of an XML request, so "&", "<" and ">"
+                ' must become "&amp;", "&lt;" and "&gt;" for the request to be well-formed. Double
+                ' quotes are removed because the name is wrapped in quotes there. The listed
+                ' accented letters become numeric character references. Each check below runs in
+                ' turn, so every listed character found is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -55,6 +55,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         Ledger = Ledger.Replace("""", "")
@@ -654,11 +655,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB, comparing a String with Nothing is also true for "", so an empty reply
-                ' stops here too. This ends the whole run, and nothing already read for earlier
-                ' ledgers is pasted to a sheet.
+                ' stops here too. The run then moves on to the next ledger.
                 If GSTXML = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -691,8 +691,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Catch ex As Exception
                         ' When the reply does not parse in memory, it is passed to GetNewXMLFile
                         ' and the document is loaded from test_Db.XML under pfFolderPath instead.
-                        ' If that load also fails, the handler around the voucher loop skips this
-                        ' ledger's vouchers without a message.
+                        ' If that load also fails, the handler around the voucher loop reports it
+                        ' and skips this ledger's vouchers.
                         GetNewXMLFile(GSTXML)
                         xmlDocument.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                     End Try
@@ -1112,20 +1112,18 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                         Try
                             ' The test runs over the joined names of every ledger entry of the
-                            ' voucher, so one GST ledger marks the whole voucher. Only the
-                            ' all-upper and all-lower spellings match, so a name such as "Cgst
-                            ' Input" does not. It is a substring test, so any name containing
-                            ' these letters counts. When no entry name was read, the string is
-                            ' Nothing, Contains throws, and the empty handler leaves the voucher
-                            ' unmarked.
-                            If LedgerNameContainsGST.Contains("IGST") Or LedgerNameContainsGST.Contains("igst") Or LedgerNameContainsGST.Contains("CGST") Or LedgerNameContainsGST.Contains("cgst") Or LedgerNameContainsGST.Contains("SGST") Or LedgerNameContainsGST.Contains("sgst") Then
+                            ' voucher, so one GST ledger marks the whole voucher. Case is ignored,
+                            ' so a name such as "Cgst Input" matches. It is a substring test, so
+                            ' any name containing these letters counts. When no entry name was
+                            ' read, the string is Nothing, ToUpper throws, and the empty handler
+                            ' leaves the voucher unmarked.
+                            If LedgerNameContainsGST.ToUpper().Contains("IGST") Or LedgerNameContainsGST.ToUpper().Contains("CGST") Or LedgerNameContainsGST.ToUpper().Contains("SGST") Then
                                 ' The voucher's rows are the last ones added, so counting back
-                                ' from the bottom reaches them. The count grows only when a
-                                ' LEDGERNAME was read, but a row is added for every entry. The two
-                                ' agree only when every entry has a name. For example, three named
+                                ' from the bottom reaches them. LedgerCount counts every entry,
+                                ' named or not, and each entry has one row. For example, three
                                 ' entries, one of them "Output IGST", blank column 3 of the last
                                 ' three rows.
-                                For YY As Integer = 1 To LedgerNameContainsGST_Count
+                                For YY As Integer = 1 To LedgerCount
                                     ' Blanking the voucher number is the only mark a GST voucher
                                     ' carries into the sheet. Grid column 3 lands in sheet column
                                     ' D after the paste, and the blank-D filter near the end
@@ -1142,7 +1140,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Next
 
                 Catch ex As Exception
-
+                    System.Windows.Forms.MessageBox.Show("Error in reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
@@ -1358,9 +1356,12 @@ Partial Public Class Frm_LedgerScrutiny_2
 
         Catch ex As Exception
             ' Screen updating and alerts are restored only when an error reaches this handler.
-            ' After it, the steps below still run on whichever sheet is active at that point.
+            ' The method then stops, so the steps below do not run on whichever sheet is active.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            System.Windows.Forms.MessageBox.Show("Error in Extraction: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
@@ -1427,9 +1428,11 @@ Partial Public Class Frm_LedgerScrutiny_2
 
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            ' Alerts are off, so Excel deletes a sheet named "Sheet1" without asking. If there is
-            ' no such sheet, the handler ignores the error.
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+            ' Alerts are off, so Excel deletes an empty sheet named "Sheet1" without asking. If
+            ' there is no such sheet, the handler ignores the error.
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+            End If
         Catch ex As Exception
 
         End Try
