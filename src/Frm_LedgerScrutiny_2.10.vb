@@ -759,12 +759,12 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If Date_Ext IsNot Nothing Or Date_Ext <> "" Then
-                                ' Date_Ext starts as "" and is never Nothing, so the test above
-                                ' always passes. DATE is read as eight digits: characters 0 to 3
+                            If Date_Ext IsNot Nothing AndAlso Date_Ext <> "" Then
+                                ' A missing DATE leaves Date_Ext "", and the test above skips it.
+                                ' DATE is read as eight digits: characters 0 to 3
                                 ' are the year, 4 and 5 the month, 6 and 7 the day, giving "dd
                                 ' <month name> yyyy". Whether CDate succeeds or throws, the same
-                                ' text ends up in Date_NewFormat. A DATE that is missing or
+                                ' text ends up in Date_NewFormat. A DATE that is
                                 ' shorter than 8 characters makes the Substring in the handler
                                 ' throw again. That ends this ledger's voucher loop through the
                                 ' outer handler, so its remaining vouchers are not listed.

@@ -623,7 +623,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If Not (Col1_Date Is Nothing) Or Col1_Date <> "" Then
+                            If Not (Col1_Date Is Nothing) AndAlso Col1_Date <> "" Then
 
                                 'Converting Date into Indian Date Format
                                 Col1_Date_Format = CDate((Col1_Date.Substring(6, 2) & "/" & Col1_Date.Substring(4, 2) & "/" & Col1_Date.Substring(0, 4)))

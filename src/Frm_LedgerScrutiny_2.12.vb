@@ -661,7 +661,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Catch ex As Exception
                         End Try
                         Try
-                            If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                            If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                 ConvDate = CStr(CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4)))
                                 ' DATE comes as yyyyMMdd: "20230405" splits into day "05", month
                                 ' "04" for getMonthName, and year "2023".
@@ -669,9 +669,9 @@ Partial Public Class Frm_LedgerScrutiny_2
                             End If
 
                         Catch ex As Exception
-                            ' A DATE shorter than eight characters, including a missing DATE left
-                            ' as "", makes this Substring throw as well. The outer Catch then
-                            ' drops the rest of this ledger's vouchers.
+                            ' A DATE shorter than eight characters makes this Substring throw as
+                            ' well. The outer Catch then drops the rest of this ledger's vouchers.
+                            ' A missing DATE, left as "", is skipped above.
                             ConvDate = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
                         End Try
                         'BIND ROW DATA         
