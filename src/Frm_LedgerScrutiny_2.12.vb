@@ -570,10 +570,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' message.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB a string equals Nothing when it is Nothing or "". An empty reply therefore
-                ' also ends the whole method, skipping later ledgers and the sheet output.
+                ' also skips this ledger, and the next checked ledger is fetched.
                 If ResFromTallyserver = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 'REPLACE PATTERNS
                 Try
