@@ -972,11 +972,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            ' Tests this voucher's joined ledger names by substring. Only
-                            ' all-upper or all-lower spellings match, so "Cgst Output" is not
-                            ' caught. Any name containing these letters is caught, including the
-                            ' selected ledger itself.
-                            If LedgerNameContainsGST.Contains("IGST") Or LedgerNameContainsGST.Contains("igst") Or LedgerNameContainsGST.Contains("CGST") Or LedgerNameContainsGST.Contains("cgst") Or LedgerNameContainsGST.Contains("SGST") Or LedgerNameContainsGST.Contains("sgst") Then
+                            ' Tests this voucher's joined ledger names by substring, in any
+                            ' letter case, so "Cgst Output" is caught too. Any name containing
+                            ' these letters is caught, including the selected ledger itself.
+                            If LedgerNameContainsGST.ToUpper().Contains("IGST") Or LedgerNameContainsGST.ToUpper().Contains("CGST") Or LedgerNameContainsGST.ToUpper().Contains("SGST") Then
                                 ' Example: a voucher with three counted entries, one named "Output
                                 ' CGST", blanks the voucher number on the last three grid rows.
                                 ' This "" in cell 3 is what the column D filter later removes.

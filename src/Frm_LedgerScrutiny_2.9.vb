@@ -1039,14 +1039,13 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            ' The test runs on the joined ledger names of one voucher and matches
-                            ' only all-upper or all-lower case, so a name written as "Igst" does
-                            ' not match. If the voucher had no ledger lines, the string stays
-                            ' Nothing and Contains throws. The catch then leaves the voucher's row
-                            ' as it is.
-                            If LedgerNameContainsGST.Contains("IGST") Or LedgerNameContainsGST.Contains("igst") Or
-                                LedgerNameContainsGST.Contains("CGST") Or LedgerNameContainsGST.Contains("cgst") Or
-                                LedgerNameContainsGST.Contains("SGST") Or LedgerNameContainsGST.Contains("sgst") Then
+                            ' The test runs on the joined ledger names of one voucher in any letter
+                            ' case, so a name written as "Igst" matches. If the voucher had no
+                            ' ledger lines, the string stays Nothing and ToUpper throws. The catch
+                            ' then leaves the voucher's row as it is.
+                            If LedgerNameContainsGST.ToUpper().Contains("IGST") Or
+                                LedgerNameContainsGST.ToUpper().Contains("CGST") Or
+                                LedgerNameContainsGST.ToUpper().Contains("SGST") Then
                             Else
                                 For j = 1 To LedgerNameContainsGST_Count
                                     ' Blanking the voucher number is how vouchers without tax
