@@ -889,13 +889,14 @@ Partial Public Class Frm_LedgerScrutiny_2
                             ' A voucher keeps its number only if the joined names of its ledger
                             ' lines contain IGST, CGST or SGST in any letter case, so mixed-case
                             ' forms such as "Cgst" also match. If no match is found,
-                            ' the number is blanked on the last LedgerNameContainsGST_Count rows.
-                            ' Those are the rows this voucher just added, so the filter-and-delete
-                            ' step further down removes the whole voucher.
+                            ' the number is blanked on the last XMLNode_Count rows, one for each
+                            ' ledger line, named or not. Those are the rows this voucher just
+                            ' added, so the filter-and-delete step further down removes the whole
+                            ' voucher.
                             If ((LedgerNameContainsGST.ToUpper().Contains("IGST") = True) Or (LedgerNameContainsGST.ToUpper().Contains("CGST") = True) Or (LedgerNameContainsGST.ToUpper().Contains("SGST") = True)) Then
 
                             Else
-                                For i1 As Integer = 1 To LedgerNameContainsGST_Count
+                                For i1 As Integer = 1 To XMLNode_Count
                                     DGV_DisplayExt.Rows((DGV_DisplayExt.RowCount - i1)).Cells(3).Value = ""
                                 Next
                             End If

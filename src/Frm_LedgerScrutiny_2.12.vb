@@ -979,7 +979,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                                 ' Example: a voucher with three counted entries, one named "Output
                                 ' CGST", blanks the voucher number on the last three grid rows.
                                 ' This "" in cell 3 is what the column D filter later removes.
-                                For i1 As Integer = 1 To LedgerNameContainsGST_Count
+                                For i1 As Integer = 1 To count
                                     DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - i1).Cells(3).Value = ""
                                 Next
                             End If

@@ -1047,12 +1047,12 @@ Partial Public Class Frm_LedgerScrutiny_2
                                 LedgerNameContainsGST.ToUpper().Contains("CGST") Or
                                 LedgerNameContainsGST.ToUpper().Contains("SGST") Then
                             Else
-                                For j = 1 To LedgerNameContainsGST_Count
+                                For j = 1 To CountNodes
                                     ' Blanking the voucher number is how vouchers without tax
                                     ' ledgers are dropped. The AutoFilter step near the end
                                     ' deletes every row whose voucher number is empty. j counts
                                     ' back from the last grid row, one row for each ledger line
-                                    ' counted for this voucher.
+                                    ' of this voucher, named or not.
                                     DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - (j)).Cells(3).Value = ""
                                 Next
                             End If
