@@ -1199,9 +1199,11 @@ Partial Public Class Frm_LedgerScrutiny_2
         '---------------------Delete First Sheet------------------------------
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            ' With alerts off, Excel does not ask for confirmation. If there is no sheet named
-            ' Sheet1, the error is ignored.
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+            ' With alerts off, Excel does not ask for confirmation. Only an empty Sheet1 is
+            ' deleted. If there is no sheet named Sheet1, the error is ignored.
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+            End If
         Catch ex As Exception
             Dim Err_ = ex
         End Try

@@ -1237,9 +1237,11 @@ Partial Public Class Frm_LedgerScrutiny_2
         EndProgressBar()
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            ' Deletes any sheet named exactly "Sheet1" in the workbook, with no prompt because
-            ' alerts are off. If there is no such sheet, the error is swallowed.
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            ' Deletes an empty sheet named exactly "Sheet1" in the workbook, with no prompt
+            ' because alerts are off. If there is no such sheet, the error is swallowed.
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            End If
         Catch ex As Exception
 
         End Try

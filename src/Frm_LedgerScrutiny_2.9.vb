@@ -1365,9 +1365,12 @@ Partial Public Class Frm_LedgerScrutiny_2
 
         Try
             ' Deleting a sheet normally asks for confirmation, and with alerts off it goes through
-            ' silently. If there is no "Sheet1", the call throws and the catch ignores it.
+            ' silently. Only an empty "Sheet1" is deleted. If there is no "Sheet1", the call throws
+            ' and the catch ignores it.
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            End If
         Catch ex As Exception
         End Try
 
