@@ -38,16 +38,17 @@ Partial Public Class Frm_LedgerScrutiny_2
             For Each itemChecked As Object In (Chk_SelectLedger.CheckedItems)
                 Ledger = itemChecked.ToString
 
-                ' The name is placed as text inside the CHILDOF element of the request, so '&'
-                ' must become "&amp;" or the request is malformed. For example, "A&B" becomes
-                ' "A&amp;B". Each check below runs in turn, so every listed character found is
-                ' rewritten.
+                ' The name is placed as text inside the CHILDOF element of the request, so '&',
+                ' '<' and '>' must become "&amp;", "&lt;" and "&gt;" or the request is malformed.
+                ' For example, "A&B" becomes "A&amp;B". Each check below runs in turn, so every
+                ' listed character found is rewritten.
                 If (Ledger.Contains("&")) Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If (Ledger.Contains("""")) Then
                     Try
                         Ledger = Ledger.Replace("""", "")

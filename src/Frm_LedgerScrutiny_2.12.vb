@@ -60,12 +60,13 @@ Partial Public Class Frm_LedgerScrutiny_2
                 'REPLACE WITH XML CHARACTERS
                 If Ledger.Contains("&") Then
                     Try
-                        ' The name is pasted straight into the CHILDOF text, so a bare & would
-                        ' make the request invalid XML.
+                        ' The name is pasted straight into the CHILDOF text, so a bare &, < or >
+                        ' would make the request invalid XML.
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         ' Double quotes are dropped, not escaped, because CHILDOF wraps the name

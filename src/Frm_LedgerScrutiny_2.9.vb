@@ -37,15 +37,16 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                 Ledger = itm.ToString
 
-                ' Ledger is placed inside the CHILDOF element of the request XML, so "&" must be
-                ' escaped. Each check below runs in turn, so every listed character found is
-                ' converted.
+                ' Ledger is placed inside the CHILDOF element of the request XML, so "&", "<" and
+                ' ">" must be escaped. Each check below runs in turn, so every listed character
+                ' found is converted.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' The name is written between double quotes inside CHILDOF, so quotes are
