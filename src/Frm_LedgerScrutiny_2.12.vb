@@ -1179,10 +1179,13 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
 
         Catch ex As Exception
-            ' Execution carries on after this Catch, so the steps below run against whichever
-            ' sheet is active.
+            ' The method stops here, so the steps below do not run against whichever sheet is
+            ' active.
             Globals.ThisAddIn.Application.ScreenUpdating = True 'if any error display screen
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            MessageBox.Show("Error in Extraction: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try

@@ -1284,9 +1284,13 @@ Partial Public Class Frm_LedgerScrutiny_2
         Catch ex As Exception
 
             ' ScreenUpdating and DisplayAlerts are restored here only when an exception reaches
-            ' this catch.
+            ' this catch. The method then stops, so the steps below do not run on whichever sheet
+            ' is active.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            MessageBox.Show("Error in Extraction: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
 
         End Try
 
