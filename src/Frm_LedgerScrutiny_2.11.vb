@@ -550,8 +550,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Try
                         ' If the reply does not parse, GetNewXMLFile writes a file that is then
                         ' loaded from the T_CAAT folder. That file is deleted near the end of this
-                        ' method. If this second load also fails, the outer catch drops the rest
-                        ' of this ledger's vouchers without a message.
+                        ' method. If this second load also fails, the outer catch shows it and
+                        ' drops the rest of this ledger's vouchers.
                         XMLDOC.Load(New IO.StringReader(Response_))
                     Catch ex As Exception
                         Call GetNewXMLFile(Response_)
@@ -905,6 +905,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 

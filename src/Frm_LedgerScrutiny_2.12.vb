@@ -603,8 +603,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                         xmldoc.Load(New IO.StringReader(ResFromTallyserver))
                     Catch ex As Exception
                         ' If the text still does not parse, the fallback reads test_Db.XML from
-                        ' pfFolderPath. A failure here lands in the outer Catch, and this ledger
-                        ' adds no rows.
+                        ' pfFolderPath. A failure here lands in the outer Catch, which shows it, and
+                        ' this ledger adds no rows.
                         GetNewXMLFile(ResFromTallyserver)
                         xmldoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
 
@@ -988,6 +988,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next

@@ -648,7 +648,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 End Try
 
                 ' An exception that escapes the inner catches ends the vouchers of this ledger.
-                ' The outer catch then moves on to the next checked ledger.
+                ' The outer catch then shows it and moves on to the next checked ledger.
                 Try
 
                     Dim doc As New XmlDocument
@@ -1063,6 +1063,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
