@@ -146,6 +146,33 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub LedgerScrutinyTwoExpensesWithoutGstLeaveTheUsersOwnSheet1()
+        ' The report removes a new workbook's empty Sheet1, not one holding the user's data.
+        Dim made As Boolean
+        host.Run(Sub()
+                     made = Not host.SheetNames().Contains("Sheet1")
+                     Dim ws = If(made, host.Excel.ActiveWorkbook.Worksheets.Add(), host.Excel.ActiveWorkbook.Worksheets("Sheet1"))
+                     ws.Name = "Sheet1"
+                     ws.Range("A1").Value = "Budget"
+                 End Sub)
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_LedgerScrutiny_2)(AddressOf T_CAAT.Globals.ThisAddIn.Analyse_Audit_Ledger_Scrytiny_2.Execute,
+            Sub(f)
+                f.Chk_ExpenseVchWithoutGST.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets("Sheet1")
+                     Assert.Equal("Budget", CStr(ws.Range("A1").Value))
+                     ws.Range("A1").Value = Nothing
+                     host.Excel.DisplayAlerts = False
+                     If made Then ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsDailyBreakUpsLeaveTheSheetBeforeALedgerWithoutVouchers()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
