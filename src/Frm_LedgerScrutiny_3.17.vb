@@ -41,6 +41,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
 
+        Dim NewSheetAdded As Boolean = False
         Try
             StartProgressBar1()
 
@@ -53,11 +54,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ledger = item.ToString
 
                 ' Each check below runs in turn, so every listed character found is escaped. The
-                ' name goes straight into the CHILDOF element of the request, and a bare "&" would
-                ' make that XML ill-formed.
-                If Ledger.Contains("&") = True Then
+                ' name goes straight into the CHILDOF element of the request, and a bare "&" or "<"
+                ' would make that XML ill-formed.
+                If Ledger.Contains("&") = True Or Ledger.Contains("<") = True Then
                     Try
-                        Ledger = Ledger.Replace("&", "&amp;")
+                        Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                     Catch ex As Exception
                     End Try
                 End If
@@ -571,7 +572,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         ' When the in-memory load fails, the fallback loads test_Db.XML from
                         ' pfFolderPath after GetNewXMLFile. That file is deleted near the end of a
                         ' run that reaches the formatting steps. If this second load also throws,
-                        ' the catch at the end of the block skips the whole ledger.
+                        ' the catch at the end of the block reports it and skips the whole ledger.
                         xmldoc.Load(New StringReader(ResponseXML))
                     Catch ex As Exception
                         GetNewXMLFile(ResponseXML)
@@ -873,6 +874,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error reading " & item.ToString & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
@@ -976,6 +978,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Every later step writes through ActiveSheet and relies on this new sheet staying
             ' active, so no other sheet may be activated before the run ends.
             Dim excelSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            NewSheetAdded = True
             Dim SheetFileN = "CashLedger4RcptNature"
             Try
                 SheetFileName = ListOfSheetNames(SheetFileN)
@@ -1082,10 +1085,11 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
-            ' Screen updating and alerts are restored on failure. The steps below still run on
-            ' whichever sheet is active at that point.
+            ' Screen updating and alerts are restored on failure. Once the new sheet exists, the
+            ' steps below still run on whichever sheet is active at that point.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not NewSheetAdded Then Exit Sub
 
         End Try
 
