@@ -36,12 +36,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = a1.ToString
 
             ' The name goes into the request envelope as raw text. Each check below runs in turn,
-            ' so every listed character found is escaped.
+            ' so every listed character found is escaped; "&" and "<" become "&amp;" and "&lt;".
             ' Double quotes are removed rather than escaped, and each listed accented letter is
             ' sent as its numeric character reference.
-            If Ledger.Contains("&") Then
+            If Ledger.Contains("&") Or Ledger.Contains("<") Then
                 Try
-                    Ledger = Ledger.Replace("&", "&amp;")
+                    Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                 Catch ex As Exception
                 End Try
             End If
@@ -555,12 +555,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
-                ' After this message, execution still falls through to the steps below for the
-                ' same ledger.
+                ' After this message, the loop moves on to the next ledger.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -749,8 +749,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' The voucher number text loses its first six characters and,
                                 ' after trimming, its last one. For example "abcdef 123x" becomes
                                 ' " 123x", then "123x", then "123". Text shorter than six
-                                ' characters throws inside the Try, so no entry is added for that
-                                ' node.
+                                ' characters throws inside the Try, and "-" is added for that
+                                ' node instead.
                                 VchNoList = VchNoList.Remove(0, 6)
                                 VchNoList = VchNoList.Trim
                                 VchNoList = VchNoList.Remove(VchNoList.Length - 1)
@@ -760,6 +760,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             VchNoArr.Add(VchNoList)
                         Catch ex As Exception
+                            VchNoArr.Add("-")
                         End Try
                     Next
 
@@ -802,9 +803,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                ' Only &amp; is turned back into "&" for display. Numeric
-                                ' references stay as they were sent.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Only &lt; and &amp; are turned back into "<" and "&" for
+                                ' display. Numeric references stay as they were sent.
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
                             End Try
