@@ -598,10 +598,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                     GlobalVariable1.EndProgressBar()
                     WINCER_PF.ProcessThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                     ' On a String, "= Nothing" is also true for an empty string. An empty response
-                    ' therefore ends the whole run, not just this ledger.
+                    ' therefore skips just this ledger.
                     If xmlData = Nothing Then
                         GlobalVariable1.EndProgressBar()
-                        Exit Sub
+                        Continue For
                     End If
                     Try
                         Dim valueCheck As String = xmlData
@@ -632,7 +632,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                             ' If the string does not parse, GetNewXMLFile is called with the same
                             ' data and test_Db.XML is loaded instead. If that load also fails, the
-                            ' outer catch silently skips the rest of this ledger. The file is
+                            ' outer catch reports it and skips the rest of this ledger. The file is
                             ' deleted after the sheet is formatted.
                             GetNewXMLFile(xmlData)
                             xmlDoc.Load(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
@@ -673,14 +673,13 @@ Partial Public Class Frm_LedgerScrutiny_3
                                     ' DATE is read as yyyyMMdd: characters 7-8 are the day, 5-6
                                     ' the month and 1-4 the year. The shown value is "day
                                     ' MonthName year", with the month name from getMonthName. If
-                                    ' DATE is shorter than eight characters, the retry in the
-                                    ' catch throws too, and the rest of this ledger's vouchers are
-                                    ' skipped.
+                                    ' DATE is shorter than eight characters, the catch leaves the
+                                    ' date blank.
                                     accVoucherDate = CDate(Date_1.Substring(6, 2) & "/" & Date_1.Substring(4, 2) & "/" & Date_1.Substring(0, 4))
                                     accVoucherDate = Date_1.Substring(6, 2) & " " & getMonthName(Date_1.Substring(4, 2)) & " " & Date_1.Substring(0, 4)
                                 End If
                             Catch ex As Exception
-                                accVoucherDate = Date_1.Substring(6, 2) & " " & getMonthName(Date_1.Substring(4, 2)) & " " & Date_1.Substring(0, 4)
+                                If Date_1.Length >= 8 Then accVoucherDate = Date_1.Substring(6, 2) & " " & getMonthName(Date_1.Substring(4, 2)) & " " & Date_1.Substring(0, 4)
                             End Try
 
                             Try
@@ -968,7 +967,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
                         Next
                     Catch ex As Exception
-
+                        MessageBox.Show("Some transactions of " & Ledger & " could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                 Next
             Catch ex As Exception
