@@ -578,11 +578,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB a String compared with Nothing is also equal when it is "". An empty
-                ' response therefore ends the whole run like a null one, and rows already gathered
-                ' for earlier ledgers are never written to a sheet.
+                ' response therefore skips this ledger like a null one, and the loop moves on to
+                ' the next ledger.
                 If HttpData = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim StrLine As String = HttpData
@@ -608,8 +608,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Catch ex As Exception
                         ' If the text still fails to parse, GetNewXMLFile is given the text and
                         ' the document is loaded from test_Db.XML under pfFolderPath instead. If
-                        ' that load also fails, the outer Catch skips every voucher of this ledger
-                        ' and the loop moves on to the next ledger.
+                        ' that load also fails, the outer Catch reports it, skips every voucher of
+                        ' this ledger and the loop moves on to the next ledger.
                         GetNewXMLFile(HttpData)
                         xDoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                     End Try
@@ -917,7 +917,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Unable to read " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
