@@ -617,10 +617,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 CashLedgerDisplay = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
                             End If
                         Catch ex As Exception
-                            ' A DATE shorter than eight characters throws again here. That
-                            ' exception reaches the catch at the end of the XML block, and the
-                            ' remaining vouchers of this ledger are not read.
-                            CashLedgerDisplay = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
+                            ' A DATE shorter than eight characters leaves the date blank.
+                            If VoucherDate.Length >= 8 Then CashLedgerDisplay = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
                         End Try
 
                         Try

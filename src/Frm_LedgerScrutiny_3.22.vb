@@ -649,7 +649,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                         Catch ex As Exception
-                            VNDate_Formatted = VNDate.Substring(6, 2) & " " & getMonthName(VNDate.Substring(4, 2)) & " " & VNDate.Substring(0, 4)
+                            If VNDate.Length >= 8 Then VNDate_Formatted = VNDate.Substring(6, 2) & " " & getMonthName(VNDate.Substring(4, 2)) & " " & VNDate.Substring(0, 4)
                         End Try
 
                         Try
