@@ -541,11 +541,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB, comparing a String with = Nothing is also true for "". An empty reply
-                ' therefore ends the whole method: later ledgers are not fetched and no sheet is
-                ' written.
+                ' therefore skips just this ledger.
                 If ResponseXML = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
 
