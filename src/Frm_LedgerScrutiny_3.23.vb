@@ -25,12 +25,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             ' Each check below runs in turn, so every listed character found is rewritten; the
             ' response branch below restores only one of them.
-            If Ledger.Contains("&") Then
+            If Ledger.Contains("&") Or Ledger.Contains("<") Then
                 Try
-                    ' A bare ampersand would make the LEDGERNAME element in the request
-                    ' invalid XML. It is escaped here and turned back into "&" before the name
-                    ' is shown in the grid.
-                    Ledger = Ledger.Replace("&", "&amp;")
+                    ' A bare ampersand or less-than sign would make the LEDGERNAME element in
+                    ' the request invalid XML. They are escaped here and turned back before the
+                    ' name is shown in the grid.
+                    Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                 Catch ex As Exception
 
                 End Try
@@ -766,12 +766,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                             If n.InnerText <> "" Then
                                 LedVchAry_VchNo = n.InnerText
                                 ' The first 6 characters and the last character are dropped.
-                                ' For a 10-character value, characters 7 to 9 remain. Length
-                                ' is read before Trim runs. A value under 7 characters throws,
-                                ' the catch skips the Add, and this list ends up shorter than
-                                ' the date list.
-                                LedVchAry_VchNo = LedVchAry_VchNo.Remove(0, 6)
-                                LedVchAry_VchNo = LedVchAry_VchNo.Trim().Remove(LedVchAry_VchNo.Length - 1)
+                                ' For a 10-character value, characters 7 to 9 remain, with
+                                ' spaces trimmed before the last character is dropped. A value
+                                ' under 7 characters throws, the catch skips the Add, and this
+                                ' list ends up shorter than the date list.
+                                LedVchAry_VchNo = LedVchAry_VchNo.Remove(0, 6).Trim()
+                                LedVchAry_VchNo = LedVchAry_VchNo.Remove(LedVchAry_VchNo.Length - 1)
                             Else
                                 LedVchAry_VchNo = "-"
                             End If
@@ -814,9 +814,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' Only "&amp;" is turned back. Names that had accented characters
-                            ' still show the numeric references in this column.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Only "&lt;" and "&amp;" are turned back. Names that had accented
+                            ' characters still show the numeric references in this column.
+                            Ledger = Ledger.Replace("&lt;", "<").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
