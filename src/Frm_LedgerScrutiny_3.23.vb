@@ -768,8 +768,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' The first 6 characters and the last character are dropped.
                                 ' For a 10-character value, characters 7 to 9 remain, with
                                 ' spaces trimmed before the last character is dropped. A value
-                                ' under 7 characters throws, the catch skips the Add, and this
-                                ' list ends up shorter than the date list.
+                                ' under 7 characters throws, and the catch adds "-" instead.
                                 LedVchAry_VchNo = LedVchAry_VchNo.Remove(0, 6).Trim()
                                 LedVchAry_VchNo = LedVchAry_VchNo.Remove(LedVchAry_VchNo.Length - 1)
                             Else
@@ -778,7 +777,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             LedVchVchNoAry.Add(LedVchAry_VchNo)
                         Catch ex As Exception
-
+                            LedVchVchNoAry.Add("-")
                         End Try
                     Next
                     Dim nodeListLedAmt = node.SelectNodes("DSPVCHDRAMT")
