@@ -27,11 +27,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 GlobalVariable1.RequestXML = Nothing
                 For Each Item In Chk_SelectLedger.CheckedItems
                     Ledger = Item.ToString()
-                    If Ledger.Contains("&") Then
+                    If Ledger.Contains("&") Or Ledger.Contains("<") Then
                         Try
-                            ' The name is spliced into the XML request text, so a bare "&" would
-                            ' make the request malformed.
-                            Ledger = Ledger.Replace("&", "&amp;")
+                            ' The name is spliced into the XML request text, so a bare "&" or "<"
+                            ' would make the request malformed.
+                            Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                         Catch ex As Exception
 
                         End Try

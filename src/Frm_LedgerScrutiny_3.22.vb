@@ -36,11 +36,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ledger = item.ToString()
 
                 ' Each check below runs in turn, so every listed character found is escaped.
-                If Ledger.Contains("&") Then
+                If Ledger.Contains("&") Or Ledger.Contains("<") Then
                     Try
                         ' The name goes inside the CHILDOF element of the request, where a bare
-                        ' "&" would make the XML malformed.
-                        Ledger = Ledger.Replace("&", "&amp;")
+                        ' "&" or "<" would make the XML malformed.
+                        Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                     Catch ex As Exception
 
                     End Try
