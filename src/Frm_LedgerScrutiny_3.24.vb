@@ -54,7 +54,7 @@ Partial Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
