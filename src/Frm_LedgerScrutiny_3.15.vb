@@ -41,7 +41,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             Catch ex As Exception
                                 ' Renaming fails when the name is already taken, so the current
                                 ' second is added to the name.
-                                Globals.ThisAddIn.Application.ActiveSheet.Name = "DupGSTIN4DebCrtrs_" & Now.Second & ""
+                                Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("DupGSTIN4DebCrtrs_" & Now.Second)
                             End Try
                             ActveShtName4Debtors = Globals.ThisAddIn.Application.ActiveSheet.Name
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
@@ -86,7 +86,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "DupGSTIN4DebCrtrs"
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "DupGSTIN4DebCrtrs_" & Now.Second & ""
+                Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("DupGSTIN4DebCrtrs_" & Now.Second)
             End Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
         Catch ex As Exception
