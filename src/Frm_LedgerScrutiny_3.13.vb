@@ -260,6 +260,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                    GlobalVariable1.EndProgressBar()
                     Exit Sub
                 Catch
                 End Try
