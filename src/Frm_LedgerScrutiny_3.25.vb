@@ -516,11 +516,10 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB, a String compared with "= Nothing" is also true for "". So an empty
-                ' response ends the procedure too, which skips the remaining ledgers and the sheet
-                ' output.
+                ' response skips this ledger too, and the remaining ledgers are still read.
                 If Response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input_xml As String = Response ' method that returns xml
