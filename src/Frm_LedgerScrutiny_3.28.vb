@@ -232,6 +232,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     ' The dates are sent as day/month/year without zero padding. For example, day
                     ' 5 of month 4 goes out as "5/4/" followed by the year. EXPLODEFLAG asks for
@@ -583,11 +584,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' Comparing a String with Nothing in VB is also True for "". An empty response
-                ' therefore ends the whole run here. Rows gathered from earlier ledgers in the
-                ' list are not written to a sheet.
+                ' therefore skips this ledger, and the run moves on to the next one in the list.
                 If (xmlRes = Nothing) Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim inputString As String = xmlRes
@@ -892,7 +892,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Next
 
                 Catch ex As Exception
-
+                    MessageBox.Show("Error in reading " & Item.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
             Try
