@@ -697,11 +697,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 vchnumber = xn1.InnerText
                                 ' Drops the first six characters, then trims and drops the last
                                 ' one. A 10-character value with no space after the sixth keeps
-                                ' characters 7 to 9. The length used is taken before Trim. Any
+                                ' characters 7 to 9. The length used is taken after Trim. Any
                                 ' value that throws here is not added, so later entries in this
                                 ' list move up one row.
-                                vchnumber = vchnumber.Remove(0, 6)
-                                vchnumber = vchnumber.Trim.Remove(vchnumber.Length - 1)
+                                vchnumber = vchnumber.Remove(0, 6).Trim
+                                vchnumber = vchnumber.Remove(vchnumber.Length - 1)
                             Else
                                 vchnumber = "-"
                             End If
