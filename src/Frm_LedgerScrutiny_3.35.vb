@@ -353,6 +353,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' With no grid rows, a sheet reading "No Records Found" is produced. The Exit Sub skips
         ' all later formatting and the temp-file delete.
         If DGV_LedVch_Summary1.RowCount = 0 Then
+            EndProgressBar()
             Try
                 NewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Dim SheetName As String = "VchWithNoNarration"
@@ -408,8 +409,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             Insert_Sheet1.Range("A2:" & ConvertToLetter(DGV_LedVch_Summary1.ColumnCount) & DGV_LedVch_Summary1.RowCount + 1).Select()
             Insert_Sheet1.Paste()
             Clipboard.Clear()
-            Insert_Sheet1 = Nothing
             releaseObject1(Insert_Sheet1)
+            Insert_Sheet1 = Nothing
             Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
 
