@@ -15,6 +15,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' DataGridView. Rows from all ledgers then accumulate in this one grid.
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
+        Dim SheetAdded As Boolean = False
 
         Try
             StartProgressBar1()
@@ -207,6 +208,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     ' Dates are sent as day/month/year with no zero padding, so the 5th of the 4th
                     ' month goes out as "5/4/" followed by the year. CHILDOF limits the collection
@@ -467,8 +469,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Else
                             ' When there is no accented letter to restore, every "?" is removed
                             ' from the response. If ResponseXML is Nothing, Replace throws, the
-                            ' surrounding Catch absorbs it, and the Nothing check below then ends
-                            ' the method.
+                            ' surrounding Catch absorbs it, and the Nothing check below then skips
+                            ' this ledger.
                             ResponseXML = ResponseXML.Replace("?", "")
                         End If
                     Catch ex As Exception
@@ -490,12 +492,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 EndProgressBar()
                 Call WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In VB, "= Nothing" is also true for an empty string. Either case ends the whole
-                ' method, so rows already collected for earlier ledgers are never written to a
-                ' sheet.
+                ' In VB, "= Nothing" is also true for an empty string. Either case skips this
+                ' ledger, and rows already collected for earlier ledgers are kept.
                 If ResponseXML = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = ResponseXML
@@ -520,7 +521,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         ' If the string does not parse, the text is passed to GetNewXMLFile and
                         ' the document is read from a fixed path instead. That file is deleted
                         ' near the end, once the sheet is built. If this second load also throws,
-                        ' the handler around this ledger catches it and the ledger adds no rows.
+                        ' the handler around this ledger names it in a message and the ledger adds
+                        ' no rows.
                         doc.Load(New System.IO.StringReader(ResponseXML))
                     Catch ex As Exception
                         Call GetNewXMLFile(ResponseXML)
@@ -806,6 +808,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & item.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
@@ -887,6 +890,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Exit Sub
             End If
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            SheetAdded = True
             Dim Filename1 As String = "FixedAssetsPurcDuringYear"
             Try
                 SheetFileName = ListOfSheetNames(Filename1)
@@ -986,11 +990,12 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then Exit Sub
         End Try
 
-        ' This runs after both the finished path and a caught exception. It does not run after the
-        ' empty-result or empty-response exits, which leave the method earlier. It acts on
-        ' whatever sheet is active.
+        ' This runs after the finished path and after an exception caught once the report sheet
+        ' was added. It does not run after the empty-result exit or an exception caught before
+        ' the sheet was added. It acts on whatever sheet is active.
         Try
             EmpRow()
         Catch ex As Exception
