@@ -238,6 +238,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     ' The dates are sent as day/month/year without zero padding and wrapped in
@@ -608,13 +609,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' "&amp;".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' Comparing a String to Nothing with = is also True for "", so an empty reply ends
-                ' the whole method. Ledgers still in the list are not fetched and no worksheet is
-                ' written. EmpRow and the AutoFilter step at the end are skipped too.
+                ' Comparing a String to Nothing with = is also True for "", so an empty reply skips
+                ' this ledger and the loop moves on to the next one.
                 If Response = Nothing Then
                     EndProgressBar()
 
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -642,8 +642,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                     ' When the reply does not parse, it is passed to GetNewXMLFile and the
                     ' document is loaded from test_Db.XML under pfFolderPath instead. The same
                     ' path is deleted near the end, so both places must change together. If this
-                    ' second load also fails, the catch that closes the ledger body drops this
-                    ' ledger's vouchers without a message.
+                    ' second load also fails, the catch that closes the ledger body names this
+                    ' ledger in a message and moves on.
                     Try
                         doc_Db.Load(New IO.StringReader(Response))
                     Catch ex As Exception
@@ -979,7 +979,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Error in reading " & Ledgers.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
             ' After all ledgers are read, columns 4 and 5 keep only digits and ".". A value such
