@@ -568,10 +568,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                ' DATE_P starts as "" and is never Nothing, so this test always
-                                ' passes. DATE is read as yyyymmdd: characters 1-4 are the year,
+                                ' DATE_P starts as "", so a voucher without DATE keeps an empty
+                                ' date. DATE is read as yyyymmdd: characters 1-4 are the year,
                                 ' 5-6 the month and 7-8 the day.
-                                If DATE_P IsNot Nothing Or DATE_P <> "" Then
+                                If DATE_P IsNot Nothing AndAlso DATE_P <> "" Then
                                     ' The CDate result is overwritten on the next line, so this
                                     ' call only decides which path builds the same text.
                                     ADDRESS = CDate(DATE_P.Substring(6, 2) & "/" & DATE_P.Substring(4, 2) & "/" & DATE_P.Substring(0, 4))

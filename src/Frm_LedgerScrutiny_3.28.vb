@@ -639,7 +639,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            If (Dat IsNot Nothing Or Dat <> "") Then
+                            If (Dat IsNot Nothing AndAlso Dat <> "") Then
                                 ' DATE is read as yyyymmdd: characters 0-3 are the year, 4-5 the
                                 ' month, 6-7 the day. CDate only checks that the parts form a real
                                 ' date, and its result is replaced on the next line. The Catch

@@ -553,7 +553,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' of the month digits, and year either way. A DATE shorter than eight
                             ' characters makes the Catch throw as well. The outer handler then
                             ' skips this voucher and the rest of the ledger.
-                            If sDate IsNot Nothing Or sDate <> "" Then
+                            If sDate IsNot Nothing AndAlso sDate <> "" Then
                                 formatedDt = CDate(sDate.Substring(6, 2) + "/" + sDate.Substring(4, 2) + "/" + sDate.Substring(0, 4))
                                 formatedDt = sDate.Substring(6, 2) + " " + getMonthName(sDate.Substring(4, 2)) + " " + sDate.Substring(0, 4)
                             End If

@@ -545,13 +545,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                         Try
                             ' DATE is read as yyyymmdd: characters 0-3 are the year, 4-5 the month
-                            ' and 6-7 the day, shown as "dd <getMonthName result> yyyy". The Or
-                            ' does not short-circuit and an empty string is not Nothing, so an
-                            ' empty DATE still enters this branch. A DATE shorter than eight
-                            ' characters makes Substring throw inside the Catch as well. That
-                            ' exception escapes to the handler around the ledger, and the
-                            ' remaining vouchers of that ledger are not listed.
-                            If dateval IsNot Nothing Or dateval <> "" Then
+                            ' and 6-7 the day, shown as "dd <getMonthName result> yyyy". An empty
+                            ' DATE skips this branch and leaves the date empty. A DATE shorter
+                            ' than eight characters makes Substring throw inside the Catch as
+                            ' well. That exception escapes to the handler around the ledger, and
+                            ' the remaining vouchers of that ledger are not listed.
+                            If dateval IsNot Nothing AndAlso dateval <> "" Then
                                 invdate = CDate(dateval.Substring(6, 2) & "/" & dateval.Substring(4, 2) & "/" & dateval.Substring(0, 4))
                                 invdate = dateval.Substring(6, 2) & " " & getMonthName(dateval.Substring(4, 2)) & " " & dateval.Substring(0, 4)
                             End If

@@ -682,7 +682,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' and 6-7 the day. A DATE shorter than eight characters makes the
                             ' catch throw again. That exception leaves the voucher loop, and the
                             ' rest of this ledger's vouchers are not listed.
-                            If (Date_Data_Db IsNot Nothing) Or Date_Data_Db <> "" Then
+                            If (Date_Data_Db IsNot Nothing) AndAlso Date_Data_Db <> "" Then
 
                                 ' The value assigned here is replaced on the next line. CDate only
                                 ' decides whether the catch runs, and the catch builds the same
