@@ -214,6 +214,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     ' No-op. Names with none of the listed characters are sent unchanged.
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     ' Dates go out as day/month/year without zero padding, inside quotes. For
                     ' example, day 5 and month 3 give "5/3/" followed by the four-digit year. The

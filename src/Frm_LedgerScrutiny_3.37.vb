@@ -214,6 +214,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     ' Dates are sent as day/month/year without zero padding, each wrapped in
