@@ -545,7 +545,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Try
                         ' If the text will not parse, the fallback runs GetNewXMLFile on it and
                         ' loads test_Db.XML from the fixed path. If that load also throws, the
-                        ' outer empty Catch skips this ledger's rows.
+                        ' outer Catch names this ledger in a message and skips its rows.
                         doc.Load(New StringReader(Response))
                     Catch ex As Exception
                         GetNewXMLFile(Response)
@@ -821,6 +821,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & itm.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
             Try

@@ -521,7 +521,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Try
                         ' If parsing the string fails, GetNewXMLFile is called with it and the
                         ' document is loaded from test_Db.XML instead. If that load also fails,
-                        ' the outer Catch silently skips every voucher of this ledger.
+                        ' the outer Catch names this ledger in a message and skips its vouchers.
                         xmlDOC.Load(New StringReader(xmlres))
                     Catch ex As Exception
                         GetNewXMLFile(xmlres)
@@ -791,6 +791,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & vVendor.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
