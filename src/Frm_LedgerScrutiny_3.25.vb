@@ -27,6 +27,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' its rows are cleared directly.
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
+        Dim SheetAdded As Boolean = False
         Try
             GlobalVariable1.StartProgressBar1()
             Dim Response As String = Nothing
@@ -903,6 +904,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
 
             Dim ws_Master As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            SheetAdded = True
             Dim filename_Master As String = "LoanRepayments"
             Try
                 SheetFileName = ListOfSheetNames(filename_Master)
@@ -1002,6 +1004,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Only this failure path restores screen updating and alerts within this procedure.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then Exit Sub
         End Try
         Try
             EmpRow()

@@ -22,6 +22,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' DataGridView throws.
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
+        Dim SheetAdded As Boolean = False
         Try
             StartProgressBar1()
             Dim xmlRes As String = Nothing
@@ -969,6 +970,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Exit Sub
             End If
             Dim ws1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            SheetAdded = True
             Dim sheetName1 As String = "InterestAndLateFee"
             Try
                 SheetFileName = ListOfSheetNames(sheetName1)
@@ -1079,6 +1081,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then Exit Sub
         End Try
         Try
             EmpRow()

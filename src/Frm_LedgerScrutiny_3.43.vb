@@ -24,6 +24,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' not cleared again per ledger, so rows from all ledgers collect into one sheet.
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
+        Dim SheetAdded As Boolean = False
 
         Try
             StartProgressBar1()
@@ -1065,6 +1066,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' after it and makes it the active sheet. Every later line writes through ActiveSheet,
             ' so nothing may activate another sheet in between.
             Dim excelSheet1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Missing.Value, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Missing.Value, Missing.Value)
+            SheetAdded = True
 
             Dim ReportTitle1 As String = "LongPendingSalaryPayable"
 
@@ -1187,11 +1189,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' normal path in this method leaves them as set at the start.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then Exit Sub
         End Try
 
 
-        ' EmpRow and the AutoFilter run after both the normal path and a caught failure, but not
-        ' after the earlier Exit Sub exits.
+        ' EmpRow and the AutoFilter run after both the normal path and a failure caught once the
+        ' report sheet was added, but not after the earlier Exit Sub exits.
         Try
             EmpRow()
         Catch ex As Exception
