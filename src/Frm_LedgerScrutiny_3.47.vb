@@ -35,13 +35,15 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = v1.ToString
             ' Each check below runs in turn, so every occurrence of every listed character is
             ' replaced. The name is spliced into the request XML as text, so a bare ampersand
-            ' would make the request malformed. Double quotes are removed rather than escaped.
+            ' or angle bracket would make the request malformed. Double quotes are removed
+            ' rather than escaped.
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -500,6 +502,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -510,7 +513,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim xmlContent As String = Nothing
             xmlContent = RTxt_XML.Text
             xmlContent = ResponseReturn
-            Clipboard.SetText(xmlContent)
+            If Not String.IsNullOrEmpty(xmlContent) Then Clipboard.SetText(xmlContent)
 
             Dim newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(,
                After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -677,7 +680,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' six characters or fewer throws, so no entry is added for that
                                 ' node.
                                 mvchNo = mvchNo.Remove(0, 6)
-                                mvchNo = mvchNo.Trim.Remove(mvchNo.Length - 1)
+                                mvchNo = mvchNo.Trim.Remove(mvchNo.Trim.Length - 1)
                             Else : mvchNo = "-"
                             End If
                             ary_vchNo.Add(mvchNo)
@@ -716,9 +719,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only the escaped ampersand is turned back for display. Any other
-                            ' numeric references added above stay as they are in column B.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Only the escaped ampersand and angle brackets are turned back for
+                            ' display. Any other numeric references added above stay as they are in column B.
+                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
@@ -746,6 +749,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Unable to read the transactions of " + Ledger, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
 
 
