@@ -254,6 +254,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
 
                 Try
@@ -624,8 +625,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Try
                         ' On a parse failure, the response is handed to GetNewXMLFile and the
                         ' document is loaded from test_Db.XML under pfFolderPath instead. If that
-                        ' load also throws, the catch at the end of this block skips every voucher
-                        ' for this ledger.
+                        ' load also throws, the catch at the end of this block tells of it and
+                        ' skips every voucher for this ledger.
                         XmlDoc.Load(New StringReader(TempResponse))
                     Catch ex As Exception
                         GetNewXMLFile(TempResponse)
@@ -907,6 +908,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Unable to read transactions of " & Ledger & ": " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
@@ -1135,6 +1137,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
         Try
