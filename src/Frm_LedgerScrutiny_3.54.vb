@@ -225,6 +225,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
 
                     ' Dates go out as day/month/year in quotes, without zero padding, so 1 April
@@ -519,12 +520,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' Ledger is shown after escaping, so a name containing & appears with &amp;.
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In Visual Basic an empty string also equals Nothing, so an empty reply ends the
-                ' whole method as well. The remaining ledgers are not requested and no result
-                ' sheet is built.
+                ' In Visual Basic an empty string also equals Nothing, so an empty reply is
+                ' skipped as well, and the next ledger is requested.
                 If TallyResponse = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim str As String = TallyResponse
@@ -1031,7 +1031,8 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             EmpRow()
