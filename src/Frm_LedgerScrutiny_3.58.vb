@@ -40,8 +40,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") = True Then
                 Try
-                    ' Double quotes are dropped from the name rather than escaped.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are escaped as "&quot;".
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -207,6 +207,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Else
                 Ledger = Ledger
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             Try
                 ' Day, month and year are joined with "/" and no zero padding. The fifth day of
                 ' the fourth month becomes "5/4/" followed by the year.
@@ -493,6 +494,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -686,11 +688,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 DSPEXPLVCHNUMBER = Node1.InnerText
                                 ' The first six characters are dropped, then the value is trimmed
                                 ' and its last character cut. For example, "abcdef45)" becomes
-                                ' "45)" and then "45". The length for the last cut is taken before
+                                ' "45)" and then "45". The length for the last cut is taken after
                                 ' Trim. A value shorter than six characters throws, and no item is
                                 ' added for that node.
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Trim().Length - 1)
                             Else
                                 ' "-" keeps a slot for an empty number, so the arrays stay
                                 ' aligned.
@@ -741,9 +743,10 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             End Try
                             Try
-                                ' Only "&amp;" is turned back into "&". The numeric references
-                                ' from the first chain stay in the grid text.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' "&lt;", "&gt;", "&quot;" and "&amp;" are turned back into their
+                                ' characters. The numeric references from the first chain stay in
+                                ' the grid text.
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
@@ -783,6 +786,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Catch ex As Exception
 
                 EndProgressBar()
+                MessageBox.Show("Transactions of " & Ledger & " could not be read completely", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
         Next
 
