@@ -38,10 +38,10 @@ Partial Public Class Frm_LedgerScrutiny_3
             For Each gdata In Ary_CrCapitalAcct4Ledegrs
                 Ledger = gdata.ToString
                 ' The ledger name is spliced into the request XML as text, so "&" must become
-                ' "&amp;". A double quote is dropped because the name sits between literal quotes
-                ' inside CHILDOF. Each check below runs in turn, so every listed character found
-                ' is rewritten. The accented letters go out as numeric character references, e.g.
-                ' "Ê" as "&#202;".
+                ' "&amp;", and "<" and ">" "&lt;" and "&gt;". A double quote is dropped because the
+                ' name sits between literal quotes inside CHILDOF. Each check below runs in turn,
+                ' so every listed character found is rewritten. The accented letters go out as
+                ' numeric character references, e.g. "Ê" as "&#202;".
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -212,6 +212,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
 
                 Try
@@ -511,11 +512,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 GlobalVariable1.EndProgressBar()
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In Visual Basic a String compared with = Nothing is also true for "", so an
-                ' empty response ends the method too. Rows gathered for earlier ledgers stay in
-                ' the grid and no sheet is written.
+                ' empty response skips this ledger too. The remaining ledgers are still fetched
+                ' and all gathered rows are written to the sheet.
                 If vRes = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim resText As String = vRes
@@ -541,8 +542,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Try
                     ' If parsing the string fails, GetNewXMLFile(vRes) runs and test_Db.XML under
                     ' pfFolderPath is loaded instead. A second failure is caught by the enclosing
-                    ' Try, which skips every voucher of this ledger. That file is deleted near the
-                    ' end only on the path that writes rows to a sheet.
+                    ' Try, which tells of it and skips every voucher of this ledger. That file is
+                    ' deleted near the end only on the path that writes rows to a sheet.
                     Dim doc = New XmlDocument()
                     Try
                         doc.Load(New System.IO.StringReader(vRes))
@@ -871,6 +872,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
             Try
