@@ -19,6 +19,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     Private Sub ReceiptsCashBankTransactions()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim NewSheetAdded As Boolean = False
         Try
 
             GlobalVariable1.StartProgressBar1()
@@ -30,18 +31,19 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' voucher returned for more than one ledger is listed once per ledger.
             For Each item3 In Ary_RcptPymtsCashBankLedgers
                 Ledger = item3.ToString
-                ' The name is placed inside XML text, so "&" must become "&amp;". Quotes and
-                ' apostrophes are dropped only in this branch, that is, only for names that also
-                ' contain "&".
+                ' The name is placed inside XML text, so "&" must become "&amp;". Double quotes
+                ' are dropped, and "<" and ">" escaped, on both branches. Apostrophes are dropped
+                ' only in the first, that is, only for names that also contain "&".
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                         Ledger = Ledger.Replace("'", "")
                         Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                     Catch ex As Exception
                     End Try
                 Else
-                    Ledger = Ledger
+                    Ledger = Ledger.Replace("""", "").Replace("<", "&lt;").Replace(">", "&gt;")
                 End If
 
                 Try
@@ -110,7 +112,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' Begin Processing
                 If ConString = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = ConString
@@ -340,24 +342,23 @@ mkjv:
                                                 If Amt.Contains("-") = True Then
                                                     If Amt.Contains("=") = True Then
                                                         Dim Amt_Arry() As String = Amt.Split("=")
-                                                        ' CInt rounds both sides to whole numbers before
-                                                        ' adding, with ties going to the even number. For
-                                                        ' example, a cell "1000.75" plus "500.25" becomes
-                                                        ' 1001 + 500 = 1501. The cell then holds an Integer
-                                                        ' until the cleanup loop turns it into text. A value
-                                                        ' CInt cannot read throws, and the Catch around the
+                                                        ' CDec keeps the paise of both sides. For example, a
+                                                        ' cell "1000.75" plus "500.25" becomes 1501.00. The
+                                                        ' cell then holds a Decimal until the cleanup loop
+                                                        ' turns it into text. A value CDec cannot read
+                                                        ' throws, and the Catch around the
                                                         ' payroll block skips the rest of this voucher while
                                                         ' keeping the rows already added.
-                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value = CInt(DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value) + CInt(Amt_Arry(1).Replace("-₹ ", ""))
+                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value = CDec(DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value) + CDec(Amt_Arry(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value = CInt(DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value) + CInt(Amt.Replace("-", ""))
+                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value = CDec(DGV_DisplayExt.Rows(GridRowNo).Cells(4).Value) + CDec(Amt.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If Amt.Contains("=") = True Then
                                                         Dim Amt_Arry() As String = Amt.Split("=")
-                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value = CInt(DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value) + CInt(Amt_Arry(1).Replace(" ₹ ", ""))
+                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value = CDec(DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value) + CDec(Amt_Arry(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value = CInt(DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value) + CInt(Amt)
+                                                        DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value = CDec(DGV_DisplayExt.Rows(GridRowNo).Cells(5).Value) + CDec(Amt)
                                                     End If
                                                 End If
 
@@ -765,6 +766,7 @@ mkjvnext:
             End If
             '*************************************************
             Dim excelApp1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            NewSheetAdded = True
             Dim SheetName As String = "RcptCashBankTrans"
             Try
                 SheetFileName = GlobalVariable1.ListOfSheetNames(SheetName)
@@ -778,7 +780,7 @@ mkjvnext:
                 ' appended.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                 SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                Org_SheetName = SheetFileName & Now.Second
+                Org_SheetName = SheetFileName
             End Try
             Try
                 GlobalVariable1.Delimiters()
@@ -877,8 +879,13 @@ mkjvnext:
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not NewSheetAdded Then
+                GlobalVariable1.EndProgressBar()
+                Exit Sub
+            End If
         End Try
-        ' This block also runs after the outer Catch, on whatever sheet is active at that point.
+        ' This block also runs after the outer Catch once the new sheet was added, on whatever
+        ' sheet is active at that point.
         Try
             GlobalVariable1.Add_Filter()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
