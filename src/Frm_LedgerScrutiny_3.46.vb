@@ -604,12 +604,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Call WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
 
-                ' For a String, comparing with Nothing is also true for "". Leaving here ends the
-                ' whole method. Rows already gathered from earlier ledgers are never written to a
-                ' sheet, and the steps at the end of the method are skipped.
+                ' For a String, comparing with Nothing is also true for "". Only this ledger is
+                ' skipped; the next one is requested.
                 If response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try

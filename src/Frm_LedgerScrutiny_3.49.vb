@@ -594,11 +594,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' The progress text shows Ledger after encoding, so a name with "&" appears as
                 ' "&amp;".
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' An empty response for any ledger ends the method here, and the ledgers after it
-                ' are not requested.
+                ' An empty response skips only this ledger, and the ledgers after it are still
+                ' requested.
                 If TempResponse = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 '''''Remove Special Characters'''''

@@ -325,12 +325,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' Ledger still holds the escaped name at this point, so a name with & is shown as
                 ' &amp;.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' The test s4 = Nothing is also true for an empty string. This returns from the
-                ' whole method, not just this ledger, so rows gathered for earlier ledgers are
-                ' never written to a sheet.
+                ' The test s4 = Nothing is also true for an empty string. Only this ledger is
+                ' skipped, and rows gathered for the others are still written to a sheet.
                 If s4 = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Return
+                    Continue For
                 End If
 
                 Try

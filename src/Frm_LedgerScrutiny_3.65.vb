@@ -273,12 +273,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' The progress window shows Ledger after escaping, so a name holding "&" appears
                 ' with "&amp;".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' A String compared with Nothing is also equal to "", so an empty response leaves
-                ' the whole method. Later ledgers are not requested, and no worksheet is written,
-                ' even for rows already gathered from earlier ledgers.
+                ' A String compared with Nothing is also equal to "", so an empty response skips
+                ' this ledger. Later ledgers are still requested, and all gathered rows are written.
                 If response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Dim txnResponse = response
