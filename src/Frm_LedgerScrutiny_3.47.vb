@@ -35,8 +35,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = v1.ToString
             ' Each check below runs in turn, so every occurrence of every listed character is
             ' replaced. The name is spliced into the request XML as text, so a bare ampersand
-            ' or angle bracket would make the request malformed. Double quotes are removed
-            ' rather than escaped.
+            ' or angle bracket would make the request malformed. Double quotes are escaped as
+            ' "&quot;".
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -46,7 +46,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             End If
@@ -719,9 +719,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only the escaped ampersand and angle brackets are turned back for
-                            ' display. Any other numeric references added above stay as they are in column B.
-                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
+                            ' Only the escaped ampersand, angle brackets and double quotes are turned
+                            ' back for display. Any other numeric references added above stay as
+                            ' they are in column B.
+                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try

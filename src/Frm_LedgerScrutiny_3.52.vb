@@ -39,7 +39,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = Rw_SuspenseAccountLedger.ToString()
 
             ' Each check below runs in turn, so every listed character found is rewritten. Double
-            ' quotes are dropped from the name, not escaped.
+            ' quotes are escaped as "&quot;".
             If Ledger.Contains("&") Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -49,7 +49,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -844,9 +844,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                         Try
 
-                            ' Only "&amp;" is turned back into "&" for display. Numeric references
+                            ' Only "&quot;" and "&amp;" are turned back for display. Numeric references
                             ' such as "&#194;" stay in the ledger name shown in the grid.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
                             Me.DGV_LedVch_Summary.Rows(Me.DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 

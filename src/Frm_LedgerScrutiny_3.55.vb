@@ -38,7 +38,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = itm.ToString
             ' The ledger name is put straight into the LEDGERNAME text of the request, so it is
             ' escaped here. Each check below runs in turn, so every listed character found is
-            ' handled. "&" is escaped, double quotes are removed, and each listed accented letter
+            ' handled. "&" and double quotes are escaped, and each listed accented letter
             ' becomes an XML numeric character reference.
             If Ledger.Contains("&") Then
                 Try
@@ -49,7 +49,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -794,9 +794,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' Only the &amp; escape is undone for display. Numeric references
-                            ' added above stay in the ledger column.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Only the &quot; and &amp; escapes are undone for display. Numeric
+                            ' references added above stay in the ledger column.
+                            Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 

@@ -34,9 +34,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") Then
                 Try
-                    ' Double quotes are removed rather than escaped, so the name sent differs from
-                    ' the stored name.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are escaped as "&quot;".
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             End If
@@ -754,9 +753,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                ' Only "&amp;" is turned back. Other numeric entities stay as
-                                ' "&#nnn;" text in column B.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Only "&quot;" and "&amp;" are turned back. Other numeric entities
+                                ' stay as "&#nnn;" text in column B.
+                                Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
 
                             Catch ex As Exception

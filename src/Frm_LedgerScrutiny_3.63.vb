@@ -37,7 +37,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -741,9 +741,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
 
                         Try
-                            ' The "&amp;" escape used for the request is undone so the sheet shows
-                            ' the ledger name as entered.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' The "&quot;" and "&amp;" escapes used for the request are undone so the
+                            ' sheet shows the ledger name as entered.
+                            Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                             'COMPLIANT FOR Ticket-ID:11110
