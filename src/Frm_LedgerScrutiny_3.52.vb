@@ -788,9 +788,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' than 6 characters throws here, and the Catch adds nothing to the
                                 ' list for that voucher.
                                 XY_DSPEXPLVCHNUMBER = XY_DSPEXPLVCHNUMBER.Remove(0, 6)
-                                ' The end index is taken from the length before Trim, while Remove
-                                ' acts on the trimmed text.
-                                XY_DSPEXPLVCHNUMBER = XY_DSPEXPLVCHNUMBER.Trim.Remove(XY_DSPEXPLVCHNUMBER.Length - 1)
+                                ' The end index is taken from the trimmed text that Remove acts on.
+                                XY_DSPEXPLVCHNUMBER = XY_DSPEXPLVCHNUMBER.Trim.Remove(XY_DSPEXPLVCHNUMBER.Trim.Length - 1)
 
                             Else
                                 XY_DSPEXPLVCHNUMBER = "-"

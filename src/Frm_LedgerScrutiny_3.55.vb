@@ -744,7 +744,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' caught, and no item is added. That shifts this column's later
                                 ' values up one row against the others.
                                 VCHSUMM_EXP_DSPEXPLVCHNUMBER = VCHSUMM_EXP_DSPEXPLVCHNUMBER.Remove(0, 6)
-                                VCHSUMM_EXP_DSPEXPLVCHNUMBER = VCHSUMM_EXP_DSPEXPLVCHNUMBER.Trim.Remove(VCHSUMM_EXP_DSPEXPLVCHNUMBER.Length - 1)
+                                VCHSUMM_EXP_DSPEXPLVCHNUMBER = VCHSUMM_EXP_DSPEXPLVCHNUMBER.Trim.Remove(VCHSUMM_EXP_DSPEXPLVCHNUMBER.Trim.Length - 1)
                             Else
                                 VCHSUMM_EXP_DSPEXPLVCHNUMBER = "-"
                             End If

@@ -702,10 +702,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' value keeps 4. A value shorter than 6 throws, the Catch skips
                                 ' the Add, and later numbers shift one position.
                                 DSPEXPLVCHNUMBER_String = DSPEXPLVCHNUMBER_String.Remove(0, 6)
-                                ' The length is taken before Trim. When Trim shortens the text,
-                                ' Remove gets an index at or past the end and throws into the
-                                ' Catch below.
-                                DSPEXPLVCHNUMBER_String = DSPEXPLVCHNUMBER_String.Trim().Remove(DSPEXPLVCHNUMBER_String.Length - 1)
+                                ' The length is taken after Trim, from the text Remove acts on.
+                                DSPEXPLVCHNUMBER_String = DSPEXPLVCHNUMBER_String.Trim().Remove(DSPEXPLVCHNUMBER_String.Trim().Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER_String = "-"
                             End If

@@ -683,7 +683,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' here. The exception is caught and no entry is added for that
                                 ' voucher.
                                 VoucherNum = VoucherNum.Remove(0, 6)
-                                VoucherNum = VoucherNum.Trim.Remove(VoucherNum.Length - 1)
+                                VoucherNum = VoucherNum.Trim.Remove(VoucherNum.Trim.Length - 1)
                             Else
                                 VoucherNum = "-"
                             End If
