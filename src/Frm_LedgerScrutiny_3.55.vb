@@ -562,6 +562,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 System.Windows.Forms.MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()

@@ -495,10 +495,11 @@ Partial Public Class Frm_LedgerScrutiny_3
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
-                ' When the request or response fails, a message is shown. Processing then carries
-                ' on to the steps below for this ledger.
+                ' When the request or response fails, a message is shown and the next ledger is
+                ' requested.
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
