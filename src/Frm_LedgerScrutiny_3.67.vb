@@ -25,9 +25,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             StrCollection = "Select $Name From Ledger Where $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Direct Incomes'"
 
             ObjODBCcon_Tally.Open()
-            ODBC_Data_Adaptr1 = New OdbcDataAdapter(StrCollection, ObjODBCcon_Tally)
-            ODBC_Data_Adaptr1.Fill(DT_Tally)
-            ObjODBCcon_Tally.Close()
+            Try
+                ODBC_Data_Adaptr1 = New OdbcDataAdapter(StrCollection, ObjODBCcon_Tally)
+                ODBC_Data_Adaptr1.Fill(DT_Tally)
+            Finally
+                ObjODBCcon_Tally.Close()
+            End Try
             For Each row As DataRow In DT_Tally.Rows()
                 ' Column 0 is the only selected field, $Name.
                 Ary_IncomeReceivedCash4Ledgers.Add(row(0))

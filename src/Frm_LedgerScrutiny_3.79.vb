@@ -29,9 +29,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             SQL_Query = "Select $Name From Ledger Where $_PrimaryGroup = 'Duties & Taxes' And $Name Contains 'GST'"
 
             ODBCCon.Open()
-            Dim Odbc As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(SQL_Query, ODBCCon)
-            Odbc.Fill(dt)
-            ODBCCon.Close()
+            Try
+                Dim Odbc As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(SQL_Query, ODBCCon)
+                Odbc.Fill(dt)
+            Finally
+                ODBCCon.Close()
+            End Try
 
             For Each dr As DataRow In dt.Rows
                 ' Column 0 is $Name, the only selected field.

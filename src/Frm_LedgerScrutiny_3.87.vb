@@ -30,9 +30,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             sSQL2 = ""
             sSQL2 = "Select $Name From Ledger Where $_PrimaryGroup Contains 'Investment'"
             cn.Open()
-            Dim da = New Odbc.OdbcDataAdapter(sSQL2, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                Dim da = New Odbc.OdbcDataAdapter(sSQL2, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             ' Only $Name is selected, so column 0 holds the ledger name.
             For Each i As DataRow In dt.Rows
                 Ary_InvestmentHavingCash4Ledgers.Add(i(0))

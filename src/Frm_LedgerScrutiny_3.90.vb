@@ -31,9 +31,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             strSQLQuery = "Select $Name From Ledger Where $_PrimaryGroup = 'Sundry Debtors' And $_ClosingBalance <> 0"
 
             Con1.Open()
-            Adp1 = New Odbc.OdbcDataAdapter(strSQLQuery, Con1)
-            Adp1.Fill(dt1)
-            Con1.Close()
+            Try
+                Adp1 = New Odbc.OdbcDataAdapter(strSQLQuery, Con1)
+                Adp1.Fill(dt1)
+            Finally
+                Con1.Close()
+            End Try
 
             For Each dtrow As DataRow In dt1.Rows
                 ' Column 0 is $Name, the only selected column.

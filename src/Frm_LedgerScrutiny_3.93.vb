@@ -26,9 +26,12 @@ Partial Public Class Frm_LedgerScrutiny_3
             StrSql = "Select $Name From Ledger Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Direct Expenditure' Or $_PrimaryGroup = 'Indirect Expenditure')"
 
             Tally_Connection.Open()
-            Dim Tally_Adapter As New OdbcDataAdapter(StrSql, Tally_Connection)
-            Tally_Adapter.Fill(MyTable)
-            Tally_Connection.Close()
+            Try
+                Dim Tally_Adapter As New OdbcDataAdapter(StrSql, Tally_Connection)
+                Tally_Adapter.Fill(MyTable)
+            Finally
+                Tally_Connection.Close()
+            End Try
 
             For Each row1 As DataRow In MyTable.Rows
                 Ary_ExpensesThroughCash4Ledgers.Add(row1(0))
