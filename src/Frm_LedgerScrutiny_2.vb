@@ -5,10 +5,10 @@ Partial Public Class Frm_LedgerScrutiny_2
     Dim LedgerName1 As String = Nothing
     Dim Validation As String = Nothing
     ''' <summary>
-    ''' Assigning Nothing to an Integer gives zero, so this field and LedgerNameContainsGST_Count
-    ''' start at 0, not null.
+    ''' Assigning Nothing to a Decimal or an Integer gives zero, so this field and
+    ''' LedgerNameContainsGST_Count start at 0, not null.
     ''' </summary>
-    Dim CalcPerc As Integer = Nothing
+    Dim CalcPerc As Decimal = Nothing
     Dim Selected_Item As String = Nothing
     Dim OpBalance As String = Nothing
     Dim LedgerNameContainsGST As String = Nothing
