@@ -183,11 +183,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Try
                             str_NettTransDebit = nd_NettTransDebit.InnerText
                             arr_NettTransDebit.Add(str_NettTransDebit)
-                            ' CInt rounds to a whole number and throws on an empty or out-of-range
-                            ' value; when it throws, the value is already in arr_NettTransDebit
-                            ' but is left out of CalcPerc and arrCust. CalcPerc adds signed
-                            ' amounts, so debits (negative) offset credits: -100 and 300 give 200.
-                            CalcPerc += CInt(str_NettTransDebit)
+                            ' CDec throws on an empty or non-numeric value; when it throws, the
+                            ' value is already in arr_NettTransDebit but is left out of CalcPerc
+                            ' and arrCust. CalcPerc adds signed amounts, so debits (negative)
+                            ' offset credits: -100 and 300 give 200.
+                            CalcPerc += CDec(str_NettTransDebit)
                             If str_NettTransDebit = "" Then
                             Else
                                 arrCust.Add(str_NettTransDebit)

@@ -142,11 +142,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                     For Each xn2 As XmlNode In xn1_a
                         Try
                             DSPNETTAMTA = xn2.InnerText
-                            ' The amount is added before CInt so the arrays stay aligned with the
-                            ' periods. An empty or out-of-Integer-range amount throws here and is
-                            ' left out of CalcPerc.
+                            ' The amount is added before CDec so the arrays stay aligned with the
+                            ' periods. An empty or non-numeric amount throws here and is left out
+                            ' of CalcPerc.
                             ArryDSPNETTAMTA.Add(DSPNETTAMTA)
-                            CalcPerc = CalcPerc + CInt(DSPNETTAMTA)
+                            CalcPerc = CalcPerc + CDec(DSPNETTAMTA)
                             If DSPNETTAMTA = "" Then
                             Else
                                 ' Any non-empty amount counts. A zero count, together with an

@@ -150,13 +150,13 @@ Partial Public Class Frm_LedgerScrutiny_2
                     For Each dis As XmlNode In xnode_NetDebit
                         Try
                             DSPNetDramti = dis.InnerText
-                            ' The amount is added before CInt runs, so a value that fails
+                            ' The amount is added before CDec runs, so a value that fails
                             ' conversion still keeps its place in NetdrtAmt and the lists stay
                             ' aligned.
                             NetdrtAmt.Add(DSPNetDramti)
                             ''calculating Percentages
 
-                            CalcPerc = CalcPerc + CInt(DSPNetDramti)
+                            CalcPerc = CalcPerc + CDec(DSPNetDramti)
                             If DSPNetDramti = "" Then
                             Else
                                 ' month_Arrylst collects every non-empty amount. If it is still

@@ -187,11 +187,10 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Try
                             ClosingStatus = xNode_ClosingBalance.InnerText
                             ClosingStatus_AL.Add(ClosingStatus)
-                            ' CInt rounds decimals to the nearest even integer, so "1234.50" adds
-                            ' 1234 and "-300.00" adds -300. An empty or non-numeric string throws,
-                            ' which skips the IncomeData_AL add but keeps the entry in
-                            ' ClosingStatus_AL.
-                            CalcPerc += CInt(ClosingStatus)
+                            ' CDec keeps the decimals, so "1234.50" adds 1234.50 and "-300.00" adds
+                            ' -300. An empty or non-numeric string throws, which skips the
+                            ' IncomeData_AL add but keeps the entry in ClosingStatus_AL.
+                            CalcPerc += CDec(ClosingStatus)
                             If ClosingStatus = "" Then
 
 

@@ -203,12 +203,12 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Try
                             NettransDebit = InnerNode_2.InnerText
                             arrayNettransDr.Add(NettransDebit)
-                            ' The debit text is added to arrayNettransDr before CInt runs, so a
-                            ' value that CInt cannot convert still keeps its place beside its
+                            ' The debit text is added to arrayNettransDr before CDec runs, so a
+                            ' value that CDec cannot convert still keeps its place beside its
                             ' period. The throw does skip the add to amounts and leaves CalcPerc
-                            ' unchanged. CInt rounds to a whole number, so "1234.56" adds 1235 to
+                            ' unchanged. CDec keeps the decimals, so "1234.56" adds 1234.56 to
                             ' CalcPerc.
-                            CalcPerc += CInt(NettransDebit)
+                            CalcPerc += CDec(NettransDebit)
                             If NettransDebit = "" Then
 
                             Else
