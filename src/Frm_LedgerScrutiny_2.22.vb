@@ -285,7 +285,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     ' If renaming fails, for example because the name is already taken, the
                     ' current second is appended as a suffix.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = Cust_Name & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(Cust_Name, 1, 25) & "_" & Now.Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -306,7 +306,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Name = Cust_Name1
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = Cust_Name1 & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(Cust_Name1, 1, 25) & "_" & Now.Second
             End Try
             str_name = Globals.ThisAddIn.Application.ActiveSheet.Name
 

@@ -290,7 +290,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                     End If
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = ws_name & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(ws_name, 1, 25) & "_" & Now.Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -313,7 +313,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                     End If
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = ws_name & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(ws_name, 1, 25) & "_" & Now.Second
                 End Try
                 Object_List = Globals.ThisAddIn.Application.ActiveSheet.Name
             End If

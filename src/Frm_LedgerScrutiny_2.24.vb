@@ -239,7 +239,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     ' A rename that fails, for example on a duplicate name, is retried with "_"
                     ' and the current second (0–59) appended.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = SelectedLedgername & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(SelectedLedgername, 1, 25) & "_" & Now.Second
                 End Try
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()

@@ -265,7 +265,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     ' A duplicate or invalid name throws, and the current second is appended
                     ' instead, for example "Cash_42".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname1 & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(sheetname1, 1, 25) & "_" & Now.Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -285,7 +285,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname12
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname12 & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(sheetname12, 1, 25) & "_" & Now.Second
             End Try
 
             sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name

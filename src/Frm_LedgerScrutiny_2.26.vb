@@ -320,7 +320,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     ' If renaming fails, the current second is appended. If that also fails, the
                     ' exception reaches the outermost catch.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(LedgerName, 1, 25) & "_" & Now.Second
                 End Try
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
@@ -344,7 +344,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1 & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(LedgerName1, 1, 25) & "_" & Now.Second
             End Try
 
             LedgerNameinReport = Globals.ThisAddIn.Application.ActiveSheet.Name

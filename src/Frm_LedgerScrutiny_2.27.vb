@@ -305,7 +305,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     ' If the name is rejected, for example because another sheet already uses it,
                     ' the current second is added to make a different name.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = tempStr & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(tempStr, 1, 25) & "_" & Now.Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -325,7 +325,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(sheetname, 1, 25) & "_" & Now.Second
             End Try
             ' The name is read back because the catch above may have changed it.
             sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
