@@ -384,14 +384,13 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").select
 
                 Try
-                    ' The fill range is fixed at D2:D13, which is twelve month rows, whatever the
-                    ' number of rows in the grid.
-                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13"))
+                    ' The fill range runs from D2 down to the last grid row, one row per month.
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)))
                 Catch ex As Exception
 
                 End Try
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D13").select
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:D" & (DGV_ExtractMonthly.RowCount + 1)).select
                 Globals.ThisAddIn.Application.Selection.Copy
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2").Select
                 ' Pasting values turns the formulas into constants before columns are deleted and
