@@ -485,6 +485,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
