@@ -24,7 +24,7 @@ Partial Public Class Frm_Audit_MISDetails
     Dim Ary_InterestLateFeeLedgers As New ArrayList
     Dim ActCnt As Integer = 0
     Dim LedgerNameContainsGST_Count As Integer = 0
-    Dim CalcPerc As Integer = 0
+    Dim CalcPerc As Decimal = 0
     Dim NoRecord_All As New ArrayList
     Dim Ary_ListOfLedgers As New ArrayList
     Dim Ledger As String = Nothing, Tr_Led As String = Nothing, Tr_Bal As String = Nothing, Org As String = Nothing

@@ -181,10 +181,10 @@ Partial Public Class Frm_Audit_MISDetails
                         Try
                             NettAmtDr = DspCrdNetAmt.InnerText
                             collection2.Add(NettAmtDr)
-                            ' CInt rounds each amount to an Integer before summing, so "-1200.75"
-                            ' adds -1201. A blank amount or one beyond Integer range throws here.
-                            ' It is then caught, left out of the sum and never reaches collection.
-                            CalcPerc = CalcPerc + CInt(NettAmtDr)
+                            ' CDec keeps each amount's decimals, so "-1200.75" adds -1200.75. A
+                            ' blank amount throws here. It is then caught, left out of the sum and
+                            ' never reaches collection.
+                            CalcPerc = CalcPerc + CDec(NettAmtDr)
                             If NettAmtDr = "" Then
 
                             Else

@@ -153,10 +153,10 @@ Partial Public Class Frm_Audit_MISDetails
                         Try
                             temptextOpn = node202.InnerText
                             ar_tempOpn.Add(temptextOpn)
-                            ' If CInt fails (for example on ""), the value is still in ar_tempOpn
+                            ' If CDec fails (for example on ""), the value is still in ar_tempOpn
                             ' for the grid, but it is neither summed into CalcPerc nor added to
                             ' OpBalList.
-                            CalcPerc = CalcPerc + CInt(temptextOpn)
+                            CalcPerc = CalcPerc + CDec(temptextOpn)
                             If temptextOpn = "" Then
 
                             Else

@@ -198,7 +198,7 @@ Partial Public Class Frm_Audit_MISDetails
                             ' The value is added before the conversion, even when empty, so DrCl
                             ' keeps one entry per month and stays aligned with CollectionDate.
                             DrCl.Add(NetAmt)
-                            CalcPerc = CalcPerc + CInt(NetAmt)
+                            CalcPerc = CalcPerc + CDec(NetAmt)
                             If NetAmt = "" Then
                             Else
                                 ' righAmt holds only non-empty amounts. Its count decides whether

@@ -124,10 +124,10 @@ Partial Public Class Frm_Audit_MISDetails
                         Try
                             DSPNETTAMTA = xn.InnerText
                             arrDSPNETTAMTA.Add(DSPNETTAMTA)
-                            ' CInt rounds to a whole number and throws on text it cannot convert.
+                            ' CDec keeps the decimals and throws on text it cannot convert.
                             ' The value stays in arrDSPNETTAMTA because it was added first, but it
                             ' is left out of CalcPerc and extractarr.
-                            CalcPerc = CalcPerc + CInt(DSPNETTAMTA)
+                            CalcPerc = CalcPerc + CDec(DSPNETTAMTA)
                             If DSPNETTAMTA = "" Then
                             Else
                                 extractarr.Add(DSPNETTAMTA)

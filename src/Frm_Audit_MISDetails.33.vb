@@ -145,12 +145,10 @@ Partial Public Class Frm_Audit_MISDetails
                         Try
                             DspclamtA = clamtitems.InnerText
                             Dsp_Monthamt.Add(DspclamtA)
-                            ' CInt rounds to a whole number using banker's rounding, so "-1200.5"
-                            ' adds -1200. Text it cannot convert, including "", throws before the
-                            ' Add to Arraylist_Debits. Dsp_Monthamt has already taken the value,
-                            ' so the grid still shows it. Values beyond the Integer range also
-                            ' throw.
-                            CalcPerc = CalcPerc + CInt(DspclamtA)
+                            ' CDec keeps the decimals, so "-1200.5" adds -1200.5. Text it cannot
+                            ' convert, including "", throws before the Add to Arraylist_Debits.
+                            ' Dsp_Monthamt has already taken the value, so the grid still shows it.
+                            CalcPerc = CalcPerc + CDec(DspclamtA)
                             If DspclamtA = "" Then
                             Else
                                 Arraylist_Debits.Add(DspclamtA)

@@ -139,10 +139,10 @@ Partial Public Class Frm_Audit_MISDetails
                             AValue = oRow1.InnerText
                             AArray.Add(AValue)
 
-                            ' AArray.Add runs before CInt, so a value that fails to convert
-                            ' (empty, over Integer range) still keeps AArray aligned with
+                            ' AArray.Add runs before CDec, so a value that fails to convert
+                            ' (empty or not a number) still keeps AArray aligned with
                             ' A_Period. The failure only skips the total and ArrayVal.
-                            CalcPerc = CalcPerc + CInt(AValue)
+                            CalcPerc = CalcPerc + CDec(AValue)
 
 
                             If AValue = "" Then
