@@ -579,6 +579,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    GoTo LastLine
                 End Try
                 Try
                     HttpReplace()
@@ -790,11 +791,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                                     Vch_No_Exp = Node_Vch_No_Exp.InnerText
                                     ' The first 6 characters are dropped, then the value is
                                     ' trimmed and its last character removed. The length is taken
-                                    ' before trimming. Example: a 10-character value keeps
+                                    ' after trimming. Example: a 10-character value keeps
                                     ' characters 7 to 9. A value under 6 characters throws, the
                                     ' catch swallows it, and no entry is added to the list.
                                     Vch_No_Exp = Vch_No_Exp.Remove(0, 6)
-                                    Vch_No_Exp = Vch_No_Exp.Trim.Remove(Vch_No_Exp.Length - 1)
+                                    Vch_No_Exp = Vch_No_Exp.Trim.Remove(Vch_No_Exp.Trim.Length - 1)
                                 Else
                                     Vch_No_Exp = "-"
                                 End If
@@ -913,15 +914,15 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                     EndProgressBar()
                 End Try
-                ' Exit Sub leaves the whole procedure. Ledgers later in the checked list and the
-                ' final formatting block do not run after a ledger with no rows.
+                ' GoTo LastLine skips the rest of the sheet building for a ledger with no rows, and
+                ' the loop moves on to the next checked ledger.
                 If DGV_LedVch_Summary.RowCount = 0 Then
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                     Try
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             ' Excel sheet names are limited to 31 characters. A shorter name makes
                             ' Substring throw, and the catch keeps the full name.
@@ -933,8 +934,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex As Exception
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             ' The fallback name is at most 20 characters, plus "_", plus the
                             ' current millisecond (0 to 999). That gives at most 24 characters.
@@ -957,7 +958,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
-                    Exit Sub
+                    GoTo LastLine
 
                 End If
                 Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
@@ -968,8 +969,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                     SheetFileName = ListOfSheetNames(New_sheetName)
                     Try
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 31)
                         Catch ex As Exception
@@ -979,8 +980,8 @@ Partial Public Class Frm_LedgerScrutiny_2
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex2 As Exception
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 20)
                         Catch ex As Exception
@@ -1386,7 +1387,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                 End Try
 
-' Reached both by the GoTo for an empty response and by normal flow, so the progress bar is closed
+' Reached by each GoTo that skips a ledger and by normal flow, so the progress bar is closed
 ' for every ledger.
 LastLine:
                 EndProgressBar()
@@ -1411,7 +1412,8 @@ LastLine:
 
 #End Region
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
     End Sub
