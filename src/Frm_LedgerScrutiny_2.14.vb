@@ -45,7 +45,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 End If
                 If Ledger.Contains("""") Then
                     Try
-                        Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
                     End Try
                 End If
@@ -488,6 +488,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    GoTo NextLedger
                 End Try
                 Try
                     GlobalVariable1.HttpReplace()
@@ -679,11 +680,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                                     vchNumber = xn4.InnerText
                                     ' Drops the first six characters and then the last one.
                                     ' Example: "ABCDEF12X" gives "12X", then "12". The length used
-                                    ' is taken before Trim. Text shorter than six characters
+                                    ' is taken after Trim. Text shorter than six characters
                                     ' throws, so nothing is added and later voucher numbers move
                                     ' up a row.
                                     vchNumber = vchNumber.Remove(0, 6)
-                                    vchNumber = vchNumber.Trim.Remove(vchNumber.Length - 1)
+                                    vchNumber = vchNumber.Trim.Remove(vchNumber.Trim.Length - 1)
                                 Else
                                     vchNumber = "-"
                                 End If
@@ -774,15 +775,15 @@ Partial Public Class Frm_LedgerScrutiny_2
                     GlobalVariable1.EndProgressBar()
                 End Try
 
-                ' With no rows, a sheet reading "No Records Found" is added and Exit Sub returns
-                ' from the whole method. Ledgers checked after this one are not processed.
+                ' With no rows, a sheet reading "No Records Found" is added and the jump to
+                ' NextLedger moves on to the next checked ledger.
                 If DGV_LedVch_Summary.RowCount = 0 Then
                     GlobalVariable1.EndProgressBar()
                     Dim newSheetName As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                     Try
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", """")
+                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             ' Excel sheet names are limited to 31 characters. Substring throws
                             ' when the name is shorter, and the catch keeps it whole.
@@ -794,9 +795,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", """")
+                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             ' This fallback runs when the rename fails, for example when the name
                             ' is already used. 20 characters, "_" and a millisecond value of 0 to
@@ -817,7 +818,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit
-                    Exit Sub
+                    GoTo NextLedger
                 End If
                 Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                 Dim newSheet1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -827,9 +828,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
 
                     Try
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", """")
+                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 31)
                         Catch ex As Exception
@@ -839,9 +840,9 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", """")
+                        LedgerName1 = GlobalVariable1.REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 20)
                         Catch ex1 As Exception
@@ -1182,7 +1183,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Catch ex As Exception
                 End Try
 
-' Reached both after a full ledger and by the jump for an empty response.
+' Reached after a full ledger and by the jumps that skip a ledger.
 NextLedger:
                 GlobalVariable1.EndProgressBar()
             Next
