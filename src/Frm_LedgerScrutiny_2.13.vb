@@ -25,7 +25,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Ledger = Ledger_New.ToString
 
                 ' The ledger name is placed unescaped inside the request XML, so "&" must become
-                ' "&amp;" and double quotes are dropped. Each check below runs in turn, so every
+                ' "&amp;" and a double quote "&quot;". Each check below runs in turn, so every
                 ' listed character found in the name is rewritten.
                 If Ledger.Contains("&") = True Then
                     Try
@@ -36,7 +36,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 End If
                 If Ledger.Contains(Chr(34)) = True Then
                     Try
-                        Ledger = Ledger.Replace(Chr(34), "")
+                        Ledger = Ledger.Replace(Chr(34), "&quot;")
                     Catch ex As Exception
 
                     End Try
@@ -920,7 +920,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                     Try
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
@@ -933,7 +933,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         LedgerName1 = RemoveSpecialCharacters(LedgerName1)
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
@@ -968,7 +968,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 Try
                     SheetFileName = ListOfSheetNames(New_sheetName)
                     Try
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
@@ -979,7 +979,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         LedgerName1 = RemoveSpecialCharacters(LedgerName1)
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                     Catch ex2 As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
