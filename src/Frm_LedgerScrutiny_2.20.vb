@@ -481,12 +481,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' Ledger holds the escaped form at this point, so a name containing '&' is shown
                 ' with '&amp;'.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' In VB an empty string equals Nothing, so both an empty and a null response end
-                ' the whole method here. Rows already added for earlier ledgers are never written
-                ' to a sheet.
+                ' In VB an empty string equals Nothing, so both an empty and a null response skip
+                ' this ledger here. Rows already added for earlier ledgers are kept.
                 If responseFromServer = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim str As String = responseFromServer
@@ -518,7 +517,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         ' If the string does not parse, the text goes to GetNewXMLFile and the
                         ' document is loaded from test_Db.XML in the T_CAAT folder instead. If
                         ' that load fails too, the catch at the end of this ledger skips the
-                        ' ledger silently. The file is deleted once the sheet is built.
+                        ' ledger with a message. The file is deleted once the sheet is built.
                         Call GetNewXMLFile(responseFromServer)
                         xml.Load(pfFolderPath & "\WINCER\" & "T_CAAT" & "\" & "test_Db.XML")
                     End Try
@@ -855,7 +854,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                     Next
 
                 Catch ex As Exception
-
+                    MessageBox.Show("Could not read all transactions of " & Ledger & ": " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
@@ -1095,10 +1094,13 @@ Partial Public Class Frm_LedgerScrutiny_2
         End Try
         Call EndProgressBar()
         Try
-            ' Alerts are switched off so deleting the sheet asks no confirmation. Any sheet named
-            ' "Sheet1" is removed. If there is none, the error is swallowed.
+            ' Alerts are switched off so deleting the sheet asks no confirmation. A sheet named
+            ' "Sheet1" is removed only when it holds nothing. If there is none, the error is
+            ' swallowed.
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            End If
         Catch ex As Exception
         End Try
 
