@@ -62,9 +62,9 @@ Partial Class Frm_LedgerScrutiny_2
                 ' Find the address of the last column and row in the used range of the worksheet
                 Dim lastColumnAddress As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address()
                 ' A used range address such as "$A$1:$K$250" gives "K250" as the bottom-right
-                ' cell. A one-cell used range has no ":", so ary(1) raises and the outer Catch
-                ' ends the merge.
+                ' cell. A one-cell used range has no ":", so its one cell is both corners.
                 Dim ary() As String = lastColumnAddress.Split(":")
+                If ary.Length = 1 Then ary = New String() {ary(0), ary(0)}
                 ary(1) = ary(1).Replace("$", "")
 
                 ' Only the first sheet keeps row 1, so the merged sheet has a single header

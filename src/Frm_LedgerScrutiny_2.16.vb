@@ -68,6 +68,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' The used-range address has the form "$A$1:$H$50", so part 1 becomes "H50", the
                 ' bottom-right cell.
                 Dim SplitAddress As String() = ActualRange.Split(":"c)
+                If SplitAddress.Length = 1 Then SplitAddress = New String() {ActualRange, ActualRange}
                 SplitAddress(1) = SplitAddress(1).Replace("$", "")
                 ' Only the first ledger brings its header row. Later ledgers start at row 2 so the
                 ' header is not repeated.
