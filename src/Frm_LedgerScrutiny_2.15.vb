@@ -73,6 +73,7 @@ Partial Class Frm_LedgerScrutiny_2
                     ' Select the range of cells to copy
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & ary(1) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     ' Select the range of cells to copy
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & ary(1) & "").Select()
                 End If

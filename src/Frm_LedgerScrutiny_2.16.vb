@@ -75,6 +75,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 If cnt = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & SplitAddress(1) & "").Select
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & SplitAddress(1) & "").Select
                 End If
 

@@ -51,6 +51,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                 If ii = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & CellAdd(1) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & CellAdd(1) & "").Select()
                 End If
 
