@@ -272,7 +272,7 @@ Partial Public Class Frm_Audit_Compliances
                 Globals.ThisAddIn.Application.Columns(gst & ":" & gst).Select()
                 ' Inserting at the GSTIN column pushes it right: Name stays in A, the new sequence
                 ' column is B, and PartyGSTIN moves to C. The filter on field 2, the A:C range and
-                ' the B:C delete below all depend on this layout.
+                ' the column B delete below all depend on this layout.
                 Globals.ThisAddIn.Application.Selection.Insert(Shift:=XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
                 Globals.ThisAddIn.Application.Selection.NumberFormat = "General"
                 Globals.ThisAddIn.Application.Range(gst & "1").Select()
@@ -314,9 +314,8 @@ Partial Public Class Frm_Audit_Compliances
                     Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
                     Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
-                    ' Removes both the sequence column and the GSTIN column, leaving only the Name
-                    ' column.
-                    Globals.ThisAddIn.Application.ActiveSheet.Columns("B:C").Delete()
+                    ' Removes the sequence column, leaving the Name and PartyGSTIN columns.
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Delete()
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Catch ex As Exception
                 End Try
