@@ -485,6 +485,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    GoTo 11
                 End Try
                 Try
                     GlobalVariable1.HttpReplace()
@@ -741,8 +742,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndProgressBar()
                 End Try
                 ' An empty grid means nothing was parsed for this ledger. The sheet gets "No
-                ' Records Found", and Exit Sub then ends the whole run, so checked ledgers after
-                ' this one are not fetched.
+                ' Records Found", and GoTo 11 then moves on to the next checked ledger.
                 If DGV_Greater.RowCount = 0 Then
                     EndProgressBar()
                     ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=ThisAddIn.Application.ActiveWorkbook.Sheets(ThisAddIn.Application.ActiveSheet.name))
@@ -786,7 +786,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     ThisAddIn.Application.Selection.Font.Bold = True
                     ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
-                    Exit Sub
+                    GoTo 11
                 Else
                     ThisAddIn.Application.ActiveWorkbook.Activate()
                     ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=ThisAddIn.Application.ActiveWorkbook.Sheets(ThisAddIn.Application.ActiveSheet.name))
@@ -1150,8 +1150,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Catch ex As Exception
                 End Try
 11:
-                ' Label 11 is where an empty reply lands, so the progress bar ends for every
-                ' ledger either way.
+                ' Label 11 is where an empty reply, a failed request or a ledger with no rows
+                ' lands, so the progress bar ends for every ledger either way.
                 EndProgressBar()
             Next
 

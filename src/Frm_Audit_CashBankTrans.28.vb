@@ -477,6 +477,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    GoTo labelBank
                 End Try
 
                 Try
@@ -783,9 +784,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndProgressBar()
                 End Try
 
-                ' With no rows, the sheet gets only "No Records Found". Return leaves the whole
-                ' method, so later checked ledgers are not fetched and the steps after the loop do
-                ' not run.
+                ' With no rows, the sheet gets only "No Records Found", and GoTo labelBank moves on
+                ' to the next checked ledger.
                 If DGV_Greater.RowCount = 0 Then
                     EndProgressBar()
 
@@ -836,7 +836,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit
-                    Return
+                    GoTo labelBank
                 End If
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
@@ -1311,8 +1311,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Catch ex As Exception
                 End Try
 
-' Target of the jump at 430 for ledgers with no vouchers. It ends the progress bar and moves on to
-' the next ledger.
+' Target of the jumps for ledgers with no vouchers, a failed request or no rows. It ends the
+' progress bar and moves on to the next ledger.
 labelBank:
                 EndProgressBar()
             Next
