@@ -657,8 +657,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                                     ' characters throws here, and the catch then leaves this entry
                                     ' out of VouchNo_ary.
                                     VouchNo = VouchNo.Remove(0, 6)
-                                    ' The index given to Remove comes from the length before Trim.
-                                    VouchNo = VouchNo.Trim.Remove(VouchNo.Length - 1)
+                                    ' The index given to Remove comes from the length after Trim.
+                                    VouchNo = VouchNo.Trim.Remove(VouchNo.Trim.Length - 1)
                                 Else
                                     VouchNo = "-"
                                 End If

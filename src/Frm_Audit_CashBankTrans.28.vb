@@ -681,7 +681,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                                     ' throws, and nothing is added for that voucher, so later
                                     ' numbers shift one row up against their dates.
                                     strVchNo = strVchNo.Remove(0, 6)
-                                    strVchNo = strVchNo.Trim.Remove(strVchNo.Length - 1)
+                                    strVchNo = strVchNo.Trim.Remove(strVchNo.Trim.Length - 1)
                                 Else
                                     strVchNo = "-"
                                 End If
