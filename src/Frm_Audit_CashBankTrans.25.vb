@@ -751,8 +751,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' the loop. The Ledger declared at 528 belongs to the parse block and is
                         ' out of scope here.
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         ' Excel limits sheet names to 31 characters. Substring throws on a shorter
                         ' name, and the catch keeps it whole.
                         Try
@@ -767,8 +767,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' it, the name is cut to 20 characters and the current millisecond is
                         ' appended. That gives at most 20 + 1 + 3 = 24 characters.
                         LedgerName1 = Ledger.Replace("&amp;", "&")
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 20)
                         Catch ex1 As Exception
@@ -795,8 +795,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                         SheetFileName = ListOfSheetNames(WBName)
                         Try
                             LedgerName1 = Ledger.Replace("&amp;", "&")
-                            LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                            LedgerName1 = Ledger.Replace(" ", "_")
+                            LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                            LedgerName1 = LedgerName1.Replace(" ", "_")
                             Try
                                 LedgerName1 = LedgerName1.Substring(0, 31)
                             Catch ex As Exception
@@ -806,8 +806,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                         Catch ex As Exception
                             LedgerName1 = Ledger.Replace("&amp;", "&")
-                            LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                            LedgerName1 = Ledger.Replace(" ", "_")
+                            LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                            LedgerName1 = LedgerName1.Replace(" ", "_")
                             Try
                                 LedgerName1 = LedgerName1.Substring(0, 20)
                             Catch ex1 As Exception

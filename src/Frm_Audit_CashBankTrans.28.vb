@@ -795,8 +795,8 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         LedgerName1 = Ledger.Replace("&amp;", "&")
 
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
 
                         Try
                             ' Excel sheet names are limited to 31 characters. Substring throws for
@@ -812,8 +812,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                         LedgerName1 = Ledger.Replace("&amp;", "&")
 
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
 
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 20)
@@ -848,8 +848,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Try
                         LedgerName1 = Ledger.Replace("&amp;", "&")
 
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
 
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 31)
@@ -863,8 +863,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                         LedgerName1 = Ledger.Replace("&amp;", "&")
 
-                        LedgerName1 = REMOVEALPHANUMERIC(Ledger)
-                        LedgerName1 = Ledger.Replace(" ", "_")
+                        LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
+                        LedgerName1 = LedgerName1.Replace(" ", "_")
 
                         Try
                             LedgerName1 = LedgerName1.Substring(0, 20)
