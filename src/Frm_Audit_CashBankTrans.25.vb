@@ -50,7 +50,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End If
                 If Ledger.Contains(Chr(34)) Then
                     Try
-                        Ledger = Ledger.Replace(Chr(34), "")
+                        Ledger = Ledger.Replace(Chr(34), "&quot;")
                     Catch ex As Exception
                     End Try
                 End If
@@ -750,7 +750,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' Ledger here is the form field holding the encoded name from the top of
                         ' the loop. The Ledger declared at 528 belongs to the parse block and is
                         ' out of scope here.
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         ' Excel limits sheet names to 31 characters. Substring throws on a shorter
@@ -766,7 +766,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' When the first name is rejected, for example because a sheet already has
                         ' it, the name is cut to 20 characters and the current millisecond is
                         ' appended. That gives at most 20 + 1 + 3 = 24 characters.
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
                         Try
@@ -794,7 +794,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Try
                         SheetFileName = ListOfSheetNames(WBName)
                         Try
-                            LedgerName1 = Ledger.Replace("&amp;", "&")
+                            LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                             LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                             LedgerName1 = LedgerName1.Replace(" ", "_")
                             Try
@@ -805,7 +805,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             LedgerName1 = RemoveSpecialCharacters(LedgerName1)
                             ThisAddIn.Application.ActiveSheet.Name = LedgerName1
                         Catch ex As Exception
-                            LedgerName1 = Ledger.Replace("&amp;", "&")
+                            LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                             LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                             LedgerName1 = LedgerName1.Replace(" ", "_")
                             Try

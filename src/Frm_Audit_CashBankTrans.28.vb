@@ -32,7 +32,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End If
                 If Ledger.Contains("""") Then
                     Try
-                        Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
                     End Try
                 End If
@@ -793,7 +793,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     Try
 
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
 
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
@@ -810,7 +810,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
 
                     Catch ex As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
 
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
@@ -846,7 +846,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Try
                     SheetFileName = ListOfSheetNames(Filename1)
                     Try
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
 
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
@@ -861,7 +861,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Globals.ThisAddIn.Application.ActiveSheet.Name = LedgerName1
 
                     Catch ex As Exception
-                        LedgerName1 = Ledger.Replace("&amp;", "&")
+                        LedgerName1 = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
 
                         LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
                         LedgerName1 = LedgerName1.Replace(" ", "_")
