@@ -63,10 +63,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Globals.ThisAddIn.Application.Sheets(shtName).Select()
 
                 ' For a used range of "$A$1:$K$250", splitting on ":" and dropping "$" gives
-                ' "K250". A single-cell used range has no ":", so RngSplit(1) throws and the outer
-                ' Catch ends the merge.
+                ' "K250". A single-cell used range has no ":", so its one cell is both corners.
                 Dim Rng As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim RngSplit() As String = Rng.Split(":")
+                If RngSplit.Length = 1 Then RngSplit = New String() {Rng, Rng}
                 RngSplit(1) = RngSplit(1).Replace("$", "")
 
                 ''Copy the data from all avilable sheet and paste into Stored sheet
@@ -75,6 +75,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     ' headers are not repeated.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & RngSplit(1) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & RngSplit(1) & "").Select()
                 End If
                 ''Copy the data from all avilable sheet and paste into Stored sheet

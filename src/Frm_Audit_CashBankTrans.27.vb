@@ -54,9 +54,9 @@ Partial Public Class Frm_Audit_CashBankTrans
                 RngAddr = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
 
                 ' A used-range address like "$A$1:$H$120" yields "H120" as the bottom-right cell.
-                ' A single-cell used range has no ":", so Ary(1) fails and the outer Catch skips
-                ' the rest of the gathering.
+                ' A single-cell used range has no ":", so its one cell is both corners.
                 Ary = RngAddr.Split(":")
+                If Ary.Length = 1 Then Ary = New String() {RngAddr, RngAddr}
                 Ary(1) = Ary(1).Replace("$", "")
 
                 ' Only the first sheet brings its header row. The later sheets start at row 2 so
@@ -64,6 +64,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 If j = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range(String.Concat("A1:", Ary(1)) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range(String.Concat("A2:", Ary(1)) & "").Select()
                 End If
 

@@ -62,10 +62,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Curr_wsName = Curr_wsName.Replace("$", "")
                 Globals.ThisAddIn.Application.Sheets(Curr_wsName).Select()
                 ' Takes the bottom-right corner of the used range, such as "$H$50" becoming "H50".
-                ' A one-cell used range has no ":" part, so the index throws and the outer Catch
-                ' skips the rest of the merge.
+                ' A one-cell used range has no ":" part, so its one cell is both corners.
                 Dim LastCellAddress As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim AddressSplitText() As String = LastCellAddress.Split(":")
+                If AddressSplitText.Length = 1 Then AddressSplitText = New String() {LastCellAddress, LastCellAddress}
                 AddressSplitText(1) = AddressSplitText(1).Replace("$", "")
 
                 ' Only the first sheet brings its header row; the other sheets start at row 2 so
@@ -73,6 +73,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 If ik = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & AddressSplitText(1) & "").Select()
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & AddressSplitText(1) & "").Select()
                 End If
 

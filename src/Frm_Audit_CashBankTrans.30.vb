@@ -43,9 +43,9 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                 Dim s_CurrentData() As String
                 ' An address like "$A$1:$H$50" gives "H50" as the bottom-right corner. A
-                ' single-cell used range has no colon, so index 1 raises and the outer Catch ends
-                ' the merge.
+                ' single-cell used range has no colon, so its one cell is both corners.
                 s_CurrentData = s_cuurentdata.Split(":")
+                If s_CurrentData.Length = 1 Then s_CurrentData = New String() {s_cuurentdata, s_cuurentdata}
                 s_CurrentData(1) = s_CurrentData(1).Replace("$", "")
 
                 If col = 0 Then
@@ -57,6 +57,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
 
                 Else
+                    If Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1 < 2 Then Continue For
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & s_CurrentData(1) & "").Select()
                 End If
                 Globals.ThisAddIn.Application.Selection.Copy()
