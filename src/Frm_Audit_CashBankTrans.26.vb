@@ -7,8 +7,8 @@ Partial Public Class Frm_Audit_CashBankTrans
 
     ''' <summary>
     ''' Merges the receipt ledger sheets into one new sheet, labels each block with its source sheet
-    ''' in column A, then formats the sheet and removes rows. Every failing step is swallowed, so
-    ''' later steps run against whatever state is left.
+    ''' in column A, then formats the sheet and removes rows. A failed merge ends the routine; every
+    ''' later failing step is swallowed and the steps after it still run.
     ''' </summary>
     Private Sub AppendFiles_UsingMacro4Receipt()
 
@@ -241,7 +241,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
 
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
         Try

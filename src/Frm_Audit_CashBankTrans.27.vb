@@ -236,7 +236,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
 
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
         Try

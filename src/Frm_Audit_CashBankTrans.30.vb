@@ -222,11 +222,11 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
 
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
-        ' Each following step has its own Try, so it still runs on the active sheet even if the
-        ' merge above stopped early.
+        ' Each following step has its own Try. A merge that stopped early has ended the routine
+        ' above, so these steps act on the merged sheet.
         Try
             Dim RwCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & RwCount & "").Select()
