@@ -72,6 +72,25 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub LedgerScrutinyTwoMonthlyIncomeOfACustomPeriodHasOneRowAMonth()
+        ' April to December 2023: the opening balance row and nine months, each with its percentage, and no row more.
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_LedgerScrutiny_2)(AddressOf T_CAAT.Globals.ThisAddIn.Analyse_Audit_Ledger_Scrytiny_2.Execute,
+            Sub(f)
+                f.Rb_Custom.Checked = True
+                f.Dtp_StartDate_Ext.Value = New Date(2023, 4, 1)
+                f.Dtp_EndDate_Ext.Value = New Date(2023, 12, 31)
+                f.Chk_Monthly_BreakupIncomeLedgers.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim interest = made.Single(Function(s) s.Key.StartsWith("InterestReceived")).Value
+        Assert.Equal(10, interest.Count)
+        Assert.Equal("December", CStr(interest.Last()("Month")))
+        Assert.Equal(100D, Sheets.Amount(interest.Last(), "Percentages"))
+    End Sub
+
+    <Fact>
     Public Sub ContraBalancesListTheLedgersWithADebitBalance()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_MasterInfo)(AddressOf host.Ribbon.Mnu_TCAAT_ContraBalance.PerformClick,
