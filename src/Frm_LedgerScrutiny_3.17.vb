@@ -41,7 +41,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         DGV_DisplayExt.DataSource = Nothing
         DGV_DisplayExt.Rows.Clear()
 
-        Dim NewSheetAdded As Boolean = False
+        Dim SheetAdded As Boolean = False
         Try
             StartProgressBar1()
 
@@ -975,7 +975,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Every later step writes through ActiveSheet and relies on this new sheet staying
             ' active, so no other sheet may be activated before the run ends.
             Dim excelSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            NewSheetAdded = True
+            SheetAdded = True
             Dim SheetFileN = "CashLedger4RcptNature"
             Try
                 SheetFileName = ListOfSheetNames(SheetFileN)
@@ -1086,7 +1086,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' steps below still run on whichever sheet is active at that point.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
-            If Not NewSheetAdded Then Exit Sub
+            If Not SheetAdded Then Exit Sub
 
         End Try
 

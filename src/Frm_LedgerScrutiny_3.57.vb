@@ -19,7 +19,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     Private Sub ReceiptsCashBankTransactions()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
-        Dim NewSheetAdded As Boolean = False
+        Dim SheetAdded As Boolean = False
         Try
 
             GlobalVariable1.StartProgressBar1()
@@ -766,7 +766,7 @@ mkjvnext:
             End If
             '*************************************************
             Dim excelApp1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            NewSheetAdded = True
+            SheetAdded = True
             Dim SheetName As String = "RcptCashBankTrans"
             Try
                 SheetFileName = GlobalVariable1.ListOfSheetNames(SheetName)
@@ -879,7 +879,7 @@ mkjvnext:
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
-            If Not NewSheetAdded Then
+            If Not SheetAdded Then
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
             End If

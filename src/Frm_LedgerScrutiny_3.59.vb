@@ -17,7 +17,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' inside the Try, leaves them off.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
-        Dim NewSheetAdded As Boolean = False
+        Dim SheetAdded As Boolean = False
 
         Try
             StartProgressBar1()
@@ -747,7 +747,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
-            NewSheetAdded = True
+            SheetAdded = True
 
             Dim sheetName1 As String = "PymtCashBankTrans"
 
@@ -866,7 +866,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
-            If Not NewSheetAdded Then
+            If Not SheetAdded Then
                 EndProgressBar()
                 Exit Sub
             End If
