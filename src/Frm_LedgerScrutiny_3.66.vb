@@ -585,13 +585,13 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End If
             Catch ex As Exception
-                ' After the message, execution carries on with the rest of this iteration using
-                ' whatever Response holds.
+                ' After the message, the loop moves on to the next ledger.
                 EndProgressBar()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
 
@@ -607,7 +607,10 @@ Partial Public Class Frm_LedgerScrutiny_3
             ResStr = Response
 
 
-            Clipboard.SetText(ResStr)
+            Try
+                Clipboard.SetText(ResStr)
+            Catch ex As Exception
+            End Try
             ' Worksheets.Add with After set to the active sheet inserts a new sheet after it and
             ' makes the new sheet active. It is deleted again below while still active.
             Dim xlApp As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -884,9 +887,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only "&amp;" is turned back; numeric references from the escape
-                            ' chain stay in column B as written.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' The numeric references from the escape chain and "&amp;" are turned
+                            ' back into their characters for column B.
+                            Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m As Match) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
