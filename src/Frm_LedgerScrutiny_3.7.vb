@@ -95,8 +95,8 @@ Partial Public Class Frm_LedgerScrutiny_3
         Dim ColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
 
         ' Goes right to left so deletions don't shift columns still to be checked. Starting at
-        ' ColCount - 1 leaves the last used column unchecked.
-        For intColumnCount As Integer = ColCount - 1 To 1 Step -1
+        ' ColCount includes the last used column.
+        For intColumnCount As Integer = ColCount To 1 Step -1
             ' Only the header cell in row 1 decides whether a column is deleted.
             If (Globals.ThisAddIn.Application.ActiveSheet.Cells(1, intColumnCount).Value = "") Then
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, intColumnCount).EntireColumn.Delete()
