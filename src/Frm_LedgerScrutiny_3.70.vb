@@ -68,6 +68,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                cn.Close()
+                cn = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -97,14 +99,21 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
             ' The query table is bound to the open recordset, so the connection has to stay open
             ' until the refresh below completes.
-            tbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            Try
+                tbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
 
-            cDs = New DataSet()
+                cDs = New DataSet()
 
-            ' Refresh copies the rows into the sheet. Closing cn before this line would leave the
-            ' table unfilled.
-            tbl.Refresh()
+                ' Refresh copies the rows into the sheet. Closing cn before this line would leave
+                ' the table unfilled.
+                tbl.Refresh()
+            Catch ex As Exception
+                rs.Close()
+                cn.Close()
+                cn = Nothing
+                Throw
+            End Try
 
             cn.Close()
             cn = Nothing
