@@ -6,10 +6,10 @@ Partial Public Class Frm_LedgerScrutiny_3
     Inherits System.Windows.Forms.Form
 
     Private Sub CreditorLedgersHavingSmallBalances()
+        Dim cnn As Object = Nothing
         Try
             processThread.Show("Loading Creditor Ledgers having Small balances Results...Please Wait")
             Dim objQueryTable As Microsoft.Office.Interop.Excel.QueryTable
-            Dim cnn As Object = Nothing
             Dim rst As Object = Nothing
             Dim i As Integer
             ' The DSN must match the process bitness, because a 32-bit process can only load a
@@ -61,6 +61,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             Catch ex As Exception
                 Call EndProgressBar()
+                cnn.Close()
+                cnn = Nothing
                 ' A failed query is reported with the same message as a failed connection.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -94,6 +96,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Refresh copies the rows onto the sheet and must run before the connection is closed
             ' below.
             objQueryTable.Refresh()
+            rst.Close()
+            rst = Nothing
             cnn.Close()
             cnn = Nothing
             Try
@@ -180,6 +184,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
         Catch ex As Exception
             Call EndProgressBar()
+            If cnn IsNot Nothing AndAlso cnn.State = 1 Then cnn.Close()
+            cnn = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         processThread.Close()
     End Sub
