@@ -617,7 +617,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             str = RTxt_XML.Text
 
             str = cvResponse
-            Clipboard.SetText(str)
+            If str <> "" Then Clipboard.SetText(str)
 
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete below removes
             ' this sheet.
@@ -638,10 +638,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End Try
 
                 If str.Contains("<DSPVCHDATE></DSPVCHDATE>") = True Then
-                    ' Empty date elements are dropped so the number of DSPVCHDATE nodes equals the
-                    ' number of entries in DSPVCHDATEArray. The row loop indexes every list by the
+                    ' Empty date elements are given "-" so every voucher keeps one entry in
+                    ' DSPVCHDATEArray. The row loop indexes every list by the
                     ' date node position.
-                    str = str.Replace("<DSPVCHDATE></DSPVCHDATE>", "")
+                    str = str.Replace("<DSPVCHDATE></DSPVCHDATE>", "<DSPVCHDATE>-</DSPVCHDATE>")
                 End If
 
                 If str.Contains("</DSPVCHCRAMT>") = True Then
@@ -770,8 +770,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 DSPVCHDATEArray.Add(DSPVCHDATE)
                             Else
                                 ' An empty date gets "-" but is not added to the list, unlike the
-                                ' other fields. The empty-element removal above keeps the lists
-                                ' aligned.
+                                ' other fields. The "-" filled into empty elements above keeps the
+                                ' lists aligned.
                                 DSPVCHDATE = "-"
 
                             End If
@@ -873,9 +873,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             End Try
                             Try
-                                ' Only "&amp;" is turned back into "&". Numeric references such as
-                                ' "&#194;" stay in the ledger text written to the grid.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Numeric references such as "&#194;" and "&amp;" are turned back
+                                ' into their characters in the ledger text written to the grid.
+                                Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m As Match) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
@@ -915,11 +915,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Exit Sub
             End Try
 
-            ' Exit Sub ends the whole loop. A ledger with no journal rows stops processing of
-            ' every ledger after it.
+            ' A ledger with no journal rows is skipped, and the loop moves on to the next
+            ' ledger.
             If DGV_LedVch_Summary.RowCount = 0 Then
                 EndProgressBar()
-                Exit Sub
+                Continue While
             Else
                 Validation = "No"
 
@@ -1175,7 +1175,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End If
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
+                If Not Globals.ThisAddIn.Application.ActiveSheet.AutoFilterMode Then
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                End If
 
             End If
 
