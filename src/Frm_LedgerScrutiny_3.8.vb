@@ -54,6 +54,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
             Catch ex As Exception
+                ObjCon.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -78,12 +79,16 @@ Partial Public Class Frm_LedgerScrutiny_3
             Catch ex As Exception
 
             End Try
-            ObjQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(ObjRecordset, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            GlobalVariable1.cDs = New System.Data.DataSet
-            ' The refresh runs synchronously, so the rows are on the sheet before the connection
-            ' is closed and formatting starts.
-            ObjQueryTable.Refresh(BackgroundQuery:=False)
-            ObjCon.Close()
+            Try
+                ObjQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(ObjRecordset, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                GlobalVariable1.cDs = New System.Data.DataSet
+                ' The refresh runs synchronously, so the rows are on the sheet before the connection
+                ' is closed and formatting starts.
+                ObjQueryTable.Refresh(BackgroundQuery:=False)
+            Finally
+                ObjRecordset.Close()
+                ObjCon.Close()
+            End Try
             ObjCon = Nothing
 
             Try
@@ -155,6 +160,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Exit Sub
         End Try
         ' Reached only when no step above exited early.
