@@ -49,6 +49,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Orecordset.Open("Select $Name As [Name],$Parent As [Parent] From ListofAllLedgers Where $Parent = 'Sundry Creditors' And $IsBillWiseOn = 'No'", Oconnect, 1, 3)
                 Try : HttpReplace() : Catch ex As Exception : End Try
             Catch ex As Exception
+                Try : Oconnect.Close() : Catch : End Try
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -75,7 +76,13 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             cDs = New DataSet
 
-            excelTable.Refresh()
+            Try
+                excelTable.Refresh()
+            Catch ex As Exception
+                Try : Orecordset.Close() : Catch : End Try
+                Try : Oconnect.Close() : Catch : End Try
+                Throw
+            End Try
 
             ' The connection is closed only after Refresh, because Refresh reads the recordset.
             Oconnect.Close()
