@@ -46,6 +46,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If objCon IsNot Nothing Then objCon.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) : Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -71,7 +72,13 @@ Partial Public Class Frm_LedgerScrutiny_3
             GlobalVariable1.cDs = New DataSet
             ' The connection is closed only after Refresh, because Refresh is what copies the rows
             ' onto the sheet.
-            objtq.Refresh()
+            Try
+                objtq.Refresh()
+            Catch
+                objRs.Close()
+                objCon.Close()
+                Throw
+            End Try
             objCon.Close()
             objCon = Nothing
 
