@@ -228,6 +228,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 					Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
 					Globals.ThisAddIn.Application.Range("A1").Select()
 					Globals.ThisAddIn.Application.Selection.Font.Bold = True
+					EndProgressBar()
 					Exit Sub
 				Catch ex As Exception
 
