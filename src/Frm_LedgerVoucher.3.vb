@@ -63,6 +63,8 @@ Partial Public Class Frm_LedgerVoucher
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' Any failure to open the connection is reported as Tally not being open, and
                 ' nothing is loaded.
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim k As Integer = 1
@@ -73,15 +75,18 @@ Partial Public Class Frm_LedgerVoucher
                 rs.CursorLocation = 3
                 rs.Open("Select " & fld & " From " & " " & tbl & "", cn, 1, 3)
             Catch ex As Exception
+                cn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
                 HttpReplace()
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming fails when a sheet with this name already exists; the error is
                 ' swallowed and the new sheet keeps its default name.
@@ -92,8 +97,12 @@ Partial Public Class Frm_LedgerVoucher
             cDs = New DataSet()
             ' The refresh runs in the foreground so the cells are filled before they are read
             ' below and before the connection is closed.
-            cnt.Refresh(BackgroundQuery:=False)
-            cn.Close()
+            Try
+                cnt.Refresh(BackgroundQuery:=False)
+            Finally
+                rs.Close()
+                cn.Close()
+            End Try
             cn = Nothing
             Try
                 ' Alerts stay off so the sheet deletion below does not ask the user to confirm.
@@ -120,7 +129,6 @@ Partial Public Class Frm_LedgerVoucher
                 End Try
                 Dim rows As String() = Items.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
                 For Each rowAsString In rows
-                    Cbo_LoadGroup.Items.Add(rowAsString)
                     lst.Add(rowAsString)
                 Next
                 Try
@@ -137,7 +145,7 @@ Partial Public Class Frm_LedgerVoucher
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets("Groups").Select
+                tmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
                 EndProgressBar()
                 ' Selects the placeholder prompt added when the list was cleared.
@@ -210,7 +218,7 @@ Partial Public Class Frm_LedgerVoucher
                 HttpReplace()
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch
@@ -262,7 +270,7 @@ Partial Public Class Frm_LedgerVoucher
                     ' Selects the first ledger, since this list has no placeholder entry.
                     Cbo_LedgerName.SelectedIndex = 0
                 End If
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                tmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
