@@ -41,6 +41,9 @@ Partial Public Class Frm_LedgerVoucher
             ' that follows is swallowed here.
             Call LoadValidLedgerGroup()
         Catch ex As Exception
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
     Private Sub LoadLedgerGroup()
@@ -50,6 +53,8 @@ Partial Public Class Frm_LedgerVoucher
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Chk_Grpledger.Items.Clear()
         Chk_GrpSelectAll.CheckState = CheckState.Unchecked
+        Dim cnADO As Object = Nothing
+        Dim rsADO As Object = Nothing
         Try
             Dim fields As String
             Dim criteria As String
@@ -61,8 +66,6 @@ Partial Public Class Frm_LedgerVoucher
             ObjetcName = "ListofAllLedgers"
             Dim qtbl As Microsoft.Office.Interop.Excel.QueryTable
             'Set the connectionstring for odbc depends upon 32 or 64 bit
-            Dim cnADO As Object = Nothing
-            Dim rsADO As Object = Nothing
             Dim rows As Integer = 1
             'Connect Tally ODBC tally.
             Try
@@ -78,6 +81,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             'Recordset 
@@ -90,6 +95,11 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                rsADO = Nothing
+                If cnADO IsNot Nothing Then cnADO.Close()
+                cnADO = Nothing
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -97,7 +107,7 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
             End Try
             'Add new work sheet 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim ScratchSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             'Naming ActiveSheet Name
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -109,6 +119,8 @@ Partial Public Class Frm_LedgerVoucher
             cDs = New DataSet
             qtbl.Refresh()
             ' The rows are on the sheet after Refresh, so the connection is no longer needed.
+            rsADO.Close()
+            rsADO = Nothing
             cnADO.Close
             cnADO = Nothing
             Try
@@ -151,7 +163,7 @@ Partial Public Class Frm_LedgerVoucher
                 End If
                 ' The scratch sheet is only a staging area for the rows and is removed once the
                 ' names are in the list.
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                ScratchSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -163,6 +175,8 @@ Partial Public Class Frm_LedgerVoucher
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If rsADO IsNot Nothing Then rsADO.Close()
+            If cnADO IsNot Nothing Then cnADO.Close()
         End Try
         ' Both Excel flags are set back on every path that reaches here, including after a caught
         ' error.
@@ -223,6 +237,8 @@ Partial Public Class Frm_LedgerVoucher
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -231,6 +247,8 @@ Partial Public Class Frm_LedgerVoucher
         End Try
         If XmlRequest = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Else
             Dim XmlOutPut As String = Nothing
             XmlOutPut = XmlRequest
@@ -275,6 +293,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = True
