@@ -122,6 +122,7 @@ Partial Public Class Frm_LedgerVoucher
                 ' then closes.
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If localConnection IsNot Nothing Then localConnection.Close()
                 Me.Close()
                 Exit Sub
             End Try
@@ -148,14 +149,26 @@ Partial Public Class Frm_LedgerVoucher
 
             End Try
 
-            ' The query table writes a header row and the company's data row, starting at A1.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
+            Try
+                ' The query table writes a header row and the company's data row, starting at A1.
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
 
-            ' The refresh must run while the connection is still open. The connection is closed
-            ' straight after.
-            qt.Refresh()
-            localConnection.Close()
+                ' The refresh must run while the connection is still open. The connection is closed
+                ' straight after.
+                qt.Refresh()
+            Catch
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(endYearSheetName).delete()
+                Catch ex As Exception
+                End Try
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Throw
+            Finally
+                objRecordset.Close()
+                localConnection.Close()
+            End Try
             localConnection = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -305,7 +318,7 @@ Partial Public Class Frm_LedgerVoucher
                     ' cell's text as copied, not the raw cell value. Whatever the user had on the
                     ' clipboard is replaced.
                     Dim txt As String = Clipboard.GetText()
-                    Txt_EndingPeriod.Text = txt
+                    Txt_EndingPeriod.Text = txt.TrimEnd(ControlChars.Cr, ControlChars.Lf)
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
@@ -325,9 +338,12 @@ Partial Public Class Frm_LedgerVoucher
             End Try
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
