@@ -98,11 +98,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                 SQry = "Select $Name as [Name] from ListofAllLedgers Where " & PriGRP & ""
 
                 TestConn.Open()
-                Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
-                ' The rows are copied into the table first, so the connection can be closed before
-                ' the UI is filled.
-                tAdapter.Fill(tbl_report_select)
-                TestConn.Close()
+                Try
+                    Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
+                    ' The rows are copied into the table first, so the connection can be closed before
+                    ' the UI is filled.
+                    tAdapter.Fill(tbl_report_select)
+                Finally
+                    TestConn.Close()
+                End Try
 
 
                 For Each Lrow As DataRow In tbl_report_select.Rows
@@ -128,9 +131,13 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
             Call EndProgressBar()
+
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End If
     End Sub
 
@@ -182,7 +189,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Dim PriGrp As String = Nothing
 
                     ' This requires a selected item whenever Chk_PrimaryGroup is checked.
-                    ' Otherwise the exception is swallowed below and the lists stay empty except
+                    ' Otherwise the exception is reported below and the lists stay empty except
                     ' for the placeholder.
                     PriGrp = Cb_PrimaryGroupList.SelectedItem.ToString
 
@@ -205,9 +212,12 @@ Partial Public Class Frm_LedgerVoucherFinal
 
 
                 TestConn.Open()
-                Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
-                tAdapter.Fill(tbl_report_select)
-                TestConn.Close()
+                Try
+                    Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
+                    tAdapter.Fill(tbl_report_select)
+                Finally
+                    TestConn.Close()
+                End Try
 
                 For Each Lrow As DataRow In tbl_report_select.Rows
 
@@ -246,6 +256,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Cbo_LedgerName.SelectedIndex = 0
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
         ElseIf Rb_Exp_Ledgers.Checked = True Then
@@ -291,9 +302,12 @@ Partial Public Class Frm_LedgerVoucherFinal
 
 
                 TestConn.Open()
-                Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
-                tAdapter.Fill(tbl_report_select)
-                TestConn.Close()
+                Try
+                    Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
+                    tAdapter.Fill(tbl_report_select)
+                Finally
+                    TestConn.Close()
+                End Try
 
                 For Each Lrow As DataRow In tbl_report_select.Rows
 
@@ -325,6 +339,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Cbo_LedgerName.SelectedIndex = 0
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
 
@@ -376,9 +391,12 @@ Partial Public Class Frm_LedgerVoucherFinal
 
 
                 TestConn.Open()
-                Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
-                tAdapter.Fill(tbl_report_select)
-                TestConn.Close()
+                Try
+                    Dim tAdapter As New OdbcDataAdapter(SQry, TestConn)
+                    tAdapter.Fill(tbl_report_select)
+                Finally
+                    TestConn.Close()
+                End Try
 
                 For Each Lrow As DataRow In tbl_report_select.Rows
 
@@ -410,12 +428,13 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Cbo_LedgerName.SelectedIndex = 0
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
 
         End If
 
-        ' Excel alerts and screen updating are restored on every path, including after a swallowed
+        ' Excel alerts and screen updating are restored on every path, including after a reported
         ' query error.
         Call EndProgressBar()
 
