@@ -49,10 +49,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                 DB_Ledgers_Status = "Revenue"
 
             End If
-            ' An item must be selected when the box is checked; otherwise SelectedItem is Nothing
-            ' and ToString throws. With the box unchecked, DB_PriGrp_Name keeps its previous
+            ' An item must be selected when the box is checked; otherwise the user is asked to
+            ' pick one. With the box unchecked, DB_PriGrp_Name keeps its previous
             ' value.
             If Chk_PrimaryGroup1.Checked = True Then
+                If Cb_PrimaryGroupList1.SelectedItem Is Nothing Then
+                    MessageBox.Show("Please select a Primary Group.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End If
                 DB_PriGrp_Name = Cb_PrimaryGroupList1.SelectedItem.ToString
             End If
             Dim DB_Ledger = New Frm_SelectLedgerBasedOnParent()
@@ -96,7 +100,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         End If
     End Sub
     ''' <summary>
-    ''' Load errors are ignored, so on failure the list keeps its previous contents.
+    ''' LoadContainsLedger2 reports its own load errors, so this Catch shows nothing.
     ''' </summary>
     Private Sub Btn_LoadLedger2_Click(sender As Object, e As EventArgs) Handles Btn_LoadLedger2.Click
         Try
@@ -234,9 +238,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                     EndProgressBar()
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    ' This Return leaves the Sub from inside the Try, so the reset of
-                    ' ScreenUpdating and DisplayAlerts at the end of the Sub does not run on this
-                    ' path.
+                    ' This Return leaves the Sub from inside the Try, so ScreenUpdating and
+                    ' DisplayAlerts are reset here before it.
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Return
 
                 End Try
@@ -247,6 +252,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ObjConn.Open("DSN=TallyODBC64_9000;")
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
@@ -274,6 +281,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    ObjConn.Close()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
@@ -285,7 +295,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 End Try
 
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "LoadLedger"
@@ -297,10 +307,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' added even when the rename above failed.
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
-                qt.Refresh()
-                ' The rows are already in the sheet after Refresh, so the connection is no longer
-                ' needed.
-                ObjConn.Close()
+                Try
+                    qt.Refresh()
+                Finally
+                    ' The rows are already in the sheet after Refresh, so the recordset and the
+                    ' connection are no longer needed.
+                    objRS.Close()
+                    ObjConn.Close()
+                End Try
 
                 ObjConn = Nothing
 
@@ -347,7 +361,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End If
                     ' DisplayAlerts is off, so Excel deletes the temporary sheet without asking
                     ' for confirmation.
-                    Globals.ThisAddIn.Application.Sheets("LoadLedger").Select()
+                    tempSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -361,6 +375,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
