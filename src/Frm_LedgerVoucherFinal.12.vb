@@ -108,6 +108,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    cn.Close() : cn = Nothing
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -118,9 +121,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Sheets.Add makes the new sheet active, and every step below reaches the sheet
                 ' through ActiveSheet.
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
                 Try
-                    ' The deletion below finds the temporary sheet by this name, so the two
-                    ' strings must stay the same.
+                    ' The deletion below finds the temporary sheet through tmpSheet, so a
+                    ' failed rename does not change which sheet is removed.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
                 End Try
@@ -130,7 +134,19 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 cDs = New DataSet
                 ' The connection is closed only after Refresh has written the rows onto the sheet.
-                qt.Refresh()
+                Try
+                    qt.Refresh()
+                Catch ex As Exception
+                    tmpSheet.Delete()
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
+                rs.Close() : rs = Nothing
                 cn.Close() : cn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -213,7 +229,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ' deletion.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -274,6 +290,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    cn.Close() : cn = Nothing
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -282,6 +301,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
@@ -290,7 +310,19 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Dim qt As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
                 cDs = New DataSet
-                qt.Refresh()
+                Try
+                    qt.Refresh()
+                Catch ex As Exception
+                    tmpSheet.Delete()
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
+                rs.Close() : rs = Nothing
                 cn.Close() : cn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -343,7 +375,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -405,6 +437,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    cn.Close() : cn = Nothing
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -413,6 +448,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
@@ -421,7 +457,19 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Dim qt As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
                 cDs = New DataSet
-                qt.Refresh()
+                Try
+                    qt.Refresh()
+                Catch ex As Exception
+                    tmpSheet.Delete()
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
+                rs.Close() : rs = Nothing
                 cn.Close() : cn = Nothing
 
                 Try
@@ -475,7 +523,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
