@@ -12,7 +12,9 @@ Partial Public Class Frm_LedgerVoucherFinal
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         ' The financial year must be entered before any list is cleared or queried.
-        If Txt_FinYear.Text = "" Then
+        If Txt_FinYear.Text = "" OrElse Not IsNumeric(Txt_FinYear.Text) Then
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Please enter Fin. Year Beginning", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -72,9 +74,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 ' Duplicate names are skipped by checking the combo box, so the checked list, the
                 ' combo box and lst always receive the same names in the same order.
                 For Each dr As DataRow In Dt.Rows
@@ -98,7 +103,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Selects the placeholder entry so no ledger is preselected after a reload.
                 Cbo_LedgerName2.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Exp_ledger1.Checked = True Then
             Try
@@ -130,9 +135,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     If Cbo_LedgerName2.Items.Contains(dr(0)) Then Continue For
                     If dr(0) = Nothing Then Continue For
@@ -151,7 +159,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Cbo_LedgerName2.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Monthly_Revenue.Checked = True Then
             Try
@@ -186,9 +194,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     If Cbo_LedgerName2.Items.Contains(dr(0)) Then Continue For
                     If dr(0) = Nothing Then Continue For
@@ -207,10 +218,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Cbo_LedgerName2.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
-        ' Screen updating and alerts are turned back on only when the method reaches its end.
+        ' Screen updating and alerts are turned back on here and on the early exit for the year.
         GlobalVariable1.EndProgressBar()
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -226,6 +237,8 @@ Partial Public Class Frm_LedgerVoucherFinal
         ' A blank or spaces-only fragment is rejected; otherwise IndexOf would match every ledger.
         If Trim(Txt_Containing2.Text) = "" Then
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -261,9 +274,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from ListofAllLedgers"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     ' Duplicates are skipped before the name test. Only Chk_Containing2 is filled;
                     ' the combo box, lst and MySource are left unchanged.
@@ -276,7 +292,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Chk_Containing2.Items.Add(dr(0))
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Exp_ledger1.Checked = True Then
             Try
@@ -305,9 +321,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from LedgerUnderExpensesGroup"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     If Chk_Containing2.Items.Contains(dr(0)) Then Continue For
                     If dr(0) = Nothing Then Continue For
@@ -316,7 +335,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Chk_Containing2.Items.Add(dr(0))
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Monthly_Revenue.Checked = True Then
             Try
@@ -347,9 +366,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Str1 = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')"
                 End If
                 Con.Open()
-                Dim adapt As New OdbcDataAdapter(Str1, Con)
-                adapt.Fill(Dt)
-                Con.Close()
+                Try
+                    Dim adapt As New OdbcDataAdapter(Str1, Con)
+                    adapt.Fill(Dt)
+                Finally
+                    Con.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     If Chk_Containing2.Items.Contains(dr(0)) Then Continue For
                     If dr(0) = Nothing Then Continue For
@@ -358,7 +380,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Chk_Containing2.Items.Add(dr(0))
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         GlobalVariable1.EndProgressBar()
@@ -375,6 +397,11 @@ Partial Public Class Frm_LedgerVoucherFinal
         ' "Where " with no condition, so the method returns before querying.
         If GlobalVariable1.DB_PriGrp_List.Count = 0 Then
             GlobalVariable1.EndProgressBar()
+            Exit Sub
+        End If
+        If Txt_FinYear.Text = "" OrElse Not IsNumeric(Txt_FinYear.Text) Then
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Please enter Fin. Year Beginning", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
         GlobalVariable1.STartProgressBar()
@@ -419,9 +446,12 @@ Partial Public Class Frm_LedgerVoucherFinal
             Str1 = ""
             Str1 = "Select $Name as [Name] from ListofAllLedgers Where " & CriteriaDBPriGrp & ""
             Con.Open()
-            Dim adapt As New OdbcDataAdapter(Str1, Con)
-            adapt.Fill(Dt)
-            Con.Close()
+            Try
+                Dim adapt As New OdbcDataAdapter(Str1, Con)
+                adapt.Fill(Dt)
+            Finally
+                Con.Close()
+            End Try
             ' Neither Chk_Grpledger2 nor lst is cleared first, so new names are appended to those
             ' from earlier loads. The Contains check keeps Chk_Grpledger2 free of repeats within
             ' it.
@@ -433,13 +463,17 @@ Partial Public Class Frm_LedgerVoucherFinal
             Next
             ' MySource is added to but not reassigned to any control here.
             Try
-                MySource.AddRange(lst.ToArray)
+                For Each n As String In lst
+                    If Not MySource.Contains(n) Then MySource.Add(n)
+                Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         GlobalVariable1.EndProgressBar()
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 
