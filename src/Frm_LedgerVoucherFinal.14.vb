@@ -48,8 +48,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                     DB_Ledgers_Status = "Revenue"
                 End If
                 ' Cb_PrimaryGroupList must have a selected item when this box is checked;
-                ' otherwise ToString throws, and no Try here catches it.
+                ' otherwise the user is told and nothing is loaded.
                 If Chk_PrimaryGroup.Checked = True Then
+                    If Cb_PrimaryGroupList.SelectedItem Is Nothing Then
+                        MessageBox.Show("Please select a primary group.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
                     DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
                 End If
 
