@@ -50,10 +50,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Only groups with an opening balance, this year's balance or cash flow other than
                 ' zero are listed.
                 strSql = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
-                con.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strSql, con)
-                da.Fill(dt)
-                con.Close()
+                Try
+                    con.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strSql, con)
+                    da.Fill(dt)
+                    con.Close()
+                Finally
+                    con.Dispose()
+                End Try
                 For Each dr As Data.DataRow In dt.Rows
                     ' The query returns one row per group, so the same primary group can repeat.
                     ' This check keeps each name only once.
@@ -61,7 +65,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                         Continue For
                     End If
                     ' Rows with no group name are skipped, so no blank entry appears.
-                    If dr(0) = Nothing Then Continue For
+                    If IsDBNull(dr(0)) OrElse dr(0) = Nothing Then Continue For
                     Cb_PrimaryGroupList1.Items.Add(dr(0))
                     lst2.Add(dr(0))
                 Next
@@ -80,6 +84,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Selecting the placeholder means no group is chosen until the user picks one.
                 Cb_PrimaryGroupList1.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList1.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Exp_ledger1.Checked Then
             Try
@@ -95,15 +101,19 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Dim strSql As String = ""
                 strSql = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
-                con.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strSql, con)
-                da.Fill(dt)
-                con.Close()
+                Try
+                    con.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strSql, con)
+                    da.Fill(dt)
+                    con.Close()
+                Finally
+                    con.Dispose()
+                End Try
                 For Each dr As Data.DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(dr(0)) Then
                         Continue For
                     End If
-                    If dr(0) = Nothing Then Continue For
+                    If IsDBNull(dr(0)) OrElse dr(0) = Nothing Then Continue For
                     Cb_PrimaryGroupList1.Items.Add(dr(0))
                     lst2.Add(dr(0))
                 Next
@@ -119,6 +129,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Cb_PrimaryGroupList1.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList1.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Monthly_Revenue.Checked Then
             Try
@@ -139,15 +151,19 @@ Partial Public Class Frm_LedgerVoucherFinal
                 " Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses'" &
                 " Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')" &
                 " And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
-                con.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strSql, con)
-                da.Fill(dt)
-                con.Close()
+                Try
+                    con.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strSql, con)
+                    da.Fill(dt)
+                    con.Close()
+                Finally
+                    con.Dispose()
+                End Try
                 For Each dr As Data.DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(dr(0)) Then
                         Continue For
                     End If
-                    If dr(0) = Nothing Then Continue For
+                    If IsDBNull(dr(0)) OrElse dr(0) = Nothing Then Continue For
                     Cb_PrimaryGroupList1.Items.Add(dr(0))
                     lst2.Add(dr(0))
                 Next
@@ -163,6 +179,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Cb_PrimaryGroupList1.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList1.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
 
