@@ -42,6 +42,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         STartProgressBar()
         ' Only an empty box is rejected; a value made only of spaces passes this check.
         If (Txt_FinYear.Text = "") Then
+            EndProgressBar()
             MessageBox.Show("Please enter Fin. Year Beginning", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
@@ -55,6 +56,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' In group mode at least one group must be checked. Ledger mode is checked the same
             ' way below.
             If Rb_Group2.Checked = True And GrpSel.Count = 0 Then
+                EndProgressBar()
                 MessageBox.Show("Please select Ledger name to perform this function", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             Else
@@ -64,6 +66,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End If
                 Next
                 If Rb_Ledger2.Checked = True And LedSel.Count = 0 Then
+                    EndProgressBar()
                     MessageBox.Show("Please select Ledger name to perform this function", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 Else
@@ -89,6 +92,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                         ' Cancelling closes this form and ends the method without building any
                         ' month.
                         If Mon_Cancel = "Yes" Then
+                            EndProgressBar()
                             Me.Close()
                             Exit Sub
                         End If
@@ -163,8 +167,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                             End Try
                             ' FreezeHeaderRow has no Try of its own. If it throws, the month-level
-                            ' Catch skips the Save and EndProgressBar that follow, and the next
-                            ' month still runs.
+                            ' Catch skips the Save that follows, ends the progress bar and reports
+                            ' the failure, and the next month still runs.
                             GlobalVariable1.FreezeHeaderRow()
                             ' Saving after each month keeps the months already built on disk, even
                             ' if a later month fails.
@@ -172,6 +176,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("April could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   May  -----------------------------------------------------------------------------------
 
@@ -224,6 +230,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("May could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   June  -----------------------------------------------------------------------------------
 
@@ -273,6 +281,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("June could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   July  -----------------------------------------------------------------------------------
 
@@ -322,6 +332,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("July could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   August  -----------------------------------------------------------------------------------
 
@@ -371,6 +383,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("August could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   September  -----------------------------------------------------------------------------------
 
@@ -420,6 +434,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("September could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   October  -----------------------------------------------------------------------------------
 
@@ -469,6 +485,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("October could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   November  -----------------------------------------------------------------------------------
 
@@ -518,6 +536,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("November could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   December  -----------------------------------------------------------------------------------
 
@@ -567,6 +587,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("December could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   January  -----------------------------------------------------------------------------------
 
@@ -616,6 +638,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("January could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   February  -----------------------------------------------------------------------------------
 
@@ -665,6 +689,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("February could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     '------------------------------------------------------------   March  -----------------------------------------------------------------------------------
 
@@ -716,6 +742,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             EndProgressBar()
                         End If
                     Catch ex As Exception
+                        EndProgressBar()
+                        MessageBox.Show("March could not be completed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End Try
                     Try
                         ' These act only on the active sheet, which is the last month built or the
