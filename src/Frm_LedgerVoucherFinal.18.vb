@@ -25,12 +25,13 @@ Partial Public Class Frm_LedgerVoucherFinal
         Try
 
             Dim TotalUsedCols As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim FirstUsedCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column
             Dim cCount As Long
             ' Counts down so that deleting a column, which shifts the columns to its right one
             ' place left, never changes the index of a column still to be checked.
             For cCount = TotalUsedCols To 1 Step -1
-                If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(cCount)) = 0 Then
-                    Globals.ThisAddIn.Application.ActiveSheet.Columns(cCount).EntireColumn.Delete()
+                If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(FirstUsedCol + cCount - 1)) = 0 Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns(FirstUsedCol + cCount - 1).EntireColumn.Delete()
                 End If
             Next
         Catch ex As Exception
@@ -237,9 +238,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                             DSPEXPLVCHNUMBERStr = DSPEXPLVCHNUMBER_Node.InnerText
                             ' For example, a 9-character value loses its first 6 characters and
                             ' its last one, leaving the 2 in between. A value shorter than 6
-                            ' characters throws and is not added to the list.
+                            ' characters throws and is added to the list as "-".
                             DSPEXPLVCHNUMBERStr = DSPEXPLVCHNUMBERStr.Remove(0, 6)
-                            DSPEXPLVCHNUMBERStr = DSPEXPLVCHNUMBERStr.Trim.Remove(DSPEXPLVCHNUMBERStr.Length - 1)  'this for trim the string and remove the last char
+                            DSPEXPLVCHNUMBERStr = DSPEXPLVCHNUMBERStr.Trim.Remove(DSPEXPLVCHNUMBERStr.Trim.Length - 1)  'this for trim the string and remove the last char
                         Else
                             DSPEXPLVCHNUMBERStr = "-"
                         End If
@@ -247,6 +248,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                         DSPEXPLVCHNUMBERStr_List.Add(DSPEXPLVCHNUMBERStr)
                     Catch ex As Exception
+                        DSPEXPLVCHNUMBERStr_List.Add("-")
 
                     End Try
                 Next
