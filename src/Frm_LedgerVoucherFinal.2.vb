@@ -111,12 +111,14 @@ Partial Public Class Frm_LedgerVoucherFinal
 
 
         Try
-            ' If Excel is not registered, OpenSubKey returns Nothing and the chained call throws.
+            ' If Excel is not registered, OpenSubKey returns Nothing and the next call throws.
             ' The catch then leaves msoffice as it was. Otherwise msoffice gets the default value
             ' of CurVer, a ProgID string.
-            Dim rgstryXL = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-            msoffice = rgstryXL.GetValue("").ToString
-            rgstryXL.Close()
+            Using rgstryXLApp = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                Dim rgstryXL = rgstryXLApp.OpenSubKey("CurVer", False)
+                msoffice = rgstryXL.GetValue("").ToString
+                rgstryXL.Close()
+            End Using
 
         Catch ex As Exception
 
