@@ -87,7 +87,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select()
             Globals.ThisAddIn.Application.Selection.entirecolumn.select()
-            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
