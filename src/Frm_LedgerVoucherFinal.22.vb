@@ -8,7 +8,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Dim MyString As String = Nothing
         MyString = RTxt_XML2.Text
         MyString = responseFromTallyServer
-        Clipboard.SetText(MyString)
+        If Not String.IsNullOrEmpty(MyString) Then Clipboard.SetText(MyString)
 
         ' Worksheets.Add with only the After argument places the new sheet after the active one
         ' and makes it active, so the Delete below removes this sheet.
