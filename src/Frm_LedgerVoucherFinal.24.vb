@@ -207,16 +207,16 @@ Partial Public Class Frm_LedgerVoucherFinal
                             VchNumber = xnode4.InnerText
                             ' Drops the first six characters, then trims and drops the last one.
                             ' For example, "abcdef12X" becomes "12". The cut position uses the
-                            ' length before trimming. Text shorter than six characters throws, and
-                            ' this voucher adds no entry.
+                            ' trimmed length. Text shorter than six characters throws, and "-"
+                            ' is added in its place.
                             VchNumber = VchNumber.Remove(0, 6)
-                            VchNumber = VchNumber.Trim.Remove(VchNumber.Length - 1)
+                            VchNumber = VchNumber.Trim.Remove(VchNumber.Trim.Length - 1)
                         Else
                             VchNumber = "-"
                         End If
                         VchNumberArrList.Add(VchNumber)
                     Catch ex As Exception
-
+                        VchNumberArrList.Add("-")
                     End Try
                 Next
 
