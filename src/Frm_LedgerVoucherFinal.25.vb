@@ -182,16 +182,16 @@ Partial Public Class Frm_LedgerVoucherFinal
                         If vch_no.InnerText <> "" Then
                             Vno = vch_no.InnerText
                             ' Removes the first six characters, then trims and drops the last one.
-                            ' Text shorter than six characters throws, and nothing is added for
-                            ' that voucher.
-                            Vno = Vno.Remove(0, 6)
-                            Vno = Vno.Trim().Remove(Vno.Length - 1)
+                            ' Text shorter than six characters throws, and "-" is added in its
+                            ' place.
+                            Vno = Vno.Remove(0, 6).Trim()
+                            If Vno.Length > 0 Then Vno = Vno.Remove(Vno.Length - 1)
                         Else
                             Vno = "-"
                         End If
                         array_Vno.Add(Vno)
                     Catch ex As Exception
-
+                        array_Vno.Add("-")
                     End Try
                 Next
 
@@ -299,7 +299,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Next
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
