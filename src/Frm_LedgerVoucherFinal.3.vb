@@ -118,6 +118,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                         ' records the selections and closes. It builds no sheet and saves nothing.
                         EndProgressBar()
                         Close()
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Exit Sub
                     End If
                 Catch ex1 As Exception
@@ -165,6 +167,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                     End If
                 Catch ex As Exception
+                    Throw
                 End Try
 
                 Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
@@ -446,9 +449,10 @@ SkipDailyFormat:
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             ' The save is reached only when no exception escapes the selected tab's code. On
-            ' failure, the Catch only tries to remove the scratch sheet.
+            ' failure, the Catch reports the error and tries to remove the scratch sheet.
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Delete()
