@@ -173,15 +173,16 @@ Partial Public Class Frm_LedgerVoucherFinal
                         If cnode.InnerText <> "" Then
                             VchLedVchNumber = cnode.InnerText
                             ' The first 6 characters and the last one are cut. For example,
-                            ' "ABCDEF42)" becomes "42". Text too short for this throws, and the
-                            ' number is not added.
+                            ' "ABCDEF42)" becomes "42". Text too short for this throws, and "-"
+                            ' is added in its place.
                             VchLedVchNumber = VchLedVchNumber.Remove(0, 6)
-                            VchLedVchNumber = VchLedVchNumber.Trim.Remove(VchLedVchNumber.Length - 1)
+                            VchLedVchNumber = VchLedVchNumber.Trim.Remove(VchLedVchNumber.Trim.Length - 1)
                         Else
                             VchLedVchNumber = "-"
                         End If
                         VchLedVchNumber_List.Add(VchLedVchNumber)
                     Catch ex As Exception
+                        VchLedVchNumber_List.Add("-")
                     End Try
                 Next
 
@@ -301,6 +302,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
