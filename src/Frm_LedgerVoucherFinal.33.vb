@@ -34,6 +34,8 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' The progress bar ends before the message box.
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -44,6 +46,8 @@ Partial Public Class Frm_LedgerVoucherFinal
         ' message.
         If ServerResponse = Nothing Then
             Call EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
         Try
@@ -59,7 +63,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Catch ex As Exception
         End Try
         Try
-            responseFromTallyServer = responseFromTallyServer.Replace(Chr(5), " ")
+            ServerResponse = ServerResponse.Replace(Chr(5), " ")
         Catch exx As Exception
         End Try
 
@@ -104,6 +108,8 @@ Partial Public Class Frm_LedgerVoucherFinal
         Catch ex As Exception
             Call EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Exit Sub
         End Try
