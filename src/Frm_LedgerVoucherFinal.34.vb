@@ -97,6 +97,10 @@ Partial Public Class Frm_LedgerVoucherFinal
         ' The steps below expect the exported result sheet to be active, with the names in column
         ' A from row 2 down.
         Dim ResultSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
+        If ResultSheetName = SheetName1 Then
+            EndProgressBar()
+            Exit Sub
+        End If
         Dim ResultLastRow As Object = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
         Ary_DuplicatesLedgerName.Clear()
         For rowIndex As Object = 2 To ResultLastRow
