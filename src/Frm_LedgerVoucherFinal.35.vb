@@ -72,7 +72,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Dim list As New ArrayList
         For i = 2 To LastRowLedgerName
             Dim Actval As String = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value
-            If Ary_DuplicatesLedgerName.Contains(Actval) Then
+            If Actval Is Nothing OrElse Ary_DuplicatesLedgerName.Contains(Actval) Then
                 list.Add("A" & i & "")
             Else
                 Ary_DuplicatesLedgerName.Add(Actval)
