@@ -13,12 +13,16 @@ Partial Public Class Frm_LedgerVoucherFinal
 
         Try
             StrNewName = Globals.ThisAddIn.Application.ActiveSheet.Name
-            ' If copying or renaming fails, e.g. when "Det_" plus the name exceeds 31 characters
-            ' or already exists, the error is ignored and the rest runs on whatever sheet is
-            ' active.
+            ' If copying fails, the routine stops. If renaming fails, e.g. when "Det_" plus the
+            ' name exceeds 31 characters or already exists, the error is ignored and the rest
+            ' runs on the copy.
             Globals.ThisAddIn.Application.Sheets(StrNewName).Select()
             Globals.ThisAddIn.Application.Sheets(StrNewName).Copy(After:=
                 Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count))
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        Try
             Globals.ThisAddIn.Application.ActiveSheet.Name = "Det_" & StrNewName
         Catch ex As Exception
         End Try
@@ -74,6 +78,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Dim ActCOunt As Integer
 
         ' Suppresses the confirmation Excel shows when the helper sheet is deleted.
+        Dim PrevDisplayAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
         Try
@@ -134,7 +139,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SortSheetName).Sort
                     .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A1:A" & LastRow))
-                    .Header = XlYesNoGuess.xlNo
+                    .Header = XlYesNoGuess.xlYes
                     .MatchCase = False
                     .Orientation = Constants.xlBoth
                     .SortMethod = XlSortMethod.xlPinYin
@@ -200,11 +205,12 @@ Partial Public Class Frm_LedgerVoucherFinal
             For a = 0 To Ary_DuplicatesLedgerName.Count - 1
                 Dim FilterLedgerName As String = Ary_DuplicatesLedgerName(a).ToString
                 Globals.ThisAddIn.Application.Rows("1:1").Select()
-                ' If the name is not in row 1, Find returns Nothing and Select throws. That ends
-                ' the loop through the outer Catch.
-                Globals.ThisAddIn.Application.Selection.Find(What:=FilterLedgerName, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn _
+                ' If the name is not in row 1, Find returns Nothing and that name is skipped.
+                Dim FoundHead As Object = Globals.ThisAddIn.Application.Selection.Find(What:=FilterLedgerName, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn _
                                :=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False,
-                               SearchFormat:=False).Select()
+                               SearchFormat:=False)
+                If FoundHead Is Nothing Then Continue For
+                FoundHead.Select()
                 Dim StrHead As Object = Globals.ThisAddIn.Application.Selection.Address
                 StrHead = GlobalVariable1.REMOVEALPHA(StrHead)
                 ' Field 3 is column C, the ledger name.
@@ -302,6 +308,7 @@ Partial Public Class Frm_LedgerVoucherFinal
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = PrevDisplayAlerts
 
     End Sub
 End Class
