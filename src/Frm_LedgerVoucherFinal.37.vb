@@ -164,7 +164,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                     For j As Integer = 1 To NoOfCols
                         With Globals.ThisAddIn.Application.Selection.Cells(i, j)
                             Try
-                                Globals.ThisAddIn.Application.Selection.Cells(i, j).value = -1 * Globals.ThisAddIn.Application.Selection.Cells(i, j).Value
+                                If Globals.ThisAddIn.Application.Selection.Cells(i, j).Value IsNot Nothing Then
+                                    Globals.ThisAddIn.Application.Selection.Cells(i, j).value = -1 * Globals.ThisAddIn.Application.Selection.Cells(i, j).Value
+                                End If
                             Catch ex As Exception
 
                             End Try
