@@ -154,6 +154,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             Next
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
