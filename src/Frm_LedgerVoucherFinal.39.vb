@@ -200,11 +200,12 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                     ' BASICORDERDATE and DATE arrive as yyyyMMdd, e.g. "20230405" becomes "05 " &
                     ' getMonthName("04") & " 2023". A missing element leaves the result Nothing,
-                    ' because VB compares Nothing equal to "". An element that is present but
-                    ' shorter than eight characters, empty included, throws again inside the catch
-                    ' and ends the whole voucher loop at the outer handler.
+                    ' because VB compares Nothing equal to "", and an empty order date does too.
+                    ' Otherwise an element shorter than eight characters, an empty DATE included,
+                    ' throws again inside the catch and ends the whole voucher loop at the outer
+                    ' handler.
                     Try
-                        If Not strOrderDate Is Nothing Or strOrderDate <> "" Then
+                        If Not strOrderDate Is Nothing AndAlso strOrderDate <> "" Then
                             strDate2 = CDate(strOrderDate.Substring(6, 2) & "/" & strOrderDate.Substring(4, 2) & "/" & strOrderDate.Substring(0, 4))
 
                             strDate2 = strOrderDate.Substring(6, 2) & " " & getMonthName(strOrderDate.Substring(4, 2)) & " " & strOrderDate.Substring(0, 4)
@@ -520,13 +521,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                             cnt = cnt + 1
 
 
-                            ' Pairs the nth accounting allocation under ALLINVENTORYENTRIES.LIST
-                            ' with the inventory entry at index n - 1. The pairing goes by
-                            ' position in document order, not by parent, and the Exit For means
-                            ' only that one index is read. When n - 1 is past the last inventory
-                            ' entry the loop body never runs, so the stock item, quantity, unit
-                            ' and rate from the previous allocation are written again.
-                            For ivCnt As Integer = cnt - 1 To xNodeSubList3.Count - 1
+                            ' Pairs each accounting allocation with the inventory entry that
+                            ' contains it. Entries that are not its parent are passed over, and
+                            ' the Exit For stops after the match.
+                            For ivCnt As Integer = 0 To xNodeSubList3.Count - 1
+                                If xNodeSubList3(ivCnt) IsNot xNodeSub2.ParentNode Then Continue For
                                 Stockitem1 = ""
                                 ActQty1 = ""
                                 Rate1 = ""
