@@ -30,7 +30,9 @@ Partial Public Class Frm_LedgerVoucherFinal
         gReFirstFld = Nothing
         gReSecFld = Nothing
 
+        Dim srcSheetName As String = Nothing
         Try
+            srcSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             gReFirstFld = ""
             gReSecFld = ""
             AppendSecTblList = New ArrayList
@@ -63,7 +65,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' below.
             gReSecFld = gReSecFld.Substring(0, gReSecFld.Length - 1)
             gReFirstFld = gReFirstFld.Substring(0, gReFirstFld.Length - 1)
-            gReSecFld = gReSecFld.Replace("sc_no,", Nothing)
+            gReSecFld = gReSecFld.Replace("[sc_no],", Nothing)
             ' Both the success path and the Catch turn ScreenUpdating back on.
             Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -77,12 +79,12 @@ Partial Public Class Frm_LedgerVoucherFinal
             Me.Close()
 
             Globals.ThisAddIn.Application.Cursor = Microsoft.Office.Interop.Excel.XlMousePointer.xlDefault
-        Catch
+        Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Me.Close()
             Globals.ThisAddIn.Application.Cursor = Microsoft.Office.Interop.Excel.XlMousePointer.xlDefault
             EndProgressBar()
-            MessageBox.Show("No records to Append", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(If(PriFileFldOrder.Count = 0, "No records to Append", ex.Message), "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ' Alerts are off so Delete does not ask the user to confirm; they are restored right
             ' after.
             Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -90,7 +92,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
             ' Only a sheet named with "Append" is removed, so the source sheet is kept if it is
             ' still the active one.
-            If (sheetname.Contains("Append")) Then
+            If (sheetname.Contains("Append")) AndAlso srcSheetName IsNot Nothing AndAlso sheetname <> srcSheetName Then
                 Globals.ThisAddIn.Application.ActiveSheet.Delete()
             End If
 
@@ -169,8 +171,11 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             Dim cnt As Integer = dS_SCHEMA.Rows.Count
             Dim i As Integer
+            For i = 0 To dtTables.Rows.Count - 1
+                If dtTables.Rows(i)("TABLE_NAME").ToString = tabname Then Exit For
+            Next
             For rowCnt As Integer = 0 To dS_SCHEMA.Rows.Count - 1 Step 1
-                If dtTables.Rows(i)("TABLE_TYPE").ToString = "TABLE" Then
+                If i < dtTables.Rows.Count AndAlso dtTables.Rows(i)("TABLE_TYPE").ToString = "TABLE" Then
                     Dim Dt2 As Object = dS_SCHEMA.Rows(rowCnt)("DATA_TYPE")
                     ' Columns whose type code is in none of these groups are left out of PriLst
                     ' and all gCF lists.
@@ -197,7 +202,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             cboAppendSecondaryFile.Items.Clear()
             Dim sSheetName As String = Nothing
 
-            For sheetIndex As Integer = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Count Step 1
+            For sheetIndex As Integer = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count Step 1
                 sSheetName = Globals.ThisAddIn.Application.Worksheets.Item(sheetIndex).Name
                 sSheetName = sSheetName.Replace("$", "")
                 sSheetName = sSheetName.Replace("'", "")
