@@ -47,6 +47,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             End With
 
         Catch ex As Exception
+            Exit Sub
         End Try
         '************************************* 
         'Step 1:
@@ -77,9 +78,11 @@ Partial Public Class Frm_LedgerVoucherFinal
             For i As Integer = 0 To Ary_VchNo.Count - 1
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("E:E").Select()
                 ' Find starts after the active cell, which is the previous match, and matches the
-                ' whole cell in column E. If a voucher is not found, Select fails and the outer
-                ' Try ends Step 2 for every voucher after it.
-                Globals.ThisAddIn.Application.Selection.Find(What:=Ary_VchNo.Item(i).ToString, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select()
+                ' whole cell in column E. If a voucher is not found, it is skipped and Step 2
+                ' goes on with the next voucher.
+                Dim FoundCell As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.Selection.Find(What:=Ary_VchNo.Item(i).ToString, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False)
+                If FoundCell Is Nothing Then Continue For
+                FoundCell.Select()
                 Dim FoundAddress As String = Globals.ThisAddIn.Application.Selection.Address
                 FoundAddress = REMOVENUMERIC(FoundAddress)
                 ' The inserted rows go just below the voucher's row. For example, a match at $E$7
@@ -132,11 +135,12 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Header matching ignores any character outside letters, digits and underscore, so
                 ' "Vch Number" and "VchNumber" count as the same header.
                 Sub_NameRe = System.Text.RegularExpressions.Regex.Replace(Sub_Name, "[^A-Za-z0-9_]", "")
+                OriginCell = 0
                 Try
                     Dim c As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                     Dim CValue As String = Nothing
                     For j As Integer = 1 To c
-                        CValue = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value
+                        CValue = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value)
                         CValue = System.Text.RegularExpressions.Regex.Replace(CValue, "[^A-Za-z0-9_]", "")
                         If CValue = Sub_NameRe Then
                             OriginCell = j
@@ -145,6 +149,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Next
                 Catch ex As Exception
                 End Try
+                If OriginCell = 0 Then Continue For
                 Globals.ThisAddIn.Application.Worksheets(Org_ShtNameStep4).Select()
                 Dim SelRange As Microsoft.Office.Interop.Excel.Range
                 ' The range starts at row 3, so row 2 always keeps its own value as the first
@@ -252,15 +257,15 @@ Partial Public Class Frm_LedgerVoucherFinal
                         Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
                         Globals.ThisAddIn.Application.Selection.Copy()
                         Globals.ThisAddIn.Application.Sheets(First_ShtName).Select()
-                        Globals.ThisAddIn.Application.ActiveSheet.Columns("C:C").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select()
                         Globals.ThisAddIn.Application.Selection.Insert(shift:=Microsoft.Office.Interop.Excel.XlDirection.xlToRight)
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                         Dim ruCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
-                        ' RC[8] is column J and RC[1] is the column just inserted at C, which
-                        ' holds column B of the inventory sheet. Where J on a row is empty, B
-                        ' takes the value from C.
-                        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=IF(RC[8]="""",RC[1],RC)"
+                        ' RC[8] is column J and RC[1] is column C, which now holds the original
+                        ' column B. Where J on a row is empty, B takes column B of the inventory
+                        ' sheet on the same row; otherwise it keeps the original value from C.
+                        Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=IF(RC[8]="""",'" & Inv_DeletedShtName & "'!RC,RC[1])"
 
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
                         Try
