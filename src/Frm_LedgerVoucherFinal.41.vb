@@ -10,10 +10,10 @@ Partial Public Class Frm_LedgerVoucherFinal
     Private Sub AddingListOfLedgers()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Conobj As Object = Nothing
+        Dim Recobj As Object = Nothing
         Try
             Dim Final_Qry1 As Excel.QueryTable
-            Dim Conobj As Object = Nothing
-            Dim Recobj As Object = Nothing
 
             Try
 
@@ -47,6 +47,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Recobj.CursorLocation = 3
                 Recobj.Open("Select $Name As [Name],$Parent As [Parent],$_PrimaryGroup As [PrimaryGroup] From ListofAllLedgers", Conobj, 1, 3)
             Catch ex As Exception
+                If Conobj IsNot Nothing Then Conobj.Close()
+                Conobj = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -81,6 +83,8 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' Refresh must run before the connection is closed, because the query table pulls its
             ' rows from the recordset.
             Final_Qry1.Refresh()
+            Recobj.Close()
+            Recobj = Nothing
             Conobj.Close()
             Conobj = Nothing
             Try
@@ -119,7 +123,15 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Try
+                If Conobj IsNot Nothing Then Conobj.Close()
+            Catch ex2 As Exception
 
+            End Try
+            Conobj = Nothing
+            Recobj = Nothing
         End Try
     End Sub
 End Class
