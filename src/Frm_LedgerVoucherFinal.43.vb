@@ -48,6 +48,9 @@ Partial Public Class Frm_LedgerVoucherFinal
                         Combine_Columns()
                     End If
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Close()
+                    Exit Sub
                 End Try
                 If msoffice = "Excel.Application.14" Then
                     Try
@@ -118,8 +121,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                             ' the sheet is addressed as [name$].
                             Dim qry As String = "Select [" & Replace(DB_Trendline5, "]", "") & "],[" & Replace(DB_Trendline7, "]", "") & "] from [" & tabname & "$]"
                             Dim da As New OleDbDataAdapter(qry, con)
-                            da.Fill(dtData)
-                            con.Close()
+                            Try
+                                da.Fill(dtData)
+                            Finally
+                                con.Close()
+                            End Try
                             Try
                                 If DB_Trendline20 = "DisplayForm" Then
                                     addTrendlineNewlogic(dtData)
@@ -127,6 +133,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                                     AddTrendLine()
                                 End If
                             Catch ex As Exception
+                                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End Try
                             ' AdditionalOptions runs whatever the output type is.
                             If DB_Trendline15 = "Chart" Then
@@ -135,7 +142,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                                 AdditionalOptions()
                             End If
                         Catch ex As Exception
-
+                            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End Try
                         EndPrb()
                     Else
@@ -205,20 +212,20 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End If
                 Next
                 For i As Long = 2 To row
-                    ' Cell values are converted to Integer. Blanks become 0 and fractions round to
-                    ' even: 12.5 gives 12, 13.5 gives 14. A value outside the Integer range raises
-                    ' before the inner Try and ends the whole loop through the outer Catch.
-                    Dim DR_Value As Integer
-                    Dim CR_Value As Integer
+                    ' Cell values are converted to Double. Blanks become 0. A value that cannot be
+                    ' converted raises before the inner Try and ends the whole loop through the
+                    ' outer Catch.
+                    Dim DR_Value As Double
+                    Dim CR_Value As Double
                     DR_Value = Globals.ThisAddIn.Application.Cells(i, d_n).value
                     CR_Value = Globals.ThisAddIn.Application.Cells(i, c_n).Value
                     Try
-                        ' Debit mode examples: DR 500, CR 300 gives 200. DR 0, CR 300 gives 300.
+                        ' Debit mode examples: DR 500, CR 300 gives -200. DR 0, CR 300 gives 300.
                         ' DR 500, CR 0 gives -500. DR -200, CR 0 stays -200.
                         If DB_Trendline4 = "Debit" Then
                             If DR_Value <> 0 And CR_Value <> 0 Then
-                                Dim Subst As Integer
-                                Subst = DR_Value - CR_Value
+                                Dim Subst As Double
+                                Subst = CR_Value - DR_Value
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = Subst
                             ElseIf DR_Value = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = CR_Value
@@ -231,7 +238,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                             End If
                         ElseIf DB_Trendline4 = "Credit" Then
                             If CR_Value <> 0 And DR_Value <> 0 Then
-                                Dim sibSt As Integer
+                                Dim sibSt As Double
                                 sibSt = CR_Value - DR_Value
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = sibSt
                             ElseIf CR_Value = 0 Then
@@ -254,6 +261,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 Close()
             Catch ex As Exception
+                Throw
             End Try
         End If
         Close()
