@@ -364,8 +364,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' before the common exit, so it restores the two application settings itself.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.UsedRange) = 0 And Globals.ThisAddIn.Application.ActiveSheet.Shapes.Count = 0 Then
                     Globals.ThisAddIn.Application.Worksheets(TransSheetName).Cells(1, 1).Value = "No Records available"
+                    GlobalVariable1.EndPrb()
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Me.Close()
                     Exit Sub
                 End If
             Catch ex As Exception
