@@ -54,8 +54,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' The clause starts with "Where", which becomes " and " so it can follow the
                 ' first-field condition. LCase also lowercases the values, to match the LCASE()
                 ' applied to character columns.
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ", 1, 1)
 
                 Try
                     CelValue = CelValue.trim()
@@ -80,7 +79,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End If
                     Ds1 = FillDataset(SamplingData, CommandType.Text, Nothing)
                 Catch ex As Exception
-
+                    Continue For
                 End Try
                 Try
 
@@ -212,7 +211,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     If IsDBNull(CntValue) Then
                         Qry_GroupBy = Qry_GroupBy & lineArray.GetValue(i).ToString() & " " & "IS NULL"
                     Else
-                        Qry_GroupBy = Qry_GroupBy & lineArray.GetValue(i).ToString() & " " & "=" & " " & "format('" & Replace(CStr(CntValue), "'", "''") & "'.'mm/dd/yyyy')" & ","
+                        Qry_GroupBy = Qry_GroupBy & lineArray.GetValue(i).ToString() & " " & "=" & " " & "format('" & Replace(CStr(CntValue), "'", "''") & "','mm/dd/yyyy')" & ","
                     End If
                 ElseIf isNumericField(lineArray.GetValue(i).ToString()) Then
                     If IsDBNull(CntValue) Then
