@@ -154,12 +154,16 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             My_Adapter = New Data.Odbc.OdbcDataAdapter(SQLString, MyOdbcConn)
 
-            My_Adapter.Fill(Dt1)
-            ' The connection is closed only when Fill succeeds. An exception skips this line.
-            MyOdbcConn.Close()
+            Try
+                My_Adapter.Fill(Dt1)
+            Finally
+                ' The connection is closed and disposed whether or not Fill succeeds.
+                MyOdbcConn.Close()
+                MyOdbcConn.Dispose()
+            End Try
 
             For Each row As DataRow In Dt1.Rows
-                If row.Item(0) = Nothing Then
+                If IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Continue For
                 End If
                 ' This is a case-sensitive substring test, so any name containing this text is
@@ -204,11 +208,15 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             My_Adapter = New Data.Odbc.OdbcDataAdapter(SQLString, MyOdbcConn)
 
-            My_Adapter.Fill(Dt1)
-            MyOdbcConn.Close()
+            Try
+                My_Adapter.Fill(Dt1)
+            Finally
+                MyOdbcConn.Close()
+                MyOdbcConn.Dispose()
+            End Try
 
             For Each row As DataRow In Dt1.Rows
-                If row.Item(0) = Nothing Then
+                If IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Continue For
                 End If
                 If row.Item(0).ToString.Contains("Profit & Loss A/c") Then
@@ -250,11 +258,15 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             My_Adapter = New Data.Odbc.OdbcDataAdapter(SQLString, MyOdbcConn)
 
-            My_Adapter.Fill(Dt1)
-            MyOdbcConn.Close()
+            Try
+                My_Adapter.Fill(Dt1)
+            Finally
+                MyOdbcConn.Close()
+                MyOdbcConn.Dispose()
+            End Try
 
             For Each row As DataRow In Dt1.Rows
-                If row.Item(0) = Nothing Then
+                If IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Continue For
                 End If
                 If row.Item(0).ToString.Contains("Profit & Loss A/c") Then
