@@ -20,6 +20,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 SecFileFldOrder.Clear()
                 ' This inner Try is per sheet, so a failing sheet is skipped and the loop goes on
                 ' to the next one.
+                Dim oledbcon As New OleDbConnection
                 Try
                     lastRow = Globals.ThisAddIn.Application.Worksheets(cboAppendSecondaryFile.Items(i).ToString).UsedRange.Columns.Count
                     ' Row 1 cells are read as field names. Empty header cells are left out.
@@ -32,7 +33,6 @@ Partial Public Class Frm_LedgerVoucherFinal
                     lstSelFlds.Items.Clear()
                     PriLst.Clear()
                     Seclst.Clear()
-                    Dim oledbcon As New OleDbConnection
                     Dim dta1 As New DataTable
                     Dim dtaPri, dtasel As New DataTable
                     oledbcon = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;" & _
@@ -55,6 +55,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Else
                         setabname = setabname + "$"
                     End If
+                    r = 0
+                    For t As Integer = 0 To dta1.Rows.Count - 1
+                        If dta1.Rows(t)("TABLE_NAME").ToString = setabname Then r = t
+                    Next t
                     dtaPri = oledbcon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, setabname, Nothing})
                     Dim PriCount As Integer = dtaPri.Rows.Count
                     dtasel = oledbcon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
@@ -127,6 +131,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     oledbcon.Close()
 abs:
                 Catch ex As Exception
+                Finally
+                    oledbcon.Close()
                 End Try
             Next i
         Catch ex As Exception
