@@ -33,9 +33,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ocon.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
-                ' A failed connection returns without a message, after ending the progress bar and
-                ' restoring screen updating.
+                ' A failed connection shows a message and returns, after ending the progress bar and
+                ' restoring alerts and screen updating.
                 EndProgressBar()
+                MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -60,6 +62,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
 
             Catch ex As Exception
+                ocon.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -78,27 +82,32 @@ Partial Public Class Frm_LedgerVoucherFinal
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Dim sEndSheetName As String = "EndYear"
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sEndSheetName
-            Catch ex As Exception
-                ' "EndYear" can already exist in the workbook, so the current millisecond (0 to
-                ' 999) is appended instead. A second name clash throws to the outer handler. The
-                ' chosen name is kept so that this same sheet is deleted at the end.
-                sEndSheetName = "EndYear_" & Now.Millisecond
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sEndSheetName
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = sEndSheetName
+                Catch ex As Exception
+                    ' "EndYear" can already exist in the workbook, so the current millisecond (0 to
+                    ' 999) is appended instead. A second name clash throws to the outer handler. The
+                    ' chosen name is kept so that this same sheet is deleted at the end.
+                    sEndSheetName = "EndYear_" & Now.Millisecond
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = sEndSheetName
+                End Try
+
+                Try
+                    Delimiters()
+                Catch ex As Exception
+
+                End Try
+
+                ' The query table writes field names to row 1 and one row per returned record below
+                ' it, starting at A1. The recordset and connection are closed after Refresh has
+                ' pulled the data, or when any step here fails.
+                dtabselect = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New Data.DataSet()
+                dtabselect.Refresh()
+            Finally
+                oRecordSet.Close()
+                ocon.Close()
             End Try
-
-            Try
-                Delimiters()
-            Catch ex As Exception
-
-            End Try
-
-            ' The query table writes field names to row 1 and one row per returned record below
-            ' it, starting at A1. The connection is closed only after Refresh has pulled the data.
-            dtabselect = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New Data.DataSet()
-            dtabselect.Refresh()
-            ocon.Close()
 
             ocon = Nothing
             Try
@@ -291,13 +300,19 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' sheet.
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sEndSheetName).delete
 
-                ' DisplayAlerts is turned back on only on this path and in the catch below.
+                ' From here on, DisplayAlerts is turned back on only on this path and in the catch below.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Catch ex As Exception
-                ' A failure while shaping the sheet leaves the temporary sheet in the workbook.
+                ' A failure while shaping the sheet removes the temporary sheet if it is still there.
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sEndSheetName).delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
             End Try
         Catch ex As Exception
             ' The outer handler only ends the progress bar. Alerts and screen updating keep
