@@ -133,6 +133,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -149,8 +151,6 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ' entries.
                     rs.Open("Select " & OdbcColumn & " from  " & OdbcFromTable & " where $_TotalVouchers > 0", db, 1, 3)
 
-                    db = rs
-
                     Try
                         HttpReplace()
                     Catch ex As Exception
@@ -158,6 +158,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -171,6 +173,8 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -183,8 +187,6 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                     rs.Open("Select " & OdbcColumn & " from  " & OdbcFromTable & " where $_TotalVouchers > 0", db, 1, 3)
 
-                    db = rs
-
                     Try
                         HttpReplace()
                     Catch ex As Exception
@@ -192,6 +194,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -222,6 +226,8 @@ Partial Public Class Frm_LedgerVoucherFinal
             qtLoadLedger.Refresh(BackgroundQuery:=False)
             rs.Close()
             rs = Nothing
+            db.Close()
+            db = Nothing
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -260,7 +266,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End If
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
-                Globals.ThisAddIn.Application.Sheets("LoadLedger").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 ' With alerts off, the delete runs without asking for confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
