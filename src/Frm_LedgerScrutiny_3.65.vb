@@ -135,8 +135,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         ' The branch is picked from the escaped Ledger built above, so this must
                         ' run before Ledger changes again. Every "?" and U+FFFD character in the
                         ' whole response, not only those inside ledger names, becomes the one
-                        ' accented letter of that branch. A name holding "&" becomes "&amp;",
-                        ' matches none of these and falls to the Else branch.
+                        ' accented letter of that branch. A name holding "&" and no listed
+                        ' accented letter matches none of these and falls to the Else branch.
                         If Ledger.Contains("&#194;") Then
                             Try : response = response.Replace("?", "Â") : Catch exx As Exception : End Try
                             Try : response = response.Replace("�", "Â") : Catch exx As Exception : End Try
@@ -346,7 +346,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End If
                         Catch ex As Exception
                             ' A DATE shorter than 8 characters throws here as well. That exception
-                            ' reaches the empty handler at the end of the ledger, and the rest of
+                            ' reaches the handler at the end of the ledger, and the rest of
                             ' this ledger's vouchers are not read.
                             txglrefnodate = txgldate.Substring(6, 2) & " " & getMonthName(txgldate.Substring(4, 2)) & " " & txgldate.Substring(0, 4)
                         End Try
@@ -632,7 +632,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                 Catch ex As Exception
-
+                    MessageBox.Show("Error reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
