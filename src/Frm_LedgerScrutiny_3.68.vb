@@ -31,11 +31,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ledger = item.ToString
                 ' The checks below run in turn from top to bottom, so a name holding several of
                 ' these characters has every one rewritten.
-                If Ledger.Contains("&") Then
+                If Ledger.Contains("&") Or Ledger.Contains("<") Then
                     Try
-                        ' The name goes into the element text of CHILDOF, where a bare "&" would
-                        ' make the request malformed XML.
-                        Ledger = Ledger.Replace("&", "&amp;")
+                        ' The name goes into the element text of CHILDOF, where a bare "&" or "<"
+                        ' would make the request malformed XML.
+                        Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                     Catch ex As Exception
 
                     End Try
@@ -597,11 +597,10 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                 ' In VB a String compared with Nothing is also true for "". An empty response
-                ' therefore ends the whole run here without creating a worksheet, not just this
-                ' ledger.
+                ' therefore skips just this ledger, and the run goes on with the next one.
                 If XMLFromTally = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
 
