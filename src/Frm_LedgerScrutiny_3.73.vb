@@ -591,12 +591,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' With VB string comparison, an empty response also equals Nothing. Either one
-                ' ends the run for all remaining ledgers, not just this one. A Nothing response
+                ' skips this ledger and the run moves on to the next. A Nothing response
                 ' reaches this point because the Replace calls above throw into their empty
                 ' catches.
                 If responseData = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -949,7 +949,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Could not read all transactions of " & Ledger & ": " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
                 ' This cleanup pass keeps only digits and "." in both amount columns. For example,
@@ -1204,7 +1204,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             Next
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show("Error while creating ledger sheets: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
