@@ -33,11 +33,11 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 Ledger = ss.ToString
                 ' Each check below runs in turn, so every listed character found is rewritten. "&"
-                ' is escaped and double quotes are dropped because the name goes inside a quoted
-                ' CHILDOF value in the XML request. The accented letters are sent as numeric
+                ' and "<" are escaped and double quotes are dropped because the name goes inside a
+                ' quoted CHILDOF value in the XML request. The accented letters are sent as numeric
                 ' character references.
-                If Ledger.Contains("&") Then
-                    Try : Ledger = Ledger.Replace("&", "&amp;") : Catch exx As Exception : End Try
+                If Ledger.Contains("&") Or Ledger.Contains("<") Then
+                    Try : Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;") : Catch exx As Exception : End Try
                 End If
                 If Ledger.Contains("""") Then
                     Try : Ledger = Ledger.Replace("""", "") : Catch exx As Exception : End Try
