@@ -31,9 +31,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             ' Each check below runs in turn, so every listed character found is rewritten. Keep
             ' this order in step with the decode chain after the request.
-            If Ledger.Contains("&") Then
+            If Ledger.Contains("&") Or Ledger.Contains("<") Then
                 Try
-                    Ledger = Ledger.Replace("&", "&amp;")
+                    Ledger = Ledger.Replace("&", "&amp;").Replace("<", "&lt;")
                 Catch ex As Exception
                 End Try
             End If
@@ -887,9 +887,9 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' The numeric references from the escape chain and "&amp;" are turned
-                            ' back into their characters for column B.
-                            Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m As Match) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&amp;", "&")
+                            ' The numeric references from the escape chain, "&lt;" and "&amp;" are
+                            ' turned back into their characters for column B.
+                            Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m As Match) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&lt;", "<").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
