@@ -115,6 +115,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Throw
             End Try
 
+            rs.Close()
             cn.Close()
             cn = Nothing
             '============================================================================
@@ -205,6 +206,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' Every exception above is caught, so this line runs after both success and handled
         ' failures.
