@@ -45,8 +45,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains(Chr(34)) Then
                 Try
-                    ' Double quotes are dropped from the name rather than escaped.
-                    Ledger = Ledger.Replace(Chr(34), "")
+                    ' Double quotes are sent as the entity "&quot;", so the name stays whole.
+                    Ledger = Ledger.Replace(Chr(34), "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -238,6 +238,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Else
                 Ledger = Ledger
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
             Try
 
@@ -632,11 +633,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                     End Try
                 End If
             Catch ex As Exception
-                ' The loop is not left here. Processing continues below with whatever Response
-                ' holds at this point.
+                ' After the message, the loop moves on to the next ledger.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Continue For
             End Try
             Try
                 GlobalVariable1.HttpReplace()
@@ -869,7 +870,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' dropped. A text shorter than 6 characters throws here, is
                                 ' caught, and adds no entry for that voucher.
                                 VchNumber_LV = VchNumber_LV.Remove(0, 6)
-                                VchNumber_LV = VchNumber_LV.Trim().Remove(VchNumber_LV.Length - 1)
+                                VchNumber_LV = VchNumber_LV.Trim().Remove(VchNumber_LV.Trim().Length - 1)
                             Else
                                 VchNumber_LV = "-"
 
@@ -926,9 +927,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' Only the "&amp;" escape is reverted for display. Numeric references
-                            ' such as "&#194;" stay in the ledger name shown in column B.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Column B shows the ledger name as listed, before any escaping.
+                            Ledger = SCName.ToString
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
@@ -1222,11 +1222,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End Try
             End If
 
-            ' Calling AutoFilter without arguments toggles the filter arrows. The state left on
-            ' the sheet depends on how many times it has run here, including the call inside the
-            ' Else branch.
+            ' Calling AutoFilter without arguments toggles the filter arrows, so it is called
+            ' here only when the sheet has no filter yet.
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-            Globals.ThisAddIn.Application.Selection.AutoFilter()
+            If Not Globals.ThisAddIn.Application.ActiveSheet.AutoFilterMode Then
+                Globals.ThisAddIn.Application.Selection.AutoFilter()
+            End If
 
         Next
 
