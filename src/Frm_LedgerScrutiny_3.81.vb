@@ -30,7 +30,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     ''' For each ledger name in Ary_GSTLiabilities4Ledgers, this requests that ledger's vouchers and
     ''' flattens their entries into DGV_DisplayExt, one row per entry. It then copies the grid to a
     ''' new worksheet named after the ledger. A failed field or list leaves cells empty, while an
-    ''' error outside the inner Try blocks ends the run with no message.
+    ''' error outside the inner Try blocks ends the run with a message.
     ''' </summary>
     Private Sub GSTLiabilitiesDuringYear_SepWSLogic()
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -1217,7 +1217,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End If
             Next
         Catch ex As Exception
-
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
