@@ -26,7 +26,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Ledger = Item.ToString
             ' Each check below runs in turn, so every listed character found is replaced.
             ' The name is placed inside XML element text, so a bare "&" would make the request
-            ' invalid.
+            ' invalid, and a double quote is sent as "&quot;" so the name stays whole.
             If Ledger.Contains("&") = True Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -35,7 +35,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") = True Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             End If
@@ -197,6 +197,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Else
                 Ledger = Ledger
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             Try
 
                 ' The dates are sent as day/month/year with no zero padding. Day 5 of month 4
@@ -484,12 +485,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 End If
 
             Catch ex As Exception
-                ' After the message, the loop goes on with this ledger, and MyXMLResponse may
-                ' still be Nothing.
+                ' After the message, the loop moves on to the next ledger.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -700,8 +701,8 @@ JMP_Prcd:
                     ' Rows are joined by position: index k picks the k-th entry of each of the six
                     ' lists, so each list must stay in the same order as the date nodes. The lists
                     ' are created fresh for each ledger. An index past the end of the account list
-                    ' throws here, outside the per-cell Try, and the outer catch then drops the
-                    ' rest of this ledger's rows.
+                    ' throws here, outside the per-cell Try, and the outer catch then names this
+                    ' ledger in a message and drops the rest of its rows.
                     For k = 0 To Dspvchdate_NL.Count - 1
                         Dim ChkPoint As String = Ary_Dspvchledaccount(k).ToString
                         ' The comparison ignores case. It keeps entries whose account is CASH, or
@@ -713,11 +714,10 @@ JMP_Prcd:
                             Catch ex As Exception
                             End Try
                             Try
-                                ' Only "&amp;" is turned back into "&". A name changed to a
-                                ' numeric character reference is shown with the reference text.
-                                ' Ledger is changed in place, so later uses in this pass see the
+                                ' The ledger name is shown as listed, before any escaping. Ledger
+                                ' is changed in place, so later uses in this pass see the
                                 ' restored name.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                Ledger = Item.ToString
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
                             End Try
@@ -746,6 +746,7 @@ JMP_Prcd:
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Error in reading " & Item.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Next
         GFName = "CashCrInCapitalAcct"
