@@ -508,10 +508,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' entity codes.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' A VB comparison with Nothing is also true for an empty string. An empty response
-                ' ends the whole run: later ledgers are not fetched and no sheet is created.
+                ' skips this ledger and the run moves on to the next one.
                 If XMLResponse = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub
+                    Continue For
                 Else
                     Try
                         Dim strInput As String = XMLResponse
