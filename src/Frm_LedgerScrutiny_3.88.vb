@@ -504,12 +504,11 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In VB an empty string also equals Nothing, so an empty reply ends the whole
-                ' method. Ledgers after this one are not fetched and no sheet is written, even for
-                ' rows already collected.
+                ' In VB an empty string also equals Nothing, so an empty reply skips this ledger
+                ' and the loop moves on to the next one.
                 If strresponse = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim strref As String = strresponse
