@@ -478,11 +478,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 GlobalVariable1.EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB, comparing a string to Nothing with "=" is also true for "". An empty
-                ' response therefore ends the method too, discarding rows already gathered from
-                ' earlier ledgers, and no sheet is written.
+                ' response therefore skips this ledger, keeping rows already gathered from
+                ' earlier ledgers.
                 If response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
