@@ -30,7 +30,7 @@ Partial Public Class Frm_LedgerScrutiny_3
         ' name.
         For Each especialDate As Object In Ary_FixedAssetsSoldDuringYearLedgers
             Ledger = especialDate.ToString
-#Region "Replacing the & and double quotos with blank"
+#Region "Escaping the & and double quotes"
 
             ' Each check below runs in turn, so every listed character found is rewritten.
             If Ledger.Contains("&") Then
@@ -44,9 +44,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             End If
             If Ledger.Contains("""") Then
                 Try
-                    ' Double quotes are dropped rather than escaped, so the ledger is requested
-                    ' under its name without quotes.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are sent as "&quot;", so the ledger is requested under its
+                    ' whole name.
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -237,6 +237,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Else
                 Ledger = Ledger
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
 #End Region
             Try
@@ -745,7 +746,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' spaces keeps characters 7 to 11. Text shorter than six
                                 ' characters throws, and that voucher number is not added.
                                 Vch_Number = Vch_Number.Remove(0, 6)
-                                Vch_Number = Vch_Number.Trim.Remove(Vch_Number.Length - 1)
+                                Vch_Number = Vch_Number.Trim.Remove(Vch_Number.Trim.Length - 1)
                             Else
                                 Vch_Number = "-"
                             End If
@@ -793,9 +794,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' The escaped "&" is turned back into "&" for display. Before this
-                            ' point Ledger still holds "&amp;", including in the progress message.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' The ledger name is shown as listed. Before this point Ledger still
+                            ' holds the escaped name, including in the progress message.
+                            Ledger = especialDate.ToString
                             DGV_LedVch_Summary.Rows(Me.DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
