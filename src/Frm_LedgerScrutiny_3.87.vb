@@ -41,7 +41,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_InvestmentHavingCash4Ledgers.Add(i(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
