@@ -5,7 +5,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
     Private Sub ExpensesThroughCash4Ledgers()
         Try
-            ' Cleared first, so a swallowed failure leaves the list empty or partly filled.
+            ' Cleared first, so a failure leaves the list empty or partly filled.
             Ary_ExpensesThroughCash4Ledgers.Clear()
             Dim Tally_Connection As New OdbcConnection
             Dim MyTable As New DataTable
@@ -38,7 +38,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
