@@ -8,7 +8,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     Inherits System.Windows.Forms.Form
     Private Sub GSTLiabilities4Ledgers()
         Try
-            ' Cleared first, so any failure below, which the outer Try swallows, leaves the list
+            ' Cleared first, so any failure below, which the outer Try shows, leaves the list
             ' empty rather than stale.
             Me.Ary_GSTLiabilities4Ledgers.Clear()
             Dim ODBCCon As Odbc.OdbcConnection = New Odbc.OdbcConnection
@@ -43,6 +43,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -44,7 +44,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
