@@ -208,6 +208,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     ' RequestXML is rebuilt for each ledger before Response_TallyRequest is
                     ' called, so each request carries only the current ledger name.

@@ -219,6 +219,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     ' The dates are built from Day/Month/Year with no zero padding and wrapped in

@@ -202,6 +202,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     ' The dates are built as day/month/year with no zero padding, so day 5 of
