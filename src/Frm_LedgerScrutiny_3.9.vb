@@ -152,6 +152,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         WINCER_PF.processThread.Close()
     End Sub

@@ -165,8 +165,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
         Catch ex As Exception
             ' Errors after the connection and query steps end here, so the progress bar is always
-            ' closed.
+            ' closed and the error is shown.
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         processThread.Close()
