@@ -778,8 +778,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                     Dim ledger_cash As String = Nothing
                     ' The count of date nodes sets how many rows are read from every list. A list
-                    ' with fewer entries throws inside the loop, and the outer Catch ends this
-                    ' ledger.
+                    ' with fewer entries throws inside the loop, and the outer Catch names this
+                    ' ledger in a message and ends it.
                     For i As Integer = 0 To nodetotal.Count - 1
                         ledger_cash = Ary_VchLedAccount(i).ToString
                         ' A row is kept only when its account is CASH, compared
@@ -830,7 +830,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Next
             Catch ex As Exception
                 EndProgressBar()
-
+                MessageBox.Show("Error in reading " & especialDate.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Next
 
