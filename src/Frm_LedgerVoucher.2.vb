@@ -100,7 +100,7 @@ Partial Public Class Frm_LedgerVoucher
 
             System.IO.File.WriteAllLines(pfFolderPath + "\WINCER\T_CAAT\test_Db.XML", filtered)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class
