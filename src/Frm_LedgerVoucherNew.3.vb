@@ -3,8 +3,9 @@ Partial Public Class Frm_LedgerVoucherNew
     Inherits System.Windows.Forms.Form
 
     Private Sub Btn_criteria_Click(sender As Object, e As EventArgs) Handles Btn_criteria.Click
-        Dim frmCriteria As New Frm_DayBookcriteria()
-        frmCriteria.ShowDialog()
+        Using frmCriteria As New Frm_DayBookcriteria()
+            frmCriteria.ShowDialog()
+        End Using
         ' ShowDialog blocks, so this reads the query only after the criteria dialog closes.
         Txt_Criteria.Text = GlobalVariable1.Ext_Qry
     End Sub
@@ -74,7 +75,7 @@ Partial Public Class Frm_LedgerVoucherNew
 
             File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML", linesList)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
