@@ -12,7 +12,7 @@ Partial Public Class Frm_LedgerVoucher
     ''' text box.
     ''' </summary>
     Private Sub GettingActiveFinYearStart()
-        ' These stay off for the whole load. The early exits below turn screen updating back on.
+        ' These stay off for the whole load and are turned back on at every exit.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
@@ -45,6 +45,7 @@ Partial Public Class Frm_LedgerVoucher
                 ' method stops.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -61,8 +62,10 @@ Partial Public Class Frm_LedgerVoucher
                 objRs.CursorLocation = 3
                 objRs.Open("Select " & strCompField & " from  " & strTableName & " ", objConn, 1, 3)
             Catch ex As Exception
+                objConn.Close()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -90,10 +93,17 @@ Partial Public Class Frm_LedgerVoucher
             ' records from row 2 down.
             oQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            oQt.Refresh()
-            ' The connection is closed only after Refresh, because Refresh reads the recordset
-            ' that depends on it.
-            objConn.Close()
+            ' The recordset and connection are closed only after Refresh, because Refresh reads
+            ' the recordset that depends on the connection. A failed Refresh removes the sheet.
+            Try
+                oQt.Refresh()
+            Catch
+                objTempSheet.delete
+                Throw
+            Finally
+                objRs.Close()
+                objConn.Close()
+            End Try
             objConn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -258,7 +268,7 @@ Partial Public Class Frm_LedgerVoucher
                     ' The value is read through the clipboard, so it arrives as the text Excel
                     ' displays for the cell. Whatever the user had on the clipboard is replaced.
                     Dim strVal As String = Clipboard.GetText
-                    Txt_StartingPeriod.Text = strVal
+                    Txt_StartingPeriod.Text = strVal.TrimEnd(ControlChars.Cr, ControlChars.Lf)
                 Catch ex As Exception
 
                 End Try
@@ -276,15 +286,21 @@ Partial Public Class Frm_LedgerVoucher
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
-                ' An error anywhere in the formatting still ends the progress bar and turns alerts
-                ' back on.
+                ' An error anywhere in the formatting still removes the temporary sheet, ends the
+                ' progress bar and turns alerts back on.
                 EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 End Class
