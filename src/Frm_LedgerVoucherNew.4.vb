@@ -72,6 +72,7 @@ Partial Public Class Frm_LedgerVoucherNew
 
                 End Try
             Catch ex As Exception
+                cn.Close()
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -105,11 +106,14 @@ Partial Public Class Frm_LedgerVoucherNew
             End With
             GlobalVariable1.cDs = New DataSet()
             ' Refresh writes field names to row 1 and one row per company from row 2.
-            wsQueryTable.Refresh()
-
-            ' The connection is closed only after Refresh, because the query table reads from the
-            ' open recordset.
-            cn.Close()
+            ' The recordset and connection are closed only after Refresh, because the query table
+            ' reads from the open recordset.
+            Try
+                wsQueryTable.Refresh()
+            Finally
+                rs.Close()
+                cn.Close()
+            End Try
             cn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -342,6 +346,7 @@ Partial Public Class Frm_LedgerVoucherNew
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
     End Sub
