@@ -47,6 +47,7 @@ Partial Public Class Frm_LedgerVoucherNew
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -75,6 +76,7 @@ Partial Public Class Frm_LedgerVoucherNew
                 cn.Close()
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -107,9 +109,12 @@ Partial Public Class Frm_LedgerVoucherNew
             GlobalVariable1.cDs = New DataSet()
             ' Refresh writes field names to row 1 and one row per company from row 2.
             ' The recordset and connection are closed only after Refresh, because the query table
-            ' reads from the open recordset.
+            ' reads from the open recordset. A failed Refresh removes the sheet.
             Try
                 wsQueryTable.Refresh()
+            Catch
+                objTempSheet.delete
+                Throw
             Finally
                 rs.Close()
                 cn.Close()
@@ -337,7 +342,12 @@ Partial Public Class Frm_LedgerVoucherNew
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
+                ' An error while shaping the sheet still removes the temporary sheet.
                 GlobalVariable1.EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -346,6 +356,7 @@ Partial Public Class Frm_LedgerVoucherNew
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
