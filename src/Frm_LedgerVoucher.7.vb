@@ -83,6 +83,7 @@ Partial Public Class Frm_LedgerVoucher
                 Catch ex As System.Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -95,6 +96,7 @@ Partial Public Class Frm_LedgerVoucher
                 Catch ex As System.Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
             End If
@@ -122,6 +124,7 @@ Partial Public Class Frm_LedgerVoucher
                 ' then closes.
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 If localConnection IsNot Nothing Then localConnection.Close()
                 Me.Close()
                 Exit Sub
@@ -333,7 +336,12 @@ Partial Public Class Frm_LedgerVoucher
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
+                ' An error while shaping the sheet still removes the temporary sheet.
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(endYearSheetName).delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
