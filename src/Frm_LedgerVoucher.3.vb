@@ -14,9 +14,9 @@ Partial Public Class Frm_LedgerVoucher
     End Sub
 
     Private Sub Btn_criteria_Click(sender As Object, e As EventArgs) Handles Btn_criteria.Click
-        Dim criteria As Frm_DayBookcriteria
-        criteria = New Frm_DayBookcriteria
-        criteria.ShowDialog()
+        Using criteria As New Frm_DayBookcriteria
+            criteria.ShowDialog()
+        End Using
         ' Ext_Qry is read only after the modal dialog closes, so whatever it holds then becomes
         ' the criteria text.
         Txt_Criteria.Text = Ext_Qry
@@ -202,6 +202,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim k As Integer = 1
@@ -210,8 +212,11 @@ Partial Public Class Frm_LedgerVoucher
                 rs.CursorLocation = 3
                 rs.Open("Select " & fld & " from " & " " & tbl & " where " & "" & criteria & "", cn, 1, 3)
             Catch ex As Exception
+                cn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -225,8 +230,12 @@ Partial Public Class Frm_LedgerVoucher
             End Try
             cnt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet()
-            cnt.Refresh(BackgroundQuery:=False)
-            cn.Close()
+            Try
+                cnt.Refresh(BackgroundQuery:=False)
+            Finally
+                rs.Close()
+                cn.Close()
+            End Try
             cn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
