@@ -49,6 +49,7 @@ Partial Public Class Frm_LedgerVoucherNew
                     ' A connection failure returns without any message to the user.
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -60,6 +61,7 @@ Partial Public Class Frm_LedgerVoucherNew
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -87,9 +89,11 @@ Partial Public Class Frm_LedgerVoucherNew
             Catch ex As Exception
                 ' Any failure to open the query is reported as the package not being open or no
                 ' company being selected, and the form closes.
+                oConn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Me.Close()
                 Exit Sub
             End Try
@@ -119,12 +123,19 @@ Partial Public Class Frm_LedgerVoucherNew
             With qExcel
                 GlobalVariable1.cDs = New DataSet()
                 objmypivottable = qExcel
-                objmypivottable.Refresh()
+                ' The recordset and connection are closed only after Refresh, because Refresh
+                ' reads from the open recordset. A failed Refresh removes the sheet.
+                Try
+                    objmypivottable.Refresh()
+                Catch
+                    objTempSheet.delete()
+                    Throw
+                Finally
+                    oRs.Close()
+                    oConn.Close()
+                End Try
             End With
 
-            ' The connection is closed only after Refresh, because Refresh reads from the open
-            ' recordset.
-            oConn.Close()
             oConn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -310,9 +321,12 @@ Partial Public Class Frm_LedgerVoucherNew
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
-                ' A failure anywhere in the layout steps leaves the temporary sheet in the
-                ' workbook.
+                ' A failure anywhere in the layout steps still removes the temporary sheet.
                 GlobalVariable1.EndProgressBar()
+                Try
+                    objTempSheet.delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -321,6 +335,8 @@ Partial Public Class Frm_LedgerVoucherNew
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
 
     End Sub
 End Class
