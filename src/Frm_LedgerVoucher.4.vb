@@ -337,7 +337,7 @@ Partial Public Class Frm_LedgerVoucher
 
             ' The temporary sheet becomes the active sheet, and the query table is placed on it at
             ' A1.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' A failed rename is ignored, so the sheet keeps Excel's default name.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LoadLedger"
@@ -393,7 +393,7 @@ Partial Public Class Frm_LedgerVoucher
 
                 ' DisplayAlerts was set to False above, so the delete runs without a confirmation
                 ' prompt.
-                Globals.ThisAddIn.Application.Sheets("LoadLedger").Select()
+                tmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -136,7 +136,7 @@ Partial Public Class Frm_LedgerVoucherNew
                         Chk_Ext_VchType.Items.Add(s)
                     Next
                 End If
-                Globals.ThisAddIn.Application.Sheets("LoadLedger").Select()
+                LoadSheet.Select()
                 ' DisplayAlerts is False, so the temporary sheet is deleted without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

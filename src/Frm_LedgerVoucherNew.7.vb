@@ -98,7 +98,7 @@ Partial Public Class Frm_LedgerVoucherNew
             End Try
 
             'Add a sheet.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             ' If the rename fails, the sheet keeps the name Excel gave it.
             Try
@@ -176,7 +176,7 @@ Partial Public Class Frm_LedgerVoucherNew
 
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                tmpSheet.Select()
                 ' DisplayAlerts was set to False above, so Excel deletes the sheet without asking
                 ' for confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -204,7 +204,7 @@ Partial Public Class Frm_LedgerVoucherNew
                     HttpReplace()
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -252,7 +252,7 @@ Partial Public Class Frm_LedgerVoucherNew
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     Globals.ThisAddIn.Application.DisplayAlerts = True
