@@ -39,6 +39,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     cConn.Open("DSN=TallyODBC_9000;")
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End Try
@@ -48,6 +49,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     cConn.Open("DSN=TallyODBC64_9000;")
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End Try
@@ -72,8 +74,10 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
 
             Catch ex As Exception
+                cConn.Close()
                 HttpReplace()
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -101,11 +105,22 @@ Partial Public Class Frm_LedgerVoucherFinal
             End Try
 
             ' The query table takes the open recordset as its source and writes it from A1 of the
-            ' new sheet. Refresh runs before the connection is closed because it reads rows
-            ' through that connection.
-            ee = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(rs, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            ee.Refresh()
+            ' new sheet. Refresh runs before the recordset and connection are closed because it
+            ' reads rows through them. If it fails, they are closed and the new sheet is deleted.
+            Try
+                ee = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(rs, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+                cDs = New DataSet
+                ee.Refresh()
+            Catch ex As Exception
+                rs.Close()
+                cConn.Close()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
+                EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End Try
+            rs.Close()
             cConn.Close()
             cConn = Nothing
 
