@@ -239,7 +239,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                         ElseIf DB_Trendline4 = "Credit" Then
                             If CR_Value <> 0 And DR_Value <> 0 Then
                                 Dim sibSt As Double
-                                sibSt = CR_Value - DR_Value
+                                sibSt = DR_Value - CR_Value
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = sibSt
                             ElseIf CR_Value = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = DR_Value
