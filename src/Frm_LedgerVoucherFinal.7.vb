@@ -101,7 +101,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' The query table writes field names to row 1 and one row per returned record below
                 ' it, starting at A1. The recordset and connection are closed after Refresh has
                 ' pulled the data, or when any step here fails.
-                dtabselect = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                dtabselect = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New Data.DataSet()
                 dtabselect.Refresh()
             Finally
