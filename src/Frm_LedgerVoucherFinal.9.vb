@@ -157,6 +157,8 @@ Partial Public Class Frm_LedgerVoucherFinal
         If Trim(Txt_Containing.Text) = "" Then
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -192,7 +194,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 If Chk_PrimaryGroup.Checked = True Then
                     Dim PrimaryGroupList As String = Nothing
                     ' When the group filter is on, a group must be selected. Otherwise ToString
-                    ' throws, the outer Catch swallows it, and the list stays empty.
+                    ' throws, the outer Catch reports it, and the list stays empty.
                     PrimaryGroupList = Cb_PrimaryGroupList.SelectedItem.ToString
                     ' "All" means no primary group condition is added.
                     If PrimaryGroupList = "All" Then
@@ -210,9 +212,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
 
-                dAdapter.Fill(oTable)
-
-                oConn.Close()
+                Try
+                    dAdapter.Fill(oTable)
+                Finally
+                    oConn.Close()
+                End Try
 
                 ' Loop through all the table collection, 
                 ' one-by-one.
@@ -235,6 +239,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -280,9 +285,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
 
-                dAdapter.Fill(oTable)
-
-                oConn.Close()
+                Try
+                    dAdapter.Fill(oTable)
+                Finally
+                    oConn.Close()
+                End Try
 
                 ' Loop through all the table collection, 
                 ' one-by-one.
@@ -302,7 +309,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Ext_Revenue.Checked = True Then
             Try
@@ -352,9 +359,11 @@ Partial Public Class Frm_LedgerVoucherFinal
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
 
-                dAdapter.Fill(oTable)
-
-                oConn.Close()
+                Try
+                    dAdapter.Fill(oTable)
+                Finally
+                    oConn.Close()
+                End Try
 
                 ' Loop through all the table collection, 
                 ' one-by-one.
@@ -374,11 +383,11 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
 
-        ' Reached after any branch or a swallowed error, so the progress bar and screen settings
+        ' Reached after any branch or a reported error, so the progress bar and screen settings
         ' are restored on every path past the empty-text check.
         EndProgressBar()
 
