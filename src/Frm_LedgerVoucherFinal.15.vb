@@ -99,16 +99,20 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Only groups with an opening balance, current-year balance or cash movement are
                 ' listed, so groups with no activity never appear.
                 strLed = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
-                tallyOdbcConnection1.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
-                da.Fill(dt_AllLedger)
-                tallyOdbcConnection1.Close()
+                Try
+                    tallyOdbcConnection1.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
+                    da.Fill(dt_AllLedger)
+                    tallyOdbcConnection1.Close()
+                Finally
+                    tallyOdbcConnection1.Dispose()
+                End Try
                 Dim row As DataRow
                 For Each row In dt_AllLedger.Rows
                     ' A group is returned once per matching row, so names already in the combo are
                     ' skipped. Empty values are skipped too.
                     If Cb_PrimaryGroupList.Items.Contains(row.Item(0)) = True Then
-                    ElseIf row.Item(0) = Nothing Then
+                    ElseIf IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Else
                         Cb_PrimaryGroupList.Items.Add(row.Item(0))
                         lst1.Add(row.Item(0))
@@ -124,6 +128,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Shows the placeholder, so no group is selected until the user picks one.
                 Cb_PrimaryGroupList.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -139,14 +145,18 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Dim strLed As String = ""
                 strLed = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
-                tallyOdbcConnection1.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
-                da.Fill(dt_AllLedger)
-                tallyOdbcConnection1.Close()
+                Try
+                    tallyOdbcConnection1.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
+                    da.Fill(dt_AllLedger)
+                    tallyOdbcConnection1.Close()
+                Finally
+                    tallyOdbcConnection1.Dispose()
+                End Try
                 Dim row As DataRow
                 For Each row In dt_AllLedger.Rows
                     If Cb_PrimaryGroupList.Items.Contains(row.Item(0)) = True Then
-                    ElseIf row.Item(0) = Nothing Then
+                    ElseIf IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Else
                         Cb_PrimaryGroupList.Items.Add(row.Item(0))
                         lst1.Add(row.Item(0))
@@ -161,6 +171,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Cb_PrimaryGroupList.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         ElseIf Rb_Ext_Revenue.Checked = True Then
             Try
@@ -178,14 +190,18 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' Limits the revenue choice to the six income and expense primary groups, using
                 ' the same non-zero activity filter as the other queries.
                 strLed = "Select $_PrimaryGroup From ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
-                tallyOdbcConnection1.Open()
-                Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
-                da.Fill(dt_AllLedger)
-                tallyOdbcConnection1.Close()
+                Try
+                    tallyOdbcConnection1.Open()
+                    Dim da As New Odbc.OdbcDataAdapter(strLed, tallyOdbcConnection1)
+                    da.Fill(dt_AllLedger)
+                    tallyOdbcConnection1.Close()
+                Finally
+                    tallyOdbcConnection1.Dispose()
+                End Try
                 Dim row As DataRow
                 For Each row In dt_AllLedger.Rows
                     If Cb_PrimaryGroupList.Items.Contains(row.Item(0)) = True Then
-                    ElseIf row.Item(0) = Nothing Then
+                    ElseIf IsDBNull(row.Item(0)) OrElse row.Item(0) = Nothing Then
                     Else
                         Cb_PrimaryGroupList.Items.Add(row.Item(0))
                         lst1.Add(row.Item(0))
@@ -200,6 +216,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 End Try
                 Cb_PrimaryGroupList.SelectedIndex = 0
             Catch ex As Exception
+                Cb_PrimaryGroupList.SelectedIndex = 0
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
         EndProgressBar()
