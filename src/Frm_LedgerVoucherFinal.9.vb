@@ -72,6 +72,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' A scratch sheet receives the recordset and is deleted again once the names have been
             ' read.
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Type:=Missing.Value, After:=Missing.Value, Before:=Missing.Value, count:=Missing.Value)
+            Dim tempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 ' A sheet name must be unique in the workbook. If the rename fails, the sheet
                 ' keeps its default name.
@@ -124,7 +125,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Next
                 End If
 
-                Globals.ThisAddIn.Application.Sheets("LoadLedger").Select()
+                tempSheet.Select()
                 ' DisplayAlerts is False at this point, so Excel deletes the sheet without asking
                 ' for confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
