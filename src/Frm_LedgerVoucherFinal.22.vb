@@ -180,8 +180,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBERDATA.InnerText
                                 ' The first six characters are removed, the rest is trimmed, and
                                 ' the last character is dropped. For example, "abcdefXYZw" becomes
-                                ' "XYZ". A non-empty value under six characters throws here and is
-                                ' not added.
+                                ' "XYZ". A non-empty value under six characters throws here, and
+                                ' "-" is added in its place.
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(DSPEXPLVCHNUMBER.Length - 1)
@@ -190,7 +190,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                             End If
                             DSPEXPLVCHNUMBER_ArList.Add(DSPEXPLVCHNUMBER)
                         Catch ex As Exception
-
+                            DSPEXPLVCHNUMBER_ArList.Add("-")
                         End Try
                     Next
 
