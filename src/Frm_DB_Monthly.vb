@@ -592,7 +592,7 @@ Public Class Frm_DB_Monthly
             Next
             GlobalVariable1.gReSecFld = GlobalVariable1.gReSecFld.Substring(0, GlobalVariable1.gReSecFld.Length - 1)
             GlobalVariable1.gReFirstFld = GlobalVariable1.gReFirstFld.Substring(0, GlobalVariable1.gReFirstFld.Length - 1)
-            GlobalVariable1.gReSecFld = GlobalVariable1.gReSecFld.Replace("sc_no,", Nothing)
+            GlobalVariable1.gReSecFld = GlobalVariable1.gReSecFld.Replace("[sc_no],", Nothing)
             Globals.ThisAddIn.Application.ScreenUpdating = False
 
             ' AppendSecTblList, gReFirstFld and gReSecFld must all be set before this call.

@@ -59,7 +59,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' throws, so the Catch shows "No records to Append".
             gReSecFld = gReSecFld.Substring(0, gReSecFld.Length - 1)
             gReFirstFld = gReFirstFld.Substring(0, gReFirstFld.Length - 1)
-            gReSecFld = gReSecFld.Replace("sc_no,", Nothing)
+            gReSecFld = gReSecFld.Replace("[sc_no],", Nothing)
 
             ' Screen updating is turned back on in both the success path and the Catch.
             Globals.ThisAddIn.Application.ScreenUpdating = False
