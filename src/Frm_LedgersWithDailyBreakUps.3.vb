@@ -18,9 +18,9 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
         Globals.ThisAddIn.Application.DisplayAlerts = False
         ' Alerts and redraw are off during the many Select, Copy and Paste steps below.
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim objConnection As Object = Nothing
         Try
             Dim CHECKSTRING1 As String = Nothing
-            Dim objConnection As Object = Nothing
             Dim objRecordSet As Object = Nothing
             Dim mSQL1 As String = Nothing
             ' The position of each field here fixes its column and, after the transpose, its row.
@@ -68,7 +68,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
             Catch ex As Exception
                 ' A failed query also returns before any sheet is added. The connection opened
-                ' above is left as it is.
+                ' above is closed on the way out.
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Return
@@ -295,6 +295,10 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            If objConnection IsNot Nothing AndAlso objConnection.State <> 0 Then objConnection.Close()
         End Try
     End Sub
 
