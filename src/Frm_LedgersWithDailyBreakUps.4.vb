@@ -33,10 +33,11 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
+            Dim objConnection As Object = Nothing
+            Dim tempSheet As Object = Nothing
             Try
 
                 Dim objRecordSet As Object
-                Dim objConnection As Object
                 Dim GetByName As String
                 Dim field_names As String
                 Dim SwitchVal As Integer
@@ -91,6 +92,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
                     ' Any error opening the recordset is reported as Tally not being open, and the
                     ' form closes.
+                    If objConnection IsNot Nothing Then objConnection.Close()
                     HttpReplace()
                     EndProgressBar()
 
@@ -109,7 +111,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
                 ' Sheets.Add makes the new sheet active. Everything below works on ActiveSheet, so
                 ' nothing may switch sheets before the delete.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                tempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Dim str_SheetName As String = "EndYear"
                 ' Renaming fails if an "EndYear" sheet already exists, so the millisecond of the
                 ' current time (0 to 999) is appended, e.g. "EndYear_437". The final name is kept
@@ -337,11 +339,16 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
                 EndProgressBar()
             Catch ex As Exception
+                If objConnection IsNot Nothing Then objConnection.Close()
+                If tempSheet IsNot Nothing Then tempSheet.Delete()
                 EndProgressBar()
                 Exit Sub
             End Try
         Catch ex1 As Exception
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
