@@ -46,9 +46,12 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             strSql = ""
             strSql = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
             CN.Open()
-            Dim sda As New OdbcDataAdapter(strSql, CN)
-            sda.Fill(DTlist)
-            CN.Close()
+            Try
+                Dim sda As New OdbcDataAdapter(strSql, CN)
+                sda.Fill(DTlist)
+            Finally
+                CN.Close()
+            End Try
             For Each row As DataRow In DTlist.Rows
                 ' Items.Contains drops repeated names, because the query returns one row per group
                 ' and many groups share a primary group.
@@ -62,7 +65,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Call EndProgressBar()
     End Sub
@@ -95,6 +98,11 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             ' With the filter off, DB_PriGrp_Name is reset to Nothing so that no old group name
             ' remains.
             If Chk_PrimaryGroup.Checked Then
+                If Cb_PrimaryGroupList.SelectedItem Is Nothing Then
+                    MessageBox.Show("Please select primary group.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Rb_Parent.Checked = False
+                    Exit Sub
+                End If
                 DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
             Else
                 DB_PriGrp_Name = Nothing
@@ -433,6 +441,9 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             ' Any failure during extraction stops the remaining ledgers. The form then closes as
             ' normal.
             Call EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
         Me.Close()
         Call EndProgressBar()
