@@ -34,12 +34,12 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             Try
                 If Rb_TallyGateway.Checked = True Then
                     ' No SVFROMDATE or SVTODATE tags are sent, so this is the all-dates request.
-                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><LEDGERNAME>" & Selected_Item & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
                 ElseIf Rb_Custom.Checked = True Then
                     ' Dates are sent as day/month/year without zero padding and wrapped in literal
                     ' double quotes inside the tag. For example, day 5 of month 4 is sent as
                     ' "5/4/" followed by the year.
-                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate.Value.Day & "/" & Dtp_StartDate.Value.Month & "/" & Dtp_StartDate.Value.Year & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & Dtp_EndDate.Value.Day & "/" & Dtp_EndDate.Value.Month & "/" & Dtp_EndDate.Value.Year & """</SVTODATE><LEDGERNAME>" & Selected_Item & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate.Value.Day & "/" & Dtp_StartDate.Value.Month & "/" & Dtp_StartDate.Value.Year & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & Dtp_EndDate.Value.Day & "/" & Dtp_EndDate.Value.Month & "/" & Dtp_EndDate.Value.Year & """</SVTODATE><LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
                 End If
 
                 'get data from tally in xml response
@@ -107,7 +107,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
                     ' pfFolderPath after calling GetNewXMLFile. The same path is deleted once the
                     ' sheet is built.
                     GetNewXMLFile(Response)
-                    XMLDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    XMLDoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
                 Dim NameSet As XmlNodeList
                 Dim Name As String = ""
@@ -230,8 +230,8 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             'display Xml data in worksheet
             GFName = "LedgersWithDailyBreakUps"
 
-            ' With no rows, the method returns here and skips the file cleanup and formatting
-            ' further down.
+            ' With no rows, the method deletes the XML file and returns here, skipping the
+            ' formatting further down.
             If DGV_ExtractMonthly.RowCount = 0 Then
                 EndProgressBar()
 
@@ -267,6 +267,13 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
+                Try
+                    If (System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")) Then
+                        System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                    End If
+                Catch ex As Exception
+
+                End Try
                 Return
             Else
                 'Adds a new sheet where ever required
@@ -395,8 +402,8 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             EndProgressBar()
             'Deleting XML file...
             Try
-                If (System.IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")) Then
-                    System.IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                If (System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")) Then
+                    System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End If
             Catch ex As Exception
 
@@ -461,6 +468,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
         ' This runs after both the normal path and the outer Catch, so after an error
