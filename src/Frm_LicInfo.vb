@@ -885,7 +885,7 @@ Public Class Frm_LicInfo
                 DGV_LicInfo.SelectAll()
                 line = TryCast(DGV_LicInfo.GetClipboardContent.GetData(DataFormats.UnicodeText), String)
                 ' Clipboard.SetText rejects null or empty text. Here that would go to the outer
-                ' catch, which ends the run silently.
+                ' catch, which ends the run with a message.
                 Clipboard.SetText(line, TextDataFormat.UnicodeText)
                 R1.Range("A2:" & ConvertToLetter(DGV_LicInfo.ColumnCount) & DGV_LicInfo.RowCount + 1, misValue).Select()
                 R1.Paste()
@@ -1004,7 +1004,8 @@ Public Class Frm_LicInfo
 
                 End Try
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
 
