@@ -4,15 +4,18 @@ Partial Public Class Frm_MappingUserSheet
     ''' <summary>
     ''' Takes the column picked for Address out of every other field's list. This combo's own list
     ''' is never touched, so SelectedItem stays the same through all 50 Remove calls and the chosen
-    ''' entry keeps showing here. Choosing a different column later does not put the earlier one
-    ''' back into the other lists, because none of these handlers adds items.
+    ''' entry keeps showing here. Choosing a different column or the placeholder later puts the
+    ''' earlier one back into the other lists.
     ''' </summary>
     Private Sub cb_Address_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_Address1.SelectedIndexChanged
         Try
+            ' The column mapped here before is put back into every other list first.
+            RestoreColumn(cb_Address1)
+
             ' The placeholder is skipped so it stays in every list, and picking it removes
             ' nothing. This text must match the placeholder item exactly, or the placeholder is
             ' removed everywhere as if it were a column. With no selection SelectedItem is
-            ' Nothing. The handler then throws before any list changes, and the empty Catch ends
+            ' Nothing. The handler then throws before anything is removed, and the empty Catch ends
             ' it silently. This Object-to-String "=" compiles only with Option Strict Off.
             If Not (cb_Address1.SelectedItem = "------Please Select Column------") Then
 
