@@ -11,13 +11,14 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' Runs when the user picks a column in cb_DelRecDate and takes that column off the lists of
-    ''' the 50 other boxes below, so it cannot be mapped twice. It only removes; nothing here puts a
-    ''' column back when the choice changes.
+    ''' the 50 other boxes below, so it cannot be mapped twice. When the choice changes, the column
+    ''' chosen before is first put back in those boxes.
     ''' </summary>
     Private Sub cb_DelRecDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_DelRecDate.SelectedIndexChanged
         ' Any exception ends the removals and is discarded by the empty Catch. Boxes earlier in
         ' the sequence have already lost the column, later ones keep it.
         Try
+            RestoreColumn(cb_DelRecDate)
             ' The placeholder text must match the entry loaded into the lists exactly, or choosing
             ' the placeholder would strip it from every other box. SelectedItem is an Object, so
             ' this "=" is a late-bound comparison and needs Option Strict Off. When SelectedItem
