@@ -19,6 +19,7 @@ Partial Public Class Frm_MappingUserSheet
         ' Any exception ends the handler silently. The removals after the line that threw are
         ' skipped, no message is shown, and entries already removed are not put back.
         Try
+            RestoreColumn(cb_OrderDate)
             ' SelectedItem is compared as text against the placeholder entry, so this string must
             ' match that entry exactly. If it did not, choosing the placeholder would strip the
             ' placeholder from every other list. When nothing is selected, SelectedItem is
