@@ -317,11 +317,13 @@ Partial Public Class Frm_MappingUserSheet
     Private Sub rb_TwoColDrCr_CheckedChanged(sender As Object, e As EventArgs) Handles rb_TwoColDrCr.CheckedChanged
         If rb_TwoColDrCr.Checked = True Then
             PAnel_SPlitBY.Visible = False
-            ' The two-column layout relabels the amount combos and re-enables the debit side.
+            ' The two-column layout relabels the amount combos and re-enables both sides.
             lbl_depAmt.Text = "Debit Amt :"
             lbl_withdrAmt.Text = "Credit Amt :"
             lbl_depAmt.Enabled = True
             cb_Debit.Enabled = True
+            lbl_withdrAmt.Enabled = True
+            cb_Credit.Enabled = True
 
             Dim st As String = ""
             Try
@@ -441,6 +443,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub rb_SingleLedger_CheckedChanged(sender As Object, e As EventArgs) Handles rb_SingleLedger.CheckedChanged
         If rb_SingleLedger.Checked = True Then
+            rb_NegativeSign.Enabled = True
             Panel_SingleLedger.Visible = True
             Panel_DRCRLedger.Visible = False
             Grp_DRCRColumns.Visible = True
@@ -455,6 +458,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub rb_DRCRLedger_CheckedChanged(sender As Object, e As EventArgs) Handles rb_DRCRLedger.CheckedChanged
         If rb_DRCRLedger.Checked = True Then
+            rb_NegativeSign.Enabled = True
             Panel_SingleLedger.Visible = False
             Panel_DRCRLedger.Visible = True
             Grp_DRCRColumns.Visible = False
