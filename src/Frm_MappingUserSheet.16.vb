@@ -42,7 +42,7 @@ Partial Public Class Frm_MappingUserSheet
         ' checked ledger, Dr/Cr ledger needs both ledgers, and any other choice needs a single
         ' ledger name.
         If rb_Multiple.Checked = True Then
-            If cb_PartyLedgerName.SelectedItem.ToString = Nothing Then
+            If cb_PartyLedgerName.SelectedItem Is Nothing OrElse cb_PartyLedgerName.SelectedItem.ToString = Nothing Then
                 ErrorProvider1.SetError(cb_PartyLedgerName, "Please select party ledger name column.")
                 Return
             End If
@@ -51,11 +51,11 @@ Partial Public Class Frm_MappingUserSheet
                 Return
             End If
         ElseIf rb_DRCRLedger.Checked Then
-            If cb_DebitLedger.SelectedItem.ToString = Nothing Then
+            If cb_DebitLedger.SelectedItem Is Nothing OrElse cb_DebitLedger.SelectedItem.ToString = Nothing Then
                 ErrorProvider1.SetError(cb_DebitLedger, "Please select debit ledger.")
                 Return
             End If
-            If cb_CRLedger.SelectedItem.ToString = Nothing Then
+            If cb_CRLedger.SelectedItem Is Nothing OrElse cb_CRLedger.SelectedItem.ToString = Nothing Then
                 ErrorProvider1.SetError(cb_CRLedger, "Please select credit ledger.")
                 Return
             End If
@@ -612,14 +612,15 @@ Partial Public Class Frm_MappingUserSheet
             Dim cat As New ADOX.Catalog()
             Dim connectionString As String = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=" & path & "\E2TDB.mdb;" & "Jet OLEDB:Database Password=;"
             Dim cn As New OleDbConnection(connectionString)
-            ' If the open fails, the outer Catch ends the handler with no message, and nothing is
+            ' If the open fails, the outer Catch shows a message, and nothing is
             ' deleted or saved.
             cn.Open()
+            Dim tran As OleDbTransaction = cn.BeginTransaction()
             Try
                 ' Deleting this company's rows before inserting keeps one mapping per company
                 ' name. If the delete throws, the error is ignored and the insert still runs.
                 Dim deleteQuery As String = "Delete from [MapDataConfiguration] where CompanyName = ?"
-                Dim cname As OleDbCommand = New OleDbCommand(deleteQuery, cn)
+                Dim cname As OleDbCommand = New OleDbCommand(deleteQuery, cn, tran)
                 cname.Parameters.AddWithValue("?", If(cmpName, ""))
                 cname.ExecuteNonQuery()
                 cname.Cancel()
@@ -635,7 +636,7 @@ Partial Public Class Frm_MappingUserSheet
                 ' equals the number of values. Adding a field means adding it at the same position
                 ' in both the array and the column list.
                 Dim Queries As String = "Insert Into [MapDataConfiguration] ( CompanyName, TypeOfData, VchDate, VchNo, VchrType, LedgerColumnType, LedgerNameIfSingle, DrLedgerName, CrLedgerName, PartyLedgerName, LedgerNameWithColumns, DrOrCrColumns, DebitAmtCol, CreditAmtCol, SplitByOption, DrOrCrCol, Amountcol, ItemName, Quantity, Ledger, UOM, Rate, Godown, Costcategory, Costcentre, CCDebit, CCCredit, BillType, BillRefName, BWDebit, BWCredit, CreditPeriod, TransType, PartyName, BuyerName, RefNo, InstNo, ValueDate, EnteredBy, BillDueDate, VoucherWiseNarration, LedgerWiseNarration, GSTIN, GSTRegType, PAN, VATTinNo, CSTNo, Address1, Address2, Address3, Country, StateName, PlaceOfSupply, Del_Rct_Note_no, Del_Rct_Date, LRNumber, TransporterName_ReasonCode, Destination_BuyersDNDate, OrderNo, OrderDate, TermsOfPayment, TermsOfDelivery, BatchNo, InvoiceNo, InvoiceDate, B2CCustName_UnregisteredDealer_Discount) Values (" & String.Join(",", values.Select(Function(v) "?")) & ")"
-                Dim command As OleDbCommand = New OleDbCommand(Queries, cn)
+                Dim command As OleDbCommand = New OleDbCommand(Queries, cn, tran)
                 For Each value As String In values
                     ' Nothing is stored as an empty string, so unmapped columns are saved as ""
                     ' rather than NULL.
@@ -643,10 +644,12 @@ Partial Public Class Frm_MappingUserSheet
                 Next
                 command.ExecuteNonQuery()
                 command.Cancel()
+                tran.Commit()
                 MessageBox.Show("Configuration has been saved.")
             Catch ex As Exception
-                ' This message covers only a failed insert. By then the old mapping for the
-                ' company may already have been deleted.
+                ' This message covers only a failed insert. The delete is rolled back, so the
+                ' old mapping for the company is kept.
+                tran.Rollback()
                 MessageBox.Show("Could not save configuration. Please check selected fields.")
             Finally
                 ' The connection is closed here whether the insert succeeds or fails. The delete
@@ -654,7 +657,7 @@ Partial Public Class Frm_MappingUserSheet
                 cn.Close()
             End Try
         Catch ex As Exception
-
+            MessageBox.Show("Could not save configuration. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 

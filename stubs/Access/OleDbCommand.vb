@@ -45,6 +45,11 @@ Public NotInheritable Class OleDbCommand
         _connection = connection
     End Sub
 
+    Public Sub New(cmdText As String, connection As OleDbConnection, transaction As OleDbTransaction)
+        Me.New(cmdText, connection)
+        _transaction = transaction
+    End Sub
+
     Public Overrides Property CommandText As String
         Get
             Return _text

@@ -148,7 +148,12 @@ Public NotInheritable Class OleDbConnection
     End Sub
 
     Protected Overrides Function BeginDbTransaction(isolationLevel As IsolationLevel) As DbTransaction
-        Throw New NotSupportedException()
+        Return BeginTransaction()
+    End Function
+
+    ' A transaction covers every command on this connection until Commit or Rollback, as in Access.
+    Public Shadows Function BeginTransaction() As OleDbTransaction
+        Return New OleDbTransaction(Me, Sqlite.BeginTransaction())
     End Function
 
     Protected Overrides Function CreateDbCommand() As DbCommand
@@ -512,4 +517,37 @@ Public NotInheritable Class OleDbConnection
         Return v
     End Function
 
+End Class
+
+' Stand-in for System.Data.OleDb.OleDbTransaction: the SQLite transaction of the connection.
+Public NotInheritable Class OleDbTransaction
+    Inherits DbTransaction
+
+    Private ReadOnly _connection As OleDbConnection
+    Private ReadOnly _inner As SqliteTransaction
+
+    Friend Sub New(connection As OleDbConnection, inner As SqliteTransaction)
+        _connection = connection
+        _inner = inner
+    End Sub
+
+    Protected Overrides ReadOnly Property DbConnection As DbConnection
+        Get
+            Return _connection
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
+        Get
+            Return _inner.IsolationLevel
+        End Get
+    End Property
+
+    Public Overrides Sub Commit()
+        _inner.Commit()
+    End Sub
+
+    Public Overrides Sub Rollback()
+        _inner.Rollback()
+    End Sub
 End Class
