@@ -50,8 +50,8 @@ Partial Public Class Frm_MappingUserSheet
         'Create a new instance of the oledbconnection class
         Dim TCAAT_Connection As New OleDbConnection
 
-        ' An exception that escapes the inner Try blocks ends the handler here with no message,
-        ' and every later step, including EndPrb, is skipped.
+        ' An exception that escapes the inner Try blocks ends the handler here; the outer Catch
+        ' takes down the wait notice and shows the error.
         Try
             'Open database connection for Microsoft access with password.
             Dim strcon As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\WINCER\T_CAAT\E2TDB.mdb;Jet OLEDB:Database Password=" & "" & ";"
@@ -83,10 +83,10 @@ Partial Public Class Frm_MappingUserSheet
                 cmd123.Connection = TCAAT_Connection
                 ' OLE DB binds "?" placeholders by position, so the parameter name is only a
                 ' label. If nothing is selected, SelectedItem is Nothing and ToString throws into
-                ' the Catch below, so every string stays Nothing.
+                ' the Catch below, which closes the connection and passes the error on.
                 cmd123.Parameters.AddWithValue("@CompanyName", cb_SelectConfigSettings.SelectedItem.ToString())
                 ' A column name that does not exist in MapDataConfiguration makes ExecuteReader
-                ' throw. The Catch then closes the connection and all fields stay Nothing.
+                ' throw. The Catch then closes the connection and passes the error on.
                 Dim objDR31 As OleDbDataReader = cmd123.ExecuteReader
                 ' If several rows share the CompanyName, each row overwrites the one before, so
                 ' the last row read wins. With no matching row, every variable keeps Nothing.
@@ -165,6 +165,7 @@ Partial Public Class Frm_MappingUserSheet
                 TCAAT_Connection.Close()
             Catch ex As Exception
                 TCAAT_Connection.Close()
+                Throw
             End Try
 
             'Populating the text box control on UI with the name of the config selected for the user to use further
@@ -172,8 +173,12 @@ Partial Public Class Frm_MappingUserSheet
 
             Try
                 ' TypeOfData holds several flags in one string and is matched by substring. Boxes
-                ' are only ticked here and never cleared, so ticks from an earlier selection stay.
-                ' If TypeOfDataStr is Nothing, the first Contains throws and no box changes.
+                ' are cleared first, so ticks from an earlier selection do not stay.
+                ' If TypeOfDataStr is Nothing, the first Contains throws and no box is ticked.
+                chk_Accounting.Checked = False
+                chk_Inventory.Checked = False
+                chk_CostCentre.Checked = False
+                chk_BillWise.Checked = False
                 If TypeOfDataStr.Contains("Accounting") Then
                     chk_Accounting.Checked = True
                 End If
@@ -184,7 +189,7 @@ Partial Public Class Frm_MappingUserSheet
                     chk_CostCentre.Checked = True
                 End If
                 If TypeOfDataStr.Contains("BillWise") Then
-                    chk_CostCentre.Checked = True
+                    chk_BillWise.Checked = True
                 End If
             Catch ex As Exception
 
@@ -224,10 +229,12 @@ Partial Public Class Frm_MappingUserSheet
 
                     Dim stItemCount As Integer = Me.chkl_OtherLedgers.Items.Count
                     For stLoop As Integer = 0 To stItemCount - 1
-                        ' The match is exact and case-sensitive. Items are only ticked, never
-                        ' unticked, so ticks from a previous configuration remain.
+                        ' The match is exact and case-sensitive. Items not in the list are
+                        ' unticked, so ticks from a previous configuration do not remain.
                         If strArray.Contains(chkl_OtherLedgers.Items(stLoop).ToString()) Then
                             chkl_OtherLedgers.SetItemChecked(stLoop, True)
+                        Else
+                            chkl_OtherLedgers.SetItemChecked(stLoop, False)
                         End If
                     Next
                 End If
@@ -529,6 +536,8 @@ Partial Public Class Frm_MappingUserSheet
             EndPrb()
 
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
