@@ -58,12 +58,14 @@ Partial Public Class Frm_MappingUserSheet
                     cnonss.Close()
                 Catch ex As Exception
                     cnonss.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 cnonss.Close()
                 EndPrb()
             Catch OblEX As Exception
                 cnonss.Close()
                 EndPrb()
+                MessageBox.Show(OblEX.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch OblEX As Exception
         End Try
