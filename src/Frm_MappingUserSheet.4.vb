@@ -54,18 +54,18 @@ Partial Public Class Frm_MappingUserSheet
             ' cb_Debit and cb_Credit, and what those two boxes mean depends on the options below.
             If rb_DRCRLedger.Checked = True Then
                 If cb_DRCRLedgerAmount.SelectedItem = "" Then
-                    ErrorProvider1.SetError(cb_Debit, "Please select Amount column.")
+                    ErrorProvider1.SetError(cb_DRCRLedgerAmount, "Please select Amount column.")
                     Exit Sub
                 End If
             Else
                 If rb_OneColDrCr.Checked = True Then
-                    ' In this mode cb_Debit holds the Dr/Cr indicator column and cb_Credit holds
+                    ' In this mode cb_Credit holds the Dr/Cr indicator column and cb_Debit holds
                     ' the amount column.
                     If rb_DRCR.Checked = True Then
-                        If cb_Debit.SelectedItem = "" Then
+                        If cb_Credit.SelectedItem = "" Then
                             ErrorProvider1.SetError(cb_Credit, "Please select Dr/Cr column.")
                             Exit Sub
-                        ElseIf cb_Credit.SelectedItem = "" Then
+                        ElseIf cb_Debit.SelectedItem = "" Then
                             ErrorProvider1.SetError(cb_Debit, "Please select Amount column.")
                             Exit Sub
                         End If
@@ -160,7 +160,9 @@ Partial Public Class Frm_MappingUserSheet
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Me.Close()
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
