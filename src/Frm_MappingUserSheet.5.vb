@@ -17,11 +17,12 @@ Partial Public Class Frm_MappingUserSheet
             ' ActiveSheet call works on it.
             Globals.ThisAddIn.Application.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count), , Excel.XlSheetType.xlWorksheet)
             Try
-                ' If the name lookup or the rename fails, NewSheetName stays Nothing, and every
-                ' Worksheets(NewSheetName) call in the sort block ends in its Catch.
+                ' If the name lookup or the rename fails, the new sheet keeps its default name and
+                ' NewSheetName takes that name, so the sort block still works on this sheet.
                 NewSheetName = GlobalVariable1.ListOfSheetNames("VchTemplate")
                 Globals.ThisAddIn.Application.ActiveSheet.Name = NewSheetName
             Catch ex As Exception
+                NewSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
 
             Dim FinalDt As New DataTable
@@ -226,7 +227,7 @@ Partial Public Class Frm_MappingUserSheet
                     ' The row count is taken before the "Yes" fill and is used as the last row of
                     ' that fill.
                     Dim LastRowNo As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, LastColumnNumber).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, LastColumnNumber + 1).Select()
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
 
                     Try
@@ -257,6 +258,8 @@ Partial Public Class Frm_MappingUserSheet
             GlobalVariable1.EndPrb()
 
         Catch ex As Exception
+            GlobalVariable1.EndPrb()
+            Throw
         End Try
     End Sub
 End Class
