@@ -10,16 +10,17 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' Keeps the column chosen for quantity out of every other field's list, so one sheet column
-    ''' cannot feed two fields. Nothing here puts a column back. If quantity moves from column C to
-    ''' column D, both C and D stay missing from the other lists.
+    ''' cannot feed two fields. If quantity moves from column C to column D, C is put back in the
+    ''' other lists and D is taken out.
     ''' </summary>
     Private Sub cb_Qty_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Qty.SelectedIndexChanged
         ' Sits before the Try so every error mark the provider holds is cleared, even when the
         ' selection below is empty and the Try exits at once.
         ErrorProvider1.Clear()
-        ' SelectedItem is Nothing after the selection is cleared to -1. ToString then throws, the
-        ' empty Catch absorbs it, and no list changes.
+        ' SelectedItem is Nothing after the selection is cleared to -1. The previous column is put
+        ' back, then ToString throws, the empty Catch absorbs it, and no column is removed.
         Try
+            RestoreColumn(cb_Qty)
             ' The handler's own list is never in this sequence, so the chosen column stays
             ' selectable in cb_Qty. Items.Remove does nothing when the text is absent. It drops
             ' only the first match if a list holds the same column name twice.
