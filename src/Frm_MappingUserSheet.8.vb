@@ -312,7 +312,6 @@ Partial Public Class Frm_MappingUserSheet
 
             cb_BuyerName.Items.Remove(cb_RefName.SelectedItem.ToString())
             cb_EnteredBy.Items.Remove(cb_RefName.SelectedItem.ToString())
-            cb_RefName.Items.Remove(cb_RefName.SelectedItem.ToString())
             cb_InstNo.Items.Remove(cb_RefName.SelectedItem.ToString())
             cb_VoucherNarration.Items.Remove(cb_RefName.SelectedItem.ToString())
             cb_LedgerWiseNarration.Items.Remove(cb_RefName.SelectedItem.ToString())
