@@ -12,6 +12,9 @@ Partial Public Class Frm_MappingUserSheet
         ' stay trimmed, and the rest keep the column.
         Try
 
+            ' The column this field held before goes back to every other list.
+            RestoreColumn(cb_TransType)
+
             ' The placeholder is not a spreadsheet column, so choosing it removes nothing. The
             ' text must match the placeholder item in the lists exactly, or it would be removed
             ' from every other list like a real column. If SelectedItem is Nothing, the comparison
