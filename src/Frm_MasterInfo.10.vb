@@ -10,6 +10,8 @@ Partial Public Class Frm_MasterInfo
 
     Public Sub Accounting_GroupSummary()
         Try
+            Dim ObjConnect As Object = Nothing
+            Dim objRs As Object = Nothing
             Try
                 Dim Varabc1 As String = Nothing
                 Dim VarFinal As String = Nothing
@@ -23,8 +25,6 @@ Partial Public Class Frm_MasterInfo
                 ' Every exit path below, including both connection failures, ends the progress
                 ' bar.
                 STartProgressBar()
-                Dim ObjConnect As Object = Nothing
-                Dim objRs As Object = Nothing
 
                 Dim ThisQueryTable As Excel.QueryTable
 
@@ -203,7 +203,7 @@ Partial Public Class Frm_MasterInfo
                     Try
                         ' These are the same columns as C:Q. Right alignment here overrides the
                         ' sheet-wide left alignment set above, so amounts line up on their digits.
-                        Globals.ThisAddIn.Application.ActiveSheet.Columns("C2:Q2").EntireColumn.Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns("C:Q").EntireColumn.Select()
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
                     Catch ex As Exception
@@ -250,6 +250,9 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+            Finally
+                If objRs IsNot Nothing AndAlso objRs.State <> 0 Then objRs.Close()
+                If ObjConnect IsNot Nothing AndAlso ObjConnect.State <> 0 Then ObjConnect.Close()
             End Try
 
         Catch ex As Exception
