@@ -91,6 +91,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+                    If objConn2 IsNot Nothing Then objConn2.Close()
                     Exit Sub
                 End Try
 
@@ -121,10 +122,19 @@ Partial Public Class Frm_MasterInfo
 
                 ' The query table is placed at A1 of the new active sheet. Refresh writes the
                 ' field names as row 1 and the records below them.
-                TmpQryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                Try
+                    TmpQryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-                cDs = New DataSet
-                TmpQryTbl.Refresh()
+                    cDs = New DataSet
+                    TmpQryTbl.Refresh()
+                Catch ex As Exception
+                    Try
+                        objRS.Close()
+                    Catch
+                    End Try
+                    objConn2.Close()
+                    Throw
+                End Try
 
                 ' The connection is closed only after Refresh, because the query table reads the
                 ' rows through this recordset.
