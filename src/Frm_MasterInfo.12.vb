@@ -19,6 +19,7 @@ Partial Public Class Frm_MasterInfo
      ''' Any failure ends the progress display and returns without rethrowing.
      ''' </summary>
      Public Sub Inventory_Godowns()
+        Dim cn As Object = Nothing
         Try
             Dim selFields As String = Nothing
             Dim sourceTable As String = Nothing
@@ -37,7 +38,6 @@ Partial Public Class Frm_MasterInfo
 
             processThread.Show("Loading List Of Godowns Results...Please Wait")
 
-            Dim cn As Object = Nothing
             Dim rs As Object = Nothing
             Dim rc As Integer = Nothing
 
@@ -75,6 +75,8 @@ Partial Public Class Frm_MasterInfo
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                cn.Close()
+                cn = Nothing
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
@@ -113,6 +115,8 @@ Partial Public Class Frm_MasterInfo
             ' Refresh copies the recordset into the sheet from A1, with field names as the header
             ' row; after that the connection is no longer needed.
             QT.Refresh()
+            rs.Close()
+            rs = Nothing
             cn.Close()
             cn = Nothing
 
@@ -234,6 +238,13 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If cn IsNot Nothing Then
+                Try
+                    cn.Close()
+                Catch
+                End Try
+                cn = Nothing
+            End If
         End Try
     End Sub
 End Class
