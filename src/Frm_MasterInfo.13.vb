@@ -27,11 +27,17 @@ REDO:
                     QryStr = "$Name,$Parent,$Category,$BaseUnits,$OpeningBalance,$BasicValue,$BasicQty,$ReorderBase,$MinimumOrderBase,$OpeningRate,$_InwardQuantity,$_OutwardQuantity,$_ClosingBalance,$OpeningValue,$_InwardValue,$_OutwardValue,$_ClosingValue,$_ClosingRate,$_LastSaleDate,$_LastSaleParty,$_LastSalePrice,$_LastSaleQty,$_LastPurcDate,$_LastPurcParty,$_LastPurcPrice,$_LastPurcCost,$_LastPurcQty,$_Consumption,$_ThisYearBalance,$_PrevYearBalance,$_ThisQuarterBalance,$_PrevQuarterBalance,$$Alias,$GSTApplicable as [GSTApplicable],$GSTTypeofSupply as [GSTTypeofSupply],$_HSNDescription as [HSNDescription], $_HSNCode as [HSNCode], $_IntegratedTax as [IGST], $_CentralTax as [CGST], $_StateTax as [SGST], $_Cess as [Cess], $TypeOfUpdateActivity, $ObjectUpdateAction, $IsDeleted, $IsSecurityOnWhenEntered, $UpdatedDateTime"
                 ElseIf Rb_Display_Flds.Checked = True Then
                     ' QryStr starts as Nothing, and concatenating a string onto Nothing yields
-                    ' just that string. If the list is empty, QryStr stays Nothing and TrimEnd
-                    ' throws. The outer Catch then only ends the progress bar.
+                    ' just that string. If the list is empty, QryStr stays Nothing and the load
+                    ' stops with a message to the user.
                     For j = 0 To TCAAT_DisplayFldList7.Count - 1
                         QryStr = QryStr & TCAAT_DisplayFldList7.Item(j).ToString() & ","
                     Next
+                    If QryStr Is Nothing Then
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        MessageBox.Show("No display fields are selected. Please select fields to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
                     ' Drops the trailing comma left by the loop, e.g. "$Name,$Parent," becomes
                     ' "$Name,$Parent".
                     QryStr = QryStr.TrimEnd(",")
@@ -108,11 +114,18 @@ REDO:
                 End Try
                 ' The query table is bound to the open recordset at A1. The connection is closed
                 ' only after Refresh has copied the rows into the sheet.
-                pt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                cDs = New System.Data.DataSet
-                pt.Refresh()
-                cn.Close()
-                cn = Nothing
+                Try
+                    pt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    cDs = New System.Data.DataSet
+                    pt.Refresh()
+                Finally
+                    Try
+                        rst.Close()
+                    Catch ex As Exception
+                    End Try
+                    cn.Close()
+                    cn = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -249,7 +262,7 @@ REDO:
                             ' judged by the first five cells of row 2. When all five are empty,
                             ' the whole sheet is cleared, headers included, and only the "No
                             ' Records Found" message remains.
-                            If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                            If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value Is Nothing Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select
                                 Globals.ThisAddIn.Application.Selection.ClearContents
                                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
