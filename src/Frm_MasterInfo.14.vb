@@ -90,6 +90,8 @@ Partial Public Class Frm_MasterInfo
                     Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    tally_app_v.Close()
+                    tally_app_v = Nothing
                     Exit Sub
                 End Try
 
@@ -97,31 +99,39 @@ Partial Public Class Frm_MasterInfo
                     HttpReplace()
                 Catch ex As Exception
                 End Try
-                GFName = "Item Configuration"
-                ' The new sheet becomes the active sheet, and every later ActiveSheet reference
-                ' relies on that.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-
                 Try
-                    ' Excel rejects a name already used in the workbook. The fallback then adds
-                    ' the current millisecond (0 to 999), for example Mst_Item_Configuration_437.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Item_Configuration"
-                    CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Item_Configuration" & "_" & Now.Millisecond
-                    CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                End Try
+                    GFName = "Item Configuration"
+                    ' The new sheet becomes the active sheet, and every later ActiveSheet reference
+                    ' relies on that.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
-                Try
-                    Delimiters()
-                Catch ex As Exception
-                End Try
+                    Try
+                        ' Excel rejects a name already used in the workbook. The fallback then adds
+                        ' the current millisecond (0 to 999), for example Mst_Item_Configuration_437.
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Item_Configuration"
+                        CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                    Catch ex As Exception
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Item_Configuration" & "_" & Now.Millisecond
+                        CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                    End Try
 
-                ' The QueryTable writes the recordset's field names into row 1 and the rows below
-                ' them, starting at A1.
-                Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=adoRecSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                ' The connection is closed only after this refresh has pulled the rows.
-                qt.Refresh()
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
+                    End Try
+
+                    ' The QueryTable writes the recordset's field names into row 1 and the rows below
+                    ' them, starting at A1.
+                    Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=adoRecSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    ' The connection is closed only after this refresh has pulled the rows.
+                    qt.Refresh()
+                Catch ex As Exception
+                    adoRecSet.Close()
+                    adoRecSet = Nothing
+                    tally_app_v.Close()
+                    tally_app_v = Nothing
+                    Throw
+                End Try
 
                 '01/04/2020
                 tally_app_v.Close()
