@@ -9,6 +9,8 @@ Partial Public Class Frm_MasterInfo
     ''' when nothing is returned.
     ''' </summary>
     Public Sub Inventory_ListOfStockItems()
+        Dim cConn As Object = Nothing
+        Dim Recordset As Object = Nothing
         Try
             Dim sGFQuery As String = Nothing
             Dim TallySubType As String = Nothing
@@ -23,8 +25,6 @@ Partial Public Class Frm_MasterInfo
             TallySubType = "ListofStockItems"
             GlobalVariable1.STartProgressBar()
             Dim queryTable As Excel.QueryTable
-            Dim cConn As Object = Nothing
-            Dim Recordset As Object = Nothing
             Try
                 ' The DSN has to match the process bitness, because a 32-bit Excel can only reach
                 ' a 32-bit ODBC driver and a 64-bit Excel only a 64-bit one. If the size is
@@ -59,6 +59,7 @@ Partial Public Class Frm_MasterInfo
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If cConn IsNot Nothing Then cConn.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -142,6 +143,12 @@ Partial Public Class Frm_MasterInfo
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Try
+                If Recordset IsNot Nothing AndAlso Recordset.State <> 0 Then Recordset.Close()
+                If cConn IsNot Nothing AndAlso cConn.State <> 0 Then cConn.Close()
+            Catch
+            End Try
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
