@@ -13,6 +13,8 @@ Partial Public Class Frm_MasterInfo
 
     Sub Inventory_CategoryAnalysis()
         Try
+            Dim tally As Object = Nothing
+            Dim recordset As Object = Nothing
             Try
                 Dim stateString As String = Nothing
                 Dim tableName As String = Nothing
@@ -22,18 +24,19 @@ Partial Public Class Frm_MasterInfo
                                    & "$_ClosingValue as [Closing Value],$_ThisYearBalance as [This Year Balance],$_PrevYearBalance as [Previous Year Balance]," _
                                    & "$_ThisQuarterBalance as [This Quarter Balance],$_PrevQuarterBalance as [Previous Quarter Balance],$$Alias as [Alias]"
                 ElseIf Rb_Display_Flds.Checked = True Then
-                    ' If the chosen field list is empty, stateString stays Nothing and TrimEnd
-                    ' throws. The outer catch then only ends the progress bar.
+                    ' If the chosen field list is empty, stateString stays Nothing, so the user
+                    ' is told to pick a field and nothing is run.
                     For i As Integer = 0 To TCAAT_DisplayFldList10.Count - 1
                         stateString &= TCAAT_DisplayFldList10.Item(i).ToString & ","
                     Next
+                    If stateString Is Nothing Then
+                        MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
                     stateString = stateString.TrimEnd(","c)
                 End If
                 tableName = "CategoryAnalysis"
                 processThread.Show("Loading Category Analysis Results...Please Wait")
-                Dim tally As Object = Nothing
-
-                Dim recordset As Object = Nothing
 
                 Try
                     ' The process bitness picks the 32-bit or 64-bit DSN, because an ODBC driver
@@ -68,6 +71,7 @@ Partial Public Class Frm_MasterInfo
 
                     End Try
                 Catch ex As Exception
+                    tally.Close()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -213,6 +217,8 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                If recordset IsNot Nothing AndAlso recordset.State <> 0 Then recordset.Close()
+                If tally IsNot Nothing Then tally.Close()
             End Try
         Catch ex As Exception
 
