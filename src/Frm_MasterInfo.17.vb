@@ -56,7 +56,7 @@ Partial Public Class Frm_MasterInfo
             Try
                 ' The DSN is chosen by process bitness: a pointer size of 4 means 32-bit and 8
                 ' means 64-bit. With any other size, cnn has no connection string and Open throws.
-                ' The outer handler then leaves StockArrayList empty, so no grid rows are ever
+                ' The outer handler then reports the error and exits before any grid rows are
                 ' added.
                 If IntPtr.Size = 4 Then
                     cnn = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
@@ -71,14 +71,20 @@ Partial Public Class Frm_MasterInfo
             query_cmd = "Select $Name from StockGroup"
             cnn.Open()
             Dim adapter As New OdbcDataAdapter(query_cmd, cnn)
-            adapter.Fill(dt)
-            cnn.Close()
+            Try
+                adapter.Fill(dt)
+            Finally
+                cnn.Close()
+            End Try
 
             StockArrayList.Clear()
             For Each row As DataRow In dt.Rows
-                StockArrayList.Add(row(0))
+                StockArrayList.Add(row(0).ToString().Replace("?", "").Replace("""", ""))
             Next
         Catch ex As Exception
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             Dim SimpleTB As String = Nothing
@@ -235,7 +241,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(sheetName).Select()
+                Ledgersheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
