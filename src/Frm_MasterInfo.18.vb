@@ -36,9 +36,12 @@ Partial Public Class Frm_MasterInfo
             ' blank.
             Dim cmd = "Select $Name from StockGroup"
             odbcc.Open()
-            Dim da As New Odbc.OdbcDataAdapter(cmd, odbcc)
-            da.Fill(ds)
-            odbcc.Close()
+            Try
+                Dim da As New Odbc.OdbcDataAdapter(cmd, odbcc)
+                da.Fill(ds)
+            Finally
+                odbcc.Close()
+            End Try
             StockGrpList.Clear()
             For Each dr As DataRow In ds.Rows
                 StockGrpList.Add(dr.Item(0))
@@ -215,7 +218,7 @@ Partial Public Class Frm_MasterInfo
                                             ' For quantity "-5 Nos" and amount "500" the value is
                                             ' "-500". For quantity "5 Nos" and amount "-500" it is
                                             ' "500".
-                                            If CLQTY.Contains("-") Then
+                                            If CLQTY IsNot Nothing AndAlso CLQTY.Contains("-") Then
 
                                                 Dgv_StockSummary.Rows(Dgv_StockSummary.RowCount - 1).Cells(3).Value = "-" & CLAMTA
 
@@ -259,7 +262,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets(sheetaliasName).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
