@@ -12,11 +12,11 @@ Partial Public Class Frm_MasterInfo
     ''' calls EndProgressBar so the wait message never stays on screen.
     ''' </summary>
     Sub CostBreakup()
+        Dim Tally_CN, Recordset
         Try
             Dim TallyFieldNames As String = Nothing
             Dim TallySourceName As String = Nothing
             Dim queryTable As Excel.QueryTable
-            Dim Tally_CN, Recordset
             Dim i As Integer
             If Rb_Default.Checked = True Then
                 ' Column order matters: the headings written further down are assigned by position
@@ -74,6 +74,7 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                If Tally_CN IsNot Nothing Then Tally_CN.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -134,6 +135,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 11).value = "Alias"
                 End If
 
+                If Rb_Default.Checked = True Then
                 Globals.ThisAddIn.Application.ActiveSheet.Range("F2:I2").Select()
                 Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlDown)).Select
 
@@ -142,6 +144,7 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                End If
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
 
@@ -201,6 +204,8 @@ Partial Public Class Frm_MasterInfo
 
         Catch ex As Exception
             EndProgressBar()
+            If Tally_CN IsNot Nothing Then Tally_CN.Close()
+            MessageBox.Show("Unable to load Cost Centre Breakup. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
