@@ -77,6 +77,7 @@ Partial Public Class Frm_MasterInfo
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    odbcCon.Close()
                     Exit Sub
                 End Try
 
@@ -105,6 +106,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
+                Try
                 With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index)
                     ' Refresh writes the recordset field names into row 1 and the data from row 2
                     ' down.
@@ -112,11 +114,11 @@ Partial Public Class Frm_MasterInfo
                     cDs = New DataSet
                     Rsts.Refresh()
                 End With
-
-                ' The data is already on the sheet at this point, so the connection is no longer
-                ' needed.
+                Finally
+                ' The connection is no longer needed once the refresh has finished or failed.
                 odbcCon.Close()
                 odbcCon = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -204,10 +206,10 @@ Partial Public Class Frm_MasterInfo
                         Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("O2:Q2").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("O2:R2").Select()
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("S2:Y2").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("S2:W2").Select()
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
