@@ -19,9 +19,9 @@ Partial Public Class Frm_MasterInfo
     ''' outer Catch.
     ''' </summary>
     Sub CostCategory()
+        Dim adoRS2 As Object, adoCon2 As Object, colname2 As String
         Try
             Dim testint1 As Integer
-            Dim adoRS2 As Object, adoCon2 As Object, colname2 As String
             Dim qt4 As Excel.QueryTable
             Dim TableName2 As String
 
@@ -72,6 +72,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If adoCon2 IsNot Nothing Then adoCon2.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -102,6 +103,8 @@ Partial Public Class Frm_MasterInfo
             qt4 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=adoRS2, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             qt4.Refresh()
+            adoRS2.Close
+            adoRS2 = Nothing
             adoCon2.Close
             adoCon2 = Nothing
 
@@ -131,6 +134,7 @@ Partial Public Class Frm_MasterInfo
                 ' In the default order, B:D hold AffectsStock, AllocateRevenue and
                 ' AllocateNonRevenue. The range runs from row 2 down to the last contiguous filled
                 ' cell.
+                If Rb_Default.Checked = True Then
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B2:D2").Select
                 Dim xlrange6 = Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown))
                 xlrange6.Select
@@ -139,6 +143,7 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                End If
                 Globals.ThisAddIn.Application.Cells(1, 1).select
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
@@ -199,6 +204,9 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If adoRS2 IsNot Nothing Then adoRS2.Close()
+            If adoCon2 IsNot Nothing Then adoCon2.Close()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
