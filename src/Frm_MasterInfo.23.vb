@@ -160,7 +160,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & worksheetNameCat
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(worksheetNameCat).Select()
+                wb.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
@@ -243,7 +243,7 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
-                Globals.ThisAddIn.Application.ActiveSheet.Range("B2:F2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("B2:G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
