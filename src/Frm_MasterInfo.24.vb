@@ -42,6 +42,8 @@ Partial Public Class Frm_MasterInfo
                 Rs.CursorLocation = 3
                 Rs.Open("Select " & strfield & " from  " & strfield1 & " ", cn, 1, 3)
             Catch ex As Exception
+                If cn IsNot Nothing Then cn.Close()
+                cn = Nothing
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -72,14 +74,16 @@ Partial Public Class Frm_MasterInfo
 
             End Try
 
-            queryTable1 = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            queryTable1.Refresh()
-
-            ' Refresh has already copied the rows onto the sheet, so the connection is no longer
-            ' needed.
-            cn.Close()
-            cn = Nothing
+            Try
+                queryTable1 = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                queryTable1.Refresh()
+            Finally
+                ' The connection is closed whether or not the refresh succeeds; once the rows are
+                ' on the sheet it is no longer needed.
+                cn.Close()
+                cn = Nothing
+            End Try
 
             Try
                 ' Alerts are restored in both the normal path and the catch below.
@@ -154,6 +158,7 @@ Partial Public Class Frm_MasterInfo
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
