@@ -51,6 +51,8 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If tallyCon IsNot Nothing Then tallyCon.Close()
+                tallyCon = Nothing
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -137,7 +139,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
 
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
-                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
