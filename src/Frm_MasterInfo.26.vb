@@ -58,6 +58,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex1 As Exception
                 End Try
             Catch ex As Exception
+                If TallyCon IsNot Nothing Then TallyCon.Close()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -111,9 +112,10 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 7).value = "Is IT Exempted"
                     Globals.ThisAddIn.Application.Cells(1, 8).value = "Alias"
                 End If
-                ' Column 7 holds the exempted flag only in the default field layout. With the
-                ' display-field list, whatever field lands in column 7 is rewritten too. The range
+                ' Column 7 holds the exempted flag only in the default field layout, so it is
+                ' rewritten only for that layout. The range
                 ' stops at the first blank cell below G2.
+                If Rb_Default.Checked = True Then
                 Globals.ThisAddIn.Application.Cells(2, 7).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlDown)).Select()
                 ' Partial matching replaces text inside cell values, so "-1" must be replaced
@@ -122,6 +124,7 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                End If
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
                 Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignTop
