@@ -68,6 +68,7 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
             Catch ex As Exception
+                If con IsNot Nothing Then con.Close()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -104,11 +105,20 @@ Partial Public Class Frm_MasterInfo
 
             ' The query table writes the recordset's field names to row 1 and its data from row 2
             ' down. The headers come through with their "$" prefixes.
-            qTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            ' Refresh is what actually reads the rows, so the connection can only be closed after
-            ' it.
-            qTable.Refresh()
+            Try
+                qTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                ' Refresh is what actually reads the rows, so the connection can only be closed after
+                ' it.
+                qTable.Refresh()
+            Catch
+                Try
+                    cmd.Close()
+                Catch
+                End Try
+                con.Close()
+                Throw
+            End Try
 
             'Make sure to close the connection
             con.Close()
@@ -143,7 +153,7 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.Cells(1, 3).value = "Parent"
                 Globals.ThisAddIn.Application.Cells(1, 4).value = "Category"
                 Globals.ThisAddIn.Application.Cells(1, 5).value = "Tax Classification Name"
-                Globals.ThisAddIn.Application.Cells(1, 6).value = "Costing Name"
+                Globals.ThisAddIn.Application.Cells(1, 6).value = "Costing Method"
                 Globals.ThisAddIn.Application.Cells(1, 7).value = "Valuation Method"
                 Globals.ThisAddIn.Application.Cells(1, 8).value = "Base Units"
                 Globals.ThisAddIn.Application.Cells(1, 9).value = "Excise Item Classification"
@@ -327,6 +337,7 @@ Partial Public Class Frm_MasterInfo
 
             ' Ends the progress bar when an error escapes the inner handlers.
             EndProgressBar()
+            MessageBox.Show("Unable to import Excise Item List. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 
