@@ -57,6 +57,7 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                objConnection.Close()
                 Exit Sub
             End Try
             Try
@@ -85,9 +86,13 @@ Partial Public Class Frm_MasterInfo
             qt = qt1.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
 
-            qt.Refresh()
-            ' The connection is closed only after Refresh has copied the rows onto the sheet.
-            objConnection.Close()
+            Try
+                qt.Refresh()
+            Finally
+                ' The recordset and connection are closed once Refresh has finished, whether or not it succeeded.
+                rs.Close()
+                objConnection.Close()
+            End Try
             objConnection = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -145,7 +150,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
-                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 ' If formatting fails partway, the rows already fetched stay on the new sheet.
                 EndProgressBar()
