@@ -77,6 +77,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' A failed query, including one with an invalid column list, gets the same
                     ' message as a failed connection.
+                    If cCon IsNot Nothing Then cCon.Close()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -106,11 +107,15 @@ Partial Public Class Frm_MasterInfo
                 ' from row 2 down.
                 Dim q As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 GlobalVariable1.cDs = New DataSet
-                q.Refresh()
-                ' The connection can close here because Refresh has already copied the rows onto
-                ' the sheet.
-                cCon.Close()
-                cCon = Nothing
+                Try
+                    q.Refresh()
+                Finally
+                    ' The recordset and connection are closed once Refresh has finished, whether
+                    ' or not it succeeded.
+                    cRS.Close()
+                    cCon.Close()
+                    cCon = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -126,20 +131,22 @@ Partial Public Class Frm_MasterInfo
                     ' of the Yes/No replacement. For example, "$A$1:$K$40" becomes "$A$2:$K$40".
                     m = m.Replace("$A$1", "$A$2")
                     Dim rng2 = Globals.ThisAddIn.Application.ActiveSheet.Range(m)
-                    rng2.Select()
                     ' Whole-cell matching turns every data cell that holds exactly 1, -1 or 0 into
-                    ' Yes or No, in all columns and not just the flag fields. A numeric Alter Id
-                    ' or Single Bill Limit of 0 or 1 also changes. "1" does not match "-1" because
-                    ' the match is whole-cell.
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes",
+                    ' Yes or No, in every column except Alter Id and Single Bill Limit. "1" does
+                    ' not match "-1" because the match is whole-cell.
+                    For Each col As Excel.Range In rng2.Columns
+                        Dim hdr As String = Replace(CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col.Column).Value), " ", "")
+                        If String.Equals(hdr, "Alterid", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(hdr, "SingleBillLimit", StringComparison.OrdinalIgnoreCase) Then Continue For
+                        col.Replace(What:="1", Replacement:="Yes",
             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows,
             MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes",
+                        col.Replace(What:="-1", Replacement:="Yes",
             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows,
             MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No",
+                        col.Replace(What:="0", Replacement:="No",
             LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows,
             MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                    Next
                     Globals.ThisAddIn.Application.Cells(1, 1).select()
                     ' Fixed labels are written only for the default list, because their positions
                     ' match the column order in the default select. Display-field columns keep
@@ -211,6 +218,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
