@@ -130,6 +130,8 @@ Partial Public Class Frm_MasterInfo
                     ' CursorLocation 3 is adUseClient, so the rows are fetched into the client. In
                     ' Open, 1 is adOpenKeyset and 3 is adLockOptimistic.
                     rs.Open("Select " & sSQL & " from  " & sFrom & " ", con, 1, 3)
+                    rs.Close()
+                    con.Close()
 
 
 
@@ -144,6 +146,7 @@ Partial Public Class Frm_MasterInfo
 
                     ' The connection opened but the query failed. This is reported as no company
                     ' being selected, which is different from the message above.
+                    If con IsNot Nothing Then con.Close()
                     HttpReplace()
 
                     EndProgressBar()
