@@ -35,6 +35,10 @@ Partial Public Class Frm_MasterInfo
             ElseIf Rb_Display_Flds.Checked = True Then
                 ' Joins the chosen fields with commas. Each entry goes into the SELECT as
                 ' written.
+                If TCAAT_DisplayFldList19.Count = 0 Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 For L As Integer = 0 To TCAAT_DisplayFldList19.Count - 1
                     FldStr = FldStr & TCAAT_DisplayFldList19.Item(L).ToString & ","
                 Next
@@ -84,6 +88,7 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If Conn IsNot Nothing Then Conn.Close()
                 Exit Sub
             End Try
 
@@ -94,6 +99,8 @@ Partial Public Class Frm_MasterInfo
             End Try
 
             GFName = "Employee_Info"
+
+            Try
 
             ' Sheets.Add makes the new sheet active. Every later ActiveSheet and Cells call
             ' depends on that, so nothing may change the active sheet before the end.
@@ -126,7 +133,10 @@ Partial Public Class Frm_MasterInfo
                 qry.Refresh()
             End With
 
-            Conn.Close()
+            Finally
+                rs.Close()
+                Conn.Close()
+            End Try
             Conn = Nothing
 
             Try
@@ -156,7 +166,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 6).value = "Date Of Joining"
                     Globals.ThisAddIn.Application.Cells(1, 7).value = "Deactivation Date"
                     Globals.ThisAddIn.Application.Cells(1, 8).value = "PF Joining Date"
-                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Bank Detais"
+                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Bank Details"
                     Globals.ThisAddIn.Application.Cells(1, 10).value = "Function"
                     Globals.ThisAddIn.Application.Cells(1, 11).value = "Location"
                     Globals.ThisAddIn.Application.Cells(1, 12).value = "Designation"
@@ -238,9 +248,9 @@ Partial Public Class Frm_MasterInfo
                 End Try
 
                 Try
-                    ' Only the first five cells of row 2 are tested. If all are empty, the
+                    ' The whole of row 2 is tested. If it is empty, the
                     ' whole sheet is cleared and replaced by a single "No Records Found" cell.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                    If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Rows(2)) = 0 Then
                         ' A1:XFD1048576 is the full grid of a workbook-format worksheet.
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                         Globals.ThisAddIn.Application.Selection.ClearContents()
@@ -260,8 +270,9 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
-            ' An outer failure only ends the progress display and shows no message.
+            ' An outer failure ends the progress display and shows the error message.
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
