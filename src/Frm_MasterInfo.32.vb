@@ -9,12 +9,12 @@ Partial Public Class Frm_MasterInfo
         End Get
     End Property
     Sub Payroll_PTComputation()
+        Dim ObjConnection As Object = Nothing
+        Dim ObjRecordset As Object = Nothing
         Try
             Dim str_FieldsLists As String = Nothing
             Dim str_ObjectName As String = Nothing
             Dim Query_Result As Excel.QueryTable
-            Dim ObjConnection As Object = Nothing
-            Dim ObjRecordset As Object = Nothing
             Dim i As Integer
 
             If Rb_Default.Checked = True Then
@@ -22,7 +22,7 @@ Partial Public Class Frm_MasterInfo
             ElseIf Rb_Display_Flds.Checked = True Then
                 ' This builds a comma-separated select list from the user's chosen fields. If the
                 ' list is empty, str_FieldsLists stays Nothing, TrimEnd throws, and the outer
-                ' Catch ends the progress bar.
+                ' Catch ends the progress bar and shows the error.
                 For i = 0 To GlobalVariable1.TCAAT_DisplayFldList18.Count - 1
                     str_FieldsLists = str_FieldsLists + GlobalVariable1.TCAAT_DisplayFldList18(i).ToString() + ","
                 Next
@@ -74,6 +74,8 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                If ObjConnection IsNot Nothing Then ObjConnection.Close()
+                ObjConnection = Nothing
                 ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -116,8 +118,10 @@ Partial Public Class Frm_MasterInfo
 
             cDs = New DataSet
             Query_Result.Refresh()
-            ' The rows are already on the sheet after Refresh, so the connection is no longer
-            ' needed.
+            ' The rows are already on the sheet after Refresh, so the recordset and connection
+            ' are no longer needed.
+            ObjRecordset.Close()
+            ObjRecordset = Nothing
             ObjConnection.Close()
             ObjConnection = Nothing
 
@@ -270,6 +274,15 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Try
+                If ObjRecordset IsNot Nothing Then ObjRecordset.Close()
+            Catch
+            End Try
+            Try
+                If ObjConnection IsNot Nothing Then ObjConnection.Close()
+            Catch
+            End Try
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
