@@ -41,8 +41,7 @@ Partial Public Class Frm_MasterInfo
     End Sub
     ''' <summary>
     ''' Writes XmlStr to test_Db.XML under pfFolderPath, dropping every line that carries a
-    ''' user-defined-field tag. All errors are swallowed, so the caller gets no signal when the file
-    ''' was not written.
+    ''' user-defined-field tag. A failed delete is ignored; a failed write is raised to the caller.
     ''' </summary>
     Private Sub GetNewXMLFile(XmlStr As String)
         Try
@@ -67,6 +66,7 @@ Partial Public Class Frm_MasterInfo
             Next
             IO.File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", SavedLines)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -162,6 +162,7 @@ Partial Public Class Frm_MasterInfo
     ''' </summary>
     Private Sub Rb_Display_Flds_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Rb_Display_Flds.CheckedChanged
         If Rb_Display_Flds.Checked = True Then
+            Chk_Payroll_SelectAll.Visible = False
             Chk_Acc_SelectAll.Visible = False
             Chk_Inv_SelectAll.Visible = False
             Chk_Cost_SelectAll.Visible = False
@@ -169,6 +170,7 @@ Partial Public Class Frm_MasterInfo
             Chk_GST_SelectAll.Visible = False
             Chk_SelectAll.Visible = False
         Else
+            Chk_Payroll_SelectAll.Visible = True
             Chk_Acc_SelectAll.Visible = True
             Chk_Inv_SelectAll.Visible = True
             Chk_Cost_SelectAll.Visible = True
@@ -185,6 +187,7 @@ Partial Public Class Frm_MasterInfo
     ''' </summary>
     Private Sub Rb_Default_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Rb_Default.CheckedChanged
         If Rb_Default.Checked = True Then
+            Chk_Payroll_SelectAll.Visible = True
             Chk_Acc_SelectAll.Visible = True
             Chk_Inv_SelectAll.Visible = True
             Chk_Cost_SelectAll.Visible = True
@@ -192,6 +195,7 @@ Partial Public Class Frm_MasterInfo
             Chk_GST_SelectAll.Visible = True
             Chk_SelectAll.Visible = True
         Else
+            Chk_Payroll_SelectAll.Visible = False
             Chk_Acc_SelectAll.Visible = False
             Chk_Inv_SelectAll.Visible = False
             Chk_Cost_SelectAll.Visible = False
@@ -217,6 +221,7 @@ Partial Public Class Frm_MasterInfo
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             ' Blocks this handler until the chooser closes.
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
     Private Sub Chk_Acc_Groups_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Chk_Acc_Groups.CheckedChanged
@@ -226,6 +231,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_LedgerGrp"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -236,6 +242,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_VoucherType"
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
 
@@ -246,6 +253,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_GrpConfig"
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
 
@@ -256,6 +264,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_ExpenseLedger"
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
 
@@ -266,6 +275,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_GSTRelatedLedger"
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
 
@@ -276,6 +286,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Accounting_RevenueLedgers"
             Dim FrmDsplyFlds As New Frm_DisplayFields_TCAAT
             FrmDsplyFlds.ShowDialog()
+            FrmDsplyFlds.Dispose()
         End If
     End Sub
 
@@ -286,6 +297,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_Godowns"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -296,6 +308,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_StackItemList"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -306,6 +319,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_ItemConfig"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -316,6 +330,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_Balances"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -326,6 +341,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_CategoryAnalysis"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -336,6 +352,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_GrpSummary"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -346,6 +363,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Inventory_StockGrpItm"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -356,6 +374,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "CC_BreakUp"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -366,6 +385,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "CC_LedgerCostBreakUp"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -376,6 +396,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "CC_CostCategoty"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -386,6 +407,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "CC_CategorySummary"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -396,6 +418,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Comp_ITClassification"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -406,6 +429,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Comp_TDSRates"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -416,6 +440,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Comp_ProfTax"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -426,6 +451,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Payroll_Employee"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 
@@ -436,6 +462,7 @@ Partial Public Class Frm_MasterInfo
             TCAAT_DisplayFlds = "Payroll_Salary"
             Dim FrmDsplyFields As New Frm_DisplayFields_TCAAT
             FrmDsplyFields.ShowDialog()
+            FrmDsplyFields.Dispose()
         End If
     End Sub
 End Class
