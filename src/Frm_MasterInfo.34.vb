@@ -313,7 +313,7 @@ Partial Public Class Frm_MasterInfo
                 With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                     Dim FileName As String = GFName
                     Try : Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & FileName : Catch ex As Exception : End Try
-                    Call Globals.ThisAddIn.Application.Sheets("Mst_" & FileName).Select()
+                    Call .Select()
 
                     Call Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
