@@ -427,7 +427,7 @@ Partial Public Class Frm_MasterInfo
 
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(tempRecn_Sheets).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
