@@ -429,7 +429,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets(sheetName).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 ' An empty result still gets its own sheet, carrying this marker text in A1.
