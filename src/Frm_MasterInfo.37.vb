@@ -369,7 +369,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" + newShtName
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(newShtName).Select()
+                newSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
