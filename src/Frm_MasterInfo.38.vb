@@ -218,7 +218,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & Edit
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(Edit).[Select]()
+                Globals.ThisAddIn.Application.ActiveSheet.[Select]()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
 
