@@ -253,6 +253,8 @@ Partial Public Class Frm_MasterInfo
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & fname
                 Catch ex As Exception
+                    fname = fname & Now.Millisecond
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & fname
                 End Try
                 Globals.ThisAddIn.Application.Sheets("Mst_" & fname).Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
