@@ -296,10 +296,11 @@ Partial Public Class Frm_MasterInfo
 
                 Catch ex As Exception
 
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & gs & DateAndTime.Now.Millisecond
                 End Try
 
 
-                Globals.ThisAddIn.Application.Sheets("Mst_" & gs).Select()
+                SheetName.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
