@@ -272,7 +272,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" + Sname
                 Catch ex2 As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(Sname).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
