@@ -458,7 +458,7 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(shtName1).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
