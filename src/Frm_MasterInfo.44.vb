@@ -14,7 +14,7 @@ Partial Public Class Frm_MasterInfo
     Public Sub GST_PartyGSTIN()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
-        ' Errors after the connection step end the routine without any message to the user.
+        ' Errors after the connection step end the routine with a message to the user.
         Try
             Try
                 Dim ColumnNames As String = Nothing
@@ -88,8 +88,8 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_GST_Related_Ledgers"
                 Catch exa As Exception
                     ' A sheet with this name may already exist. In that case the current second is
-                    ' added to the name, e.g. "Mst_GST_Related_Ledgers_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_GST_Related_Ledgers" & "_" & Now.Second
+                    ' added to the name, e.g. "Mst_GST_Related_Ledgers_37", counting up while taken.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_GST_Related_Ledgers" & "_" & Now.Second)
                 End Try
                 Try
                     Delimiters()
@@ -97,15 +97,18 @@ Partial Public Class Frm_MasterInfo
                 End Try
                 ' The recordset is used as the data source. Refresh writes the field names in row
                 ' 1 and the rows from row 2 down.
-                Qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(
-                  Connection:=rs,
-                  Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                cDs = New DataSet
-                Qt.Refresh()
-                ' The QueryTable has already copied the data, so the connection is no longer
-                ' needed.
-                cn.Close()
-                cn = Nothing
+                Try
+                    Qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(
+                      Connection:=rs,
+                      Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    cDs = New DataSet
+                    Qt.Refresh()
+                Finally
+                    ' Once the QueryTable has copied the data, or failed to, the connection is no
+                    ' longer needed.
+                    cn.Close()
+                    cn = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     'Manage Sheet
@@ -150,15 +153,15 @@ Partial Public Class Frm_MasterInfo
 
 
                     Try
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("A2:P2").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("A2:N2").Select()
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("Q2:R2").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("O2:P2").Select()
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
 
                         Try
-                            Globals.ThisAddIn.Application.ActiveSheet.Columns("Q:R").EntireColumn.Select()
+                            Globals.ThisAddIn.Application.ActiveSheet.Columns("O:P").EntireColumn.Select()
                             Globals.ThisAddIn.Application.Selection.Style = "Comma"
                         Catch ex As Exception
                         End Try
@@ -180,12 +183,14 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
                 ' The progress display is closed on the success path as well as in the handlers.
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Catch ex As Exception
