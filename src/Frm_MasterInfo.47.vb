@@ -292,7 +292,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets(str1).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
