@@ -381,7 +381,7 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(strSN).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
