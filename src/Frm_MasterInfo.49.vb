@@ -372,7 +372,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(baseName).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
@@ -513,9 +513,9 @@ Partial Public Class Frm_MasterInfo
             End Try
 
             Try
-                ' This runs after column A was deleted. C:J here therefore covers the columns that
-                ' were D:K before the delete, and it starts with the IGST amounts.
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("C:J").EntireColumn.Select()
+                ' This runs after column A was deleted. B:G here therefore covers the columns that
+                ' were C:H before the delete, and it starts with the assessable values.
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("B:G").EntireColumn.Select()
                 Globals.ThisAddIn.Application.Selection.Style = "Comma"
 
             Catch ex As Exception
