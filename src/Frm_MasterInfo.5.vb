@@ -89,6 +89,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                currentConnexion.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -124,11 +125,14 @@ Partial Public Class Frm_MasterInfo
                                        Add(Connection:=Resultset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index) _
                                        .Range("A1"))
             GlobalVariable1.cDs = New DataSet
-            newCon.Refresh()
-            ' The connection is closed only after Refresh, because the QueryTable reads from the
-            ' recordset opened on it.
-            currentConnexion.Close()
-            currentConnexion = Nothing
+            Try
+                newCon.Refresh()
+            Finally
+                ' The connection is closed only after Refresh, because the QueryTable reads from the
+                ' recordset opened on it.
+                currentConnexion.Close()
+                currentConnexion = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -157,8 +161,8 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 13).value = "Altered On"
                     Globals.ThisAddIn.Application.Cells(1, 14).value = "Altered By"
                     Globals.ThisAddIn.Application.Cells(1, 15).value = "Credit Limit"
-                    Globals.ThisAddIn.Application.Cells(1, 16).value = "Created On"
-                    Globals.ThisAddIn.Application.Cells(1, 17).value = "Created By"
+                    Globals.ThisAddIn.Application.Cells(1, 16).value = "Created Date"
+                    Globals.ThisAddIn.Application.Cells(1, 17).value = "Created On"
                     Globals.ThisAddIn.Application.Cells(1, 18).value = "Alias"
                     Globals.ThisAddIn.Application.Cells(1, 19).value = "HSNDescription"
                     Globals.ThisAddIn.Application.Cells(1, 20).value = "HSNCode"
@@ -201,10 +205,11 @@ Partial Public Class Frm_MasterInfo
                 ' autofit.
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
 
+                If Rb_Default.Checked = True Then
                 Try
                     ' Column letters follow the default layout: D:M hold balances and Altered On,
-                    ' and O holds Credit Limit. This also runs in display-field mode, where those
-                    ' letters may hold other fields.
+                    ' and O holds Credit Limit. This runs only in default mode, where that
+                    ' layout applies.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("D2:M2").Select()
                     Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                     Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
@@ -244,6 +249,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
+                End If
 
                 Try
                     Globals.ThisAddIn.Application.Range("A1").Select()
@@ -286,6 +292,7 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
