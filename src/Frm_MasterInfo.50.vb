@@ -344,7 +344,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(ActiveSheetName).Select()
+                activeSheet.Select()
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
