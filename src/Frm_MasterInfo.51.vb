@@ -442,7 +442,7 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
 
-                Globals.ThisAddIn.Application.Sheets(ws).Select()
+                newObj2.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
@@ -592,7 +592,7 @@ Partial Public Class Frm_MasterInfo
 
 
             ' Deleting column A shifts every column one place left, so the later references to A1
-            ' and C:J address the shifted layout. The column removed here is the first grid
+            ' and B:I address the shifted layout. The column removed here is the first grid
             ' column, taken from GSTTABLENUMBER.
             Try
                 With Globals.ThisAddIn.Application.ActiveSheet
@@ -622,9 +622,8 @@ Partial Public Class Frm_MasterInfo
             Try
 
                 With Globals.ThisAddIn.Application.ActiveSheet
-                    ' After the column deletion, C:J no longer covers the same grid columns it did
-                    ' before it.
-                    .Columns("C:J").EntireColumn.Select()
+                    ' After the column deletion, the grid columns that were in C:J sit in B:I.
+                    .Columns("B:I").EntireColumn.Select()
                 End With
                 With Globals.ThisAddIn.Application.Selection
                     .Style = "Comma"
