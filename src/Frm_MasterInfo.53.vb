@@ -62,6 +62,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    If V_Conn IsNot Nothing Then V_Conn.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -78,8 +79,8 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_Accounts"
                 Catch ex As Exception
                     ' The fixed name fails if the workbook already has such a sheet, so a suffix
-                    ' of the current second (0-59) is added.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = ("Mst_LM_Accounts_" & Now.Second)
+                    ' of the current second (0-59) is added, counted on while that name is taken.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_Accounts_" & Now.Second)
                 End Try
                 ' Saved because LM_GrandParent changes the active sheet, and this name is used to
                 ' return to the ledger sheet.
@@ -174,8 +175,9 @@ Partial Public Class Frm_MasterInfo
             Try
 
                 Call LM_GrandParent()
-                ' Whatever sheet is active after LM_GrandParent is used as the lookup source and
-                ' is deleted below.
+                If Globals.ThisAddIn.Application.ActiveSheet.Name = Activesheetname Then Exit Try
+                ' The sheet active after LM_GrandParent, unless it is still the ledger sheet, is
+                ' used as the lookup source and is deleted below.
                 Dim SheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Dim UsedRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
                 Globals.ThisAddIn.Application.Sheets(Activesheetname & "").Select
