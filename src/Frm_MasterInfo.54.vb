@@ -69,6 +69,7 @@ Partial Public Class Frm_MasterInfo
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If Connection IsNot Nothing Then Connection.Close()
                     Exit Sub
                 End Try
 
