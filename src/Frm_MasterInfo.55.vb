@@ -85,6 +85,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
 
             Catch es As Exception
+                If Cn IsNot Nothing Then Cn.Close()
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -98,6 +99,7 @@ Partial Public Class Frm_MasterInfo
             Catch
             End Try
 
+            Try
             GFName = "LM - Address"
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
@@ -123,10 +125,13 @@ Partial Public Class Frm_MasterInfo
             ' connection below is closed.
             qryTable.Refresh()
 
+            Finally
             'Close the connection
+            Rs.Close()
             Cn.Close()
 
             Cn = Nothing
+            End Try
 
 
             Try
@@ -193,11 +198,15 @@ Partial Public Class Frm_MasterInfo
             Catch Ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(Ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Catch ex As Exception
         End Try
