@@ -36,14 +36,14 @@ Partial Public Class Frm_MasterInfo
     Sub LM_ContactDetails()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim connsn As Object = Nothing
+        Dim oReadRst As Object = Nothing
         Try
             Try
 
 
                 Dim fildnames As String = Nothing
                 Dim tbnames As String = Nothing
-                Dim connsn As Object = Nothing
-                Dim oReadRst As Object = Nothing
 
                 ' Each alias becomes one column, A to G in this order. The headers written further
                 ' down must keep the same order.
@@ -91,6 +91,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' A failing query gets the same message and early return as a failed
                     ' connection.
+                    If connsn IsNot Nothing Then connsn.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -121,6 +122,8 @@ Partial Public Class Frm_MasterInfo
                 QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oReadRst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 GlobalVariable1.cDs = New DataSet
                 QT.Refresh()
+                oReadRst.Close()
+                oReadRst = Nothing
                 connsn.Close()
                 connsn = Nothing
 
@@ -201,6 +204,10 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If oReadRst IsNot Nothing Then oReadRst.Close()
+                If connsn IsNot Nothing Then connsn.Close()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
 
