@@ -70,8 +70,7 @@ Partial Public Class Frm_MasterInfo
                     xmlDoc.Load(New StringReader(EnvDBValue))
                 Catch ex As Exception
                     ' If this fallback load also throws, the outer catch ends the progress bar and
-                    ' the code goes on with whatever the grid holds. An empty grid then gives a
-                    ' "No Records Found" sheet.
+                    ' passes the error on, so it is reported and no sheet is built.
                     GetNewXMLFile(EnvDBValue)
                     xmlDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 End Try
@@ -157,13 +156,9 @@ Partial Public Class Frm_MasterInfo
                     For Each ItemLMValue As XmlNode In childNodeEmail
                         Try
                             _DSPLEDEMAIL = ItemLMValue.InnerText
-                            ' Empty e-mails are not added, so this list can hold fewer items than
+                            ' Empty e-mails are added as blanks, so this list stays aligned with
                             ' the other four.
-                            If _DSPLEDEMAIL = "" Then
-                                Continue For
-                            Else
-                                _LM_Email.Add(_DSPLEDEMAIL)
-                            End If
+                            _LM_Email.Add(_DSPLEDEMAIL)
 
                         Catch ex As Exception
 
@@ -172,7 +167,7 @@ Partial Public Class Frm_MasterInfo
 
                     '-----------   GRID
 
-                    If _LM_Email.Count = 0 Then
+                    If String.Join("", _LM_Email.ToArray()) = "" Then
                         ' GFName is the name passed to ListOfSheetNames: "Email_IDs" here,
                         ' "LM_Email_IDs" otherwise.
                         GFName = "Email_IDs"
@@ -181,7 +176,7 @@ Partial Public Class Frm_MasterInfo
                     Else
                         ' Makes one row per ACCTYPENAME, paired with the other lists by position.
                         ' Each cell has its own Try, so a shorter list leaves that cell blank.
-                        ' With 3 ledgers and 2 non-empty e-mails, row 3 gets no e-mail.
+                        ' With 3 ledgers and 2 e-mail entries, row 3 gets no e-mail.
                         For i = 0 To childNode.Count - 1
                             DGV_EmailID.Rows.Add()
                             Try
@@ -207,6 +202,7 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
             If Not NoEmailIDs Then
                 GFName = "LM_Email_IDs"
