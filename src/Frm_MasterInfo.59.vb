@@ -65,6 +65,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                         HttpReplace()
                         EndProgressBar()
+                        objConn.Close()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
@@ -93,8 +94,12 @@ Partial Public Class Frm_MasterInfo
                     cDs = New DataSet
                     ' The QueryTable reads its rows from the open recordset here, so the
                     ' connection may only be closed after Refresh.
-                    qt.Refresh()
-                    objConn.Close()
+                    Try
+                        qt.Refresh()
+                    Finally
+                        objRs1.Close()
+                        objConn.Close()
+                    End Try
                     objConn = Nothing
                     Try
                         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -159,12 +164,15 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
             Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Catch ex As Exception
 
         End Try
         ' Still runs after an exception caught above, on whichever sheet is then active. An Exit
-        ' Sub on a connection or query failure skips it.
+        ' Sub on a connection, query or extraction failure skips it.
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select
