@@ -29,6 +29,10 @@ Partial Public Class Frm_MasterInfo
                 For i = 0 To TCAAT_DisplayFldList.Count - 1
                     fields = fields + TCAAT_DisplayFldList.Item(i).ToString + ","
                 Next
+                If fields Is Nothing Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 fields = fields.TrimEnd(",")
             End If
             tableName = "ListofAllLedgers"
@@ -79,6 +83,7 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
             Catch ex As Exception
+                objConnection.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -109,9 +114,19 @@ Partial Public Class Frm_MasterInfo
             End Try
             ' The query table reads its rows from the recordset on Refresh, so the connection may
             ' only be closed after Refresh has run.
-            query = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            query.Refresh()
+            Try
+                query = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                query.Refresh()
+            Catch ex As Exception
+                objConnection.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveSheet.Delete()
+                EndProgressBar()
+                MessageBox.Show("Unable to load the list of ledgers from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End Try
             objConnection.Close()
             objConnection = Nothing
 
