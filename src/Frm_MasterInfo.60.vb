@@ -64,6 +64,7 @@ Partial Public Class Frm_MasterInfo
                     httpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    If cnt IsNot Nothing Then cnt.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -99,6 +100,8 @@ Partial Public Class Frm_MasterInfo
                 qt.Refresh()
                 cnt.Close()
                 cnt = Nothing
+                rst.Close()
+                rst = Nothing
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -178,6 +181,7 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
 
@@ -187,9 +191,9 @@ Partial Public Class Frm_MasterInfo
         ' Try ends.
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            ' Columns B to F hold the flag fields from BillWiseOn through OverRideCreditLimit, and
+            ' Columns B to G hold the flag fields from BillWiseOn through CreditDaysChkOn, and
             ' their 0/1 values are shown as No/Yes.
-            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:F").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:G").Select()
             ' xlWhole changes only cells whose whole value is 0 or 1, so a value such as 10 is
             ' left as it is.
             Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
