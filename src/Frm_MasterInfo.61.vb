@@ -72,6 +72,7 @@ Partial Public Class Frm_MasterInfo
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    cnTBOX.Close()
                     Exit Sub
                 End Try
                 Try
@@ -120,6 +121,7 @@ Partial Public Class Frm_MasterInfo
                 Catch d As Exception
                 End Try
 
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
 
@@ -127,8 +129,8 @@ Partial Public Class Frm_MasterInfo
 
                 Catch ex As Exception
                     ' If the name is already taken, the current second is appended, for example
-                    ' "Mst_LM_PAN_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_PAN_" & Now.Second
+                    ' "Mst_LM_PAN_37", and counted on while that name is taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("Mst_LM_PAN_" & Now.Second)
 
                 End Try
 
@@ -145,8 +147,10 @@ Partial Public Class Frm_MasterInfo
                 QT.Refresh()
                 ' The connection is closed only after Refresh, because the query table reads the
                 ' recordset during the refresh.
-                cnTBOX.Close()
-                cnTBOX = Nothing
+                Finally
+                    If cnTBOX IsNot Nothing Then cnTBOX.Close()
+                    cnTBOX = Nothing
+                End Try
                 Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
