@@ -13,6 +13,7 @@ Partial Public Class Frm_MasterInfo
 
 
         Try
+            Dim objeconn = Nothing
             Try
                 Dim condition As String = Nothing
                 Dim lsfinalfield As String = Nothing
@@ -26,7 +27,6 @@ Partial Public Class Frm_MasterInfo
                 ' Every exit path after this point calls EndProgressBar to close this window.
                 WINCER_PF.processThread.Show("Extracting Ledger Masters - TSD/TCS details...Please Wait")
                 Dim BaseRecordset = Nothing
-                Dim objeconn = Nothing
 
                 Try
                     'Opening Tally ODBC Connnection
@@ -60,6 +60,7 @@ Partial Public Class Frm_MasterInfo
                     Call HttpReplace() : Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If objeconn IsNot Nothing Then objeconn.Close() : objeconn = Nothing
                     Exit Sub
                 End Try
 
@@ -146,7 +147,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 4).Value = "TDSDeducteeTypeMST"
                     Globals.ThisAddIn.Application.Cells(1, 5).Value = "TDSRateName"
                     Globals.ThisAddIn.Application.Cells(1, 6).Value = "DeducteeRef"
-                    Globals.ThisAddIn.Application.Cells(1, 7).Value = "DSDeducteeType"
+                    Globals.ThisAddIn.Application.Cells(1, 7).Value = "TDSDeducteeType"
                     Globals.ThisAddIn.Application.Cells(1, 8).Value = "TCSApplicable"
 
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
@@ -203,6 +204,8 @@ Partial Public Class Frm_MasterInfo
                 Call EndProgressBar()
             Catch ex16 As Exception
                 Call EndProgressBar()
+                MessageBox.Show("Ledger Masters - TDS/TCS details could not be extracted. " & ex16.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If objeconn IsNot Nothing Then objeconn.Close() : objeconn = Nothing
             End Try
         Catch ex17 As Exception
         End Try
