@@ -7,8 +7,7 @@ Partial Public Class Frm_LedgerVoucherNew
     Private Sub LoadGroup()
 
         ' Screen updating and alerts are switched off while the temporary sheet is built and
-        ' removed. They are switched back on at the end of each path that reaches the end of the
-        ' method.
+        ' removed. They are switched back on at every exit of the method.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -47,7 +46,8 @@ Partial Public Class Frm_LedgerVoucherNew
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -61,7 +61,8 @@ Partial Public Class Frm_LedgerVoucherNew
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
             End If
@@ -85,9 +86,11 @@ Partial Public Class Frm_LedgerVoucherNew
                 End Try
             Catch ex As Exception
                 ' Give Error....
+                MyConnection.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -112,11 +115,14 @@ Partial Public Class Frm_LedgerVoucherNew
 
             cDs = New DataSet
             ' Refresh writes the recordset onto the new sheet starting at A1. It has to run before
-            ' the connection is closed on the next lines.
-            MyQueryTable.Refresh()
+            ' the connection is closed, which happens even when it fails.
+            Try
+                MyQueryTable.Refresh()
+            Finally
+                MyConnection.Close()
+            End Try
 
             'Tidy up
-            MyConnection.Close()
             MyConnection = Nothing
 
             'Main Values Paste
@@ -263,6 +269,8 @@ Partial Public Class Frm_LedgerVoucherNew
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
@@ -347,13 +355,15 @@ Partial Public Class Frm_LedgerVoucherNew
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End Try
-
-            Globals.ThisAddIn.Application.DisplayAlerts = True
-            Globals.ThisAddIn.Application.ScreenUpdating = True
         End If
+
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
     Public Sub LoadValidLedger1()
         'Loadledger-----------------------------
@@ -412,6 +422,8 @@ Partial Public Class Frm_LedgerVoucherNew
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
@@ -465,13 +477,15 @@ Partial Public Class Frm_LedgerVoucherNew
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End Try
-
-            Globals.ThisAddIn.Application.DisplayAlerts = True
-            Globals.ThisAddIn.Application.ScreenUpdating = True
         End If
+
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
     Private Sub Chk_GrpSelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_GrpSelectAll.CheckedChanged
 
