@@ -21,6 +21,7 @@ Partial Public Class Frm_LedgerVoucherNew
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim oConn As Object = Nothing
         Try
             Dim sFields1 As String = Nothing
             Dim sFrom1 As String = Nothing
@@ -33,7 +34,6 @@ Partial Public Class Frm_LedgerVoucherNew
 
             GlobalVariable1.STartProgressBar()
             Dim objmypivottable As Excel.QueryTable
-            Dim oConn As Object = Nothing
             Dim oRs As Object = Nothing
             Dim iCtr As Integer
             Dim qExcel As Object
@@ -46,8 +46,9 @@ Partial Public Class Frm_LedgerVoucherNew
                     oConn = CreateObject("ADODB.Connection")
                     oConn.Open("DSN=TallyODBC_9000;")
                 Catch ex As Exception
-                    ' A connection failure returns without any message to the user.
+                    ' A connection failure tells the user and returns.
                     GlobalVariable1.EndProgressBar()
+                    MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
@@ -60,6 +61,7 @@ Partial Public Class Frm_LedgerVoucherNew
 
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
@@ -334,6 +336,10 @@ Partial Public Class Frm_LedgerVoucherNew
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Try
+                oConn.Close()
+            Catch
+            End Try
         End Try
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
