@@ -159,9 +159,12 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             strSql1 = ""
             strSql1 = "Select $Name As [Name] From ListofAllLedgers Where " + strsql & ""
             CN.Open()
-            Dim sda As New OdbcDataAdapter(strSql1, CN)
-            sda.Fill(DTlist)
-            CN.Close()
+            Try
+                Dim sda As New OdbcDataAdapter(strSql1, CN)
+                sda.Fill(DTlist)
+            Finally
+                CN.Close()
+            End Try
             For Each row As DataRow In DTlist.Rows
                 If Chk_Grpledger.Items.Contains(row(0)) Then
                 Else
@@ -237,9 +240,12 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             End If
 
             CN.Open()
-            Dim sda As New OdbcDataAdapter(strSql, CN)
-            sda.Fill(DTlist)
-            CN.Close()
+            Try
+                Dim sda As New OdbcDataAdapter(strSql, CN)
+                sda.Fill(DTlist)
+            Finally
+                CN.Close()
+            End Try
             For Each row As DataRow In DTlist.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
                 Else
@@ -346,9 +352,12 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
             End If
 
             CN.Open()
-            Dim sda As New OdbcDataAdapter(strSql, CN)
-            sda.Fill(DTlist)
-            CN.Close()
+            Try
+                Dim sda As New OdbcDataAdapter(strSql, CN)
+                sda.Fill(DTlist)
+            Finally
+                CN.Close()
+            End Try
             For Each row As DataRow In DTlist.Rows
                 If Chk_Containing.Items.Contains(row(0)) Then
                 Else
