@@ -89,8 +89,9 @@ Partial Public Class Frm_MappingUserSheet
     Private Sub cb_Rate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Rate.SelectedIndexChanged
         ' Cleared first so stale marks go away even when the removals below are skipped.
         ErrorProvider1.Clear()
-        ' A Nothing selection ends the Try on the first line, leaving every list as it was.
+        ' A Nothing selection puts the earlier column back, then ends the Try, removing nothing.
         Try
+            RestoreColumn(cb_Rate)
             ' Remove matches items by equality with this exact text, so only entries equal to the
             ' column name are taken out.
             cb_VchType.Items.Remove(cb_Rate.SelectedItem.ToString())
@@ -159,8 +160,9 @@ Partial Public Class Frm_MappingUserSheet
     Private Sub cb_LedgerItem_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerItem.SelectedIndexChanged
         ' Runs before the Try, so it happens even when nothing is selected.
         ErrorProvider1.Clear()
-        ' With no selection the first ToString throws and the Catch leaves every list untouched.
+        ' With no selection the first ToString throws and the Catch ends it with nothing removed.
         Try
+            RestoreColumn(cb_LedgerItem)
             ' The column text is read again on each line. cb_LedgerItem is never changed here, so
             ' every line removes the same value.
             cb_VchType.Items.Remove(cb_LedgerItem.SelectedItem.ToString())
@@ -221,13 +223,14 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' Same rule for the category column: it leaves every other field list, and a column given up
-    ''' by an earlier category choice is not restored.
+    ''' by an earlier category choice is put back.
     ''' </summary>
     Private Sub cb_Category_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_Category.SelectedIndexChanged
         ' Cleared ahead of the Try so it happens whatever the removals do.
         ErrorProvider1.Clear()
-        ' An empty selection makes the first ToString throw, and no list is changed.
+        ' An empty selection makes the first ToString throw, and nothing is removed.
         Try
+            RestoreColumn(cb_Category)
             ' cb_Category is absent from this sequence, so the column remains in its own list.
             cb_VchType.Items.Remove(cb_Category.SelectedItem.ToString())
             cb_VchNumber.Items.Remove(cb_Category.SelectedItem.ToString())
@@ -294,8 +297,9 @@ Partial Public Class Frm_MappingUserSheet
         ' Runs before the Try, even when there is no selection.
         ErrorProvider1.Clear()
         ' When the selection is cleared to -1, ToString on Nothing throws and the Catch ends the
-        ' handler with no list changed.
+        ' handler with nothing removed.
         Try
+            RestoreColumn(cb_CCDebit)
             ' Only entries equal to this exact column text are removed. A list without it is left
             ' as is.
             cb_VchType.Items.Remove(cb_CCDebit.SelectedItem.ToString())
@@ -361,11 +365,12 @@ Partial Public Class Frm_MappingUserSheet
     Private Sub cb_CostCentre_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_CostCentre.SelectedIndexChanged
         ' Cleared before the Try so stale marks go even if the removals stop at once.
         ErrorProvider1.Clear()
-        ' A Nothing selection throws on the first ToString and the Catch leaves every list
-        ' unchanged.
+        ' A Nothing selection throws on the first ToString and the Catch ends it with nothing
+        ' removed.
         Try
+            RestoreColumn(cb_CostCentre)
             ' cb_CostCentre is not in this sequence, so the chosen column stays in its own list. A
-            ' column given up by an earlier choice is not put back.
+            ' column given up by an earlier choice is put back first.
             cb_VchType.Items.Remove(cb_CostCentre.SelectedItem.ToString())
             cb_VchNumber.Items.Remove(cb_CostCentre.SelectedItem.ToString())
             cb_LedgerName.Items.Remove(cb_CostCentre.SelectedItem.ToString())
