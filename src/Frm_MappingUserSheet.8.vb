@@ -4,8 +4,8 @@ Partial Public Class Frm_MappingUserSheet
     ''' <summary>
     ''' Takes the sheet column chosen in cb_CCCredit out of the choice lists of the mapping boxes
     ''' below, so one column cannot be mapped to two fields. cb_CCCredit's own list is left as is,
-    ''' so the chosen column stays shown as its selection. These handlers only remove entries.
-    ''' Picking a different column later does not put the earlier one back into the other lists.
+    ''' so the chosen column stays shown as its selection. Picking a different column later puts
+    ''' the earlier one back into the other lists.
     ''' </summary>
     Private Sub cb_CCCredit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_CCCredit.SelectedIndexChanged
         ' ErrorProvider.Clear removes every error marker on the form, not only this box's. It sits
@@ -18,6 +18,7 @@ Partial Public Class Frm_MappingUserSheet
         ' removed nothing. An exception part way through also stops the remaining lines without
         ' notice. The boxes above that point are then pruned and those below it are not.
         Try
+            RestoreColumn(cb_CCCredit)
 
             ''2nd column
 
@@ -110,6 +111,7 @@ Partial Public Class Frm_MappingUserSheet
         ' The empty Catch works as in cb_CCCredit's handler. A cleared selection makes
         ' SelectedItem Nothing, and the handler stops before its first removal.
         Try
+            RestoreColumn(cb_BillType)
 
             ''2nd column
 
@@ -195,6 +197,7 @@ Partial Public Class Frm_MappingUserSheet
 
 
         Try
+            RestoreColumn(cb_BWDebit)
 
             ''2nd column
 
@@ -278,6 +281,7 @@ Partial Public Class Frm_MappingUserSheet
     Private Sub cb_RefName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_RefName.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
+            RestoreColumn(cb_RefName)
 
             ''2nd column
 
@@ -361,6 +365,7 @@ Partial Public Class Frm_MappingUserSheet
         ErrorProvider1.Clear()
 
         Try
+            RestoreColumn(cb_BWCredit)
 
             ''2nd column
 
@@ -448,6 +453,7 @@ Partial Public Class Frm_MappingUserSheet
         ' The empty Catch here also swallows the failure on a cleared selection, so no removal is
         ' made and no message is shown.
         Try
+            RestoreColumn(cb_CreditPeriod)
 
             ''2nd column
 
