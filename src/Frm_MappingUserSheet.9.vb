@@ -92,6 +92,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_BuyerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_BuyerName.SelectedIndexChanged
         Try
+            RestoreColumn(cb_BuyerName)
 
             ' Choosing the placeholder keeps every list as it is. The placeholder text itself is
             ' never removed by these handlers, so each box keeps a way back to "no column".
@@ -168,6 +169,7 @@ Partial Public Class Frm_MappingUserSheet
         ' Failures are swallowed here as in the other handlers. A partial run leaves some lists
         ' trimmed and others not.
         Try
+            RestoreColumn(cb_RefNo)
 
             ' Leaving the placeholder selected means this field is unmapped, and no other list
             ' changes.
@@ -240,6 +242,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_InstNo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_InstNo.SelectedIndexChanged
         Try
+            RestoreColumn(cb_InstNo)
 
             ' The comparison is against the exact placeholder text. Any other selected text is
             ' treated as a column name.
@@ -312,6 +315,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_PartyName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_PartyName.SelectedIndexChanged
         Try
+            RestoreColumn(cb_PartyName)
 
             ' A placeholder pick removes nothing. Null selection falls through to the ToString
             ' call and ends in the Catch.
