@@ -101,6 +101,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_Country_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_Country.SelectedIndexChanged
         Try
+            RestoreColumn(cb_Country)
             If Not (cb_Country.SelectedItem = "------Please Select Column------") Then
 
                 ' The order of these Remove calls has no effect on the result, since each one
@@ -181,8 +182,9 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_StateName_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_StateName.SelectedIndexChanged
         Try
-            ' The placeholder stays available in every list. Reselecting it here does not restore
-            ' the previously chosen column anywhere else.
+            RestoreColumn(cb_StateName)
+            ' The placeholder stays available in every list. Reselecting it here puts the
+            ' previously chosen column back everywhere else.
             If Not (cb_StateName.SelectedItem = "------Please Select Column------") Then
 
                 cb_VchType.Items.Remove(cb_StateName.SelectedItem.ToString)
@@ -262,8 +264,9 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_PlaceOfSupply_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_PlaceOfSupply.SelectedIndexChanged
         Try
-            ' A selection of Nothing fails in the same way as in the other handlers. No list is
-            ' changed and no message is shown.
+            RestoreColumn(cb_PlaceOfSupply)
+            ' A selection of Nothing fails in the same way as in the other handlers. Nothing is
+            ' removed and no message is shown.
             If Not (cb_PlaceOfSupply.SelectedItem = "------Please Select Column------") Then
 
                 cb_VchType.Items.Remove(cb_PlaceOfSupply.SelectedItem.ToString)
@@ -341,6 +344,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_DelRecNoteNo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cb_DelRecNoteNo.SelectedIndexChanged
         Try
+            RestoreColumn(cb_DelRecNoteNo)
             ' Comparison is on the item's text as stored in the list. A column header that differs
             ' only in letter case is a separate item and is not removed by the lines below.
             If Not (cb_DelRecNoteNo.SelectedItem = "------Please Select Column------") Then
