@@ -95,6 +95,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_LRNo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LRNo.SelectedIndexChanged
         Try
+            RestoreColumn(cb_LRNo)
             If Not (cb_LRNo.SelectedItem = "------Please Select Column------") Then
                 cb_VchType.Items.Remove(cb_LRNo.SelectedItem.ToString())
                 cb_VchNumber.Items.Remove(cb_LRNo.SelectedItem.ToString())
@@ -156,10 +157,11 @@ Partial Public Class Frm_MappingUserSheet
     End Sub
     ''' <summary>
     ''' Same rule for cb_TransporterNameReasonCode. If the user switches from column "A" to column
-    ''' "B" here, "A" stays off the other lists, because this handler never restores entries.
+    ''' "B" here, "A" is put back into the other lists and "B" is taken out.
     ''' </summary>
     Private Sub cb_TransporterNameReasonCode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_TransporterNameReasonCode.SelectedIndexChanged
         Try
+            RestoreColumn(cb_TransporterNameReasonCode)
             If Not (cb_TransporterNameReasonCode.SelectedItem = "------Please Select Column------") Then
                 cb_VchType.Items.Remove(cb_TransporterNameReasonCode.SelectedItem.ToString())
                 cb_VchNumber.Items.Remove(cb_TransporterNameReasonCode.SelectedItem.ToString())
@@ -225,6 +227,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_DestinationBuyerDNDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_DestinationBuyerDNDate.SelectedIndexChanged
         Try
+            RestoreColumn(cb_DestinationBuyerDNDate)
             If Not (cb_DestinationBuyerDNDate.SelectedItem = "------Please Select Column------") Then
                 cb_VchType.Items.Remove(cb_DestinationBuyerDNDate.SelectedItem.ToString())
                 cb_VchNumber.Items.Remove(cb_DestinationBuyerDNDate.SelectedItem.ToString())
@@ -293,6 +296,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_OrderNo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_OrderNo.SelectedIndexChanged
         Try
+            RestoreColumn(cb_OrderNo)
             If Not (cb_OrderNo.SelectedItem = "------Please Select Column------") Then
                 cb_VchType.Items.Remove(cb_OrderNo.SelectedItem.ToString())
                 cb_VchNumber.Items.Remove(cb_OrderNo.SelectedItem.ToString())
