@@ -97,6 +97,7 @@ Partial Public Class Frm_MappingUserSheet
         ' As in the other handlers, a failure part way through leaves the lists before the failing
         ' line changed and the ones after it untouched.
         Try
+            RestoreColumn(cb_TermsOfPayment)
             ' Uses the same placeholder text as the other handlers; if the placeholder entry
             ' changes, this string must change in all of them.
             If Not cb_TermsOfPayment.SelectedItem = "------Please Select Column------" Then
@@ -164,8 +165,9 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_TermsOfDelivery_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_TermsOfDelivery.SelectedIndexChanged
         Try
+            RestoreColumn(cb_TermsOfDelivery)
             ' If the selection is cleared to nothing, this test passes and the first ToString
-            ' throws. The Catch then ends the handler before any list is changed.
+            ' throws. The Catch then ends the handler before anything is removed.
             If Not cb_TermsOfDelivery.SelectedItem = "------Please Select Column------" Then
                 cb_VchType.Items.Remove(cb_TermsOfDelivery.SelectedItem.ToString)
                 cb_VchNumber.Items.Remove(cb_TermsOfDelivery.SelectedItem.ToString)
@@ -230,6 +232,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_BatchNum_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_BatchNum.SelectedIndexChanged
         Try
+            RestoreColumn(cb_BatchNum)
             ' Only the placeholder entry is exempt. Every other selected value, even one that
             ' looks empty, is removed from the other lists.
             If Not cb_BatchNum.SelectedItem = "------Please Select Column------" Then
@@ -294,6 +297,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_InvoiceNum_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_InvoiceNum.SelectedIndexChanged
         Try
+            RestoreColumn(cb_InvoiceNum)
             ' The same text test as in the other handlers. A selected value that differs from the
             ' placeholder only in case or spacing still counts as a column and is removed
             ' elsewhere.
