@@ -3,8 +3,9 @@ Partial Public Class Frm_MappingUserSheet
 
     Private Sub cb_InvoiceDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_InvoiceDate.SelectedIndexChanged
         Try
+            RestoreColumn(cb_InvoiceDate)
             ' A cleared selection makes SelectedItem Nothing, so the first ToString call throws;
-            ' the empty Catch then ends the handler with no list changed. The placeholder entry
+            ' the empty Catch then ends the handler with nothing removed. The placeholder entry
             ' itself is never removed, so every list keeps it.
             If Not cb_InvoiceDate.SelectedItem = "------Please Select Column------" Then
 
@@ -124,6 +125,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_B2CCustNameUnregisteredDealerDiscount_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_B2CCustNameUnregisteredDealerDiscount.SelectedIndexChanged
         Try
+            RestoreColumn(cb_B2CCustNameUnregisteredDealerDiscount)
             If Not cb_B2CCustNameUnregisteredDealerDiscount.SelectedItem = "------Please Select Column------" Then
 
                 cb_VchType.Items.Remove(cb_B2CCustNameUnregisteredDealerDiscount.SelectedItem.ToString)
