@@ -265,13 +265,13 @@ Partial Public Class Frm_MappingUserSheet
                         ' the sign layout.
                         If CreditColStr = "DrCr" Then
                             rb_DRCR.Checked = True
-                            cb_Debit.SelectedItem = DrOrCrStr
-                            cb_Credit.SelectedItem = amountcolstr
+                            cb_Credit.SelectedItem = DrOrCrStr
+                            cb_Debit.SelectedItem = amountcolstr
                         Else
-                            ' In the sign layout only the amount combo is filled, and cb_Debit
+                            ' In the sign layout only the amount combo is filled, and cb_Credit
                             ' keeps whatever it held before.
                             rb_NegativeSign.Checked = True
-                            cb_Credit.SelectedItem = amountcolstr
+                            cb_Debit.SelectedItem = amountcolstr
                         End If
                     End If
                 End If
