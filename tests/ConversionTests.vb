@@ -370,6 +370,23 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub MapVouchersOffersAColumnAgainWhenItsPickMoves()
+        Dim offered As Boolean
+        host.Run(
+            Sub()
+                UserSheet(host.Excel, {"Date", "VchNo", "VchType", "Ledger", "Debit", "Credit"}, {New Date(2023, 4, 5), "1", "Journal", "Rent", 500, 0})
+                OnForm(Of T_CAAT.Frm_MappingUserSheet)(
+                    Sub(f)
+                        f.cb_Qty.SelectedItem = "Debit" : f.cb_Qty.SelectedItem = "Credit"
+                        offered = f.cb_Debit.Items.Contains("Debit")
+                        f.Close()
+                    End Sub)
+                host.Ribbon.Mnu_TCAAT_MapVouchers.PerformClick()
+            End Sub)
+        Assert.True(offered)
+    End Sub
+
+    <Fact>
     Public Sub DebitCreditSingleRowTakesItsHeaderRowFromTheInputBox()
         Dim address As String = Nothing
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
