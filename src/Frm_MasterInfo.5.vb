@@ -44,6 +44,10 @@ Partial Public Class Frm_MasterInfo
                 For DisplayFldIter As Integer = 0 To GlobalVariable1.TCAAT_DisplayFldList.Count - 1
                     selQry &= GlobalVariable1.TCAAT_DisplayFldList.Item(DisplayFldIter).ToString() & ","
                 Next
+                If selQry Is Nothing Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 ' Removes only the trailing separator, e.g. "$Name,$Parent," becomes
                 ' "$Name,$Parent".
                 selQry = selQry.TrimEnd(",")
