@@ -36,6 +36,10 @@ Partial Public Class Frm_MasterInfo
                     For FldIdx = 0 To TCAAT_DisplayFldList4.Count - 1
                         StrExpFlds = StrExpFlds & TCAAT_DisplayFldList4.Item(FldIdx).ToString & ","
                     Next
+                    If StrExpFlds Is Nothing Then
+                        MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
                     StrExpFlds = StrExpFlds.TrimEnd(","c)
                 End If
 
