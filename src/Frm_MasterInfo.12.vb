@@ -31,6 +31,10 @@ Partial Public Class Frm_MasterInfo
                 For i = 0 To TCAAT_DisplayFldList6.Count - 1
                     selFields = selFields & TCAAT_DisplayFldList6(i).ToString & ","
                 Next
+                If selFields Is Nothing Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Return
+                End If
                 selFields = selFields.TrimEnd(",")
             End If
 
