@@ -84,6 +84,7 @@ REDO:
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    cn.Close()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
