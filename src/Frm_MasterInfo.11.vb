@@ -361,6 +361,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' A failed query gets the same message as a failed connection, so a bad field
                     ' name also appears here as the system not being open.
+                    conXL.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -432,11 +433,16 @@ Partial Public Class Frm_MasterInfo
 
                 ' The query table is bound to the open recordset at A1 of the new sheet. The
                 ' connection must stay open until Refresh has pulled the rows.
-                QueryTab = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(recXL, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                Try
+                    QueryTab = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(recXL, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-                cDs = New DataSet
+                    cDs = New DataSet
 
-                QueryTab.Refresh()
+                    QueryTab.Refresh()
+                Catch ex As Exception
+                    conXL.Close()
+                    Throw
+                End Try
                 conXL.Close()
                 conXL = Nothing   'Release memory space
                 Try
