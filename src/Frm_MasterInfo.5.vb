@@ -271,7 +271,7 @@ Partial Public Class Frm_MasterInfo
                 Try
                     ' Only the first five cells of row 2 are tested. If all are empty, the import
                     ' is treated as having no records, whatever the later columns hold.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value Is Nothing Then
                         ' A1:XFD1048576 is the full grid of an .xlsx sheet, so everything,
                         ' including the header row, is cleared.
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
