@@ -239,7 +239,7 @@ Partial Public Class Frm_MasterInfo
                     ' If the first five cells of row 2 are all empty, the result counts as having
                     ' no rows. The whole sheet, headings included, is then cleared and replaced by
                     ' a single message.
-                    If (Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing) Then
+                    If (Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value Is Nothing) Then
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                         Globals.ThisAddIn.Application.Selection.ClearContents()
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
