@@ -220,7 +220,7 @@ Partial Public Class Frm_MasterInfo
                 Try
                     ' Row 2 counts as empty when its first five cells are blank. The check comes
                     ' after formatting, so the note replaces a formatted header row.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value Is Nothing Then
                         ' A1:XFD1048576 is the full grid of the current Excel sheet size, so the
                         ' headers are cleared as well.
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
