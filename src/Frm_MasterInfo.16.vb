@@ -195,7 +195,7 @@ Partial Public Class Frm_MasterInfo
                         ' Only the first five cells of row 2 are checked. If all are empty, the
                         ' result counts as having no rows, and the whole sheet, headings included,
                         ' is cleared.
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value Is Nothing Then
                             ' XFD1048576 is the last cell of a worksheet with 16,384 columns and
                             ' 1,048,576 rows, so this selects the full grid.
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
