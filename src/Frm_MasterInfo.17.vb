@@ -196,8 +196,7 @@ Partial Public Class Frm_MasterInfo
                                         If StockArrayList.Contains(SearchItem) Then
                                             ' The row is added before the cells are filled. If
                                             ' DSPCLQTY is missing, FinalItemQty is Nothing and the
-                                            ' Contains call throws. That leaves the row with a
-                                            ' name, quantity and rate but no value.
+                                            ' value is written without a minus sign.
                                             DGV_Display1.Rows.Add()
                                             DGV_Display1.Rows(DGV_Display1.RowCount - 1).Cells(0).Value = SearchItem
                                             DGV_Display1.Rows(DGV_Display1.RowCount - 1).Cells(1).Value = FinalItemQty
@@ -206,7 +205,7 @@ Partial Public Class Frm_MasterInfo
                                             ' "-5" with amount "1500" gives "-1500". A
                                             ' non-negative quantity strips every "-" from the
                                             ' amount.
-                                            If FinalItemQty.Contains("-") Then
+                                            If FinalItemQty IsNot Nothing AndAlso FinalItemQty.Contains("-") Then
                                                 DGV_Display1.Rows(DGV_Display1.RowCount - 1).Cells(3).Value = "-" & FinalItemAmt
                                             Else
                                                 DGV_Display1.Rows(DGV_Display1.RowCount - 1).Cells(3).Value = FinalItemAmt.Replace("-", "")
