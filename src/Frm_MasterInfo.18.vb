@@ -44,7 +44,7 @@ Partial Public Class Frm_MasterInfo
             End Try
             StockGrpList.Clear()
             For Each dr As DataRow In ds.Rows
-                StockGrpList.Add(dr.Item(0))
+                StockGrpList.Add(dr.Item(0).ToString().Replace("?", "").Replace("""", ""))
             Next
         Catch ex As Exception
 
