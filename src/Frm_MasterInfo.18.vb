@@ -31,9 +31,8 @@ Partial Public Class Frm_MasterInfo
 
             End Try
 
-            ' If the connection or query fails, the outer catch leaves StockGrpList empty. Every
-            ' name is then treated as an item, group rows appear in the sheet, and column E stays
-            ' blank.
+            ' If the connection or query fails, the catch below reports the error and exits
+            ' before any grid rows are added.
             Dim cmd = "Select $Name from StockGroup"
             odbcc.Open()
             Try
@@ -47,7 +46,9 @@ Partial Public Class Frm_MasterInfo
                 StockGrpList.Add(dr.Item(0).ToString().Replace("?", "").Replace("""", ""))
             Next
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
