@@ -146,6 +146,33 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoKeepsExpenseLedgersWhoseChosenFieldsAreZero()
+        Dim books = Accounting.Query("Select $Name from LedgerUnderExpensesGroup").Rows.Count
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                        Sub(f)
+                            f.Rb_Display_Flds.Checked = True
+                            ' An expense ledger has no opening or previous year balance: both are 0.
+                            Jobs.Run(Of T_CAAT.Frm_DisplayFields_TCAAT)(Sub() f.Chk_Acc_ExpenseLedgers.Checked = True,
+                                Sub(d)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("OpeningBalance"), True)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("PrevYearBalance"), True)
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Btn_OK.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_Expense_Ledgers")))
+                End Sub)
+        End Using
+        Assert.Equal(books, lines.Count)
+        Assert.All(lines, Sub(l) Assert.Equal(0D, Amount(l, "OpeningBalance")))
+    End Sub
+
+    <Fact>
     Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())
