@@ -179,11 +179,12 @@ Partial Public Class Frm_MasterInfo
 
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
 
+                If Rb_Default.Checked = True Then
                 Try
                     ' These column letters follow the default field order: D–L hold balances and
                     ' cash flows, M Altered On, O Credit Limit, S HSN description, T HSN code and
-                    ' U–X the tax amounts. With user-chosen fields, whatever lands in these
-                    ' columns gets the same formatting.
+                    ' U–X the tax amounts. This runs only in default mode,
+                    ' where that layout applies.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("D2:M2").Select()
                     Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                     Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
@@ -222,6 +223,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
+                End If
                 Try
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.AutoFilter()
