@@ -161,8 +161,10 @@ Partial Public Class Frm_MasterInfo
 
                     ' The column letters here and in the formatting below follow the default field
                     ' order: J:K are the cost centre and cost tracking flags, L:N are Affects
-                    ' Stock, ForPayroll and Audited, and O:W are the nine amount columns. With a
-                    ' user-chosen field list they land on whatever fields occupy those positions.
+                    ' Stock, ForPayroll and Audited, and O:W are the nine amount columns. The
+                    ' Yes/No conversion runs only for the default list; with a user-chosen field
+                    ' list the formatting lands on whatever fields occupy those positions.
+                    If Rb_Default.Checked = True Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("J2:K2").Select()
                     ' End(xlDown) starts from J2, so the range stops at the last contiguous filled
                     ' cell of column J.
@@ -182,6 +184,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.Cells(1, 1).select
+                    End If
 
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                     Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
