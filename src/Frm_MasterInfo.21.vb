@@ -11,8 +11,8 @@ Partial Public Class Frm_MasterInfo
 
     ''' <summary>
     ''' This loads the ledger cost breakup master into a new worksheet, using either the default
-    ''' field list or the user-chosen one. Every failure after the connection and query steps is
-    ''' caught and silenced, so the sheet may be left partly formatted.
+    ''' field list or the user-chosen one. Every failure while formatting the sheet is caught and
+    ''' silenced, so the sheet may be left partly formatted.
     ''' </summary>
     Public Sub LedgerCostBreakup()
         Try
@@ -265,6 +265,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
