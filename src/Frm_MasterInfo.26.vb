@@ -16,8 +16,8 @@ Partial Public Class Frm_MasterInfo
                 GFields = "$Name,$Category,$TaxType as [Tax Type],$Section,$ExemptionSection as [Exemption Section],$DeductionSection as [Deduction Section],$IsITExempted as [IS IT Exempted],$$Alias as [Alias]"
             ElseIf Rb_Display_Flds.Checked = True Then
                 ' GFields starts as Nothing. If the list is empty, or neither option is checked,
-                ' it stays Nothing, TrimEnd throws, and the outer handler only ends the progress
-                ' bar.
+                ' it stays Nothing, TrimEnd throws, and the outer handler ends the progress bar and
+                ' shows the error.
                 For i As Integer = 0 To TCAAT_DisplayFldList16.Count - 1
                     GFields += TCAAT_DisplayFldList16.Item(i).ToString & ","
                 Next
@@ -172,6 +172,7 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
