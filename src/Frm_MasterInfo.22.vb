@@ -185,9 +185,9 @@ Partial Public Class Frm_MasterInfo
 
                 End Try
                 Try
-                    ' If A2:E2 are all empty, the query returned only headers. The whole sheet is
+                    ' If row 2 is empty, the query returned only headers. The whole sheet is
                     ' then cleared and replaced by a single message.
-                    If (Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing) Then
+                    If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Rows(2)) = 0 Then
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                         Globals.ThisAddIn.Application.Selection.ClearContents
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
