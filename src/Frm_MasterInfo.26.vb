@@ -150,9 +150,9 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
                 Try
-                    ' Blank first five cells in row 2 mean no data rows. The whole sheet is
+                    ' A blank row 2 means no data rows. The whole sheet is
                     ' cleared and replaced by a single message.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                    If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Rows(2)) = 0 Then
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                         Globals.ThisAddIn.Application.Selection.ClearContents()
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
