@@ -200,9 +200,9 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                     End Try
                     Try
-                        ' The result counts as empty only when the first five cells of row 2 are
-                        ' all blank. The whole sheet is then cleared and replaced by one message.
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                        ' The result counts as empty only when row 2 is blank. The whole sheet
+                        ' is then cleared and replaced by one message.
+                        If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Rows(2)) = 0 Then
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                             Globals.ThisAddIn.Application.Selection.ClearContents
                             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
