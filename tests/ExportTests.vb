@@ -173,6 +173,30 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoTdsRatesKeepsTheAlterIds()
+        Dim books = Accounting.Query("Select $TdsRateChallanCode, $Alterid from TDSRate").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                                                        Sub(f)
+                                                            f.Chk_Compli_TDSRates.Checked = True
+                                                            f.Btn_OK.PerformClick()
+                                                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_TDSRate")))
+                End Sub)
+        End Using
+        Assert.Equal(books.Keys.OrderBy(Function(n) n), lines.Select(Function(l) CStr(l("TDSRateChallanCode"))).OrderBy(Function(n) n))
+        ' An Alter Id of 1 is a number, not the Yes of a flag.
+        For Each l In lines
+            Assert.Equal(books(CStr(l("TDSRateChallanCode"))), Amount(l, "AlterId"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())
