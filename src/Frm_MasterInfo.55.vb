@@ -108,7 +108,7 @@ Partial Public Class Frm_MasterInfo
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_Address"
             Catch esd As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_Address" & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_Address" & "_" & Now.Second)
             End Try
 
             Try
