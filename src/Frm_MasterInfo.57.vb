@@ -111,7 +111,7 @@ Partial Public Class Frm_MasterInfo
                     ' 59) is appended, e.g. "Mst_LM_ContactDetails_42".
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_ContactDetails"
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_ContactDetails_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_ContactDetails_" & Now.Second)
                 End Try
                 Try
                     Delimiters()
