@@ -82,7 +82,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                         ' Excel rejects a duplicate sheet name, so the current second is appended,
                         ' e.g. Mst_LM_Bank_37.
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_Bank" & "_" & Now.Second
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_Bank" & "_" & Now.Second)
                     End Try
                     Try
                         Delimiters()
