@@ -81,7 +81,7 @@ Partial Public Class Frm_MasterInfo
                     ' second (0 to 59), giving a name like "Mst_LM_BillWise_37".
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_BillWise"
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_BillWise_" & Now.Second & ""
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_BillWise_" & Now.Second & "")
                 End Try
                 Try
                     Call Delimiters()
