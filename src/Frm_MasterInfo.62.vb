@@ -108,7 +108,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' If a sheet with this name already exists, the rename throws and the current
                     ' second is appended instead, for example "Mst_LM_TDS_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_TDS" & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_TDS" & "_" & Now.Second)
                 End Try
 
                 'Deleting the existing rows and columns
