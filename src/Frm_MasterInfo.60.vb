@@ -182,6 +182,7 @@ Partial Public Class Frm_MasterInfo
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
         Catch ex As Exception
 
