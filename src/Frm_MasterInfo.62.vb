@@ -206,6 +206,7 @@ Partial Public Class Frm_MasterInfo
                 Call EndProgressBar()
                 MessageBox.Show("Ledger Masters - TDS/TCS details could not be extracted. " & ex16.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 If objeconn IsNot Nothing Then objeconn.Close() : objeconn = Nothing
+                Exit Sub
             End Try
         Catch ex17 As Exception
         End Try
@@ -216,7 +217,7 @@ Partial Public Class Frm_MasterInfo
             ' such as "10" stays as it is. Columns B and H hold TDSApplicable and TCSApplicable,
             ' the 2nd and 8th fields of the query. This block is outside the outer Try, so it
             ' still runs when an earlier step threw. The Exit Sub paths for a failed connection
-            ' skip it.
+            ' or extraction skip it.
             Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
