@@ -95,6 +95,7 @@ Partial Public Class Frm_MasterInfo
                 oCon.Refresh()
 
                 ' The data is already on the sheet, so the connection is no longer needed.
+                V_Rst.Close()
                 V_Conn.Close()
                 V_Conn = Nothing
 
