@@ -104,6 +104,7 @@ Partial Public Class Frm_MasterInfo
                 ' Refresh copies the recordset rows starting at A1. The connection is closed only
                 ' after this because the recordset still depends on it.
                 LMParentQt.Refresh()
+                cmd.Close()
                 Connection.Close()
                 Connection = Nothing
 
