@@ -148,6 +148,7 @@ Partial Public Class Frm_MasterInfo
                 ' The connection is closed only after Refresh, because the query table reads the
                 ' recordset during the refresh.
                 Finally
+                    rsTBOX.Close()
                     If cnTBOX IsNot Nothing Then cnTBOX.Close()
                     cnTBOX = Nothing
                 End Try
