@@ -126,6 +126,7 @@ Partial Public Class Frm_MasterInfo
                     ' next line.
                     cDs = New DataSet() : .Refresh()
                 End With
+                BaseRecordset.Close()
                 objeconn.Close() : objeconn = Nothing 'Closing of ODBC connection
 
                 Try
