@@ -75,6 +75,36 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoEmailIdsStandBesideTheirOwnLedgers()
+        Dim books = Accounting.Query("Select $Name, $EMail from Ledger").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), "", CStr(r(1))))
+        Dim lines As New List(Of String())
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                                                         Sub(f)
+                                                             f.Chk_EmailId.Checked = True
+                                                             f.Btn_OK.PerformClick()
+                                                         End Sub)
+                    Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_LM_Email_IDs")))
+                    ' The grid's columns carry no header text: A is the ledger, E its e-mail.
+                    Dim r = 2
+                    While CStr(ws.Cells(r, 1).Value) <> ""
+                        lines.Add({CStr(ws.Cells(r, 1).Value), CStr(ws.Cells(r, 5).Value) & ""})
+                        r += 1
+                    End While
+                End Sub)
+        End Using
+        ' Gamma Mart has no e-mail; the ledgers after it keep their own.
+        Assert.Contains(lines, Function(l) l(0) = "Gamma Mart")
+        For Each l In lines
+            Assert.Equal(books(l(0)), l(1))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub QueriesListTheLedgersOfEachTickedBox()
         Dim books = Accounting.Query("Select $Name, $_PrimaryGroup, $_ClosingBalance, $IsCostCentresOn, $CreditLimit, $OpeningBalance from Ledger").Rows.Cast(Of DataRow)().ToList()
         Dim added As List(Of String) = Nothing
