@@ -7,14 +7,14 @@ Partial Public Class Frm_MappingUserSheet
     ''' <summary>
     ''' Keeps each spreadsheet column mapped to at most one voucher field. Once a column is picked
     ''' for value date, its header text is removed from the list of every other field combo. This
-    ''' combo's own list is left alone, so its selection stays in place. These handlers only ever
-    ''' remove entries: picking a different column here later does not put the earlier one back into
-    ''' the other lists.
+    ''' combo's own list is left alone, so its selection stays in place. Picking a different column
+    ''' here later puts the earlier one back into the other lists.
     ''' </summary>
     Private Sub cb_ValueDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_ValueDate.SelectedIndexChanged
         ' The empty Catch ends the handler quietly on any failure. Lists already handled keep
         ' their removal and the rest keep the column, so the lists can disagree after an error.
         Try
+            RestoreColumn(cb_ValueDate)
             ' The placeholder is skipped so it is never removed from another list and each field
             ' keeps it as its unmapped choice. The literal must match the placeholder text exactly
             ' and be the same in every handler. If SelectedItem is Nothing, this test is true and
@@ -93,6 +93,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_EnteredBy_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_EnteredBy.SelectedIndexChanged
         Try
+            RestoreColumn(cb_EnteredBy)
 
 
             ' Keep this placeholder literal identical to the one in the other handlers. A mismatch
@@ -166,6 +167,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_BillDueDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_BillDueDate.SelectedIndexChanged
         Try
+            RestoreColumn(cb_BillDueDate)
 
 
             ' The placeholder check keeps the unmapped entry in all other lists. A Nothing
@@ -236,6 +238,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_VoucherNarration_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_VoucherNarration.SelectedIndexChanged
         Try
+            RestoreColumn(cb_VoucherNarration)
             ' Placeholder literal shared with the other handlers; changing it in one place only
             ' would break the skip.
             If Not (cb_VoucherNarration.SelectedItem = "------Please Select Column------") Then
@@ -305,6 +308,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' </summary>
     Private Sub cb_LedgerWiseNarration_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerWiseNarration.SelectedIndexChanged
         Try
+            RestoreColumn(cb_LedgerWiseNarration)
 
             ' Placeholder literal shared with the other handlers. Choosing it removes nothing, and
             ' a Nothing selection ends in the Catch with no change.

@@ -3,8 +3,8 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' Keeps the column picked for the date field from being mapped to any other field by taking it
-    ''' out of every other field's list. It only removes columns. Picking a different date column
-    ''' later does not put the earlier one back into the other lists here.
+    ''' out of every other field's list. Picking a different date column later puts the earlier one
+    ''' back into the other lists.
     ''' </summary>
     Private Sub cb_SelectDate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_SelectDate.SelectedIndexChanged
         ' This runs before the Try, so any error icons on the form are cleared even when the
@@ -15,6 +15,7 @@ Partial Public Class Frm_MappingUserSheet
         ' empty Catch turns that into a silent no-op. If a throw happens part-way, the lists
         ' already pruned stay pruned and the rest keep the column.
         Try
+            RestoreColumn(cb_SelectDate)
             ' Items.Remove compares by Equals and drops only the first match. A list that lacks
             ' the column is left as it is and nothing is raised. If two columns share the same
             ' header text, one pick removes only one copy from each list.
@@ -82,7 +83,7 @@ Partial Public Class Frm_MappingUserSheet
     ''' <summary>
     ''' This does the same pruning for the ledger-name column. Every field's list except this one
     ''' loses the chosen column, so a column mapped here cannot also be mapped elsewhere. The
-    ''' earlier pick is not restored when the choice changes.
+    ''' earlier pick is put back when the choice changes.
     ''' </summary>
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         ' Cleared outside the Try so a new choice always removes stale error icons, even if the
@@ -91,6 +92,7 @@ Partial Public Class Frm_MappingUserSheet
         ' A missing selection makes ToString throw. The Catch then skips every remaining list, so
         ' no list is partly pruned beyond the point of the throw.
         Try
+            RestoreColumn(cb_LedgerName)
             ' Matching uses the displayed text. Removing a value a list does not hold is a no-op,
             ' which lets this handler run in any order relative to the others.
             cb_VchNumber.Items.Remove(cb_LedgerName.SelectedItem.ToString())
@@ -153,7 +155,7 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' This does the same pruning for the voucher-type column, again leaving its own list alone.
-    ''' Like the other handlers, it only narrows lists and never widens them.
+    ''' Like the other handlers, it puts the earlier pick back first.
     ''' </summary>
     Private Sub cb_VchType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_VchType.SelectedIndexChanged
         ' Cleared first so validation marks go away on every change of choice, including one that
@@ -163,6 +165,7 @@ Partial Public Class Frm_MappingUserSheet
         ' Nothing as SelectedItem, or any failing Remove, ends the block early. The empty Catch
         ' hides this, so the lists after the failing line keep the column.
         Try
+            RestoreColumn(cb_VchType)
             cb_VchNumber.Items.Remove(cb_VchType.SelectedItem.ToString())
             cb_LedgerName.Items.Remove(cb_VchType.SelectedItem.ToString())
             cb_Debit.Items.Remove(cb_VchType.SelectedItem.ToString())
@@ -231,6 +234,7 @@ Partial Public Class Frm_MappingUserSheet
         ' The selected text is read afresh on each line. If one of these removals changes the
         ' selection, the later lines see the new value, or throw on Nothing and stop.
         Try
+            RestoreColumn(cb_VchNumber)
             cb_VchType.Items.Remove(cb_VchNumber.SelectedItem.ToString())
             cb_LedgerName.Items.Remove(cb_VchNumber.SelectedItem.ToString())
             cb_Debit.Items.Remove(cb_VchNumber.SelectedItem.ToString())
@@ -289,8 +293,7 @@ Partial Public Class Frm_MappingUserSheet
 
     ''' <summary>
     ''' This does the same pruning for the item-name column, with its own list left out. Once
-    ''' removed, a column stays out of the other lists for as long as this form runs unless other
-    ''' code re-adds it.
+    ''' removed, a column stays out of the other lists until another column is picked here.
     ''' </summary>
     Private Sub cb_ItemName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_ItemName.SelectedIndexChanged
         ' Clearing happens before any list is touched, so it is not undone by a failure in the
@@ -299,6 +302,7 @@ Partial Public Class Frm_MappingUserSheet
         ' An empty selection makes ToString throw. The Catch swallows it, so the handler simply
         ' does nothing to the lists.
         Try
+            RestoreColumn(cb_ItemName)
             cb_VchType.Items.Remove(cb_ItemName.SelectedItem.ToString())
             cb_VchNumber.Items.Remove(cb_ItemName.SelectedItem.ToString())
             cb_LedgerName.Items.Remove(cb_ItemName.SelectedItem.ToString())
@@ -367,6 +371,7 @@ Partial Public Class Frm_MappingUserSheet
         ' As in the handlers above, a missing selection or a failing Remove ends the block early
         ' without any message. Any lists already handled stay pruned.
         Try
+            RestoreColumn(cb_UOM)
             cb_VchType.Items.Remove(cb_UOM.SelectedItem.ToString())
             cb_VchNumber.Items.Remove(cb_UOM.SelectedItem.ToString())
             cb_LedgerName.Items.Remove(cb_UOM.SelectedItem.ToString())
