@@ -107,8 +107,8 @@ Partial Public Class Frm_MappingUserSheet
             Else
                 Dim Dr As Double = 0, Cr As Double = 0
                 If rb_OneColDrCr.Checked AndAlso rb_DRCR.Checked Then
-                    Dim Amt As Double = Math.Abs(Val(CStr(If(Cell(MappedCol(cb_Credit, Cols)), ""))))
-                    If CStr(If(Cell(MappedCol(cb_Debit, Cols)), "")).Trim().ToUpper().StartsWith("C") Then Cr = Amt Else Dr = Amt
+                    Dim Amt As Double = Math.Abs(Val(CStr(If(Cell(MappedCol(cb_Debit, Cols)), ""))))
+                    If CStr(If(Cell(MappedCol(cb_Credit, Cols)), "")).Trim().ToUpper().StartsWith("C") Then Cr = Amt Else Dr = Amt
                 ElseIf rb_OneColDrCr.Checked Then
                     Dim Amt As Double = Val(CStr(If(Cell(MappedCol(cb_Debit, Cols)), "")))
                     If Amt < 0 Then Cr = -Amt Else Dr = Amt
