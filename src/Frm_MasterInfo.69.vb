@@ -199,7 +199,7 @@ Partial Public Class Frm_MasterInfo
                     Globals.ThisAddIn.Application.Cells(1, 29).Value = "TDSDeducteeTypeMST"
                     Globals.ThisAddIn.Application.Cells(1, 30).Value = "TDSRateName"
                     Globals.ThisAddIn.Application.Cells(1, 31).Value = "DeducteeRef"
-                    Globals.ThisAddIn.Application.Cells(1, 32).Value = "DSDeducteeType"
+                    Globals.ThisAddIn.Application.Cells(1, 32).Value = "TDSDeducteeType"
                     Globals.ThisAddIn.Application.Cells(1, 33).Value = "TCSApplicable"
                     Globals.ThisAddIn.Application.Cells(1, 34).Value = "GSTApplicable"
                     Globals.ThisAddIn.Application.Cells(1, 35).Value = "GSTType"
@@ -404,9 +404,9 @@ Partial Public Class Frm_MasterInfo
             Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
-            ' Columns O:S are BillWiseOn, InterestOn, InterestOnBillwise, OverrideInterest and
-            ' OverRideCreditLimit.
-            Globals.ThisAddIn.Application.ActiveSheet.Columns("O:S").Select
+            ' Columns O:T are BillWiseOn, InterestOn, InterestOnBillwise, OverrideInterest,
+            ' OverRideCreditLimit and CreditDaysChkOn.
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("O:T").Select
             Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
