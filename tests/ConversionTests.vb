@@ -370,6 +370,28 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub MapVouchersReadsAOneColumnAmountByItsDrCrColumn()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "VchNo", "VchType", "Ledger", "Amount", "Dr/Cr"},
+                              {New Date(2023, 4, 5), "1", "Journal", "Rent", 500, "Dr"}, {New Date(2023, 4, 5), "1", "Journal", "Cash", 500, "Cr"})
+                    OnForm(Of T_CAAT.Frm_MappingUserSheet)(
+                        Sub(f)
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_VchType.SelectedItem = "VchType" : f.cb_VchNumber.SelectedItem = "VchNo"
+                            f.cb_LedgerName.SelectedItem = "Ledger" : f.rb_OneColDrCr.Checked = True : f.rb_DRCR.Checked = True
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_MapVouchers.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "MappedVouchers"))
+        Assert.Equal(500D, Amount(lines(0), "Debit"))
+        Assert.Equal(500D, Amount(lines(1), "Credit"))
+    End Sub
+
+    <Fact>
     Public Sub MapVouchersOffersAColumnAgainWhenItsPickMoves()
         Dim offered As Boolean
         host.Run(
