@@ -76,6 +76,7 @@ Partial Public Class Frm_MasterInfo
                     Call HttpReplace()
                     Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    oConn1.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -126,13 +127,14 @@ GFName = "LM - GST"
 
                 ' Sheets.Add makes the new sheet active. Every later step writes through
                 ' ActiveSheet, so nothing may switch sheets in between.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_GST"
                 Catch ex As Exception
                     ' If the name is already taken, the current second is appended, for example
-                    ' "Mst_LM_GST_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_GST_" & Now.Second
+                    ' "Mst_LM_GST_37", and counted on while that name is taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_GST_" & Now.Second)
                 End Try
                 Try
                     Call Delimiters()
@@ -141,13 +143,16 @@ GFName = "LM - GST"
                 End Try
                 Dim objQueryTable As QueryTable
                 ' The destination is A1 of the sheet just added, which is the active one.
-                objQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                objQueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=oRs1, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New DataSet
                 ' Refresh reads the rows through the recordset, so the connection is closed only
                 ' after it.
                 objQueryTable.Refresh()
-                oConn1.Close()
-                oConn1 = Nothing
+                Finally
+                    oRs1.Close()
+                    oConn1.Close()
+                    oConn1 = Nothing
+                End Try
 
                 '        'Formatting Part '        
                 Try
@@ -233,6 +238,8 @@ GFName = "LM - GST"
                 Call EndProgressBar()
             Catch ex As Exception
                 Call EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
 
