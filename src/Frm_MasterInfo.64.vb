@@ -70,6 +70,8 @@ Partial Public Class Frm_MasterInfo
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MyConnection.Close()
+                    MyConnection = Nothing
                     Exit Sub
                 End Try
                 Try
@@ -119,13 +121,15 @@ Partial Public Class Frm_MasterInfo
                 ' This runs after the activity-log capture, so the log records the sheet the user
                 ' was on. Sheets.Add makes the new sheet active, and everything below relies on
                 ' ActiveSheet being that sheet.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_VAT"
                 Catch ex As Exception
                     ' Renaming throws when the name is taken. The fallback appends the current
-                    ' second, 0 to 59, as in "Mst_LM_VAT_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_VAT_" & Now.Second
+                    ' second, 0 to 59, as in "Mst_LM_VAT_37", and counts on while that name is
+                    ' taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_VAT_" & Now.Second)
                 End Try
 
                 Try
@@ -133,7 +137,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
 
                 End Try
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=MyRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=MyRecordSet, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
 
 
                 cDs = New DataSet
@@ -142,8 +146,12 @@ Partial Public Class Frm_MasterInfo
                 ' stay open until then, so it is closed afterwards.
                 qt.Refresh()
 
-                MyConnection.Close()
-                MyConnection = Nothing
+                Finally
+                    MyRecordSet.Close()
+                    MyRecordSet = Nothing
+                    MyConnection.Close()
+                    MyConnection = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
