@@ -11,10 +11,12 @@ Partial Public Class Frm_MasterInfo
         ' Alerts are off so Delete on the source sheet runs without a confirmation prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
-            ' Any exception here is swallowed, so the query below still runs.
+            ' Any exception here is swallowed. LM_PAN4Duplicates shows its own message when Tally
+            ' cannot be read, and without its sheet the run stops below.
             LM_PAN4Duplicates() '## Check duplicates of PAN for within the workbook
         Catch ex As Exception
         End Try
+        If ActShtName4PAN Is Nothing Then Exit Sub
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -84,6 +86,7 @@ Partial Public Class Frm_MasterInfo
             End If
             ObjFrmNav = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             ' Runs on the export path and after errors: drops the source sheet, then selects and
@@ -111,10 +114,12 @@ Partial Public Class Frm_MasterInfo
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
-            ' Any exception here is swallowed, so the query below still runs.
+            ' Any exception here is swallowed. LM_GST4Duplicates shows its own message when Tally
+            ' cannot be read, and without its sheet the run stops below.
             LM_GST4Duplicates() '## Check duplicates of GST for within the workbook
         Catch ex As Exception
         End Try
+        If ActShtName4GSTIN Is Nothing Then Exit Sub
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -174,6 +179,7 @@ Partial Public Class Frm_MasterInfo
             End If
             ObjFrmNav = Nothing
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             ' Runs on the export path and after errors: drops the source sheet, then selects and
