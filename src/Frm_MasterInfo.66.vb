@@ -61,6 +61,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' A failed query also ends the run with the Tally message, before any sheet is
                     ' added.
+                    GBTallyConn.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -118,13 +119,14 @@ Partial Public Class Frm_MasterInfo
 
                 ' The new sheet becomes the active sheet, and every later ActiveSheet call targets
                 ' it.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_PAN_Org"
                 Catch ex As Exception
                     ' The suffix is the current second, from 0 to 59, giving a name such as
-                    ' "Mst_LM_PAN_Org_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_PAN_Org_" & Now.Second
+                    ' "Mst_LM_PAN_Org_37", and counts on while that name is taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_PAN_Org_" & Now.Second)
                 End Try
                 ' The actual sheet name is kept for other members of this form.
                 ActShtName4PAN = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -134,12 +136,15 @@ Partial Public Class Frm_MasterInfo
                 End Try
                 ' The query table writes the recordset at A1, with the field names as its first
                 ' row.
-                gBQryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=GBTallyRst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                gBQryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=GBTallyRst, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New DataSet
                 gBQryTable.Refresh()
                 ' The connection is closed only after Refresh has copied the rows onto the sheet.
-                GBTallyConn.Close()
-                GBTallyConn = Nothing
+                Finally
+                    GBTallyRst.Close()
+                    GBTallyConn.Close()
+                    GBTallyConn = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select
