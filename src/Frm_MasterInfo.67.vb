@@ -66,6 +66,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    cn.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -110,14 +111,16 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
+                Try
                 'This one is to paste 1st table data
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 ' Sheet names must be unique in a workbook, so if the name is already taken the
-                ' current seconds value is appended instead.
+                ' current seconds value is appended instead, and counted on while that name is
+                ' taken too.
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_GST_Org"
                 Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_GST_Org" & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("Mst_LM_GST_Org" & "_" & Now.Second)
                 End Try
                 ' The real sheet name is kept because it may carry the seconds suffix.
                 ActShtName4GSTIN = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -127,12 +130,15 @@ Partial Public Class Frm_MasterInfo
                 End Try
                 ' The query table takes the open recordset as its source and pastes from A1 of the
                 ' new sheet, so the data always lands on the sheet just added.
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New DataSet
                 ' Rows are fetched here, so the connection can only be closed after this refresh.
                 qt.Refresh()
-                cn.Close()
-                cn = Nothing
+                Finally
+                    rs.Close()
+                    cn.Close()
+                    cn = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
