@@ -78,8 +78,7 @@ Partial Public Class Frm_MasterInfo
                     xmlDocSTK.Load(New StringReader(AllData))
                 Catch ex As Exception
                     ' If the text will not parse in memory, it is loaded from the file at this
-                    ' path instead. That file is deleted further down, but only on the path that
-                    ' reaches the formatting steps.
+                    ' path instead. That file is deleted further down, when the run ends.
                     GetNewXMLFile(AllData)
                     xmlDocSTK.Load(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
 
@@ -380,6 +379,14 @@ Partial Public Class Frm_MasterInfo
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Finally
+            Try
+                If System.IO.File.Exists(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then
+                    System.IO.File.Delete(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+            End Try
         End Try
         GlobalVariable1.EndProgressBar()
 
