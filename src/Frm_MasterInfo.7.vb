@@ -19,12 +19,16 @@ Partial Public Class Frm_MasterInfo
             Dim qt As Excel.QueryTable
             If Rb_Default.Checked = True Then
 
-                SOW_Fields = "$Name as [Name],$Parent as [Parent],$_PrimaryGroup as [Primary Group],$_GrandParent as [Grand Parent],$_OpeningBalance as [Opening Balance],$_ClosingBalance as [Closing Balance],$_DebitOpeningBalance as [Debit Opening Balance],$_DebitTotals as [Debit Totals],$_DebitClosingBalance as [Debit Closing Balance],$_CreditOpeningBalance as [Credit Opening Balance],$_CreditTotals as [Credit Totals],$_CreditClosingBalance as [Credit Closing Balance],$_OverdueBills as [Overdue Bills],$_CashInFlow as [Cash InFlow],$_CashOutFlow as [Cash OutFlow],$_ThisYearBalance as [This Year Balance],$_PrevYearBalance as [Previous Year Balance],$_ThisQuarterBalance as [This Quarter Balance],$_PrevQuarterBalance as [Previous Quarter Balance],$CreatedDate,$CreatedBy,$AlteredOn,$AlteredBy,$$Alias$TypeOfUpdateActivity, $ObjectUpdateAction, $IsDeleted, $IsSecurityOnWhenEntered, $UpdatedDateTime"
+                SOW_Fields = "$Name as [Name],$Parent as [Parent],$_PrimaryGroup as [Primary Group],$_GrandParent as [Grand Parent],$_OpeningBalance as [Opening Balance],$_ClosingBalance as [Closing Balance],$_DebitOpeningBalance as [Debit Opening Balance],$_DebitTotals as [Debit Totals],$_DebitClosingBalance as [Debit Closing Balance],$_CreditOpeningBalance as [Credit Opening Balance],$_CreditTotals as [Credit Totals],$_CreditClosingBalance as [Credit Closing Balance],$_OverdueBills as [Overdue Bills],$_CashInFlow as [Cash InFlow],$_CashOutFlow as [Cash OutFlow],$_ThisYearBalance as [This Year Balance],$_PrevYearBalance as [Previous Year Balance],$_ThisQuarterBalance as [This Quarter Balance],$_PrevQuarterBalance as [Previous Quarter Balance],$CreatedDate,$CreatedBy,$AlteredOn,$AlteredBy,$$Alias,$TypeOfUpdateActivity, $ObjectUpdateAction, $IsDeleted, $IsSecurityOnWhenEntered, $UpdatedDateTime"
 
             ElseIf Rb_Display_Flds.Checked = True Then
                 For j As Integer = 0 To TCAAT_DisplayFldList1.Count - 1
                     SOW_Fields = SOW_Fields & TCAAT_DisplayFldList1(j).ToString & ","
                 Next
+                If SOW_Fields Is Nothing Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 SOW_Fields = SOW_Fields.TrimEnd(CChar(","))
 
             End If
@@ -77,6 +81,7 @@ Partial Public Class Frm_MasterInfo
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MyConnection.Close()
                 ' Screen updating is turned back on before the message so Excel is left usable.
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -88,6 +93,7 @@ Partial Public Class Frm_MasterInfo
             Catch ex As Exception
             End Try
             GFName = "Ledger Groups"
+            Try
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Sheet names must be unique in a workbook. If this name is taken, the rename
@@ -107,12 +113,15 @@ Partial Public Class Frm_MasterInfo
 
             ' The QueryTable is anchored at A1 of the sheet just added. Refresh copies the
             ' recordset rows onto it, which is why the connection is closed only afterwards.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ds, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            qt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=ds, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
             cDs = New DataSet()
             qt.Refresh()
 
-            MyConnection.Close()
-            MyConnection = Nothing
+            Finally
+                ds.Close()
+                MyConnection.Close()
+                MyConnection = Nothing
+            End Try
 
 
             Try
