@@ -62,6 +62,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    If ODBCConfig IsNot Nothing Then ODBCConfig.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -74,6 +75,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
+                Try
                 GFName = "StockGroupDetails"
                 Try
                     ' This adds the new sheet after the active one. If that fails, Add() puts it
@@ -89,8 +91,9 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                     ' The name clashes when an earlier run already made this sheet. The suffix is
                     ' the current second (0–59), e.g. "Mst_StockGroupDetails_37", which is 24
-                    ' characters and within Excel's 31-character limit.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_StockGroupDetails" & "_" & Now.Second
+                    ' characters and within Excel's 31-character limit, counted on while that
+                    ' name is taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_StockGroupDetails" & "_" & Now.Second)
                 End Try
 
                 Try
@@ -100,11 +103,14 @@ Partial Public Class Frm_MasterInfo
 
                 ' The QueryTable reads from the open recordset. Refresh has to run before the
                 ' connection is closed below.
-                myQT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                myQT = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New DataSet()
                 myQT.Refresh()
-                ODBCConfig.Close()
-                ODBCConfig = Nothing
+                Finally
+                    Rs.Close()
+                    ODBCConfig.Close()
+                    ODBCConfig = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -247,6 +253,8 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
