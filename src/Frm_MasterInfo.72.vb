@@ -15,7 +15,8 @@ Partial Public Class Frm_MasterInfo
     ''' <summary>
     ''' Reads the feature flags of the company from Tally into a new sheet. It converts them to
     ''' Yes/No, transposes them into a Feature/Status list, then formats, filters and logs the
-    ''' result. Every failure after the query is swallowed, so the sheet may be left part-formatted.
+    ''' result. Every failure after the rows are read is swallowed, so the sheet may be left
+    ''' part-formatted.
     ''' </summary>
     Public Sub CompanyFeatures()
         Try
@@ -79,6 +80,11 @@ Partial Public Class Frm_MasterInfo
                 ' Open failed before any sheet was added, so this path only restores screen
                 ' updating and ends the progress display before leaving.
                 Call HttpReplace()
+                Try
+                    If cn IsNot Nothing Then cn.Close()
+                Catch
+                End Try
+                cn = Nothing
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -105,13 +111,24 @@ Partial Public Class Frm_MasterInfo
             Catch ex As Exception
             End Try
             'Put Company Features Result into Spreadsheet
-            With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
+            With CType(Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=cRs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
                 cDs = New DataSet()
                 ' Refresh pulls the rows from the recordset into the sheet at A1. It has to finish
                 ' before the connection is closed below.
-                .Refresh()
+                Try
+                    .Refresh()
+                Catch ex As Exception
+                    cRs.Close()
+                    cn.Close()
+                    cn = Nothing
+                    Call EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End Try
 
             End With
+            cRs.Close()
             cn.Close()
             cn = Nothing
 
