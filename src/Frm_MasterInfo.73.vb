@@ -55,6 +55,8 @@ Partial Public Class Frm_MasterInfo
             Catch ex As Exception
                 HttpReplace()
                 EndProgressBar()
+                ' 1 is adStateOpen.
+                If Con IsNot Nothing AndAlso Con.State = 1 Then Con.Close()
                 ' Any open failure lands here, including an earlier failed connection. Screen
                 ' updating is restored before leaving.
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -87,11 +89,15 @@ eCAATReport:
             End Try
             ' The recordset is pulled into the sheet at A1. The connection is closed only after
             ' Refresh, which still needs it.
-            QTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            QTable.Refresh()
-            Con.Close()
-            Con = Nothing
+            Try
+                QTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=oRS, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+                cDs = New DataSet
+                QTable.Refresh()
+            Finally
+                oRS.Close()
+                Con.Close()
+                Con = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -117,12 +123,14 @@ eCAATReport:
                 ' the header row out of the Yes/No replacement.
                 LastCell = LastCell.Replace("$A$1", "$A$2")
                 Globals.ThisAddIn.Application.ActiveSheet.Range(LastCell).Select()
-                ' xlWhole matches only whole cells, so a value such as 10 is left alone. Any
-                ' setting whose whole value is 1 or -1 becomes Yes, and 0 becomes No, including
-                ' numeric settings.
-                Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                Dim lRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+                ' xlWhole matches only whole cells, so a value such as 10 is left alone. A yes/no
+                ' setting (columns A to E and M to N, in every company's row) whose whole value is
+                ' 1 or -1 becomes Yes, and 0 becomes No. The numeric settings in columns F to L keep
+                ' their numbers.
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="-1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="0", Replacement:="No", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
@@ -207,8 +215,9 @@ eCAATReport:
             End Try
 
         Catch ex As Exception
-            ' No message is shown here. Only the progress display is closed.
+            ' The progress display is closed and the error is shown.
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
