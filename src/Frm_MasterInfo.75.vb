@@ -74,6 +74,7 @@ Partial Public Class Frm_MasterInfo
 
                     End Try
                 Catch ex As Exception
+                    objcn.Close()
                     HttpReplace()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -85,6 +86,7 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
+                Try
                 GFName = "StatutoryInformation"
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
@@ -103,14 +105,17 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objrs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=objrs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 cDs = New DataSet()
 
                 Call qt.Refresh()
                 ' The connection is closed only after Refresh has read the recordset into the
                 ' sheet.
-                Call objcn.Close()
-                objcn = Nothing
+                Finally
+                    objrs.Close()
+                    Call objcn.Close()
+                    objcn = Nothing
+                End Try
 
                 Try
                     ' DisplayAlerts stays off through the layout steps. It is set back on at the
