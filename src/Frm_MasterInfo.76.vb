@@ -244,9 +244,13 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 EndProgressBar()
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
-
+                Try
+                    If File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                Catch ex2 As Exception
+                End Try
+                Me.Close()
                 Exit Sub
             End Try
             GFName = "Regn_Config_Info"
@@ -339,6 +343,7 @@ Partial Public Class Frm_MasterInfo
                 If File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
             Catch ex As Exception
             End Try
+            If DGV_GI_Display.RowCount <> 0 Then
             Try
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 ' A1:Q2 holds the header row and the single data row. Transposing them into A4
@@ -375,16 +380,18 @@ Partial Public Class Frm_MasterInfo
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
             Catch ex As Exception
             End Try
+            End If
             Try
                 HormoniseColName()
                 HormoniseWorksheetName()
             Catch ex As Exception
             End Try
+            If DGV_GI_Display.RowCount <> 0 Then
             Try
-                ' This runs whether or not a sheet was added above, and it acts on whatever sheet
-                ' is active at this point. When the first five cells of row 2 are all blank, the
+                ' This runs only when a sheet was added above, and it acts on that sheet. When
+                ' the first five value cells of column B are all blank, the
                 ' whole sheet is cleared and only the message is left.
-                If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
+                If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(3, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(4, 2).Value Is Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(5, 2).Value Is Nothing Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                     Globals.ThisAddIn.Application.Selection.ClearContents()
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
@@ -392,6 +399,7 @@ Partial Public Class Frm_MasterInfo
                 End If
             Catch ex As Exception
             End Try
+            End If
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Me.Close()
 
