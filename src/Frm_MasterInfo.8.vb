@@ -24,6 +24,10 @@ Partial Public Class Frm_MasterInfo
                 For j = 0 To TCAAT_DisplayFldList2.Count - 1
                     CustomFieldList = CustomFieldList & TCAAT_DisplayFldList2.Item(j).ToString & ","
                 Next
+                If CustomFieldList Is Nothing Then
+                    MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 ' This removes the trailing comma left by the loop, so "$Name,$Parent," becomes
                 ' "$Name,$Parent".
                 CustomFieldList = CustomFieldList.TrimEnd(CType(",", Char))
@@ -86,6 +90,7 @@ Partial Public Class Frm_MasterInfo
                 ' Any failure while opening the recordset, including a bad field in the list,
                 ' shows this same message.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                cnObj.Close()
                 Exit Sub
             End Try
             Try
@@ -110,12 +115,16 @@ Partial Public Class Frm_MasterInfo
                 Delimiters()
             Catch ex As Exception
             End Try
-            QT = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsObj, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            QT = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=rsObj, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
             cDs = New DataSet
             ' Refresh copies the recordset onto the sheet. The connection is closed only after
             ' this point.
-            QT.Refresh()
-            cnObj.Close()
+            Try
+                QT.Refresh()
+            Finally
+                rsObj.Close()
+                cnObj.Close()
+            End Try
             cnObj = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -294,6 +303,7 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show("Voucher Type could not be loaded. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
