@@ -15,11 +15,11 @@ Partial Public Class Frm_MasterInfo
     ''' </summary>
     Public Sub Accounting_GroupConfig()
         Try
+            Dim ODBCConn As Object = Nothing
+            Dim ODBCRs As Object = Nothing
             Try
                 Dim includedflds As String = Nothing
                 Dim CTableName As String = Nothing
-                Dim ODBCConn As Object
-                Dim ODBCRs As Object
                 Dim qt As Microsoft.Office.Interop.Excel.QueryTable
                 Dim coll As Integer
 
@@ -29,6 +29,10 @@ Partial Public Class Frm_MasterInfo
                     For i As Integer = 0 To GlobalVariable1.TCAAT_DisplayFldList3.Count - 1
                         includedflds = includedflds & GlobalVariable1.TCAAT_DisplayFldList3(i).ToString() & ","
                     Next
+                    If includedflds Is Nothing Then
+                        MessageBox.Show("Please select at least one field to display.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    End If
                     ' This drops the trailing comma from the loop, so "$Name,$Parent," becomes
                     ' "$Name,$Parent".
                     includedflds = includedflds.TrimEnd(",")
@@ -65,6 +69,7 @@ Partial Public Class Frm_MasterInfo
                     ODBCRs.CursorLocation = 3
                     ODBCRs.Open("Select " & includedflds & " from  " & CTableName & " ", ODBCConn, 1, 3)
                 Catch ex As Exception
+                    If ODBCConn IsNot Nothing Then ODBCConn.Close()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -94,11 +99,13 @@ Partial Public Class Frm_MasterInfo
 
                 ' The QueryTable writes the recordset's field names to row 1 and the records from
                 ' row 2 down.
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ODBCRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=ODBCRs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                 GlobalVariable1.cDs = New DataSet
                 qt.Refresh()
                 ' The rows are already on the sheet after Refresh, so the connection is no longer
                 ' needed.
+                ODBCRs.Close()
+                ODBCRs = Nothing
                 ODBCConn.Close()
                 ODBCConn = Nothing
                 Try
@@ -200,6 +207,9 @@ Partial Public Class Frm_MasterInfo
 
             Catch ex As Exception
                 Call GlobalVariable1.EndProgressBar()
+                If ODBCRs IsNot Nothing Then ODBCRs.Close()
+                If ODBCConn IsNot Nothing Then ODBCConn.Close()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
         Catch ex As Exception
