@@ -83,6 +83,8 @@ Partial Public Class Frm_MasterInfo4SchIII
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                cn.Close()
+                cn = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -145,6 +147,8 @@ Partial Public Class Frm_MasterInfo4SchIII
             cDs = New DataSet
             oQryTable.Refresh()
             ' The connection is closed only after Refresh has copied the rows onto the sheet.
+            rs.Close()
+            rs = Nothing
             cn.Close()
             cn = Nothing
             Try
