@@ -75,6 +75,7 @@ Partial Public Class Frm_MasterInfo4SchIII
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If cn IsNot Nothing Then cn.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -124,35 +125,48 @@ Partial Public Class Frm_MasterInfo4SchIII
             Catch ex As Exception
             End Try
 
-            ' With no workbook open this throws, and control goes to the outermost Catch.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            ' With no workbook open this throws, and control goes through the Catch below, which
+            ' closes the recordset and connection, to the outermost Catch.
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "All_VoucherTypes"
-                CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "All_VoucherTypes"
+                    CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Catch ex As Exception
+                    ' If "All_VoucherTypes" already exists, a suffix from 0 to 999 is added, for
+                    ' example "All_VoucherTypes_417". If that name also exists, this line throws
+                    ' inside the Catch, and the outer handler ends the progress bar.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "All_VoucherTypes_" & "" & Now.Millisecond
+                    CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                End Try
+
+                Try
+                    Delimiters()
+                Catch ex As Exception
+                End Try
+
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.
+                 Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+
+                cDs = New DataSet
+
+                qt.Refresh()
+
+                ' The connection is closed only after Refresh, because Refresh reads the recordset
+                ' opened on it.
+                cn.Close()
+                cn = Nothing
             Catch ex As Exception
-                ' If "All_VoucherTypes" already exists, a suffix from 0 to 999 is added, for
-                ' example "All_VoucherTypes_417". If that name also exists, this line throws
-                ' inside the Catch, and the outer handler ends the progress bar.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "All_VoucherTypes_" & "" & Now.Millisecond
-                CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Try
+                    rs.Close()
+                Catch
+                End Try
+                Try
+                    If cn IsNot Nothing Then cn.Close()
+                Catch
+                End Try
+                Throw
             End Try
-
-            Try
-                Delimiters()
-            Catch ex As Exception
-            End Try
-
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.
-             Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-
-            cDs = New DataSet
-
-            qt.Refresh()
-
-            ' The connection is closed only after Refresh, because Refresh reads the recordset
-            ' opened on it.
-            cn.Close()
-            cn = Nothing
 
             Try
                 ' Alerts stay off until the formatting finishes. They are turned back on both at
