@@ -58,6 +58,7 @@ Partial Public Class Frm_MasterInfo4SchIII
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If oCnn IsNot Nothing Then oCnn.Close()
                 Exit Sub
             End Try
 
@@ -139,11 +140,15 @@ Partial Public Class Frm_MasterInfo4SchIII
 
             ' The query table reads from the open recordset, so the connection is closed only
             ' after Refresh has filled the sheet.
-            oQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet()
-            oQt.Refresh()
-            oCnn.Close()
-            oCnn = Nothing
+            Try
+                oQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet()
+                oQt.Refresh()
+            Finally
+                oRs.Close()
+                oCnn.Close()
+                oCnn = Nothing
+            End Try
 
             Try
 
