@@ -66,6 +66,10 @@ Partial Public Class Frm_MasterInfo4SchIII
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    Try
+                        DBConn.Close()
+                    Catch
+                    End Try
                     EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", _
                            MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -134,10 +138,24 @@ Partial Public Class Frm_MasterInfo4SchIII
                 End Try
                 ' The query table is bound to the open recordset. Refresh must run before
                 ' DBConn is closed below, because the recordset was opened on that connection.
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=DBRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                ' This replaces whatever cDs held before.
-                cDs = New DataSet()
-                qt.Refresh()
+                Try
+                    qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=DBRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    ' This replaces whatever cDs held before.
+                    cDs = New DataSet()
+                    qt.Refresh()
+                Catch
+                    Try
+                        DBRecordSet.Close()
+                    Catch
+                    End Try
+                    DBRecordSet = Nothing
+                    Try
+                        DBConn.Close()
+                    Catch
+                    End Try
+                    DBConn = Nothing
+                    Throw
+                End Try
 
                 DBConn.Close()
                 DBConn = Nothing
@@ -244,9 +262,9 @@ Partial Public Class Frm_MasterInfo4SchIII
                     End Try
 
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
-                    ' Alerts stay off after a normal run. Only the failure path below turns
-                    ' them back on.
-                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    ' Alerts are turned back on after a normal run, as on the failure path
+                    ' below.
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                 Catch ex As Exception
 
                     EndProgressBar()
@@ -257,6 +275,8 @@ Partial Public Class Frm_MasterInfo4SchIII
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Group Summary could not be completed. " & ex.Message, "eCAAT", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
