@@ -70,6 +70,8 @@ Partial Public Class Frm_MasterInfo4SchIII
 
             Else
                 Call MessageBox.Show("Please select at least any one master to display!", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -102,6 +104,7 @@ Partial Public Class Frm_MasterInfo4SchIII
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Call MessageBox.Show("Tally is not opened. Please open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -121,6 +124,8 @@ Partial Public Class Frm_MasterInfo4SchIII
                     Company_Rs.CursorLocation = 3
                     ' 1 and 3 are adOpenKeyset and adLockOptimistic.
                     Company_Rs.Open("Select " & FieldName & " from  " & TableName & " ", Company_Cnn, 1, 3)
+                    Company_Rs.Close()
+                    Company_Cnn.Close()
                     Try
                         HttpReplace()
                     Catch ex As Exception
@@ -132,6 +137,12 @@ Partial Public Class Frm_MasterInfo4SchIII
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Call MessageBox.Show("Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Try
+                        Company_Cnn.Close()
+                    Catch exClose As Exception
+
+                    End Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -262,6 +273,8 @@ Partial Public Class Frm_MasterInfo4SchIII
             Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' This runs after the outer Try whether or not it threw. The Exit Sub paths above leave
         ' before reaching it.
