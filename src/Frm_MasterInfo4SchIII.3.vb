@@ -10,10 +10,10 @@ Partial Public Class Frm_MasterInfo4SchIII
     Inherits System.Windows.Forms.Form
 
     Public Sub GeneralInfo_CompanyInfo()
+        Dim MyConnection As Object = Nothing
         Try
             Dim custstr As String
             Dim QryTbl As Excel.QueryTable
-            Dim MyConnection As Object = Nothing
             Dim Data_Set As Object = Nothing
             Dim StrTmp As String
             Dim i As Integer
@@ -75,6 +75,16 @@ Partial Public Class Frm_MasterInfo4SchIII
                     HttpReplace()
                 Catch ex1 As Exception
                 End Try
+                Try
+                    MyConnection.Close()
+                Catch ex1 As Exception
+                End Try
+                MyConnection = Nothing
+                Try
+                    Data_Set.Close()
+                Catch ex1 As Exception
+                End Try
+                Data_Set = Nothing
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Exit Sub
@@ -201,9 +211,9 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Next
                 Try
                     ' After transposing, row n holds field n of custstr. These rows are the
-                    ' eight date fields; the later ranges are State and Contact Person /
+                    ' nine date fields; the later ranges are State and Contact Person /
                     ' Contact Number.
-                    Globals.ThisAddIn.Application.ActiveSheet.Range("B1:B8").Select
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B1:B9").Select
                     Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select
                     Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
@@ -231,6 +241,13 @@ Partial Public Class Frm_MasterInfo4SchIII
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            Try
+                If MyConnection IsNot Nothing Then MyConnection.Close()
+            Catch ex1 As Exception
+            End Try
+            MyConnection = Nothing
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
