@@ -18,8 +18,8 @@ Partial Public Class Frm_MasterInfo4SchIII
 		Dim FRange, dr As Object
 		Dim rng As Integer
 
-		' The outer handler swallows any error below. Only a failed connection or query shows a
-		' message to the user.
+		' The outer handler ends the progress display and shows any error below that is not
+		' handled by an inner handler.
 		Try
 			processThread.Show("Loading Company Features Results...Please Wait")
 
@@ -76,6 +76,13 @@ Partial Public Class Frm_MasterInfo4SchIII
 				' display and screen updating are restored before leaving.
 				HttpReplace()
 				EndProgressBar()
+
+				Try
+					cmdexcel.Close()
+				Catch ex2 As Exception
+
+				End Try
+				cmdexcel = Nothing
 
 				Globals.ThisAddIn.Application.ScreenUpdating = True
 				MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -140,16 +147,18 @@ Partial Public Class Frm_MasterInfo4SchIII
 
 			' The query table writes the recordset's field names in row 1 and the company's values
 			' from row 2 onward.
-			appVoucher = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index). _
-			  QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+			Try
+				appVoucher = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index). _
+				  QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-			cDs = New DataSet
-			appVoucher.Refresh()
-
-			' Close the connection only after Refresh, because the query table reads through rs,
-			' which is bound to this connection.
-			cmdexcel.Close()
-			cmdexcel = Nothing
+				cDs = New DataSet
+				appVoucher.Refresh()
+			Finally
+				' Close the connection only after Refresh, because the query table reads through rs,
+				' which is bound to this connection.
+				cmdexcel.Close()
+				cmdexcel = Nothing
+			End Try
 
 			Try
 				' Alerts are turned off so the replace and paste steps below run without Excel
@@ -356,7 +365,8 @@ Partial Public Class Frm_MasterInfo4SchIII
 			End Try
 
 		Catch ex As Exception
-
+			EndProgressBar()
+			MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		End Try
 	End Sub
 End Class
