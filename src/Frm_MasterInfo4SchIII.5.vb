@@ -90,6 +90,10 @@ Partial Public Class Frm_MasterInfo4SchIII
                 ' This is the only early exit. It is taken whenever the query fails, whether the
                 ' connection or the company is at fault, and it ends the progress display and
                 ' turns screen updating back on first.
+                Try
+                    myODBCConnection_dmp.Close()
+                Catch
+                End Try
                 HttpReplace()
                 EndProgressBar()  ''19/11/2019
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -158,7 +162,12 @@ Partial Public Class Frm_MasterInfo4SchIII
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:= _
             ResFinYear_dmp, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            qt.Refresh()
+            Try
+                qt.Refresh()
+            Catch
+                myODBCConnection_dmp.Close()
+                Throw
+            End Try
             myODBCConnection_dmp.Close()
             myODBCConnection_dmp = Nothing
             Try
@@ -192,10 +201,12 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Globals.ThisAddIn.Application.ActiveSheet.Range(sSearchString).Select()
 
                 ' Matching is on the whole cell, so values such as 8 are left alone. Any cell in
-                ' the data row equal to -1, 1 or 0 is converted, numeric fields included.
+                ' the data row equal to -1 is converted; 1 and 0 only in the flag columns.
                 Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt _
                        :=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat _
                        :=False, ReplaceFormat:=False)
+                Dim lRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Select()
                 Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt _
                        :=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat _
                        :=False, ReplaceFormat:=False)
