@@ -69,6 +69,11 @@ Partial Public Class Frm_MasterInfo4SchIII
                     Catch
                     End Try
                 Catch ex As Exception
+                    Try
+                        conn.Close()
+                    Catch
+                    End Try
+                    conn = Nothing
                     HttpReplace()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -121,11 +126,20 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Catch
                 End Try
 
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index). _
-                    QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                cDs = New System.Data.DataSet
-                ' Refresh pulls the rows into the sheet, so it has to run before conn.Close below.
-                qt.Refresh(BackgroundQuery:=System.Reflection.Missing.Value)
+                Try
+                    qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index). _
+                        QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    cDs = New System.Data.DataSet
+                    ' Refresh pulls the rows into the sheet, so it has to run before conn.Close below.
+                    qt.Refresh(BackgroundQuery:=System.Reflection.Missing.Value)
+                Catch
+                    Try
+                        conn.Close()
+                    Catch
+                    End Try
+                    conn = Nothing
+                    Throw
+                End Try
 
                 conn.Close()
                 conn = Nothing
