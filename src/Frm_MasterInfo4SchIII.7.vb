@@ -254,8 +254,8 @@ Partial Public Class Frm_MasterInfo4SchIII
             ' The log fields set above must be in place before this call.
             TCAAT_AddTo_Table(1)  'Adding data to table TCAAT
 
-            ' With no grid rows no sheet is added, and every step after this block works on
-            ' whichever sheet was already active.
+            ' With no grid rows no sheet is added, so the steps after this block that work on
+            ' the active sheet are skipped: it is still the user's own sheet.
             If Dgv_Display.RowCount() = 0 Then
             Else
                 Dim RepWrkSheet1 As Object
@@ -355,6 +355,7 @@ Partial Public Class Frm_MasterInfo4SchIII
             Catch ex As Exception
             End Try
             Try
+                If Dgv_Display.RowCount() = 0 Then Exit Try
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 ' A1:Q2 is the header row plus the first data row across the 17 grid columns.
                 ' Pasted transposed at A4 they fill A4:B20, and deleting rows 1 to 3 below moves
@@ -410,6 +411,7 @@ Partial Public Class Frm_MasterInfo4SchIII
             Catch ex As Exception
             End Try
             Try
+                If Dgv_Display.RowCount() = 0 Then Exit Try
                 ' Added 20AUG22
                 HormoniseColName()
                 HormoniseWorksheetName()
@@ -420,9 +422,9 @@ Partial Public Class Frm_MasterInfo4SchIII
             ' Date: 03-07-2023
             ' Code Change Desc.: If record count is '0' then it deletes all data and puts message "No Records Found"
             Try
+                If Dgv_Display.RowCount() = 0 Then Exit Try
                 ' After transposing, A2 holds the second header, so this test only passes when
-                ' A2:E2 are all empty, as when no grid rows were written. It then clears every
-                ' cell of the active sheet.
+                ' A2:E2 are all empty. It then clears every cell of the active sheet.
                 If (Globals.ThisAddIn.Application.Activesheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.Activesheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.Activesheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.Activesheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.Activesheet.Cells(2, 5).Value = Nothing) Then
                     Globals.ThisAddIn.Application.Activesheet.Range("A1:XFD1048576").Select()
                     Globals.ThisAddIn.Application.Selection.ClearContents()
@@ -441,6 +443,9 @@ Partial Public Class Frm_MasterInfo4SchIII
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
         Me.Close()
     End Sub
