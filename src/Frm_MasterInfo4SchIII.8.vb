@@ -85,6 +85,7 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Catch ex As Exception
                     ' A failed query gets the same message as a failed connection, so a bad field
                     ' name also appears here as the system not being open.
+                    conXL.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -137,32 +138,44 @@ Partial Public Class Frm_MasterInfo4SchIII
                 End Try
 
                 '-------Adding Tally column header name into worksheet-----'
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "GST_Related_Ledgers"
-                    CurrentSheetName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name) ' For Checking Whether Sheet Name is unique or Not.
-                Catch ex As Exception
-                    ' If the name is already taken, the current second (0 to 59) is added as a
-                    ' suffix, for example GST_Related_Ledgers_37.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "GST_Related_Ledgers" & "_" & Now.Second
-                    CurrentSheetName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name) ' For Checking Whether Sheet Name is unique or Not.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "GST_Related_Ledgers"
+                        CurrentSheetName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name) ' For Checking Whether Sheet Name is unique or Not.
+                    Catch ex As Exception
+                        ' If the name is already taken, the current second is added as a suffix,
+                        ' for example GST_Related_Ledgers_37, counting on while that name is taken.
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("GST_Related_Ledgers" & "_" & Now.Second)
+                        CurrentSheetName = CStr(Globals.ThisAddIn.Application.ActiveSheet.Name) ' For Checking Whether Sheet Name is unique or Not.
+                    End Try
+                    ' For checking whether the special character is used or not in new Sheet name.
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
+
+                    End Try
+
+                    ' The query table is bound to the open recordset at A1 of the new sheet. The
+                    ' connection must stay open until Refresh has pulled the rows.
+                    QueryTab = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(recXL, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+
+                    cDs = New DataSet
+
+                    QueryTab.Refresh()
+                    conXL.Close()
+                    conXL = Nothing   'Release memory space
+                Catch
+                    Try
+                        recXL.Close()
+                    Catch
+                    End Try
+                    Try
+                        If conXL IsNot Nothing Then conXL.Close()
+                    Catch
+                    End Try
+                    Throw
                 End Try
-                ' For checking whether the special character is used or not in new Sheet name.
-                Try
-                    Delimiters()
-                Catch ex As Exception
-
-                End Try
-
-                ' The query table is bound to the open recordset at A1 of the new sheet. The
-                ' connection must stay open until Refresh has pulled the rows.
-                QueryTab = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(recXL, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-
-                cDs = New DataSet
-
-                QueryTab.Refresh()
-                conXL.Close()
-                conXL = Nothing   'Release memory space
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -273,13 +286,13 @@ Partial Public Class Frm_MasterInfo4SchIII
                                 CType(Globals.ThisAddIn.Application, Excel.Application).Range("I1").Select()
                                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Address"
                                 CType(Globals.ThisAddIn.Application, Excel.Application).Range("I2").Select()
-                                ' RC[-5] to RC[-1] point to D to H, so I2 joins Address1 to
-                                ' Address5 with commas. For example, "12 Main St", "Block B" and
-                                ' three empty fields give "12 Main St,Block B,,,".
-                                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=CONCATENATE(RC[-5],"","",RC[-4],"","",RC[-3],"","",RC[-2],"","",RC[-1])"
+                                ' RC[-5] to RC[-1] point to D to H, so I2 joins the non-empty
+                                ' ones of Address1 to Address5 with commas. For example, "12 Main
+                                ' St", "Block B" and three empty fields give "12 Main St,Block B".
+                                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=REPLACE(IF(RC[-5]="""","""","",""&RC[-5])&IF(RC[-4]="""","""","",""&RC[-4])&IF(RC[-3]="""","""","",""&RC[-3])&IF(RC[-2]="""","""","",""&RC[-2])&IF(RC[-1]="""","""","",""&RC[-1]),1,1,"""")"
 
                                 CType(Globals.ThisAddIn.Application, Excel.Application).Range("I2").Select()
-                                Globals.ThisAddIn.Application.Selection.AutoFill(CType(Globals.ThisAddIn.Application, Excel.Application).Range("I2:I" & lRow & ""))
+                                If lRow > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(CType(Globals.ThisAddIn.Application, Excel.Application).Range("I2:I" & lRow & ""))
 
                                 CType(Globals.ThisAddIn.Application, Excel.Application).Range("I2:I" & lRow & "").Select()
                                 ' The formulas are converted to plain values before D to H are
@@ -311,21 +324,6 @@ Partial Public Class Frm_MasterInfo4SchIII
                                     .ReadingOrder = Excel.Constants.xlContext
                                     .MergeCells = False
                                 End With
-
-                                Globals.ThisAddIn.Application.Columns("D:D").Select()
-                                ' The longest comma runs are removed first, so the shorter
-                                ' patterns do not leave stray commas behind. "12 Main St,Block
-                                ' B,,," becomes "12 Main St,Block B", and a row with all five
-                                ' address lines empty becomes an empty cell.
-                                Globals.ThisAddIn.Application.Selection.Replace(What:=",,,,", Replacement:="", LookAt:=Excel.XlLookAt.xlPart,
-                                                                                SearchOrder:=Excel.XlSearchOrder.xlByRows,
-                                                                                MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                                Globals.ThisAddIn.Application.Selection.Replace(What:=",,,", Replacement:="", LookAt:=Excel.XlLookAt.xlPart,
-                                                                                SearchOrder:=Excel.XlSearchOrder.xlByRows,
-                                                                                MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                                Globals.ThisAddIn.Application.Selection.Replace(What:=",,", Replacement:="", LookAt:=Excel.XlLookAt.xlPart,
-                                                                                SearchOrder:=Excel.XlSearchOrder.xlByRows,
-                                                                                MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
 
 
                                 CType(Globals.ThisAddIn.Application, Excel.Application).Range("A2").select()
