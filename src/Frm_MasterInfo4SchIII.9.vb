@@ -73,6 +73,7 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Catch ex As System.Exception
                 End Try
             Catch ex As System.Exception
+                If Cn_MastInfo4SchIII IsNot Nothing Then Cn_MastInfo4SchIII.Close() : Cn_MastInfo4SchIII = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -133,12 +134,16 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Call Delimiters()
             Catch ex As System.Exception
             End Try
-            QryTbl_MastInfo4SchIII = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs_MastInfo4SchIII, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            Call QryTbl_MastInfo4SchIII.Refresh()
-            ' The QueryTable reads the recordset during Refresh, so the connection is closed only
-            ' after it.
-            Call Cn_MastInfo4SchIII.Close() : Cn_MastInfo4SchIII = Nothing
+            Try
+                QryTbl_MastInfo4SchIII = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs_MastInfo4SchIII, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                Call QryTbl_MastInfo4SchIII.Refresh()
+            Finally
+                ' The QueryTable reads the recordset during Refresh, so the recordset and the
+                ' connection are closed only after it.
+                Call Rs_MastInfo4SchIII.Close() : Rs_MastInfo4SchIII = Nothing
+                Call Cn_MastInfo4SchIII.Close() : Cn_MastInfo4SchIII = Nothing
+            End Try
             Try
                 ' Alerts are switched back on only in the failure path of this block. A successful
                 ' run leaves them off.
@@ -163,8 +168,8 @@ Partial Public Class Frm_MasterInfo4SchIII
                 Globals.ThisAddIn.Application.Cells(1, 13).value = "Altered On" 'onsrt
                 Globals.ThisAddIn.Application.Cells(1, 14).value = "Altered By" 'onsrt
                 Globals.ThisAddIn.Application.Cells(1, 15).value = "Credit Limit" 'onsrt
-                Globals.ThisAddIn.Application.Cells(1, 16).value = "Created On" 'onsrt
-                Globals.ThisAddIn.Application.Cells(1, 17).value = "Created By" 'onsrt
+                Globals.ThisAddIn.Application.Cells(1, 16).value = "Created Date" 'onsrt
+                Globals.ThisAddIn.Application.Cells(1, 17).value = "Created On" 'onsrt
                 Globals.ThisAddIn.Application.Cells(1, 18).value = "Alias" 'onsrt
 
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33 'on psrt
