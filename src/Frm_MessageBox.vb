@@ -1,9 +1,12 @@
 Public Class Frm_MessageBox
 
+    Private _Timer As System.Timers.Timer
+
     Private Sub Frm_MessageBox_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' System.Timers.Timer raises Elapsed on a thread-pool thread, not the UI thread, about
         ' 1500 ms after the form loads.
-        Dim _Timer As New System.Timers.Timer
+        _Timer = New System.Timers.Timer
+        _Timer.AutoReset = False
         _Timer.Interval = 1500
         _Timer.Enabled = True
         _Timer.Start()
@@ -27,6 +30,15 @@ Public Class Frm_MessageBox
 
     Private Sub OnTimedEvent(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         CloseForm()
+    End Sub
+
+    Private Sub Frm_MessageBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        If _Timer IsNot Nothing Then
+            _Timer.Stop()
+            RemoveHandler _Timer.Elapsed, AddressOf OnTimedEvent
+            _Timer.Dispose()
+            _Timer = Nothing
+        End If
     End Sub
 
 End Class
