@@ -84,7 +84,9 @@ Partial Public Class Frm_MonthlySummaries
                 OpBalance = VNode.SelectSingleNode("OPENINGBALANCE").InnerText
             Next
         Catch ex As Exception
-
+            OpBalance = ""
+            EndProgressBar()
+            MessageBox.Show("Error in reading Tally response: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
