@@ -30,10 +30,16 @@ Partial Public Class Frm_MonthlySummaries
             End Try
 
             strQuery = "Select $Name from StockItem"
-            OC_TallyLocalhost.Open()
-            Dim ODA_Stock As OdbcDataAdapter = New OdbcDataAdapter(strQuery, OC_TallyLocalhost)
-            ODA_Stock.Fill(dTable)
-            OC_TallyLocalhost.Close()
+            Dim ODA_Stock As OdbcDataAdapter = Nothing
+            Try
+                OC_TallyLocalhost.Open()
+                ODA_Stock = New OdbcDataAdapter(strQuery, OC_TallyLocalhost)
+                ODA_Stock.Fill(dTable)
+            Finally
+                OC_TallyLocalhost.Close()
+                If ODA_Stock IsNot Nothing Then ODA_Stock.Dispose()
+                OC_TallyLocalhost.Dispose()
+            End Try
             ' Clearing only after Fill succeeds means any failure leaves the previous items in the
             ' list.
             Chlb_EM_StockItem.Items.Clear()
@@ -44,7 +50,8 @@ Partial Public Class Frm_MonthlySummaries
             Next
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
