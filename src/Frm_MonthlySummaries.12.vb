@@ -40,7 +40,8 @@ Partial Public Class Frm_MonthlySummaries
                     Dim RangeAddress As String = .ActiveSheet.UsedRange.Address
                     ' The address has the form "$A$1:$F$20", so element 1 with "$" removed gives
                     ' the bottom-right cell, e.g. "F20". A single-cell used range has no colon, so
-                    ' indexing element 1 throws into the outer Catch.
+                    ' its address is doubled to give the same form.
+                    If Not RangeAddress.Contains(":") Then RangeAddress &= ":" & RangeAddress
                     Dim RangeAddress_Array = RangeAddress.Split(":"c)
                     RangeAddress_Array(1) = RangeAddress_Array(1).Replace("$", "")
 
@@ -232,6 +233,7 @@ Partial Public Class Frm_MonthlySummaries
                     For i As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
 
                         Dim SheetName_Import As String = Ary_SelectedWorkSheetNames(i).ToString
+                        SheetName_Import = SheetName_Import.Replace("$", "")
                         .Sheets(SheetName_Import).Delete()
 
                     Next
