@@ -28,9 +28,13 @@ Partial Public Class Frm_MonthlySummaries
             ' SQL literal.
             SQLQY = "Select $Name,$OpeningBalance,$OpeningRate,$OpeningValue From StockItem Where $Name = '" & Replace(Selected_Item, "'", "''") & "'"
             conn.Open()
-            Dim dta As New OdbcDataAdapter(SQLQY, conn)
-            dta.Fill(dtb)
-            conn.Close()
+            Try
+                Dim dta As New OdbcDataAdapter(SQLQY, conn)
+                dta.Fill(dtb)
+            Finally
+                conn.Close()
+                conn.Dispose()
+            End Try
 
             ' When several rows match, the last row's values remain; when none match, the three
             ' fields keep their earlier values.
