@@ -13,41 +13,46 @@ Partial Public Class Frm_MonthlySummaries
                 ' MatchCase:=False mean only a cell that is exactly "Parent", in any case,
                 ' matches.
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
-                ' If the heading is absent, Find returns Nothing and .Select throws. The Catch
-                ' then skips every later step, including the PrimaryGroup removal and the final
-                ' filter refresh.
-                Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                ' If the heading is absent, Find returns Nothing and the removal is skipped, so
+                ' the PrimaryGroup removal and the final filter refresh still run.
+                Dim ParentCell As Object = Globals.ThisAddIn.Application.Selection.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
                 LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, _
                 SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, _
-                SearchFormat:=False).Select()
+                SearchFormat:=False)
+                If ParentCell IsNot Nothing Then
+                    ParentCell.Select()
 
-                RemoveAdd = Globals.ThisAddIn.Application.Selection.Address
-                RemoveAdd = GlobalVariable1.REMOVEALPHA(RemoveAdd)
-                ' The same value forms both ends of the range, so this removes one whole column,
-                ' for example "C:C".
-                Globals.ThisAddIn.Application.ActiveSheet.Columns(RemoveAdd & ":" & RemoveAdd & "").EntireColumn.Delete()
+                    RemoveAdd = Globals.ThisAddIn.Application.Selection.Address
+                    RemoveAdd = GlobalVariable1.REMOVEALPHA(RemoveAdd)
+                    ' The same value forms both ends of the range, so this removes one whole column,
+                    ' for example "C:C".
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns(RemoveAdd & ":" & RemoveAdd & "").EntireColumn.Delete()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-                ' With no arguments AutoFilter toggles. Two calls turn it off and on again, or on
-                ' and off, so the state is unchanged but rebuilt around the region at A1 after the
-                ' column deletion.
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                    ' With no arguments AutoFilter toggles. Two calls turn it off and on again, or on
+                    ' and off, so the state is unchanged but rebuilt around the region at A1 after the
+                    ' column deletion.
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                End If
             End If
 
             If Chk_PrimaryGroup.Checked = False Then
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
-                Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
+                Dim PrimaryGroupCell As Object = Globals.ThisAddIn.Application.Selection.Find(What:="PrimaryGroup", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, _
                 LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, _
                 SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, _
-                SearchFormat:=False).Select()
-                RemoveAdd = Globals.ThisAddIn.Application.Selection.Address
-                RemoveAdd = GlobalVariable1.REMOVEALPHA(RemoveAdd)
-                Globals.ThisAddIn.Application.ActiveSheet.Columns(RemoveAdd & ":" & RemoveAdd & "").EntireColumn.Delete()
+                SearchFormat:=False)
+                If PrimaryGroupCell IsNot Nothing Then
+                    PrimaryGroupCell.Select()
+                    RemoveAdd = Globals.ThisAddIn.Application.Selection.Address
+                    RemoveAdd = GlobalVariable1.REMOVEALPHA(RemoveAdd)
+                    Globals.ThisAddIn.Application.ActiveSheet.Columns(RemoveAdd & ":" & RemoveAdd & "").EntireColumn.Delete()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                    Globals.ThisAddIn.Application.Selection.AutoFilter()
+                End If
             End If
 
             ' This runs whether or not either column was removed, and leaves A1 as the active
