@@ -85,6 +85,7 @@ Partial Public Class Frm_MonthlySummaries
                         EndProgressBar()
 
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Me.Close()
                         Exit Sub
@@ -105,6 +106,9 @@ Partial Public Class Frm_MonthlySummaries
                         Catch ex As Exception
                         End Try
 
+                        RstADODB.Close()
+                        connODBC.Close()
+
 
                     Catch ex As Exception
 
@@ -113,6 +117,7 @@ Partial Public Class Frm_MonthlySummaries
                         EndProgressBar()
 
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Me.Close()
                         Exit Sub
@@ -307,15 +312,21 @@ Partial Public Class Frm_MonthlySummaries
 
                     Try
                         ' The item name goes into a field instead of an argument, so it must be
-                        ' set before each extraction call. An exception ends the loop for all
-                        ' remaining items.
+                        ' set before each extraction call. An extraction error for one item is
+                        ' reported and the loop goes on with the remaining items.
                         For cnt As Integer = 0 To Chlb_EM_StockItem.CheckedItems.Count - 1
                             Selected_Item = Chlb_EM_StockItem.CheckedItems.Item(cnt).ToString
 
                             processThread.Show("Extracting """ & Selected_Item & """ Transactions...Please wait.")
 
                             'Extracting the transaction details (which state was not extracted earlier) for Chkd Stock Items
-                            Inv_Extract_Monthly_Reports()
+                            Try
+                                Inv_Extract_Monthly_Reports()
+                            Catch ex As Exception
+                                EndProgressBar()
+                                MessageBox.Show("Could not extract """ & Selected_Item & """ Transactions.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                Continue For
+                            End Try
 
                             EndProgressBar()
 
@@ -537,6 +548,8 @@ Partial Public Class Frm_MonthlySummaries
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndProgressBar()
+            MessageBox.Show("Could not complete the Monthly Summaries reports.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
 
