@@ -24,6 +24,7 @@ Partial Public Class Frm_MonthlySummaries
         Dim objConn As Object
         Dim MasterRs As Object
         Dim qty As QueryTable
+        Dim TempSheet As Object = Nothing
 
         ' Alerts and redraw are suppressed while the sheet is built, copied and laid out.
         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -48,10 +49,12 @@ Partial Public Class Frm_MonthlySummaries
                     objConn.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
-                ' If the connection fails, the method returns without a message and the form stays
-                ' open.
+                ' If the connection fails, a message is shown and the method returns with the form
+                ' still open.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                System.Windows.Forms.MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
 
@@ -76,6 +79,9 @@ Partial Public Class Frm_MonthlySummaries
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If objConn IsNot Nothing Then objConn.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 HttpReplace()
                 EndProgressBar()
 
@@ -97,7 +103,7 @@ Partial Public Class Frm_MonthlySummaries
 
             ' Sheets.Add activates the new sheet. From here on, every ActiveSheet reference
             ' depends on that sheet staying active.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Dim TempSheetName As String = "EndYear"
             Try
@@ -351,8 +357,20 @@ Partial Public Class Frm_MonthlySummaries
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
+            Try
+                If objConn IsNot Nothing Then objConn.Close()
+            Catch
+            End Try
+            Try
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
+            Catch
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
