@@ -45,14 +45,18 @@ Partial Public Class Frm_MonthlySummaries
             strSQL = "Select $Name as [Name] From ListofAllLedgers"
 
             ADOConn.Open()
-            ODBCDadp = New OdbcDataAdapter(strSQL, ADOConn)
-            ODBCDadp.Fill(DTab)
-            ADOConn.Close()
+            Try
+                ODBCDadp = New OdbcDataAdapter(strSQL, ADOConn)
+                ODBCDadp.Fill(DTab)
+            Finally
+                ADOConn.Close()
+                ADOConn.Dispose()
+            End Try
 
             For Each odr As DataRow In DTab.Rows
                 ' Under VB comparison, an empty name also equals Nothing, so blank names are
                 ' skipped.
-                If odr.Item(0) = Nothing Then
+                If IsDBNull(odr.Item(0)) OrElse odr.Item(0) = Nothing Then
                     Continue For
                 Else
                     ' Any name containing "Profit & Loss A/c" is kept out of the checklist.
@@ -147,12 +151,16 @@ Partial Public Class Frm_MonthlySummaries
             strSQL = "Select $Name as [Name] From LedgerUnderExpensesGroup"
 
             ADOConn.Open()
-            ODBCDadp = New OdbcDataAdapter(strSQL, ADOConn)
-            ODBCDadp.Fill(DTab)
-            ADOConn.Close()
+            Try
+                ODBCDadp = New OdbcDataAdapter(strSQL, ADOConn)
+                ODBCDadp.Fill(DTab)
+            Finally
+                ADOConn.Close()
+                ADOConn.Dispose()
+            End Try
 
             For Each odr As DataRow In DTab.Rows
-                If odr.Item(0) = Nothing Then
+                If IsDBNull(odr.Item(0)) OrElse odr.Item(0) = Nothing Then
                     Continue For
                 Else
                     If odr.Item(0).ToString.Contains("Profit & Loss A/c") Then
