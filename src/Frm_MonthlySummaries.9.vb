@@ -47,9 +47,10 @@ Partial Public Class Frm_MonthlySummaries
 
                 Globals.ThisAddIn.Application.Sheets(WorksheetName).Select()
                 ' UsedRange.Address is absolute, e.g. "$A$1:$F$20", so index 1 after the split is
-                ' the bottom-right cell. A sheet whose used range is one cell has no ":", and the
-                ' error skips to the outer Catch.
+                ' the bottom-right cell. A sheet whose used range is one cell has no ":", so its
+                ' address is doubled to give the same form.
                 Dim AddressOfUsedRangeAddress As String = CStr(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address)
+                If Not AddressOfUsedRangeAddress.Contains(":") Then AddressOfUsedRangeAddress &= ":" & AddressOfUsedRangeAddress
                 Dim UsedRangeCellAddress() As String = AddressOfUsedRangeAddress.Split(":"c)
                 UsedRangeCellAddress(1) = UsedRangeCellAddress(1).Replace("$", "")
 
@@ -284,6 +285,7 @@ Partial Public Class Frm_MonthlySummaries
 
                 For count As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
                     Dim WorksheetName As String = Ary_SelectedWorkSheetNames.Item(count).ToString()
+                    WorksheetName = WorksheetName.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(WorksheetName).Delete()
                 Next
 
@@ -293,12 +295,11 @@ Partial Public Class Frm_MonthlySummaries
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show("The consolidation could not be completed: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
 
-        ' Runs whether or not the outer Try caught an error, because every failure above is
-        ' swallowed.
+        ' Runs whether or not the outer Try caught an error.
         EndProgressBar()
 
     End Sub
