@@ -29,8 +29,9 @@ Partial Public Class Frm_MultipleCompanyTB
     Private Sub Btn_Selectpath_Click(sender As Object, e As EventArgs) Handles Btn_Selectpath.Click
         ' The button is visible only for a new workbook. This check repeats that rule.
         If Rb_NewWorkbook.Checked = True Then
-            FolderBrowserDialog1.ShowDialog()
-            Txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
+                Txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath
+            End If
         End If
     End Sub
 
