@@ -21,6 +21,9 @@ Partial Public Class Frm_MultipleCompanyTB
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim Cnndata As Object = Nothing
+        Dim AddedSheet As Object = Nothing
+
         Try
 
             Dim StrFieldnames As String = Nothing
@@ -31,7 +34,6 @@ Partial Public Class Frm_MultipleCompanyTB
 
             Dim qtClosing As QueryTable
 
-            Dim Cnndata As Object = Nothing
             Dim RecData As Object = Nothing
 
             Try
@@ -92,7 +94,7 @@ Partial Public Class Frm_MultipleCompanyTB
             End Try
             '''''''''''''''''''''''''''''''''''''''''''''''''''''Copy Data to Sheet
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            AddedSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             ' Sheet names must be unique in a workbook, so a leftover "StartYear" sheet makes this
             ' rename fail. A millisecond suffix is then tried. If that name also clashes, the
@@ -347,7 +349,22 @@ Partial Public Class Frm_MultipleCompanyTB
 
         Catch ex As Exception
             EndProgressBar()
+            Try
+                If AddedSheet IsNot Nothing Then AddedSheet.Delete()
+            Catch ex2 As Exception
 
+            End Try
+
+        Finally
+            If Cnndata IsNot Nothing Then
+                Try
+                    Cnndata.Close()
+                Catch ex2 As Exception
+
+                End Try
+            End If
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
