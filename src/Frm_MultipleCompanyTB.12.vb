@@ -42,6 +42,7 @@ Partial Public Class Frm_MultipleCompanyTB
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
 
@@ -67,6 +68,7 @@ Partial Public Class Frm_MultipleCompanyTB
                 End Try
 
             Catch ex As Exception
+                strCompany.Close()
                 HttpReplace()
 
                 EndProgressBar()
@@ -105,8 +107,12 @@ Partial Public Class Frm_MultipleCompanyTB
 
             ' The refresh must run before the connection is closed, because the recordset reads
             ' through it.
-            qt.Refresh()
-            strCompany.Close()
+            Try
+                qt.Refresh()
+            Finally
+                rs.Close()
+                strCompany.Close()
+            End Try
 
             strCompany = Nothing
 
@@ -322,14 +328,24 @@ Partial Public Class Frm_MultipleCompanyTB
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 ' If any step in this block fails, the remaining steps are skipped and the
-                ' temporary sheet stays in the workbook.
+                ' temporary sheet is removed from the workbook.
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
+                Catch ex2 As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
