@@ -57,6 +57,8 @@ Partial Public Class Frm_MultipleCompanyTB
                     ' matched by name.
                     Clb_ListOfCompanies.Items.Add(odbcReader.Item(0))
                 Loop
+                odbcReader.Close()
+                odbcConn.Close()
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
@@ -138,8 +140,9 @@ Partial Public Class Frm_MultipleCompanyTB
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' This runs after every path, including swallowed exceptions, so Excel is not left with
+        ' This runs after every path, including caught exceptions, so Excel is not left with
         ' screen updating or alerts switched off.
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
