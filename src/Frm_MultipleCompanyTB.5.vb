@@ -153,12 +153,12 @@ Partial Public Class Frm_MultipleCompanyTB
 
             End Try
 
-            ' A null or empty response ends the run without a message and leaves ScreenUpdating
-            ' off. This includes a null that made the earlier Replace or regex step throw. In
+            ' A null or empty response skips this company without a message, and the run moves
+            ' on. This includes a null that made the earlier Replace or regex step throw. In
             ' Visual Basic an empty string compares equal to vbNullString.
             If XMLResonse = vbNullString Then
                 EndProgressBar()
-                Exit Sub
+                Continue For
             End If
 
             Try
@@ -386,11 +386,11 @@ Partial Public Class Frm_MultipleCompanyTB
                         Catch ex As Exception
                         End Try
                         Try
-                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = LdgParGrp(ldgNdx)
+                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = LdgParGrp(ldgNdx + 1)
                         Catch ex As Exception
                         End Try
                         Try
-                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = LdgPriGrp_s(ldgNdx)
+                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = LdgPriGrp_s(ldgNdx + 1)
 
 
                         Catch ex As Exception
@@ -561,14 +561,13 @@ Partial Public Class Frm_MultipleCompanyTB
             ' gets an activity log entry.
             TCAAT_AddTo_Table(1)
 
-            ' An empty grid ends the whole run, not just this company. Sheets already made stay in
-            ' place, but the workbook is not saved and the append, consolidate and index steps do
-            ' not run.
+            ' An empty grid skips this company, and no sheet is made for it. The run goes on with
+            ' the next company.
             If DGV_Display.RowCount = 0 Then
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
-                Exit Sub
+                Continue For
             End If
 
             ' Adds the new sheet after the active sheet and makes it active. Every ActiveSheet
@@ -590,13 +589,13 @@ Partial Public Class Frm_MultipleCompanyTB
                 ' The rename failed, for example on a name longer than Excel's 31-character limit
                 ' or a duplicate. This retries with the first 20 characters plus the 1-based
                 ' position in the ticked list, so a long name ticked third becomes its first 20
-                ' characters followed by "3". Substring throws when the name is shorter than 20
-                ' characters, and nothing here catches that.
+                ' characters followed by "3". A name shorter than 20 characters is kept whole
+                ' before the position is added.
                 SelectedCompany = SelectedCompany.Replace("-", "_")
 
                 Dim _tstr As String = SelectedCompany
 
-                _tstr = _tstr.Substring(0, 20) & (i + 1)
+                _tstr = _tstr.Substring(0, Math.Min(20, _tstr.Length)) & (i + 1)
 
                 _tstr = ListOfSheetNames(_tstr)
                 Globals.ThisAddIn.Application.ActiveSheet.name = _tstr
