@@ -140,6 +140,7 @@ Partial Public Class Frm_MultipleCompanyTB
                 Exit Sub
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -182,6 +183,7 @@ Partial Public Class Frm_MultipleCompanyTB
         Co = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;" & "Data Source=" & s & ";" & "Extended Properties=""Excel 12.0;HDR=YES;""")
 
         Co.Open()
+        Try
 
         'Before checking the field names, check the fields in both the tables to compare them .
         objDataTable = Co.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
@@ -245,7 +247,7 @@ Partial Public Class Frm_MultipleCompanyTB
             ' The first mismatch shows a message and stops the handler. lstSelFlds is filled only
             ' once the final pair has been reached and matches.
             For f As Integer = 0 To PriLst.Count - 1
-                If PriLst(f) = Seclst(f) Then
+                If f < Seclst.Count AndAlso PriLst(f) = Seclst(f) Then
                     If PriLst(f) = PriLst(PriLst.Count - 1) And PriLst(PriLst.Count - 1) = Seclst(Seclst.Count - 1) Then
                         lstSelFlds.Items.Clear()
                         For s As Integer = 0 To Seclst.Count - 1
@@ -288,7 +290,9 @@ Partial Public Class Frm_MultipleCompanyTB
 
         End If
 
-        Co.Close()
+        Finally
+            Co.Close()
+        End Try
     End Sub
 
 End Class
