@@ -124,7 +124,7 @@ Partial Public Class Frm_MultipleCompanyTB
             Next
             gCFAllPriField = gCFAllPriField.TrimEnd(",")
             Try
-                Dim cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                Using cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                 Dim cmd As OleDbCommand = Nothing
                 Dim da As OleDbDataAdapter = Nothing
                 cn.Open()
@@ -136,8 +136,8 @@ Partial Public Class Frm_MultipleCompanyTB
                 cmd = New OleDbCommand(sCreateQry, cn)
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
-                ' If any insert fails, the Catch below skips the remaining sheets without any
-                ' message.
+                ' If any insert fails, the Catch below passes the error on and the run ends
+                ' with a message.
                 For i = 0 To Consolidate_SelSecSht.Count - 1
                     ' Doubling single quotes keeps the sheet name valid inside the SQL literal.
                     ' Rows from these sheets store the name with its "$", while rows from the base
@@ -148,7 +148,9 @@ Partial Public Class Frm_MultipleCompanyTB
                     cmd.Cancel()
                 Next
                 cn.Close()
+                End Using
             Catch ex As Exception
+                Throw
             End Try
             gREQryStr = "Select " & gReGroupBy & ", " & ssumflds & " from [Consolidate] a group by a." & gReGroupBy & ""
             GFName = "Consolidate Report"
@@ -175,10 +177,12 @@ Partial Public Class Frm_MultipleCompanyTB
                 EndProgressBar()
             End With
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
-        EndProgressBar()
-        Globals.ThisAddIn.Application.ScreenUpdating = True
-        Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
 
