@@ -23,6 +23,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
         ' An empty table leaves the grid without a source, so RowCount stays 0 and only the
         ' message appears.
+        Try
         If cDs.Tables(0).Rows.Count <> 0 Then NFrm.DataGridView1.DataSource = cDs.Tables(0)
         If NFrm.DataGridView1.RowCount = 0 Then
 
@@ -42,8 +43,8 @@ Partial Public Class Frm_MultipleCompanyTB
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Consolidate_Result"
             Catch
                 ' Sheet names must be unique, so a clash falls back to a suffix of the current
-                ' minute, as in "Consolidate_Result_7".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "Consolidate_Result" & "_" & Now.Minute
+                ' minute, as in "Consolidate_Result_7", counted up by ListOfSheetNames while taken.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Consolidate_Result" & "_" & Now.Minute)
             End Try
 
 
@@ -133,7 +134,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
                         End If
                         ' cr comes from the debit header and dcr from the credit header.
-                        If acr.Contains("Closing_Debit") Or acr.Contains("Cls_Debit") Then
+                        If (acr.Contains("Closing_Debit") Or acr.Contains("Cls_Debit")) AndAlso Not acr.Contains("Cnt_") Then
                             C = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, (icr))
                             C.Select()
                             Dim ad As Object = Globals.ThisAddIn.Application.Selection.Address
@@ -141,7 +142,7 @@ Partial Public Class Frm_MultipleCompanyTB
                             cr = ad.ToString
                         End If
 
-                        If acr.Contains("Closing_Credit") Or acr.Contains("Cls_Credit") Then
+                        If (acr.Contains("Closing_Credit") Or acr.Contains("Cls_Credit")) AndAlso Not acr.Contains("Cnt_") Then
                             C = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, (icr))
                             C.Select()
                             Dim ad As Object = Globals.ThisAddIn.Application.Selection.Address
@@ -188,7 +189,7 @@ Partial Public Class Frm_MultipleCompanyTB
                     End If
                     ' The range runs from row 2 to the last worksheet row, so the header is never
                     ' moved. That is why Header is xlNo.
-                    ar = "A2:R1048576"
+                    ar = "A2:" & ConvertToLetter(NFrm.DataGridView1.ColumnCount) & "1048576"
                 Else
                     If Cbo_OrderBy.SelectedItem = "Ledger Name" Then
                         sr = "A:A"
@@ -263,6 +264,9 @@ Partial Public Class Frm_MultipleCompanyTB
             Me.Cursor = Cursors.Default
 
         End If
+        Finally
+            NFrm.Dispose()
+        End Try
 
     End Sub
 End Class
