@@ -62,6 +62,7 @@ Public Class Frm_NaturalLanguage2TallyReport
                 objRecordSet.CursorLocation = 3
                 objRecordSet.Open(strBatchQuery & "", objConnection, 1, 3)
             Catch ex As Exception
+                objConnection.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -89,12 +90,15 @@ Public Class Frm_NaturalLanguage2TallyReport
 
             ' The QueryTable reads straight from the recordset, so the connection is closed only
             ' after Refresh has pulled the rows.
-            cQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(objRecordSet, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet()
-            cQueryTable.Refresh()
-
-            objConnection.Close()
-            objConnection = Nothing
+            Try
+                cQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(objRecordSet, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet()
+                cQueryTable.Refresh()
+            Finally
+                objRecordSet.Close()
+                objConnection.Close()
+                objConnection = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -151,7 +155,7 @@ Public Class Frm_NaturalLanguage2TallyReport
             For i = 0 To ColCount - 1
                 Dim FindExp As String = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i + 1).Value
                 ' The Balance test runs on the raw header before the text is stripped.
-                If FindExp.Contains("Balance") Then
+                If FindExp <> Nothing AndAlso FindExp.Contains("Balance") Then
                     Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i + 1).Entirecolumn.Select()
                     Globals.ThisAddIn.Application.Selection.Style = "Comma"
                 End If
@@ -212,6 +216,8 @@ Public Class Frm_NaturalLanguage2TallyReport
         If sqlMatch.Success Then
             FinalSQLQuery = sqlMatch.Groups(1).Value
             Lbl_Note.Visible = False
+        Else
+            FinalSQLQuery = ""
         End If
         ' Collapses the query to one line and removes semicolons, e.g. "SELECT $Name" + newline +
         ' "  FROM Ledger;" becomes "SELECT $Name FROM Ledger".
@@ -270,9 +276,12 @@ BcjumpCall:
             Dim AI_XMLString As String = ""
             AI_XMLString = Trim(Txt_ResponseText.Text)
             cn.Open()
-            da = New OdbcDataAdapter(AI_XMLString, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                da = New OdbcDataAdapter(AI_XMLString, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             Dim frmPreview As Frm_PreviewResult = New Frm_PreviewResult()
             frmPreview.DGV_PreviewResult.DataSource = Nothing
             frmPreview.DGV_PreviewResult.DataSource = dt
