@@ -140,13 +140,12 @@ Partial Public Class Frm_NegativeLedger
                                 'Add Row
                                 Try
                                     ' The row is added before its cells are filled. If an amount
-                                    ' node is missing, its value stays Nothing, Replace throws,
-                                    ' and the row keeps only the cells set before that point.
+                                    ' node is missing, its cell is left empty.
                                     Dgv_Display.Rows.Add()
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = Cmpy_Name
                                     ' Removing "-" shows negative balances as positive amounts.
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = DSPCLDRAMTA.Replace("-", "")
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = DSPCLCRAMTA.Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = If(DSPCLDRAMTA, "").Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = If(DSPCLCRAMTA, "").Replace("-", "")
                                 Catch ex As Exception
 
                                 End Try
@@ -159,6 +158,7 @@ Partial Public Class Frm_NegativeLedger
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
             GFName = "NegativeLedgers"
             Try
