@@ -69,7 +69,7 @@ Partial Public Class Frm_NegativeLedger
             File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", XmlList)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
