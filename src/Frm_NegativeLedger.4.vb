@@ -103,9 +103,7 @@ Partial Public Class Frm_NegativeLedger
 
                             Else
 
-                                ' If an amount node is missing, its value stays Nothing and
-                                ' Replace throws after the row is added. The row then keeps only
-                                ' the cells filled before the throw.
+                                ' If an amount node is missing, its cell is left empty.
                                 Dim Debit As String = Nothing
                                 Dim Credit As String = Nothing
 
@@ -126,8 +124,8 @@ Partial Public Class Frm_NegativeLedger
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = LedgerName
                                     ' Minus signs are removed so each column shows the amount as a
                                     ' plain figure.
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = Debit.Replace("-", "")
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = Credit.Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = If(Debit, "").Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = If(Credit, "").Replace("-", "")
                                 Catch ex As Exception
 
                                 End Try
@@ -296,6 +294,9 @@ Partial Public Class Frm_NegativeLedger
                 End If
             Catch ex As Exception
 
+            Finally
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
             End Try
         Catch ex As Exception
 
