@@ -121,10 +121,10 @@ Partial Public Class Frm_NegativeLedger
                             Dgv_Display.Rows.Add()
                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = CurLedName
                             ' Removing "-" shows amounts without a sign, so "-1500.00" becomes
-                            ' "1500.00". If a balance node was missing, Replace throws and the row
-                            ' already added keeps only the name.
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = DYr.Replace("-", "")
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = CrYr.Replace("-", "")
+                            ' "1500.00". If a balance node was missing, its cell is left
+                            ' empty.
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = If(DYr, "").Replace("-", "")
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = If(CrYr, "").Replace("-", "")
                         Catch ex As Exception
 
                         End Try
