@@ -62,6 +62,7 @@ Line1:  Try
             ' ends here too.
             If rough1 = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Negative Stock: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -70,8 +71,7 @@ Line1:  Try
                 Try
                     ' If the text does not parse directly, it goes through GetNewXMLFile and is
                     ' loaded from test_Db.XML under pfFolderPath. If that load also fails, the
-                    ' outer Catch stops the parse and the run goes on with whatever rows the grid
-                    ' already holds.
+                    ' outer Catch shows the error and ends the run.
                     xmldoc1.Load(New IO.StringReader(rough1))
                 Catch ex As Exception
                     GetNewXMLFile(rough1)
@@ -184,6 +184,8 @@ Line1:  Try
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Negative Stock: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             ' Set again here because the row loop, which also sets it, may not run. It names both
