@@ -363,6 +363,8 @@ Partial Public Class Frm_NegativeStock
             Catch ex As Exception
             End Try
 
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             GlobalVariable1.EndProgressBar()
 
