@@ -171,6 +171,7 @@ Partial Public Class Frm_NegativeStock
                 Call GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Negative Stock: No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             Else
                 Dim objSheet As Object
                 ' The new sheet goes right after the active sheet and becomes active. Every later
@@ -316,6 +317,8 @@ Partial Public Class Frm_NegativeStock
             Catch ex As Exception
 
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.EntireRow.Select()
