@@ -72,6 +72,7 @@ Partial Public Class Frm_NegativeStock
             ' response ends the run here too.
             If xmlResponse = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Negative Stock: No response received.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -219,6 +220,8 @@ Partial Public Class Frm_NegativeStock
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Negative Stock: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             GFName = "NegativeStock"
