@@ -1106,10 +1106,10 @@ Public Class Frm_NotUsed
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Try
-                        ' vbEmpty compares equal to an empty cell. The sheet is then deleted by
-                        ' the name held in GFName and the run reports no records.
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                            Globals.ThisAddIn.Application.Worksheets(GlobalVariable1.GFName).Delete
+                        ' An empty A2 means no ledger qualified. The result sheet is then deleted
+                        ' and the run reports no records.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Delete
                             GlobalVariable1.EndProgressBar()
                             MessageBox.Show("A/cs Not Used: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -1117,6 +1117,8 @@ Public Class Frm_NotUsed
                     Catch ex As Exception
 
                     End Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -1133,7 +1135,7 @@ Public Class Frm_NotUsed
 
     End Sub
     Sub Rerun_NotUsed1()
-        ' Same as Rerun_NotUsed, but with GFName "Acc_NotUsed_Custom", and the blank-A1 check runs
+        ' Same as Rerun_NotUsed, but with GFName "Acc_NotUsed_Custom", and the blank-A2 check runs
         ' before the right alignment.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Dgv_Display.Rows.Clear()
@@ -1378,13 +1380,16 @@ Public Class Frm_NotUsed
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
 
                     Try
-                        ' vbEmpty compares equal to an empty cell, and the sheet is deleted by the
-                        ' name held in GFName.
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                            Globals.ThisAddIn.Application.Worksheets(GlobalVariable1.GFName).Delete
+                        ' An empty A2 means no ledger qualified, and the result sheet is then
+                        ' deleted.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing Then
+                            Globals.ThisAddIn.Application.DisplayAlerts = False
+                            Globals.ThisAddIn.Application.ActiveSheet.Delete
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
                             GlobalVariable1.EndProgressBar()
                             MessageBox.Show("A/cs Not Used: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
+                            Exit Sub
                         End If
                     Catch ex As Exception
 
