@@ -294,8 +294,10 @@ Partial Public Class Frm_OnlyBalNoTrans
                 End Try
 
                 Try
-                    ' Removes the first data row under the header, whatever it holds.
-                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                    ' Removes the first row under the header only when it holds no account name.
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                    End If
                 Catch ex As Exception
                 End Try
 
@@ -340,10 +342,10 @@ Partial Public Class Frm_OnlyBalNoTrans
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Try
-                    ' VariantType.Empty is 0, so this test holds when A1 is empty or holds 0. The
-                    ' sheet is looked up by GFName.
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                        Globals.ThisAddIn.Application.Worksheets(GFName).Delete
+                    ' An empty A2 means no account qualified. The active result sheet is the one
+                    ' deleted.
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Delete
                         EndProgressBar()
                         MessageBox.Show("A/cs with no transactions: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -351,6 +353,8 @@ Partial Public Class Frm_OnlyBalNoTrans
                 Catch ex As Exception
 
                 End Try
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
