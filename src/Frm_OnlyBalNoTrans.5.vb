@@ -291,7 +291,9 @@ Partial Public Class Frm_OnlyBalNoTrans
                 Catch ex As Exception
                 End Try
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
+                    End If
                 Catch ex As Exception
                 End Try
                 Try
@@ -325,8 +327,8 @@ Partial Public Class Frm_OnlyBalNoTrans
                 Catch ex As Exception
                 End Try
                 Try
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                        Globals.ThisAddIn.Application.Worksheets(GFName).Delete
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                        Globals.ThisAddIn.Application.ActiveSheet.Delete
                             EndProgressBar()
                             MessageBox.Show("A/cs with no transactions: No Records Found", "eCAAT", MessageBoxButtons.OK)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -343,6 +345,7 @@ Partial Public Class Frm_OnlyBalNoTrans
             MessageBox.Show("A/cs with no transactions: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
         EndProgressBar()
     End Sub
 
