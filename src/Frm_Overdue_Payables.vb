@@ -231,8 +231,8 @@ Public Class Frm_Overdue_Payables
 
                 ' The response is parsed in memory first; only when that fails is the UDF-stripped
                 ' copy written to disk and loaded. If the second load also fails, the exception
-                ' goes to the outer handler, which here only ends the progress bar and carries on
-                ' with an empty grid.
+                ' goes to the outer handler, which shows the message and leaves the procedure
+                ' before any sheet is added.
                 Try
                     Xml.Load(New StringReader(SampleResponse))
 
@@ -417,6 +417,9 @@ Public Class Frm_Overdue_Payables
 
                 EndProgressBar()
 
+                MessageBox.Show("Overdue Payables: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+
+                Exit Sub
             End Try
 
             ' Any other gReintFld value leaves GFName as an earlier run set it.
@@ -988,9 +991,17 @@ ActivityLog_update:
 
             End Try
 
-            ' With no rows no sheet is added, and the steps below act on whichever sheet is
-            ' already active.
+            ' With no rows a new sheet is added and named, and the steps below write the
+            ' no-records message on it.
             If Dgv_Display.RowCount = 0 Then
+
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames(GFName)
+                Catch ex As Exception
+
+                End Try
 
             Else
 
