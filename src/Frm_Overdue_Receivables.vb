@@ -187,6 +187,7 @@ Public Class Frm_Overdue_Receivables
             ' as well.
             If dtResult = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Overdue Receivables: No data returned.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -728,20 +729,19 @@ Public Class Frm_Overdue_Receivables
 
                         End Try
                         Try
-                            ' With no opening amount, the closing balance takes cell 3. Due date
-                            ' and overdue days shift to cells 4 and 5, and the last grid column
-                            ' stays empty.
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = arrayBillCLBal(i)
+                            ' With no opening amount, cell 3 stays empty. The closing balance,
+                            ' due date and overdue days take cells 4, 5 and 6.
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = arrayBillCLBal(i)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = arrayBillDue(i)
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = arrayBillDue(i)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = arrayBillOverDue(i)
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = arrayBillOverDue(i)
                         Catch ex As Exception
 
                         End Try
@@ -789,9 +789,11 @@ Public Class Frm_Overdue_Receivables
 
             End Try
 
-            ' No sheet is added when the grid is empty. The checks below then act on whichever
-            ' sheet is active.
+            ' No sheet is added when the grid is empty. The run ends there with a message.
             If Dgv_Display.RowCount = 0 Then
+                EndProgressBar()
+                MessageBox.Show("Overdue Receivables: No Records Found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
+                Exit Sub
             Else
                 Dim AddNewSheet1 As Object
                 Try
@@ -871,8 +873,7 @@ Public Class Frm_Overdue_Receivables
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
-                ' There is one amount column fewer here, so right alignment covers only D:F.
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:F2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
@@ -934,8 +935,8 @@ Public Class Frm_Overdue_Receivables
             End Try
             EndProgressBar()
             Try
-                ' Only D holds an amount in this layout, the unsigned closing balance.
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("D:D").EntireColumn.Select
+                ' Only E holds an amount in this layout, the unsigned closing balance.
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("E:E").EntireColumn.Select
                 Globals.ThisAddIn.Application.Selection.Style = "Comma"
             Catch ex As Exception
             End Try
