@@ -340,9 +340,9 @@ Partial Public Class Frm_PANValidation
             Exit Sub
         End If
 
-        ' The final format is set to the default before the pattern-value check. This way it shows
-        ' at least the default format even if that check stops the add.
-        Txt_FinalFormat.Text = str
+        ' While no rows exist, the final format is set to the default before the pattern-value check.
+        ' This way it shows at least the default format even if that check stops the add.
+        If Dgv_Others.RowCount = 0 Then Txt_FinalFormat.Text = str
         If Txt_OthersValue.Text = Nothing Or Len(Txt_OthersValue.Text.Trim()) = 0 Then
 
             MessageBox.Show("Please enter the pattern value for specified position.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -356,9 +356,9 @@ Partial Public Class Frm_PANValidation
 
         StartPos = Nud_OtherStartPos.Value
         EndPos = Nud_OtherEndPos.Value
-        ' The check rejects a reversed range before any row is added. The rebuild loop relies on
-        ' start <= end for its Remove count.
-        If EndPos < StartPos Then
+        ' The check rejects a reversed range, or one past the end of the default format, before any
+        ' row is added. The rebuild loop relies on start <= end for its Remove count.
+        If EndPos < StartPos Or EndPos > Len(str) Then
 
             MessageBox.Show("Specified Start and End Position is incorrect.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
@@ -396,9 +396,9 @@ Partial Public Class Frm_PANValidation
 
         Txt_OthersValue.Text = ""
         ' After a row is added, the range moves on to begin just after the previous end. For
-        ' example, with 10 characters and a row 3..4, the next range is 5..5. Once the start
+        ' example, with 10 characters and a row 3..4, the next range is 5..5. Once the end
         ' reaches the character count, the range is left as it is.
-        If Nud_OtherStartPos.Value < Nud_OtherNoOFChar.Value Then
+        If Nud_OtherEndPos.Value < Nud_OtherNoOFChar.Value Then
 
             Nud_OtherStartPos.Value = Nud_OtherEndPos.Value + 1
             Nud_OtherEndPos.Value = Nud_OtherEndPos.Value + 1
@@ -407,30 +407,30 @@ Partial Public Class Frm_PANValidation
 
         ' The pattern is rebuilt from the default format on every add, replaying every grid row in
         ' grid order. Positions in the grid are 1-based and are converted to 0-based string
-        ' indexes here.
+        ' indexes here, shifted by any length change from earlier rows placed before them.
         Dim strPattern As String
-        strPattern = Txt_FinalFormat.Text
+        strPattern = str
         For i = 0 To Dgv_Others.RowCount - 1
             ' A "Multiple" row wraps its value in square brackets, giving a regex character class.
             ' For example, default "AAAAA" with row 2..2 value "XY" becomes "A[XY]AAA".
             If Dgv_Others.Rows(i).Cells(3).Value = "Multiple" Then
-                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1
-                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1
+                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1 + PatternShiftBefore(i)
+                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1 + PatternShiftBefore(i)
                 Dim inputVal As String = Dgv_Others.Rows(i).Cells(2).Value
                 strPattern = strPattern.Remove(inputSp, inputEp - inputSp + 1)
                 strPattern = strPattern.Insert(inputSp, "[" & inputVal & "]")
 
             ElseIf Dgv_Others.Rows(i).Cells(3).Value = "Single" Then
-                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1
-                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1
+                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1 + PatternShiftBefore(i)
+                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1 + PatternShiftBefore(i)
                 Dim inputVal As String = Dgv_Others.Rows(i).Cells(2).Value
 
                 strPattern = strPattern.Remove(inputSp, inputEp - inputSp + 1)
                 strPattern = strPattern.Insert(inputSp, inputVal)
 
             ElseIf Dgv_Others.Rows(i).Cells(3).Value = "None" Then
-                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1
-                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1
+                Dim inputSp As String = Dgv_Others.Rows(i).Cells(0).Value - 1 + PatternShiftBefore(i)
+                Dim inputEp As String = Dgv_Others.Rows(i).Cells(1).Value - 1 + PatternShiftBefore(i)
                 Dim inputVal As String = Dgv_Others.Rows(i).Cells(2).Value
 
                 strPattern = strPattern.Remove(inputSp, inputEp - inputSp + 1)
@@ -442,6 +442,19 @@ Partial Public Class Frm_PANValidation
         Txt_FinalFormat.Text = strPattern
 
     End Sub
+
+    Private Function PatternShiftBefore(ByVal rowIndex As Integer) As Integer
+        Dim shift As Integer = 0
+        For j As Integer = 0 To rowIndex - 1
+            If Dgv_Others.Rows(j).Cells(0).Value < Dgv_Others.Rows(rowIndex).Cells(0).Value Then
+                Dim width As Integer = Dgv_Others.Rows(j).Cells(1).Value - Dgv_Others.Rows(j).Cells(0).Value + 1
+                Dim insertedLen As Integer = CStr(Dgv_Others.Rows(j).Cells(2).Value).Length
+                If Dgv_Others.Rows(j).Cells(3).Value = "Multiple" Then insertedLen += 2
+                shift += insertedLen - width
+            End If
+        Next
+        Return shift
+    End Function
 
     Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Nud_OtherNoOFChar.ValueChanged
         Me.Txt_OthersDefaultFormat.MaxLength = Nud_OtherNoOFChar.Value
