@@ -51,11 +51,11 @@ Partial Public Class Frm_PANValidation
             For j = 0 To gCFOrderFields.Count - 1
                 If gCFOrderFields.Item(j) = Cbo_OtherField.SelectedItem.ToString Then
                     Do
-                        If Globals.ThisAddIn.Application.ActiveSheet().Cells(Row, (j + 1)).Value Is System.DBNull.Value Or Globals.ThisAddIn.Application.ActiveSheet().Cells(Row, (j + 1)).Value = "" Then
+                        If Globals.ThisAddIn.Application.ActiveSheet().Cells(Row, (j + 1)).Value Is System.DBNull.Value Or Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet().Cells(Row, (j + 1)).Value) = "" Then
                             Row = Row + 1
-                            ' If no value is found before the last used row, the method leaves
+                            ' If no value is found up to the last used row, the method leaves
                             ' without changing the format.
-                            If Row = RowCount Then
+                            If Row > RowCount Then
                                 Dim FieldVal As String = Cbo_OtherField.SelectedItem.ToString
                                 Exit Sub
                             End If
@@ -86,6 +86,7 @@ Partial Public Class Frm_PANValidation
             Nud_OtherNoOFChar.Value = Txt_OthersDefaultFormat.TextLength
             Btn_Ok.Enabled = True
         Catch
+            Txt_OthersDefaultFormat.Text = Nothing
         End Try
     End Sub
     Private Sub Chk_LstSelFldSelAll_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_LstSelFldSelAll.CheckedChanged
@@ -111,9 +112,9 @@ Partial Public Class Frm_PANValidation
             Dim CurntBooklocation As String = Nothing
             CurntBooklocation = Globals.ThisAddIn.Application.ActiveWorkbook.Path
             UndoFileName = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-            ' The name is split at dots and only the first two parts are used, e.g. "Data.xlsx"
+            ' The name is split into its base name and its extension, e.g. "Data.xlsx"
             ' gives "Data_undo.xlsx" in the same folder.
-            Dim Filename() As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name.ToString.Split(".")
+            Dim Filename() As String = {Path.GetFileNameWithoutExtension(Globals.ThisAddIn.Application.ActiveWorkbook.Name.ToString), Path.GetExtension(Globals.ThisAddIn.Application.ActiveWorkbook.Name.ToString).TrimStart("."c)}
             Filename(0) += "_undo"
             ' Any earlier undo copy is removed before the new one is saved; if saving fails, the
             ' cells below are still changed.
@@ -121,6 +122,8 @@ Partial Public Class Frm_PANValidation
             UndoFileLocation = CurntBooklocation & "\" & Filename(0) & "." & Filename(1) & ""
             Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(UndoFileLocation)
         Catch ex As Exception
+            UndoFileLocation = Nothing
+            UndoFileName = Nothing
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
@@ -183,7 +186,7 @@ Partial Public Class Frm_PANValidation
                 ' A column with exactly one non-empty cell is treated as holding only its header,
                 ' and it is deleted.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(x)) = 1.0# Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x).value Is System.DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(x).EntireColumn.Delete()
                     End If
                 Else
