@@ -11,17 +11,21 @@ Partial Public Class Frm_PANValidation
                 Dim ObjView As Frm_ViewPAN
                 ObjView = New Frm_ViewPAN
                 ObjView.ShowDialog()
+                ObjView.Dispose()
             ElseIf RB_TAN.Checked = True Then
                 Dim TANView As Frm_ViewTAN
                 TANView = New Frm_ViewTAN
                 TANView.ShowDialog()
+                TANView.Dispose()
             ElseIf Rb_GSTIN.Checked = True Then
                 Dim GSTINView As Frm_ViewGSTIN
                 GSTINView = New Frm_ViewGSTIN
                 GSTINView.ShowDialog()
+                GSTINView.Dispose()
 
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
@@ -48,5 +52,6 @@ Partial Public Class Frm_PANValidation
         Dim ObjTIP As Frm_TCAAT_TipOftheDay
         ObjTIP = New Frm_TCAAT_TipOftheDay
         ObjTIP.ShowDialog()
+        ObjTIP.Dispose()
     End Sub
 End Class
