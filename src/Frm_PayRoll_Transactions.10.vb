@@ -9,7 +9,7 @@ Partial Public Class Frm_PayRoll_Transactions
         Try
             Dim rno, Columnnumber As Long
 
-            rno = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            rno = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Walks from the last row up so that deleting a row only shifts rows already checked.
             For Columnnumber = rno To 1 Step -1
                 ' CountA of 0 means no cell in the row holds anything, so only fully blank rows
@@ -60,26 +60,29 @@ Partial Public Class Frm_PayRoll_Transactions
 
                 If Chk_PrimaryGroup.Checked Then
                     PrimaryGroup = Nothing
-                    ' A group must be selected here, or the outer Catch ends the search with an
-                    ' empty list.
+                    ' A group must be selected here, or the outer Catch reports the error and ends
+                    ' the search.
                     PrimaryGroup = Cb_PrimaryGroupList.SelectedItem.ToString
                     ' "All" applies no group filter, giving the same query as leaving the box
                     ' unchecked.
                     If PrimaryGroup = "All" Then
-                        Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                        Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "'"
                     Else
-                        Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
+                        Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
                     End If
                 Else
-                    Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                    Str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "'"
                 End If
 
                 Dim Adp As OdbcDataAdapter
 
                 Con.Open()
-                Adp = New OdbcDataAdapter(Str, Con)
-                Adp.Fill(Table)
-                Con.Close()
+                Try
+                    Adp = New OdbcDataAdapter(Str, Con)
+                    Adp.Fill(Table)
+                Finally
+                    Con.Close()
+                End Try
                 For Each row As DataRow In Table.Rows
                     ' Duplicate and empty names are skipped, so each ledger appears once.
                     If Chk_Containing.Items.Contains(row(0)) Then
@@ -93,6 +96,7 @@ Partial Public Class Frm_PayRoll_Transactions
                     End If
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked Then
             Try
@@ -112,20 +116,23 @@ Partial Public Class Frm_PayRoll_Transactions
                     PrimaryGroup = Nothing
                     PrimaryGroup = Cb_PrimaryGroupList.SelectedItem.ToString
                     If PrimaryGroup = "All" Then
-                        Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "'"
+                        Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "'"
                     Else
-                        Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
+                        Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
                     End If
                 Else
-                    Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "'"
+                    Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & Replace(ContainsLedger, "'", "''") & "'"
                 End If
 
                 Dim Adp As OdbcDataAdapter
 
                 Con.Open()
-                Adp = New OdbcDataAdapter(Str, Con)
-                Adp.Fill(Table)
-                Con.Close()
+                Try
+                    Adp = New OdbcDataAdapter(Str, Con)
+                    Adp.Fill(Table)
+                Finally
+                    Con.Close()
+                End Try
                 For Each row As DataRow In Table.Rows
                     If Chk_Containing.Items.Contains(row(0)) Then
                     ElseIf row(0) = Nothing Then
@@ -137,6 +144,7 @@ Partial Public Class Frm_PayRoll_Transactions
                     End If
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
         ' Reached on success and failure alike, since both branches catch their own errors.
