@@ -52,8 +52,6 @@ Partial Public Class Frm_PayRoll_Transactions
         End If
     End Sub
     Public Sub DB_TrendLines()
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-        Globals.ThisAddIn.Application.ScreenUpdating = False
         If DB_Trendline5 = "" Then
             MessageBox.Show("Please select Primary Column.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -62,12 +60,17 @@ Partial Public Class Frm_PayRoll_Transactions
             MessageBox.Show("Please select Column to Transpose.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
 
         Try
             If DB_Trendline1 = "CombineDebitAndCredit" Then
                 Combine_Columns()
             End If
         Catch
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
         End Try
 
         ' Only for this Office version: finds the exact header text of the transposed column in
@@ -130,13 +133,15 @@ Partial Public Class Frm_PayRoll_Transactions
                     ' HDR=YES makes row 1 the column names used in the SELECT below.
                     cn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     cn.Open()
+                    Try
+                        ' Only the primary and transposed columns are read, and the sheet is addressed
+                        ' as [name$].
+                        Dim da As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]", cn)
 
-                    ' Only the primary and transposed columns are read, and the sheet is addressed
-                    ' as [name$].
-                    Dim da As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter("Select " & DB_Trendline5 & "," & DB_Trendline7 & " from [" & tabname & "$]", cn)
-
-                    da.Fill(dt)
-                    cn.Close()
+                        da.Fill(dt)
+                    Finally
+                        cn.Close()
+                    End Try
                     Try
                         If DB_Trendline20 = "DisplayForm" Then
                             addTrendlineNewlogic(dt)
@@ -145,7 +150,11 @@ Partial Public Class Frm_PayRoll_Transactions
                         End If
 
                     Catch ex As Exception
-
+                        EndPrb()
+                        MessageBox.Show("Unable to add trendline.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Exit Sub
                     End Try
 
                     If DB_Trendline15 = "Chart" Then
@@ -162,7 +171,7 @@ Partial Public Class Frm_PayRoll_Transactions
         Catch ex As Exception
 
         End Try
-        ' Runs even after a failure, because every step above catches its own exceptions.
+        ' Runs even after most failures, because the steps above catch their own exceptions.
         Me.Close()
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -204,14 +213,14 @@ Partial Public Class Frm_PayRoll_Transactions
             creditCol = DB_Trendline3
             ' Headers match ignoring case, and the first match wins.
             For i = 1 To column
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString) = LCase(debitCol) Then
+                If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(debitCol) Then
                     d_n = i
                     Exit For
                 End If
             Next
 
             For j = 1 To column
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(creditCol) Then
+                If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(creditCol) Then
                     c_n = j
                     Exit For
                 End If
@@ -219,18 +228,18 @@ Partial Public Class Frm_PayRoll_Transactions
 
             ' Row 1 holds headers, so data starts at row 2.
             For r = 2 To row
-                ' Cells are converted to Integer, so blanks read as 0 and fractions are rounded. A
-                ' value outside Integer range throws here, outside the inner Try, which ends the
-                ' loop and skips the save.
-                Dim Debit_cell As Integer = Globals.ThisAddIn.Application.Cells(r, d_n).value
-                Dim credit_cell As Integer = Globals.ThisAddIn.Application.Cells(r, c_n).value
+                ' Cells are converted to Double, so blanks read as 0. A value that cannot be
+                ' converted throws here, outside the inner Try, which ends the loop and skips
+                ' the save.
+                Dim Debit_cell As Double = Globals.ThisAddIn.Application.Cells(r, d_n).value
+                Dim credit_cell As Double = Globals.ThisAddIn.Application.Cells(r, c_n).value
                 Try
-                    ' In Debit mode, debit 150 with credit 40 gives 110, debit 0 with credit 40
+                    ' In Debit mode, debit 150 with credit 40 gives -110, debit 0 with credit 40
                     ' gives 40, and debit 150 with credit 0 gives -150. Credit mode swaps the
                     ' roles.
                     If DB_Trendline4 = "Debit" Then
                         If (Debit_cell <> 0 And credit_cell <> 0) Then
-                            Dim GTAmount As Integer = Debit_cell - credit_cell
+                            Dim GTAmount As Double = credit_cell - Debit_cell
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = GTAmount
                         ElseIf (Debit_cell = 0) Then
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = credit_cell
@@ -243,7 +252,7 @@ Partial Public Class Frm_PayRoll_Transactions
                         End If
                     ElseIf DB_Trendline4 = "Credit" Then
                         If (credit_cell <> 0 And Debit_cell <> 0) Then
-                            Dim GTAmount As Integer = credit_cell - Debit_cell
+                            Dim GTAmount As Double = Debit_cell - credit_cell
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = GTAmount
                         ElseIf (credit_cell = 0) Then
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = Debit_cell
@@ -263,6 +272,8 @@ Partial Public Class Frm_PayRoll_Transactions
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             Me.Close()
         Catch
+            MessageBox.Show("Unable to combine the Debit and Credit columns.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Throw
         End Try
         Me.Close()
 
@@ -406,7 +417,8 @@ Partial Public Class Frm_PayRoll_Transactions
                         AddTrendLine()
                     End If
                 Catch
-
+                    MessageBox.Show("Unable to add trendline.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
                 End Try
 
                 AdditionalOptions()
