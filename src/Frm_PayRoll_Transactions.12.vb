@@ -59,6 +59,7 @@ Partial Public Class Frm_PayRoll_Transactions
             For J As Integer = 1 To TransactionColumns
                 If DB_Trendline5 = Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Cells(1, J).Value() Then
                     HyperlinkColumn = J
+                    SummaryRow = J
                     ' Address of a row-1 cell looks like "$AB$1", so splitting on "$" gives "",
                     ' "AB", "1", and element 1 is the column letter. When a header appears twice,
                     ' the later column wins. When a header is absent, the index stays 0 and the
@@ -546,6 +547,7 @@ Partial Public Class Frm_PayRoll_Transactions
             EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         End Try
     End Sub
