@@ -194,7 +194,9 @@ Partial Public Class Frm_PayRoll_Transactions
                 'TOTAL
                 Globals.ThisAddIn.Application.Range("B2:G2").Select()
                 ' Copies row 2's formulas down to row n. The relative references follow each row.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & n & ""))
+                If n > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & n & ""))
+                End If
 
                 Globals.ThisAddIn.Application.Range("B2:G" & n & "").Select()
 
@@ -251,7 +253,9 @@ Partial Public Class Frm_PayRoll_Transactions
 
                 'TOTAL
                 Globals.ThisAddIn.Application.Range("C2:H2").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & n & ""))
+                If n > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & n & ""))
+                End If
 
                 Globals.ThisAddIn.Application.Range("C2:H" & n & "").Select()
 
