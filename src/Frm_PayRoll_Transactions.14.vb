@@ -105,9 +105,9 @@ Partial Public Class Frm_PayRoll_Transactions
 
                 AddGroupByClauseForDrillDown(RowCount, DataGridView1)
 
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ") '07-07-2020
+                gDGVcurrentValueGroupBy = LCase(gDGVcurrentValueGroupBy) '07-07-2020
 
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ") '07-07-2020
+                If gDGVcurrentValueGroupBy <> Nothing AndAlso gDGVcurrentValueGroupBy.StartsWith("where ") Then gDGVcurrentValueGroupBy = " and " & gDGVcurrentValueGroupBy.Substring(6) '07-07-2020
 
                 Try
 
@@ -120,7 +120,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Try
 
 
-                    If CelValue = Nothing Then
+                    If IsDBNull(CelValue) OrElse CelValue = Nothing Then
                         gstr_Continuous_Result_Where = "Select  " & gd_Str_all_select_Fields & " from [" & tabname & "] WHERE " & gReFirstFld & " Is Null " & Replace(gReActualcond, "WHERE", " and ") & " " & gDGVcurrentValueGroupBy
 
                     Else
@@ -145,7 +145,7 @@ Partial Public Class Frm_PayRoll_Transactions
                     Ds1 = FillDataset(gstr_Continuous_Result_Where, CommandType.Text, Nothing)
 
                 Catch ex As Exception
-
+                    Continue For
                 End Try
 
                 Try
@@ -322,7 +322,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
                     Else
 
-                        booString += gReGroupByfieldNoBracket.GetValue(tempcnt5).ToString() + " = format('" & Replace(CStr(CntValue), "'", "''") & "'." & "'mm/dd/yyyy')" & ","
+                        booString += gReGroupByfieldNoBracket.GetValue(tempcnt5).ToString() + " = format('" & Replace(CStr(CntValue), "'", "''") & "'," & "'mm/dd/yyyy')" & ","
 
 
                     End If
