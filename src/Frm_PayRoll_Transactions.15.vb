@@ -42,15 +42,16 @@ Partial Public Class Frm_PayRoll_Transactions
                 cmADO = CreateObject("ADODB.Recordset")
                 cmADO.CursorLocation = 3
                 ' Opens a client-side cursor (3) that is keyset (1) with optimistic locking (3).
-                ' If the connection failed above, cmADO is not open, and the error surfaces at
-                ' QueryTables.Add in the outer handler.
+                ' If the connection failed above, cmADO is not open: the error is shown here,
+                ' and it surfaces again at QueryTables.Add in the outer handler.
                 cmADO.Open("Select " + GodownColumns + " From  " + GodownQuery + " ", cnADO, 1, 3)
                 Try
                     HttpReplace()
                 Catch ex As Exception
                 End Try
             Catch Ex As Exception
-
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If cnADO IsNot Nothing AndAlso cnADO.State = 1 Then cnADO.Close()
             End Try
             Try
                 HttpReplace()
@@ -75,15 +76,19 @@ Partial Public Class Frm_PayRoll_Transactions
             Catch ex As Exception
             End Try
 
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(cmADO, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(cmADO, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            cDs = New DataSet
+                cDs = New DataSet
 
-            ' Refreshes synchronously so the rows are on the sheet before the recordset is closed
-            ' and the formatting below runs.
-            qt.Refresh(BackgroundQuery:=False)
-            cmADO.Close()
-            cmADO = Nothing
+                ' Refreshes synchronously so the rows are on the sheet before the recordset is closed
+                ' and the formatting below runs.
+                qt.Refresh(BackgroundQuery:=False)
+            Finally
+                cmADO.Close()
+                cmADO = Nothing
+                cnADO.Close()
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
