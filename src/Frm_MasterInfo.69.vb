@@ -87,6 +87,7 @@ Partial Public Class Frm_MasterInfo
                     Catch ex As Exception
                     End Try
                 Catch as_EXCP As Exception
+                    OLEDBConTally.Close()
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -133,13 +134,14 @@ Partial Public Class Frm_MasterInfo
                 End Try
                 ' The new sheet becomes the active sheet, which every ActiveSheet call below
                 ' relies on.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_LedgerMasters"
                 Catch ex As Exception
                     ' If the name is taken, the current second is appended, as in
-                    ' "Mst_LM_LedgerMasters_37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_LM_LedgerMasters_" & Now.Second
+                    ' "Mst_LM_LedgerMasters_37", and counted on while that name is taken too.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_LM_LedgerMasters_" & Now.Second)
                 End Try
                 ' The name is kept because LM_GrandParent later makes another sheet active, and
                 ' this sheet is reselected by name.
@@ -149,13 +151,16 @@ Partial Public Class Frm_MasterInfo
                 Catch ex As Exception
                 End Try
 
-                MyXL = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=OLEDBCmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Excel.QueryTable)
+                MyXL = CType(Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=OLEDBCmd, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1")), Excel.QueryTable)
                 cDs = New DataSet
-                ' Refresh must read the recordset before the connection is closed on the next
-                ' line.
+                ' Refresh must read the recordset before the recordset and connection are closed
+                ' below.
                 MyXL.Refresh()
-                OLEDBConTally.Close()
-                OLEDBConTally = Nothing
+                Finally
+                    OLEDBCmd.Close()
+                    OLEDBConTally.Close()
+                    OLEDBConTally = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -308,7 +313,7 @@ Partial Public Class Frm_MasterInfo
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("AP2:AS2").Select
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("AQ2:AT2").Select
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                         Globals.ThisAddIn.Application.Selection.Style = "Comma"
@@ -343,6 +348,9 @@ Partial Public Class Frm_MasterInfo
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             ' The row count is taken before LM_GrandParent switches sheets. Since data starts at
@@ -393,8 +401,8 @@ Partial Public Class Frm_MasterInfo
             End Try
         Catch ex As Exception
         End Try
-        ' This block sits outside the main Try, so it also runs after an earlier failure and acts
-        ' on whatever sheet is active.
+        ' This block sits outside the main Try and acts on whatever sheet is active. A failed
+        ' connection, query or extraction leaves by Exit Sub before it.
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             ' Column L is eBankingEnabled.
