@@ -227,6 +227,30 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoLedgerGroupsListsEveryGroupUnderItsParent()
+        Dim books = Accounting.Query("Select $Name, $Parent from Groups").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), "", CStr(r(1))))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    ' The default field list, as the form opens.
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                                                        Sub(f)
+                                                            f.Chk_Acc_Groups.Checked = True
+                                                            f.Btn_OK.PerformClick()
+                                                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_All_LedgerGroups")))
+                End Sub)
+        End Using
+        Assert.Equal(books.Keys.OrderBy(Function(n) n), lines.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+        For Each l In lines
+            Assert.Equal(books(CStr(l("Name"))), CStr(l("Parent")) & "")
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StockGroupSummaryWritesEachGroupsClosingQuantity()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_GroupSummary.PerformClick())
