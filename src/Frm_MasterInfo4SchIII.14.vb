@@ -61,11 +61,11 @@ Partial Public Class Frm_MasterInfo4SchIII
             Next
 
             ' An empty input still gives one empty line, so a file is written. Any error is
-            ' swallowed and leaves no file.
+            ' passed on to the caller.
             IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", tempList)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
