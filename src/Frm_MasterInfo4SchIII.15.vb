@@ -79,6 +79,7 @@ Partial Public Class Frm_MasterInfo4SchIII
 
                     End Try
                 Catch ex As Exception
+                    objConn2.Close()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -113,15 +114,17 @@ Partial Public Class Frm_MasterInfo4SchIII
 
                 ' The query table is placed at A1 of the new active sheet. Refresh writes the
                 ' field names as row 1 and the records below them.
-                TmpQryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                Try
+                    TmpQryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-                cDs = New DataSet
-                TmpQryTbl.Refresh()
-
-                ' The connection is closed only after Refresh, because the query table reads the
-                ' rows through this recordset.
-                objConn2.Close()
-                objConn2 = Nothing
+                    cDs = New DataSet
+                    TmpQryTbl.Refresh()
+                Finally
+                    ' The connection is closed only after Refresh, because the query table reads
+                    ' the rows through this recordset.
+                    objConn2.Close()
+                    objConn2 = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
