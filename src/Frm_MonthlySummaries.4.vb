@@ -55,6 +55,7 @@ Partial Public Class Frm_MonthlySummaries
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If excelCon IsNot Nothing Then excelCon.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -84,7 +85,12 @@ Partial Public Class Frm_MonthlySummaries
                 Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
             With qtRecord
-                .Refresh()
+                Try
+                    .Refresh()
+                Catch
+                    excelCon.Close()
+                    Throw
+                End Try
             End With
             ' The connection is closed only after Refresh, because the QueryTable reads from the
             ' recordset opened on it.
@@ -283,6 +289,9 @@ Partial Public Class Frm_MonthlySummaries
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
