@@ -137,6 +137,7 @@ Partial Public Class Frm_MonthlySummaries
                 oCmd = "Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers"
                 oRs.Open(oCmd, oCon, 1, 3)
             Catch ex As Exception
+                If oCon IsNot Nothing Then oCon.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -223,7 +224,8 @@ Partial Public Class Frm_MonthlySummaries
             Catch ex As Exception
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show("The list of ledgers could not be created. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
