@@ -58,12 +58,14 @@ Partial Public Class Frm_MultipleCompanyTB
             Me.chk_Consolidate.Visible = False
             Me.Chk_SelectAllInclude.Visible = False
         End If
-        ' Assigning Checked raises that box's handler only when the value changes. Going from True
-        ' to False runs UnSelectAll over the whole company list.
+        ' Assigning Checked raises that box's handler only when the value changes. When clearing
+        ' it, the handler is detached so the other companies keep their ticks.
         If Clb_ListOfCompanies.Items.Count = Clb_ListOfCompanies.CheckedItems.Count Then
             chk_SelectAllCompanies.Checked = True
         Else
+            RemoveHandler chk_SelectAllCompanies.CheckedChanged, AddressOf chk_SelectAllCompanies_CheckedChanged
             chk_SelectAllCompanies.Checked = False
+            AddHandler chk_SelectAllCompanies.CheckedChanged, AddressOf chk_SelectAllCompanies_CheckedChanged
         End If
     End Sub
 
@@ -85,7 +87,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
     ''' <summary>
     ''' Writes XmlStr to test_Db.XML under pfFolderPath\PRISAREX\T_CAAT after dropping every line
-    ''' that holds a UDF tag. Any failure is swallowed, so the caller gets no file and no message.
+    ''' that holds a UDF tag. A failure to write is passed on to the caller.
     ''' </summary>
     Private Sub GetNewXMLFile(ByVal XmlStr As String)
         Try
@@ -113,7 +115,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
             System.IO.File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", toList)
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -146,7 +148,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
     ''' <summary>
     ''' Deletes every sheet whose used range is one cell or less. A blank sheet reports A1 as its
-    ''' used range, so a sheet with a single filled cell is deleted too.
+    ''' used range, so that cell must also be empty. The last sheet is always kept.
     ''' </summary>
     Private Sub DeleteBlankWorksheets(ByVal xlWorkBook As Microsoft.Office.Interop.Excel.Workbook)
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -156,7 +158,7 @@ Partial Public Class Frm_MultipleCompanyTB
         ' Walks backwards because each Delete renumbers the sheets after it.
         For i As Integer = WsCount To 1 Step -1
             Dim Wssheet As Microsoft.Office.Interop.Excel.Worksheet = xlWorkBook.Worksheets.Item(i)
-            If Convert.ToInt64(Wssheet.UsedRange.CountLarge) <= 1 Then
+            If Convert.ToInt64(Wssheet.UsedRange.CountLarge) <= 1 AndAlso Globals.ThisAddIn.Application.WorksheetFunction.CountA(Wssheet.UsedRange) = 0 AndAlso xlWorkBook.Worksheets.Count > 1 Then
                 Wssheet.Delete()
             End If
         Next
@@ -164,7 +166,7 @@ Partial Public Class Frm_MultipleCompanyTB
 
     ''' <summary>
     ''' Lists the non-empty sheets, builds the field lists from the first one's header row, and
-    ''' hands off to Multi_TB_AppendFiles. Any exception closes the form.
+    ''' hands off to Multi_TB_AppendFiles. Any exception is shown in a message and closes the form.
     ''' </summary>
     Private Sub appendws()
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -178,7 +180,7 @@ Partial Public Class Frm_MultipleCompanyTB
             Dim ws As Object = Nothing
             Dim SheetNamesArr As New ArrayList
             For Each ws In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
-                ' Same emptiness test as DeleteBlankWorksheets.
+                ' Same cell-count test as DeleteBlankWorksheets.
                 If Convert.ToInt64(ws.UsedRange.CountLarge) <= 1 Then Continue For
 
                 Dim sheetname As String = ws.Name
@@ -231,7 +233,7 @@ Partial Public Class Frm_MultipleCompanyTB
             gReSecFld = gReSecFld.Substring(0, gReSecFld.Length - 1)
             gReFirstFld = gReFirstFld.Substring(0, gReFirstFld.Length - 1)
 
-            gReSecFld = gReSecFld.Replace("sc_no,", vbNullString)
+            gReSecFld = gReSecFld.Replace("[sc_no],", vbNullString).Replace(",[sc_no]", vbNullString)
 
             Globals.ThisAddIn.Application.ScreenUpdating = False
             TB_FilePath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
@@ -248,6 +250,8 @@ Partial Public Class Frm_MultipleCompanyTB
             Globals.ThisAddIn.Application.Cursor = Excel.XlMousePointer.xlDefault
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
             Globals.ThisAddIn.Application.Cursor = Excel.XlMousePointer.xlDefault
             Globals.ThisAddIn.Application.Cursor = Excel.XlMousePointer.xlDefault
@@ -267,6 +271,7 @@ Partial Public Class Frm_MultipleCompanyTB
         Try
             For i As Integer = 0 To cboAppendSecondaryFile.Items.Count - 1
                 SecFileFldOrder.Clear()
+                Dim cn As OleDbConnection = Nothing
                 Try
                     For iCol As Object = 1 To Globals.ThisAddIn.Application.Worksheets(cboAppendSecondaryFile.Items(i).ToString).UsedRange.Columns.Count
                         If Globals.ThisAddIn.Application.Worksheets(cboAppendSecondaryFile.Items(i).ToString).Cells(1, iCol).value Is Nothing Then
@@ -277,7 +282,7 @@ Partial Public Class Frm_MultipleCompanyTB
                     lstSelFlds.Items.Clear()
                     PriLst.Clear()
                     Seclst.Clear()
-                    Dim cn As New OleDbConnection()
+                    cn = New OleDbConnection()
                     Dim dtColumn As New DataTable()
                     Dim secdtColumn As New DataTable()
                     Dim dtTable As New DataTable()
@@ -382,9 +387,10 @@ Partial Public Class Frm_MultipleCompanyTB
                     Else
                         Continue For
                     End If
-                    cn.Close()
                 Catch ex As Exception
 
+                Finally
+                    If cn IsNot Nothing Then cn.Close()
                 End Try
 NextSheet:
             Next
