@@ -138,12 +138,11 @@ Partial Public Class Frm_MultipleCompanyTB
 
             End Try
             ' For VB strings, Nothing and "" compare equal, so both tests match an empty response.
-            ' Exit Sub then ends the whole method, so later companies and the append, consolidate
-            ' and index steps do not run.
+            ' This company is then skipped, and the run goes on with the next one.
             If Response_TrialBalance = vbNullString Or Response_TrialBalance = Nothing Then
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
-                Exit Sub
+                Continue For
             End If
 
 
@@ -320,14 +319,12 @@ Partial Public Class Frm_MultipleCompanyTB
                 TCAAT_AddTo_Table(1)
 
 
-                ' A company with no rows closes the form and exits. Any companies after it in the
-                ' checked list are never fetched.
+                ' A company with no rows gets no sheet, and the run goes on with the next company.
                 If Dgv_TrailBalance.RowCount = 0 Then
                     EndProgressBar()
                     MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
-                    Close()
-                    Exit Sub
+                    Continue For
                 End If
 
 
@@ -367,11 +364,11 @@ Partial Public Class Frm_MultipleCompanyTB
                         ' This runs if naming the sheet fails. It retries with the first 20
                         ' characters plus the 1-based company position, so the third company
                         ' becomes the first 20 characters followed by "3". Excel limits sheet
-                        ' names to 31 characters.
+                        ' names to 31 characters. A shorter name is kept whole.
                         strcompany = strcompany.Replace("-", "_")
                         Dim localtemp As String
                         localtemp = strcompany
-                        localtemp = localtemp.Substring(0, 20) & CStr(iaListCnt + 1)
+                        localtemp = localtemp.Substring(0, Math.Min(20, localtemp.Length)) & CStr(iaListCnt + 1)
 
                         Dim sheetname As String = ListOfSheetNames(localtemp)
                         Globals.ThisAddIn.Application.ActiveSheet.Name = sheetname
