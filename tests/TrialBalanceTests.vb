@@ -134,4 +134,27 @@ Public Class TrialBalanceTests
         Assert.All(books.Where(Function(b) b.Value <> 0).Select(Function(b) b.Key), Sub(name) Assert.Contains(name, shown))
         Assert.Contains("Consultancy Income", shown)
     End Sub
+
+    <Fact>
+    Public Sub ForMultipleCompaniesLedgersWithGroupsCarryEachLedgersOwnParent()
+        Dim parents = Accounting.Query("Select $Name, $Parent from Ledger").Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r(0)), Function(r) r(1).ToString())
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    host.Excel.Workbooks.Add()
+                    Jobs.Click(Of T_CAAT.Frm_MultipleCompanyTB)(host.Ribbon.Mnu_TCAAT_MultipleCompanies,
+                        Sub(f)
+                            f.Rb_LedgerwithGroup.Checked = True
+                            f.cmdOK.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, "Consolidate_Result")
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        ' General Reserve sits under Reserves & Surplus, not under the group of the ledger listed before it.
+        Dim known = lines.Where(Function(l) parents.ContainsKey(CStr(l("Ledger_Name")))).ToList()
+        Assert.Contains(known, Function(l) CStr(l("Ledger_Name")) = "General Reserve")
+        Assert.All(known, Sub(l) Assert.Equal(parents(CStr(l("Ledger_Name"))), If(CStr(l("Parent")), "")))
+    End Sub
 End Class
