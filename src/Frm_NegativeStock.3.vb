@@ -78,6 +78,7 @@ Partial Public Class Frm_NegativeStock
 
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", lines)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
