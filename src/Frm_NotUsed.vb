@@ -1402,7 +1402,7 @@ Public Class Frm_NotUsed
                         Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
                     Catch ex As Exception
                     End Try
-
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
 
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
