@@ -733,8 +733,8 @@ ActivityLog_update:
 
                 If gReintFld = "Active" Then
 
-                    ' Without ShowOpBillAmt no BILLOP is read. Closing, due and overdue values
-                    ' therefore go to grid cells 3 to 5, and the last grid column stays empty.
+                    ' Without ShowOpBillAmt no BILLOP is read, and grid cell 3 (the opening
+                    ' amount) stays empty.
                     RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Data</TYPE><ID>Overdue Payables</ID></HEADER><BODY><DESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><REPORT NAME=""Overdue Payables"" ISMODIFY=""Yes""></REPORT></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
                 ElseIf gReintFld = "Custom" Then
                     Dim Year As String = Nothing
@@ -917,17 +917,17 @@ ActivityLog_update:
 
                         End Try
                         Try
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = _BILLCL.Item(rcount)
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = _BILLCL.Item(rcount)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = _BILLDUE.Item(rcount)
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = _BILLDUE.Item(rcount)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = _BILLOVERDUE.Item(rcount)
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = _BILLOVERDUE.Item(rcount)
                         Catch ex As Exception
 
                         End Try
@@ -1085,8 +1085,7 @@ ActivityLog_update:
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
-                ' One column fewer than the summary, matching the missing BILLOP.
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:F2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D2:G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
 
@@ -1152,8 +1151,8 @@ ActivityLog_update:
             End Try
             EndProgressBar()
             Try
-                ' Only D, which holds BILLCL in this layout, gets Comma style.
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("D:D").EntireColumn.Select()
+                ' Only E, which holds BILLCL in this layout, gets Comma style.
+                Globals.ThisAddIn.Application.ActiveSheet.Columns("E:E").EntireColumn.Select()
                 Globals.ThisAddIn.Application.Selection.Style = "Comma"
             Catch ex As Exception
 
