@@ -322,8 +322,11 @@ Partial Public Class Frm_OnlyBalNoTrans
 
 
                     Try
-                        ' Removes the first row under the headers, whichever account it holds.
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                        ' Removes the first row under the headers only when it holds no account
+                        ' name.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                        End If
 
                     Catch ex As Exception
                     End Try

@@ -397,9 +397,11 @@ Partial Public Class Frm_OnlyBalNoTrans
                             End Try
                             Try
 
-                                ' Always drops the first row under the headers after the filtering
-                                ' above.
-                                .Rows(2 & ":" & 2).EntireRow.Delete
+                                ' Drops the first row under the headers only when it holds no
+                                ' account name.
+                                If .Cells(2, 1).Value Is Nothing Then
+                                    .Rows(2 & ":" & 2).EntireRow.Delete
+                                End If
 
                             Catch ex As Exception
 
