@@ -50,9 +50,10 @@ Partial Public Class Frm_NegativeStock
             End Try
 
             ' In VB a String compared with Nothing also matches "", so an empty response ends here
-            ' too, with no message.
+            ' too.
             If response = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Negative Stock: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             'convert xml to tables 

@@ -49,9 +49,10 @@ Partial Public Class Frm_NegativeStock
 
             End Try
             ' In VB, comparing a string with Nothing also matches an empty string, so both a null
-            ' and an empty response end here without a message.
+            ' and an empty response end here.
             If s_value = Nothing Then
                 Call GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Negative Stock: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try

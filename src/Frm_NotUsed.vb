@@ -152,11 +152,11 @@ Public Class Frm_NotUsed
 
         End Try
         ' For a String, = Nothing is also true for "". An empty response therefore ends the run
-        ' with the progress bar closed and screen updating on, without a message and without a new
-        ' sheet.
+        ' with the progress bar closed, screen updating on and a message, without a new sheet.
         If ResponseXML = Nothing Or ResponseXML = Nothing Then
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs Not Used: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try
@@ -559,6 +559,7 @@ Public Class Frm_NotUsed
         If ResponseXML = Nothing Or ResponseXML = Nothing Then
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs Not Used: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try
@@ -882,6 +883,7 @@ Public Class Frm_NotUsed
         If ResponseXML = Nothing Or ResponseXML = Nothing Then
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs Not Used: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try
@@ -1174,6 +1176,7 @@ Public Class Frm_NotUsed
         If ResponseXML = Nothing Or ResponseXML = Nothing Then
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs Not Used: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try

@@ -48,11 +48,11 @@ Partial Public Class Frm_OnlyBalNoTrans
         Catch ex As Exception
         End Try
 
-        ' For strings, = Nothing is also true for "", so an empty reply also ends here, with no
-        ' message shown.
+        ' For strings, = Nothing is also true for "", so an empty reply also ends here.
         If Pricetext = Nothing Or Pricetext = Nothing Then
             GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs with no transactions: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
         Try

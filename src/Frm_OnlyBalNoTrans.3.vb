@@ -62,6 +62,7 @@ Partial Public Class Frm_OnlyBalNoTrans
         If Results = Nothing Or Results = Nothing Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs with no transactions: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Else
 

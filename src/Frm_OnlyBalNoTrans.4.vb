@@ -46,11 +46,11 @@ Partial Public Class Frm_OnlyBalNoTrans
         End Try
 
 
-        ' VB treats an empty string as equal to Nothing, so an empty response also ends the run,
-        ' with no message.
+        ' VB treats an empty string as equal to Nothing, so an empty response also ends the run.
         If conn1 = Nothing Or conn1 = Nothing Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs with no transactions: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
         Try

@@ -54,10 +54,11 @@ Partial Public Class Frm_OnlyBalNoTrans
         Catch ex As Exception
         End Try
         ' In VB, comparing a String with Nothing is also true for "", so an empty response exits
-        ' silently, with no message.
+        ' here too.
         If TallyResponse = Nothing Or TallyResponse = Nothing Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs with no transactions: No data was returned from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
         Dim oDom As New XmlDocument

@@ -218,10 +218,10 @@ Public Class Frm_Overdue_Payables
             End Try
 
             ' In Visual Basic a string compared with Nothing also matches "", so an empty response
-            ' exits here too, without a message.
+            ' exits here too.
             If SampleResponse = Nothing Then
                 EndProgressBar()
-
+                MessageBox.Show("Overdue Payables: No data was returned from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -774,7 +774,7 @@ ActivityLog_update:
 
             If SampleResponse = Nothing Then
                 EndProgressBar()
-
+                MessageBox.Show("Overdue Payables: No data was returned from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 

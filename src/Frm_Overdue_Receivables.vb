@@ -625,6 +625,7 @@ Public Class Frm_Overdue_Receivables
             ' This check is true for Nothing and for "" alike.
             If dtResult = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Overdue Receivables: No data returned.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
