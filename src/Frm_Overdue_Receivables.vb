@@ -195,8 +195,8 @@ Public Class Frm_Overdue_Receivables
                 Dim KStockXMLDoc As New XmlDocument
                 Try
                     ' The fallback path strips the UDF lines and reloads from the file. If that
-                    ' reload also fails, the catch at the end of this block adds no rows and the
-                    ' empty-grid path follows.
+                    ' reload also fails, the catch at the end of this block shows the error and
+                    ' ends the run.
                     KStockXMLDoc.Load(New IO.StringReader(dtResult))
                 Catch ex As Exception
                     GetNewXMLFile(dtResult)
@@ -338,6 +338,8 @@ Public Class Frm_Overdue_Receivables
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Overdue Receivables: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
             End Try
 
             ' Sets both the log function name and the base sheet name. For any other gReintFld
@@ -751,6 +753,8 @@ Public Class Frm_Overdue_Receivables
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Overdue Receivables: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
             End Try
 
             ' For any other gReintFld value, GFName keeps its previous value.
