@@ -147,6 +147,21 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsAccountsWithOnlyBalancesKeepTheFirstOfThem()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
+            Sub(f)
+                f.Chk_Acs_Withonly_Bal.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' General Reserve, the first ledger with an opening balance and no voucher, stays with the others.
+        Dim ledgers = made.Single(Function(s) s.Key.StartsWith("Acc_NoTrans")).Value.Select(Function(r) CStr(r("Particulars"))).ToList()
+        Assert.Contains("General Reserve", ledgers)
+        Assert.Contains("Proprietor Capital", ledgers)
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsLeaveTheUsersOwnEndYearSheet()
         ' Opening the form reads the year's end through a sheet of its own, named EndYear_... when the user already has an EndYear.
         host.Run(Sub()
