@@ -115,12 +115,12 @@ Public Class Frm_Overdue_Payables
                     list.RemoveAt(i)
                 End If
             Next
-            ' This is the same fixed path that the fallback Load reads. If the folder is missing
-            ' the write throws, the exception is swallowed, and that Load fails in turn.
+            ' This is the same fixed path that the fallback Load reads. If the write fails, the
+            ' error goes on to the caller, which reports it.
             IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", list)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub

@@ -101,7 +101,7 @@ Public Class Frm_Overdue_Receivables
 
             System.IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", list)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
