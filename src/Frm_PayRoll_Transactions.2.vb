@@ -65,9 +65,12 @@ Partial Public Class Frm_PayRoll_Transactions
             Dim objRegistryKey As RegistryKey
             ' OpenSubKey returns Nothing when the key is absent. The next call then throws, the
             ' catch swallows it, and msoffice keeps its previous value.
-            objRegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application").OpenSubKey("CurVer")
-            msoffice = objRegistryKey.GetValue("").ToString()
-            objRegistryKey.Close()
+            Using objExcelKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application")
+                objRegistryKey = objExcelKey.OpenSubKey("CurVer")
+                Using objRegistryKey
+                    msoffice = objRegistryKey.GetValue("").ToString()
+                End Using
+            End Using
         Catch ex As Exception
         End Try
     End Sub
