@@ -188,11 +188,14 @@ Partial Public Class Frm_PayRoll_Transactions
                 With LNavigate
 
                     If FrmResultsEarlyBinding() = True Then
-                        ' Returning here skips the form close and the restore of ScreenUpdating
-                        ' and DisplayAlerts at the end of this handler.
+                        ' Returning here closes the form and restores ScreenUpdating and
+                        ' DisplayAlerts first, as the end of this handler does.
                         If cDs.Tables(0).Rows.Count = 0 Then
                             EndProgressBar()
                             MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Me.Close()
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                             Exit Sub
                         End If
 
