@@ -214,8 +214,9 @@ Partial Public Class Frm_PayRoll_Transactions
 
 
                 Try
-                    ' DisplayAlerts is off, so Excel deletes the source sheet without asking.
-                    Globals.ThisAddIn.Application.Sheets(ActiveSheetName).Delete
+                    ' DisplayAlerts is off, so Excel deletes the source sheet without asking. It
+                    ' goes only when a result sheet has replaced it.
+                    If Temp_Sheetname <> "" Then Globals.ThisAddIn.Application.Sheets(ActiveSheetName).Delete
                     Globals.ThisAddIn.Application.Sheets(Temp_Sheetname).Select
                     Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Payroll_Transactions")
                     Globals.ThisAddIn.Application.Columns("E:F").Select
