@@ -14,6 +14,9 @@ Partial Public Class Frm_PayRoll_Transactions
         ' prompts and without redrawing the screen.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim TConn As Object = Nothing
+        Dim rs As Object = Nothing
+        Dim objTempSheet As Object = Nothing
         Try
             Dim ReqFields As String = Nothing
             Dim ReqTbls As String = Nothing
@@ -21,8 +24,6 @@ Partial Public Class Frm_PayRoll_Transactions
             ReqTbls = "StatCompanyOperations"
 
             Dim QT As QueryTable
-            Dim TConn As Object = Nothing
-            Dim rs As Object = Nothing
             Try
                 ' The DSN must match the process bitness, because a 32-bit process can only load a
                 ' 32-bit ODBC driver and a 64-bit process only a 64-bit one.
@@ -78,7 +79,7 @@ Partial Public Class Frm_PayRoll_Transactions
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear" & "_" & Now.Millisecond
             End Try
-            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+            objTempSheet = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
@@ -278,6 +279,15 @@ Partial Public Class Frm_PayRoll_Transactions
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If objTempSheet IsNot Nothing Then objTempSheet.delete()
+        Finally
+            Try
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If TConn IsNot Nothing AndAlso TConn.State <> 0 Then TConn.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
