@@ -17,6 +17,7 @@ Partial Public Class Frm_PayRoll_Transactions
     Private Sub GettingActiveFinYearEnd()
         Dim objADO As Object = Nothing
         Dim objRecordset As Object = Nothing
+        Dim objTempSheet As Object = Nothing
         Dim FieldsToImport As String, TableToImport As String
         ' This suppresses prompts and redraws while the temporary sheet is built, formatted and
         ' deleted.
@@ -95,7 +96,7 @@ Partial Public Class Frm_PayRoll_Transactions
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
             End Try
-            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+            objTempSheet = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Reuse.Delimiters()
@@ -309,6 +310,15 @@ Partial Public Class Frm_PayRoll_Transactions
             Reuse.EndProgressBar()
         Catch ex As Exception
             Reuse.EndProgressBar()
+            If objTempSheet IsNot Nothing Then objTempSheet.delete
+        Finally
+            Try
+                If objRecordset IsNot Nothing AndAlso objRecordset.State <> 0 Then objRecordset.Close()
+                If objADO IsNot Nothing AndAlso objADO.State <> 0 Then objADO.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
