@@ -85,4 +85,39 @@ Public Class PatternsTests
         Assert.Equal("Valid", status("Delta Mills"))
         Assert.Equal("AAAPL1234C", CStr(lines.First(Function(l) CStr(l("PartyName")) = "Alpha Retail")("PAN")))
     End Sub
+
+    <Fact>
+    Public Sub PatternsOthersKeepsALaterPositionAfterACharacterSet()
+        Dim saved = Path.Combine(Path.GetTempPath(), "Codes_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Add()
+                    Dim ws = wb.ActiveSheet
+                    ws.Name = "Codes"
+                    ws.Cells(1, 1).Value = "PartyName" : ws.Cells(1, 2).Value = "Code"
+                    ws.Cells(2, 1).Value = "Alpha Retail" : ws.Cells(2, 2).Value = "AB12"
+                    ws.Cells(3, 1).Value = "Beta Traders" : ws.Cells(3, 2).Value = "XB34"
+                    ws.Cells(4, 1).Value = "Gamma Stores" : ws.Cells(4, 2).Value = "BZ56"
+                    wb.SaveAs(saved)
+                    before = host.SheetNames()
+                    Jobs.Run(Of T_CAAT.Frm_PANValidation)(AddressOf host.Ribbon.Mnu_TCAAT_ValidatePatterns.PerformClick,
+                        Sub(f)
+                            f.RB_Others.Checked = True
+                            f.Cbo_OtherField.SelectedItem = "Code"
+                            ' Position 1 is A or X, then the range moves on to position 2, which is B.
+                            f.Nud_OtherStartPos.Value = 1 : f.Nud_OtherEndPos.Value = 1
+                            f.RBtn_Multiple.Checked = True : f.Txt_OthersValue.Text = "A,X" : f.Btn_Add.PerformClick()
+                            f.RBtn_Single.Checked = True : f.Txt_OthersValue.Text = "B" : f.Btn_Add.PerformClick()
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Dim status = lines.ToDictionary(Function(l) CStr(l("PartyName")), Function(l) CStr(l("Status")))
+        Assert.Equal({"Valid", "Valid", "Invalid"}, {"Alpha Retail", "Beta Traders", "Gamma Stores"}.Select(Function(n) status(n)))
+    End Sub
 End Class
