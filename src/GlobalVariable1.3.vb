@@ -288,7 +288,7 @@ Partial Public Class GlobalVariable1
                     Continue For
                 Else
                     str = "select " & gReSecFld & " FROM [" & AppendSecTblList(i).ToString & "] " & gReActualcond & ""
-                    rs = GetContentFromDB123Jet(s, str)
+                    rs = GetContentFromDB123Jet(TB_FilePath, str)
                     Append_WS_Name = AppendSecTblList(i).Trim("$")
                     NewSheet1(rs)
                 End If
