@@ -98,10 +98,10 @@ Partial Public Class Frm_MasterInfo
                 ' Refresh pulls the rows from the recordset into the sheet, so it must run before
                 ' the connection is closed on the next line.
                 qt.Refresh()
-                cnt.Close()
-                cnt = Nothing
                 rst.Close()
                 rst = Nothing
+                cnt.Close()
+                cnt = Nothing
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False

@@ -297,12 +297,6 @@ Partial Public Class Frm_MasterInfo
             End Try
             GlobalVariable1.EndProgressBar()
             Try
-                If System.IO.File.Exists(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then
-                    System.IO.File.Delete(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
-                End If
-            Catch ex As Exception
-            End Try
-            Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
                 ' These override the grid headers for the nett columns.
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "NettTrans_Debit"

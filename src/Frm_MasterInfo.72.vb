@@ -118,19 +118,17 @@ Partial Public Class Frm_MasterInfo
                 Try
                     .Refresh()
                 Catch ex As Exception
-                    cRs.Close()
-                    cn.Close()
-                    cn = Nothing
                     Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
+                Finally
+                    cRs.Close()
+                    cn.Close()
+                    cn = Nothing
                 End Try
 
             End With
-            cRs.Close()
-            cn.Close()
-            cn = Nothing
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False

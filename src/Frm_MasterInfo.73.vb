@@ -117,20 +117,15 @@ eCAATReport:
                 Globals.ThisAddIn.Application.Cells(1, 12).value = "Expiry Notification Period"
                 Globals.ThisAddIn.Application.Cells(1, 13).value = "Is GST Enabled?"
                 Globals.ThisAddIn.Application.Cells(1, 14).value = "Is GST Classification Enabled?"
-                Dim LastCell As String
-                LastCell = Globals.ThisAddIn.Application.ActiveSheet.usedrange.address
-                ' The used range looks like "$A$1:$N$2". Starting it at $A$2 ("$A$2:$N$2") keeps
-                ' the header row out of the Yes/No replacement.
-                LastCell = LastCell.Replace("$A$1", "$A$2")
-                Globals.ThisAddIn.Application.ActiveSheet.Range(LastCell).Select()
                 Dim lRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
                 ' xlWhole matches only whole cells, so a value such as 10 is left alone. A yes/no
-                ' setting (columns A to E and M to N, in every company's row) whose whole value is
-                ' 1 or -1 becomes Yes, and 0 becomes No. The numeric settings in columns F to L keep
-                ' their numbers.
-                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="-1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
-                Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow).Replace(What:="0", Replacement:="No", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                ' setting (columns A to E and M to N, in every company's row below the header)
+                ' whose whole value is 1 or -1 becomes Yes, and 0 becomes No. The numeric settings
+                ' in columns F to L keep their numbers.
+                Dim FlagCells As Object = Globals.ThisAddIn.Application.ActiveSheet.Range("A2:E" & lRow & ",M2:N" & lRow)
+                FlagCells.Replace(What:="-1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                FlagCells.Replace(What:="1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                FlagCells.Replace(What:="0", Replacement:="No", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit

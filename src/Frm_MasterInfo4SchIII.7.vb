@@ -440,8 +440,6 @@ Partial Public Class Frm_MasterInfo4SchIII
         Catch ex As Exception
             EndProgressBar()
             EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            Globals.ThisAddIn.Application.DisplayAlerts = True
 
         Finally
             Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -87,14 +87,12 @@ Partial Public Class Frm_MonthlySummaries
             With qtRecord
                 Try
                     .Refresh()
-                Catch
+                Finally
+                    ' The connection is closed only after Refresh, because the QueryTable reads
+                    ' from the recordset opened on it.
                     excelCon.Close()
-                    Throw
                 End Try
             End With
-            ' The connection is closed only after Refresh, because the QueryTable reads from the
-            ' recordset opened on it.
-            excelCon.Close()
             excelCon = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False

@@ -123,8 +123,7 @@ Partial Public Class Frm_MultipleCompanyTB
                 gCFAllPriField = gCFAllPriField & "[" & gCFAllFields(alfldcon) & "],"
             Next
             gCFAllPriField = gCFAllPriField.TrimEnd(",")
-            Try
-                Using cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            Using cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                 Dim cmd As OleDbCommand = Nothing
                 Dim da As OleDbDataAdapter = Nothing
                 cn.Open()
@@ -136,7 +135,7 @@ Partial Public Class Frm_MultipleCompanyTB
                 cmd = New OleDbCommand(sCreateQry, cn)
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
-                ' If any insert fails, the Catch below passes the error on and the run ends
+                ' If any insert fails, the error goes on to the outer Catch, and the run ends
                 ' with a message.
                 For i = 0 To Consolidate_SelSecSht.Count - 1
                     ' Doubling single quotes keeps the sheet name valid inside the SQL literal.
@@ -148,10 +147,7 @@ Partial Public Class Frm_MultipleCompanyTB
                     cmd.Cancel()
                 Next
                 cn.Close()
-                End Using
-            Catch ex As Exception
-                Throw
-            End Try
+            End Using
             gREQryStr = "Select " & gReGroupBy & ", " & ssumflds & " from [Consolidate] a group by a." & gReGroupBy & ""
             GFName = "Consolidate Report"
 
