@@ -108,16 +108,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                 ' Refresh copies the rows into the sheet. Closing cn before this line would leave
                 ' the table unfilled.
                 tbl.Refresh()
-            Catch ex As Exception
+            Finally
                 rs.Close()
                 cn.Close()
                 cn = Nothing
-                Throw
             End Try
-
-            rs.Close()
-            cn.Close()
-            cn = Nothing
             '============================================================================
             '                         Worksheet_start
             '============================================================================

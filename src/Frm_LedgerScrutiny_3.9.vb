@@ -78,14 +78,11 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             Try
                 excelTable.Refresh()
-            Catch ex As Exception
+            Finally
+                ' The connection is closed only after Refresh, because Refresh reads the recordset.
                 Try : Orecordset.Close() : Catch : End Try
                 Try : Oconnect.Close() : Catch : End Try
-                Throw
             End Try
-
-            ' The connection is closed only after Refresh, because Refresh reads the recordset.
-            Oconnect.Close()
             Oconnect = Nothing
 
             ' Remove Header

@@ -74,12 +74,10 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' onto the sheet.
             Try
                 objtq.Refresh()
-            Catch
+            Finally
                 objRs.Close()
                 objCon.Close()
-                Throw
             End Try
-            objCon.Close()
             objCon = Nothing
 
             Try

@@ -138,16 +138,15 @@ Partial Public Class Frm_LedgerVoucherFinal
                     qt.Refresh()
                 Catch ex As Exception
                     tmpSheet.Delete()
-                    rs.Close() : rs = Nothing
-                    cn.Close() : cn = Nothing
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
+                Finally
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
                 End Try
-                rs.Close() : rs = Nothing
-                cn.Close() : cn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -314,16 +313,15 @@ Partial Public Class Frm_LedgerVoucherFinal
                     qt.Refresh()
                 Catch ex As Exception
                     tmpSheet.Delete()
-                    rs.Close() : rs = Nothing
-                    cn.Close() : cn = Nothing
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
+                Finally
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
                 End Try
-                rs.Close() : rs = Nothing
-                cn.Close() : cn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -461,16 +459,15 @@ Partial Public Class Frm_LedgerVoucherFinal
                     qt.Refresh()
                 Catch ex As Exception
                     tmpSheet.Delete()
-                    rs.Close() : rs = Nothing
-                    cn.Close() : cn = Nothing
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
+                Finally
+                    rs.Close() : rs = Nothing
+                    cn.Close() : cn = Nothing
                 End Try
-                rs.Close() : rs = Nothing
-                cn.Close() : cn = Nothing
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False

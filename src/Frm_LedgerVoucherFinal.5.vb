@@ -128,7 +128,6 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Else
                         GoTo abs
                     End If
-                    oledbcon.Close()
 abs:
                 Catch ex As Exception
                 Finally

@@ -112,17 +112,16 @@ Partial Public Class Frm_LedgerVoucherFinal
                 cDs = New DataSet
                 ee.Refresh()
             Catch ex As Exception
-                rs.Close()
-                cConn.Close()
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
+            Finally
+                rs.Close()
+                cConn.Close()
+                cConn = Nothing
             End Try
-            rs.Close()
-            cConn.Close()
-            cConn = Nothing
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False

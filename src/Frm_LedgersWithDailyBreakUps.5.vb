@@ -456,8 +456,6 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
         End Try
         Me.Close()
         Call EndProgressBar()
-        Globals.ThisAddIn.Application.DisplayAlerts = True
-        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 End Class

@@ -131,18 +131,15 @@ Partial Public Class Frm_MasterInfo
 
                     cDs = New DataSet
                     TmpQryTbl.Refresh()
-                Catch ex As Exception
+                Finally
+                    ' The connection is closed only after Refresh, because the query table reads
+                    ' the rows through this recordset.
                     Try
                         objRS.Close()
                     Catch
                     End Try
                     objConn2.Close()
-                    Throw
                 End Try
-
-                ' The connection is closed only after Refresh, because the query table reads the
-                ' rows through this recordset.
-                objConn2.Close()
                 objConn2 = Nothing
 
                 Try
@@ -439,11 +436,9 @@ Partial Public Class Frm_MasterInfo
                     cDs = New DataSet
 
                     QueryTab.Refresh()
-                Catch ex As Exception
+                Finally
                     conXL.Close()
-                    Throw
                 End Try
-                conXL.Close()
                 conXL = Nothing   'Release memory space
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False

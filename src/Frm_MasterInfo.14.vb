@@ -125,17 +125,13 @@ Partial Public Class Frm_MasterInfo
                     Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=adoRecSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     ' The connection is closed only after this refresh has pulled the rows.
                     qt.Refresh()
-                Catch ex As Exception
+                Finally
                     adoRecSet.Close()
                     adoRecSet = Nothing
+                    '01/04/2020
                     tally_app_v.Close()
                     tally_app_v = Nothing
-                    Throw
                 End Try
-
-                '01/04/2020
-                tally_app_v.Close()
-                tally_app_v = Nothing
 
                 Try
 

@@ -111,18 +111,15 @@ Partial Public Class Frm_MasterInfo
                 ' Refresh is what actually reads the rows, so the connection can only be closed after
                 ' it.
                 qTable.Refresh()
-            Catch
+            Finally
                 Try
                     cmd.Close()
                 Catch
                 End Try
+                'Make sure to close the connection
                 con.Close()
-                Throw
+                con = Nothing
             End Try
-
-            'Make sure to close the connection
-            con.Close()
-            con = Nothing
 
             'This is for the formating of the result
 

@@ -253,10 +253,8 @@ Partial Public Class Frm_MasterInfo
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & fname
                 Catch ex As Exception
-                    fname = fname & Now.Millisecond
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & fname
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_" & fname & Now.Millisecond)
                 End Try
-                Globals.ThisAddIn.Application.Sheets("Mst_" & fname).Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"

@@ -296,7 +296,7 @@ Partial Public Class Frm_MasterInfo
 
                 Catch ex As Exception
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_" & gs & DateAndTime.Now.Millisecond
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("Mst_" & gs & DateAndTime.Now.Millisecond)
                 End Try
 
 

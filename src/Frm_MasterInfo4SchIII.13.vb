@@ -143,22 +143,12 @@ Partial Public Class Frm_MasterInfo4SchIII
                     ' This replaces whatever cDs held before.
                     cDs = New DataSet()
                     qt.Refresh()
-                Catch
-                    Try
-                        DBRecordSet.Close()
-                    Catch
-                    End Try
+                Finally
+                    DBRecordSet.Close()
                     DBRecordSet = Nothing
-                    Try
-                        DBConn.Close()
-                    Catch
-                    End Try
+                    DBConn.Close()
                     DBConn = Nothing
-                    Throw
                 End Try
-
-                DBConn.Close()
-                DBConn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Globals.ThisAddIn.Application.Cells(1, 1).select()

@@ -164,11 +164,9 @@ Partial Public Class Frm_MasterInfo4SchIII
             cDs = New DataSet
             Try
                 qt.Refresh()
-            Catch
+            Finally
                 myODBCConnection_dmp.Close()
-                Throw
             End Try
-            myODBCConnection_dmp.Close()
             myODBCConnection_dmp = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False                          ''for overwrite of output file

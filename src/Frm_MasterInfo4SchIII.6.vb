@@ -132,17 +132,10 @@ Partial Public Class Frm_MasterInfo4SchIII
                     cDs = New System.Data.DataSet
                     ' Refresh pulls the rows into the sheet, so it has to run before conn.Close below.
                     qt.Refresh(BackgroundQuery:=System.Reflection.Missing.Value)
-                Catch
-                    Try
-                        conn.Close()
-                    Catch
-                    End Try
+                Finally
+                    conn.Close()
                     conn = Nothing
-                    Throw
                 End Try
-
-                conn.Close()
-                conn = Nothing
                 Try
                     ' Alerts stay off until the end of this Try. Both the normal path and its
                     ' Catch turn them back on.
