@@ -46,7 +46,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 ' Exactly one non-empty cell in the whole column counts as holding only one value.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(intcount)) = 1 Then
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intcount).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intcount).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(intcount).EntireColumn.Delete()
                     End If
                 End If
@@ -90,6 +90,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
         ' Modal, so the form waits until the tip window closes.
         obj.ShowDialog()
+        obj.Dispose()
     End Sub
 
 End Class
