@@ -159,13 +159,11 @@ Partial Public Class Frm_PayRoll_Transactions
 
                         Try
                             ' DATE is read as yyyyMMdd: characters 0-3 are the year, 4-5 the month
-                            ' and 6-7 the day. They are reordered to dd/MM/yyyy, parsed with the
-                            ' current culture and reformatted as "dd MMM yyyy". The catch builds
-                            ' the same shape through getMonthName when the culture cannot parse
-                            ' that order.
+                            ' and 6-7 the day. They are parsed exactly in that order and
+                            ' reformatted as "dd MMM yyyy". The catch builds the same shape
+                            ' through getMonthName when the text cannot be parsed.
                             If Date1 IsNot Nothing Or Date1 <> "" Then
-                                tt_Narration = CType(CType(Date1.Substring(6, 2) & "/" & Date1.Substring(4, 2) & "/" & Date1.Substring(0, 4), Date), String)
-                                tt_Narration = Format(CType(tt_Narration, Date), "dd MMM yyyy")
+                                tt_Narration = Format(Date.ParseExact(Date1.Substring(0, 8), "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture), "dd MMM yyyy")
                             End If
                         Catch ex As Exception
                             tt_Narration = Date1.Substring(6, 2) & " " & getMonthName(Date1.Substring(4, 2)) & " " & Date1.Substring(0, 4)
@@ -315,22 +313,20 @@ Partial Public Class Frm_PayRoll_Transactions
                                                         If reference.Contains("=") Then
                                                             Dim ledgerAmount As String()
                                                             ledgerAmount = reference.Split("=")
-                                                            ' Running totals are converted to Integer. An empty
-                                                            ' cell counts as 0, and a fractional amount is
-                                                            ' rounded on conversion: "300.50" adds 300, because
-                                                            ' CInt rounds halves to even.
-                                                            DGV_Display.Rows(row_position).Cells(4).Value = CType(DGV_Display.Rows(row_position).Cells(4).Value, Integer) + CType(ledgerAmount(1).Replace("-₹ ", ""), Integer)
+                                                            ' Running totals are converted to Decimal. An empty
+                                                            ' cell counts as 0, and fractional amounts are kept.
+                                                            DGV_Display.Rows(row_position).Cells(4).Value = CType(DGV_Display.Rows(row_position).Cells(4).Value, Decimal) + CType(ledgerAmount(1).Replace("-₹ ", ""), Decimal)
 
                                                         Else
-                                                            DGV_Display.Rows(row_position).Cells(4).Value = CType(DGV_Display.Rows(row_position).Cells(4).Value, Integer) + CType(reference.Replace("-", ""), Integer)
+                                                            DGV_Display.Rows(row_position).Cells(4).Value = CType(DGV_Display.Rows(row_position).Cells(4).Value, Decimal) + CType(reference.Replace("-", ""), Decimal)
                                                         End If
                                                     Else
                                                         If reference.Contains("=") Then
                                                             Dim ledgerAmount As String()
                                                             ledgerAmount = reference.Split("=")
-                                                            DGV_Display.Rows(row_position).Cells(5).Value = CType(DGV_Display.Rows(row_position).Cells(5).Value, Integer) + CType(ledgerAmount(1).Replace(" ₹ ", ""), Integer)
+                                                            DGV_Display.Rows(row_position).Cells(5).Value = CType(DGV_Display.Rows(row_position).Cells(5).Value, Decimal) + CType(ledgerAmount(1).Replace(" ₹ ", ""), Decimal)
                                                         Else
-                                                            DGV_Display.Rows(row_position).Cells(5).Value = CType(DGV_Display.Rows(row_position).Cells(5).Value, Integer) + CType(reference, Integer)
+                                                            DGV_Display.Rows(row_position).Cells(5).Value = CType(DGV_Display.Rows(row_position).Cells(5).Value, Decimal) + CType(reference, Decimal)
                                                         End If
                                                     End If
                                                 Else
@@ -402,7 +398,10 @@ Partial Public Class Frm_PayRoll_Transactions
                                         End If
                                     End If
                                 Catch ex As Exception
-
+                                    While DGV_Display.RowCount > row_count
+                                        DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)
+                                    End While
+                                    MessageBox.Show("Voucher " & VoucherNumber & " could not be read and was skipped.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End Try
                         End Select
                     Next
@@ -437,9 +436,12 @@ Partial Public Class Frm_PayRoll_Transactions
                         ' ledger is compared against every grid row.
                         SQL_StockItems = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                         SourceConnection.Open()
-                        Dim dataAdapter As New OdbcDataAdapter(SQL_StockItems, SourceConnection)
-                        dataAdapter.Fill(dt)
-                        SourceConnection.Close()
+                        Try
+                            Dim dataAdapter As New OdbcDataAdapter(SQL_StockItems, SourceConnection)
+                            dataAdapter.Fill(dt)
+                        Finally
+                            SourceConnection.Close()
+                        End Try
 
                         For Each row As DataRow In dt.Rows
                             For j As Integer = 0 To DGV_Display.RowCount - 1
@@ -731,12 +733,12 @@ FinishSheet:
                     Dim sr1 As String = ""
                     sr1 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
 
-                    ' UsedRange.Address has the form "$A$1:$J$26", and only the part after ':' is
-                    ' kept. The range text built below requires sr2 to end up as that last column
+                    ' UsedRange.Address has the form "$A$1:$J$26", and only the last cell reference
+                    ' is kept. The range text built below requires sr2 to end up as that last column
                     ' reference without its row.
                     Dim sr As String() = sr1.Split(":")
                     Dim sr2 As String = ""
-                    sr2 = sr(1)
+                    sr2 = sr(sr.Length - 1)
                     sr2 = REMOVEALPHA(sr2)
 
                     Try
