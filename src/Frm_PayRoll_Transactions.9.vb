@@ -50,7 +50,7 @@ Partial Public Class Frm_PayRoll_Transactions
             If Chk_PrimaryGroup.Checked = True Then
                 ' Reads the selection LoadPrimaryGroup left in place. That may be the placeholder
                 ' text or "All" rather than a group name.
-                DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
+                DB_PriGrp_Name = Convert.ToString(Cb_PrimaryGroupList.SelectedItem)
             End If
 
             Dim ChkParent As New Frm_SelectLedgerBasedOnParent
@@ -211,11 +211,12 @@ Partial Public Class Frm_PayRoll_Transactions
                 sqlComm = "Select $Name as [Name] from Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
 
                 Ledconn.Open()
-
-                Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
-                adp.Fill(LedTbl)
-
-                Ledconn.Close()
+                Try
+                    Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
+                    adp.Fill(LedTbl)
+                Finally
+                    Ledconn.Close()
+                End Try
 
                 For Each dr As DataRow In LedTbl.Rows
 
@@ -252,7 +253,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Cb_PrimaryGroupList.SelectedIndex = 0
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -277,11 +278,12 @@ Partial Public Class Frm_PayRoll_Transactions
                 sqlComm = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
 
                 Ledconn.Open()
-
-                Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
-                adp.Fill(LedTbl)
-
-                Ledconn.Close()
+                Try
+                    Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
+                    adp.Fill(LedTbl)
+                Finally
+                    Ledconn.Close()
+                End Try
 
                 For Each dr As DataRow In LedTbl.Rows
 
@@ -313,7 +315,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Cb_PrimaryGroupList.SelectedIndex = 0
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
 
@@ -356,7 +358,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
             ' Builds one "$Parent = 'name'" test per chosen group, joined with Or, so ledgers
             ' under any of the groups are returned.
-            LedQuery = LedQuery & "$Parent = " & "'" & GrpList & "'" & " Or "
+            LedQuery = LedQuery & "$Parent = " & "'" & GrpList.Replace("'", "''") & "'" & " Or "
 
         Next
 
@@ -388,11 +390,12 @@ Partial Public Class Frm_PayRoll_Transactions
 
 
             Ledconn.Open()
-
-            Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
-            adp.Fill(LedTbl)
-
-            Ledconn.Close()
+            Try
+                Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
+                adp.Fill(LedTbl)
+            Finally
+                Ledconn.Close()
+            End Try
 
             For Each dr As DataRow In LedTbl.Rows
 
@@ -420,7 +423,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         EndProgressBar()
@@ -462,7 +465,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
                     Dim GrpList As String = Nothing
 
-                    GrpList = Cb_PrimaryGroupList.SelectedItem.ToString
+                    GrpList = Convert.ToString(Cb_PrimaryGroupList.SelectedItem)
 
                     ' "All" is the fixed second entry added by LoadPrimaryGroup. It drops the
                     ' group filter and falls back to the balance filter.
@@ -471,7 +474,7 @@ Partial Public Class Frm_PayRoll_Transactions
                     Else
                         ' A named group filters only on $_PrimaryGroup, with no balance test.
                         ' Ledgers with zero balances under that group are included.
-                        sqlComm = "Select $Name as [Name] from ListofAllLedgers Where $_PrimaryGroup = " & "'" & GrpList & "'"
+                        sqlComm = "Select $Name as [Name] from ListofAllLedgers Where $_PrimaryGroup = " & "'" & GrpList.Replace("'", "''") & "'"
                     End If
                 Else
                     sqlComm = "Select $Name as [Name] from ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
@@ -479,11 +482,12 @@ Partial Public Class Frm_PayRoll_Transactions
                 End If
 
                 Ledconn.Open()
-
-                Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
-                adp.Fill(LedTbl)
-
-                Ledconn.Close()
+                Try
+                    Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
+                    adp.Fill(LedTbl)
+                Finally
+                    Ledconn.Close()
+                End Try
 
                 For Each dr As DataRow In LedTbl.Rows
 
@@ -523,7 +527,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Cbo_LedgerName.SelectedIndex = 0
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -546,12 +550,12 @@ Partial Public Class Frm_PayRoll_Transactions
 
                     Dim GrpList As String = Nothing
 
-                    GrpList = Cb_PrimaryGroupList.SelectedItem.ToString
+                    GrpList = Convert.ToString(Cb_PrimaryGroupList.SelectedItem)
 
                     If GrpList = "All" Then
                         sqlComm = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                     Else
-                        sqlComm = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $_PrimaryGroup = " & "'" & GrpList & "'"
+                        sqlComm = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $_PrimaryGroup = " & "'" & GrpList.Replace("'", "''") & "'"
                     End If
 
 
@@ -561,11 +565,12 @@ Partial Public Class Frm_PayRoll_Transactions
                 End If
 
                 Ledconn.Open()
-
-                Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
-                adp.Fill(LedTbl)
-
-                Ledconn.Close()
+                Try
+                    Dim adp As New Odbc.OdbcDataAdapter(sqlComm, Ledconn)
+                    adp.Fill(LedTbl)
+                Finally
+                    Ledconn.Close()
+                End Try
 
                 For Each dr As DataRow In LedTbl.Rows
 
@@ -600,7 +605,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Cbo_LedgerName.SelectedIndex = 0
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
 
