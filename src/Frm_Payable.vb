@@ -199,7 +199,7 @@ Public Class Frm_Payable
                 Dim ledgerds As New DataSet
                 ' Each grid column i takes table i, row rowindex, first column. Tables 1 to 4 must
                 ' therefore list their rows in the same order as table 0.
-                ledgerds.ReadXml(New StringReader(ledgerstrdata))
+                ledgerds.ReadXml(New XmlNodeReader(Excelxmldoc))
 
                 Dim tableExcel As DataTable
                 tableExcel = New DataTable()
@@ -341,11 +341,7 @@ Public Class Frm_Payable
                 .Range("A2:" & ConvertToLetter(Dgv_Display.ColumnCount) & Dgv_Display.RowCount + 1, ro).Select()
                 ws.Paste()
                 Clipboard.Clear()
-                ' With captured the sheet when the block was entered, so the calls after ws =
-                ' Nothing still reach that sheet.
-                ws = Nothing
-                'release com Object
-                releaseObject1(ws)
+
                 .Tab.ColorIndex = 33
                 .columns.autofit()
                 .UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
@@ -369,6 +365,9 @@ Public Class Frm_Payable
                     .cells(1, ColInd + 1).select()
                 Next
             End With
+            'release com Object
+            releaseObject1(ws)
+            ws = Nothing
             Try
                 ' Column C holds the credit amounts. Comma style adds thousand separators where
                 ' Excel read the pasted text as numbers.
@@ -440,10 +439,9 @@ Public Class Frm_Payable
 
             End Try
             EndProgressBar()
-            ' Neither DisplayAlerts nor ScreenUpdating is turned back on along this path; only the
-            ' Catch restores screen updating.
-            Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            ' DisplayAlerts and ScreenUpdating are turned back on before the run ends.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Try
                 ' Removing the temporary file leaves nothing behind for the next run's fallback
                 ' parse.
@@ -549,7 +547,7 @@ Public Class Frm_Payable
                 End Try
 
                 Dim ledgerds As New DataSet
-                ledgerds.ReadXml(New StringReader(ledgerstrdata))
+                ledgerds.ReadXml(New XmlNodeReader(Excelxmldoc))
 
                 Dim tableExcel As DataTable
                 tableExcel = New DataTable()
@@ -674,11 +672,7 @@ Public Class Frm_Payable
                 .Range("A2:" & ConvertToLetter(Dgv_Display.ColumnCount) & Dgv_Display.RowCount + 1, ro).Select()
                 ws.Paste()
                 Clipboard.Clear()
-                ' As in Payable, the With target was fixed on entry, so the calls below still
-                ' reach the sheet after ws = Nothing.
-                ws = Nothing
-                'release com Object
-                releaseObject1(ws)
+
                 .Tab.ColorIndex = 33
                 .columns.autofit()
                 .UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
@@ -700,6 +694,9 @@ Public Class Frm_Payable
                     .cells(1, ColInd + 1).select()
                 Next
             End With
+            'release com Object
+            releaseObject1(ws)
+            ws = Nothing
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2:B2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
@@ -761,6 +758,7 @@ Public Class Frm_Payable
             End Try
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Try
                 If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
                     System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
@@ -837,7 +835,7 @@ Public Class Frm_Payable
                 End Try
 
                 Dim ledgerds As New DataSet
-                ledgerds.ReadXml(New StringReader(ledgerstrdata))
+                ledgerds.ReadXml(New XmlNodeReader(Excelxmldoc))
                 Dim tableExcel As DataTable
                 tableExcel = New DataTable()
                 tableExcel = ledgerds.Tables(0)
@@ -985,6 +983,8 @@ Public Class Frm_Payable
                 End If
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Try
                 If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
                     System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
@@ -1061,7 +1061,7 @@ Public Class Frm_Payable
                 End Try
 
                 Dim ledgerds As New DataSet
-                ledgerds.ReadXml(New StringReader(ledgerstrdata))
+                ledgerds.ReadXml(New XmlNodeReader(Excelxmldoc))
                 Dim tableExcel As DataTable
                 tableExcel = New DataTable()
                 tableExcel = ledgerds.Tables(0)
@@ -1202,6 +1202,7 @@ Public Class Frm_Payable
             Catch ex As Exception
             End Try
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Try
                 If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
