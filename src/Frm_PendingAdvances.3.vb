@@ -106,8 +106,8 @@ Partial Public Class Frm_PendingAdvances
 
                     ' If the reply text does not parse, the document is read from test_Db.XML
                     ' under pfFolderPath after GetNewXMLFile is given the response. If that load
-                    ' fails as well, the outer Catch only ends the progress bar and export
-                    ' continues with whatever rows the grid already holds.
+                    ' fails as well, the outer Catch ends the progress bar, shows the error and
+                    ' ends the run.
                     GetNewXMLFile(response)
                     vXmlDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
 
@@ -298,6 +298,8 @@ Partial Public Class Frm_PendingAdvances
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Pending Advances: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             GFName = "PendingAdvances"
