@@ -101,7 +101,7 @@ Partial Public Class Frm_PendingAdvances
             System.IO.File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT" & "\test_Db.XML", sList)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -119,14 +119,14 @@ Partial Public Class Frm_PendingAdvances
     Private Sub EmpCol()
         Try
             Dim ncol, totcol As Long
-            totcol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            totcol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Runs from the last column down so that deletions do not shift the columns not yet
             ' checked.
             For ncol = totcol To 1 Step -1
                 ' A column with exactly one non-empty cell counts as empty here.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(ncol)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, ncol).value Is DBNull.Value Then Globals.ThisAddIn.Application.ActiveSheet.Columns(ncol).EntireColumn.Delete()
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, ncol).value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Columns(ncol).EntireColumn.Delete()
                 End If
             Next
 
@@ -139,7 +139,7 @@ Partial Public Class Frm_PendingAdvances
         Try
             GlobalVariable1.StartPrB()
             Dim nrow, totrow As Long
-            totrow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            totrow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Runs from the bottom up for the same reason. A row is deleted only when it has no
             ' non-empty cells.
             For nrow = totrow To 1 Step -1
@@ -154,6 +154,7 @@ Partial Public Class Frm_PendingAdvances
             GlobalVariable1.EndPrb()
         Catch ex As Exception
             ' Closes the progress indicator on failure as well.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             GlobalVariable1.EndPrb()
         End Try
     End Sub
