@@ -329,6 +329,8 @@ Partial Public Class Frm_PendingAdvances
                 End If
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             EndProgressBar()
         Catch ex As Exception
