@@ -7,8 +7,7 @@ Partial Public Class Frm_PendingAdvances
     ''' <summary>
     ''' Rebuilds the pending advances report. It checks the date range, sends the request, reads the
     ''' XML reply into Dgv_Display, then copies the grid onto a new formatted worksheet. Screen
-    ''' updating stays off for the run, and the error and no-data exits at 45, 186, 193 and 328
-    ''' switch it back on.
+    ''' updating stays off for the run, and every exit switches it back on.
     ''' </summary>
     Public Sub Rerun_PendingAdvances1()
         Try
@@ -23,6 +22,7 @@ Partial Public Class Frm_PendingAdvances
                 ' any row is added.
                 If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                     MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -64,6 +64,7 @@ Partial Public Class Frm_PendingAdvances
             ' the run here too.
             If XMlTallyRes = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             Else
             End If
@@ -371,6 +372,8 @@ Partial Public Class Frm_PendingAdvances
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
         Catch ex As Exception
             ' Any unhandled failure ends up here, which stops the progress bar and turns screen
