@@ -78,8 +78,8 @@ Partial Public Class Frm_Periodic
                     xDoc.Load(New System.IO.StringReader(TallyRespon))
                 Catch ex As Exception
                     ' If the reply is not well-formed XML, GetNewXMLFile writes it to test_Db.XML
-                    ' and that file is loaded instead. If this load also fails, the outer Catch
-                    ' runs and the grid stays empty.
+                    ' and that file is loaded instead. If this load also fails, the error is
+                    ' passed on to the last Catch, which reports it.
                     GetNewXMLFile(TallyRespon)
                     xDoc.Load(GlobalVariable1.pfFolderPath + "\WINCER\T_CAAT\test_Db.XML")
                 End Try
@@ -184,10 +184,9 @@ Partial Public Class Frm_Periodic
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = TNETSADispName
                                             ' Only the current-year debit loses its minus sign,
                                             ' e.g. "-1,250.00" becomes "1,250.00". If that node
-                                            ' was missing the value is Nothing, so Replace throws.
-                                            ' The row already added then keeps only the account
-                                            ' name.
-                                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = CurrBALDRBAL.Replace("-", "")
+                                            ' was missing the cell is left empty and the other
+                                            ' amounts are still written.
+                                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = If(CurrBALDRBAL, "").Replace("-", "")
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = CurrBALCRBAL
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = PrevBALDRBAL
                                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = PrevBALCRBAL
@@ -210,6 +209,7 @@ Partial Public Class Frm_Periodic
 
 
                 GlobalVariable1.EndProgressBar()
+                Throw
             End Try
 
 
