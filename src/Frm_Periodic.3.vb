@@ -13,8 +13,8 @@ Partial Public Class Frm_Periodic
     ''' worksheet, deletes the temporary XML file and closes the form.
     ''' </summary>
     Public Sub Rerun_Periodic()
-        ' Only the empty-sheet branch and the outer handler turn this back on. The exits after a
-        ' connection error, an empty response, a parse error or zero rows leave it off.
+        ' The Finally block at the end turns this and DisplayAlerts back on for every exit,
+        ' including those after a connection error, an empty response, a parse error or zero rows.
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
         Try
@@ -107,10 +107,9 @@ Partial Public Class Frm_Periodic
                         Dim i As Integer = 0
                         Dim TblScr_120_1_Node As XmlNodeList = RootNode.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
                         For Each TblScr_120_1Node As XmlNode In TblScr_120_1_Node
-                            ' These two default to Nothing rather than "". If the debit element is
-                            ' missing, the Replace below throws after the row and its name cell
-                            ' are already added, leaving a row with only the name.
-                            Dim TBCurDBAmt As String = Nothing
+                            ' The debit defaults to "" so the Replace below still works when the
+                            ' debit element is missing. The credit defaults to Nothing.
+                            Dim TBCurDBAmt As String = ""
                             Dim TBCurCRAmt As String = Nothing
                             Try
                                 TBCurDBAmt = TblScr_120_1Node.SelectSingleNode("TNETSATBCURRYRCLDRBAL").InnerText
@@ -363,6 +362,9 @@ Partial Public Class Frm_Periodic
             Globals.ThisAddIn.Application.ScreenUpdating = True
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
