@@ -84,7 +84,7 @@ Partial Public Class Frm_Periodic
                         Dim NodList = Node1.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
                         For Each Node3 As XmlNode In NodList
 
-                            Dim PrevYrClosingByDr As String = Nothing
+                            Dim PrevYrClosingByDr As String = ""
                             Dim PrevYrClosingByCr As String = Nothing
 
                             Try
@@ -363,6 +363,8 @@ Partial Public Class Frm_Periodic
             MessageBox.Show("Periodic Payments & Receipts: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
