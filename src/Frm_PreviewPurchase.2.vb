@@ -36,7 +36,7 @@ Partial Public Class Frm_PreviewPurchase
                     ' If counting fails, itemcount stays 0, so the flag rules below run here and
                     ' again in the empty-column branch.
                     If CCAvailable = True Then
-                        If dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CCDebit" Or dgv_PreviewData.Columns.Item(i).Name = "CCCredit" Then
+                        If dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CostCategory" Or dgv_PreviewData.Columns.Item(i).Name = "CCDebit" Or dgv_PreviewData.Columns.Item(i).Name = "CCCredit" Then
                             dgv_PreviewData.Columns.Item(i).Visible = True
                         End If
                     End If
@@ -74,7 +74,7 @@ Partial Public Class Frm_PreviewPurchase
                 Else
 
                     If CCAvailable = True Then
-                        If dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CCDebit" Or dgv_PreviewData.Columns.Item(i).Name = "CCCredit" Then
+                        If dgv_PreviewData.Columns.Item(i).Name = "CostCentre" Or dgv_PreviewData.Columns.Item(i).Name = "CostCategory" Or dgv_PreviewData.Columns.Item(i).Name = "CCDebit" Or dgv_PreviewData.Columns.Item(i).Name = "CCCredit" Then
                             dgv_PreviewData.Columns.Item(i).Visible = True
                         End If
                     End If
@@ -122,15 +122,20 @@ Partial Public Class Frm_PreviewPurchase
         Dim Str As String = "Select $Name from Ledger order by $Name"
         Dim Cmd As New Odbc.OdbcCommand(Str)
         Con.Open()
-        Cmd.Connection = Con
-        Dim DR As Odbc.OdbcDataReader = Cmd.ExecuteReader()
+        Try
+            Cmd.Connection = Con
+            Using DR As Odbc.OdbcDataReader = Cmd.ExecuteReader()
 
-        While DR.Read()
-            ListofLedgers.Add(DR.Item(0).ToString())
-            ' The lowercase copy allows name checks that ignore case; ListofLedgers keeps the
-            ' original spelling.
-            listOfledgerstoTest.Add(LCase(DR.Item(0).ToString()))
-        End While
+                While DR.Read()
+                    ListofLedgers.Add(DR.Item(0).ToString())
+                    ' The lowercase copy allows name checks that ignore case; ListofLedgers keeps the
+                    ' original spelling.
+                    listOfledgerstoTest.Add(LCase(DR.Item(0).ToString()))
+                End While
+            End Using
+        Finally
+            Con.Dispose()
+        End Try
     End Sub
     Public Sub LoadVoucherTypes()
         ListofVoucherTypes.Clear()
@@ -144,12 +149,17 @@ Partial Public Class Frm_PreviewPurchase
         Dim Str As String = "Select $Name from VoucherType order by $Name"
         Dim Cmd As New Odbc.OdbcCommand(Str)
         Con.Open()
-        Cmd.Connection = Con
-        Dim DR As OdbcDataReader = Cmd.ExecuteReader()
+        Try
+            Cmd.Connection = Con
+            Using DR As OdbcDataReader = Cmd.ExecuteReader()
 
-        While DR.Read()
-            ListofVoucherTypes.Add(DR.Item(0).ToString())
-        End While
+                While DR.Read()
+                    ListofVoucherTypes.Add(DR.Item(0).ToString())
+                End While
+            End Using
+        Finally
+            Con.Dispose()
+        End Try
     End Sub
     Public Sub AddVoucherTypesCol()
         Try
