@@ -303,7 +303,7 @@ Partial Public Class Frm_PreviewPurchase
         Try
             ' Values are captured before the dialog and written back after LoadLedgers.
             ledgerList = dgv_PreviewData.Rows.Cast(Of DataGridViewRow)() _
-                        .Select(Function(row) row.Cells(0).Value) _
+                        .Select(Function(row) row.Cells("Led_Name").Value) _
                         .ToList()
         Catch ex As Exception
         End Try
@@ -432,6 +432,8 @@ Partial Public Class Frm_PreviewPurchase
                     Dim str As String = txt_FolderPath.Text + "\" + newFileName + ".xlsx"
                     ' An existing file is never overwritten.
                     If File.Exists(str) = True Then
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("The file name already exists in the selected path. Please select a different file name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
@@ -458,10 +460,15 @@ Partial Public Class Frm_PreviewPurchase
                 Me.Close()
             End If
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' Runs after every branch, including an early Exit Sub? No; it runs after the Try block
-        ' completes or its Catch swallows an exception, even once Me.Close has been called.
+        ' completes or its Catch reports an exception, even once Me.Close has been called.
+        ' RemoveEmptyColumns turns alerts and screen updating off, so they are turned back on here.
         RemoveEmptyColumns()
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
     ''' <summary>
@@ -489,6 +496,8 @@ Partial Public Class Frm_PreviewPurchase
             ValidateAccountingVouchers(sheetnameSaved)
             EndPrb()
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
