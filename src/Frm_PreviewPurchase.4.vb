@@ -164,7 +164,7 @@ Partial Public Class Frm_PreviewPurchase
                     ' to 11.
                     Dim colCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                     Dim rowcount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, colCount).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, colCount + 1).Select()
 
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
                     Try
@@ -262,7 +262,10 @@ Partial Public Class Frm_PreviewPurchase
             EndPrb()
 
         Catch myerror As Exception
-            ' On this path EndPrb is not reached.
+            ' On this path the error is shown and EndPrb is called here; the caller turns alerts and
+            ' screen updating back on.
+            EndPrb()
+            MessageBox.Show(myerror.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
         End Try
     End Sub
