@@ -86,6 +86,7 @@ Partial Public Class Frm_PreviewSalary
     End Sub
     Public Sub LoadLedgers()
         ListofLedgers.Clear()
+        listOfledgerstoTest.Clear()
         Dim myConnection As OdbcConnection = Nothing
         ' A 4-byte pointer means a 32-bit process and an 8-byte pointer a 64-bit one. The DSN is
         ' chosen to match, because ODBC drivers are registered separately for each bitness.
@@ -97,14 +98,20 @@ Partial Public Class Frm_PreviewSalary
         Dim strSQL As String = "Select $Name from Ledger order by $Name"
         Dim myOdbcCommand As New OdbcCommand(strSQL)
         myConnection.Open()
-        myOdbcCommand.Connection = myConnection
-        Dim sdrow As OdbcDataReader = myOdbcCommand.ExecuteReader
-        While sdrow.Read
-            ListofLedgers.Add(sdrow.Item(0).ToString)
-            ' Both lists are filled in the same order, so a position found in the lower-case list
-            ' points to the same ledger's real spelling in ListofLedgers.
-            listOfledgerstoTest.Add(LCase(sdrow.Item(0).ToString))
-        End While
+        Try
+            myOdbcCommand.Connection = myConnection
+            Using sdrow As OdbcDataReader = myOdbcCommand.ExecuteReader
+                While sdrow.Read
+                    ListofLedgers.Add(sdrow.Item(0).ToString)
+                    ' Both lists are filled in the same order, so a position found in the lower-case list
+                    ' points to the same ledger's real spelling in ListofLedgers.
+                    listOfledgerstoTest.Add(LCase(sdrow.Item(0).ToString))
+                End While
+            End Using
+        Finally
+            myOdbcCommand.Dispose()
+            myConnection.Dispose()
+        End Try
     End Sub
     Protected Sub addLedgcolumn()
         Try
@@ -224,11 +231,14 @@ Partial Public Class Frm_PreviewSalary
                         ' The combo box column is only built when every name was found, and each
                         ' found value was replaced by its Tally spelling, so every cell value
                         ' written back is one of the column's Items.
+                        Noreloadledgers = False
                         addLedgcolumn()
                     End If
                 End If
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("The ledgers could not be loaded from Tally: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                rb_Manual.Checked = True
             End Try
         Else
 
@@ -346,7 +356,7 @@ Partial Public Class Frm_PreviewSalary
 
         Dim List_Ledg As List(Of Object) = New List(Of Object)
         Try
-            List_Ledg = (From row As DataGridViewRow In dgv_PreviewData.Rows Select row.Cells(0).Value).ToList()
+            List_Ledg = (From row As DataGridViewRow In dgv_PreviewData.Rows Select row.Cells("Led_Name").Value).ToList()
         Catch ex As Exception
         End Try
         Dim frmcreateLed As New Frm_AlterLedgersNew()
@@ -374,9 +384,17 @@ Partial Public Class Frm_PreviewSalary
 
     Private Sub ViewToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewToolStripMenuItem.Click
         Try
-            Dim frmView As New Frm_SalesVchFormView()
+            Dim frmView As New Frm_SalariesVchFormView()
             frmView.BankName = BankName
+            If rb_LoadTallyData.Checked Then
+                frmView.TallyDataConn = True
+            Else
+                frmView.TallyDataConn = False
+            End If
             frmView.dgv_SalesVchData = dgv_PreviewData
+            If BWAvailable Then
+                frmView.BWAvailable = True
+            End If
             frmView.Indx = dgv_PreviewData.CurrentCell.RowIndex
             frmView.ShowDialog()
         Catch ex As Exception
