@@ -60,7 +60,7 @@ Partial Public Class Frm_PreviewSalary
                     LoaiGiaTri = ""
                     col_Index += 1
                     'Check Date Time to change text Horizontal Alignment further to the right
-                    If row(0).Contains("Date") Then
+                    If row(0).ToString.Contains("Date") Then
                         ' The leading apostrophe makes Excel keep the value as text, so date
                         ' strings are not turned into serial dates. The apostrophe itself is not
                         ' shown in the cell.
@@ -70,7 +70,7 @@ Partial Public Class Frm_PreviewSalary
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(row_Index + 1, col_Index).HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
                         End If
 
-                    ElseIf (row(0).Contains("Debits") Or row(0).Contains("Credits")) And row(0).ToString.Contains("No.") = False Then
+                    ElseIf (row(0).ToString.Contains("Debits") Or row(0).ToString.Contains("Credits")) And row(0).ToString.Contains("No.") = False Then
                         If col_Index = 1 Then
                             Try
                                 Globals.ThisAddIn.Application.ActiveSheet.Cells(row_Index + 1, col_Index).Value = row(col.ColumnName)
