@@ -117,12 +117,13 @@ Partial Public Class Frm_PreviewSalary
                 SupplierInvoice = ""
                 SupplierDate = ""
                 InstTranDate = ""
+                InstDFSate = Nothing
 
                 ' CDate reads the cell text in the current culture's date order.
                 Try
                     TrDFSate = CDate(dgv_PreviewData.Rows(VchCount).Cells("TrDate").Value.ToString())
                 Catch ex As Exception
-
+                    Continue For
                 End Try
 
                 Try
@@ -191,7 +192,7 @@ Partial Public Class Frm_PreviewSalary
 
                 End Try
                 Try
-                    lebwisnarr = dgv_PreviewData.Rows(VchCount).Cells("LedgerWiseNarration").Value.ToString
+                    LedgerWiseNarr = dgv_PreviewData.Rows(VchCount).Cells("LedgerWiseNarration").Value.ToString
                 Catch ex As Exception
 
                 End Try
@@ -319,12 +320,12 @@ Partial Public Class Frm_PreviewSalary
                 ' '''
                 ' Replace special symbol in import (XML)
                 ' '''
-                narr = narr.Replace("&", "&amp;")
-                ' Only the narration, ledger name, voucher type and transaction type are escaped.
-                ' Party, address, tax and cheque fields go into the XML as read.
-                LedName = LedName.Replace("&", "&amp;")
-                vchtype = vchtype.Replace("&", "&amp;")
-                TransType = TransType.Replace("&", "&amp;")
+                narr = narr.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                ' The narration, ledger name, voucher type and transaction type are escaped here.
+                ' Party, address, tax and cheque fields are escaped after the quotes below.
+                LedName = LedName.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                vchtype = vchtype.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                TransType = TransType.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
 
                 ' Ampersands are replaced first. Doing the quotes first would turn each "&quot;"
                 ' into "&amp;quot;".
@@ -332,6 +333,22 @@ Partial Public Class Frm_PreviewSalary
                 LedName = LedName.Replace("""", "&quot;")
                 vchtype = vchtype.Replace("""", "&quot;")
                 TransType = TransType.Replace("""", "&quot;")
+
+                PartyLedgerName = EscapeXmlText(PartyLedgerName)
+                Address = EscapeXmlText(Address)
+                StateName = EscapeXmlText(StateName)
+                Country = EscapeXmlText(Country)
+                GSTIN = EscapeXmlText(GSTIN)
+                PAN = EscapeXmlText(PAN)
+                State = EscapeXmlText(State)
+                CSTNo = EscapeXmlText(CSTNo)
+                VatTinSection = EscapeXmlText(VatTinSection)
+                CostCentre = EscapeXmlText(CostCentre)
+                BuyerName = EscapeXmlText(BuyerName)
+                SupplierInvoice = EscapeXmlText(SupplierInvoice)
+                ChequeNo = EscapeXmlText(ChequeNo)
+                GSTRegistrationType = EscapeXmlText(GSTRegistrationType)
+                LedgerWiseNarr = EscapeXmlText(LedgerWiseNarr)
 
                 ' The comparison ignores case. Any value other than "yes" leaves TAXADJUSTMENT
                 ' empty.
@@ -343,7 +360,7 @@ Partial Public Class Frm_PreviewSalary
 
                 ' Rows without a voucher type or ledger name are skipped entirely; they neither
                 ' open nor close a voucher.
-                If vchtype <> "" And LedName <> "" And TrDate <> "" And amount <> 0 Then
+                If vchtype <> "" And LedName <> "" And TrDate <> "" And (Debit <> 0 Or Credit <> 0) Then
                     If Not incrprcs = 2 Then
                         ' A header is written only for the first row of a run sharing one
                         ' VchNumber. Later rows in the run add ledger entries to the same open
@@ -537,8 +554,9 @@ Partial Public Class Frm_PreviewSalary
 
                         Case "Contra"
                             ' BnkName is not reset per row. After a credit-side Contra row names
-                            ' its ledger here, later Contra rows write that ledger until another
-                            ' credit-side row replaces it. Before any such row it is BankName.
+                            ' its ledger here, later Contra rows keep it until another credit-side
+                            ' row replaces it, but each row writes its own ledger. Before any such
+                            ' row it is BankName.
                             If CStr(Debit) = "" Or CStr(Debit) = "0" Then
                                 amount = Credit
                                 IsDebit = "No"
@@ -555,12 +573,12 @@ Partial Public Class Frm_PreviewSalary
                                 ParLed = "Yes"
                             End If
 
-                            ' A non-empty BnkName writes that ledger with ISLASTDEEMEDPOSITIVE No.
+                            ' A non-empty BnkName writes the row's ledger with ISLASTDEEMEDPOSITIVE No.
                             ' With BnkName empty, the row's own ledger is written with Yes.
                             If BnkName <> "" Then
 
                                 IncriPrcs = IncriPrcs & "<ALLLEDGERENTRIES.LIST>" & vbCrLf
-                                IncriPrcs = IncriPrcs & "<LEDGERNAME>" & BnkName & "</LEDGERNAME>" & vbCrLf
+                                IncriPrcs = IncriPrcs & "<LEDGERNAME>" & LedName & "</LEDGERNAME>" & vbCrLf
                                 IncriPrcs = IncriPrcs & "<ISDEEMEDPOSITIVE>" & IsDebit & "</ISDEEMEDPOSITIVE>" & vbCrLf
                                 IncriPrcs = IncriPrcs & "<ISPARTYLEDGER>" & ParLed & "</ISPARTYLEDGER>" & vbCrLf
                                 IncriPrcs = IncriPrcs & "<AMOUNT>" & amount & "</AMOUNT>" & vbCrLf
@@ -645,7 +663,14 @@ Partial Public Class Frm_PreviewSalary
             ' Turns Excel alerts and screen updating back on when anything above throws.
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    Private Shared Function EscapeXmlText(ByVal s As String) As String
+        If s Is Nothing Then Return s
+        Return s.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
 End Class
