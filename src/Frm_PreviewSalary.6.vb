@@ -46,24 +46,33 @@ Partial Public Class Frm_PreviewSalary
                 ' count as missing data.
                 If Not row.IsNewRow Then
 
-                    ' `Or` evaluates both sides, unlike `OrElse`.
-                    If row.Cells("TrDate").Value Is Nothing Or row.Cells("TrDate").Value = "" Then
+                    ' Only the marks of an earlier run are cleared; a ledger marked as missing
+                    ' from the books keeps its mark.
+                    For Each colName As String In {"TrDate", "Led_Name", "VchType", "VchNumber"}
+                        If row.Cells(colName).ToolTipText = "Mandatory data." Then
+                            row.Cells(colName).Style.BackColor = Color.Empty
+                            row.Cells(colName).ToolTipText = ""
+                        End If
+                    Next
+
+                    ' Convert.ToString turns Nothing and database nulls into an empty string.
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("TrDate").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("TrDate").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("TrDate").ToolTipText = "Mandatory data."
                     End If
 
-                    If row.Cells("Led_Name").Value Is Nothing Or row.Cells("Led_Name").Value = "" Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("Led_Name").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("Led_Name").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("Led_Name").ToolTipText = "Mandatory data."
                     End If
-                    If row.Cells("VchType").Value Is Nothing Or row.Cells("VchType").Value = "" Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("VchType").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("VchType").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("VchType").ToolTipText = "Mandatory data."
                     End If
-                    If row.Cells("VchNumber").Value Is Nothing Or row.Cells("VchNumber").Value = "" Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("VchNumber").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("VchNumber").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("VchNumber").ToolTipText = "Mandatory data."
@@ -85,6 +94,13 @@ Partial Public Class Frm_PreviewSalary
             Dim debitTotal As Decimal = 0.0
             Dim creditTotal As Decimal = 0.0
             Dim RowIndexes As New List(Of Integer)
+
+            For Each clearRow As DataGridViewRow In dgv_PreviewData.Rows
+                clearRow.Cells("Debit").Style.BackColor = Color.Empty
+                clearRow.Cells("Debit").ToolTipText = ""
+                clearRow.Cells("Credit").Style.BackColor = Color.Empty
+                clearRow.Cells("Credit").ToolTipText = ""
+            Next
 
             ' Consecutive rows sharing an SlNo form one voucher, so rows must stay sorted by SlNo.
             ' For example, rows with SlNo 1, 1, 2 are checked as voucher 1 (two rows) and then
@@ -190,6 +206,8 @@ Partial Public Class Frm_PreviewSalary
             txt_FolderPath.Visible = True
             btn_BrowseForFolder.Visible = True
             Label1.Visible = True
+            rb_CurrentWorkbook.Visible = True
+            rb_NewWorkbook.Visible = True
             ' Switching to Excel clears any folder chosen for an earlier target.
             txt_FolderPath.Text = ""
         Catch ex As Exception
