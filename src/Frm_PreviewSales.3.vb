@@ -104,6 +104,7 @@ Partial Public Class Frm_PreviewSales
         ' ListofLedgers must be created before this is called, or Clear throws. Clearing makes a
         ' reload replace the list instead of appending to it.
         ListofLedgers.Clear()
+        listOfledgerstoTest.Clear()
 
         Dim Conn As OdbcConnection = Nothing   ''storing connection with ODBC provider
         ' The DSN must match the bitness of the running process, because ODBC data sources are
@@ -121,18 +122,24 @@ Partial Public Class Frm_PreviewSales
         Dim SQlquery As String = "Select $Name from Ledger order by $Name"
         Dim sqlcommand As OdbcCommand = New OdbcCommand(SQlquery)
 
-        Conn.Open()
+        Try
+            Conn.Open()
 
-        sqlcommand.Connection = Conn
+            sqlcommand.Connection = Conn
 
-        Dim reader As OdbcDataReader = sqlcommand.ExecuteReader()
+            Using reader As OdbcDataReader = sqlcommand.ExecuteReader()
 
-        While reader.Read()
+                While reader.Read()
 
-            ListofLedgers.Add(reader(0).ToString())
-            ' Stores a lower-cased copy of each name next to the display-case list.
-            listOfledgerstoTest.Add(LCase(reader(0).ToString()))
-        End While
+                    ListofLedgers.Add(reader(0).ToString())
+                    ' Stores a lower-cased copy of each name next to the display-case list.
+                    listOfledgerstoTest.Add(LCase(reader(0).ToString()))
+                End While
+            End Using
+        Finally
+            sqlcommand.Dispose()
+            Conn.Dispose()
+        End Try
 
     End Sub
     Protected Sub addLedgcolumn()
@@ -227,16 +234,22 @@ Partial Public Class Frm_PreviewSales
         Dim SQlquery As String = "Select $Name from VoucherType order by $Name"
         Dim sqlcommand As OdbcCommand = New OdbcCommand(SQlquery)
 
-        Conn.Open()
+        Try
+            Conn.Open()
 
-        sqlcommand.Connection = Conn
+            sqlcommand.Connection = Conn
 
-        Dim reader As OdbcDataReader = sqlcommand.ExecuteReader()
+            Using reader As OdbcDataReader = sqlcommand.ExecuteReader()
 
-        While reader.Read()
+                While reader.Read()
 
-            ListofVoucherTypes.Add(reader(0).ToString())
-        End While
+                    ListofVoucherTypes.Add(reader(0).ToString())
+                End While
+            End Using
+        Finally
+            sqlcommand.Dispose()
+            Conn.Dispose()
+        End Try
 
     End Sub
     Sub AddVoucherTypesCol()
