@@ -384,6 +384,9 @@ Partial Public Class Frm_PreviewSales
                             Globals.ThisAddIn.Application.DisplayAlerts = True
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Me.Close()
+                        Case Else
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                     End Select
 
 
@@ -397,8 +400,8 @@ Partial Public Class Frm_PreviewSales
                     End If
 
 
-                    ' Alerts are off so SaveAs does not prompt. Both settings are restored only if
-                    ' the user chooses to open the file.
+                    ' Alerts are off so SaveAs does not prompt. Both settings are restored after
+                    ' the user answers, or if the file already exists.
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -416,6 +419,8 @@ Partial Public Class Frm_PreviewSales
                     ' overwritten.
                     If File.Exists(pathforexport) Then
                         MessageBox.Show("The file name already exists in the selected path. Please select a different file name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Exit Sub
                     End If
 
@@ -444,6 +449,9 @@ Partial Public Class Frm_PreviewSales
                             Me.Close()
 
 
+                        Case Else
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                     End Select
                 End If
             Else
@@ -459,7 +467,8 @@ Partial Public Class Frm_PreviewSales
 
                     Me.Close()
                 Catch ex As Exception
-
+                    GlobalVariable1.EndPrb()
+                    MessageBox.Show("Data could not be imported to Tally. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
 
@@ -483,7 +492,7 @@ Partial Public Class Frm_PreviewSales
             For Each row As DataGridViewRow In dgv_PreviewData.Rows
                 If row.IsNewRow Then Continue For
                 ' A cell holding Nothing and one holding an empty string both count as missing.
-                If row.Cells("TrDate").Value Is Nothing Or row.Cells("TrDate").Value = "" Then
+                If row.Cells("TrDate").Value Is Nothing Or Convert.ToString(row.Cells("TrDate").Value) = "" Then
                     MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                     row.Cells("TrDate").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                     row.Cells("TrDate").ToolTipText = "Mandatory data."
@@ -505,7 +514,7 @@ Partial Public Class Frm_PreviewSales
 
                 End If
 
-                If row.Cells("VchNumber").Value Is Nothing Or row.Cells("VchNumber").Value = "" Then
+                If row.Cells("VchNumber").Value Is Nothing Or Convert.ToString(row.Cells("VchNumber").Value) = "" Then
                     MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                     row.Cells("VchNumber").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                     row.Cells("VchNumber").ToolTipText = "Mandatory data."
@@ -544,7 +553,7 @@ Partial Public Class Frm_PreviewSales
 
                     ' Rows with the same SlNo that are not adjacent form separate vouchers, so the
                     ' grid must be ordered by SlNo.
-                    If dgv_PreviewData.Rows(rowIndx).Cells("SlNo").Value = dgv_PreviewData.Rows(rowIndx + 1).Cells("SlNo").Value Then
+                    If rowIndx + 1 < dgv_PreviewData.Rows.Count AndAlso dgv_PreviewData.Rows(rowIndx).Cells("SlNo").Value = dgv_PreviewData.Rows(rowIndx + 1).Cells("SlNo").Value Then
                         rowIndxList.Add(rowIndx)
 
                         Try
@@ -656,7 +665,8 @@ Partial Public Class Frm_PreviewSales
 
             GlobalVariable1.EndPrb()
         Catch ex As Exception
-
+            GlobalVariable1.EndPrb()
+            MessageBox.Show("Data could not be validated. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
