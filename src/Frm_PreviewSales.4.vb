@@ -476,7 +476,7 @@ Partial Public Class Frm_PreviewSales
             ' duplicate file.
             GlobalVariable1.RemoveEmptyColumns()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

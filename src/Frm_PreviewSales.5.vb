@@ -189,7 +189,7 @@ Partial Public Class Frm_PreviewSales
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                     Dim colcount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                     Dim rowcount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, colcount).Select
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, colcount + 1).Select
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
 
                     Try
@@ -277,7 +277,11 @@ Partial Public Class Frm_PreviewSales
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             GlobalVariable1.EndPrb()
         Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            GlobalVariable1.EndPrb()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Throw
         End Try
     End Sub
 

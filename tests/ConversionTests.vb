@@ -126,6 +126,27 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub OptionalVouchersGetTheirOwnColumnAfterTheLastExportedOne()
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, Invoices)
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            f.Chk_ISOptional.Checked = True
+                            MapAndConvert(f, "Sales - Local")
+                            WriteToCurrentWorkbook(f)
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "SalesVch"))
+        Assert.All(lines, Sub(l) Assert.Equal("Yes", CStr(l("IS Optional"))))
+        Assert.Equal(3540D, lines.Sum(Function(l) Amount(l, "Credit")))
+    End Sub
+
+    <Fact>
     Public Sub SalesReturnImportsAsACreditNote()
         Dim creditNotes = Function() CInt(Accounting.Query("Select $_TotalVouchers from VoucherType Where $Name = 'Credit Note'").Rows(0)(0))
         Dim before = creditNotes()
