@@ -2,6 +2,7 @@ Partial Public Class Frm_PreviewSales
     Inherits Form
 
     Public Sub AddDataToExcel_Statistics()
+        Dim SheetAdded As Boolean = False
         Try
             Dim ExcelSheetNames As String
             ExcelSheetNames = Nothing
@@ -10,6 +11,7 @@ Partial Public Class Frm_PreviewSales
             ' The new sheet goes after the last existing sheet and becomes active. Every later
             ' write targets ActiveSheet.
             Globals.ThisAddIn.Application.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count), Type.Missing, Microsoft.Office.Interop.Excel.XlSheetType.xlWorksheet)
+            SheetAdded = True
             Try
                 ExcelSheetNames = GlobalVariable1.ListOfSheetNames("Statistics")
                 ' If naming fails, the sheet keeps Excel's default name and the export continues.
@@ -54,7 +56,7 @@ Partial Public Class Frm_PreviewSales
                     LastDate = Nothing
                     LastString = ""
                     NCol += 1
-                    If dr(0).Contains("Date") Then
+                    If dr(0).ToString.Contains("Date") Then
                         ' The leading apostrophe makes Excel keep the date as literal text instead
                         ' of converting it to a date value.
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(Rw + 1, NCol) = "'" & dr(dataColumn.ColumnName).ToString
@@ -62,7 +64,7 @@ Partial Public Class Frm_PreviewSales
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(Rw + 1, NCol).HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
                         End If
 
-                    ElseIf (dr(0).Contains("Debits") Or dr(0).Contains("Credits") Or dr(0).Contains("IGST") Or dr(0).Contains("SGST") Or dr(0).Contains("CGST") Or dr(0).Contains("Cess") Or dr(0).Contains("Credits") Or dr(0).Contains("Sales")) And Not dr(0).ToString.Contains("No.") Then
+                    ElseIf (dr(0).ToString.Contains("Debits") Or dr(0).ToString.Contains("Credits") Or dr(0).ToString.Contains("IGST") Or dr(0).ToString.Contains("SGST") Or dr(0).ToString.Contains("CGST") Or dr(0).ToString.Contains("Cess") Or dr(0).ToString.Contains("Credits") Or dr(0).ToString.Contains("Sales")) And Not dr(0).ToString.Contains("No.") Then
                         If NCol = 1 Then
                             Try
                                 Globals.ThisAddIn.Application.ActiveSheet.Cells(Rw + 1, NCol).Value = dr(dataColumn.ColumnName)
@@ -91,15 +93,17 @@ Partial Public Class Frm_PreviewSales
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        ' This runs outside the outer Try, so it also runs after a failed export, on whatever
-        ' sheet is active.
-        Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select
-        Globals.ThisAddIn.Application.Selection.Delete(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlUp)
-        Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").ColumnWidth = 20
-        Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").ColumnWidth = 20
-        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select
+        ' This runs outside the outer Try, so it also runs after a failed export, once the new
+        ' sheet has been added.
+        If SheetAdded Then
+            Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select
+            Globals.ThisAddIn.Application.Selection.Delete(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlUp)
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").ColumnWidth = 20
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").ColumnWidth = 20
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select
+        End If
 
 
     End Sub
