@@ -75,9 +75,9 @@ Partial Public Class Frm_PreviewSales
             Dim VchNumTmp As String = vbNullString
             Dim VchNumNext As String = vbNullString
 
-            ' LnName starts as the bank ledger and is not reset per row. The Payment, Receipt and
-            ' Contra branches overwrite it on credit-only rows, and later Contra rows read that
-            ' value.
+            ' LnName starts as the bank ledger and is not reset per row. The Payment and Receipt
+            ' branches overwrite it on credit-only rows, the Contra branch on credit-only and
+            ' debit-only rows, and later Contra rows read that value.
             LnName = BankName
 
             For i As Integer = 0 To dgv_PreviewData.Rows.Count - 1
@@ -113,6 +113,8 @@ Partial Public Class Frm_PreviewSales
                 BSsupplierinvno = ""
                 BSsupplierdate = ""
                 reconedDate = ""
+                VchDateTimes = Nothing
+                BSValueDate = Nothing
 
                 ' Each cell read sits in its own Try, so a missing column or an empty cell affects
                 ' only that field instead of stopping the export.
@@ -124,6 +126,7 @@ Partial Public Class Frm_PreviewSales
                 ' Builds the yyyyMMdd form used in the DATE and EFFECTIVEDATE tags. Month 3 and
                 ' day 7 become "03" and "07", so the result is the year digits followed by "0307".
                 Try
+                    If VchDateTimes = Nothing Then Exit Try
                     Dim YearDigit As String = VchDateTimes.Year.ToString
                     Dim MonthDigit As String = VchDateTimes.Month.ToString
                     Dim DayDigit As String = VchDateTimes.Day.ToString
@@ -258,7 +261,7 @@ Partial Public Class Frm_PreviewSales
                 End Try
 
                 Try
-                    BSsupplierdate = dgv_PreviewData.Rows(i).Cells("SupplierDate").Value.ToShortDateString
+                    suppldate = CDate(dgv_PreviewData.Rows(i).Cells("SupplierDate").Value.ToString())
                     If suppldate <> Nothing Then
                         Dim YearDigit As String = suppldate.Year.ToString
                         Dim MonthDigit As String = suppldate.Month.ToString
@@ -306,6 +309,11 @@ Partial Public Class Frm_PreviewSales
                 bpartyledger = bpartyledger.Replace("&", "&amp;")
                 Bvchtype = Bvchtype.Replace("&", "&amp;")
                 BTrnType = BTrnType.Replace("&", "&amp;")
+                Partylname = Partylname.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                BSAddress = BSAddress.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                Payfavour = Payfavour.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+                vchnarration = vchnarration.Replace("<", "&lt;").Replace(">", "&gt;")
+                bpartyledger = bpartyledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 vchnarration = vchnarration.Replace("""", "&quot;")
                 bpartyledger = bpartyledger.Replace("""", "&quot;")
@@ -322,7 +330,7 @@ Partial Public Class Frm_PreviewSales
 
                 ' Rows with no voucher type, ledger name or date produce no output at all and do
                 ' not update VchNumTmp.
-                If Bvchtype <> "" And bpartyledger <> "" And VchDateC <> "" And bankneffectamt <> 0 Then
+                If Bvchtype <> "" And bpartyledger <> "" And VchDateC <> "" And (BPTAmts <> 0 Or BPRTAmt <> 0) Then
 
                     Select Case rtype
 
@@ -359,6 +367,7 @@ Partial Public Class Frm_PreviewSales
                             ' tags, so the party, address and tax details come from that row.
                             ' Later rows with the same number add only ledger entries.
                             If VchNumTmp <> BVchNo Then
+                                If vouchers <> "" And Not vouchers.EndsWith(" </VOUCHER>" + vbNewLine) Then vouchers = vouchers + " </VOUCHER>" + vbNewLine
                                 vouchers = vouchers + "<VOUCHER>" + vbNewLine
                                 vouchers = vouchers + "<DATE>" + VchDateC + "</DATE>" + vbNewLine
                                 vouchers = vouchers + "<PARTYNAME>" + Partylname + "</PARTYNAME>" + vbNewLine
@@ -528,7 +537,7 @@ Partial Public Class Frm_PreviewSales
                             ' LedName is taken between the two amount checks. On a credit-only row
                             ' it already holds the row's own ledger. On a debit-only row it holds
                             ' whatever LnName was left at: BankName at the start, or the ledger of
-                            ' an earlier Payment, Receipt or credit-only Contra row. It is written
+                            ' an earlier Payment, Receipt or Contra row. It is written
                             ' out as BANKNAME.
                             Dim LedName As String = LnName
 
@@ -536,6 +545,7 @@ Partial Public Class Frm_PreviewSales
                                 bankneffectamt = -BPTAmts
                                 BPaifvr = "Yes"
                                 bpIsParty = "Yes"
+                                LnName = bpartyledger
                             End If
 
                             If LnName <> "" Then
@@ -577,6 +587,7 @@ Partial Public Class Frm_PreviewSales
                     If VchNumTmp <> VchNumNext Then vouchers = vouchers + " </VOUCHER>" + vbNewLine
                 End If
             Next
+            If vouchers <> "" And Not vouchers.EndsWith(" </VOUCHER>" + vbNewLine) Then vouchers = vouchers + " </VOUCHER>" + vbNewLine
 
             ' An empty result means no row passed the check above. EndPrb is called before every
             ' message box on each exit path.
