@@ -34,7 +34,8 @@ Partial Public Class Frm_PreviewSales
             End If
 
         Catch ex As Exception
-
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -44,6 +45,7 @@ Partial Public Class Frm_PreviewSales
             Form.Text = "Create Voucher Types"
             Form.Type = "Create"
             Form.ShowDialog()
+            Form.Dispose()
         Catch ex As Exception
 
         End Try
@@ -104,6 +106,8 @@ Partial Public Class Frm_PreviewSales
             rindex = dgv_PreviewData.HitTest(e.X, e.Y).RowIndex
             If rindex >= 0 Then
                 dgv_PreviewData.ContextMenuStrip = cms_InsertRow
+            Else
+                dgv_PreviewData.ContextMenuStrip = Nothing
             End If
             ' Menu item 4 is shown only when rb_LoadTallyData is checked.
             If rb_LoadTallyData.Checked = False Then
@@ -178,6 +182,7 @@ Partial Public Class Frm_PreviewSales
         form.Type = "Create"
         form.Grp_ImportTo.Enabled = True
         form.ShowDialog()
+        form.Dispose()
         LoadLedgers()
 
 
@@ -211,6 +216,7 @@ Partial Public Class Frm_PreviewSales
             _frm.dgv_SalesVchData = dgv_PreviewData
             _frm.Indx = dgv_PreviewData.CurrentCell.RowIndex
             _frm.ShowDialog()
+            _frm.Dispose()
 
         Catch ex As Exception
 
@@ -235,10 +241,14 @@ Partial Public Class Frm_PreviewSales
 
     Private Sub RB_Excelsheet_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Excelsheet.CheckedChanged
         Try
-            rb_CurrentWorkbook.Visible = True
-            rb_NewWB.Visible = True
-            Label1.Visible = True
-            txt_FileName.Visible = True
+            If RB_Excelsheet.Checked = True Then
+                rb_CurrentWorkbook.Visible = True
+                rb_NewWB.Visible = True
+                Label1.Visible = Not rb_CurrentWorkbook.Checked
+                txt_FileName.Visible = Not rb_CurrentWorkbook.Checked
+                txt_FolderPath.Visible = Not rb_CurrentWorkbook.Checked
+                btn_BrowseForFolder.Visible = Not rb_CurrentWorkbook.Checked
+            End If
         Catch ex As Exception
 
         End Try
