@@ -127,6 +127,8 @@ Partial Public Class Frm_PreviewServices
             ListofLedgers.Add(reader(0).ToString)
             listOfledgerstoTest.Add(LCase(reader(0).ToString))
         End While
+        reader.Close()
+        objODBC.Close()
     End Sub
 
     Protected Sub addLedgcolumn()
@@ -206,6 +208,8 @@ Partial Public Class Frm_PreviewServices
         While reader.Read()
             ListofVoucherTypes.Add(reader(0).ToString)
         End While
+        reader.Close()
+        objODBC.Close()
         Dim vchCol As New DataGridViewComboBoxColumn()
         vchCol.HeaderText = "VchType"
         vchCol.Name = "VchType"
