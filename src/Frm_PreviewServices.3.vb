@@ -113,7 +113,7 @@ Partial Public Class Frm_PreviewServices
 
     Private Sub CopyRowToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyRowToolStripMenuItem.Click
         Try
-            CopyRowIndex = dgv_PreviewData.CurrentRow.Index
+            CopyRowIndex = rindex
         Catch ex As Exception
 
         End Try
@@ -126,6 +126,7 @@ Partial Public Class Frm_PreviewServices
             ' The blank row is inserted at the current row's position, which pushes that row and
             ' all below it down by one.
             dgv_PreviewData.Rows.Insert(PasteRowIndex)
+            If CopyRowIndex >= PasteRowIndex Then CopyRowIndex += 1
             For i = 0 To dgv_PreviewData.ColumnCount - 1
                 dgv_PreviewData.Rows(PasteRowIndex).Cells(i).Value = dgv_PreviewData.Rows(CopyRowIndex).Cells(i).Value
             Next
@@ -272,8 +273,7 @@ Partial Public Class Frm_PreviewServices
                         MessageBox.Show("Please enter the file name to save the file.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
-                    ' Alerts and screen updating are switched back on only when the user chooses
-                    ' to open the file.
+                    ' Alerts and screen updating are switched back on when this handler finishes.
                     Globals.ThisAddIn.Application.ScreenUpdating = False
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim fileName = txt_FileName.Text
@@ -324,7 +324,10 @@ Partial Public Class Frm_PreviewServices
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
