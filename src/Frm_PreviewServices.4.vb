@@ -146,7 +146,7 @@ Partial Public Class Frm_PreviewServices
                         ' MaxRow includes the header row, so the fill below covers sheet rows 2 to
                         ' MaxRow, which is every data row.
                         Dim MaxRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, MaxColumn).Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Cells(1, MaxColumn + 1).Select()
                         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
                         Try
                             Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()
@@ -208,10 +208,13 @@ Partial Public Class Frm_PreviewServices
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
             ' This is reached only when nothing above throws. Any exception in the outer block
-            ' skips the final save and this call.
+            ' skips the final save, and the handler below ends the wait dialog instead.
             GlobalVariable1.EndPrb()
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
