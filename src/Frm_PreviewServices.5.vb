@@ -56,9 +56,8 @@ Partial Public Class Frm_PreviewServices
                         dt_string = ""
                         ColumnNumber = ColumnNumber + 1
                         ' The first cell of each row is its label and picks the rule for the whole
-                        ' row. A DBNull label fails here, and the outer Catch stops the export
-                        ' with only the rows written so far.
-                        If DataRowOfDatatable(0).Contains("Date") Then
+                        ' row. A DBNull label reads as empty text and takes the plain rule.
+                        If DataRowOfDatatable(0).ToString.Contains("Date") Then
                             ' The leading apostrophe stores the value as text, so Excel does not
                             ' convert date strings into dates.
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(rownumber + 1, ColumnNumber) = "'" & DataRowOfDatatable(Datacoloumn.ColumnName).ToString
@@ -67,7 +66,7 @@ Partial Public Class Frm_PreviewServices
                             If ColumnNumber <> 1 Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Cells(rownumber + 1, ColumnNumber).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                             End If
-                        ElseIf (DataRowOfDatatable(0).Contains("Debits") Or DataRowOfDatatable(0).Contains("Credits") Or DataRowOfDatatable(0).Contains("Receipt") Or DataRowOfDatatable(0).Contains("Payment")) And DataRowOfDatatable(0).ToString.Contains("Sum") Then
+                        ElseIf (DataRowOfDatatable(0).ToString.Contains("Debits") Or DataRowOfDatatable(0).ToString.Contains("Credits") Or DataRowOfDatatable(0).ToString.Contains("Receipt") Or DataRowOfDatatable(0).ToString.Contains("Payment")) And DataRowOfDatatable(0).ToString.Contains("Sum") Then
                             ' Column 1 holds the row label, so it is written unformatted.
                             If ColumnNumber = 1 Then
                                 Try
@@ -100,10 +99,10 @@ Partial Public Class Frm_PreviewServices
                         Dt_Value = Nothing
                         dt_string = ""
                         ColumnNumber = ColumnNumber + 1
-                        If DataRowOfDatatable(0).Contains("Date") Then
+                        If DataRowOfDatatable(0).ToString.Contains("Date") Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(rownumber + 1, ColumnNumber) = "'" & DataRowOfDatatable(Datacoloumn.ColumnName).ToString
 
-                        ElseIf (DataRowOfDatatable(0).Contains("Debits") Or DataRowOfDatatable(0).Contains("Credits")) And Not DataRowOfDatatable(0).ToString.Contains("No.") Then
+                        ElseIf (DataRowOfDatatable(0).ToString.Contains("Debits") Or DataRowOfDatatable(0).ToString.Contains("Credits")) And Not DataRowOfDatatable(0).ToString.Contains("No.") Then
                             If ColumnNumber = 1 Then
                                 Try
                                     Globals.ThisAddIn.Application.ActiveSheet.Cells(rownumber + 1, ColumnNumber).Value = DataRowOfDatatable(Datacoloumn.ColumnName)
@@ -134,7 +133,7 @@ Partial Public Class Frm_PreviewServices
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
