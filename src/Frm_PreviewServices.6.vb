@@ -12,7 +12,7 @@ Partial Public Class Frm_PreviewServices
     ''' <summary>
     ''' Walks every row of dgv_PreviewData in grid order and builds one voucher import envelope as a
     ''' string. The envelope is written to xmlpath only when rb_NewWB is checked and no file already
-    ''' exists there. Any exception is swallowed after Excel alerts and screen updating are turned
+    ''' exists there. Any exception is reported after Excel alerts and screen updating are turned
     ''' back on.
     ''' </summary>
     Protected Sub import_BankStatements_From_DataTable_to_Tally()
@@ -22,7 +22,7 @@ Partial Public Class Frm_PreviewServices
             Dim Narration As String
             Dim ledgerwisenarration As String
             Dim rate As Double = 1
-            ' Starts at 1 so that the non-zero test on the first row passes. It is assigned only
+            ' Starts at 1. It is assigned only
             ' inside the voucher-type branches and is never reset per row.
             Dim Tmp_amnt As Double = 1
             Dim Tmp_batch As Integer = Nothing
@@ -58,6 +58,7 @@ Partial Public Class Frm_PreviewServices
             ' number that reappears after a different one opens a second VOUCHER.
             Dim vchnumprev As String = Nothing
             Dim vchnumnext As String = Nothing
+            Dim vchopen As Boolean = False
             Dim ledname As String
             Dim vchtype As String
             Dim ispartyledger As String
@@ -122,6 +123,7 @@ Partial Public Class Frm_PreviewServices
                 supplierinvno = ""
                 invdate = ""
                 valuedate = ""
+                supinvdate = ""
                 ' Each cell read has its own Try, so a missing column or a Nothing value only
                 ' leaves that one field at its cleared value. If TrDate cannot be parsed, trdate
                 ' keeps the previous row's date.
@@ -203,8 +205,7 @@ Partial Public Class Frm_PreviewServices
                     vdate = CDate(dgv_PreviewData.Rows(i).Cells("ValueDate").Value.ToString)
                     ' CDate(Nothing) is the minimum date, so an unset date is skipped and
                     ' valuedate stays "". If the cell fails to parse, valuedate stays "" but vdate
-                    ' keeps the previous row's date. That older date is what NAME and BANKERSDATE
-                    ' print.
+                    ' keeps the previous row's date. That older date is what NAME prints.
                     If vdate <> CDate(Nothing) Then
                         Dim yr As String = vdate.Year.ToString
                         Dim mnth As String = vdate.Month.ToString
@@ -299,7 +300,7 @@ Partial Public Class Frm_PreviewServices
 
                 End Try
                 Try
-                    invdate = dgv_PreviewData.Rows(i).Cells("SupplierDate").Value.ToShortDateString
+                    supdate = CDate(dgv_PreviewData.Rows(i).Cells("SupplierDate").Value.ToString)
                     If supdate <> CDate(Nothing) Then
                         Dim yr As String = supdate.Year.ToString
                         Dim mnth As String = supdate.Month.ToString
@@ -342,7 +343,7 @@ Partial Public Class Frm_PreviewServices
                 End Try
 
                 ' Ampersands must be replaced before quotes. Otherwise the & introduced by &quot;
-                ' would itself become &amp;quot;. Only these four fields are escaped.
+                ' would itself become &amp;quot;. Only the fields below are escaped.
                 Narration = Narration.Replace("&", "&amp;")
                 ledname = ledname.Replace("&", "&amp;")
                 vchtype = vchtype.Replace("&", "&amp;")
@@ -351,6 +352,10 @@ Partial Public Class Frm_PreviewServices
                 ledname = ledname.Replace("""", "&quot;")
                 vchtype = vchtype.Replace("""", "&quot;")
                 trasactiontype = trasactiontype.Replace("""", "&quot;")
+                Narration = Narration.Replace("<", "&lt;").Replace(">", "&gt;")
+                ledname = ledname.Replace("<", "&lt;").Replace(">", "&gt;")
+                PartyLedgerName = PartyLedgerName.Replace("&", "&amp;").Replace("""", "&quot;").Replace("<", "&lt;").Replace(">", "&gt;")
+                Address_1 = Address_1.Replace("&", "&amp;").Replace("""", "&quot;").Replace("<", "&lt;").Replace(">", "&gt;")
                 ' Any casing of "Yes" marks an advance receipt. Nothing concatenates as an empty
                 ' TAXADJUSTMENT element.
                 If LCase(Advance) = LCase("Yes") Then
@@ -358,9 +363,8 @@ Partial Public Class Frm_PreviewServices
                 Else
                     taxadjustment = Nothing
                 End If
-                ' Tmp_amnt here still holds the amount set by the last emitted row, or 1 before
-                ' the first. This is because it is assigned only further down.
-                If vchtype <> "" And ledname <> "" And amount <> "" And Tmp_amnt <> 0 Then
+                ' A row is kept only when its own Debit or Credit is non-zero.
+                If vchtype <> "" And ledname <> "" And amount <> "" And (qty <> 0 Or rate <> 0) Then
 
 
                     If pos = 2 Then
@@ -392,10 +396,14 @@ Partial Public Class Frm_PreviewServices
                         xmllist &= "<ISVATDUTYPAID>" & "Yes" & "</ISVATDUTYPAID>" & vbNewLine
 
                     Else
-                        ' A header is written only when the number differs from the last emitted
-                        ' row. The header fields therefore come from the first row of each voucher
-                        ' group.
-                        If vchnumprev <> vchnumber Then
+                        ' A header is written when the number differs from the last emitted row
+                        ' or no voucher is open. The header fields therefore come from the first
+                        ' row of each voucher group.
+                        If vchnumprev <> vchnumber Or Not vchopen Then
+                            If vchopen Then
+                                xmllist &= " </VOUCHER>" & vbNewLine
+                            End If
+                            vchopen = True
                             xmllist &= "<VOUCHER>" & vbNewLine
                             xmllist &= "<DATE>" & amount & "</DATE>" & vbNewLine
                             xmllist &= "<PARTYNAME>" & PartyLedgerName & "</PARTYNAME>" & vbNewLine
@@ -426,8 +434,8 @@ Partial Public Class Frm_PreviewServices
                     End If
                     ' Only one of Debit and Credit may be filled. Debit 500 with Credit 0 gives
                     ' Tmp_amnt -500 and deemed-positive "Yes". Credit 500 with Debit 0 gives 500
-                    ' and "No". When both are zero or both are non-zero, neither block runs and
-                    ' the previous row's amount and flags are reused.
+                    ' and "No". When both are non-zero, neither block runs and the previous row's
+                    ' amount and flags are reused.
                     If vchtype = "Payment" Then
                         If CStr(rate) = "" Or CStr(rate) = "0" Then
                             Tmp_amnt = -qty
@@ -474,14 +482,14 @@ Partial Public Class Frm_PreviewServices
                             xmllist &= "<AMOUNT>" & Tmp_amnt & "</AMOUNT>" & vbNewLine
                             xmllist &= "<BANKALLOCATIONS.LIST>" & vbNewLine
                             xmllist &= "<DATE>" & amount & "</DATE>" & vbNewLine
-                            xmllist &= "<INSTRUMENTDATE>" & valuedate & "</INSTRUMENTDATE>" & vbNewLine
+                            xmllist &= "<INSTRUMENTDATE>" & supinvdate & "</INSTRUMENTDATE>" & vbNewLine
                             ' vdate is concatenated as a Date and so uses the current culture's
                             ' date format. INSTRUMENTDATE uses yyyyMMdd instead.
                             xmllist &= "<NAME>" & chequeno & " " & vdate & "</NAME>" & vbNewLine
                             xmllist &= "<TRANSACTIONTYPE>" & trasactiontype & "</TRANSACTIONTYPE>" & vbNewLine
                             xmllist &= "<PAYMENTFAVOURING>" & ledname & "</PAYMENTFAVOURING>" & vbNewLine
                             xmllist &= "<INSTRUMENTNUMBER>" & chequeno & "</INSTRUMENTNUMBER>" & vbNewLine
-                            xmllist &= "<BANKERSDATE>" & vdate & "</BANKERSDATE>" & vbNewLine
+                            xmllist &= "<BANKERSDATE>" & valuedate & "</BANKERSDATE>" & vbNewLine
                             xmllist &= "<PAYMENTMODE>Transacted</PAYMENTMODE>" & vbNewLine
                             xmllist &= "<BANKPARTYNAME>" & ledname & "</BANKPARTYNAME>" & vbNewLine
                             xmllist &= "<AMOUNT>" & Tmp_amnt & "</AMOUNT>" & vbNewLine
@@ -531,12 +539,12 @@ Partial Public Class Frm_PreviewServices
                             xmllist &= "<AMOUNT>" & Tmp_amnt & "</AMOUNT>" & vbNewLine
                             xmllist &= "<BANKALLOCATIONS.LIST>" & vbNewLine
                             xmllist &= "<DATE>" & amount & "</DATE>" & vbNewLine
-                            xmllist &= "<INSTRUMENTDATE>" & valuedate & "</INSTRUMENTDATE>" & vbNewLine
+                            xmllist &= "<INSTRUMENTDATE>" & supinvdate & "</INSTRUMENTDATE>" & vbNewLine
                             xmllist &= "<NAME>" & chequeno & " " & vdate & "</NAME>" & vbNewLine
                             xmllist &= "<TRANSACTIONTYPE>" & trasactiontype & "</TRANSACTIONTYPE>" & vbNewLine
                             xmllist &= "<PAYMENTFAVOURING>" & ledname & "</PAYMENTFAVOURING>" & vbNewLine
                             xmllist &= "<INSTRUMENTNUMBER>" & chequeno & "</INSTRUMENTNUMBER>" & vbNewLine
-                            xmllist &= "<BANKERSDATE>" & vdate & "</BANKERSDATE>" & vbNewLine
+                            xmllist &= "<BANKERSDATE>" & valuedate & "</BANKERSDATE>" & vbNewLine
                             xmllist &= "<PAYMENTMODE>Transacted</PAYMENTMODE>" & vbNewLine
                             xmllist &= "<BANKPARTYNAME>" & ledname & "</BANKPARTYNAME>" & vbNewLine
                             xmllist &= "<AMOUNT>" & Tmp_amnt & "</AMOUNT>" & vbNewLine
@@ -561,13 +569,13 @@ Partial Public Class Frm_PreviewServices
                             listcrname_org = "Yes"
                             ispartyledger = "Yes"
                         End If
-                        ' LEDGERNAME here is crname, not this row's Led_Name. For a debit row that
-                        ' is whichever ledger last set crname, or BankName if none has.
+                        ' This branch runs while crname is set, and LEDGERNAME is this row's
+                        ' Led_Name.
                         If crname <> "" Then
 
 
                             xmllist &= "<ALLLEDGERENTRIES.LIST>" & vbNewLine
-                            xmllist &= "<LEDGERNAME>" & crname & "</LEDGERNAME>" & vbNewLine
+                            xmllist &= "<LEDGERNAME>" & ledname & "</LEDGERNAME>" & vbNewLine
                             xmllist &= "<ISDEEMEDPOSITIVE>" & listcrname_org & "</ISDEEMEDPOSITIVE>" & vbNewLine
                             xmllist &= "<ISPARTYLEDGER>" & ispartyledger & "</ISPARTYLEDGER>" & vbNewLine
                             xmllist &= "<AMOUNT>" & Tmp_amnt & "</AMOUNT>" & vbNewLine
@@ -604,15 +612,19 @@ Partial Public Class Frm_PreviewServices
 
                     End If
 
-                    ' Closing depends only on the next grid row's number, even if the emptiness
-                    ' check above later skips that row.
+                    ' Closing here depends on the next grid row's number. A voucher left open
+                    ' because that row is skipped is closed by the next header or after the loop.
                     vchnumprev = vchnumber
                     If vchnumprev <> vchnumnext Then
                         xmllist &= " </VOUCHER>" & vbNewLine
+                        vchopen = False
                     End If
                 End If
             Next
 
+            If vchopen Then
+                xmllist &= " </VOUCHER>" & vbNewLine
+            End If
             ' When no row was emitted, nothing is written and the method leaves after the message.
             If xmllist = "" Then
                 GlobalVariable1.EndPrb()
@@ -648,6 +660,8 @@ Partial Public Class Frm_PreviewServices
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
