@@ -185,12 +185,17 @@ Partial Public Class Frm_PreviewServices
         Try
             ' XML output has no workbook choice and needs only a folder, so the workbook options
             ' and the file name field are hidden.
-            rb_CurrentWorkbook.Visible = False
-            rb_NewWB.Visible = False
-            Label1.Visible = False
-            txt_FileName.Visible = False
-            txt_FolderPath.Visible = True
-            btn_BrowseForFolder.Visible = True
+            If RB_XML.Checked Then
+                rb_CurrentWorkbook.Visible = False
+                rb_NewWB.Visible = False
+                Label1.Visible = False
+                txt_FileName.Visible = False
+                txt_FolderPath.Visible = True
+                btn_BrowseForFolder.Visible = True
+            Else
+                rb_CurrentWorkbook.Visible = True
+                rb_NewWB.Visible = True
+            End If
 
         Catch ex As Exception
 
