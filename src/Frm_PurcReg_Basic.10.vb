@@ -101,6 +101,10 @@ Partial Public Class Frm_PurcReg_Basic
 
 
             Catch ex As Exception
+                If conn1 IsNot Nothing Then
+                    conn1.Close()
+                    conn1 = Nothing
+                End If
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -348,6 +352,9 @@ Partial Public Class Frm_PurcReg_Basic
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
 
