@@ -71,7 +71,8 @@ Partial Public Class Frm_PurcReg_Basic
                 Combine_Columns()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return
         End Try
         If msoffice = "Excel.Application.14" Then
             Dim inp As String = ""
@@ -133,10 +134,13 @@ Partial Public Class Frm_PurcReg_Basic
                     cnn.Open()
                     ' ACE needs the "$" suffix to address a whole worksheet. With HDR=YES, row 1
                     ' supplies the column names used in the Select.
-                    Dim sql As String = "Select " + DB_Trendline5 + "," + DB_Trendline7 + " from [" & tabname & "$]"
+                    Dim sql As String = "Select [" + DB_Trendline5 + "],[" + DB_Trendline7 + "] from [" & tabname & "$]"
                     Dim dad As New OleDbDataAdapter(sql, cnn)
-                    dad.Fill(ds)
-                    cnn.Close()
+                    Try
+                        dad.Fill(ds)
+                    Finally
+                        cnn.Close()
+                    End Try
                     Try
                         ' The display-form path gets the fetched table, while the worksheet path
                         ' reads the sheet itself.
@@ -156,7 +160,7 @@ Partial Public Class Frm_PurcReg_Basic
                     End If
 
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 EndPrb()
             End If
@@ -211,7 +215,7 @@ Partial Public Class Frm_PurcReg_Basic
                 For i As Integer = 1 To column
                     ' The header match ignores case and the first match wins. If no header
                     ' matches, d_n keeps its earlier value. An empty header cell makes ToString
-                    ' throw, which skips the whole combine after the header was already written.
+                    ' throw; the Catch below then clears the new column and passes the error on.
                     If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString()) = LCase(debitCol) Then
                         d_n = i
                         Exit For
@@ -225,12 +229,11 @@ Partial Public Class Frm_PurcReg_Basic
                 Next
 
                 For l As Int64 = 2 To row
-                    ' Cells here are on the active sheet. Assigning to Integer rounds decimals to
-                    ' even (12.5 gives 12, 13.5 gives 14), and an empty cell gives 0. Non-numeric
-                    ' text throws outside the inner Try, so the outer Catch ends the loop for all
-                    ' remaining rows.
-                    Dim qt As Integer = Globals.ThisAddIn.Application.Cells(l, d_n).value
-                    Dim qt1 As Integer = Globals.ThisAddIn.Application.Cells(l, c_n).value
+                    ' Cells here are on the active sheet. Amounts are read as Double, keeping
+                    ' decimal parts, and an empty cell gives 0. Non-numeric text throws outside
+                    ' the inner Try, so the outer Catch clears the new column and passes the error on.
+                    Dim qt As Double = Globals.ThisAddIn.Application.Cells(l, d_n).value
+                    Dim qt1 As Double = Globals.ThisAddIn.Application.Cells(l, c_n).value
 
                     Try
                         If DB_Trendline4 = "Debit" Then
@@ -248,7 +251,7 @@ Partial Public Class Frm_PurcReg_Basic
 
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
                             Else
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = "-" & qt
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
 
                             End If
 
@@ -268,7 +271,7 @@ Partial Public Class Frm_PurcReg_Basic
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
 
                             Else
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = "-" & qt1
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
 
                             End If
                         End If
@@ -283,7 +286,8 @@ Partial Public Class Frm_PurcReg_Basic
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 Close()
             Catch ex As Exception
-
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(column + 1).ClearContents()
+                Throw
             End Try
             Close()
         End If
