@@ -72,6 +72,7 @@ Partial Public Class Frm_PurcReg_Basic
 
                 If GlobalVariable1.DB_Trendline5 = Globals.ThisAddIn.Application.Worksheets(StrSheet).Cells(1, y).Value Then
                     iColCount = y
+                    iColCountVId = y
                     ' Address reads like "$D$1". Splitting on "$" gives "", "D", "1", so index 1
                     ' is the column letter.
                     strNewColumn = Split(Globals.ThisAddIn.Application.Worksheets(StrSheet).Cells(1, y).Address, "$")(1)
