@@ -44,8 +44,8 @@ Partial Public Class Frm_PurcReg_Basic
                 Dim CurrentCellvalue1 = DataGridView1.Rows(a).Cells(0).Value
                 Dim gReActualcond1 As String = Nothing
                 AddGroupByClauseForDrillDown(a, DataGridView1)
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = LCase(gDGVcurrentValueGroupBy)
+                gDGVcurrentValueGroupBy = Replace(gDGVcurrentValueGroupBy, "where", " and ", 1, 1)
                 Try
                     CelValue = CelValue.trim()
                 Catch ex As Exception
@@ -70,6 +70,7 @@ Partial Public Class Frm_PurcReg_Basic
                     Ds1 = FillDataset(gReActualcond1, CommandType.Text, Nothing)
 
                 Catch ex As Exception
+                    Continue For
                 End Try
                 Try
                     ''********************************BEGIN COMPUTING********************************************************** 
@@ -198,7 +199,7 @@ Partial Public Class Frm_PurcReg_Basic
                     If IsDBNull(CntValue) Then
                         dtrowcriteria = dtrowcriteria & grbarray.GetValue(i).ToString & " IS NULL"
                     Else
-                        dtrowcriteria = dtrowcriteria & grbarray.GetValue(i).ToString & " = format('" & Convert.ToString(CntValue).Replace("'", "''") & "'.'mm/dd/yyyy'),"
+                        dtrowcriteria = dtrowcriteria & grbarray.GetValue(i).ToString & " = format('" & Convert.ToString(CntValue).Replace("'", "''") & "','mm/dd/yyyy'),"
                     End If
                 ElseIf isNumericField(grbarray.GetValue(i).ToString) Then
                     If IsDBNull(CntValue) Then
