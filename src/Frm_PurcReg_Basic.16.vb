@@ -70,9 +70,16 @@ Partial Public Class Frm_PurcReg_Basic
             End Try
             QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New Data.DataSet
-            QT.Refresh()
-            ' The connection is closed only after Refresh has pulled the rows onto the sheet.
-            CON.Close() : CON = Nothing
+            Try
+                QT.Refresh()
+            Finally
+                ' The recordset and connection are closed only after Refresh has pulled the rows onto the sheet or has failed.
+                Try
+                    Rs.Close() : Rs = Nothing
+                Catch ex As Exception
+                End Try
+                CON.Close() : CON = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
