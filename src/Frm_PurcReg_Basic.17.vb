@@ -50,9 +50,12 @@ Partial Public Class Frm_PurcReg_Basic
 
 
                 odbcconn.Open()
-                Dim odbcdata As New OdbcDataAdapter(strSQry, odbcconn)
-                odbcdata.Fill(dt)
-                odbcconn.Close()
+                Try
+                    Dim odbcdata As New OdbcDataAdapter(strSQry, odbcconn)
+                    odbcdata.Fill(dt)
+                Finally
+                    odbcconn.Close()
+                End Try
 
                 For Each row As DataRow In dt.Rows
 
@@ -63,7 +66,7 @@ Partial Public Class Frm_PurcReg_Basic
 
                     Else
                         ' Null names and the Profit & Loss ledger are left out of all three lists.
-                        If row(0) = Nothing Then
+                        If IsDBNull(row(0)) OrElse row(0) = Nothing Then
                         ElseIf row(0).ToString.Contains("Profit & Loss A/c") Then
                         Else
                             Chk_SelectLedger1.Items.Add(row(0))
@@ -125,6 +128,11 @@ Partial Public Class Frm_PurcReg_Basic
         Else
             UnSelectAll(Chk_SelectLedger1)
         End If
+    End Sub
+
+    Private Sub Chk_SelectLedger1_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles Chk_SelectLedger1.ItemCheck
+        ' The new check state is applied only after ItemCheck returns, so the update is queued.
+        BeginInvoke(New Action(Sub() Chk_SelectLedger1_SelectedIndexChanged(sender, EventArgs.Empty)))
     End Sub
 
     Private Sub Chk_SelectLedger1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Chk_SelectLedger1.SelectedIndexChanged
