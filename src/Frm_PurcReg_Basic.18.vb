@@ -482,11 +482,15 @@ Partial Public Class Frm_PurcReg_Basic
 
                     ' Any ODBC failure here is swallowed. Columns 8 and 9 stay empty and the rest
                     ' of the report proceeds.
-                    BritConnCope_Ledger.Open()
+                    Try
+                        BritConnCope_Ledger.Open()
 
-                    Dim dataAdapter_Ledger As New OdbcDataAdapter(strSQLQuery_Ledger, BritConnCope_Ledger)
-                    dataAdapter_Ledger.Fill(dataTable_Ledger)
-                    BritConnCope_Ledger.Close()
+                        Dim dataAdapter_Ledger As New OdbcDataAdapter(strSQLQuery_Ledger, BritConnCope_Ledger)
+                        dataAdapter_Ledger.Fill(dataTable_Ledger)
+                    Finally
+                        BritConnCope_Ledger.Close()
+                        BritConnCope_Ledger.Dispose()
+                    End Try
 
                     ' Every ledger is compared with every grid row, case-insensitively on the
                     ' ledger name. For example, 2,000 ledgers against 5,000 rows is 10 million
