@@ -43,10 +43,12 @@ Partial Public Class Frm_PurcReg_Basic
         'Code to check whether MS-Office is installed or not?
         Try
             ' If the Excel.Application or CurVer key is missing, OpenSubKey returns Nothing and
-            ' the chained call throws. The empty Catch swallows it and msoffice stays Nothing.
-            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-            msoffice = key.GetValue("").ToString()
-            key.Close()
+            ' the next call on it throws. The empty Catch swallows it and msoffice stays Nothing.
+            Using parentKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                Using key As Microsoft.Win32.RegistryKey = parentKey.OpenSubKey("CurVer", False)
+                    msoffice = key.GetValue("").ToString()
+                End Using
+            End Using
 
         Catch ex As Exception
 
