@@ -13,6 +13,7 @@ Partial Public Class Frm_PurcReg_Basic
         ' during SaveAs. Both settings are turned back on only at the end of this handler.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Try
         ' These strings must match the Name of the tab pages. A tab with any other name runs no
         ' report, but the form still closes.
         If TabControl1.SelectedTab.Name = "Input" Then
@@ -29,8 +30,8 @@ Partial Public Class Frm_PurcReg_Basic
             Catch ex As Exception
 
             End Try
-            ' Any exception in a month ends the loop for the remaining months without a message.
-            ' The move and save step below still runs on whatever sheets exist by then.
+            ' Any exception in a month ends the loop for the remaining months. Its message is
+            ' shown and the move and save step below is skipped.
             Try
                 ' Month_StartDate and Month_EndDate are set for each month before that month's
                 ' report call, so the two steps must stay in this order.
@@ -92,18 +93,19 @@ Partial Public Class Frm_PurcReg_Basic
                     End If
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             ' The flag is held as text and compared with "True"; any other value skips both moving
-            ' and saving.
-            If Vch_WrkbkSaveLocationStatus = "True" Then
+            ' and saving, as does an empty month list.
+            If Vch_WrkbkSaveLocationStatus = "True" AndAlso Ary_Vch_MonthList.Count > 0 Then
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim coutValue As Integer = 0
                 coutValue = Ary_Vch_MonthList.Count
 
                 ' The number of entries in Ary_Vch_MonthList decides how many sheets are grouped.
-                ' A count of 0 or above 12 matches no Case, so no sheet moves and the SaveAs below
+                ' A count above 12 matches no Case, so no sheet moves and the SaveAs below
                 ' runs on the workbook that was already active.
                 Select Case coutValue
 
@@ -113,9 +115,9 @@ Partial Public Class Frm_PurcReg_Basic
                         ' new workbook, which becomes the active workbook that SaveAs writes
                         ' below. Names are read from index 0 up to the count of Ary_Vch_MonthList,
                         ' so Ary_SelectedMonthNames must hold at least that many entries, each
-                        ' naming an existing sheet. Otherwise this raises outside any Try, and
-                        ' ending the progress bar, closing the form and restoring alerts and
-                        ' screen updating are all skipped.
+                        ' naming an existing sheet. Otherwise this raises, and the Finally at the
+                        ' end of this handler still ends the progress bar, closes the form and
+                        ' restores alerts and screen updating.
                         Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(New String() {Ary_SelectedMonthNames(0)}).Select()
                         Globals.ThisAddIn.Application.Sheets(Ary_SelectedMonthNames(0)).Activate()
                         Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(New String() {Ary_SelectedMonthNames(0)}).Move()
@@ -271,11 +273,13 @@ Partial Public Class Frm_PurcReg_Basic
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(Filename:=Vch_WrkbkSaveLocation + "\" + Vch_WrkbkName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook)
             End If
         End If
+        Finally
         EndProgressBar()
         ' The form closes before alerts and screen updating are restored. The lines after Close
         ' still run within this handler.
         Me.Close()
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
 End Class
