@@ -541,8 +541,11 @@ Partial Public Class Frm_PurcReg_Basic
                     Odbccon.Open()
                     Dim Da As New OdbcDataAdapter(SqlQuery, Odbccon)
 
-                    Da.Fill(dt)
-                    Odbccon.Close()
+                    Try
+                        Da.Fill(dt)
+                    Finally
+                        Odbccon.Close()
+                    End Try
 
                     For Each row As DataRow In dt.Rows
                         ' Every ODBC ledger row is compared with every grid row, so the work grows
