@@ -11,8 +11,8 @@ Partial Public Class Frm_PurchaseRegType2
 
     ''' <summary>
     ''' Builds a purchase-register query for the chosen option, exports it, renames the result
-    ''' sheet, formats it and sorts it. Each stage swallows its own errors, so a failed stage leaves
-    ''' the sheet partly done.
+    ''' sheet, formats it and sorts it. An error while building or exporting is reported and stops
+    ''' the run; the later stages swallow their own errors, so a failed stage leaves the sheet partly done.
     ''' </summary>
     Private Sub Extract_OnlyPurchase()
 
@@ -102,8 +102,12 @@ Partial Public Class Frm_PurchaseRegType2
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
+                Throw
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Try
