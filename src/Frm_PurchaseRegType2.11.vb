@@ -78,9 +78,15 @@ Partial Public Class Frm_PurchaseRegType2
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             ''Center Align All the cell values of First Row Row #1
