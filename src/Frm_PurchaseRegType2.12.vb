@@ -64,13 +64,17 @@ Partial Public Class Frm_PurchaseRegType2
                 ' This replaces the query alias CountOfParent as the header.
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
 
-                Globals.ThisAddIn.Application("A1").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         ' Each stage has its own Try, so a formatting failure does not stop the sort, freeze and
