@@ -16,6 +16,8 @@ Partial Public Class Frm_PurchaseRegType2
             ' request sends no dates, so a reversed range blocks the all-vouchers request too.
             If Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
             STartProgressBar()
@@ -63,6 +65,7 @@ Partial Public Class Frm_PurchaseRegType2
                 ' connection message.
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -74,6 +77,8 @@ Partial Public Class Frm_PurchaseRegType2
             ' string, so an empty response also ends the extraction here.
             If response = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             Else
                 Try
@@ -109,11 +114,11 @@ Partial Public Class Frm_PurchaseRegType2
                     Dim xmlread_FldFirstNodes As XmlNodeList = RawROw.SelectNodes(String.Concat("DSPACCNAME"))
                     For Each xmlnode_fld1 As XmlNode In xmlread_FldFirstNodes
                         Try
-                            ' If DSPDISPNAME is missing, the error is swallowed and the previous
-                            ' ledger's name stays in the variable, so that name is written again
-                            ' for this amount.
+                            ' If DSPDISPNAME is missing, the error is swallowed and an empty name
+                            ' is written for this amount.
                             lcl_DSPDISPNAME_Ledgername = xmlnode_fld1.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
+                            lcl_DSPDISPNAME_Ledgername = ""
                         End Try
                         Dim CounterInc_Amt As Integer = 0
                         Try
@@ -147,10 +152,9 @@ Partial Public Class Frm_PurchaseRegType2
                                             DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = lcl_DSPDISPNAME_Ledgername
                                             ' Only the debit has its minus sign stripped; the
                                             ' credit keeps its sign. If EXTRACTDRAMT was absent,
-                                            ' DRAMT is Nothing, so Replace throws after the row
-                                            ' was added. That row keeps the ledger name and empty
-                                            ' amount cells.
-                                            DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DRAMT.Replace("-", "")
+                                            ' DRAMT is Nothing and the debit cell is left empty
+                                            ' while the credit is still written.
+                                            DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(DRAMT, "").Replace("-", "")
                                             DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = CRAMT
                                         Catch ex As Exception
                                         End Try
@@ -161,7 +165,7 @@ Partial Public Class Frm_PurchaseRegType2
                                             Try
                                                 DGV_Display_Ext.Rows.Add()
                                                 DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = lcl_DSPDISPNAME_Ledgername
-                                                DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DRAMT.Replace("-", "")
+                                                DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(DRAMT, "").Replace("-", "")
                                                 DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = CRAMT
                                             Catch ex As Exception
                                             End Try
@@ -183,6 +187,7 @@ Partial Public Class Frm_PurchaseRegType2
                 ' A document that cannot be read, or that has no root, ends the extraction here.
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
