@@ -120,7 +120,7 @@ Partial Public Class Frm_PurchaseRegType2
             ' Deletes from the rightmost column so that indexes still to be visited stay valid.
             For idx As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(idx)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, idx).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, idx).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(idx).EntireColumn.Delete
                     End If
                 End If
@@ -146,6 +146,7 @@ Partial Public Class Frm_PurchaseRegType2
             EndPrb()
         Catch ex As Exception
             ' Ends the progress bar on failure too, so it is never left running.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndPrb()
         End Try
     End Sub
