@@ -61,6 +61,8 @@ Partial Public Class Frm_PurchaseRegType2
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.",
+            "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
             Try
@@ -68,6 +70,7 @@ Partial Public Class Frm_PurchaseRegType2
             Catch ex As Exception
 
             End Try
+            Try
             j = 1
 
             Try
@@ -333,12 +336,25 @@ Partial Public Class Frm_PurchaseRegType2
 
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(endYearSheet).delete
+                Catch exd As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
+            Finally
+                If ws1 IsNot Nothing AndAlso ws1.State <> 0 Then ws1.Close()
+                If conTally1 IsNot Nothing AndAlso conTally1.State <> 0 Then conTally1.Close()
+            End Try
         Catch ex As Exception
             EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
 
