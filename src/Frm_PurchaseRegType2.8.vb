@@ -8,6 +8,7 @@ Partial Public Class Frm_PurchaseRegType2
         Dim Frm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
         ' ShowDialog blocks this handler and the register screen until the tip window closes.
         Frm_TCAAT_TipOftheDay.ShowDialog()
+        Frm_TCAAT_TipOftheDay.Dispose()
     End Sub
 
 End Class
