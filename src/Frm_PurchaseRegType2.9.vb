@@ -528,8 +528,13 @@ Partial Public Class Frm_PurchaseRegType2
                 ' whole lookup silently, and columns 8 and 9 stay empty.
                 dtLedger.Open()
                 Dim myCommanLedger As New OdbcDataAdapter(Longname, dtLedger)
-                myCommanLedger.Fill(dt)
-                dtLedger.Close()
+                Try
+                    myCommanLedger.Fill(dt)
+                Finally
+                    dtLedger.Close()
+                    myCommanLedger.Dispose()
+                    dtLedger.Dispose()
+                End Try
 
                 ' Every ledger is compared with every grid row, ignoring case. If two ledgers
                 ' differ only by case, the later one overwrites the earlier match.
@@ -830,8 +835,9 @@ Partial Public Class Frm_PurchaseRegType2
             End Try
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
-            ' Any other failure only stops the progress bar, with no message to the user.
+            ' Any other failure stops the progress bar and shows the error to the user.
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 End Class
