@@ -52,8 +52,8 @@ Partial Public Class Frm_PurchaseRegisters
                 Dim sSQL1 As String = Nothing
                 'finding the Actual value for the Group By 
                 Call AddGroupByClauseForDrillDown(z, DataGridView1)
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = LCase(gDGVcurrentValueGroupBy)
+                gDGVcurrentValueGroupBy = Replace(gDGVcurrentValueGroupBy, "where", " and ", 1, 1)
 
 
 
@@ -79,7 +79,7 @@ Partial Public Class Frm_PurchaseRegisters
                     Ds1 = FillDataset(sSQL1, CommandType.Text, Nothing)
 
                 Catch ex2 As Exception
-
+                    Continue For
                 End Try
 
 
@@ -200,7 +200,7 @@ Partial Public Class Frm_PurchaseRegisters
                     If IsDBNull(CntValue) Then
                         gDGVcurrentValueGroupBy1 = gDGVcurrentValueGroupBy1 + Spelit_group_full.GetValue(p).ToString() + " IS NULL"
                     Else
-                        gDGVcurrentValueGroupBy1 = gDGVcurrentValueGroupBy1 + Spelit_group_full.GetValue(p).ToString() + " = format('" & Replace(CntValue & "", "'", "''") & "'.'mm/dd/yyyy'),"
+                        gDGVcurrentValueGroupBy1 = gDGVcurrentValueGroupBy1 + Spelit_group_full.GetValue(p).ToString() + " = format('" & Replace(CntValue & "", "'", "''") & "','mm/dd/yyyy'),"
                     End If
                 Else
                     If isNumericField(Spelit_group_full.GetValue(p).ToString) = True Then
