@@ -39,8 +39,7 @@ Partial Public Class Frm_PurchaseRegisters
             'Opens the connection to Tally ODBC
             Try
                 ' The DSN has to match the process bitness: 4-byte pointers mean a 32-bit process,
-                ' 8-byte a 64-bit one. A failed open is ignored here, so the error only surfaces
-                ' later.
+                ' 8-byte a 64-bit one. A failed open is reported to the user and ends the list.
                 If (IntPtr.Size = 4) Then
                     CN = CreateObject("ADODB.Connection")
                     CN.Open("DSN=TallyODBC_9000;")
@@ -49,12 +48,15 @@ Partial Public Class Frm_PurchaseRegisters
                     CN.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Throw
             End Try
             Try
                 HttpReplace()
             Catch ex As Exception
 
             End Try
+            Try
             RowCnt = 1
             Try
                 RS = CreateObject("ADODB.Recordset")
@@ -69,7 +71,8 @@ Partial Public Class Frm_PurchaseRegisters
 
                 End Try
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -97,10 +100,14 @@ Partial Public Class Frm_PurchaseRegisters
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet()
             qt.Refresh()
+            Finally
             ' Closed only after Refresh, because the QueryTable reads the recordset through this
             ' connection.
-            CN.Close()
+            If RS IsNot Nothing AndAlso RS.State <> 0 Then RS.Close()
+            If CN IsNot Nothing AndAlso CN.State <> 0 Then CN.Close()
+            RS = Nothing
             CN = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
