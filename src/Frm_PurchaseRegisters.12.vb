@@ -50,9 +50,12 @@ Partial Public Class Frm_PurchaseRegisters
                 Query = "Select $Name as [Name] from ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors'"
 
                 odbcDrCompCon.Open()
-                Dim odbcSCCommand As New OdbcDataAdapter(Query, odbcDrCompCon)
-                odbcSCCommand.Fill(dtTable)
-                odbcDrCompCon.Close()
+                Try
+                    Dim odbcSCCommand As New OdbcDataAdapter(Query, odbcDrCompCon)
+                    odbcSCCommand.Fill(dtTable)
+                Finally
+                    odbcDrCompCon.Close()
+                End Try
 
                 For Each dtRow As DataRow In dtTable.Rows
                     ' This skips duplicate names, keeping the first one. It also keeps the
