@@ -489,11 +489,15 @@ Partial Public Class Frm_PurchaseRegisters
                     ' Any failure from here on, such as nothing answering on port 9000, is
                     ' swallowed by the surrounding Try. The Parent and PrimaryGroup columns then
                     ' stay empty.
-                    DBConn.Open()
-                    Dim DAdapter As New OdbcDataAdapter(sqlQuery, DBConn)
+                    Try
+                        DBConn.Open()
+                        Dim DAdapter As New OdbcDataAdapter(sqlQuery, DBConn)
 
-                    DAdapter.Fill(DTable)
-                    DBConn.Close()
+                        DAdapter.Fill(DTable)
+                        DBConn.Close()
+                    Finally
+                        DBConn.Dispose()
+                    End Try
 
                     ' Every grid row is compared with every ledger, ignoring case. All rows for a
                     ' ledger get its parent and primary group. If two ledgers share a name, the
