@@ -482,12 +482,15 @@ Partial Public Class Frm_PurchaseRegisters
                     Dim SelectQuery As String = ""
                     SelectQuery = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     ' Any failure from here on, such as a missing DSN or an unreachable server,
-                    ' lands in the empty catch below. Parent and PrimaryGroup are then left blank
-                    ' with no message.
-                    con.Open()
-                    Dim da As New OdbcDataAdapter(SelectQuery, con)
-                    da.Fill(dt)
-                    con.Close()
+                    ' lands in the catch below. Parent and PrimaryGroup are then left blank and
+                    ' the error message is shown.
+                    Try
+                        con.Open()
+                        Dim da As New OdbcDataAdapter(SelectQuery, con)
+                        da.Fill(dt)
+                    Finally
+                        con.Close()
+                    End Try
                     ' Every ledger is compared with every grid row, so the cost grows with ledgers
                     ' times rows. The match ignores case, so if two ledgers differ only in case,
                     ' the later one in the result wins.
@@ -500,6 +503,8 @@ Partial Public Class Frm_PurchaseRegisters
                         Next
                     Next
                 Catch ex As Exception
+                    EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             End If
             ' Only digits and "." are kept in both amount columns, so signs, currency symbols,
