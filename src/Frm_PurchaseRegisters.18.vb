@@ -144,7 +144,9 @@ Partial Public Class Frm_PurchaseRegisters
 
                                             ' The minus sign is removed from debits so they
                                             ' display as positive. Credits are kept as received.
-                                            DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DrAmt.Replace("-", "")
+                                            If DrAmt IsNot Nothing Then
+                                                DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DrAmt.Replace("-", "")
+                                            End If
 
                                             DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = CrAmt
                                         Catch ex As Exception
@@ -155,7 +157,7 @@ Partial Public Class Frm_PurchaseRegisters
                                             DGV_Display_Ext.Rows.Add()
                                             DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = xMLDMName
 
-                                            DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DrAmt.Replace("-", "")
+                                            If DrAmt IsNot Nothing Then DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = DrAmt.Replace("-", "")
 
                                             DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = CrAmt
                                         Catch ex As Exception
