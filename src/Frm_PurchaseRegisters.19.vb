@@ -534,9 +534,12 @@ Partial Public Class Frm_PurchaseRegisters
                 ' message. Columns 8 and 9 then stay empty for every row.
                 SQLConnectTally.Open()
 
-                Dim da As New Odbc.OdbcDataAdapter(query, SQLConnectTally)
-                da.Fill(dTdLTable)
-                SQLConnectTally.Close()
+                Try
+                    Dim da As New Odbc.OdbcDataAdapter(query, SQLConnectTally)
+                    da.Fill(dTdLTable)
+                Finally
+                    SQLConnectTally.Close()
+                End Try
                 For Each edrNew As DataRow In dTdLTable.Rows
                     For I As Integer = 0 To DGV_PurchaseExtract.RowCount - 1
                         ' Names are compared case-insensitively. Every ODBC ledger row is checked
@@ -868,6 +871,7 @@ Partial Public Class Frm_PurchaseRegisters
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
