@@ -62,16 +62,18 @@ Partial Public Class Frm_PurchaseRegisters
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
-                Globals.ThisAddIn.Application("A1").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Catch ex As Exception
             End Try
 
 
         Catch ex As Exception
-
+            Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         ' Each formatting stage has its own Try, so one failing stage does not stop the ones after
-        ' it. They still run if the extract above failed or found no rows.
+        ' it. They do not run if the extract above failed or found no rows.
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             ' The selection runs from A1 to the last filled cell of row 1 before a blank.
