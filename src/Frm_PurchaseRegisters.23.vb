@@ -77,6 +77,9 @@ Partial Public Class Frm_PurchaseRegisters
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
