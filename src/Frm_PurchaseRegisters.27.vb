@@ -42,7 +42,7 @@ Partial Public Class Frm_PurchaseRegisters
         Try
             Dim iRefColNumber As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns().Count
             For iCounter As Long = iRefColNumber To 1 Step -1
-                Dim searchValue As String = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, iCounter).Value
+                Dim searchValue As String = If(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, iCounter).Value, "")
                 ' If the header contains any of the specified keywords and the column holds nothing else, delete the column
 
                 If searchValue.Contains("Stock_Item") Or searchValue.Contains("Qty") Or searchValue.Contains("RateValue") Or searchValue.Contains("Value") Then
