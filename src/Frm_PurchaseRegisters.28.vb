@@ -53,6 +53,11 @@ Partial Public Class Frm_PurchaseRegisters
                 Catch ex1 As Exception
                 End Try
             Catch ex As Exception
+                Try
+                    objAdCon.Close()
+                Catch ex1 As Exception
+                End Try
+                objAdCon = Nothing
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -86,6 +91,8 @@ Partial Public Class Frm_PurchaseRegisters
             cDs = New System.Data.DataSet
             qt.Refresh()
             ' The connection is closed only after Refresh, because the refresh reads from it.
+            objAdRs.Close()
+            objAdRs = Nothing
             objAdCon.Close()
             objAdCon = Nothing
 
