@@ -27,6 +27,7 @@ Partial Public Class Frm_PurchaseRegisters
         Dim sqlcmd As String = "Select $Name,$_InwardQuantity From StockItem Where $_InwardQuantity > 0"
         Dim odbcCmd As New OdbcCommand(sqlcmd)
         odbcConn.Open()
+        Try
         odbcCmd.Connection = odbcConn
         Dim odbcReader As OdbcDataReader = odbcCmd.ExecuteReader()
         While odbcReader.Read
@@ -35,6 +36,8 @@ Partial Public Class Frm_PurchaseRegisters
             listOfAccounts.Add(odbcReader.Item(0).ToString)
 
         End While
-        odbcConn.Close()
+        Finally
+            odbcConn.Close()
+        End Try
     End Sub
 End Class
