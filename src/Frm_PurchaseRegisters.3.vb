@@ -30,7 +30,9 @@ Partial Public Class Frm_PurchaseRegisters
             EndPrb()
         Catch ex As Exception
             ' Closes the progress indicator when any step fails.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndPrb()
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
