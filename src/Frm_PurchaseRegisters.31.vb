@@ -9,9 +9,10 @@ Partial Public Class Frm_PurchaseRegisters
 
     ''' <summary>
     ''' Writes every ledger whose $PartyGSTIN is not null into a new formatted sheet. Any unhandled
-    ''' error only ends the progress bar.
+    ''' error ends the progress bar and closes the connection and recordset.
     ''' </summary>
     Private Sub GST_Related_Ledgers()
+        Dim Connection As Object = Nothing, Recordset As Object = Nothing
         Try
             Dim DataFields As String = Nothing
             Dim ViewFilt As String = Nothing
@@ -20,7 +21,6 @@ Partial Public Class Frm_PurchaseRegisters
             DsIndex = "Ledger"
             GlobalVariable1.STartProgressBar()
             Dim QT As QueryTable
-            Dim Connection As Object = Nothing, Recordset As Object = Nothing
             Dim i As Integer
             Try
                 ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one. The DSN opened must
@@ -57,6 +57,7 @@ Partial Public Class Frm_PurchaseRegisters
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Connection.Close()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, _
                         MessageBoxIcon.Information)
                 Exit Sub
@@ -107,8 +108,9 @@ Partial Public Class Frm_PurchaseRegisters
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "GST_Related_Ledgers"
                 Matching_ShtName = "GST_Related_Ledgers"
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "GST_Related_Ledgers" & "_" & Now.Second
-                Matching_ShtName = "GST_Related_Ledgers" & "_" & Now.Second
+                Dim FallbackName As String = "GST_Related_Ledgers" & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = FallbackName
+                Matching_ShtName = FallbackName
             End Try
             Try
                 GlobalVariable1.Delimiters()
@@ -172,16 +174,21 @@ Partial Public Class Frm_PurchaseRegisters
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 ' If formatting fails, alerts are switched back on.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Try
+                If Recordset IsNot Nothing AndAlso Recordset.State <> 0 Then Recordset.Close()
+                If Connection IsNot Nothing AndAlso Connection.State <> 0 Then Connection.Close()
+            Catch
+            End Try
         End Try
     End Sub
 
