@@ -13,6 +13,7 @@ Partial Public Class Frm_PurchaseRegisters
         Globals.ThisAddIn.Application.DisplayAlerts = False
         STartProgressBar()
         Chk_Containing.Items.Clear()
+        Dim tmpSheet As Object = Nothing
         Try
             Dim query As String = Nothing
             Dim tbl As String = Nothing
@@ -55,6 +56,7 @@ Partial Public Class Frm_PurchaseRegisters
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If cn IsNot Nothing Then cn.Close() : cn = Nothing
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
@@ -63,7 +65,7 @@ Partial Public Class Frm_PurchaseRegisters
                 HttpReplace()
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' The rename throws if a sheet already has this name. The new sheet then keeps its
                 ' default name.
@@ -74,6 +76,7 @@ Partial Public Class Frm_PurchaseRegisters
             Excel_QT = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
             Excel_QT.Refresh()
+            rs.Close() : rs = Nothing
             cn.Close() : cn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -122,18 +125,37 @@ Partial Public Class Frm_PurchaseRegisters
 
                 'Close
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                tmpSheet.Select()
                 ' DisplayAlerts is False, so the delete runs without a confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
-            Catch ex As Exception
+                tmpSheet = Nothing
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+            Catch ex As Exception
+                If tmpSheet IsNot Nothing Then
+                    Try
+                        tmpSheet.Delete()
+                    Catch
+                    End Try
+                End If
+                EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End Try
         Catch ex As Exception
-
-
+            If tmpSheet IsNot Nothing Then
+                Try
+                    tmpSheet.Delete()
+                Catch
+                End Try
+            End If
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
