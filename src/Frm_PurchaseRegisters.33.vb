@@ -13,8 +13,8 @@ Partial Public Class Frm_PurchaseRegisters
     ''' </summary>
     Private Sub PurchaseBasic4Columnar()
 
-        ' Alerts and screen updating stay off for the run; the connection and parsing error exits
-        ' below turn screen updating back on.
+        ' Alerts and screen updating stay off for the run; the Finally at the end turns both back
+        ' on.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -748,6 +748,11 @@ Partial Public Class Frm_PurchaseRegisters
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).select()
             End With
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
