@@ -195,6 +195,7 @@ Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlWhole, SearchOrder _
             Globals.ThisAddIn.Application.Sheets(Sheetname).Delete()
             Globals.ThisAddIn.Application.Sheets(GSTR2_SalesSht).Delete()
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
 
