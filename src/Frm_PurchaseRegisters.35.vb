@@ -210,9 +210,12 @@ Partial Public Class Frm_PurchaseRegisters
             Globals.ThisAddIn.Application.Sheets(GSTR2_SalesSht).Delete()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.Sheets(sheetname).Delete()
             Globals.ThisAddIn.Application.Sheets(GSTR2_SalesSht).Delete()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
 
