@@ -80,6 +80,9 @@ Partial Public Class Frm_PurchaseRegisters
                 End If
             End With
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         EC_ShtRowCnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
         Dim RowCount As Integer
