@@ -27,7 +27,7 @@ Partial Public Class Frm_PurchaseRegisters
                 Dim value As String = Nothing
                 For j As Integer = 1 To ActSheetColumns
                     value = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value
-                    value = Regex.Replace(value, "[^A-Za-z0-9_]", "")
+                    value = Regex.Replace(If(value, ""), "[^A-Za-z0-9_]", "")
                     If value = description Then
                         m = j
                         Exit For
@@ -37,6 +37,7 @@ Partial Public Class Frm_PurchaseRegisters
 
             End Try
 
+            If m = 0 Then Continue For
             Globals.ThisAddIn.Application.Worksheets(sheet).Select
             ' Data starts at row 3, so the two header rows are never cleared or filled.
             Dim rng As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, m), Globals.ThisAddIn.Application.Cells(numRows, m))
@@ -58,14 +59,14 @@ Partial Public Class Frm_PurchaseRegisters
 
             Catch ex As Exception
             End Try
-            Dim bb As Integer = 1
+            Dim bb As Integer = 3
             rng.Select()
             Try
                 For Each cell As Excel.Range In rng
                     value1 = cell.Value
                     If value1 = "" Then
                         ' A cell address reads like "$C$5", so index 2 of the split is the row
-                        ' number. If no blank is found, bb stays 1.
+                        ' number. If no blank is found, bb stays 3.
                         bb = Split(cell.Address, "$")(2)
                         Exit For
                     End If
