@@ -25,6 +25,7 @@ Partial Public Class Frm_PurchaseRegisters
         ' file at the target path is overwritten without asking.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Try
 
 
         If TabControl1.SelectedTab.Name = "Input" Then
@@ -42,6 +43,7 @@ Partial Public Class Frm_PurchaseRegisters
             Catch ex As Exception
 
             End Try
+            Dim monthsDone As Boolean = True
             Try
                 ' April to December take Mon_Year and January to March take MonEndYear, so one
                 ' financial year runs from April to March. For example, with Mon_Year 2023 and
@@ -110,16 +112,18 @@ Partial Public Class Frm_PurchaseRegisters
                     End If
                 Next
             Catch ex As Exception
+                monthsDone = False
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' The flag is compared as the text "True", not as a Boolean.
-            If Vch_WrkbkSaveLocationStatus = "True" Then
+            If Vch_WrkbkSaveLocationStatus = "True" AndAlso monthsDone Then
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim score As Integer = 0
-                ' The case is chosen by Ary_Vch_MonthList.Count, but the names come from
-                ' Ary_SelectedMonthNames, so that list needs at least as many entries. A count of
+                ' The case is chosen by the count of Ary_SelectedMonthNames, the sheets made in
+                ' this run, and the names come from that same list. A count of
                 ' 0 or above 12 matches no case, nothing is moved, and the SaveAs below saves
                 ' whichever workbook is active.
-                score = Ary_Vch_MonthList.Count
+                score = Ary_SelectedMonthNames.Count
                 Select Case score
                     Case 1
                         ' The first call selects the sheets as one group and the second makes the
@@ -183,10 +187,12 @@ Partial Public Class Frm_PurchaseRegisters
 
         EndProgressBar()
         Me.Close()
-        ' Alerts and screen updating are restored on both tab paths, but an exception that escapes
-        ' before this point leaves them off.
+        Finally
+        ' Alerts and screen updating are restored on both tab paths, including when an exception
+        ' escapes.
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
 
 
