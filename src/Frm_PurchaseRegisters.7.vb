@@ -87,6 +87,7 @@ Partial Public Class Frm_PurchaseRegisters
         Try
             If DB_Trendline1 = "CombineDebitAndCredit" Then
                 Call Combine_Columns()
+                If DB_Trendline2 = DB_Trendline3 Then Exit Sub
             End If
         Catch ex As Exception
         End Try
@@ -166,10 +167,13 @@ Partial Public Class Frm_PurchaseRegisters
                     ' path.
                     connecteCAAT = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     connecteCAAT.Open()
-                    Dim str1 As String = ("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]")
-                    Dim da1 As New OleDb.OleDbDataAdapter(str1, connecteCAAT)
-                    da1.Fill(ds)
-                    connecteCAAT.Close()
+                    Try
+                        Dim str1 As String = ("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]")
+                        Dim da1 As New OleDb.OleDbDataAdapter(str1, connecteCAAT)
+                        da1.Fill(ds)
+                    Finally
+                        connecteCAAT.Close()
+                    End Try
                     Try
                         If DB_Trendline20 = "DisplayForm" Then
                             Call addTrendlineNewlogic(ds)
@@ -186,6 +190,8 @@ Partial Public Class Frm_PurchaseRegisters
                         Call AdditionalOptions()
                     End If
                 Catch ex As Exception
+                    EndPrb()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 EndPrb()
             End If
@@ -228,33 +234,32 @@ Partial Public Class Frm_PurchaseRegisters
                 debitCol = DB_Trendline2
                 creditCol = DB_Trendline3
 
-                ' The header match ignores case and takes the first column that matches. Every
-                ' header cell from 1 to column must hold a value, because ToString is called on
-                ' it.
+                ' The header match ignores case and takes the first column that matches. An
+                ' empty header cell reads as an empty string.
                 For i = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString) = LCase(debitCol) Then
+                    If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(debitCol) Then
                         d_n = i
                         Exit For
                     End If
                 Next
                 For i = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString) = LCase(creditCol) Then
+                    If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(creditCol) Then
                         c_n = i
                         Exit For
                     End If
                 Next
                 For i = 2 To row
-                    ' Cell values are forced to Integer, so an empty cell reads as 0 and decimals
-                    ' are rounded to whole numbers.
-                    Dim debitValue As Integer = Globals.ThisAddIn.Application.Cells(i, d_n).value
-                    Dim creditValue As Integer = Globals.ThisAddIn.Application.Cells(i, c_n).value
+                    ' Cell values are read as Double, so an empty cell reads as 0 and decimals
+                    ' are kept.
+                    Dim debitValue As Double = Globals.ThisAddIn.Application.Cells(i, d_n).value
+                    Dim creditValue As Double = Globals.ThisAddIn.Application.Cells(i, c_n).value
                     Try
-                        ' In Debit mode, debit 150 and credit 40 give 110. Credit alone (0 and 40)
+                        ' In Debit mode, debit 150 and credit 40 give -110. Credit alone (0 and 40)
                         ' gives 40, and debit alone (150 and 0) gives -150, written as the text
                         ' "-150".
                         If DB_Trendline4 = "Debit" Then
                             If debitValue <> 0 And creditValue <> 0 Then
-                                Dim total As Integer = debitValue - creditValue
+                                Dim total As Double = creditValue - debitValue
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
                             Else
                                 If debitValue = 0 Then
@@ -269,7 +274,7 @@ Partial Public Class Frm_PurchaseRegisters
                             End If
                         ElseIf DB_Trendline4 = "Credit" Then
                             If creditValue <> 0 And debitValue <> 0 Then
-                                Dim total As Integer = creditValue - debitValue
+                                Dim total As Double = debitValue - creditValue
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
                             Else
                                 If creditValue = 0 Then
