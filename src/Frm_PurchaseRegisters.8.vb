@@ -329,12 +329,14 @@ Partial Public Class Frm_PurchaseRegisters
             Globals.ThisAddIn.Application.Worksheets(ActSheet_2).Activate()
             Try
                 ' An empty sheet with no shapes means no group was written, which includes an
-                ' unrecognised DB_Trendline21. This path returns without calling EndPrb or closing
-                ' the form.
+                ' unrecognised DB_Trendline21. This path also calls EndPrb and closes the form
+                ' before returning.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.UsedRange) = 0 And Globals.ThisAddIn.Application.ActiveSheet.Shapes.Count = 0 Then
                     Globals.ThisAddIn.Application.Worksheets(ActSheet_2).Cells(1, 1).Value = "No Records available"
+                    GlobalVariable1.EndPrb()
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Me.Close()
                     Exit Sub
                 End If
             Catch ex As Exception
