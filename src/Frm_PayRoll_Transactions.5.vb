@@ -14,6 +14,8 @@ Partial Public Class Frm_PayRoll_Transactions
 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Qs As Object = Nothing
+        Dim rs As Object = Nothing
 
         Try
 
@@ -24,8 +26,6 @@ Partial Public Class Frm_PayRoll_Transactions
 
             STartProgressBar()
             Dim QT As Excel.QueryTable
-            Dim Qs As Object = Nothing
-            Dim rs As Object = Nothing
 
             Try
                 ' The DSN must match the process bitness: a 4-byte pointer means a 32-bit process
@@ -164,9 +164,8 @@ Partial Public Class Frm_PayRoll_Transactions
                 End Try
                 Try
                     ' After the transpose and the deletions, B1 holds the starting-period value.
-                    ' It reaches the text box through the clipboard.
+                    ' Its displayed text is read into the text box.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select
-                    Globals.ThisAddIn.Application.Selection.Copy
                 Catch ex As Exception
 
                 End Try
@@ -174,7 +173,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 Try
 
 
-                    Dim largestWord As String = Clipboard.GetText
+                    Dim largestWord As String = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Text)
                     Txt_StartingPeriod.Text = largestWord
 
                 Catch ex As Exception
@@ -197,7 +196,15 @@ Partial Public Class Frm_PayRoll_Transactions
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+        Finally
+            Try
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If Qs IsNot Nothing AndAlso Qs.State <> 0 Then Qs.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
