@@ -149,8 +149,7 @@ Partial Public Class Frm_PendingAdvances
                 Catch xx As Exception
                     ' If the text does not parse, GetNewXMLFile is given the response and the
                     ' document is loaded from the fixed test_Db.XML path. If that load also fails,
-                    ' the outer catch skips filling the grid and the activity log, and execution
-                    ' still continues to the sheet-building code.
+                    ' the outer catch ends the progress bar, shows the error and ends the run.
                     GetNewXMLFile(ResponseXML)
                     xd.Load(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
 
@@ -366,7 +365,8 @@ Partial Public Class Frm_PendingAdvances
 
             Catch ex As Exception
                 EndProgressBar()
-
+                MessageBox.Show("Pending Advances: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             GFName = "PendingAdvances_Custom"
             Dim Sht As Object
