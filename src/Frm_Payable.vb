@@ -70,9 +70,8 @@ Public Class Frm_Payable
     Private Sub GetNewXMLFile(XmlStr As String)
         Try
             Try
-                ' Any earlier copy is removed first; a failed delete is ignored. Every failure in
-                ' this method is swallowed, so the caller's Load on this path may read an older
-                ' file or throw.
+                ' Any earlier copy is removed first; a failed delete is ignored. A failed write
+                ' reaches the caller, so its Load never reads an older file.
                 If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
                     System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End If
@@ -91,7 +90,7 @@ Public Class Frm_Payable
             Next
             System.IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", MyArray)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     ''' <summary>
