@@ -60,6 +60,7 @@ Partial Public Class Frm_Periodic
 
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
