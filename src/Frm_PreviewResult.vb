@@ -185,12 +185,9 @@ Public Class Frm_PreviewResult
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Or evaluates both sides. Nothing skips the block. An empty string,
-                            ' which is the default when DATE is missing, enters it and fails in
-                            ' Substring. The Catch repeats the same Substring calls, so its
-                            ' exception escapes to the Try around the voucher loop and no later
-                            ' voucher is read.
-                            If DARALLVoucherDate IsNot Nothing Or DARALLVoucherDate <> "" Then
+                            ' Nothing and the empty string, which is the default when DATE is
+                            ' missing, both skip the block and leave the date blank.
+                            If DARALLVoucherDate IsNot Nothing AndAlso DARALLVoucherDate <> "" Then
                                 PreferedVoucherDate = Format(Date.Parse(DARALLVoucherDate.Substring(6, 2) & "/" & DARALLVoucherDate.Substring(4, 2) & "/" & DARALLVoucherDate.Substring(0, 4)))
                                 ' DATE is read as yyyyMMdd: characters 7-8 are the day, 5-6 the
                                 ' month and 1-4 the year, shown as "dd Mon yyyy", with month text
@@ -340,22 +337,21 @@ Public Class Frm_PreviewResult
                                                 If amount.Contains("-") Then
                                                     If amount.Contains("=") Then
                                                         Dim spstring() As String = amount.Split("=")
-                                                        ' CInt rounds to a whole number, with halves going
-                                                        ' to even, so merged amounts lose their fractions:
-                                                        ' 1200.50 + 300.25 gives 1500. A value CInt cannot
-                                                        ' convert throws into the Try around the payroll
-                                                        ' block, which abandons the rest of this voucher,
-                                                        ' including the Salary Payable row.
-                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value = CInt(DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value) + CInt(spstring(1).Replace("-₹ ", ""))
+                                                        ' CDec keeps the paise: 1200.50 + 300.25 gives
+                                                        ' 1500.75. A value CDec cannot convert throws into
+                                                        ' the Try around the payroll block, which abandons
+                                                        ' the rest of this voucher, including the Salary
+                                                        ' Payable row.
+                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value = CDec(DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value) + CDec(spstring(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value = CInt(DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value) + CInt(amount.Replace("-", ""))
+                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value = CDec(DGV_Display.Rows(RowNoIncurrentRange).Cells(4).Value) + CDec(amount.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If amount.Contains("=") Then
                                                         Dim spstring() As String = amount.Split("=")
-                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value = CInt(DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value) + CInt(spstring(1).Replace(" ₹ ", ""))
+                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value = CDec(DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value) + CDec(spstring(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value = CInt(DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value) + CInt(amount)
+                                                        DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value = CDec(DGV_Display.Rows(RowNoIncurrentRange).Cells(5).Value) + CDec(amount)
                                                     End If
                                                 End If
                                             Else
@@ -423,11 +419,10 @@ Public Class Frm_PreviewResult
                                         sum2 += CDec(DGV_Display.Rows(lr).Cells(5).Value)
                                     Next
                                     DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    ' A negative difference keeps its sign in this cell. The
-                                    ' cleanup pass after all vouchers removes every character
-                                    ' except digits and dots, so the sign does not survive into
-                                    ' the shown grid.
-                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = (sum1 - sum2)
+                                    ' When the credits exceed the debits the balance goes to
+                                    ' Debit, since the cleanup pass after all vouchers removes
+                                    ' every character except digits and dots, sign included.
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(If(sum1 < sum2, 4, 5)).Value = Math.Abs(sum1 - sum2)
                                     If (sum1 - sum2) = 0 Then
                                         DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)
                                     End If
@@ -1022,9 +1017,8 @@ Public Class Frm_PreviewResult
     ''' two are in the reverse of the day book reader's order.
     ''' </summary>
     Private Sub ReadXMLResponse4Registers()
-        ' Alerts and screen updating stay off for the whole fetch. This method turns them back on
-        ' only on its error paths: the connection error restores screen updating, and the parse
-        ' error restores both.
+        ' Alerts and screen updating stay off for the whole fetch and are turned back on whichever
+        ' way the method ends.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         STartProgressBar()
@@ -1068,6 +1062,7 @@ Public Class Frm_PreviewResult
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             System.Windows.Forms.MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -1139,7 +1134,7 @@ Public Class Frm_PreviewResult
                     End Try
 
                     Try
-                        If DARALLVoucherDate IsNot Nothing Or DARALLVoucherDate <> "" Then
+                        If DARALLVoucherDate IsNot Nothing AndAlso DARALLVoucherDate <> "" Then
                             PreferedVoucherDate = Format(Date.Parse(DARALLVoucherDate.Substring(6, 2) & "/" & DARALLVoucherDate.Substring(4, 2) & "/" & DARALLVoucherDate.Substring(0, 4)))
                             PreferedVoucherDate = DARALLVoucherDate.Substring(6, 2) & " " & getMonthName(DARALLVoucherDate.Substring(4, 2)) & " " & DARALLVoucherDate.Substring(0, 4)
                         End If
@@ -1435,6 +1430,8 @@ Public Class Frm_PreviewResult
             DGV_Display.Visible = True
 
         End If
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
     ''' <summary>
@@ -1539,7 +1536,7 @@ Public Class Frm_PreviewResult
     ''' The two checks are independent. An empty DGV_Display runs the query export; an empty
     ''' DGV_PreviewResult runs the grid export. When both are empty, the query sheet is built and
     ''' then SaveInExcel reports that no records were found. The form closes in every case, and
-    ''' errors are swallowed.
+    ''' errors are shown in a message.
     ''' </summary>
     Private Sub Btn_ExportToExcel_Click(sender As Object, e As EventArgs) Handles Btn_ExportToExcel.Click
         Try
@@ -1551,7 +1548,7 @@ Public Class Frm_PreviewResult
                 SaveInExcel()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         Me.Close()
         EndProgressBar()
