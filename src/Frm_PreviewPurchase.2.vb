@@ -104,11 +104,12 @@ Partial Public Class Frm_PreviewPurchase
         End Try
     End Sub
     ''' <summary>
-    ''' ListofLedgers and listOfledgerstoTest must already be assigned. Only ListofLedgers is
-    ''' cleared, so lowercase names build up in listOfledgerstoTest across calls.
+    ''' ListofLedgers and listOfledgerstoTest must already be assigned. Both are cleared, so their
+    ''' positions keep matching across calls.
     ''' </summary>
     Public Sub LoadLedgers()
         ListofLedgers.Clear()
+        listOfledgerstoTest.Clear()
         Dim Con As OdbcConnection = Nothing
         ' The DSN is chosen to match the process bitness: 4-byte pointers for a 32-bit process,
         ' 8-byte for 64-bit. Any other size leaves Con as Nothing, and Open then throws.
