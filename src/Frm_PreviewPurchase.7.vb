@@ -55,22 +55,31 @@ Partial Public Class Frm_PreviewPurchase
             For Each row As DataGridViewRow In dgv_PreviewData.Rows
                 ' The grid's blank entry row is skipped so it is never reported as missing data.
                 If Not row.IsNewRow Then
-                    If ((row.Cells("TrDate").Value Is Nothing) Or (row.Cells("TrDate").Value = "")) Then
+                    ' Only the marks of an earlier run are cleared; a ledger marked as missing
+                    ' from the books keeps its mark.
+                    For Each colName As String In {"TrDate", "Led_Name", "VchType", "VchNumber"}
+                        If row.Cells(colName).ToolTipText = "Mandatory data." Then
+                            row.Cells(colName).Style.BackColor = Color.Empty
+                            row.Cells(colName).ToolTipText = ""
+                        End If
+                    Next
+                    ' Convert.ToString turns Nothing and database nulls into an empty string.
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("TrDate").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("TrDate").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("TrDate").ToolTipText = "Mandatory data."
                     End If
-                    If ((row.Cells("Led_Name").Value Is Nothing) Or (row.Cells("Led_Name").Value = "")) Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("Led_Name").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("Led_Name").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("Led_Name").ToolTipText = "Mandatory data."
                     End If
-                    If ((row.Cells("VchType").Value Is Nothing) Or (row.Cells("VchType").Value = "")) Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("VchType").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("VchType").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("VchType").ToolTipText = "Mandatory data."
                     End If
-                    If ((row.Cells("VchNumber").Value Is Nothing) Or (row.Cells("VchNumber").Value = "")) Then
+                    If String.IsNullOrEmpty(Convert.ToString(row.Cells("VchNumber").Value)) Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("VchNumber").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("VchNumber").ToolTipText = "Mandatory data."
@@ -95,6 +104,12 @@ Partial Public Class Frm_PreviewPurchase
             ' Holds the row indexes of the current voucher, so every line of an unbalanced voucher
             ' can be highlighted, not just the last one.
             Dim indexPos As New List(Of Integer)
+            For Each clearRow As DataGridViewRow In dgv_PreviewData.Rows
+                clearRow.Cells("Debit").Style.BackColor = Color.Empty
+                clearRow.Cells("Debit").ToolTipText = ""
+                clearRow.Cells("Credit").Style.BackColor = Color.Empty
+                clearRow.Cells("Credit").ToolTipText = ""
+            Next
 
             For index As Integer = 0 To (dgv_PreviewData.Rows.Count - 1) Step 1
                 Try
