@@ -335,17 +335,8 @@ Partial Public Class Frm_PreviewPurchase
     End Sub
 
     Private Sub ViewToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewToolStripMenuItem.Click
-        Try
-            Dim FRM_sfv = New Frm_SalesVchFormView
-            FRM_sfv.BankName = BankName
-            ' The grid object itself is passed, so edits made in the view form appear in this
-            ' grid.
-            FRM_sfv.dgv_SalesVchData = dgv_PreviewData
-            FRM_sfv.Indx = dgv_PreviewData.CurrentCell.RowIndex
-            FRM_sfv.ShowDialog()
-        Catch ex As Exception
-        End Try
-
+        ' The same purchase voucher view, with the same settings, as the View button.
+        btn_View_Click(sender, e)
     End Sub
 
     Private Sub btn_DeleteUnwantedRows_Click(sender As Object, e As EventArgs) Handles btn_DeleteUnwantedRows.Click
