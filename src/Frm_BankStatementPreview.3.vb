@@ -129,7 +129,7 @@ Partial Public Class Frm_BankStatementPreview
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                     Dim columnCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                     Dim rowCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, columnCount).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, columnCount + 1).Select()
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select()

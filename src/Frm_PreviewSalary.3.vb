@@ -209,7 +209,7 @@ Partial Public Class Frm_PreviewSalary
                     Dim iTotal_Columns As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                     Dim iTotal_Rows As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, iTotal_Columns).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, iTotal_Columns + 1).Select()
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select

@@ -470,7 +470,7 @@ Public Class Frm_ServiceJvSinglerow_Preview
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                     Dim NumberOfColumns As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
                     Dim LastRow As Integer = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, NumberOfColumns).Select
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, NumberOfColumns + 1).Select
                     Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "IS Optional"
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Rows("1:1").Select
