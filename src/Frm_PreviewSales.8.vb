@@ -168,10 +168,10 @@ Partial Public Class Frm_PreviewSales
 
         Dim _list As New List(Of Object)
         Try
-            ' Column 0 of every row is captured before the ledger dialog opens. It is written back
-            ' into Led_Name by row position once LoadLedgers has run.
+            ' Led_Name of every row is captured before the ledger dialog opens. It is written back
+            ' by row position once LoadLedgers has run.
             _list = (From row As DataGridViewRow In dgv_PreviewData.Rows
-                     Select row.Cells(0).Value).ToList()
+                     Select row.Cells("Led_Name").Value).ToList()
         Catch ex As Exception
 
         End Try

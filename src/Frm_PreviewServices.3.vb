@@ -138,12 +138,12 @@ Partial Public Class Frm_PreviewServices
 
 
     Private Sub CreateLedgerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateLedgerToolStripMenuItem.Click
-        ' Column 0 of every row is captured before the dialog, so the values can be written back
-        ' into Led_Name after LoadLedgers.
+        ' Led_Name of every row is captured before the dialog, so the values can be written back
+        ' after LoadLedgers.
         Dim GetIndexForLedgerName As List(Of Object) = New List(Of Object)()
         Try
             GetIndexForLedgerName = dgv_PreviewData.Rows.Cast(Of DataGridViewRow)().
-                    Select(Function(row) row.Cells(0).Value).ToList()
+                    Select(Function(row) row.Cells("Led_Name").Value).ToList()
         Catch ex As Exception
 
         End Try
@@ -176,17 +176,8 @@ Partial Public Class Frm_PreviewServices
 
 
     Private Sub ViewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewToolStripMenuItem.Click
-        Try
-            Dim FVF As New Frm_SalesVchFormView()
-            FVF.BankName = BankName
-            ' The view form gets a reference to this same grid, not a separate copy.
-            FVF.dgv_SalesVchData = dgv_PreviewData
-            FVF.Indx = dgv_PreviewData.CurrentCell.RowIndex
-            FVF.ShowDialog()
-        Catch ex As Exception
-
-        End Try
-
+        ' The same services voucher view, with the same settings, as the View button.
+        btn_View_Click(sender, e)
     End Sub
 
     Private Sub btn_DeleteUnwantedRows_Click(sender As Object, e As EventArgs) Handles btn_DeleteUnwantedRows.Click
