@@ -101,8 +101,8 @@ Partial Public Class Frm_PreviewSales
 
     Private Sub dgv_PreviewData_MouseDown(sender As Object, e As MouseEventArgs) Handles dgv_PreviewData.MouseDown
         If (e.Button = MouseButtons.Right And editModeOn = True) Then
-            ' HitTest returns -1 outside any row, and the menu is then not assigned. Insert and
-            ' Delete use the row under the pointer, while Copy and Paste use the current row.
+            ' HitTest returns -1 outside any row, and the menu is then not assigned. Insert, Delete
+            ' and Copy use the row under the pointer, while Paste uses the current row.
             rindex = dgv_PreviewData.HitTest(e.X, e.Y).RowIndex
             If rindex >= 0 Then
                 dgv_PreviewData.ContextMenuStrip = cms_InsertRow
@@ -137,7 +137,7 @@ Partial Public Class Frm_PreviewSales
     Private Sub CopyRowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyRowToolStripMenuItem.Click
         Try
             ' Only the row index is stored here; no cell values are copied until Paste.
-            CopyRowIndex = dgv_PreviewData.CurrentRow.Index
+            CopyRowIndex = rindex
 
 
         Catch ex As Exception
