@@ -76,14 +76,14 @@ Partial Public Class Frm_PreviewServices
         If e.Button = MouseButtons.Right And editModeOn = True Then
 
 
-            ' HitTest gives -1 over headers or empty space. Delete at -1 then throws and is
-            ' silently ignored.
+            ' HitTest gives -1 over headers or empty space.
             rindex = dgv_PreviewData.HitTest(e.X, e.Y).RowIndex
 
-            ' The menu is only attached when the click is on a row. Once attached, it stays on the
-            ' grid.
+            ' The menu is only attached when the click is on a row, and taken off otherwise.
             If Not rindex < 0 Then
                 dgv_PreviewData.ContextMenuStrip = cms_InsertRow
+            Else
+                dgv_PreviewData.ContextMenuStrip = Nothing
             End If
 
             ' Menu item 4 shows only when Tally data is loaded.
