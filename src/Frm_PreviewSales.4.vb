@@ -290,6 +290,7 @@ Partial Public Class Frm_PreviewSales
         oInstance.Type = "Create"
         oInstance.Grp_ImportTo.Enabled = True
         oInstance.ShowDialog()
+        oInstance.Dispose()
     End Sub
 
     Private Sub btn_DeleteUnwantedRows_Click(sender As Object, e As EventArgs) Handles btn_DeleteUnwantedRows.Click
@@ -342,6 +343,7 @@ Partial Public Class Frm_PreviewSales
                 oInstance.InvAvailable = True
             End If
             oInstance.ShowDialog()
+            oInstance.Dispose()
         Catch ex As Exception
 
         End Try

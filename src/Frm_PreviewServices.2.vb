@@ -270,6 +270,7 @@ Partial Public Class Frm_PreviewServices
                             FrmInpgrpsalesacc.Type = "Create"
                             FrmInpgrpsalesacc.txt_VoucherTypeName.Text = Vouchertypelist(0).ToString
                             FrmInpgrpsalesacc.ShowDialog()
+                            FrmInpgrpsalesacc.Dispose()
 
                         Else
                             ' Declining switches to manual mode and puts the voucher types back in

@@ -38,6 +38,7 @@ Partial Public Class Frm_PreviewServices
         F.Type = "Create"
         F.Grp_ImportTo.Enabled = True
         F.ShowDialog()
+        F.Dispose()
     End Sub
 
     Private Sub dgv_PreviewData_CellBeginEdit(sender As Object,
@@ -152,6 +153,7 @@ Partial Public Class Frm_PreviewServices
         F.Type = "Create"
         F.Grp_ImportTo.Enabled = True
         F.ShowDialog()
+        F.Dispose()
         LoadLedgers()
         Try
             For i As Integer = 0 To GetIndexForLedgerName.Count - 1
@@ -225,6 +227,7 @@ Partial Public Class Frm_PreviewServices
                 FSVF.InvAvailable = True
             End If
             FSVF.ShowDialog()
+            FSVF.Dispose()
         Catch ex As Exception
 
         End Try
