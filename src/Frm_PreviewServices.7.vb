@@ -28,7 +28,8 @@ Partial Public Class Frm_PreviewServices
             End If
 
         Catch ex As Exception
-
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
@@ -45,7 +46,7 @@ Partial Public Class Frm_PreviewServices
                 If Not row.IsNewRow Then
                     ' A Nothing value and an empty string both count as missing. A value made only
                     ' of spaces passes.
-                    If row.Cells("TrDate").Value Is Nothing Or row.Cells("TrDate").Value = "" Then
+                    If row.Cells("TrDate").Value Is Nothing Or Convert.ToString(row.Cells("TrDate").Value) = "" Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("TrDate").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("TrDate").ToolTipText = "Mandatory data."
@@ -66,7 +67,7 @@ Partial Public Class Frm_PreviewServices
                     End If
 
 
-                    If row.Cells("VchNumber").Value Is Nothing Or row.Cells("VchNumber").Value = "" Then
+                    If row.Cells("VchNumber").Value Is Nothing Or Convert.ToString(row.Cells("VchNumber").Value) = "" Then
                         MandatoryInvalidCnt = MandatoryInvalidCnt + 1
                         row.Cells("VchNumber").Style.BackColor = ColorTranslator.FromHtml("#ffc0c0")
                         row.Cells("VchNumber").ToolTipText = "Mandatory data."
@@ -94,7 +95,7 @@ Partial Public Class Frm_PreviewServices
                 Try
                     ' A voucher is a run of neighbouring rows with the same SlNo. While the next
                     ' row shares this SlNo, the row only adds to the totals.
-                    If dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
+                    If i + 1 < dgv_PreviewData.Rows.Count AndAlso dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
 
                         RowIndex.Add(i)
 
