@@ -172,11 +172,12 @@ Partial Public Class Frm_PreviewServices
 
     Private Sub RB_Excelsheet_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Excelsheet.CheckedChanged
         Try
-
-            txt_FileName.Visible = True
-            txt_FolderPath.Visible = True
-            btn_BrowseForFolder.Visible = True
-            Label1.Visible = True
+            If RB_Excelsheet.Checked = True Then
+                txt_FileName.Visible = Not rb_CurrentWorkbook.Checked
+                txt_FolderPath.Visible = Not rb_CurrentWorkbook.Checked
+                btn_BrowseForFolder.Visible = Not rb_CurrentWorkbook.Checked
+                Label1.Visible = Not rb_CurrentWorkbook.Checked
+            End If
         Catch ex As Exception
 
         End Try
