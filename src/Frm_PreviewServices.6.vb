@@ -89,8 +89,8 @@ Partial Public Class Frm_PreviewServices
             Dim crname As String = BankName
 
             ' Per-row fields are cleared first, so a cell that fails to read leaves "" or 0 rather
-            ' than the previous row's value. trdate, vdate, Tmp_amnt, listcrname_org, I1, crname
-            ' and taxadjustment are not cleared and keep earlier values.
+            ' than the previous row's value. Tmp_amnt, listcrname_org, I1, crname and
+            ' taxadjustment are not cleared and keep earlier values.
             For i = 0 To dgv_PreviewData.Rows.Count - 1
                 Narration = ""
                 ledgerwisenarration = ""
@@ -124,9 +124,11 @@ Partial Public Class Frm_PreviewServices
                 invdate = ""
                 valuedate = ""
                 supinvdate = ""
+                trdate = Nothing
+                vdate = Nothing
                 ' Each cell read has its own Try, so a missing column or a Nothing value only
-                ' leaves that one field at its cleared value. If TrDate cannot be parsed, trdate
-                ' keeps the previous row's date.
+                ' leaves that one field at its cleared value. If TrDate cannot be parsed, amount
+                ' stays "" and the row is skipped.
                 Try
                     trdate = CDate(dgv_PreviewData.Rows(i).Cells("TrDate").Value.ToString())
                 Catch ex As Exception
@@ -136,6 +138,7 @@ Partial Public Class Frm_PreviewServices
                 ' and EFFECTIVEDATE. Month and day are zero-padded, so month 3 and day 5 become
                 ' "03" and "05".
                 Try
+                    If trdate = Nothing Then Exit Try
                     Dim yr As String = trdate.Year.ToString
                     Dim mnth As String = trdate.Month.ToString
                     Dim dy As String = trdate.Day.ToString
@@ -204,8 +207,8 @@ Partial Public Class Frm_PreviewServices
                 Try
                     vdate = CDate(dgv_PreviewData.Rows(i).Cells("ValueDate").Value.ToString)
                     ' CDate(Nothing) is the minimum date, so an unset date is skipped and
-                    ' valuedate stays "". If the cell fails to parse, valuedate stays "" but vdate
-                    ' keeps the previous row's date. That older date is what NAME prints.
+                    ' valuedate stays "". If the cell fails to parse, valuedate stays "" and vdate
+                    ' stays the minimum date.
                     If vdate <> CDate(Nothing) Then
                         Dim yr As String = vdate.Year.ToString
                         Dim mnth As String = vdate.Month.ToString
@@ -355,6 +358,7 @@ Partial Public Class Frm_PreviewServices
                 Narration = Narration.Replace("<", "&lt;").Replace(">", "&gt;")
                 ledname = ledname.Replace("<", "&lt;").Replace(">", "&gt;")
                 PartyLedgerName = PartyLedgerName.Replace("&", "&amp;").Replace("""", "&quot;").Replace("<", "&lt;").Replace(">", "&gt;")
+                chequeno = chequeno.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                 Address_1 = Address_1.Replace("&", "&amp;").Replace("""", "&quot;").Replace("<", "&lt;").Replace(">", "&gt;")
                 ' Any casing of "Yes" marks an advance receipt. Nothing concatenates as an empty
                 ' TAXADJUSTMENT element.
