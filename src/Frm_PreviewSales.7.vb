@@ -366,8 +366,9 @@ Partial Public Class Frm_PreviewSales
                             ' Only the first row of a voucher number writes the voucher-level
                             ' tags, so the party, address and tax details come from that row.
                             ' Later rows with the same number add only ledger entries.
-                            If VchNumTmp <> BVchNo Then
-                                If vouchers <> "" And Not vouchers.EndsWith(" </VOUCHER>" + vbNewLine) Then vouchers = vouchers + " </VOUCHER>" + vbNewLine
+                            Dim VchOpen As Boolean = vouchers <> "" And Not vouchers.EndsWith(" </VOUCHER>" + vbNewLine)
+                            If VchNumTmp <> BVchNo Or Not VchOpen Then
+                                If VchOpen Then vouchers = vouchers + " </VOUCHER>" + vbNewLine
                                 vouchers = vouchers + "<VOUCHER>" + vbNewLine
                                 vouchers = vouchers + "<DATE>" + VchDateC + "</DATE>" + vbNewLine
                                 vouchers = vouchers + "<PARTYNAME>" + Partylname + "</PARTYNAME>" + vbNewLine
