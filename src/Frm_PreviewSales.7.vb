@@ -183,8 +183,8 @@ Partial Public Class Frm_PreviewSales
                 Catch ex As Exception
                 End Try
                 Try
-                    ' reconedDate goes into INSTRUMENTDATE in yyyyMMdd form. BANKERSDATE and the
-                    ' allocation NAME instead take CStr(BSValueDate), which follows the current
+                    ' reconedDate goes into INSTRUMENTDATE and BANKERSDATE in yyyyMMdd form. The
+                    ' allocation NAME instead takes CStr(BSValueDate), which follows the current
                     ' culture's date format.
                     BSValueDate = CDate(dgv_PreviewData.Rows(i).Cells("ValueDate").Value.ToString())
                     If BSValueDate <> Nothing Then
@@ -459,7 +459,7 @@ Partial Public Class Frm_PreviewSales
                                 vouchers = vouchers + "<TRANSACTIONTYPE>" + BTrnType + "</TRANSACTIONTYPE>" + vbNewLine
                                 vouchers = vouchers + "<PAYMENTFAVOURING>" + bpartyledger + "</PAYMENTFAVOURING>" + vbNewLine
                                 vouchers = vouchers + "<INSTRUMENTNUMBER>" + Payfavour + "</INSTRUMENTNUMBER>" + vbNewLine
-                                vouchers = vouchers + "<BANKERSDATE>" + CStr(BSValueDate) + "</BANKERSDATE>" + vbNewLine
+                                vouchers = vouchers + "<BANKERSDATE>" + reconedDate + "</BANKERSDATE>" + vbNewLine
                                 vouchers = vouchers + "<PAYMENTMODE>Transacted</PAYMENTMODE>" + vbNewLine
                                 vouchers = vouchers + "<BANKPARTYNAME>" + bpartyledger + "</BANKPARTYNAME>" + vbNewLine
                                 vouchers = vouchers + "<AMOUNT>" + CStr(bankneffectamt) + "</AMOUNT>" + vbNewLine
@@ -517,7 +517,7 @@ Partial Public Class Frm_PreviewSales
                                 vouchers = vouchers + "<TRANSACTIONTYPE>" + BTrnType + "</TRANSACTIONTYPE>" + vbNewLine
                                 vouchers = vouchers + "<PAYMENTFAVOURING>" + bpartyledger + "</PAYMENTFAVOURING>" + vbNewLine
                                 vouchers = vouchers + "<INSTRUMENTNUMBER>" + Payfavour + "</INSTRUMENTNUMBER>" + vbNewLine
-                                vouchers = vouchers + "<BANKERSDATE>" + CStr(BSValueDate) + "</BANKERSDATE>" + vbNewLine
+                                vouchers = vouchers + "<BANKERSDATE>" + reconedDate + "</BANKERSDATE>" + vbNewLine
                                 vouchers = vouchers + "<PAYMENTMODE>Transacted</PAYMENTMODE>" + vbNewLine
                                 vouchers = vouchers + "<BANKPARTYNAME>" + bpartyledger + "</BANKPARTYNAME>" + vbNewLine
                                 vouchers = vouchers + "<AMOUNT>" + CStr(bankneffectamt) + "</AMOUNT>" + vbNewLine
