@@ -22,7 +22,7 @@ Partial Public Class Frm_PreviewSales
     ''' <summary>
     ''' Builds one XML import file from the rows of dgv_PreviewData. Each row adds a ledger entry to
     ''' the voucher named by its VchNumber. The file is written to xmlpath only when rb_NewWB is
-    ''' checked and no file exists there yet. Any exception ends the export without a message.
+    ''' checked and no file exists there yet. Any exception ends the export with a message.
     ''' </summary>
     Protected Sub import_BankStatements_From_DataTable_to_Tally()
         Dim rtype As Double
@@ -625,10 +625,10 @@ Partial Public Class Frm_PreviewSales
             Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
-            ' Any exception ends the export without a message. Only the two Excel flags are set
-            ' back.
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
