@@ -63,7 +63,7 @@ Partial Public Class Frm_PurcReg_Basic
 
             Catch ex As Exception
                 ' If neither DSN can be opened, the method ends silently with no message and no
-                ' sheet added.
+                ' sheet added; the Finally at the end turns alerts and screen updating back on.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
 
@@ -95,6 +95,7 @@ Partial Public Class Frm_PurcReg_Basic
                 ' Any failure to open the recordset is reported as Tally not running, and the form
                 ' is closed.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Conn.close()
                 Me.Close()
                 Exit Sub
             End Try
@@ -125,13 +126,16 @@ Partial Public Class Frm_PurcReg_Basic
             ' The query table writes the field names into row 1 and the data from row 2 onward.
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
-            qt.Refresh()
-
-            ' The data is already in the sheet after Refresh, so the connection is no longer
-            ' needed.
-            Conn.close()
-            'Null Conn object.
-            Conn = Nothing
+            Try
+                qt.Refresh()
+            Finally
+                ' Once Refresh has put the data in the sheet, or failed, the recordset and the
+                ' connection are no longer needed.
+                rs.Close()
+                Conn.close()
+                'Null Conn object.
+                Conn = Nothing
+            End Try
 
 
             Dim i As Integer
@@ -354,6 +358,9 @@ Partial Public Class Frm_PurcReg_Basic
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
