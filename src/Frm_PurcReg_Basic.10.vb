@@ -140,12 +140,15 @@ Partial Public Class Frm_PurcReg_Basic
             ' the select list become the heading row.
             Rst1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Mrstyp, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            Rst1.Refresh()
-
-            ' Refresh has already copied the rows onto the sheet, so the connection is no longer
-            ' needed.
-            conn1.Close()
-            conn1 = Nothing
+            Try
+                Rst1.Refresh()
+            Finally
+                ' Once Refresh has copied the rows onto the sheet, or failed, the recordset and
+                ' the connection are no longer needed.
+                Mrstyp.Close()
+                conn1.Close()
+                conn1 = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
