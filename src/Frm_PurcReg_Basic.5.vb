@@ -60,7 +60,8 @@ Partial Public Class Frm_PurcReg_Basic
 
 
         Catch ex As Exception
-
+            ' The caller would otherwise load a missing or stale file as if it were this reply.
+            Throw
         End Try
     End Sub
 
