@@ -57,6 +57,7 @@ Partial Public Class Frm_PurcReg_Basic
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("'") Then
                     Try
                         Ledger = Ledger.Replace("'", "")
@@ -607,11 +608,11 @@ Partial Public Class Frm_PurcReg_Basic
                 ' The message shows the name after escaping, so "&" appears as "&amp;".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In Visual Basic a String compared with Nothing is also equal to "". Both a
-                ' missing and an empty reply therefore end the whole run here, and rows already
-                ' gathered for earlier ledgers are dropped without a sheet being added.
+                ' missing and an empty reply therefore skip this ledger, and the rows already
+                ' gathered for earlier ledgers are kept.
                 If XMLResponse = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -633,7 +634,7 @@ Partial Public Class Frm_PurcReg_Basic
                         ' If the reply does not parse as XML, it is loaded again from the fixed
                         ' test_Db.XML path under pfFolderPath, and that file is deleted near the
                         ' end of the run. If the second load fails too, the outer Catch skips
-                        ' every voucher of this ledger without a message.
+                        ' every voucher of this ledger and shows the error.
                         XMLDocument.Load(New StringReader(XMLResponse))
                     Catch ex As Exception
                         GetNewXMLFile(XMLResponse)
@@ -937,13 +938,14 @@ Partial Public Class Frm_PurcReg_Basic
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show(CLK.ToString & ": " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
             ' Parent and primary group come from a separate ODBC query of all ledgers. The DSN is
             ' chosen by process bitness: IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit
             ' one. Any failure here, such as the server not answering, leaves columns 8 and 9
-            ' empty without a message.
+            ' empty and shows the error.
             If Chk_MW_Trans_Parent.Checked = True Or Chk_MW_Trans_PriGrp.Checked = True Then
                 Try
                     Dim cnn As New OdbcConnection
@@ -965,8 +967,11 @@ Partial Public Class Frm_PurcReg_Basic
 
                     cnn.Open()
                     Dim ADP As New OdbcDataAdapter(Str, cnn)
-                    ADP.Fill(dt)
-                    cnn.Close()
+                    Try
+                        ADP.Fill(dt)
+                    Finally
+                        cnn.Close()
+                    End Try
                     ' Matching is by ledger name, case-insensitive, against every grid row, so the
                     ' work grows as ledgers × rows. Every row whose name matches gets that
                     ' ledger's parent and group.
@@ -980,6 +985,7 @@ Partial Public Class Frm_PurcReg_Basic
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
             ' Both amount columns are reduced to digits and "." only, so " 1,250.00" becomes
