@@ -480,8 +480,8 @@ Partial Public Class Frm_PurcReg_Basic
                     strSQLQuery_Ledger = ""
                     strSQLQuery_Ledger = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
-                    ' Any ODBC failure here is swallowed. Columns 8 and 9 stay empty and the rest
-                    ' of the report proceeds.
+                    ' Any ODBC failure here is shown. Columns 8 and 9 stay empty and the rest of
+                    ' the report proceeds.
                     Try
                         BritConnCope_Ledger.Open()
 
@@ -507,6 +507,7 @@ Partial Public Class Frm_PurcReg_Basic
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
 

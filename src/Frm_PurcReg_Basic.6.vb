@@ -554,7 +554,7 @@ Partial Public Class Frm_PurcReg_Basic
 
                             ' Grid ledger names are matched to $Name without regard to case. Grid
                             ' rows with no matching ledger keep Parent and PrimaryGroup empty. Any
-                            ' ODBC failure is swallowed, leaving both columns empty.
+                            ' ODBC failure is shown, leaving both columns empty.
                             If LCase(row(0)) = LCase(DGV_Display_Vch.Rows(i).Cells(1).Value) Then
                                 DGV_Display_Vch.Rows(i).Cells(8).Value = row(1)
                                 DGV_Display_Vch.Rows(i).Cells(9).Value = row(2)
@@ -562,7 +562,7 @@ Partial Public Class Frm_PurcReg_Basic
                         Next
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             End If
