@@ -486,8 +486,8 @@ Partial Public Class Frm_PurchaseRegisters
 
 
 
-                    ' Any failure from here on, such as nothing answering on port 9000, is
-                    ' swallowed by the surrounding Try. The Parent and PrimaryGroup columns then
+                    ' Any failure from here on, such as nothing answering on port 9000, lands in
+                    ' the catch below, which shows it. The Parent and PrimaryGroup columns then
                     ' stay empty.
                     Try
                         DBConn.Open()
@@ -512,6 +512,8 @@ Partial Public Class Frm_PurchaseRegisters
                     Next
 
                 Catch ex As Exception
+                    EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             End If
             ' Both amount columns are cut down to digits and the decimal point so the pasted text
