@@ -61,9 +61,10 @@ Partial Public Class Frm_PurchaseRegisters
                 Ledger = Ledger_Checked.ToString
 
                 ' Each check below runs in turn, so a name is changed for every character in this
-                ' list that it contains. The ampersand is escaped because the name is placed
-                ' inside XML text in the request. Quotes are dropped because the name sits inside
-                ' double quotes in CHILDOF. Accented letters become numeric character references.
+                ' list that it contains. The ampersand and angle brackets are escaped because the
+                ' name is placed inside XML text in the request. Quotes are dropped because the
+                ' name sits inside double quotes in CHILDOF. Accented letters become numeric
+                ' character references.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -270,6 +271,7 @@ Partial Public Class Frm_PurchaseRegisters
                     ' Names without any of the listed characters go into the request unchanged.
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     ' The request is a collection export of vouchers whose CHILDOF is the selected
@@ -694,6 +696,8 @@ Partial Public Class Frm_PurchaseRegisters
                         Dim xtrVchNo As String = ""
                         Dim xtrNarr As String = ""
                         Dim xtrPrtyLdgName As String = ""
+                        xtrVchTyp = ""
+                        xtrPrtyName = ""
 
                         Dim xtrNarration As String = Nothing
                         Dim xtrDteForm As String = Nothing
@@ -1055,13 +1059,14 @@ Partial Public Class Frm_PurchaseRegisters
 NxtVch:
                     Next
                 Catch ex As Exception
-
+                    EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
 
             Next
 
             ' Parent and primary group are fetched only when one of the two options is ticked. Any
-            ' ODBC failure leaves both columns empty and is not reported.
+            ' ODBC failure leaves both columns empty and is reported.
             If Chk_MW_Trans_Parent.Checked = True Or Chk_MW_Trans_PriGrp.Checked = True Then
                 '//Primary Group Matching and  Replacing
                 Try
@@ -1089,8 +1094,11 @@ NxtVch:
 
                     odbcAdapter_123 = New OdbcDataAdapter(stmt_123, OdbcConn_123)
 
-                    odbcAdapter_123.Fill(dataTable_123)
-                    OdbcConn_123.Close()
+                    Try
+                        odbcAdapter_123.Fill(dataTable_123)
+                    Finally
+                        OdbcConn_123.Close()
+                    End Try
 
 
                     ' Grid ledger names are matched to Tally ledger names without regard to case.
@@ -1109,7 +1117,8 @@ NxtVch:
                     Next
 
                 Catch ex As Exception
-
+                    EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             End If
 
