@@ -100,7 +100,7 @@ Partial Public Class Frm_PurchaseRegisters
 
     Private Sub TL_DeleteColumn()
         Try
-            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Walks from the last used column down, so a deletion never shifts a column that is
             ' still to be checked.
@@ -117,12 +117,12 @@ Partial Public Class Frm_PurchaseRegisters
 
     Private Sub TL_BlankColumn()
         Try
-            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             For x1 As Long = Rowcount To 1 Step -1
                 ' Counts non-blank cells in the whole column; only columns holding exactly one go
                 ' on to the row 1 test.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(x1)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x1).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x1).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(x1).EntireColumn.Delete()
                     End If
                 End If
@@ -134,12 +134,12 @@ Partial Public Class Frm_PurchaseRegisters
 
     Private Sub EmpCol()
         Try
-            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim Rowcount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             For x1 As Long = Rowcount To 1 Step -1
                 ' Same test as TL_BlankColumn, run from the last column down for the same reason.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(x1)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x1).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, x1).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(x1).EntireColumn.Delete()
                     End If
                 End If
