@@ -26,7 +26,7 @@ Partial Public Class Frm_PurchaseRegisters
     ''' unchecked columns.
     ''' </summary>
     Private Sub RemoveBlankColumns()
-        Dim iRefColNumber As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns().Count
+        Dim iRefColNumber As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns().Count - 1
 
         ' Walk the used columns from last to first
         For iCounter As Long = iRefColNumber To 1 Step -1
@@ -40,7 +40,7 @@ Partial Public Class Frm_PurchaseRegisters
     End Sub
     Private Sub DeleteColumns()
         Try
-            Dim iRefColNumber As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns().Count
+            Dim iRefColNumber As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns().Count - 1
             For iCounter As Long = iRefColNumber To 1 Step -1
                 Dim searchValue As String = If(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, iCounter).Value, "")
                 ' If the header contains any of the specified keywords and the column holds nothing else, delete the column
