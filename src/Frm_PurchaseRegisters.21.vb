@@ -20,8 +20,8 @@ Partial Public Class Frm_PurchaseRegisters
 
     ''' <summary>
     ''' Exports the day-book sheet summarised by ledger to a new sheet, then formats it, sorts it by
-    ''' Parent, freezes the header and adds filters. Each block swallows its own errors, so later
-    ''' steps still run after an earlier one fails.
+    ''' Parent, freezes the header and adds filters. A failed export is reported and ends the run;
+    ''' each formatting block swallows its own errors, so later steps still run after one fails.
     ''' </summary>
     Private Sub Extract_OnlyPurchase_Details()
         Dim Shtname As String
@@ -82,6 +82,9 @@ Partial Public Class Frm_PurchaseRegisters
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()                                                              'prj
