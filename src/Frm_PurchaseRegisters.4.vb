@@ -20,6 +20,8 @@ Partial Public Class Frm_PurchaseRegisters
         ' no prompts or flicker.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim conQbj As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim RCNames As String = Nothing : Dim TableName As String = Nothing
 
@@ -28,8 +30,6 @@ Partial Public Class Frm_PurchaseRegisters
             TableName = "StatCompanyOperations"
 
             Dim WorksheetExplorer As QueryTable
-            Dim conQbj As Object = Nothing
-            Dim rs As Object = Nothing
 
             Try
                 ' The DSN name depends on the process bitness: a pointer size of 4 means a 32-bit
@@ -109,6 +109,7 @@ Partial Public Class Frm_PurchaseRegisters
             ' Refresh reads the rows through the open connection, so it has to run before the
             ' connection is closed.
             WorksheetExplorer.Refresh()
+            rs.Close()
             conQbj.Close()
             conQbj = Nothing
 
@@ -316,6 +317,11 @@ Partial Public Class Frm_PurchaseRegisters
         Catch ex As Exception
             EndProgressBar()
             Exit Sub
+        Finally
+            ' Closes what an error left open and turns screen updating back on on every path.
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If conQbj IsNot Nothing AndAlso conQbj.State <> 0 Then conQbj.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
