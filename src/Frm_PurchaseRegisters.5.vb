@@ -22,6 +22,8 @@ Partial Public Class Frm_PurchaseRegisters
         ' user sees neither the sheet nor Excel prompts.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cn As Object = Nothing
+        Dim rs As Object = Nothing
 
         Try
             Dim Str_SelectStatus As String = Nothing
@@ -35,8 +37,6 @@ Partial Public Class Frm_PurchaseRegisters
             Str_FromStatus = "StatCompanyOperations"
 
             Dim query_Table1 As Microsoft.Office.Interop.Excel.QueryTable
-            Dim cn As Object = Nothing
-            Dim rs As Object = Nothing
 
             ' Create new connection and recordset objects.
             Try
@@ -126,6 +126,7 @@ Partial Public Class Frm_PurchaseRegisters
 
             query_Table1.Refresh()
 
+            rs.Close()
             cn.Close()
             cn = Nothing
 
@@ -322,6 +323,11 @@ Partial Public Class Frm_PurchaseRegisters
             Call EndProgressBar()
         Catch ex As Exception
             Call EndProgressBar()
+        Finally
+            ' Closes what an error left open and turns screen updating back on on every path.
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
