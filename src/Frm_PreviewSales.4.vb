@@ -477,6 +477,8 @@ Partial Public Class Frm_PreviewSales
             ' Runs after every export path except the early exits for missing folder, name, or
             ' duplicate file.
             GlobalVariable1.RemoveEmptyColumns()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
             MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
