@@ -53,6 +53,7 @@ Partial Public Class Frm_PurchaseRegType2
             Catch ex As Exception
 
             End Try
+            Try
             Dim i As Integer
             i = 1
             Try
@@ -288,12 +289,23 @@ Partial Public Class Frm_PurchaseRegType2
 
             Catch ex As Exception
                 Call EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch exd As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             Call EndProgressBar()
+            Finally
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+            End Try
 
         Catch ex As Exception
             Call EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
