@@ -64,8 +64,14 @@ Partial Public Class Frm_PurchaseRegType2
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         ' Each step has its own Try, so a failure in one still lets the later steps run.
         Try
