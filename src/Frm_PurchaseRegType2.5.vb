@@ -94,12 +94,12 @@ Partial Public Class Frm_PurchaseRegType2
                     For Each nodeSub As XmlNode In node.SelectNodes("DSPACCNAME")
                         Try
 
-                            ' unitName is declared outside the loop, so a DSPACCNAME without
-                            ' DSPDISPNAME reuses the previous ledger's name.
+                            ' A DSPACCNAME without DSPDISPNAME gets an empty name.
                             unitName = nodeSub.SelectSingleNode("DSPDISPNAME").InnerText
 
 
                         Catch ex As Exception
+                            unitName = ""
                         End Try
                         Dim i As Integer = 0
                         Try
@@ -131,9 +131,8 @@ Partial Public Class Frm_PurchaseRegType2
                                         DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = unitName
                                         ' The minus sign is stripped from the debit, so debits
                                         ' show unsigned. If EXTRACTDRAMT is absent, s1 is Nothing
-                                        ' and Replace throws after the row was added, leaving a
-                                        ' row holding only the name.
-                                        DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = s1.Replace("-", "")
+                                        ' and the debit cell is left empty.
+                                        DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(s1, "").Replace("-", "")
                                         DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = S2
 
 
@@ -146,7 +145,7 @@ Partial Public Class Frm_PurchaseRegType2
                                     Try
                                         DGV_Display_Ext.Rows.Add()
                                         DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = unitName
-                                        DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = s1.Replace("-", "")
+                                        DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(s1, "").Replace("-", "")
                                         DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = S2
 
 
