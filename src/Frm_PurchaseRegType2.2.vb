@@ -58,6 +58,13 @@ Partial Public Class Frm_PurchaseRegType2
         Catch ex As Exception
             EndProgressBar()
         End Try
+        ' Without a voucher sheet there is nothing to report on, select or delete, so the run
+        ' ends here and the form stays open.
+        If Deleted_ShtName Is Nothing Then
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
+        End If
 
 
         ' Each optional report has its own Try, so one failing report does not stop the reports

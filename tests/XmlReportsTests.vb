@@ -164,6 +164,19 @@ Public Class XmlReportsTests
     End Sub
 
     <Fact>
+    Public Sub PurchaseExtractOfAPeriodWithoutPurchasesEndsWithANoRecordsSheet()
+        Dim clickError As Exception = Nothing
+        Dim lines = RunJob(Of T_CAAT.Frm_PurchaseRegType2)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Purchase_reg_Extract.Execute(),
+            Sub(f)
+                f.Rb_Custom_Ext.Checked = True
+                f.Dtp_StartDate_Ext.Value = New Date(2020, 4, 1) : f.Dtp_EndDate_Ext.Value = New Date(2021, 3, 31)
+                clickError = Record.Exception(Sub() f.cmdOK.PerformClick())
+            End Sub)
+        Assert.Null(clickError)
+        Assert.Empty(lines)
+    End Sub
+
+    <Fact>
     Public Sub LedgerWiseReceiptsAndPaymentsListTheLedgersWithTheSameTotals()
         Dim lines = RunJob(Of T_CAAT.Frm_RecPay)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Final_Acs_ReceiptsAndPayment.Execute(), Sub(f) f.cmdOK.PerformClick())
         Dim amountOf = Function(name As String) Amount(lines.First(Function(l) CStr(l("ReceiptPayment")) = name), "Amount")
