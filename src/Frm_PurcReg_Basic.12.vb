@@ -247,10 +247,8 @@ Partial Public Class Frm_PurcReg_Basic
 
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
 
-                            ElseIf qt > 0 Then
-
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
                             Else
+
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
 
                             End If
@@ -266,11 +264,8 @@ Partial Public Class Frm_PurcReg_Basic
 
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
 
-                            ElseIf qt1 > 0 Then
-
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
-
                             Else
+
                                 Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
 
                             End If

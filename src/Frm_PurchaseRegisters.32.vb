@@ -133,17 +133,8 @@ Partial Public Class Frm_PurchaseRegisters
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
-                If tmpSheet IsNot Nothing Then
-                    Try
-                        tmpSheet.Delete()
-                    Catch
-                    End Try
-                End If
-                EndProgressBar()
-                Globals.ThisAddIn.Application.ScreenUpdating = True
-                Globals.ThisAddIn.Application.DisplayAlerts = True
-                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Return
+                ' The outer Catch deletes the temporary sheet, restores Excel and shows the error.
+                Throw
             End Try
         Catch ex As Exception
             If tmpSheet IsNot Nothing Then
