@@ -33,12 +33,14 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
         End Try
 
         Try
-            ' OpenSubKey returns Nothing when Excel is not registered, so the chained call throws
+            ' OpenSubKey returns Nothing when Excel is not registered, so the next call throws
             ' and msoffice stays Nothing. Later code must allow for that.
-            Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-            ' An empty name reads the key's default value.
-            msoffice = key.GetValue("").ToString
-            key.Close()
+            Using appKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                Dim key As Microsoft.Win32.RegistryKey = appKey.OpenSubKey("CurVer", False)
+                ' An empty name reads the key's default value.
+                msoffice = key.GetValue("").ToString
+                key.Close()
+            End Using
         Catch ex As Exception
 
         End Try
