@@ -78,6 +78,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
 
                     MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -96,6 +97,8 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 ' response also ends the run before any sheet is added.
                 If xmlStringFromTally = Nothing Then
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
 
                 End If
@@ -333,6 +336,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
 
                     MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     Exit Sub
 
@@ -526,6 +530,8 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                     End Try
                     If xmlStringFromTally = Nothing Then
                         EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
                     Try ''''Comparing With Special Characters
@@ -670,6 +676,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 Del_EmpCol()
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
+                Throw
             End Try
         Catch ex As Exception
             ' Unexpected errors end up here. The settings are restored and the message is shown
