@@ -36,8 +36,9 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
     End Sub
 
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
-        Dim frmTOTD As New Frm_TCAAT_TipOftheDay
-        ' Modal, so this form stays blocked until the tip window closes.
-        frmTOTD.ShowDialog()
+        Using frmTOTD As New Frm_TCAAT_TipOftheDay
+            ' Modal, so this form stays blocked until the tip window closes.
+            frmTOTD.ShowDialog()
+        End Using
     End Sub
 End Class
