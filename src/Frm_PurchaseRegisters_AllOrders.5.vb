@@ -11,6 +11,7 @@ Partial Class Frm_PurchaseRegisters_AllOrders
         ' Alerts stay off so renaming and deleting the temporary sheet never stop for a prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Connection As Object = Nothing
         Try
             Dim TargetCols As String = Nothing
             Dim ResponseColumns As String = Nothing
@@ -21,7 +22,6 @@ Partial Class Frm_PurchaseRegisters_AllOrders
             ResponseColumns = "StatCompanyOperations"
             Dim cn As QueryTable
             'Create a connection to the database.
-            Dim Connection As Object = Nothing
             Dim RS1 As Object = Nothing
             Dim l_int As Integer
             Try
@@ -301,11 +301,22 @@ Partial Class Frm_PurchaseRegisters_AllOrders
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tempSheetName).delete()
+                Catch ex1 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Try
+                If Connection IsNot Nothing Then Connection.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
