@@ -68,6 +68,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
             If ResponseXML = Nothing Then
                 'STOP PROGRESS BAR
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
