@@ -591,6 +591,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                         MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                         GlobalVariable1.EndProgressBar()
+                        Continue For
                     End Try
                     Try
                         GlobalVariable1.HttpReplace()
@@ -775,8 +776,8 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                                         ' "123". A value of six characters or fewer throws, and
                                         ' nothing is added to vchnumber. Every later voucher
                                         ' number then moves up one row.
-                                        outputvch = outputvch.Remove(0, 6)
-                                        outputvch = outputvch.Trim().Remove(outputvch.Length - 1)
+                                        outputvch = outputvch.Remove(0, 6).Trim()
+                                        outputvch = outputvch.Remove(outputvch.Length - 1)
                                     Else
                                         outputvch = "-"
                                     End If
@@ -823,9 +824,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                                 End Try
                                 Try
-                                    ' The &amp; added for the request is turned back into an
-                                    ' ampersand for display in the grid.
-                                    Ledger = Ledger.Replace("&amp;", "&")
+                                    ' The &amp; or character reference added for the request is
+                                    ' turned back into its character for display in the grid.
+                                    Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&amp;", "&")
                                     DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                                 Catch ex As Exception
 
@@ -871,10 +872,12 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 Next
 
                 GlobalVariable1.GFName = "Ledger_Voucher"
-                ' With no rows, no output sheet is added, and the steps below work on the sheet
-                ' that is currently active.
+                ' With no rows, no output sheet is added and the routine ends here.
                 If DGV_LedVch_Summary.RowCount = 0 Then
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    GlobalVariable1.EndProgressBar()
+                    MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
                 Else
 
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Reflection.Missing.Value, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -1089,7 +1092,10 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
                 GlobalVariable1.EndProgressBar()
             Catch ex As Exception
-
+                GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             Del_EmpCol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
@@ -1169,6 +1175,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             .ExportToExcel()
                             NewSheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
                         End If
+                    Else
+                        GlobalVariable1.EndProgressBar()
+                        Exit Sub
                     End If
                 End With
 
