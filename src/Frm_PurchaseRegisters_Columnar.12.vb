@@ -397,6 +397,7 @@ SkipMove:
                             ' With no grouped rows, the method returns here.
                             If cDs.Tables(0).Rows.Count = 0 Then
                                 EndProgressBar()
+                                Globals.ThisAddIn.Application.Sheets(actsh).Delete
                                 MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Exit Sub
                             End If
