@@ -289,6 +289,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             ' An empty result stops here with a message.
                             If cDs.Tables(0).Rows.Count = 0 Then
                                 EndProgressBar()
+                                Globals.ThisAddIn.Application.Sheets(frmname).Delete()
                                 MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Exit Sub
                             End If
