@@ -134,10 +134,14 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             End Try
             Dim gg1 As String = ""
             gg1 = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
-            Conn.Open()
-            Dim da As New OdbcDataAdapter(gg1, Conn)
-            da.Fill(dt)
-            Conn.Close()
+            Try
+                Conn.Open()
+                Dim da As New OdbcDataAdapter(gg1, Conn)
+                da.Fill(dt)
+            Finally
+                Conn.Close()
+                Conn.Dispose()
+            End Try
 
 
             For Each dr As DataRow In dt.Rows
@@ -215,10 +219,14 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 End If
             End If
 
-            Conn.Open()
-            Dim da As New OdbcDataAdapter(gg1, Conn)
-            da.Fill(dt)
-            Conn.Close()
+            Try
+                Conn.Open()
+                Dim da As New OdbcDataAdapter(gg1, Conn)
+                da.Fill(dt)
+            Finally
+                Conn.Close()
+                Conn.Dispose()
+            End Try
 
 
             For Each dr As DataRow In dt.Rows
@@ -251,6 +259,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             ' text, so nothing gets checked.
             Cbo_LedgerName.SelectedIndex = 0
         Catch ex As Exception
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         'Close Progessbar
         EndProgressBar()
@@ -315,10 +324,14 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             Dim gg1 As String = ""
             gg1 = "Select $Name as [Name] from ListofAllLedgers Where " & PriGrpStr & ""
 
-            Conn.Open()
-            Dim da As New OdbcDataAdapter(gg1, Conn)
-            da.Fill(dt)
-            Conn.Close()
+            Try
+                Conn.Open()
+                Dim da As New OdbcDataAdapter(gg1, Conn)
+                da.Fill(dt)
+            Finally
+                Conn.Close()
+                Conn.Dispose()
+            End Try
 
 
             For Each dr As DataRow In dt.Rows
