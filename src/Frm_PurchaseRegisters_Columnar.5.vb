@@ -24,13 +24,13 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim conn As Object = Nothing
+        Dim rs As Object = Nothing
         Try
 
             Dim sSQL As String = Nothing
             Dim Col As String = Nothing
             Dim qt As Excel.QueryTable
-            Dim conn As Object = Nothing
-            Dim rs As Object = Nothing
             Dim i As Integer
             'for header coloumn names take comma separator
             'for  query means take dollar symbol based
@@ -101,6 +101,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 ' this form is closed.
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                CloseAdo(conn)
                 Close()
                 Exit Sub
             End Try
@@ -143,6 +144,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             ' Refresh writes the recordset into the sheet, with headers in row 1 and data from row
             ' 2. The connection is closed only after Refresh has pulled the rows.
             qt.Refresh()
+            CloseAdo(rs)
 
             'Close the db connection
             conn.Close()
@@ -384,7 +386,16 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
 
         Catch ex As Exception
+            CloseAdo(rs)
+            CloseAdo(conn)
             GlobalVariable1.EndProgressBar()
+        End Try
+    End Sub
+
+    Private Shared Sub CloseAdo(ByVal adoObject As Object)
+        Try
+            If adoObject IsNot Nothing AndAlso adoObject.State <> 0 Then adoObject.Close()
+        Catch
         End Try
     End Sub
 
