@@ -23,12 +23,13 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             ' Headings are compared with everything except letters, digits and underscore removed,
             ' so a row-1 header "Vch Type" matches "VchType".
             Data_Heading1 = Regex.Replace(Data_Heading, "[^A-Za-z0-9_]", "")
+            loop2 = 0
             Try
                 Dim LastStep_Col As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                 Dim findColNumOrginal As String = Nothing
                 For j As Integer = 1 To LastStep_Col
                     findColNumOrginal = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value
-                    findColNumOrginal = Regex.Replace(findColNumOrginal, "[^A-Za-z0-9_]", "")
+                    findColNumOrginal = Regex.Replace(If(findColNumOrginal, ""), "[^A-Za-z0-9_]", "")
                     If findColNumOrginal = Data_Heading1 Then
                         loop2 = j
                         Exit For
@@ -36,6 +37,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 Next
             Catch
             End Try
+            If loop2 = 0 Then
+                Continue For
+            End If
             Dim r As Excel.Range
             With Globals.ThisAddIn.Application.Worksheets(strSheetName).Select
                 ' Data is taken from row 3 down to the last used row.
@@ -194,14 +198,19 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 Else
                     strTallyQuery = "Select $Name as [Name] From  ListofAllLedgers Where $_PrimaryGroup = '" & str2.Replace("'", "''") & "' And $Name Contains '" & str3.Replace("'", "''") & "'"
                 End If
+            Else
+                strTallyQuery = "Select $Name as [Name] From  ListofAllLedgers Where $Name Contains '" & str3.Replace("'", "''") & "'"
             End If
 
 
             With oCmd
                 .Open()
-                Dim da As New OdbcDataAdapter(strTallyQuery, oCmd)
-                da.Fill(dt)
-                .Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strTallyQuery, oCmd)
+                    da.Fill(dt)
+                Finally
+                    .Close()
+                End Try
             End With
             For Each row As DataRow In dt.Rows
                 ' A ledger already in the combo box is skipped, so the same name is never listed
@@ -243,7 +252,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             For ic = LastStep_Col To 1 Step -1
                 ' A count of 1 means the whole column holds only one non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(ic)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, ic).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, ic).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(ic).EntireColumn.Delete()
 
                     End If
