@@ -738,10 +738,6 @@ Public Class Frm_PurchaseVchFormView
         Next
 
     End Sub
-    ''' <summary>
-    ''' cb_UOM also keeps its designer items ahead of the placeholder, so index 0 is not the
-    ''' placeholder here.
-    ''' </summary>
     Protected Sub LoadUOM()
         cb_UOM.Items.Add("----------Select UOM----------")
         Dim TallyConnection As OdbcConnection = Nothing
