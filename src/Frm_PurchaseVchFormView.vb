@@ -89,6 +89,12 @@ Public Class Frm_PurchaseVchFormView
 
             End Try
 
+            ' The Rows.Count - 1 boundary means that with 5 rows, once Indx reaches 4 the click
+            ' saves that row and stays on it.
+            If Indx >= dgv_SalesVchData.Rows.Count - 1 Then
+                Return
+            End If
+
             Indx = Indx + 1
             lastViewedIndex = Indx
 
@@ -96,17 +102,16 @@ Public Class Frm_PurchaseVchFormView
             ' row 2, if row 3 is the bank line then row 4 is loaded. A second bank line straight
             ' after it would still be shown.
             If dgv_SalesVchData.Rows(Indx).Cells("Led_Name").Value = BankName Then
-                Indx = Indx + 1
+                ' When the bank line is the last row, the row just saved stays shown.
+                If Indx = dgv_SalesVchData.Rows.Count - 1 Then
+                    Indx = Indx - 1
+                Else
+                    Indx = Indx + 1
+                End If
                 lastViewedIndex = Indx
             End If
 
             LoadFormData(Indx)
-
-            ' The Rows.Count - 1 boundary means that with 5 rows the button is disabled once Indx
-            ' reaches 4. Only Prev can move back from there.
-            If Indx = dgv_SalesVchData.Rows.Count - 1 Then
-                btn_saveAndNext.Enabled = False
-            End If
         Catch ex As Exception
 
         End Try
@@ -339,8 +344,7 @@ Public Class Frm_PurchaseVchFormView
     ''' <summary>
     ''' The reset below lets a null cell leave its field empty. Fields not reset here keep the
     ''' previous row's values when their cell is null, because Value.ToString throws and the Catch
-    ''' skips the assignment. These are place of supply, ledger-wise narration, entered by, and the
-    ''' cost, bill and item fields.
+    ''' skips the assignment. These are place of supply, ledger-wise narration and entered by.
     ''' </summary>
     Protected Sub LoadFormData(Ind As Integer)
         dtp_Date.Value = Today.Date
@@ -369,6 +373,22 @@ Public Class Frm_PurchaseVchFormView
         txt_ReferenceNumber.Text = ""
         txt_SupDate.Text = ""
         txt_SupInvoice.Text = ""
+        txt_CostCategory.Text = ""
+        txt_CostCentres.Text = ""
+        cb_CostCategory.SelectedIndex = -1
+        cb_CostCentres.SelectedIndex = -1
+        txt_CCDebit.Text = ""
+        txt_CCCredit.Text = ""
+        cb_BillType.SelectedIndex = -1
+        txt_RefName.Text = ""
+        txt_BillDebit.Text = ""
+        txt_BillCredit.Text = ""
+        txt_CreditPeriod.Text = ""
+        cb_ItemName.SelectedIndex = -1
+        cb_UOM.SelectedIndex = -1
+        txt_Rate.Text = ""
+        txt_LedgerItem.Text = ""
+        txt_godown.Text = ""
         Try
             ' If the stored text does not convert, the date stays at today's date set above.
             dtp_Date.Value = CDate(dgv_SalesVchData.Rows(Ind).Cells("TrDate").Value.ToString)
@@ -378,7 +398,9 @@ Public Class Frm_PurchaseVchFormView
         Try
             If TallyDataConn Then
                 ' In connected mode txt_LedgerName was cleared above, and it is refilled only
-                ' through cb_LedgerName_SelectedIndexChanged.
+                ' through cb_LedgerName_SelectedIndexChanged. Clearing the selection first makes
+                ' that handler run even when this row has the same ledger as the one before.
+                cb_LedgerName.SelectedIndex = -1
                 cb_LedgerName.SelectedItem = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
             Else
                 txt_LedgerName.Text = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
@@ -592,8 +614,8 @@ Public Class Frm_PurchaseVchFormView
     End Sub
 
     Protected Sub LoadLedgers()
-        ' The placeholder is a non-empty string, so choosing it passes the check in the
-        ' SelectedIndexChanged handler. Its text is then copied into txt_LedgerName.
+        ' Choosing the placeholder clears txt_LedgerName in the SelectedIndexChanged handler, so
+        ' the empty-ledger check in Save still applies.
         cb_LedgerName.Items.Add("----------Select Ledger Name----------")
         ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one. ODBC DSNs are registered
         ' separately for each bitness, so each case names its own DSN.
@@ -621,6 +643,8 @@ Public Class Frm_PurchaseVchFormView
         While reader2.Read
             LedgerList.Add(reader2.Item(0).ToString)
         End While
+        reader2.Close()
+        TallyConnection.Close()
 
         'Remove Duplication
         Dim newLedgerList As New List(Of String)
@@ -657,6 +681,8 @@ Public Class Frm_PurchaseVchFormView
         While reader2.Read
             CostCatList.Add(reader2.Item(0).ToString)
         End While
+        reader2.Close()
+        TallyConnection.Close()
 
         'Remove Duplication
         Dim newLedgerList As New List(Of String)
@@ -691,6 +717,8 @@ Public Class Frm_PurchaseVchFormView
         While reader2.Read
             CostCentresList.Add(reader2.Item(0).ToString)
         End While
+        reader2.Close()
+        TallyConnection.Close()
 
         'Remove Duplication
         Dim newLedgerList As New List(Of String)
@@ -729,6 +757,8 @@ Public Class Frm_PurchaseVchFormView
         While reader2.Read
             StockList.Add(reader2.Item(0).ToString)
         End While
+        reader2.Close()
+        TallyConnection.Close()
 
         'Remove Duplication
         Dim newLedgerList As New List(Of String)
@@ -762,6 +792,8 @@ Public Class Frm_PurchaseVchFormView
         While reader2.Read
             UOMList.Add(reader2.Item(0).ToString)
         End While
+        reader2.Close()
+        TallyConnection.Close()
 
         'Remove Duplication
         Dim newLedgerList As New List(Of String)
@@ -797,7 +829,9 @@ Public Class Frm_PurchaseVchFormView
         Try
             ' With no selection, SelectedItem is Nothing, which VB compares as equal to "". The
             ' textbox then keeps its current text.
-            If cb_LedgerName.SelectedItem <> "" Then
+            If cb_LedgerName.SelectedItem = "----------Select Ledger Name----------" Then
+                txt_LedgerName.Text = ""
+            ElseIf cb_LedgerName.SelectedItem <> "" Then
                 txt_LedgerName.Text = cb_LedgerName.SelectedItem.ToString
             End If
         Catch ex As Exception
