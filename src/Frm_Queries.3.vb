@@ -9,8 +9,7 @@ Partial Public Class Frm_Queries
     Private Sub TCT_CheckOption()
         Dim Temp As Date = Now().Date
         Dim SQl2 As String
-        Dim Dbcom As OleDbConnection
-        Dbcom = New OleDbConnection
+        Using Dbcom As OleDbConnection = New OleDbConnection
         ' The ACE 12.0 OLE DB provider must be installed, and the database is read from this fixed
         ' ProgramData path.
         Dbcom.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;"
@@ -30,6 +29,7 @@ Partial Public Class Frm_Queries
                 wCmd.Parameters.AddWithValue("@Condition", GlobalVariable1.gReintFld & "")
                 wCmd.ExecuteNonQuery()
             End Using
+        End Using
         End Using
     End Sub
     ''' <summary>
