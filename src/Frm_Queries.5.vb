@@ -137,10 +137,10 @@ Partial Public Class Frm_Queries
                                     ' removed on the sheet later by the blank-cell delete.
                                     Dgv_Display.Rows.Add()
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = AccName
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = OpenBal.Replace("-", "")
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = drBall.Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = (OpenBal & "").Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = (drBall & "").Replace("-", "")
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = crBall
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = CloseBall.Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = (CloseBall & "").Replace("-", "")
 
                                     ' All four amounts blank means no opening balance, no debits
                                     ' or credits and no closing balance. That is the test for an
@@ -367,6 +367,9 @@ Partial Public Class Frm_Queries
                 EndProgressBar()
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                EndProgressBar()
+                MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             EndProgressBar()
 
