@@ -105,6 +105,7 @@ Partial Public Class Frm_Queries
             ' fails and is ignored.
             Globals.ThisAddIn.Application.Sheets(Deleted_ShtName1 & "").Delete()
             Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
