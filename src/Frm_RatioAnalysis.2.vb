@@ -6,8 +6,8 @@ Partial Public Class Frm_RatioAnalysis
 
     '====================================================================================================
     Public Sub RatioAnalysis_Yearly()
-        ' Screen updating and alerts stay off for the whole run; both are switched back on at the
-        ' end of the success path and in the outer Catch.
+        ' Screen updating and alerts stay off for the whole run; both are switched back on
+        ' before every exit.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
@@ -117,6 +117,7 @@ Partial Public Class Frm_RatioAnalysis
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Me.Close()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
                 Catch ex As Exception
@@ -127,11 +128,14 @@ Partial Public Class Frm_RatioAnalysis
                     GlobalVariable1.EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -140,7 +144,7 @@ Partial Public Class Frm_RatioAnalysis
             Catch ex As Exception
             End Try
             '===============================================================================
-            If xmlString = Nothing Then GlobalVariable1.EndProgressBar() : Exit Sub
+            If xmlString = Nothing Then GlobalVariable1.EndProgressBar() : Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True : Exit Sub
             '==============================================================================================================================
             Try
                 ' Encoded carriage returns and line feeds are stripped so each value stays on one
@@ -175,11 +179,11 @@ Partial Public Class Frm_RatioAnalysis
                 End Try
 
                 Dim ds As New DataSet
-                ' The DataSet is read from the cleaned text, not from the parsed document. Row i
+                ' The DataSet is read from the parsed document. Row i
                 ' of the first table is the ratio name and row i of the second table is its value.
                 ' The second table must have at least as many rows, or the loop throws and the run
                 ' ends in the Catch below.
-                ds.ReadXml(New StringReader(xmlString))
+                ds.ReadXml(New XmlNodeReader(rDoc))
                 Dim tbl As New DataTable
                 tbl = ds.Tables(0)
                 Dim s As String
@@ -321,6 +325,7 @@ Partial Public Class Frm_RatioAnalysis
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -330,6 +335,7 @@ Partial Public Class Frm_RatioAnalysis
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             '============================================================================
