@@ -111,7 +111,7 @@ Partial Public Class Frm_RatioAnalysis
   "<REPEATSET><SVFROMDATE>1-NOV-" & StartYear & "</SVFROMDATE><SVTODATE>30-NOV-" & StartYear & "</SVTODATE></REPEATSET>" & _
   "<REPEATSET><SVFROMDATE>1-DEC-" & StartYear & "</SVFROMDATE><SVTODATE>31-DEC-" & StartYear & "</SVTODATE></REPEATSET>" & _
   "<REPEATSET><SVFROMDATE>1-JAN-" & EndYear & "</SVFROMDATE><SVTODATE>31-JAN-" & EndYear & "</SVTODATE></REPEATSET>" & _
-  "<REPEATSET><SVFROMDATE>1-FEB-" & EndYear & "</SVFROMDATE><SVTODATE>29-FEB-" & EndYear & "</SVTODATE></REPEATSET>" & _
+  "<REPEATSET><SVFROMDATE>1-FEB-" & EndYear & "</SVFROMDATE><SVTODATE>" & Date.DaysInMonth(CInt(EndYear), 2) & "-FEB-" & EndYear & "</SVTODATE></REPEATSET>" & _
   "<REPEATSET><SVFROMDATE>1-MAR-" & EndYear & "</SVFROMDATE><SVTODATE>31-MAR-" & EndYear & "</SVTODATE></REPEATSET>" & _
 "</REPEATVARIABLES>" & _
    "<TDL>" & _
@@ -504,6 +504,8 @@ Partial Public Class Frm_RatioAnalysis
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
