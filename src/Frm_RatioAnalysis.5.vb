@@ -141,9 +141,9 @@ Partial Public Class Frm_RatioAnalysis
                         xTally.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                     End Try
                     Dim XSD_Nd As DataSet = New DataSet()
-                    ' The DataSet is read from the string, not from xTally. Each repeated
+                    ' The DataSet is read from xTally. Each repeated
                     ' element in the reply becomes its own table.
-                    XSD_Nd.ReadXml(New StringReader(ExportData))
+                    XSD_Nd.ReadXml(New XmlNodeReader(xTally))
 
                     Dim dtRowCount As New DataTable
                     dtRowCount = XSD_Nd.Tables(0)
