@@ -28,7 +28,7 @@ Partial Public Class Frm_RatioAnalysis
                 ' A count of exactly one non-empty cell marks a column with a lone entry, usually
                 ' only a header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
 
@@ -80,5 +80,6 @@ Partial Public Class Frm_RatioAnalysis
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         Dim f As New Frm_TCAAT_TipOftheDay
         f.ShowDialog()
+        f.Dispose()
     End Sub
 End Class
