@@ -65,6 +65,7 @@ Partial Public Class Frm_RecPay
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -78,6 +79,8 @@ Partial Public Class Frm_RecPay
             ' response exits here as well, with no message shown.
             If tdlString = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Try
@@ -100,7 +103,7 @@ Partial Public Class Frm_RecPay
                 Catch ex As Exception
                     ' When the text will not parse in memory, GetNewXMLFile is called with the
                     ' same text, and test_Db.XML is then loaded from the WINCER folder. That file
-                    ' is removed after the sheet is built.
+                    ' is removed after the sheet is built, or when the run stops with no sheet.
                     GetNewXMLFile(tdlString)
 
                     xmlDoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
@@ -206,6 +209,8 @@ nextstep:
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                If IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 Exit Sub
             End Try
 
@@ -213,6 +218,8 @@ nextstep:
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                If IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 Exit Sub
             End If
 
