@@ -234,6 +234,7 @@ Partial Public Class Frm_RecPay
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -269,8 +270,8 @@ Partial Public Class Frm_RecPay
             Try
                 Dim xmlDoc As XmlDocument = New XmlDocument()
                 Try
-                    ' The fallback loads test_Db.XML from pfFolderPath. That file is deleted only
-                    ' near the end of a successful run, so an exit before then leaves it on disk.
+                    ' The fallback loads test_Db.XML from pfFolderPath. That file is deleted near
+                    ' the end of a successful run or when this block fails; other exits leave it.
                     xmlDoc.Load(New StringReader(RespxmlContent))
 
                 Catch ex As Exception
@@ -293,10 +294,10 @@ Partial Public Class Frm_RecPay
                     For Each child As XmlNode In ChildNode
                         Try
                             ' If DSPDISPNAME is missing, the exception is swallowed and gSamString
-                            ' keeps the previous account's name. That name is then written on this
-                            ' row.
+                            ' is cleared, so this row is written with an empty name.
                             gSamString = child.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
+                            gSamString = ""
 
                         End Try
 
@@ -366,14 +367,13 @@ Partial Public Class Frm_RecPay
                                                 Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(2).Value = gSubAmt
                                             ElseIf Chk_NegativeSign.Checked = False Then
                                                 If gBalAmt = "" Then
-                                                    ' If gMainAmt or gSubAmt is Nothing, Replace throws
-                                                    ' after the row was added. The row is kept with only
-                                                    ' the cells filled so far.
-                                                    Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = gMainAmt.Replace("-", "")
+                                                    ' If gMainAmt or gSubAmt is Nothing, its cell is
+                                                    ' written as empty.
+                                                    Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = If(gMainAmt, "").Replace("-", "")
                                                 ElseIf Not gBalAmt = "" Then
                                                     Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = gBalAmt.Replace("-", "")
                                                 End If
-                                                Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(2).Value = gSubAmt.Replace("-", "")
+                                                Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(2).Value = If(gSubAmt, "").Replace("-", "")
 
                                             End If
 
@@ -431,6 +431,13 @@ Partial Public Class Frm_RecPay
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Try
+                    If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
+                        File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    End If
+                Catch ex2 As Exception
+                End Try
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End Try
@@ -601,6 +608,7 @@ Partial Public Class Frm_RecPay
                 End Try
                 If Dgv_Display1.RowCount = 0 Then
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
