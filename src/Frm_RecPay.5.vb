@@ -69,7 +69,7 @@ Partial Public Class Frm_RecPay
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", result)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
