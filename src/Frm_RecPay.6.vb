@@ -178,12 +178,12 @@ Partial Public Class Frm_RecPay
                                             DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(0).Value = pName
                                             If Chk_NegativeSign.Checked = True Then
 
-                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = RpSubAmt.Replace("-", "")
+                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = RpSubAmt
 
                                                 If RpBalAmt = "" Then
-                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = Rp_amt.Replace("-", "")
+                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = Rp_amt
                                                 ElseIf RpBalAmt <> "" Then
-                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = RpBalAmt.Replace("-", "")
+                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = RpBalAmt
                                                 End If
 
                                             ElseIf Chk_NegativeSign.Checked = False Then
