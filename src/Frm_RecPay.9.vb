@@ -13,9 +13,10 @@ Partial Public Class Frm_RecPay
 
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         ' Each click builds a fresh window instance.
-        Dim Obj_Frm As New Frm_TCAAT_TipOftheDay
-        ' ShowDialog blocks here until the tip window closes, so this screen takes no input
-        ' meanwhile.
-        Obj_Frm.ShowDialog()
+        Using Obj_Frm As New Frm_TCAAT_TipOftheDay
+            ' ShowDialog blocks here until the tip window closes, so this screen takes no input
+            ' meanwhile.
+            Obj_Frm.ShowDialog()
+        End Using
     End Sub
 End Class
