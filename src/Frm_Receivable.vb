@@ -189,7 +189,7 @@ Public Class Frm_Receivable
                 ' ReadXml builds one table per repeating element. Row i of Tables(0) through
                 ' Tables(4) is taken as the same account, so the five tables must stay in step.
                 ' The row count of Tables(0) alone decides how many grid rows are made.
-                dsData.ReadXml(New IO.StringReader(TResp))
+                dsData.ReadXml(New XmlNodeReader(xmlDoc))
 
                 Dim selectedTable As New DataTable
                 selectedTable = dsData.Tables(0)
@@ -292,7 +292,11 @@ Public Class Frm_Receivable
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     ' Leaving here skips the closing steps at the end of the method, so on this
-                    ' path the form stays open and test_Db.XML is not deleted.
+                    ' path they are done here first.
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    System.IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    Me.Close()
                     Exit Sub
                 Catch ex As Exception
                 End Try
@@ -561,7 +565,7 @@ Public Class Frm_Receivable
 
 
                 Dim dsData As New DataSet()
-                dsData.ReadXml(New IO.StringReader(TResp))
+                dsData.ReadXml(New XmlNodeReader(xmlDoc))
 
                 Dim selectedTable As New DataTable
                 selectedTable = dsData.Tables(0)
@@ -651,8 +655,12 @@ Public Class Frm_Receivable
                     Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
-                    ' This path leaves before the temporary file is deleted and before the form
-                    ' closes.
+                    ' This path leaves before the closing steps at the end, so they are done
+                    ' here first.
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    System.IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    Me.Close()
                     Exit Sub
                 Catch ex As Exception
                 End Try
@@ -883,7 +891,7 @@ Public Class Frm_Receivable
                 End Try
 
                 Dim dsData As New DataSet()
-                dsData.ReadXml(New IO.StringReader(TResp))
+                dsData.ReadXml(New XmlNodeReader(xmlDoc))
 
                 Dim selectedTable As New DataTable
                 selectedTable = dsData.Tables(0)
@@ -1142,7 +1150,7 @@ Public Class Frm_Receivable
                 End Try
 
                 Dim dsData As New DataSet()
-                dsData.ReadXml(New IO.StringReader(TResp))
+                dsData.ReadXml(New XmlNodeReader(xmlDoc))
 
                 Dim selectedTable As New DataTable
                 selectedTable = dsData.Tables(0)
