@@ -342,8 +342,8 @@ Public Class Frm_Regn_Config_Info
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 xlSheet.Paste()
                 Clipboard.Clear()
-                xlSheet = Nothing
                 Call releaseObject1(xlSheet)
+                xlSheet = Nothing
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
 
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
