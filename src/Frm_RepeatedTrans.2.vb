@@ -26,6 +26,8 @@ Partial Public Class Frm_RepeatedTrans
         ' An inverted range is rejected before any request is sent.
         If (Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date) Then
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
@@ -210,8 +212,8 @@ Partial Public Class Frm_RepeatedTrans
                 doc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
             End Try
             Dim r_nodeList As XmlNodeList = doc.DocumentElement.SelectNodes("/ENVELOPE")
-            ' These are declared outside the loop, so each field keeps its last value until a
-            ' later node supplies a new one. Missing nodes raise exceptions that are swallowed.
+            ' These are declared outside the loop and cleared for each account node, so a field
+            ' whose node is missing stays empty. Missing nodes raise exceptions that are swallowed.
             Dim accountname, parentnode, Openingbal, Currentbal As String
             accountname = ""
             parentnode = ""
@@ -221,6 +223,7 @@ Partial Public Class Frm_RepeatedTrans
                 Dim i As Integer = 0
                 Dim f_type As XmlNodeList = ls_node.SelectNodes("TNETSAACCNAME")
                 For Each lr_node As XmlNode In f_type
+                    accountname = "" : parentnode = "" : Openingbal = "" : Currentbal = ""
                     Try
 
                         accountname = lr_node.SelectSingleNode("TNETSADISPNAME").InnerText
@@ -263,6 +266,7 @@ Partial Public Class Frm_RepeatedTrans
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show(ex.Message(), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
