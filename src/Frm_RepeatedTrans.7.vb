@@ -54,6 +54,7 @@ Partial Public Class Frm_RepeatedTrans
                 rcdset.Open("Select $Name as [Name], $Parent as [Parent] From  ListofAllLedgers", tallybooks, 1, 3)
 
             Catch ex As Exception
+                tallybooks.Close()
                 Call EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -86,14 +87,16 @@ Partial Public Class Frm_RepeatedTrans
 
             ' The query table reads from the live recordset, so the connection must stay open
             ' until Refresh has filled the sheet.
-            oldQs = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables _
-                        .Add(Connection:=rcdset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            Try
+                oldQs = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables _
+                            .Add(Connection:=rcdset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            cDS = New DataSet()
-            oldQs.Refresh()
-
-
-            tallybooks.Close()
+                cDS = New DataSet()
+                oldQs.Refresh()
+            Finally
+                If rcdset.State <> 0 Then rcdset.Close()
+                tallybooks.Close()
+            End Try
 
             tallybooks = Nothing
 
