@@ -115,10 +115,10 @@ Partial Public Class Frm_RepeatedTrans
                     data.RemoveAt(i)
                 End If
             Next
-            ' A failed write is swallowed, so the caller is not told the file is missing.
+            ' A failed write is passed on, so the caller is told the file is missing.
             File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT" & "\test_Db.XML", data)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
