@@ -21,9 +21,13 @@ Public Class Frm_SalariesVchFormView
             If TallyDataConn = True Then
                 cb_LedgerName.Visible = True
                 txt_LedgerName.Visible = False
-                ' LoadLedgers and LoadFormData share this Try, so an exception while reading
-                ' ledgers also skips loading the row and removing the bill-wise tab.
-                LoadLedgers()
+                ' An exception while reading ledgers is shown to the user, and the row and the
+                ' bill-wise tab are still handled below.
+                Try
+                    LoadLedgers()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Try
             Else
                 txt_LedgerName.Visible = True
                 cb_LedgerName.Visible = False
@@ -74,7 +78,7 @@ Public Class Frm_SalariesVchFormView
             lastViewedIndex = Indx
             LoadFormData(Indx)
             ' Example: with 5 grid rows the button turns off once Indx reaches 4.
-            If Indx = dgv_SalesVchData.Rows.Count - 1 Then btn_saveAndNext.Enabled = False
+            If Indx >= dgv_SalesVchData.Rows.Count - 1 Then btn_saveAndNext.Enabled = False
         Catch ex As Exception
         End Try
     End Sub
@@ -191,12 +195,10 @@ Public Class Frm_SalariesVchFormView
     Protected Sub LoadFormData(ByVal Ind As Integer)
         ' Resets the fields so a failed cell read shows blank or today instead of the previous
         ' row. Ledger-wise narration, entered by, cost category, cost centre, place of supply and
-        ' the bill-wise fields are not reset, so they keep the previous row's text when their read
-        ' fails.
+        ' the bill-wise fields are reset as well.
         dtp_Date.Value = Date.Today.Date
         txt_Description.Text = ""
-        ' txt_LedgerName is cleared here, so in ODBC mode it is refilled only when setting
-        ' cb_LedgerName.SelectedItem below raises SelectedIndexChanged.
+        ' txt_LedgerName is cleared here and refilled from the grid below in both modes.
         txt_LedgerName.Text = ""
         txt_VoucherNumber.Text = ""
         txt_VchTypes.Text = ""
@@ -222,6 +224,16 @@ Public Class Frm_SalariesVchFormView
         txt_ReferenceNumber.Text = ""
         txt_SupDate.Text = ""
         txt_SupInvoice.Text = ""
+        txt_LedgerWiseNarration.Text = ""
+        txt_EnteredBy.Text = ""
+        txt_CostCategory.Text = ""
+        txt_CostCentre.Text = ""
+        txt_PlaceOfSupply.Text = ""
+        cb_BillType.SelectedIndex = -1
+        txt_RefName.Text = ""
+        txt_BillDebit.Text = ""
+        txt_BillCredit.Text = ""
+        txt_CreditPeriod.Text = ""
 
         ' Each field is read in its own Try so that a missing column, a Nothing cell value
         ' (ToString throws) or an index outside the grid skips only that field. The box then keeps
@@ -231,7 +243,9 @@ Public Class Frm_SalariesVchFormView
         Catch : End Try
         Try
             If TallyDataConn = True Then
+                cb_LedgerName.SelectedIndex = -1
                 cb_LedgerName.SelectedItem = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
+                txt_LedgerName.Text = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
             Else
                 txt_LedgerName.Text = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
             End If
@@ -348,12 +362,19 @@ Public Class Frm_SalariesVchFormView
         End If
         Dim str As String = "Select $Name from Ledger order by $Name"
         Dim cmd As OdbcCommand = New OdbcCommand(str)
-        conn.Open()
-        cmd.Connection = conn
-        Dim dr As OdbcDataReader = cmd.ExecuteReader()
-        While dr.Read()
-            list.Add(dr(0).ToString())
-        End While
+        Dim dr As OdbcDataReader = Nothing
+        Try
+            conn.Open()
+            cmd.Connection = conn
+            dr = cmd.ExecuteReader()
+            While dr.Read()
+                list.Add(dr(0).ToString())
+            End While
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            cmd.Dispose()
+            conn.Dispose()
+        End Try
         Dim second As New List(Of String)
         ' Distinct drops repeated names and keeps the sorted order from the query.
         second.AddRange(list.Distinct())
@@ -369,6 +390,7 @@ Public Class Frm_SalariesVchFormView
             ' Edits on the row being shown are not written back before moving to the previous row.
             Indx = Indx - 1
             LoadFormData(Indx)
+            btn_saveAndNext.Enabled = True
             If Indx = 0 Then btn_Previous.Enabled = False
         Catch ex As Exception
 
@@ -378,9 +400,9 @@ Public Class Frm_SalariesVchFormView
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
-            ' Skips the copy when nothing is selected, so clearing the selection leaves the last
-            ' ledger name in the text box.
-            If cb_LedgerName.SelectedItem <> "" Then
+            ' Skips the copy when nothing or the prompt is selected, so clearing the selection
+            ' leaves the last ledger name in the text box.
+            If cb_LedgerName.SelectedIndex > 0 Then
                 txt_LedgerName.Text = cb_LedgerName.SelectedItem.ToString
             End If
         Catch ex As Exception
