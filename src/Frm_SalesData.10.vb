@@ -19,10 +19,10 @@ Partial Public Class Frm_SalesData
     ''' three; any other value adds none but still opens and closes the ODBC connection.
     ''' </summary>
     Protected Sub GetledgersForSegregated(ByVal Type As String)
+        Dim tconn As OdbcConnection = Nothing
         Try
             ' If IntPtr.Size is neither 4 nor 8, tconn stays Nothing, Open throws, and the outer
             ' catch leaves both grids unchanged.
-            Dim tconn As OdbcConnection = Nothing
             'Little Hack to decide 32 bit or 64 bit Operation System
             If IntPtr.Size = 4 Then
                 tconn = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
@@ -41,6 +41,7 @@ Partial Public Class Frm_SalesData
             While tdr.Read
                 tLst_Of_ledgers.Add(tdr(0).ToString())
             End While
+            tdr.Close()
 
             ' New column objects are made on each call because a column can belong to only one
             ' grid at a time.
@@ -66,6 +67,12 @@ Partial Public Class Frm_SalesData
             CGSTRate1.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
             SGSTRate1.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
             CessRate1.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
+
+            GSTrate1.Items.AddRange(tLst_Of_ledgers.ToArray())
+            IGSTRate1.Items.AddRange(tLst_Of_ledgers.ToArray())
+            CGSTRate1.Items.AddRange(tLst_Of_ledgers.ToArray())
+            SGSTRate1.Items.AddRange(tLst_Of_ledgers.ToArray())
+            CessRate1.Items.AddRange(tLst_Of_ledgers.ToArray())
 
             ' The columns take display positions 1 to 4 (sales, CGST, SGST, cess), next to the
             ' grid's first column. If an Add fails, the catch stops there and the columns already
@@ -109,6 +116,7 @@ Partial Public Class Frm_SalesData
 
             tconn.Close()
         Catch ex As Exception
+            If tconn IsNot Nothing Then tconn.Close()
         End Try
     End Sub
 #End Region
