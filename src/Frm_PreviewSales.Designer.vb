@@ -799,7 +799,7 @@ Partial Class Frm_PreviewSales
         'GSTRegisterationType
         '
         Me.GSTRegisterationType.HeaderText = "GST Registration Type"
-        Me.GSTRegisterationType.Items.AddRange(New Object() {"Unknown", "Compostion", "Consumer", "Regular", "Unregistered"})
+        Me.GSTRegisterationType.Items.AddRange(New Object() {"Unknown", "Composition", "Consumer", "Regular", "Unregistered"})
         Me.GSTRegisterationType.Name = "GSTRegisterationType"
         Me.GSTRegisterationType.Resizable = System.Windows.Forms.DataGridViewTriState.[True]
         Me.GSTRegisterationType.Visible = False

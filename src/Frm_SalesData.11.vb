@@ -96,7 +96,7 @@ Partial Public Class Frm_SalesData
                 Dim ary_gst As New List(Of String)
                 Try
                     ary_gst.Add("Unknown")
-                    ary_gst.Add("Compostion")
+                    ary_gst.Add("Composition")
                     ary_gst.Add("Consumer")
                     ary_gst.Add("Regular")
                     ary_gst.Add("Unregistered")
@@ -720,7 +720,7 @@ Partial Public Class Frm_SalesData
 
                                             If Not Cons_Debit_Amount = "" Then
                                                 Dim res_1 = Convert.ToDouble(Cons_Debit_Amount)
-                                                Dim res_2 = Convert.ToDouble(ary_DebitAmount_ForSum(yu).ToString)
+                                                Dim res_2 = Convert.ToDouble(ary_DebitAmount_ForSum(yu))
 
                                                 Dim res_TOtalSum As Double = res_1 + res_2
                                                 ' i2 is the grid index of the current voucher's
@@ -741,7 +741,7 @@ Partial Public Class Frm_SalesData
 
                                             ElseIf Cons_Debit_Amount = "" Then
                                                 Dim res_1 = Convert.ToDouble(Cons_Credit_Amount)
-                                                Dim res_2 = Convert.ToDouble(ary_CreditAmount_ForSum(yu).ToString)
+                                                Dim res_2 = Convert.ToDouble(ary_CreditAmount_ForSum(yu))
                                                 Dim res_TOtalSum As Double = res_1 + res_2
                                                 obj.dgv_PreviewData.Rows(i2 + yu).Cells("Credit").Value = res_TOtalSum
                                                 ary_CreditAmount_ForSum(yu) = res_TOtalSum

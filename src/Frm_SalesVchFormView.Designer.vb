@@ -749,7 +749,7 @@ Partial Class Frm_SalesVchFormView
         '
         Me.cb_GStRegtype.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cb_GStRegtype.FormattingEnabled = True
-        Me.cb_GStRegtype.Items.AddRange(New Object() {"Unknown", "Compostion", "Consumer", "Regular", "Unregistered"})
+        Me.cb_GStRegtype.Items.AddRange(New Object() {"Unknown", "Composition", "Consumer", "Regular", "Unregistered"})
         Me.cb_GStRegtype.Location = New System.Drawing.Point(439, 130)
         Me.cb_GStRegtype.Name = "cb_GStRegtype"
         Me.cb_GStRegtype.Size = New System.Drawing.Size(197, 21)
