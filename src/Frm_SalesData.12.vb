@@ -28,7 +28,7 @@ Partial Public Class Frm_SalesData
             dt.Columns(col.Name).Caption = col.HeaderText
         Next
 
-        For Each row As DataGridViewRow In dgv_SalesData.Rows
+        For Each row As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow)().ToList()
             Dim dRow As DataRow = dt.NewRow()
             For Each dc As DataColumn In dt.Columns
                 ' SlNo is left unset, so a row that holds only its serial number still reads as
@@ -63,9 +63,10 @@ Partial Public Class Frm_SalesData
         End Try
         Try
             ' An empty grid makes Max throw, and a TrDate cell that cannot convert throws too.
-            ' Either way the Catch leaves the date at Date's default of 1 January 0001. A Nothing
-            ' cell converts to that same minimum date, so it pulls Min down to it.
+            ' Either way the Catch leaves the date at Date's default of 1 January 0001. Empty
+            ' cells are skipped, as "" throws and Nothing would convert to that same minimum date.
             TrEndDate = (From r As DataGridViewRow In dgv_SalesData.Rows
+                         Where Convert.ToString(r.Cells("TrDate").Value) <> ""
                          Select Convert.ToDateTime(r.Cells("TrDate").Value)).Max
         Catch ex As Exception
         End Try
@@ -73,6 +74,7 @@ Partial Public Class Frm_SalesData
             ' The begin date is computed separately from the end date, but the same conversion
             ' failures affect both.
             TrStartDate = (From r As DataGridViewRow In dgv_SalesData.Rows
+                           Where Convert.ToString(r.Cells("TrDate").Value) <> ""
                            Select Convert.ToDateTime(r.Cells("TrDate").Value)).Min
         Catch ex As Exception
         End Try
@@ -285,39 +287,50 @@ Partial Public Class Frm_SalesData
         Dim RoundOffAmountUsingLINQ As Double = 0
 
 
-        ' Round-off and packing charges have no outer Try. An exception from their dt.Compute
-        ' fallback leaves GetStatistics with dgv_Statistics already cleared and still empty.
+        ' Round-off and packing charges follow the same two-level pattern as the columns above.
         Try
-            RoundOffCountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
-                                 Where Convert.ToDouble(r.Cells("RoundOff").Value) <> 0.0
-                                 Select Convert.ToDouble(r.Cells("RoundOff").Value)).Count
+            Try
+                RoundOffCountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
+                                     Where Convert.ToDouble(r.Cells("RoundOff").Value) <> 0.0
+                                     Select Convert.ToDouble(r.Cells("RoundOff").Value)).Count
+            Catch ex As Exception
+                RoundOffCountUsingLINQ = Convert.ToInt32(dt.Compute("COUNT([RoundOff])", "[RoundOff] <> '' "))
+            End Try
         Catch ex As Exception
-            RoundOffCountUsingLINQ = Convert.ToInt32(dt.Compute("COUNT([RoundOff])", "[RoundOff] <> '' "))
         End Try
         Try
-            RoundOffAmountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
-                                  Where Convert.ToDouble(r.Cells("RoundOff").Value) <> 0.0
-                                  Select Convert.ToDouble(r.Cells("RoundOff").Value)).Sum
+            Try
+                RoundOffAmountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
+                                      Where Convert.ToDouble(r.Cells("RoundOff").Value) <> 0.0
+                                      Select Convert.ToDouble(r.Cells("RoundOff").Value)).Sum
+            Catch ex As Exception
+                RoundOffAmountUsingLINQ = Convert.ToInt32(dt.Compute("SUM([RoundOff])", "[RoundOff] <> '' "))
+            End Try
         Catch ex As Exception
-            RoundOffAmountUsingLINQ = Convert.ToInt32(dt.Compute("SUM([RoundOff])", "[RoundOff] <> '' "))
         End Try
         Dim OtherchargesCountUsingLINQ As Integer
         Dim OtherchargesAmountUsingLINQ As Double
 
 
         Try
-            OtherchargesCountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
-                                          Where Convert.ToDouble(r.Cells("PackingCharges").Value) <> 0.0
-                                          Select Convert.ToDouble(r.Cells("PackingCharges").Value)).Count
+            Try
+                OtherchargesCountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
+                                              Where Convert.ToDouble(r.Cells("PackingCharges").Value) <> 0.0
+                                              Select Convert.ToDouble(r.Cells("PackingCharges").Value)).Count
+            Catch ex As Exception
+                OtherchargesCountUsingLINQ = Convert.ToInt32(dt.Compute("COUNT([PackingCharges])", "[PackingCharges] <> '' "))
+            End Try
         Catch ex As Exception
-            OtherchargesCountUsingLINQ = Convert.ToInt32(dt.Compute("COUNT([PackingCharges])", "[PackingCharges] <> '' "))
         End Try
         Try
-            OtherchargesAmountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
-                                           Where Convert.ToDouble(r.Cells("PackingCharges").Value) <> 0.0
-                                           Select Convert.ToDouble(r.Cells("PackingCharges").Value)).Sum
+            Try
+                OtherchargesAmountUsingLINQ = (From r As DataGridViewRow In dgv_SalesData.Rows
+                                               Where Convert.ToDouble(r.Cells("PackingCharges").Value) <> 0.0
+                                               Select Convert.ToDouble(r.Cells("PackingCharges").Value)).Sum
+            Catch ex As Exception
+                OtherchargesAmountUsingLINQ = Convert.ToInt32(dt.Compute("SUM([PackingCharges])", "[PackingCharges] <> '' "))
+            End Try
         Catch ex As Exception
-            OtherchargesAmountUsingLINQ = Convert.ToInt32(dt.Compute("SUM([PackingCharges])", "[PackingCharges] <> '' "))
         End Try
 
         Dim Ledger_1_CountUsingLINQ As Integer
