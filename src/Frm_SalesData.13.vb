@@ -90,7 +90,7 @@ Partial Public Class Frm_SalesData
                 dt1.Columns(column.Name).Caption = column.HeaderText
             End If
         Next
-        For Each dgvr As DataGridViewRow In dgv_SalesData.Rows
+        For Each dgvr As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow)().ToList()
             dr = dt1.NewRow()
             dr2 = dt2.NewRow()
             For Each column As DataColumn In dt1.Columns
@@ -113,6 +113,7 @@ Partial Public Class Frm_SalesData
                 ' Blank rows are removed from the grid itself, not only kept out of dt1, because
                 ' TotNum, the dates and every count and sum below are read from the grid.
                 dgv_SalesData.Rows.RemoveAt(dgvr.Index())
+                SrvNum = SrvNum + 1
             Else
                 ' Only non-blank rows reach dt1, so the Compute fallbacks work on the same rows as
                 ' the grid queries.
@@ -274,7 +275,7 @@ Partial Public Class Frm_SalesData
             Try 'Function Lambda Expression added for extracting sum from DGV 
                 SumCredits = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
             Catch ex As Exception
-                SumCredits = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Sales' "))
+                SumCredits = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Sales" AndAlso IsNumeric(row("CreditAmount")) Select Convert.ToDouble(row("CreditAmount"))).Sum
             End Try
         Catch ex As Exception
         End Try
@@ -296,7 +297,7 @@ Partial Public Class Frm_SalesData
                 Try 'Function Lambda Expression added for extracting sum from DGV
                     SumPurchases = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
                 Catch ex As Exception
-                    SumPurchases = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Purchase' "))
+                    SumPurchases = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Purchase" AndAlso IsNumeric(row("CreditAmount")) Select Convert.ToDouble(row("CreditAmount"))).Sum
                 End Try
             Catch ex As Exception
             End Try
@@ -315,7 +316,7 @@ Partial Public Class Frm_SalesData
                 Try 'Function Lambda Expression added for extracting sum from DGV
                     SumSalesReturn = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
                 Catch ex As Exception
-                    SumSalesReturn = Convert.ToInt32(dt1.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Credit Note' "))
+                    SumSalesReturn = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Credit Note" AndAlso IsNumeric(row("CreditAmount")) Select Convert.ToDouble(row("CreditAmount"))).Sum
                 End Try
             Catch ex As Exception
             End Try
