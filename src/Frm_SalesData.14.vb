@@ -55,14 +55,18 @@ Partial Public Class Frm_SalesData
             Dim Str As String = "Select $Name From ListofAllLedgers where " & strQuerryCriteria & ""
             Dim CMD As OdbcCommand = New OdbcCommand(Str)
 
-            Dim RDR As OdbcDataReader
-            ODCon.Open()
-            CMD.Connection = ODCon
-            RDR = CMD.ExecuteReader()
-            While (RDR.Read())
-                ResultLedger.Add(RDR(0).ToString())
-            End While
-            ODCon.Close()
+            Dim RDR As OdbcDataReader = Nothing
+            Try
+                ODCon.Open()
+                CMD.Connection = ODCon
+                RDR = CMD.ExecuteReader()
+                While (RDR.Read())
+                    ResultLedger.Add(RDR(0).ToString())
+                End While
+            Finally
+                If RDR IsNot Nothing Then RDR.Close()
+                ODCon.Close()
+            End Try
             ' In the CGST/SGST grid, column 1 fills lstGST, 2 fills lstCGST, 3 fills lstSGST and 4
             ' fills lstCess. Column 0 gets no dropdown.
             If Type = "CGST" Then
@@ -73,6 +77,7 @@ Partial Public Class Frm_SalesData
 
                 ElseIf ColIndex = 1 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstGST.Clear()
                     For j = 0 To dgv_SegrgatedDataCGSTSGST.Rows.Count - 1
                         ' Every cell in the active column must be a DataGridViewComboBoxCell.
                         ' Otherwise the cast throws and control passes to the Catch.
@@ -82,37 +87,40 @@ Partial Public Class Frm_SalesData
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstGST.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstGST.Add(ResultLedger.Item(x))
                         Next
                     Next
                 ElseIf ColIndex = 2 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstCGST.Clear()
                     For j = 0 To dgv_SegrgatedDataCGSTSGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataCGSTSGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstCGST.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstCGST.Add(ResultLedger.Item(x))
                         Next
                     Next
                 ElseIf ColIndex = 3 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstSGST.Clear()
                     For j = 0 To dgv_SegrgatedDataCGSTSGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataCGSTSGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstSGST.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstSGST.Add(ResultLedger.Item(x))
                         Next
                     Next
                 ElseIf ColIndex = 4 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstCess.Clear()
                     For j = 0 To dgv_SegrgatedDataCGSTSGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataCGSTSGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstCess.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstCess.Add(ResultLedger.Item(x))
                         Next
                     Next
                 End If
@@ -127,32 +135,35 @@ Partial Public Class Frm_SalesData
 
                 ElseIf ColIndex = 1 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstGSTIGST.Clear()
                     For j = 0 To dgv_SegrgatedDataIGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataIGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstGSTIGST.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstGSTIGST.Add(ResultLedger.Item(x))
                         Next
                     Next
                 ElseIf ColIndex = 2 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstIGST.Clear()
                     For j = 0 To dgv_SegrgatedDataIGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataIGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstIGST.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstIGST.Add(ResultLedger.Item(x))
                         Next
                     Next
                 ElseIf ColIndex = 3 Then
                     Dim col As New DataGridViewComboBoxCell
+                    lstIGSTCess.Clear()
                     For j = 0 To dgv_SegrgatedDataIGST.Rows.Count - 1
                         col = CType(dgv_SegrgatedDataIGST.Rows(j).Cells(ColIndex), DataGridViewComboBoxCell)
                         col.Items.Clear()
                         For x = 0 To ResultLedger.Count - 1
                             col.Items.Add(ResultLedger.Item(x))
-                            lstIGSTCess.Add(ResultLedger.Item(x))
+                            If j = 0 Then lstIGSTCess.Add(ResultLedger.Item(x))
                         Next
                     Next
                 End If
@@ -162,6 +173,7 @@ Partial Public Class Frm_SalesData
         Catch ex As Exception
             ' Any failure still stops the progress bar.
             EndProgressBar()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
         EndProgressBar()
