@@ -30,7 +30,7 @@ Partial Public Class Frm_SalesData
             End If
             ' In every check below, the placeholder item "----Select the column----" counts as no
             ' selection.
-            If cb_SelectDate.SelectedItem.ToString() = "" Or cb_SelectDate.SelectedItem = Nothing Or cb_SelectDate.SelectedItem = "----Select the column----" Then
+            If cb_SelectDate.SelectedItem = Nothing OrElse cb_SelectDate.SelectedItem.ToString() = "" OrElse cb_SelectDate.SelectedItem = "----Select the column----" Then
                 MessageBox.Show("Please select the Date Column.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -62,7 +62,7 @@ Partial Public Class Frm_SalesData
                         Exit Sub
                     End If
                 End If
-                If cb_CCDebit.SelectedItem = Nothing Or cb_CCDebit.SelectedItem = "----Select the column----" Then
+                If Chk_Dr_Amt_as_CC_DR.Checked = False AndAlso (cb_CCDebit.SelectedItem = Nothing Or cb_CCDebit.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_CCDebit, "Select the Cost Centre Debit column name.")
                     Exit Sub
                 ElseIf cb_CCCredit.SelectedItem = Nothing Or cb_CCCredit.SelectedItem = "----Select the column----" Then
@@ -231,7 +231,7 @@ Partial Public Class Frm_SalesData
                                 Exit Sub
                             End If
                             For Each _row As DataGridViewRow In dgv_SegrgatedDataCGSTSGST.Rows
-                                If _row.Cells("GSTSalesLedger").Value.ToString() = "" Or _row.Cells("CGSTRateLedger").Value.ToString() = "" Or _row.Cells("SGSTRateLedger").Value.ToString() = "" Then
+                                If Not _row.IsNewRow AndAlso (Convert.ToString(_row.Cells("GSTSalesLedger").Value) = "" Or Convert.ToString(_row.Cells("CGSTRateLedger").Value) = "" Or Convert.ToString(_row.Cells("SGSTRateLedger").Value) = "") Then
                                     MessageBox.Show("CGST/SGST Ledger name cells cannot be empty.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     Exit Sub
                                 End If
@@ -246,7 +246,7 @@ Partial Public Class Frm_SalesData
                                 Exit Sub
                             End If
                             For Each _row As DataGridViewRow In dgv_SegrgatedDataIGST.Rows
-                                If _row.Cells("GSTSalesLedger").Value.ToString() = "" Or _row.Cells("IGSTRateLedger").Value.ToString() = "" Then
+                                If Not _row.IsNewRow AndAlso (Convert.ToString(_row.Cells("GSTSalesLedger").Value) = "" Or Convert.ToString(_row.Cells("IGSTRateLedger").Value) = "") Then
                                     MessageBox.Show("IGST Ledger name cells cannot be empty.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     Exit Sub
                                 End If
@@ -265,7 +265,8 @@ Partial Public Class Frm_SalesData
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show("Could not save configuration. Please check selected fields.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
@@ -524,50 +525,52 @@ Partial Public Class Frm_SalesData
                         SelectGSTLedgername = "Manual"
                         ' Manual rows mode stores only the five amount column names. No ledger
                         ' names are taken from the grids.
-                        MultiRowManualGSTAmount = cb_GSTSalesAmt2.SelectedItem.ToString()
-                        MultiRowManualIGSTAmount = cb_IGSTAmt2.SelectedItem.ToString()
-                        MultiRowManualCGSTAmount = cb_CGSTAmt2.SelectedItem.ToString()
-                        MultiRowManualSGSTAmount = cb_SGSTAmt2.SelectedItem.ToString()
-                        MultiRowManualCessAmount = cb_CessAmt2.SelectedItem.ToString()
+                        MultiRowManualGSTAmount = Convert.ToString(cb_GSTSalesAmt2.SelectedItem)
+                        MultiRowManualIGSTAmount = Convert.ToString(cb_IGSTAmt2.SelectedItem)
+                        MultiRowManualCGSTAmount = Convert.ToString(cb_CGSTAmt2.SelectedItem)
+                        MultiRowManualSGSTAmount = Convert.ToString(cb_SGSTAmt2.SelectedItem)
+                        MultiRowManualCessAmount = Convert.ToString(cb_CessAmt2.SelectedItem)
                     Else
                         SelectGSTLedgername = "Auto"
                         ' Auto rows mode reads the same five amount combo boxes but saves them
                         ' into the MultiRowAuto* fields, together with the ledger lists built from
                         ' the grids.
-                        MultiRowAutoGSTAmount = cb_GSTSalesAmt2.SelectedItem.ToString()
-                        MultiRowAutoIGSTAmount = cb_IGSTAmt2.SelectedItem.ToString()
-                        MultiRowAutoCGSTAmount = cb_CGSTAmt2.SelectedItem.ToString()
-                        MultiRowAutoSGSTAmount = cb_SGSTAmt2.SelectedItem.ToString()
-                        MultiRowAutoCessAmount = cb_CessAmt2.SelectedItem.ToString()
+                        MultiRowAutoGSTAmount = Convert.ToString(cb_GSTSalesAmt2.SelectedItem)
+                        MultiRowAutoIGSTAmount = Convert.ToString(cb_IGSTAmt2.SelectedItem)
+                        MultiRowAutoCGSTAmount = Convert.ToString(cb_CGSTAmt2.SelectedItem)
+                        MultiRowAutoSGSTAmount = Convert.ToString(cb_SGSTAmt2.SelectedItem)
+                        MultiRowAutoCessAmount = Convert.ToString(cb_CessAmt2.SelectedItem)
                         'splitting the CGST/SGST column
-                        MultiRowCGSTSGSTRateCol = cb_ColumnToSegragateCGSTSGST.SelectedItem.ToString()
+                        MultiRowCGSTSGSTRateCol = Convert.ToString(cb_ColumnToSegragateCGSTSGST.SelectedItem)
                         ' Each grid row adds "*" plus its ledger name, and TrimStart then drops
                         ' the leading separator. For example, GST sales ledgers "Sales 5%" and
                         ' "Sales 18%" give "*Sales 5%*Sales 18%", which is saved as "Sales
                         ' 5%*Sales 18%". All four lists are appended in one pass, in grid row
                         ' order.
                         For i = 0 To dgv_SegrgatedDataCGSTSGST.Rows.Count - 1
+                            If dgv_SegrgatedDataCGSTSGST.Rows(i).IsNewRow Then Continue For
                             MultiRowGSTLedgerNames = MultiRowGSTLedgerNames + "*" + dgv_SegrgatedDataCGSTSGST.Rows(i).Cells("GSTSalesLedger").Value.ToString()
                             MultiRowCGSTLedgerNames = MultiRowCGSTLedgerNames + "*" + dgv_SegrgatedDataCGSTSGST.Rows(i).Cells("CGSTRateLedger").Value.ToString()
                             MultiRowSGSTLedgerNames = MultiRowSGSTLedgerNames + "*" + dgv_SegrgatedDataCGSTSGST.Rows(i).Cells("SGSTRateLedger").Value.ToString()
-                            MultiRowCessLedgerNames = MultiRowCessLedgerNames + "*" + dgv_SegrgatedDataCGSTSGST.Rows(i).Cells("CessLedger").Value.ToString()
+                            MultiRowCessLedgerNames = MultiRowCessLedgerNames + "*" + Convert.ToString(dgv_SegrgatedDataCGSTSGST.Rows(i).Cells("CessLedger").Value)
                         Next
-                        MultiRowGSTLedgerNames = MultiRowGSTLedgerNames.TrimStart("*")
-                        MultiRowCGSTLedgerNames = MultiRowCGSTLedgerNames.TrimStart("*")
-                        MultiRowSGSTLedgerNames = MultiRowSGSTLedgerNames.TrimStart("*")
-                        MultiRowCessLedgerNames = MultiRowCessLedgerNames.TrimStart("*")
+                        MultiRowGSTLedgerNames = If(MultiRowGSTLedgerNames, "").TrimStart("*")
+                        MultiRowCGSTLedgerNames = If(MultiRowCGSTLedgerNames, "").TrimStart("*")
+                        MultiRowSGSTLedgerNames = If(MultiRowSGSTLedgerNames, "").TrimStart("*")
+                        MultiRowCessLedgerNames = If(MultiRowCessLedgerNames, "").TrimStart("*")
 
-                        MultiRowIGSTRateCol = cb_ColumnToSegragateIGST.SelectedItem.ToString()
+                        MultiRowIGSTRateCol = Convert.ToString(cb_ColumnToSegragateIGST.SelectedItem)
                         ' The IGST grid uses the same scheme. For each row, its GST sales ledger,
                         ' IGST ledger and cess ledger are joined with "*".
                         For i = 0 To dgv_SegrgatedDataIGST.Rows.Count - 1
+                            If dgv_SegrgatedDataIGST.Rows(i).IsNewRow Then Continue For
                             MultiRowIGSTGSTLedgerNames = MultiRowIGSTGSTLedgerNames + "*" + dgv_SegrgatedDataIGST.Rows(i).Cells("GSTSalesLedger").Value.ToString()
                             MultiRowIGSTLedgerNames = MultiRowIGSTLedgerNames + "*" + dgv_SegrgatedDataIGST.Rows(i).Cells("IGSTRateLedger").Value.ToString()
-                            MultiRowIGSTCessLedgerNames = MultiRowIGSTCessLedgerNames + "*" + dgv_SegrgatedDataIGST.Rows(i).Cells("CessLedger").Value.ToString()
+                            MultiRowIGSTCessLedgerNames = MultiRowIGSTCessLedgerNames + "*" + Convert.ToString(dgv_SegrgatedDataIGST.Rows(i).Cells("CessLedger").Value)
                         Next
-                        MultiRowIGSTGSTLedgerNames = MultiRowIGSTGSTLedgerNames.TrimStart("*")
-                        MultiRowIGSTLedgerNames = MultiRowIGSTLedgerNames.TrimStart("*")
-                        MultiRowIGSTCessLedgerNames = MultiRowIGSTCessLedgerNames.TrimStart("*")
+                        MultiRowIGSTGSTLedgerNames = If(MultiRowIGSTGSTLedgerNames, "").TrimStart("*")
+                        MultiRowIGSTLedgerNames = If(MultiRowIGSTLedgerNames, "").TrimStart("*")
+                        MultiRowIGSTCessLedgerNames = If(MultiRowIGSTCessLedgerNames, "").TrimStart("*")
 
                     End If
 
@@ -899,7 +902,7 @@ Partial Public Class Frm_SalesData
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show("Could not save configuration. Please check selected fields.")
         End Try
 
     End Sub
