@@ -243,12 +243,13 @@ Partial Public Class Frm_SalesData
                     ' appended to the SELECT starts at index 89.
                     fntype = r.Item(88).ToString()
                 End While
-                ' The connection is closed on both paths. If the query or a read fails, the Catch
-                ' swallows the error and filling continues with whatever was read so far, possibly
-                ' nothing.
+                ' The connection is closed on both paths. A failed query is passed on to the outer
+                ' Catch, which reports it. Any other failure is swallowed and filling continues
+                ' with whatever was read so far, possibly nothing.
                 j2tcon.Close()
             Catch ex As Exception
                 j2tcon.Close()
+                If TypeOf ex Is OleDbException Then Throw
             End Try
 
             ' With no matching row CompanyName is Nothing, which shows as an empty text box.
@@ -394,7 +395,7 @@ Partial Public Class Frm_SalesData
                         chk_roundoffAsHeader.Checked = True
                         cb_roundoffAmt.SelectedItem = RoundoffAMt
                     ElseIf roundoffOpt = "Manual" Then
-                        txt_RoundOffLedger.Text = DiscAmt
+                        txt_RoundOffLedger.Text = RoundoffAMt
                     End If
                     cb_roundoffAmt.SelectedItem = Roundoff
                 Catch ex As Exception
@@ -551,31 +552,11 @@ Partial Public Class Frm_SalesData
 
                     If MultiRowEntryType = "Manual" Then
                         rb_ManualEntry.Checked = True
-                        Dim rowc As Integer = 0
-
-                        For rowc = 0 To dgv_MutlipleColumnsEntry.Rows.Count - 1
-
-                            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = "GST" Then
-                                MultiColManualGSTAmount = MultiColManualGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(rowc).Cells("GST").Value
-
-                            End If
-                            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = "IGST" Then
-                                MultiColManualIGSTAmount = MultiColManualIGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(rowc).Cells("IGST").Value
-
-                            End If
-                            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = "CGST" Then
-                                MultiColManualCGSTAmount = MultiColManualCGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(rowc).Cells("CGST").Value
-
-                            End If
-                            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = "SGST" Then
-                                MultiColManualSGSTAmount = MultiColManualSGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(rowc).Cells("SGST").Value
-
-                            End If
-                            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = "Cess" Then
-                                MultiColManualCessAmount = MultiColManualCessAmount & "*" & dgv_MutlipleColumnsEntry.Rows(rowc).Cells("Cess").Value
-
-                            End If
-                        Next
+                        FillMultiColManualAmounts("GST Sales Amt", MultiColManualGSTAmount)
+                        FillMultiColManualAmounts("IGST Amt", MultiColManualIGSTAmount)
+                        FillMultiColManualAmounts("CGST Amt", MultiColManualCGSTAmount)
+                        FillMultiColManualAmounts("SGST Amt", MultiColManualSGSTAmount)
+                        FillMultiColManualAmounts("Cess Amt", MultiColManualCessAmount)
 
                     ElseIf MultiRowEntryType = "Auto" Then
                         rb_AutoEntry.Checked = True
@@ -810,7 +791,7 @@ Partial Public Class Frm_SalesData
 
             End Try
             Try
-                cb_LedgerItem.SelectedItem = Rate
+                cb_LedgerItem.SelectedItem = ItmLedger
             Catch ex As Exception
 
             End Try
@@ -820,7 +801,7 @@ Partial Public Class Frm_SalesData
 
             End Try
             Try
-                cb_Rate.SelectedItem = ItmLedger
+                cb_Rate.SelectedItem = Rate
             Catch ex As Exception
 
             End Try
@@ -852,8 +833,21 @@ Partial Public Class Frm_SalesData
             End Try
             GlobalVariable1.EndPrb()
         Catch ex As Exception
-
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    ' Writes the "*"-joined saved amount columns, in order, to the grid rows of the given AmountType.
+    Private Sub FillMultiColManualAmounts(amountType As String, saved As String)
+        Dim parts As String() = (saved & "").Split("*"c)
+        Dim part As Integer = 0
+        For rowc As Integer = 0 To dgv_MutlipleColumnsEntry.Rows.Count - 1
+            If dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountType").Value = amountType Then
+                part += 1
+                If part < parts.Length Then dgv_MutlipleColumnsEntry.Rows(rowc).Cells("AmountColumns").Value = parts(part)
+            End If
+        Next
     End Sub
 
 End Class
