@@ -467,21 +467,20 @@ Partial Public Class Frm_SalesData
     End Sub
 
     Private Sub chk_OthersOption_CheckedChanged(sender As Object, e As EventArgs) Handles chk_OthersOption.CheckedChanged
-        If chk_SGSTOption.Checked = True Then
+        If chk_OthersOption.Checked = True Then
             chk_CessAsHeader.Checked = False
-            txt_SGSTLedger.Visible = False
-            cb_SGSTLedger.Visible = True
+            txt_CessLedger.Visible = False
             cb_CessLedger.Visible = True
             cb_CessLedger.Enabled = True
         Else
-            txt_SGSTLedger.Visible = True
-            cb_SGSTLedger.Visible = False
+            txt_CessLedger.Visible = True
+            cb_CessLedger.Visible = False
         End If
     End Sub
 
     Private Sub chk_CessAsHeader_CheckedChanged(sender As Object, e As EventArgs) Handles chk_CessAsHeader.CheckedChanged
         If chk_CessAsHeader.Checked = True Then
-            chk_SGSTOption.Checked = False
+            chk_OthersOption.Checked = False
             txt_CessLedger.Enabled = False
             cb_CessLedger.Enabled = False
         Else
