@@ -45,7 +45,7 @@ Partial Public Class Frm_SalesData
             TabControl1.SelectedTab = TabPage3
             btn_FillData.Visible = True
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -209,17 +209,16 @@ Partial Public Class Frm_SalesData
         Dim FRM_GSTFillno As New Frm_SalesData
         FRM_GSTFillno.ShowDialog()
 
-        ' Every combo here must have a selection. SelectedItem is Nothing otherwise, ToString then
-        ' throws, and this handler has no Try.
-        GlobalVariable1.SlPur_Mul_Date = cb_SelectDate.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_VchNo = cb_VchNumber.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_VchType = cb_VchType.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_Lednme = cb_LedgerName.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_SalesCol = cb_CrAmt.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_IGST = cb_IGSTLedger.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_CGST = cb_CGSTLedger.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_SGST = cb_SGSTLedger.SelectedItem.ToString()
-        GlobalVariable1.SlPur_Mul_Cess = cb_CessLedger.SelectedItem.ToString()
+        ' A combo without a selection gives "".
+        GlobalVariable1.SlPur_Mul_Date = Convert.ToString(cb_SelectDate.SelectedItem)
+        GlobalVariable1.SlPur_Mul_VchNo = Convert.ToString(cb_VchNumber.SelectedItem)
+        GlobalVariable1.SlPur_Mul_VchType = Convert.ToString(cb_VchType.SelectedItem)
+        GlobalVariable1.SlPur_Mul_Lednme = Convert.ToString(cb_LedgerName.SelectedItem)
+        GlobalVariable1.SlPur_Mul_SalesCol = Convert.ToString(cb_CrAmt.SelectedItem)
+        GlobalVariable1.SlPur_Mul_IGST = Convert.ToString(cb_IGSTLedger.SelectedItem)
+        GlobalVariable1.SlPur_Mul_CGST = Convert.ToString(cb_CGSTLedger.SelectedItem)
+        GlobalVariable1.SlPur_Mul_SGST = Convert.ToString(cb_SGSTLedger.SelectedItem)
+        GlobalVariable1.SlPur_Mul_Cess = Convert.ToString(cb_CessLedger.SelectedItem)
 
     End Sub
 
