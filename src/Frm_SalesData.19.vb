@@ -16,6 +16,7 @@ Partial Public Class Frm_SalesData
             Dim LastColumn As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             Dim rowVal As Integer = 1
+            Dim FirstHeaderColumn As Integer = 0
 
             For i = 1 To LastColumn
                 Try
@@ -23,6 +24,7 @@ Partial Public Class Frm_SalesData
                     ' RowValues gets only the non-empty header texts, in column order, added after
                     ' whatever it already holds.
                     RowValues.Add(Globals.ThisAddIn.Application.ActiveSheet.Cells(rowVal, i).Value.ToString)
+                    If FirstHeaderColumn = 0 Then FirstHeaderColumn = i
                 Catch ex As Exception
                 End Try
             Next
@@ -34,9 +36,9 @@ Partial Public Class Frm_SalesData
 
                 'Check if current worksheet is in the selection list, ifnot activate next worksheet.
                 For x As Integer = 0 To GlobalVariable1.ListOfSelectedItems.Count - 1
-                    ' The sheet that is already active is not searched for headers. It is
-                    ' converted using the starting sheet's used-range row and column counts
-                    ' instead.
+                    ' The sheet that is already active is the one the headers were read from.
+                    ' It is not searched for headers but converted from its header row and
+                    ' first header column.
                     If Globals.ThisAddIn.Application.ActiveSheet.Name <> GlobalVariable1.ListOfSelectedItems(x).ToString Then
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ListOfSelectedItems(x).ToString).Activate
                         ' The range covers only column A, from row 1 down to the last filled cell,
@@ -46,24 +48,21 @@ Partial Public Class Frm_SalesData
                                                                        Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").
                                                                                          End(Excel.XlDirection.xlUp))
                         ' Matches the whole cell value exactly. If nothing matches, Find returns
-                        ' Nothing, and reading Column below throws into the outer Catch, which
-                        ' stops all remaining items.
+                        ' Nothing and the sheet is skipped.
                         Dim FindFirstColumn = objRange.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                        If FindFirstColumn Is Nothing Then Continue For
                         Dim LastColumnForSelectedWorksheet As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                         Dim FindFirstColumnv = FindFirstColumn.Column
                         Dim FindFirstRow = FindFirstColumn.Row
 
-                        Dim booSearchRowForAllColumns As Boolean = False
+                        Dim booSearchRowForAllColumns As Boolean = True
                         For j As Integer = FindFirstColumnv To LastColumnForSelectedWorksheet
                             Try
                                 Dim ReturnAllCellVal = Globals.ThisAddIn.Application.ActiveSheet.Cells(FindFirstRow, j)
 
-                                ' The flag is overwritten for each cell and empty cells are
-                                ' skipped, so only the last non-empty cell in the header row
-                                ' decides it.
-                                If RowValues.Contains(ReturnAllCellVal.Value.ToString) = True Then
-                                    booSearchRowForAllColumns = True
-                                Else
+                                ' Empty cells are skipped; any non-empty cell in the header row
+                                ' that is not a reference header clears the flag.
+                                If RowValues.Contains(ReturnAllCellVal.Value.ToString) = False Then
                                     booSearchRowForAllColumns = False
                                 End If
                             Catch ex As Exception
@@ -82,9 +81,9 @@ Partial Public Class Frm_SalesData
 
                     Else
                         If Me.chk_RemoveUnwantedRows.Checked = True Then
-                            Me.Remove_Empty_Rows_Mulitple(LastRow)
+                            Me.Remove_Empty_Rows_Mulitple(rowVal)
                         End If
-                        Me.convertData_Multiple(LastRow, LastColumn)
+                        Me.convertData_Multiple(rowVal, FirstHeaderColumn)
 
                     End If
                 Next
@@ -120,15 +119,16 @@ Partial Public Class Frm_SalesData
 
 
                         For x1 As Integer = 0 To lstWrkBk.Count - 1
-                            ' In a newly activated workbook, the sheet that comes up active is
-                            ' skipped entirely.
-                            If Globals.ThisAddIn.Application.ActiveSheet.Name <> lstWrkBk(x1).ToString Then
+                            ' In a newly activated workbook, every listed sheet, including the one
+                            ' that comes up active, is activated and checked.
+                            If Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(lstWrkBk(x1).ToString) IsNot Nothing Then
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(lstWrkBk(x1).ToString).Activate
                                 Dim objRange As Excel.Range =
                                Globals.ThisAddIn.Application.ActiveSheet.Range("A" & "1",
                                                                                Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").
                                                                                          End(Excel.XlDirection.xlUp))
                                 Dim FindFirstColumn = objRange.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                If FindFirstColumn Is Nothing Then Continue For
                                 Dim LastColumnForSelectedWorksheet As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim FindFirstColumnv = FindFirstColumn.Column
                                 Dim FindFirstRow = FindFirstColumn.Row
@@ -180,9 +180,8 @@ Partial Public Class Frm_SalesData
 
 
                         For x1 As Integer = 0 To lstWrkBk.Count - 1
-                            ' Unlike the branch for other workbooks, the already-active sheet is
-                            ' converted here, using the starting sheet's used-range row and column
-                            ' counts.
+                            ' The already-active sheet is the one the headers were read from, so
+                            ' it is converted here from its header row and first header column.
                             If Globals.ThisAddIn.Application.ActiveSheet.Name <> lstWrkBk(x1).ToString Then
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(lstWrkBk(x1).ToString).Activate
                                 Dim objRange As Excel.Range =
@@ -190,6 +189,7 @@ Partial Public Class Frm_SalesData
                                                                                Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").
                                                                                          End(Excel.XlDirection.xlUp))
                                 Dim FindFirstColumn = objRange.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                If FindFirstColumn Is Nothing Then Continue For
                                 Dim LastColumnForSelectedWorksheet As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim FindFirstColumnv = FindFirstColumn.Column
                                 Dim FindFirstRow = FindFirstColumn.Row
@@ -217,8 +217,11 @@ Partial Public Class Frm_SalesData
                                 End If
 
                             Else
+                                If chk_RemoveUnwantedRows.Checked = True Then
+                                    Me.Remove_Empty_Rows_Mulitple(rowVal)
+                                End If
                                 'Call proceedure toconvert bank statement into funnel format.
-                                Me.convertData_Multiple(LastRow, LastColumn)
+                                Me.convertData_Multiple(rowVal, FirstHeaderColumn)
                             End If
                         Next
                     End If
