@@ -49,6 +49,7 @@ Partial Public Class Frm_SalesData
                 ' column number because a whole row starts at column A.
                 CellRowNo = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRow), 0)
             Catch exe As Exception
+                System.Windows.Forms.MessageBox.Show("The selected date column was not found in the header row.", "T-CAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 
             End Try
             Getcolno = CellRowNo
@@ -107,6 +108,7 @@ Partial Public Class Frm_SalesData
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             Globals.ThisAddIn.Application.DisplayAlerts = False
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = False
