@@ -137,7 +137,7 @@ Partial Public Class Frm_SalesData
             Dim objArray As New List(Of String)
             totalDateRow += 1
 
-            For r As Integer = 2 To totalRowCount
+            For r As Integer = totalDateRow To totalRowCount
                 objArray.Clear()
                 For i As Integer = 1 To ColumnCount
 
