@@ -83,6 +83,7 @@ Partial Public Class Frm_SalesData
                     myconn.Close()
                 Catch ex As Exception
                     myconn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 myconn.Close()
 
