@@ -114,6 +114,7 @@ Partial Public Class Frm_SalesData
                 Dim DateColumnText As String = Nothing
                 Dim counter As Integer = 0
                 For j As Integer = 1 To columnCount
+                    ColumnStr1 = ""
                     Try
                         ' Headers are in row 1 and are lower-cased so matching ignores case.
                         ColumnStr1 = LCase(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value.ToString)
