@@ -18,6 +18,7 @@ Partial Public Class Frm_SalesData
             ' A recordset that is at BOF and EOF at once holds no rows.
             If (((rs.BOF) And (rs.EOF))) Then
                 MessageBox.Show("No Records met the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                rs.Close()
             Else
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -39,12 +40,16 @@ Partial Public Class Frm_SalesData
                         Globals.ThisAddIn.Application.ActiveSheet.Name = copySheetName
                         TempSheetName = OriginalSheetName
                     Catch ex As Exception
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("ExtFlds")
+                        Try
+                            Globals.ThisAddIn.Application.ActiveSheet.Name = ListOfSheetNames("ExtFlds")
+                        Catch
+                        End Try
                         TempSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                     End Try
                     AddToNewSheet(rs)
                 Catch ex As Exception
                 End Try
+                rs.Close()
                 DeletedShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
@@ -98,6 +103,7 @@ Partial Public Class Frm_SalesData
                     ' returned unopened.
                     rs.Open(strSQL, strOLEDBProvider, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                 Catch
+                    MessageBox.Show(PRISAREX_Err_Msg, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Catch ex As Exception
                 MessageBox.Show(PRISAREX_Err_Msg, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -175,6 +181,7 @@ Partial Public Class Frm_SalesData
             ' The opened workbook becomes active, so the loop below lists its sheets.
             Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
             Try
+                cb_worksheets.Items.Clear()
                 For Each sh In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
                     cb_worksheets.Items.Add(sh.Name)
                 Next
