@@ -866,7 +866,10 @@ Partial Public Class Frm_SalesData
                 'This section is in charge of finding the Text that you want.
 
 
-                If sSearchString7.Contains(LCase("SGST")) And sSearchString7.Contains(LCase("Amount")) Or sSearchString7.Contains(LCase("SGST")) And sSearchString7.Contains(LCase("Amt")) Or sSearchString7.Contains(LCase("SGST")) Then
+                If sSearchString7.Contains(LCase("Discount")) Then
+                    'Set the combo box to the following item
+                    'Specify the position of the combo box item you want.
+                    cb_discountAmt.SelectedIndex = n
 
 
                     'Exits the for loop since it already found the Text.
