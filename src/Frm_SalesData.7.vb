@@ -62,9 +62,9 @@ Partial Public Class Frm_SalesData
 
                 ' Each test that matches takes a new row, so a name matching several tests fills
                 ' several rows. "Taxable IGST" gives one Sales row and one IGST row. Going past
-                ' the last row throws and stops the fill.
+                ' the last row adds a new row.
                 If cmbColumns.Items(I).ToString.Contains("Taxable") Or cmbColumns.Items(I).ToString.Contains("Sales") Or cmbColumns.Items(I).ToString.Contains("sales") Or cmbColumns.Items(I).ToString.Contains("Sale") Or cmbColumns.Items(I).ToString.Contains("sale") Then
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "GST Sales Amt"
 
@@ -72,7 +72,7 @@ Partial Public Class Frm_SalesData
                 ' Names containing "sale" are left to the Sales test, e.g. "Sales IGST" gets only
                 ' a Sales row.
                 If str.Contains("sale") = False And str.Contains("igst") Then
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "IGST Amt"
@@ -80,7 +80,7 @@ Partial Public Class Frm_SalesData
                 End If
                 If str.Contains("sale") = False And str.Contains("cgst") Then
 
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
@@ -88,7 +88,7 @@ Partial Public Class Frm_SalesData
 
                 End If
                 If str.Contains("sale") = False And str.Contains("sgst") Then
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
@@ -97,7 +97,7 @@ Partial Public Class Frm_SalesData
                 End If
                 If cmbColumns.Items(I).ToString.Contains("Cess") Or cmbColumns.Items(I).ToString.Contains("Others") Then
 
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "Cess Amt"
@@ -106,7 +106,7 @@ Partial Public Class Frm_SalesData
                 ' "Round" alone also covers "Round-Off", so such a name still takes one row.
                 If cmbColumns.Items(I).ToString.Contains("Round-Off") Or cmbColumns.Items(I).ToString.Contains("Round") Then
 
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "Round-Off Amt"
@@ -114,7 +114,7 @@ Partial Public Class Frm_SalesData
                 End If
                 If cmbColumns.Items(I).ToString.Contains("Discount") Or cmbColumns.Items(I).ToString.Contains("discount") Then
 
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "Discount Amt"
@@ -122,7 +122,7 @@ Partial Public Class Frm_SalesData
                 End If
                 If cmbColumns.Items(I).ToString.Contains("PackingCharges") Or cmbColumns.Items(I).ToString.Contains("Packing Charges") Or cmbColumns.Items(I).ToString.Contains("Packing Charge") Then
 
-                    irowCount = irowCount + 1
+                    irowCount = NextTagRow(irowCount)
 
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountColumns").Value = cmbColumns.Items(I).ToString
                     dgv_MutlipleColumnsEntry.Rows(irowCount).Cells("AmountType").Value = "Packing/OtherCharges Amt"
@@ -135,6 +135,11 @@ Partial Public Class Frm_SalesData
 
         End Try
     End Sub
+    Private Function NextTagRow(ByVal irowCount As Integer) As Integer
+        irowCount = irowCount + 1
+        If irowCount >= dgv_MutlipleColumnsEntry.Rows.Count - If(dgv_MutlipleColumnsEntry.AllowUserToAddRows, 1, 0) Then dgv_MutlipleColumnsEntry.Rows.Add()
+        Return irowCount
+    End Function
     Private Sub rb_Activesheet_CheckedChanged(sender As Object, e As EventArgs) Handles rb_Activesheet.CheckedChanged
         ' Only the checked transition acts. Unchecking restores nothing here.
         If rb_Activesheet.Checked Then
