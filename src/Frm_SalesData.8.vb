@@ -59,7 +59,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val1 As String
                 Val1 = cb_IGSTAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val1)) = True Then
+                If Val1 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val1)) = True Then
                     ErrorProvider1.SetError(cb_IGSTAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -71,7 +71,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val2 As String
                 Val2 = cb_CGSTAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val2)) = True Then
+                If Val2 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val2)) = True Then
                     ErrorProvider1.SetError(cb_CGSTAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -83,7 +83,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val3 As String
                 Val3 = cb_SGSTAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val3)) = True Then
+                If Val3 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val3)) = True Then
                     ErrorProvider1.SetError(cb_SGSTAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -95,7 +95,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val4 As String
                 Val4 = cb_CessAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val4)) = True Then
+                If Val4 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val4)) = True Then
                     ErrorProvider1.SetError(cb_CessAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -109,7 +109,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val4 As String
                 Val4 = cb_discountAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val4)) = True Then
+                If Val4 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val4)) = True Then
                     ErrorProvider1.SetError(cb_discountAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -121,7 +121,7 @@ Partial Public Class Frm_SalesData
             Try
                 Dim Val4 As String
                 Val4 = cb_roundoffAmt.SelectedItem.ToString()
-                If CheckingDuplicate.Contains((Val4)) = True Then
+                If Val4 <> "----Select the column----" AndAlso CheckingDuplicate.Contains((Val4)) = True Then
                     ErrorProvider1.SetError(cb_roundoffAmt, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -407,7 +407,7 @@ Partial Public Class Frm_SalesData
         ' any), the voucher type column (if any), the voucher number and the ledger name always
         ' come before the GST columns.
         Dim SelFldList As New ArrayList
-        ' Any exception from here to the end of the method is swallowed without a message.
+        ' Any exception from here to the end of the method hides the progress bar and is shown in a message.
         Try
 
             ' A file path is required only when importing a bank statement.
@@ -645,12 +645,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_IGSTLedger.Text <> Nothing And (cb_IGSTAmt.SelectedItem = Nothing And cb_IGSTAmt.SelectedItem = "----Select the column----") Then
+                If txt_IGSTLedger.Text <> Nothing And (cb_IGSTAmt.SelectedItem = Nothing Or cb_IGSTAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_IGSTAmt, "Please select the IGST Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_IGSTAmt.SelectedItem <> Nothing Then
+                    If cb_IGSTAmt.SelectedItem <> Nothing AndAlso cb_IGSTAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_IGSTAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -671,12 +671,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_CGSTLedger.Text <> Nothing And (cb_CGSTAmt.SelectedItem = Nothing And cb_CGSTAmt.SelectedItem = "----Select the column----") Then
+                If txt_CGSTLedger.Text <> Nothing And (cb_CGSTAmt.SelectedItem = Nothing Or cb_CGSTAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_CGSTAmt, "Please select the CGST Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_CGSTAmt.SelectedItem <> Nothing Then
+                    If cb_CGSTAmt.SelectedItem <> Nothing AndAlso cb_CGSTAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_CGSTAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -697,12 +697,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_SGSTLedger.Text <> Nothing And (cb_SGSTAmt.SelectedItem = Nothing And cb_SGSTAmt.SelectedItem = "----Select the column----") Then
+                If txt_SGSTLedger.Text <> Nothing And (cb_SGSTAmt.SelectedItem = Nothing Or cb_SGSTAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_SGSTAmt, "Please select the SGST Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_SGSTAmt.SelectedItem <> Nothing Then
+                    If cb_SGSTAmt.SelectedItem <> Nothing AndAlso cb_SGSTAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_SGSTAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -724,12 +724,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_CessLedger.Text <> Nothing And (cb_CessAmt.SelectedItem = Nothing And cb_CessAmt.SelectedItem = "----Select the column----") Then
+                If txt_CessLedger.Text <> Nothing And (cb_CessAmt.SelectedItem = Nothing Or cb_CessAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_CessAmt, "Please select the Cess Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_CessAmt.SelectedItem <> Nothing Then
+                    If cb_CessAmt.SelectedItem <> Nothing AndAlso cb_CessAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_CessAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -750,12 +750,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_DiscountLedger.Text <> Nothing And (cb_discountAmt.SelectedItem = Nothing And cb_discountAmt.SelectedItem = "----Select the column----") Then
+                If txt_DiscountLedger.Text <> Nothing And (cb_discountAmt.SelectedItem = Nothing Or cb_discountAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_discountAmt, "Please select the Discount Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_discountAmt.SelectedItem <> Nothing Then
+                    If cb_discountAmt.SelectedItem <> Nothing AndAlso cb_discountAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_discountAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -776,12 +776,12 @@ Partial Public Class Frm_SalesData
                     End If
                 End If
 
-                If txt_RoundOffLedger.Text <> Nothing And (cb_roundoffAmt.SelectedItem = Nothing And cb_roundoffAmt.SelectedItem = "----Select the column----") Then
+                If txt_RoundOffLedger.Text <> Nothing And (cb_roundoffAmt.SelectedItem = Nothing Or cb_roundoffAmt.SelectedItem = "----Select the column----") Then
                     ErrorProvider1.SetError(cb_roundoffAmt, "Please select the Round Off Amount.")
                     TabControl1.SelectedTab = TabPage3
                     Exit Sub
                 Else
-                    If cb_roundoffAmt.SelectedItem <> Nothing Then
+                    If cb_roundoffAmt.SelectedItem <> Nothing AndAlso cb_roundoffAmt.SelectedItem.ToString <> "----Select the column----" Then
                         SelFldList.Add(cb_roundoffAmt.SelectedItem.ToString)
                     End If
                 End If
@@ -1078,14 +1078,14 @@ Partial Public Class Frm_SalesData
                         ' ListOfSelectedItems active when CheckForMultipleBankStatements runs.
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ListOfSelectedItems(WS).ToString).Activate()
 
-                        ' pmax is reassigned on every pass, so only the value from the last sheet
-                        ' reaches ProgressBar1.Maximum.
+                        ' pmax accumulates on every pass, so the rows of all listed sheets
+                        ' reach ProgressBar1.Maximum.
                         If WS = 0 Then
                             ActivesheetSheetRowsCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count()
                             pmax = ActivesheetSheetRowsCount
                         Else
                             ActivesheetSheetRowsCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count()
-                            pmax = ActivesheetSheetRowsCount + ActivesheetSheetRowsCount
+                            pmax = pmax + ActivesheetSheetRowsCount
                         End If
                     Next
                     ProgressBar1.Maximum = pmax + 50
@@ -1142,7 +1142,7 @@ Partial Public Class Frm_SalesData
                                     Exit Sub
                                 End If
                                 For Each SegRow As DataGridViewRow In dgv_SegrgatedDataCGSTSGST.Rows
-                                    If SegRow.Cells("GSTSalesLedger").Value.ToString = "" Or SegRow.Cells("CGSTRateLedger").Value.ToString = "" Or SegRow.Cells("SGSTRateLedger").Value.ToString = "" Then
+                                    If Not SegRow.IsNewRow AndAlso (Convert.ToString(SegRow.Cells("GSTSalesLedger").Value) = "" Or Convert.ToString(SegRow.Cells("CGSTRateLedger").Value) = "" Or Convert.ToString(SegRow.Cells("SGSTRateLedger").Value) = "") Then
                                         MessageBox.Show("CGST/SGST Ledger name cells cannot be empty.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         Exit Sub
                                     End If
@@ -1161,7 +1161,7 @@ Partial Public Class Frm_SalesData
                                     Exit Sub
                                 End If
                                 For Each SegRow As DataGridViewRow In dgv_SegrgatedDataIGST.Rows
-                                    If SegRow.Cells("GSTSalesLedger").Value.ToString = "" Or SegRow.Cells("IGSTRateLedger").Value.ToString = "" Then
+                                    If Not SegRow.IsNewRow AndAlso (Convert.ToString(SegRow.Cells("GSTSalesLedger").Value) = "" Or Convert.ToString(SegRow.Cells("IGSTRateLedger").Value) = "") Then
                                         MessageBox.Show("IGST Ledger name cells cannot be empty.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         Exit Sub
                                     End If
@@ -1225,7 +1225,8 @@ Partial Public Class Frm_SalesData
             btn_FillData.Visible = False
             Me.Focus()
         Catch ex As Exception
-
+            ProgressBar1.Visible = False
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
