@@ -59,6 +59,7 @@ Partial Public Class Frm_SalesData
         x = ProgressBar1.Width / 2 - sf.Width / 2
         y = ProgressBar1.Height / 2 - sf.Height / 2
         g.DrawString(pstr, ProgressBar1.Font, Brushes.Black, x, y)
+        g.Dispose()
 
     End Sub
 
@@ -100,9 +101,10 @@ Partial Public Class Frm_SalesData
                 CheckIfTallyOpen()
                 If TallyNtOpen = "Yes" Then
                     ' Unticking raises CheckedChanged again, so the manual branch runs inside this
-                    ' call. After it returns, the steps from Chk_HeaderAsLedgerName onward still
-                    ' run.
+                    ' call. After it returns, this call ends without running the live-mode steps
+                    ' below.
                     chk_LoadTallyData.Checked = False
+                    Exit Sub
                 Else
                     GetCompanyNames()
                     'Get Sales Ledgers Names for including in the cb_GSTSales
@@ -155,7 +157,9 @@ Partial Public Class Frm_SalesData
             Catch ex As Exception
 
             End Try
-            cb_CompanyName.SelectedIndex = 0
+            If cb_CompanyName.Items.Count > 0 Then
+                cb_CompanyName.SelectedIndex = 0
+            End If
             Exit Sub
         Else
             ConnectTally_Status = "No"
@@ -178,6 +182,8 @@ Partial Public Class Frm_SalesData
             chk_SGSTOption.Visible = True
             chk_CGSTOption.Visible = True
             chk_OthersOption.Visible = True
+            chk_discountOption.Visible = True
+            chk_roundoffOption.Visible = True
             chk_GSTSalesasHeader.Visible = True
             chk_IGSTAsLedger.Visible = True
             chk_SGSTAsLedger.Visible = True
@@ -249,6 +255,7 @@ Partial Public Class Frm_SalesData
             Dim CNames As New List(Of String)
             Dim CmdString As String = "Select $Name From Company"
             Dim Cmd As New Odbc.OdbcCommand(CmdString)
+            Try
             DbConn.Open()
             Cmd.Connection = DbConn
             Dim dr As Odbc.OdbcDataReader = Cmd.ExecuteReader()
@@ -268,7 +275,9 @@ Partial Public Class Frm_SalesData
             cb_CompanyName.AutoCompleteCustomSource = MySource
             cb_CompanyName.AutoCompleteMode = AutoCompleteMode.SuggestAppend
             cb_CompanyName.AutoCompleteSource = AutoCompleteSource.CustomSource
-            DbConn.Close()
+            Finally
+                DbConn.Close()
+            End Try
         Catch ex As Exception
 
         End Try
@@ -349,6 +358,7 @@ Partial Public Class Frm_SalesData
         End If
 
         Dim Cmd As New Odbc.OdbcCommand(CmdString)
+        Try
         DbConn.Open()
         Cmd.Connection = DbConn
         Dim dr As Odbc.OdbcDataReader = Cmd.ExecuteReader()
@@ -392,7 +402,9 @@ Partial Public Class Frm_SalesData
 
         End Try
 
-        DbConn.Close()
+        Finally
+            DbConn.Close()
+        End Try
     End Sub
 
 
@@ -424,6 +436,7 @@ Partial Public Class Frm_SalesData
         Dim CmdString As String = "Select $Name From ListofAllLedgers Where $_PrimaryGroup = ""Duties & Taxes"""
 
         Dim Cmd As New Odbc.OdbcCommand(CmdString)
+        Try
         DbConn.Open()
         Cmd.Connection = DbConn
         Dim dr As Odbc.OdbcDataReader = Cmd.ExecuteReader()
@@ -477,7 +490,9 @@ Partial Public Class Frm_SalesData
 
         End Try
 
-        DbConn.Close()
+        Finally
+            DbConn.Close()
+        End Try
     End Sub
 
     Private Sub GSTRelatedOtherLedgers()
@@ -507,6 +522,7 @@ Partial Public Class Frm_SalesData
         Dim CmdString As String = "Select $Name From ListofAllLedgers"
 
         Dim Cmd As New Odbc.OdbcCommand(CmdString)
+        Try
         DbConn.Open()
         Cmd.Connection = DbConn
         Dim dr As Odbc.OdbcDataReader = Cmd.ExecuteReader()
@@ -559,7 +575,9 @@ Partial Public Class Frm_SalesData
 
         End Try
 
-        DbConn.Close()
+        Finally
+            DbConn.Close()
+        End Try
     End Sub
 
     Private Sub Dgv_MultiCols_KeyDown(sender As Object, e As KeyEventArgs) Handles Dgv_MultiCols.KeyDown
@@ -575,8 +593,8 @@ Partial Public Class Frm_SalesData
                 ' MySource and lst here are form-level fields, not the locals of the same names in
                 ' the loaders.
                 MySource.AddRange(lst.ToArray)
-                cb.DropDownStyle = ComboBoxStyle.DropDown
                 If cb IsNot Nothing Then
+                    cb.DropDownStyle = ComboBoxStyle.DropDown
                     cb.AutoCompleteCustomSource = MySource
                     cb.AutoCompleteMode = AutoCompleteMode.SuggestAppend
                     cb.AutoCompleteSource = AutoCompleteSource.CustomSource
