@@ -42,6 +42,9 @@ Partial Public Class Frm_SalesRegType2
                     .LoadClassify()
                     .ExportToExcel()
                     ShtName1 = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
@@ -66,7 +69,9 @@ Partial Public Class Frm_SalesRegType2
 
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
