@@ -52,6 +52,9 @@ Partial Public Class Frm_SalesRegType2
                     objForm.LoadClassify()
                     objForm.ExportToExcel()
                     name = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
@@ -76,12 +79,15 @@ Partial Public Class Frm_SalesRegType2
             Finally
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         Finally
 
         End Try
 
-        ' Errors above are swallowed, so this and the next block still run on whatever sheet is
-        ' active.
+        ' Errors in the renaming and formatting above are swallowed, so this and the next block
+        ' still run on whatever sheet is active.
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             ' This extends from A1 to the last filled cell before a gap, which is the header row.
