@@ -44,6 +44,9 @@ Partial Public Class Frm_SalesRegType2
                     End If
 
 
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
 
             End With
@@ -52,9 +55,9 @@ Partial Public Class Frm_SalesRegType2
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Group"
                 Catch ex As Exception
-                    ' A sheet of this name already exists, so the current second is appended,
-                    ' giving a name like "SalesReg_Ext_Group37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Group" & Now.Second
+                    ' A sheet of this name already exists, so the first free numbered name is taken,
+                    ' such as "SalesReg_Ext_Group1".
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("SalesReg_Ext_Group")
                 End Try
                 ' The sort below finds the result sheet by this name.
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
