@@ -61,19 +61,23 @@ Partial Public Class Frm_SalesRegType2
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
 
         ' Alerts stay off so deleting a sheet raises no confirmation prompt. Both settings are
-        ' restored only when the handler reaches its last lines.
+        ' restored when the handler reaches its last lines or when the main extract fails.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
         'For Progress bar
         STartProgressBar()
 
-        ' Each extract has its own Try, so a failure in one still lets the later reports and the
-        ' sheet handling run.
+        ' Each later extract has its own Try, so a failure in one still lets the following reports
+        ' and the sheet handling run. A failure in the main extract stops the handler.
         Try
             Sales_ExtractNewLogic()
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         '' Extract only Sales & saving other series ''
@@ -103,7 +107,10 @@ Partial Public Class Frm_SalesRegType2
         End Try
         ' When the sheet is kept, selecting it leaves it as the active sheet once the form closes.
         If Chk_SalesVoucher_Ext.Checked = True Then
-            Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Select()
+            Try
+                Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Select()
+            Catch ex As Exception
+            End Try
         Else
             Try
                 ' Alerts are set off again here, so the delete does not prompt even if an earlier
@@ -112,10 +119,13 @@ Partial Public Class Frm_SalesRegType2
                 Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Delete()
             Catch ex As Exception
                 '' Used for customer type deleted report
-                Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Select()
-                ' This fallback deletes through the window's selected sheets instead of through
-                ' the Sheets collection.
-                Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                Try
+                    Globals.ThisAddIn.Application.Sheets(Deleted_ShtName & "").Select()
+                    ' This fallback deletes through the window's selected sheets instead of through
+                    ' the Sheets collection.
+                    Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                Catch ex2 As Exception
+                End Try
             End Try
         End If
 
