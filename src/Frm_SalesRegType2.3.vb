@@ -12,6 +12,7 @@ Partial Public Class Frm_SalesRegType2
 		Try
 			STartProgressBar()
 			If Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
+				EndProgressBar()
 				MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 				Exit Sub
 			End If
@@ -147,9 +148,9 @@ Partial Public Class Frm_SalesRegType2
 											DGV_Display_Ext.Rows.Add()
 											DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = CH
 											' The minus sign is stripped from debits. If
-											' EXTRACTDRAMT was missing, D1 is Nothing, this line
-											' throws, and the row stays with only the ledger name.
-											DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = D1.Replace("-", "")
+											' EXTRACTDRAMT was missing, D1 is Nothing and the
+											' debit cell is left empty.
+											DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(D1 Is Nothing, Nothing, D1.Replace("-", ""))
 											DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = C1
 										Catch ex As Exception
 
@@ -160,7 +161,7 @@ Partial Public Class Frm_SalesRegType2
 											Try
 												DGV_Display_Ext.Rows.Add()
 												DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(0).Value = CH
-												DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = D1.Replace("-", "")
+												DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(1).Value = If(D1 Is Nothing, Nothing, D1.Replace("-", ""))
 												DGV_Display_Ext.Rows(DGV_Display_Ext.RowCount - 1).Cells(2).Value = C1
 											Catch ex As Exception
 
