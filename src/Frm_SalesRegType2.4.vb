@@ -62,7 +62,7 @@ Partial Public Class Frm_SalesRegType2
             Next
             System.IO.File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", LineList)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
