@@ -20,8 +20,8 @@ Partial Public Class Frm_SalesRegType2
         Dim tQrySel As String        'For Creating Query
         Dim tQryFrom As String
         Dim qt As Microsoft.Office.Interop.Excel.QueryTable
+        Dim oConn As Object = Nothing
         Try
-            Dim oConn As Object = Nothing
             Dim oRs As Object = Nothing
             Dim i As Integer
             ' Field order matters. Row 1 labels are written by position, and after the transpose
@@ -68,6 +68,8 @@ Partial Public Class Frm_SalesRegType2
             Catch ex As Exception
                 HttpReplace()
                 EndProgressBar()
+                oConn.Close()
+                oConn = Nothing
                 Exit Sub
             End Try
             Try
@@ -278,12 +280,27 @@ Partial Public Class Frm_SalesRegType2
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tSheetName).delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
 
         Catch ex As Exception
             EndProgressBar()
+            If oConn IsNot Nothing Then
+                Try
+                    oConn.Close()
+                Catch
+                End Try
+                oConn = Nothing
+            End If
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
