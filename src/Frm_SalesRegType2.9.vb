@@ -380,8 +380,12 @@ Partial Public Class Frm_SalesRegType2
                 ' goes on.
                 Oconn.Open()
                 Dim oDataAdaptr As New OdbcDataAdapter(Strsql, Oconn)
-                oDataAdaptr.Fill(dt)
-                Oconn.Close()
+                Try
+                    oDataAdaptr.Fill(dt)
+                Finally
+                    oDataAdaptr.Dispose()
+                    Oconn.Close()
+                End Try
                 ' Every ledger row is checked against every grid row, comparing names
                 ' case-insensitively against the ledger name in column 1. Work grows with ledgers
                 ' times rows. If the same name appears more than once in the list, the last match
