@@ -308,6 +308,11 @@ Partial Public Class Frm_RecPay
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tmpSheetName).delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
