@@ -398,10 +398,10 @@ Partial Public Class Frm_RecPay
                                                     DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = gBalAmt
                                                 End If
                                             ElseIf Chk_NegativeSign.Checked = False Then
-                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = gSubAmt.Replace("-", "")
+                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = If(gSubAmt, "").Replace("-", "")
 
                                                 If gBalAmt = "" Then
-                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = gMainAmt.Replace("-", "")
+                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = If(gMainAmt, "").Replace("-", "")
                                                 ElseIf Not gBalAmt = "" Then
                                                     DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = gBalAmt.Replace("-", "")
                                                 End If
