@@ -483,6 +483,7 @@ Partial Public Class Frm_RecPay
                 End Try
                 If DGV_Display.RowCount = 0 Then
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
