@@ -247,6 +247,8 @@ Partial Public Class Frm_RecPay
             ' empty response end the run here.
             If RespxmlContent = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Try
