@@ -79,8 +79,8 @@ Partial Public Class Frm_RecPay
                 ' With no resolver, loading fetches no external DTDs or entities.
                 xmlDOC.XmlResolver = Nothing
                 ' If the reply will not parse as a string, GetNewXMLFile writes test_Db.XML and
-                ' that file is loaded instead; it is deleted only near the end of a successful
-                ' run.
+                ' that file is loaded instead; it is deleted near the end of a successful run or
+                ' when this block fails.
                 Try : xmlDOC.Load(New IO.StringReader(RespARR)) : Catch ex As Exception : GetNewXMLFile(RespARR) : xmlDOC.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") : End Try
                 ' The path is absolute, so only a root ENVELOPE element matches.
                 Dim nodelist As XmlNodeList = xmlDOC.DocumentElement.SelectNodes("/ENVELOPE")
@@ -92,10 +92,11 @@ Partial Public Class Frm_RecPay
                     Dim nl As XmlNodeList = node.SelectNodes("DSPACCNAME")
                     For Each n As XmlNode In nl
                         Try
-                            ' pName is not reset, so a DSPACCNAME without DSPDISPNAME reuses the
-                            ' previous name.
+                            ' A DSPACCNAME without DSPDISPNAME clears pName, so its row has an
+                            ' empty name.
                             pName = n.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
+                            pName = ""
                         End Try
 
                         Dim y_cnt As Integer = 0
@@ -109,8 +110,7 @@ Partial Public Class Frm_RecPay
                                 If X_cnt = y_cnt Then
                                     ' A missing child leaves its value as Nothing. Nothing equals
                                     ' "" in the checks below, so a missing RPBALAMT falls back to
-                                    ' RPMAINAMT. Calling Replace on Nothing throws, and the catch
-                                    ' leaves that row partly filled.
+                                    ' RPMAINAMT. A missing amount is written as an empty cell.
                                     Dim Rp_amt As String = Nothing
                                     Dim RpSubAmt As String = Nothing
                                     Dim RpBalAmt As String = Nothing
@@ -163,12 +163,12 @@ Partial Public Class Frm_RecPay
                                                 If RpBalAmt = "" Then
                                                     ' Replace removes every hyphen, not only a leading
                                                     ' one: "-1,250.00" becomes "1,250.00".
-                                                    Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = Rp_amt.Replace("-", "")
+                                                    Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = If(Rp_amt, "").Replace("-", "")
                                                 ElseIf RpBalAmt <> "" Then
                                                     Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(1).Value = RpBalAmt.Replace("-", "")
                                                 End If
 
-                                                Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(2).Value = RpSubAmt.Replace("-", "")
+                                                Dgv_Display1.Rows(Dgv_Display1.RowCount - 1).Cells(2).Value = If(RpSubAmt, "").Replace("-", "")
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -188,10 +188,10 @@ Partial Public Class Frm_RecPay
 
                                             ElseIf Chk_NegativeSign.Checked = False Then
 
-                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = RpSubAmt.Replace("-", "")
+                                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = If(RpSubAmt, "").Replace("-", "")
 
                                                 If RpBalAmt = "" Then
-                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = Rp_amt.Replace("-", "")
+                                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = If(Rp_amt, "").Replace("-", "")
                                                 ElseIf RpBalAmt <> "" Then
                                                     DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = RpBalAmt.Replace("-", "")
                                                 End If
@@ -215,6 +215,7 @@ Partial Public Class Frm_RecPay
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End Try
