@@ -118,11 +118,11 @@ Partial Public Class Frm_RecPay
                     Dim counter As Integer = 0
                     For Each n As Xml.XmlNode In Node1.SelectNodes("DSPACCNAME")
                         Try
-                            ' If a ledger has no DSPDISPNAME, ledName keeps the previous ledger's
-                            ' name, and this row is labelled with it.
+                            ' If a ledger has no DSPDISPNAME, ledName is cleared and this row has
+                            ' an empty name.
                             ledName = n.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
-
+                            ledName = ""
                         End Try
 
 
