@@ -940,6 +940,7 @@ Public Class Frm_Receivable
             If (Dgv_Display.RowCount = 0) Then
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Outstanding: Net Pending Receivables: No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -1196,6 +1197,7 @@ Public Class Frm_Receivable
             If (Dgv_Display.RowCount = 0) Then
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Outstanding: Net Pending Receivables: No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
