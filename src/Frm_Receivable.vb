@@ -59,8 +59,7 @@ Public Class Frm_Receivable
     End Function
     ''' <summary>
     ''' Writes the response to test_Db.XML under pfFolderPath without UDF lines, so XML that failed
-    ''' to parse can be loaded from that file. Errors are swallowed, so a failed write shows up only
-    ''' when the caller loads the file.
+    ''' to parse can be loaded from that file. A failed write is passed on to the caller.
     ''' </summary>
     Private Sub GetNewXMLFile(XmlStr As String)
         Try
@@ -85,6 +84,7 @@ Public Class Frm_Receivable
             Next
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", TextList)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
