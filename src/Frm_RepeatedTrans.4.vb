@@ -89,6 +89,7 @@ Partial Public Class Frm_RepeatedTrans
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                CnnCompany.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -119,8 +120,11 @@ Partial Public Class Frm_RepeatedTrans
             cDs = New DataSet
             ' The rows are on the sheet once Refresh returns, so the connection is closed right
             ' after.
-            qt.Refresh()
-            CnnCompany.Close()
+            Try
+                qt.Refresh()
+            Finally
+                CnnCompany.Close()
+            End Try
             CnnCompany = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
