@@ -43,6 +43,7 @@ Partial Public Class Frm_RepeatedTrans
             Catch ex As Exception
                 Call GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
             Try
@@ -69,6 +70,7 @@ Partial Public Class Frm_RepeatedTrans
 
                 End Try
             Catch ex As Exception
+                objConnection_AutoRecover.Close()
                 Call GlobalVariable1.HttpReplace()
                 Call GlobalVariable1.EndProgressBar()
 
@@ -105,9 +107,12 @@ Partial Public Class Frm_RepeatedTrans
             cDs = New DataSet
             ' Refresh copies the recordset rows onto the sheet starting at A1. After this the
             ' connection is no longer needed, so it is closed.
-            myQueryTable.Refresh()
-            'Close connection for Query Table 
-            objConnection_AutoRecover.Close()
+            Try
+                myQueryTable.Refresh()
+            Finally
+                'Close connection for Query Table 
+                objConnection_AutoRecover.Close()
+            End Try
             objConnection_AutoRecover = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
