@@ -53,6 +53,7 @@ Partial Public Class Frm_RepeatedTrans
         End Try
         EndProgressBar()
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
         If CrushTally = "Yes" Then
             Me.Close()
             Exit Sub
