@@ -50,6 +50,7 @@ Partial Public Class Frm_RepeatedTrans
                     HttpReplace()
                 Catch : End Try
             Catch ex As Exception
+                oConn.Close()
                 HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 ' Records the failure to read the starting period before telling the user.
@@ -84,8 +85,11 @@ Partial Public Class Frm_RepeatedTrans
             GlobalVariable1.cDs = New DataSet
 
             ' The connection is closed only after Refresh has copied the rows into the sheet.
-            cQT.Refresh()
-            oConn.Close()
+            Try
+                cQT.Refresh()
+            Finally
+                oConn.Close()
+            End Try
             oConn = Nothing
 
             Try
