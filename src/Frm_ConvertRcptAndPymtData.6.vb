@@ -53,6 +53,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Try
                 ' Right after Open, the active workbook is the one just opened, so this lists its
                 ' sheets.
+                cb_worksheets.Items.Clear()
                 For Each ws As Object In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
                     cb_worksheets.Items.Add(ws.Name)
                 Next

@@ -63,7 +63,7 @@ Partial Public Class Frm_ConvertSalariesData
             'Get worksheet name in combo box
             Try
                 ' Workbooks.Open makes the new file the active workbook, so this lists its sheets.
-                ' New names are appended to any items already in the combo.
+                cb_worksheets.Items.Clear()
                 For Each sheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
                     cb_worksheets.Items.Add(sheet.Name)
                 Next

@@ -35,8 +35,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(strActiveSheetName).Activate()
 
             Try
-                ' Items are added without clearing, so each file pick appends the full sheet list
-                ' again.
+                cb_worksheets.Items.Clear()
                 For Each ws As Object In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
                     cb_worksheets.Items.Add(ws.Name)
                 Next

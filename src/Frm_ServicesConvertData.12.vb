@@ -558,8 +558,7 @@ Partial Public Class Frm_ServicesConvertData
             ' to it.
             Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
             Try
-                ' Sheet names are added to the list; it is not cleared, so earlier picks remain
-                ' listed.
+                cb_worksheets.Items.Clear()
                 For Each ws In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
                     cb_worksheets.Items.Add(ws.Name)
                 Next
