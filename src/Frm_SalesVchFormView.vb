@@ -100,7 +100,7 @@ Public Class Frm_SalesVchFormView
             LoadFormData(Indx)
             ' The last row index is Rows.Count - 1. For example, with 10 rows the button is
             ' disabled once row 9 is shown.
-            If Indx = Me.dgv_SalesVchData.Rows.Count - 1 Then
+            If Indx >= Me.dgv_SalesVchData.Rows.Count - 1 Then
                 Me.btn_saveAndNext.Enabled = False
             End If
         Catch ex As Exception
@@ -371,10 +371,11 @@ Public Class Frm_SalesVchFormView
         End Try
         Try
             If TallyDataConn = True Then
-                ' If the row's ledger is not in the list, the SelectedIndexChanged handler does
-                ' not copy a name in. txt_LedgerName then stays blank from the reset above, and
-                ' Save & Next stops at the ledger check.
+                ' txt_LedgerName takes the row's ledger from the grid, also when it is not in the
+                ' list or equals the previous row's and no selection change fires.
+                Me.cb_LedgerName.SelectedIndex = -1
                 Me.cb_LedgerName.SelectedItem = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
+                Me.txt_LedgerName.Text = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
             Else
                 Me.txt_LedgerName.Text = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
             End If
@@ -744,6 +745,7 @@ Public Class Frm_SalesVchFormView
             ' row back.
             Indx = Indx - 1
             LoadFormData(Indx)
+            Me.btn_saveAndNext.Enabled = True
             If Indx = 0 Then
                 Me.btn_Previous.Enabled = False
             End If
@@ -755,10 +757,9 @@ Public Class Frm_SalesVchFormView
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         Me.ErrorProvider1.Clear()
         Try
-            ' With late binding, a Nothing selection compares equal to "", so clearing the
-            ' selection leaves the text box as it was. The placeholder first entry is not "", so
-            ' picking it copies the placeholder text.
-            If Me.cb_LedgerName.SelectedItem = "" Then
+            ' Clearing the selection or picking the placeholder first entry leaves the text box as
+            ' it was.
+            If Me.cb_LedgerName.SelectedIndex <= 0 Then
 
             Else
                 Me.txt_LedgerName.Text = Me.cb_LedgerName.SelectedItem.ToString()

@@ -101,9 +101,9 @@ Public Class Frm_ServicesVchFormView
             Indx = Indx + 1
             lastViewedIndex = Indx
             LoadFormData(Indx)
-            ' For example, with 5 rows Next is disabled once Indx reaches 4. Nothing shown here
-            ' enables it again.
-            If (Indx = (dgv_SalesVchData.Rows.Count - 1)) Then
+            ' For example, with 5 rows Next is disabled once Indx reaches 4. Previous enables it
+            ' again.
+            If (Indx >= (dgv_SalesVchData.Rows.Count - 1)) Then
                 btn_saveAndNext.Enabled = False
             End If
         Catch ex As Exception
@@ -332,10 +332,11 @@ Public Class Frm_ServicesVchFormView
         End Try
         Try
             If TallyDataConn Then
-                ' Picking the combo entry fires cb_LedgerName_SelectedIndexChanged, which fills
-                ' the hidden txt_LedgerName. A name that is not in the list leaves the text box
-                ' empty, as cleared above, so saving stays blocked until a ledger is picked.
+                ' The combo shows the row's ledger, and the hidden txt_LedgerName takes it from
+                ' the grid even when it is not in the list or equals the previous row's.
+                cb_LedgerName.SelectedIndex = -1
                 cb_LedgerName.SelectedItem = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
+                txt_LedgerName.Text = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
             Else
                 txt_LedgerName.Text = dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString
             End If
@@ -643,6 +644,7 @@ Public Class Frm_ServicesVchFormView
             ' lastViewedIndex, so unsaved edits on this record are dropped.
             Indx = Indx - 1
             LoadFormData(Indx)
+            btn_saveAndNext.Enabled = True
             ' Reaching row 0 disables Previous. An exception from a negative index is caught
             ' silently.
             If (Indx = 0) Then
@@ -655,9 +657,8 @@ Public Class Frm_ServicesVchFormView
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
-            ' A cleared selection gives Nothing, which VB compares equal to "", so the text box is
-            ' left unchanged.
-            If (cb_LedgerName.SelectedItem <> ("")) Then
+            ' A cleared selection or the prompt leaves the text box unchanged.
+            If (cb_LedgerName.SelectedIndex > 0) Then
                 txt_LedgerName.Text = cb_LedgerName.SelectedItem.ToString
             End If
         Catch ex As Exception
