@@ -356,6 +356,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             End Try
             Cbo_LedgerName.SelectedIndex = 0
         Catch ex As Exception
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         'Close Progessbar

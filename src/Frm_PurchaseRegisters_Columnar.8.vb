@@ -237,6 +237,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             ' Index 0 is the placeholder added after the lists were cleared.
             Me.Cbo_LedgerName.SelectedIndex = 0
         Catch ex As System.Exception
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
         End Try
         EndProgressBar()
