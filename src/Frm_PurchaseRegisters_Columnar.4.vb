@@ -15,6 +15,8 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
 
+        Dim Conn As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim strqrytotable As String = Nothing
             Dim SqlString As String = Nothing
@@ -25,8 +27,6 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             'Import Data into Excel File
 
             Dim oQT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim Conn As Object = Nothing
-            Dim rs As Object = Nothing
 
             Try
                 ' ODBC DSNs are registered per bitness. A 32-bit Excel process (pointer size
@@ -77,6 +77,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                CloseAdo(Conn)
                 ' If the query fails, the method exits before any sheet is added, so there is
                 ' nothing to delete.
                 Exit Sub
@@ -112,6 +113,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
 
                 oQT.Refresh()
+                CloseAdo(rs)
 
                 ' The connection is closed only after Refresh has placed the data on the
                 ' sheet.
@@ -342,6 +344,8 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             End Try
         Catch ex As Exception
             ' Any failure outside the inner handlers still ends the progress bar.
+            CloseAdo(rs)
+            CloseAdo(Conn)
             Call EndProgressBar()
         End Try
 
