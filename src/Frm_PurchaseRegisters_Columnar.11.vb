@@ -46,15 +46,17 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             For Each itemchecked In Chk_SelectLedger.CheckedItems
                 Ledger = itemchecked.ToString()
                 ' Each check below runs in turn, so a name is escaped for every listed character
-                ' it contains. "&" must become "&amp;" because the name is spliced into the XML
-                ' request as text. A double quote is dropped because the name sits inside double
-                ' quotes in CHILDOF. Accented letters are sent as numeric character references.
+                ' it contains. "&", "<" and ">" must become "&amp;", "&lt;" and "&gt;" because the
+                ' name is spliced into the XML request as text. A double quote is dropped because
+                ' the name sits inside double quotes in CHILDOF. Accented letters are sent as
+                ' numeric character references.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         Ledger = Ledger.Replace("""", "")
@@ -233,13 +235,14 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                     Try
                         ' The reply is restored only for the first escaped character found in the
-                        ' request name. Every "?" and every U+FFFD replacement character in the
-                        ' whole reply becomes that character, not just those inside the ledger
-                        ' name. When no escaped character was sent, every "?" in the reply is
-                        ' removed instead.
+                        ' request name. Where the ledger name appears in the reply with "?" in
+                        ' place of that character, the character is put back. Every U+FFFD
+                        ' replacement character in the whole reply also becomes that character.
+                        ' When no escaped character was sent, every "?" in the reply is removed
+                        ' instead.
                         If Ledger.Contains("&#194;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Â")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#194;", "?"), Ledger.Replace("&#194;", "Â"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -248,7 +251,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#264;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ĉ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#264;", "?"), Ledger.Replace("&#264;", "Ĉ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -257,7 +260,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#202;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ê")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#202;", "?"), Ledger.Replace("&#202;", "Ê"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -266,7 +269,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#284;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ĝ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#284;", "?"), Ledger.Replace("&#284;", "Ĝ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -275,7 +278,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#292;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ĥ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#292;", "?"), Ledger.Replace("&#292;", "Ĥ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -284,7 +287,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#206;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Î")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#206;", "?"), Ledger.Replace("&#206;", "Î"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -293,7 +296,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#308;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ĵ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#308;", "?"), Ledger.Replace("&#308;", "Ĵ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -302,7 +305,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#212;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ô")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#212;", "?"), Ledger.Replace("&#212;", "Ô"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -311,7 +314,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#348;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ŝ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#348;", "?"), Ledger.Replace("&#348;", "Ŝ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -320,7 +323,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#219;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Û")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#219;", "?"), Ledger.Replace("&#219;", "Û"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -329,7 +332,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#372;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ŵ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#372;", "?"), Ledger.Replace("&#372;", "Ŵ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -338,7 +341,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#374;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ŷ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#374;", "?"), Ledger.Replace("&#374;", "Ŷ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -347,7 +350,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#7824;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "Ẑ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#7824;", "?"), Ledger.Replace("&#7824;", "Ẑ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -356,7 +359,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#226;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "â")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#226;", "?"), Ledger.Replace("&#226;", "â"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -365,7 +368,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#265;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ĉ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#265;", "?"), Ledger.Replace("&#265;", "ĉ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -374,7 +377,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#234;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ê")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#234;", "?"), Ledger.Replace("&#234;", "ê"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -383,7 +386,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#285;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ĝ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#285;", "?"), Ledger.Replace("&#285;", "ĝ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -392,7 +395,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#293;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ĥ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#293;", "?"), Ledger.Replace("&#293;", "ĥ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -401,7 +404,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#238;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "î")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#238;", "?"), Ledger.Replace("&#238;", "î"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -410,7 +413,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#309;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ĵ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#309;", "?"), Ledger.Replace("&#309;", "ĵ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -419,7 +422,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#244;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ô")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#244;", "?"), Ledger.Replace("&#244;", "ô"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -428,7 +431,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#349;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ŝ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#349;", "?"), Ledger.Replace("&#349;", "ŝ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -437,7 +440,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#251;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "û")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#251;", "?"), Ledger.Replace("&#251;", "û"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -446,7 +449,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#373;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ŵ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#373;", "?"), Ledger.Replace("&#373;", "ŵ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -455,7 +458,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#375;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ŷ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#375;", "?"), Ledger.Replace("&#375;", "ŷ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -464,7 +467,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#7825;") Then
                             Try
-                                ResponseLedgerGroup = ResponseLedgerGroup.Replace("?", "ẑ")
+                                ResponseLedgerGroup = ResponseLedgerGroup.Replace(Ledger.Replace("&#7825;", "?"), Ledger.Replace("&#7825;", "ẑ"))
                             Catch ex As Exception
                             End Try
                             Try
@@ -498,13 +501,12 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 ' The message shows the name as sent, so escaped characters appear in their
                 ' encoded form.
                 Call processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' In Visual Basic an empty string also equals Nothing, so an empty reply ends the
-                ' run here too. The whole run stops at this point. Rows collected for earlier
-                ' ledgers are not copied to a sheet, and ScreenUpdating and DisplayAlerts stay as
-                ' they were set at the start.
+                ' In Visual Basic an empty string also equals Nothing, so an empty reply is
+                ' skipped here too. The run moves on to the next checked ledger, and rows
+                ' collected for earlier ledgers are kept.
                 If ResponseLedgerGroup = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub : End If
+                    Continue For : End If
                 Try
                     Dim sb_New As String = ResponseLedgerGroup
                     ' Entity-encoded carriage returns, line feeds and quotes are removed from the
@@ -1001,10 +1003,11 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
         End Try
         Call EndProgressBar()
         Try
-            ' Alerts are off so Excel deletes without asking. If no sheet named "Sheet1" exists,
-            ' the call throws and the error is ignored.
+            ' Alerts are off so Excel deletes without asking. A sheet named "Sheet1" is deleted
+            ' only when it holds no values. If no sheet named "Sheet1" exists, the call throws
+            ' and the error is ignored.
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").Cells) = 0 Then Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
         Catch ex As Exception
         End Try
         Del_EmpCol()
@@ -1037,9 +1040,10 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 .Apply()
             End With
         Catch ex As Exception
-            ' If the sheet's Sort object fails, the same keys are applied through the AutoFilter's
-            ' Sort object.
+            ' If the sheet's Sort object fails and the sheet has an AutoFilter, the same keys are
+            ' applied through the AutoFilter's Sort object.
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1:F" & ttlRw & "").Select
+            If Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ShName).AutoFilter Is Nothing Then Exit Try
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ShName).AutoFilter.Sort.SortFields.Clear()
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ShName).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & ttlRw & ""), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ShName).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:C" & ttlRw & ""), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
