@@ -193,6 +193,13 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
         Catch ex As Exception
 
         End Try
+        ' With no result sheet built, nothing is copied from the active sheet.
+        If SheetFileName = Nothing Then
+            GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
+        End If
 
         ' The sheet left active by PurchaseRegistersColumnar is the source that both summary
         ' copies are taken from.
