@@ -32,8 +32,8 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 For Each LedgerV In Chk_SelectLedger.CheckedItems
                     Ledger = LedgerV.ToString
                     ' Each check below runs in turn, so a name is rewritten for every listed
-                    ' character it contains. The ampersand has to become &amp; for the name to sit
-                    ' inside the LEDGERNAME element.
+                    ' character it contains. The ampersand and angle brackets have to become &amp;,
+                    ' &lt; and &gt; for the name to sit inside the LEDGERNAME element.
                     If Ledger.Contains("&") Then
                         Try
                             Ledger = Ledger.Replace("&", "&amp;")
@@ -41,6 +41,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                         End Try
                     End If
+                    Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                     If Ledger.Contains("'") Then
                         Try
 
@@ -273,12 +274,13 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                         CombinedString = Nothing
                         CombinedString = GlobalVariable1.Response_TallyRequest
 
-                        ' The letter sent as a character reference is put back wherever the
-                        ' response shows "?" or U+FFFD. Only the first matching branch runs, so
-                        ' one letter is restored per ledger.
+                        ' The letter sent as a character reference is put back where the ledger
+                        ' name in the response shows "?" for it, and wherever the response shows
+                        ' U+FFFD. Only the first matching branch runs, so one letter is restored
+                        ' per ledger.
                         If Ledger.Contains("&#194;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Â")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#194;", "?"), Ledger.Replace("&#194;", "Â"))
                             Catch ex As Exception
 
                             End Try
@@ -289,7 +291,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#264;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ĉ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#264;", "?"), Ledger.Replace("&#264;", "Ĉ"))
                             Catch ex As Exception
 
                             End Try
@@ -300,7 +302,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#202;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ê")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#202;", "?"), Ledger.Replace("&#202;", "Ê"))
                             Catch ex As Exception
 
                             End Try
@@ -311,7 +313,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#284;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ĝ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#284;", "?"), Ledger.Replace("&#284;", "Ĝ"))
                             Catch ex As Exception
 
                             End Try
@@ -323,7 +325,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                         ElseIf Ledger.Contains("&#292;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ĥ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#292;", "?"), Ledger.Replace("&#292;", "Ĥ"))
                             Catch ex As Exception
 
                             End Try
@@ -334,7 +336,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#206;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Î")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#206;", "?"), Ledger.Replace("&#206;", "Î"))
                             Catch ex As Exception
 
                             End Try
@@ -345,7 +347,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#308;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ĵ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#308;", "?"), Ledger.Replace("&#308;", "Ĵ"))
                             Catch ex As Exception
 
                             End Try
@@ -356,7 +358,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#212;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ô")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#212;", "?"), Ledger.Replace("&#212;", "Ô"))
                             Catch ex As Exception
 
                             End Try
@@ -368,7 +370,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                         ElseIf Ledger.Contains("&#348;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ŝ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#348;", "?"), Ledger.Replace("&#348;", "Ŝ"))
                             Catch ex As Exception
 
                             End Try
@@ -380,7 +382,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                         ElseIf Ledger.Contains("&#219;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Û")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#219;", "?"), Ledger.Replace("&#219;", "Û"))
                             Catch ex As Exception
 
                             End Try
@@ -391,7 +393,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#372;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ŵ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#372;", "?"), Ledger.Replace("&#372;", "Ŵ"))
                             Catch ex As Exception
 
                             End Try
@@ -402,7 +404,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#374;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ŷ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#374;", "?"), Ledger.Replace("&#374;", "Ŷ"))
                             Catch ex As Exception
 
                             End Try
@@ -413,7 +415,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#7824;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "Ẑ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#7824;", "?"), Ledger.Replace("&#7824;", "Ẑ"))
                             Catch ex As Exception
 
                             End Try
@@ -424,7 +426,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#226;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "â")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#226;", "?"), Ledger.Replace("&#226;", "â"))
                             Catch ex As Exception
 
                             End Try
@@ -435,7 +437,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#265;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ĉ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#265;", "?"), Ledger.Replace("&#265;", "ĉ"))
                             Catch ex As Exception
 
                             End Try
@@ -446,7 +448,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#234;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ê")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#234;", "?"), Ledger.Replace("&#234;", "ê"))
                             Catch ex As Exception
 
                             End Try
@@ -457,7 +459,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#285;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ĝ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#285;", "?"), Ledger.Replace("&#285;", "ĝ"))
                             Catch ex As Exception
 
                             End Try
@@ -468,7 +470,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#293;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ĥ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#293;", "?"), Ledger.Replace("&#293;", "ĥ"))
                             Catch ex As Exception
 
                             End Try
@@ -479,7 +481,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#238;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "î")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#238;", "?"), Ledger.Replace("&#238;", "î"))
                             Catch ex As Exception
 
                             End Try
@@ -490,7 +492,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#309;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ĵ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#309;", "?"), Ledger.Replace("&#309;", "ĵ"))
                             Catch ex As Exception
 
                             End Try
@@ -501,7 +503,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#244;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ô")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#244;", "?"), Ledger.Replace("&#244;", "ô"))
                             Catch ex As Exception
 
                             End Try
@@ -512,7 +514,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#349;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ŝ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#349;", "?"), Ledger.Replace("&#349;", "ŝ"))
                             Catch ex As Exception
 
                             End Try
@@ -523,7 +525,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#251;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "û")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#251;", "?"), Ledger.Replace("&#251;", "û"))
                             Catch ex As Exception
 
                             End Try
@@ -534,7 +536,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#373;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ŵ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#373;", "?"), Ledger.Replace("&#373;", "ŵ"))
                             Catch ex As Exception
 
                             End Try
@@ -545,7 +547,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#375;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ŷ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#375;", "?"), Ledger.Replace("&#375;", "ŷ"))
                             Catch ex As Exception
 
                             End Try
@@ -556,7 +558,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                             End Try
                         ElseIf Ledger.Contains("&#7825;") Then
                             Try
-                                CombinedString = CombinedString.Replace("?", "ẑ")
+                                CombinedString = CombinedString.Replace(Ledger.Replace("&#7825;", "?"), Ledger.Replace("&#7825;", "ẑ"))
                             Catch ex As Exception
 
                             End Try
@@ -824,9 +826,10 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                                 End Try
                                 Try
-                                    ' The &amp; or character reference added for the request is
-                                    ' turned back into its character for display in the grid.
-                                    Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&amp;", "&")
+                                    ' The &amp;, &lt;, &gt; or character reference added for the
+                                    ' request is turned back into its character for display in the
+                                    ' grid.
+                                    Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(m) Char.ConvertFromUtf32(CInt(m.Groups(1).Value))).Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                                     DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                                 Catch ex As Exception
 
