@@ -22,6 +22,8 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
         ' reshaped and deleted without being shown to the user.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim CN As Object = Nothing
+        Dim Rs As Object = Nothing
         Try
             Dim SQLstring As String = Nothing
             Dim SQLstringTitle As String = Nothing
@@ -35,8 +37,6 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
             SQLstringTitle = "StatCompanyOperations"
 
             Dim CNStr As QueryTable
-            Dim CN As Object = Nothing
-            Dim Rs As Object = Nothing
             Dim i As Integer
 
             Try
@@ -51,8 +51,8 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 End If
 
             Catch ex As Exception
-                ' If the connection fails, the form stays open and no message is shown. Only
-                ' screen updating is restored before leaving.
+                ' If the connection fails, the form stays open and no message is shown. Screen
+                ' updating and alerts are restored before leaving.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -109,7 +109,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
             CNStr = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
             CNStr.Refresh()
-            ' The connection is closed only after Refresh, once the data is already on the sheet.
+            ' On the normal path the connection is closed after Refresh, once the data is on the sheet.
             CN.Close()
             CN = Nothing
             Try
@@ -280,6 +280,17 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Try
+                If Rs IsNot Nothing Then Rs.Close()
+            Catch ex As Exception
+            End Try
+            Try
+                If CN IsNot Nothing Then CN.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
