@@ -81,7 +81,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
     Private Sub Del_EmpCol()
         Try
             Dim last As Long
-            last = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            last = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Go from the right so deleting a column does not shift the columns still to be
             ' checked.
