@@ -12,6 +12,7 @@ Partial Class Frm_PurchaseRegisters_AllOrders
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Dim Connection As Object = Nothing
+        Dim RS1 As Object = Nothing
         Try
             Dim TargetCols As String = Nothing
             Dim ResponseColumns As String = Nothing
@@ -22,7 +23,6 @@ Partial Class Frm_PurchaseRegisters_AllOrders
             ResponseColumns = "StatCompanyOperations"
             Dim cn As QueryTable
             'Create a connection to the database.
-            Dim RS1 As Object = Nothing
             Dim l_int As Integer
             Try
                 ' ODBC data sources are registered per bitness. A 32-bit process (pointer size 4)
@@ -311,6 +311,10 @@ Partial Class Frm_PurchaseRegisters_AllOrders
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         Finally
+            Try
+                If RS1 IsNot Nothing Then RS1.Close()
+            Catch ex As Exception
+            End Try
             Try
                 If Connection IsNot Nothing Then Connection.Close()
             Catch ex As Exception
