@@ -102,6 +102,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -114,6 +115,8 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                 ' an empty response end the run here.
                 If mystr = vbNullString Then
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -262,6 +265,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                     GlobalVariable1.EndProgressBar()
                     MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -459,6 +463,8 @@ Partial Public Class Frm_SalesRegisters_AllOrders
 
                     If mystr = vbNullString Then
                         GlobalVariable1.EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
 
@@ -593,6 +599,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
 
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
+                Throw
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
