@@ -275,6 +275,10 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    objTempSheet.Delete()
+                Catch ex1 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
