@@ -99,7 +99,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
         Try
 
             Dim ColCount As Long
-            ColCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            ColCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             Dim i As Long
 
             ' Deleting right to left stops the shift from the deletion from moving unchecked
