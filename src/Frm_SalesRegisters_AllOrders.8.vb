@@ -79,6 +79,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
             ' missing reply and an empty reply both end here, and no message is shown.
             If values = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
