@@ -43,11 +43,13 @@ Partial Public Class Frm_SalesRegisters_AllOrders
             Dim key As Microsoft.Win32.RegistryKey
             ' OpenSubKey returns Nothing when Excel is not registered, and the
             ' NullReferenceException that follows is swallowed below.
-            key = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application").OpenSubKey("CurVer")
-            ' An empty name reads the key's default value. On any failure msoffice stays Nothing,
-            ' so code reading it must allow for that.
-            msoffice = key.GetValue("").ToString
-            key.Close()
+            Using appKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application")
+                key = appKey.OpenSubKey("CurVer")
+                ' An empty name reads the key's default value. On any failure msoffice stays Nothing,
+                ' so code reading it must allow for that.
+                msoffice = key.GetValue("").ToString
+                key.Close()
+            End Using
         Catch ex As Exception
 
         End Try
