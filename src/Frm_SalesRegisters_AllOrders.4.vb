@@ -26,9 +26,10 @@ Partial Public Class Frm_SalesRegisters_AllOrders
 	End Sub
 
 	Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
-		Dim frmTip As New Frm_TCAAT_TipOftheDay
-		' Modal, so this form waits until the tip window closes.
-		frmTip.ShowDialog()
+		Using frmTip As New Frm_TCAAT_TipOftheDay
+			' Modal, so this form waits until the tip window closes.
+			frmTip.ShowDialog()
+		End Using
 	End Sub
 
 End Class
