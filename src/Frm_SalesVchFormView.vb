@@ -93,16 +93,17 @@ Public Class Frm_SalesVchFormView
 
             End Try
 
+            ' The last row index is Rows.Count - 1. For example, with 10 rows a click on row 9
+            ' saves it and stays on it.
+            If Indx >= Me.dgv_SalesVchData.Rows.Count - 1 Then
+                Exit Sub
+            End If
+
             ' Save first, then advance. The new index is stored globally before the next row is
             ' loaded.
             Indx = Indx + 1
             GlobalVariable1.lastViewedIndex = Indx
             LoadFormData(Indx)
-            ' The last row index is Rows.Count - 1. For example, with 10 rows the button is
-            ' disabled once row 9 is shown.
-            If Indx >= Me.dgv_SalesVchData.Rows.Count - 1 Then
-                Me.btn_saveAndNext.Enabled = False
-            End If
         Catch ex As Exception
 
         End Try
@@ -362,6 +363,22 @@ Public Class Frm_SalesVchFormView
         Me.txt_ReferenceNumber.Text = ""
         Me.txt_SupDate.Text = ""
         Me.txt_SupInvoice.Text = ""
+        Me.txt_CostCategory.Text = ""
+        Me.txt_CostCentres.Text = ""
+        Me.cb_CostCategory.SelectedIndex = -1
+        Me.cb_CostCentres.SelectedIndex = -1
+        Me.txt_CCDebit.Text = ""
+        Me.txt_CCCredit.Text = ""
+        Me.cb_BillType.SelectedIndex = -1
+        Me.txt_RefName.Text = ""
+        Me.txt_BillDebit.Text = ""
+        Me.txt_BillCredit.Text = ""
+        Me.txt_CreditPeriod.Text = ""
+        Me.cb_ItemName.SelectedIndex = -1
+        Me.cb_UOM.SelectedIndex = -1
+        Me.txt_Rate.Text = ""
+        Me.txt_LedgerItem.Text = ""
+        Me.txt_godown.Text = ""
         Try
             ' A null cell makes ToString throw and the date stays as today. CDate parses with the
             ' current culture, matching the CStr format used when saving.
@@ -371,11 +388,12 @@ Public Class Frm_SalesVchFormView
         End Try
         Try
             If TallyDataConn = True Then
-                ' txt_LedgerName takes the row's ledger from the grid, also when it is not in the
-                ' list or equals the previous row's and no selection change fires.
+                ' If the row's ledger is not in the list, the SelectedIndexChanged handler does
+                ' not copy a name in. txt_LedgerName then stays blank from the reset above, and
+                ' Save & Next stops at the ledger check. Clearing the selection first makes the
+                ' handler run even when this row has the same ledger as the one before.
                 Me.cb_LedgerName.SelectedIndex = -1
                 Me.cb_LedgerName.SelectedItem = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
-                Me.txt_LedgerName.Text = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
             Else
                 Me.txt_LedgerName.Text = Me.dgv_SalesVchData.Rows(Ind).Cells("Led_Name").Value.ToString()
             End If
@@ -610,6 +628,8 @@ Public Class Frm_SalesVchFormView
         While reader.Read
             listOfLedgers.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        odbconn.Close()
 
         Dim GodownNames As New List(Of String)
         ' Distinct keeps the first occurrence of each name in order, so the sorted order from the
@@ -640,6 +660,8 @@ Public Class Frm_SalesVchFormView
         While reader.Read
             listOfGodown.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        odbconn.Close()
 
         Dim GodownNames As New List(Of String)
         GodownNames.AddRange(listOfGodown.Distinct())
@@ -670,6 +692,8 @@ Public Class Frm_SalesVchFormView
         While reader.Read
             listOfGodown.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        odbconn.Close()
 
         Dim GodownNames As New List(Of String)
         GodownNames.AddRange(listOfGodown.Distinct())
@@ -698,6 +722,8 @@ Public Class Frm_SalesVchFormView
         While reader.Read
             listOfItems.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        odbconn.Close()
 
         Dim ItemNames As New List(Of String)
         ItemNames.AddRange(listOfItems.Distinct())
@@ -726,6 +752,8 @@ Public Class Frm_SalesVchFormView
         While reader.Read
             listOfItems.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        odbconn.Close()
 
         Dim ItemNames As New List(Of String)
         ItemNames.AddRange(listOfItems.Distinct())
@@ -745,7 +773,6 @@ Public Class Frm_SalesVchFormView
             ' row back.
             Indx = Indx - 1
             LoadFormData(Indx)
-            Me.btn_saveAndNext.Enabled = True
             If Indx = 0 Then
                 Me.btn_Previous.Enabled = False
             End If
@@ -757,10 +784,13 @@ Public Class Frm_SalesVchFormView
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         Me.ErrorProvider1.Clear()
         Try
-            ' Clearing the selection or picking the placeholder first entry leaves the text box as
-            ' it was.
-            If Me.cb_LedgerName.SelectedIndex <= 0 Then
+            ' With late binding, a Nothing selection compares equal to "", so clearing the
+            ' selection leaves the text box as it was. Picking the placeholder first entry clears
+            ' the text box, so the ledger check in Save & Next still applies.
+            If Me.cb_LedgerName.SelectedItem = "" Then
 
+            ElseIf Me.cb_LedgerName.SelectedItem = "----------Select Ledger Name----------" Then
+                Me.txt_LedgerName.Text = ""
             Else
                 Me.txt_LedgerName.Text = Me.cb_LedgerName.SelectedItem.ToString()
             End If
