@@ -874,7 +874,6 @@ Partial Class Frm_SalesVchFormView
         '
         Me.cb_UOM.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cb_UOM.FormattingEnabled = True
-        Me.cb_UOM.Items.AddRange(New Object() {"New Ref", "Agst Ref", "Advanced", "On Account"})
         Me.cb_UOM.Location = New System.Drawing.Point(430, 13)
         Me.cb_UOM.Name = "cb_UOM"
         Me.cb_UOM.Size = New System.Drawing.Size(197, 21)
