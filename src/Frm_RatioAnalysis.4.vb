@@ -47,7 +47,7 @@ Partial Public Class Frm_RatioAnalysis
     Private Sub EmpCol()
         Try
             Dim eRow As Long
-            eRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            eRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             ' The loop runs from the last column back, so a deleted column does not shift columns
             ' that have not been checked yet.
             For i As Long = eRow To 1 Step -1
@@ -55,7 +55,7 @@ Partial Public Class Frm_RatioAnalysis
                 ' Only columns with exactly one non-blank cell are deleted, and row 1 must hold a
                 ' value.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
                 End If
@@ -70,7 +70,7 @@ Partial Public Class Frm_RatioAnalysis
         Try
             Call GlobalVariable1.StartPrB()
             Dim erow As Long
-            erow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            erow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' The loop runs from the last row back, so deleting a row does not skip the one below
             ' it.
             For i As Long = erow To 1 Step -1
