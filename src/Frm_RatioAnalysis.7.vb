@@ -4,7 +4,7 @@ Partial Public Class Frm_RatioAnalysis
     Private Sub TL_DeleteColumn()
 
         Try
-            Dim Columns As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim Columns As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             ' Columns are walked right to left because each delete shifts later columns left, so a
             ' forward loop would skip the column after a deleted one.
             For i As Long = Columns To 1 Step -1
@@ -22,7 +22,7 @@ Partial Public Class Frm_RatioAnalysis
     Private Sub TL_BlankColumn()
 
         Try
-            Dim Columns As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim Columns As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             For i As Long = Columns To 1 Step -1
                 ' A count of exactly one non-empty cell marks a column with a lone entry, usually
