@@ -64,6 +64,7 @@ Partial Public Class Frm_RatioAnalysis
             Catch ex As Exception
                 ' Any failure to open the query is reported as Tally not running or no company
                 ' selected, and the form closes.
+                cn.Close()
                 HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -100,6 +101,7 @@ Partial Public Class Frm_RatioAnalysis
             qt.Refresh()
 
             ' The connection is closed only after Refresh has pulled the data through it.
+            Fld.Close()
             cn.Close()
             cn = Nothing
             Try
@@ -313,6 +315,9 @@ Partial Public Class Frm_RatioAnalysis
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
