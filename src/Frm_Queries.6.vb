@@ -169,6 +169,7 @@ Partial Public Class Frm_Queries
                 Rs.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", Conn, 1, 3)
 
             Catch ex As Exception
+                Conn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -201,6 +202,7 @@ Partial Public Class Frm_Queries
             qry.Refresh()
             ' The connection is closed only after Refresh, because the query table reads its rows
             ' through Rs.
+            Rs.Close()
             Conn.Close()
             Conn = Nothing
             Try
