@@ -27,6 +27,7 @@ Partial Public Class Frm_Queries
         ' ShowDialog is modal, so this handler returns only after the tip window closes.
         Dim Frm_TCAAT_TipOfDay As New Frm_TCAAT_TipOftheDay
         Frm_TCAAT_TipOfDay.ShowDialog()
+        Frm_TCAAT_TipOfDay.Dispose()
     End Sub
 
 
