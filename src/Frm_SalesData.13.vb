@@ -129,16 +129,15 @@ Partial Public Class Frm_SalesData
         'Above Code added for removing Blank Rows -NEW CODE 05/02/2024
 
         Try 'Function Lambda Expression added for extracting Max/Min date from DGV
-            ' Convert.ToDateTime gives the default Date for a cell holding Nothing, so such a row
-            ' can only lower MinDate. Text that is not a date, or a grid with no rows, throws and
-            ' leaves MaxDate at the default Date.
-            MaxDate = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Select Convert.ToDateTime(r.Cells("TrDate").Value)).Max
+            ' Empty cells are skipped, as "" throws and Nothing would convert to the default Date.
+            ' Text that is not a date, or a grid with no rows, throws and leaves MaxDate at the
+            ' default Date.
+            MaxDate = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where Convert.ToString(r.Cells("TrDate").Value) <> "" Select Convert.ToDateTime(r.Cells("TrDate").Value)).Max
         Catch ex As Exception
         End Try
         Try 'Function Lambda Expression added for extracting Max/Min date from DGV
-            ' A single TrDate cell holding Nothing makes MinDate the default Date, which is then
-            ' shown as the begin date.
-            MinDate = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Select Convert.ToDateTime(r.Cells("TrDate").Value)).Min
+            ' Empty cells are skipped here too.
+            MinDate = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where Convert.ToString(r.Cells("TrDate").Value) <> "" Select Convert.ToDateTime(r.Cells("TrDate").Value)).Min
         Catch ex As Exception
         End Try
 
