@@ -659,8 +659,9 @@ Partial Public Class Frm_SalesRegType2
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
             ' Any error not caught in an inner block ends the run here. The progress bar is closed
-            ' and no message is shown.
+            ' and the error goes to cmdOK_Click, which shows it.
             Call GlobalVariable1.EndProgressBar()
+            Throw
         End Try
 
     End Sub
