@@ -52,9 +52,9 @@ Partial Public Class Frm_SalesRegType2
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Details"
                 Catch ex As Exception
-                    ' Renaming fails if a sheet already has this name, so the current second
-                    ' (0–59) is appended, e.g. "SalesReg_Ext_Details37".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Details" & Now.Second
+                    ' Renaming fails if a sheet already has this name, so the first free numbered
+                    ' name is taken, e.g. "SalesReg_Ext_Details1".
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("SalesReg_Ext_Details")
                 End Try
                 ' The final name is kept because the sort below addresses the sheet by it.
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name

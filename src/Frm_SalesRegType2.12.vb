@@ -62,9 +62,9 @@ Partial Public Class Frm_SalesRegType2
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Summary"
                 Catch ex As Exception
-                    ' A sheet with this name already exists, so the current second (0 to 59) is
-                    ' appended.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesReg_Ext_Summary" & Now.Second
+                    ' A sheet with this name already exists, so the first free numbered name is
+                    ' taken.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("SalesReg_Ext_Summary")
                 End Try
                 ' The sort below looks up the sheet by this name.
                 Org_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
