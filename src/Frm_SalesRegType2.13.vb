@@ -72,7 +72,9 @@ Partial Public Class Frm_SalesRegType2
 
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         ' Each later step has its own Try, so one failed step does not stop the rest. These steps
         ' act on whichever sheet is active.
