@@ -70,6 +70,8 @@ Partial Public Class Frm_SalesRegType2
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                DB_Conn.Close()
+                DB_Conn = Nothing
                 Me.Close()
                 Exit Sub
             End Try
@@ -100,7 +102,9 @@ Partial Public Class Frm_SalesRegType2
             Qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New System.Data.DataSet
             Qt.Refresh()
-            ' The data is on the sheet after Refresh, so the connection is no longer needed.
+            ' The data is on the sheet after Refresh, so the recordset and the connection are no
+            ' longer needed.
+            objRecordset.Close()
             DB_Conn.Close()
             DB_Conn = Nothing
             Try
@@ -295,6 +299,9 @@ Partial Public Class Frm_SalesRegType2
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
