@@ -16,6 +16,7 @@ Partial Public Class Frm_SalesRegType2
         ' Excel prompts. Screen updating stays off so the user does not see the sheet flicker.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim DB_Conn = Nothing
         Try
             'this is code for getting the basic company information
 
@@ -29,7 +30,6 @@ Partial Public Class Frm_SalesRegType2
             srcTable = "StatCompanyOperations"
 
             Dim Qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim DB_Conn = Nothing
 
             Dim objRecordset = Nothing
             Try
@@ -294,11 +294,23 @@ Partial Public Class Frm_SalesRegType2
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If DB_Conn IsNot Nothing Then
+                Try
+                    DB_Conn.Close()
+                Catch
+                End Try
+                DB_Conn = Nothing
+            End If
         Finally
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
