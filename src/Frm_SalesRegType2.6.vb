@@ -99,6 +99,7 @@ Partial Public Class Frm_SalesRegType2
             qt.Refresh()
             ' Closed after Refresh has placed the data on the sheet; the rest of the method reads
             ' only the sheet.
+            oRs.Close()
             oConn.Close()
             oConn = Nothing
             Try
