@@ -73,6 +73,8 @@ Partial Public Class Frm_SalesReg_Basic
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
+                adocon.Close
+                adocon = Nothing
                 Exit Sub
             End Try
             Try
@@ -102,8 +104,9 @@ Partial Public Class Frm_SalesReg_Basic
             GlobalVariable1.cDs = New DataSet()
             ado_qt.Refresh()
 
-            ' The connection is closed only after Refresh, because Refresh reads the rows through
-            ' it.
+            ' The recordset and the connection are closed only after Refresh, because Refresh
+            ' reads the rows through them.
+            adors.Close
             adocon.Close
             adocon = Nothing
 
@@ -297,6 +300,11 @@ Partial Public Class Frm_SalesReg_Basic
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch EX As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    objTempSheet.delete
+                Catch ess As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
@@ -304,6 +312,9 @@ Partial Public Class Frm_SalesReg_Basic
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
