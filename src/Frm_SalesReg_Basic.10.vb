@@ -21,6 +21,7 @@ Partial Public Class Frm_SalesReg_Basic
         ' confirmation prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim adocon As Object = Nothing
         Try
             Dim FieldLists As String = Nothing
             Dim ObjectName As String = Nothing
@@ -32,7 +33,6 @@ Partial Public Class Frm_SalesReg_Basic
 
 
             Dim ado_qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim adocon As Object = Nothing
             Dim adors As Object = Nothing
             Dim i As Integer = 0
             Dim m As Integer = 0
@@ -311,7 +311,13 @@ Partial Public Class Frm_SalesReg_Basic
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
-
+            If adocon IsNot Nothing Then
+                Try
+                    adocon.Close
+                Catch ess As Exception
+                End Try
+                adocon = Nothing
+            End If
         Finally
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
