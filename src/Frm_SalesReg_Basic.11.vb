@@ -19,6 +19,7 @@ Partial Public Class Frm_SalesReg_Basic
     Private Sub GettingActiveFinYearEnd()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cnADO As Object = Nothing
 
         Try
 
@@ -43,7 +44,6 @@ Partial Public Class Frm_SalesReg_Basic
 
             FromTbl = "StatCompanyOperations"
             Dim QTable As Excel.QueryTable
-            Dim cnADO As Object = Nothing
             Dim rsADO As Object = Nothing
             Dim j As Integer
 
@@ -92,6 +92,8 @@ Partial Public Class Frm_SalesReg_Basic
                 HttpReplace()
                 EndProgressBar()
                 System.Windows.Forms.MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                cnADO.Close()
+                cnADO = Nothing
                 Me.Close()
 
                 Exit Sub
@@ -128,9 +130,10 @@ Partial Public Class Frm_SalesReg_Basic
             Dim ba As Object = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables
             QTable = ba.Add(Connection:=rsADO, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            ' Refresh copies the rows into the sheet, so it must run before the connection is
-            ' closed.
+            ' Refresh copies the rows into the sheet, so it must run before the recordset and the
+            ' connection are closed.
             QTable.Refresh()
+            rsADO.Close()
             cnADO.Close()
             cnADO = Nothing
             Try
@@ -310,12 +313,27 @@ Partial Public Class Frm_SalesReg_Basic
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    objTempSheet.delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If cnADO IsNot Nothing Then
+                Try
+                    cnADO.Close()
+                Catch
+                End Try
+                cnADO = Nothing
+            End If
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
