@@ -114,6 +114,27 @@ Public Class XmlReportsTests
     End Sub
 
     <Fact>
+    Public Sub SalesExtractOfAPeriodWithoutSalesEndsOnNoRecordsFound()
+        Dim failure As Exception = Nothing
+        Dim lines = RunJob(Of T_CAAT.Frm_SalesRegType2)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Sales_Reg_Extract.Execute(),
+            Sub(f)
+                f.Rb_Custom_Ext.Checked = True
+                f.Dtp_StartDate_Ext.Value = New Date(2020, 4, 1)
+                f.Dtp_EndDate_Ext.Value = New Date(2021, 3, 31)
+                Try
+                    f.cmdOK.PerformClick()
+                Catch ex As Exception
+                    failure = ex
+                End Try
+            End Sub)
+        Assert.Null(failure)
+        Assert.Empty(lines)
+        Dim first As Object = Nothing
+        host.Run(Sub() first = host.Excel.ActiveSheet.Cells(1, 1).Value)
+        Assert.Equal("No Records Found", CStr(first))
+    End Sub
+
+    <Fact>
     Public Sub StockItemListPutsEachItemUnderItsOwnGroup()
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.Yes)
