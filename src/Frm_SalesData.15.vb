@@ -580,23 +580,21 @@ Partial Public Class Frm_SalesData
                         SelectGSTLedgername = "Manual"
                         ' Manual column mode appends only amount column names. No trim follows, so
                         ' each saved list keeps its leading "*" (for example "*Amt5*Amt18"). The
-                        ' labels here are "IGST", "CGST", "SGST" and "Cess", while the auto branch
-                        ' expects "IGST Amt", "CGST Amt", "SGST Amt" and "Cess Amt". AmountType
-                        ' must match these texts exactly.
+                        ' labels are the grid's AmountType items, as in the auto branch.
                         For i = 0 To dgv_MutlipleColumnsEntry.Rows.Count - 1
                             If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "GST Sales Amt" Then
                                 MultiColManualGSTAmount = MultiColManualGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountColumns").Value
                             End If
-                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "IGST" Then
+                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "IGST Amt" Then
                                 MultiColManualIGSTAmount = MultiColManualIGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountColumns").Value
                             End If
-                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "CGST" Then
+                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "CGST Amt" Then
                                 MultiColManualCGSTAmount = MultiColManualCGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountColumns").Value
                             End If
-                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "SGST" Then
+                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "SGST Amt" Then
                                 MultiColManualSGSTAmount = MultiColManualSGSTAmount & "*" & dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountColumns").Value
                             End If
-                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "Cess" Then
+                            If dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountType").Value = "Cess Amt" Then
                                 MultiColManualCessAmount = MultiColManualCessAmount & "*" & dgv_MutlipleColumnsEntry.Rows(i).Cells("AmountColumns").Value
                             End If
 
