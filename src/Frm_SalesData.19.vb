@@ -133,14 +133,12 @@ Partial Public Class Frm_SalesData
                                 Dim FindFirstColumnv = FindFirstColumn.Column
                                 Dim FindFirstRow = FindFirstColumn.Row
 
-                                Dim booSearchRowForAllColumns As Boolean = False
+                                Dim booSearchRowForAllColumns As Boolean = True
                                 For j As Integer = FindFirstColumnv To LastColumnForSelectedWorksheet
                                     Try
                                         Dim ReturnAllCellVal = Globals.ThisAddIn.Application.ActiveSheet.Cells(FindFirstRow, j)
 
-                                        If RowValues.Contains(ReturnAllCellVal.Value.ToString) = True Then
-                                            booSearchRowForAllColumns = True
-                                        Else
+                                        If RowValues.Contains(ReturnAllCellVal.Value.ToString) = False Then
                                             booSearchRowForAllColumns = False
                                         End If
                                     Catch ex As Exception
@@ -194,14 +192,12 @@ Partial Public Class Frm_SalesData
                                 Dim FindFirstColumnv = FindFirstColumn.Column
                                 Dim FindFirstRow = FindFirstColumn.Row
 
-                                Dim booSearchRowForAllColumns As Boolean = False
+                                Dim booSearchRowForAllColumns As Boolean = True
                                 For j As Integer = FindFirstColumnv To LastColumnForSelectedWorksheet
                                     Try
                                         Dim ReturnAllCellVal = Globals.ThisAddIn.Application.ActiveSheet.Cells(FindFirstRow, j)
 
-                                        If RowValues.Contains(ReturnAllCellVal.Value.ToString) = True Then
-                                            booSearchRowForAllColumns = True
-                                        Else
+                                        If RowValues.Contains(ReturnAllCellVal.Value.ToString) = False Then
                                             booSearchRowForAllColumns = False
                                         End If
                                     Catch ex As Exception
