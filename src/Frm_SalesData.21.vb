@@ -213,6 +213,7 @@ Partial Public Class Frm_SalesData
                 If dgv_MutlipleColumnsEntry.Columns.Contains("AmountType") = False Then GetcolumnForMultipleEntry()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
