@@ -238,6 +238,31 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub MultipleRowsManualConfigurationWithoutACessColumnIsSaved()
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "InvoiceNo", "Type", "Party", "Taxable", "IGST", "CGST", "SGST"},
+                              {New Date(2023, 4, 10), "OS/101", "Sales", "Omega Suppliers", 1000, 0, 90, 90})
+                    OnForm(Of T_CAAT.Frm_SalesData)(
+                        Sub(f)
+                            f.rb_MultipleTrans.Checked = True : f.rb_MultipleRows.Checked = True : f.rb_ManualEntry.Checked = True
+                            f.btn_Next.PerformClick()
+                            f.txt_CompanyName.Text = "Omega Rows"
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_VchNumber.SelectedItem = "InvoiceNo"
+                            f.cb_VchType.SelectedItem = "Type" : f.cb_LedgerName.SelectedItem = "Party"
+                            f.cb_GSTSalesAmt2.SelectedItem = "Taxable" : f.cb_IGSTAmt2.SelectedItem = "IGST"
+                            f.cb_CGSTAmt2.SelectedItem = "CGST" : f.cb_SGSTAmt2.SelectedItem = "SGST"
+                            f.btn_saveConfiguration.PerformClick()
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.EndsWith("Configuration has been saved."))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BankCashOpensOnTheSheetsDateColumn()
         Dim dateColumn As String = Nothing
         Using answers = host.Answering(DialogResult.Yes)
