@@ -186,20 +186,16 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             Catch ex As Exception
             End Try
             'The Connection is updated as per the Machine environment
-            Dim strTallyQuery As String = ""
             Dim str3 As String = Trim(Txt_Contains.Text)
+            ' Single quotes are doubled so that the text the user typed stays inside the quoted
+            ' literal. Without a primary group, or with "All", every group is searched.
+            Dim strTallyQuery As String = "Select $Name as [Name] From  ListofAllLedgers Where $Name Contains '" & str3.Replace("'", "''") & "'"
             If Chk_PrimaryGroup.Checked = True Then
                 Dim str2 As String = Nothing
                 str2 = Cb_PrimaryGroupList.SelectedItem.ToString()
-                If str2 = "All" Then
-                    ' Single quotes are doubled so that the text the user typed stays inside the
-                    ' quoted literal.
-                    strTallyQuery = "Select $Name as [Name] From  ListofAllLedgers Where $Name Contains '" & str3.Replace("'", "''") & "'"
-                Else
+                If str2 <> "All" Then
                     strTallyQuery = "Select $Name as [Name] From  ListofAllLedgers Where $_PrimaryGroup = '" & str2.Replace("'", "''") & "' And $Name Contains '" & str3.Replace("'", "''") & "'"
                 End If
-            Else
-                strTallyQuery = "Select $Name as [Name] From  ListofAllLedgers Where $Name Contains '" & str3.Replace("'", "''") & "'"
             End If
 
 
