@@ -121,13 +121,16 @@ Partial Public Class Frm_SalesReg_Basic
                     Dim con As New OleDb.OleDbConnection
                     Dim dt As New System.Data.DataTable
                     ' HDR=YES makes row 1 the field names. The two chosen columns are joined into
-                    ' the select unbracketed, and the sheet is addressed as [name$].
+                    ' the select in brackets, and the sheet is addressed as [name$].
                     con = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     con.Open()
-                    Dim myquery As String = "Select " + DB_Trendline5 + "," + DB_Trendline7 + " from [" + tabname + "$]"
+                    Dim myquery As String = "Select [" + DB_Trendline5 + "],[" + DB_Trendline7 + "] from [" + tabname + "$]"
                     Dim da As New OleDb.OleDbDataAdapter(myquery, con)
-                    da.Fill(dt)
-                    con.Close()
+                    Try
+                        da.Fill(dt)
+                    Finally
+                        con.Close()
+                    End Try
                     Try
                         ' The display form takes the table that was just read, while the worksheet
                         ' path works on the sheet itself.
@@ -204,36 +207,35 @@ Partial Public Class Frm_SalesReg_Basic
 
             ' Headers are matched without regard to case, and the first matching header wins.
             For i = 1 To column
-                If LCase((Globals.ThisAddIn.Application.ActiveSheet.cells(1, i)).value.ToString()) = LCase(debitCol) Then
+                If LCase(Convert.ToString((Globals.ThisAddIn.Application.ActiveSheet.cells(1, i)).value)) = LCase(debitCol) Then
                     d_n = i
                     Exit For
                 End If
             Next
 
             For i = 1 To column
-                If LCase((Globals.ThisAddIn.Application.ActiveSheet.cells(1, i)).value.ToString()) = LCase(creditCol) Then
+                If LCase(Convert.ToString((Globals.ThisAddIn.Application.ActiveSheet.cells(1, i)).value)) = LCase(creditCol) Then
                     c_n = i
                     Exit For
                 End If
             Next
 
             For j = 2 To row
-                ' Cell values are converted to Integer, so a blank reads as 0 and decimals are
-                ' rounded, for example 12.5 to 12 and 13.5 to 14. A text or out-of-range value
-                ' throws here, outside the per-row Try, and ends the loop.
-                Dim val As Integer = Globals.ThisAddIn.Application.Cells(j, d_n).value
-                Dim val_Cr As Integer = Globals.ThisAddIn.Application.Cells(j, c_n).value
-
-                ' A failed write skips only this row and the loop continues.
+                ' Cell values are converted to Double, so a blank reads as 0 and decimals are
+                ' kept. A text or out-of-range value throws inside the per-row Try.
+                ' A failed read or write skips only this row and the loop continues.
                 Try
+                    Dim val As Double = Globals.ThisAddIn.Application.Cells(j, d_n).value
+                    Dim val_Cr As Double = Globals.ThisAddIn.Application.Cells(j, c_n).value
+
                     If DB_Trendline4 = "Debit" Then
                         If val <> 0 And val_Cr <> 0 Then
-                            Dim op As Integer
+                            Dim op As Double
                             op = val - val_Cr
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = op
 
                         ElseIf val = 0 Then
-                            Dim opCredit As Integer
+                            Dim opCredit As Double
                             opCredit = val_Cr
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = opCredit
                         Else
@@ -246,12 +248,12 @@ Partial Public Class Frm_SalesReg_Basic
 
                     ElseIf DB_Trendline4 = "Credit" Then
                         If val_Cr <> 0 And val <> 0 Then
-                            Dim opCredit As Integer
+                            Dim opCredit As Double
                             opCredit = val_Cr - val
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = opCredit
 
                         ElseIf val_Cr = 0 Then
-                            Dim op As Integer
+                            Dim op As Double
                             op = val
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = op
                         Else
