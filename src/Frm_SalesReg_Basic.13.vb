@@ -13,6 +13,8 @@ Partial Public Class Frm_SalesReg_Basic
     ''' added.
     ''' </summary>
     Protected Sub AddTrendLine()
+        Dim savedYRange As Microsoft.Office.Interop.Excel.Range = Nothing
+        Dim savedYFormulas As Object = Nothing
         Try
             ' Both settings are restored on every exit: the empty-result return, the normal end,
             ' and the outer Catch.
@@ -100,8 +102,11 @@ Partial Public Class Frm_SalesReg_Basic
 
             Try
                 ' Pasting the Y column onto itself as values replaces formulas with constants in
-                ' the source sheet, so later copies carry numbers rather than shifted formulas. If
+                ' the source sheet while the groups are copied, so later copies carry numbers
+                ' rather than shifted formulas. The original formulas are put back afterwards. If
                 ' the Y header was not found, Ycolm is empty and the error is swallowed.
+                savedYRange = Globals.ThisAddIn.Application.Intersect(tempRange, Globals.ThisAddIn.Application.Worksheets(ActiveCellSheet).Columns(Ycolm & ":" & Ycolm))
+                If savedYRange IsNot Nothing Then savedYFormulas = savedYRange.Formula
                 Globals.ThisAddIn.Application.Worksheets(ActiveCellSheet).Columns(Ycolm & ":" & Ycolm).Select()
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Globals.ThisAddIn.Application.Worksheets(ActiveCellSheet).Columns(Ycolm & ":" & Ycolm).Select()
@@ -405,6 +410,8 @@ Partial Public Class Frm_SalesReg_Basic
 
 
 
+            If savedYRange IsNot Nothing Then savedYRange.Formula = savedYFormulas
+
             Globals.ThisAddIn.Application.Worksheets(TrendSheet).Activate()
 
             Try
@@ -625,9 +632,14 @@ Partial Public Class Frm_SalesReg_Basic
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Me.Close()
         Catch ex As Exception
+            Try
+                If savedYRange IsNot Nothing Then savedYRange.Formula = savedYFormulas
+            Catch ex2 As Exception
+            End Try
             EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         End Try
     End Sub
