@@ -158,7 +158,9 @@ Partial Public Class Frm_SalesReg_Basic
                 Globals.ThisAddIn.Application.Range("B2:G2").Select()
                 ' AutoFill copies row 2's relative formulas down to the last used row. Each row's
                 ' statistics cover only its own data.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & dblRow & ""))
+                If dblRow > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & dblRow & ""))
+                End If
                 Globals.ThisAddIn.Application.Range("B2:G" & dblRow & "").Select()
                 Try
                     ' Pasting the filled block over itself as values replaces the formulas with
@@ -209,7 +211,9 @@ Partial Public Class Frm_SalesReg_Basic
                 Globals.ThisAddIn.Application.Range("H2").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=(RC[-1]-RC[-2])/RC[-2]"
                 Globals.ThisAddIn.Application.Range("C2:H2").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & dblRow & ""))
+                If dblRow > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & dblRow & ""))
+                End If
                 Globals.ThisAddIn.Application.Range("C2:H" & dblRow & "").Select()
                 Try
                     Globals.ThisAddIn.Application.Selection.Copy()
