@@ -11,6 +11,9 @@ Partial Public Class Frm_SalesReg_Basic
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Try
+                ' GettingActiveFinYearStart swallows its own errors, so a failed read is seen as an
+                ' empty year.
+                Mon_Year = Nothing
                 GettingActiveFinYearStart()
 
                 Try
@@ -18,6 +21,9 @@ Partial Public Class Frm_SalesReg_Basic
                 Catch ex As Exception
 
                 End Try
+                If Mon_Year = "" Then
+                    MessageBox.Show("The active financial year could not be read.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
 
             Catch ex As Exception
 
@@ -54,10 +60,13 @@ Partial Public Class Frm_SalesReg_Basic
 
                 TallyQuery1 = ""
                 TallyQuery1 = "Select $Name as [Name] from ListofAllLedgers Where $_PrimaryGroup = 'Sundry Debtors'"
-                tallycon.Open()
-                Dim Da As OdbcDataAdapter = New Odbc.OdbcDataAdapter(TallyQuery1, tallycon)
-                Da.Fill(tallydt)
-                tallycon.Close()
+                Try
+                    tallycon.Open()
+                    Dim Da As OdbcDataAdapter = New Odbc.OdbcDataAdapter(TallyQuery1, tallycon)
+                    Da.Fill(tallydt)
+                Finally
+                    tallycon.Close()
+                End Try
                 For Each row As DataRow In tallydt.Rows
                     ' A name already in the combo is skipped, so a repeated name from the query is
                     ' listed once in all three lists.
@@ -96,6 +105,7 @@ Partial Public Class Frm_SalesReg_Basic
 
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         End If
@@ -165,6 +175,11 @@ Partial Public Class Frm_SalesReg_Basic
             Chk_MW_PlaceofSupply.Enabled = True
         End If
 
+    End Sub
+
+    Private Sub Chk_SelectLedger1_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles Chk_SelectLedger1.ItemCheck
+        ' CheckedItems still holds the old state here, so the update runs once the change is applied.
+        Me.BeginInvoke(New MethodInvoker(Sub() Chk_SelectLedger1_SelectedIndexChanged(Chk_SelectLedger1, EventArgs.Empty)))
     End Sub
 #End Region
 End Class
