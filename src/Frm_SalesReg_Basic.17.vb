@@ -571,12 +571,15 @@ Partial Public Class Frm_SalesReg_Basic
                     SQLString = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     ' If IntPtr.Size were neither 4 nor 8, DB would stay without a connection
                     ' string and Open would throw. Any ODBC failure lands in the outer Catch, so
-                    ' columns 8 and 9 stay empty and no message is shown.
+                    ' columns 8 and 9 stay empty and a message is shown.
                     DB.Open()
-                    'Fill data using data adapter
-                    Dim RepDa As New Odbc.OdbcDataAdapter(SQLString, DB)
-                    RepDa.Fill(dt)
-                    DB.Close()
+                    Try
+                        'Fill data using data adapter
+                        Dim RepDa As New Odbc.OdbcDataAdapter(SQLString, DB)
+                        RepDa.Fill(dt)
+                    Finally
+                        DB.Close()
+                    End Try
                     ' Ledger names are matched case-insensitively against every grid row, so the
                     ' cost is ledgers times rows. If two ledgers differ only in case, the one that
                     ' comes later in dt wins.
@@ -589,7 +592,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Next
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Error in Tally ODBC Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             End If
