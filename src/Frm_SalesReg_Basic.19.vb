@@ -453,10 +453,16 @@ Partial Public Class Frm_SalesReg_Basic
                     strSQL = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     ' If the connection cannot open, the empty Catch skips the lookup and the
                     ' register is still exported without group data.
-                    cn.Open()
-                    Dim da As New OdbcDataAdapter(strSQL, cn)
-                    da.Fill(LedgerTable)
-                    cn.Close()
+                    Dim da As OdbcDataAdapter = Nothing
+                    Try
+                        cn.Open()
+                        da = New OdbcDataAdapter(strSQL, cn)
+                        da.Fill(LedgerTable)
+                    Finally
+                        If da IsNot Nothing Then da.Dispose()
+                        cn.Close()
+                        cn.Dispose()
+                    End Try
 
 
                     ' Each ledger is compared with every grid row, case-insensitively. When names
