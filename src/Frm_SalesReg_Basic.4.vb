@@ -17,6 +17,7 @@ Partial Public Class Frm_SalesReg_Basic
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Try
         '''''''''''''''GSTR - 1 Reports
         If TabControl1.SelectedTab.Name = "Input" Then
             ' This branch only builds the basic register. It moves no sheets and saves nothing.
@@ -33,11 +34,13 @@ Partial Public Class Frm_SalesReg_Basic
             Try
                 Dim Frm As New Frm_VouchersMonthly
                 Frm.ShowDialog()
+                Frm.Dispose()
             Catch ex As Exception
 
             End Try
-            ' An error in any month stops the remaining months and is swallowed. The save step
-            ' below still runs.
+            ' An error in any month stops the remaining months and is reported. The save step
+            ' below is then skipped.
+            Dim monthFailed As Boolean = False
             Try
                 ' Dates are built as dd/MM/yyyy strings for an April-to-March year. April to
                 ' December take Mon_Year, and January to March take MonEndYear. For example, if
@@ -78,7 +81,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Month_EndDate = "31/01/" & MonEndYear & ""
                     ElseIf MonthName = "AllVch_February" Then
                         Month_StartDate = "01/02/" & MonEndYear & ""
-                        Month_EndDate = "28/02/" & MonEndYear & ""
+                        Month_EndDate = DateTime.DaysInMonth(CInt(MonEndYear), 2) & "/02/" & MonEndYear & ""
                     ElseIf MonthName = "AllVch_March" Then
                         Month_StartDate = "01/03/" & MonEndYear & ""
                         Month_EndDate = "31/03/" & MonEndYear & ""
@@ -92,11 +95,12 @@ Partial Public Class Frm_SalesReg_Basic
                     End If
                 Next
             Catch ex As Exception
-
+                monthFailed = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ' Compared as the text "True", not as a Boolean.
-            If GlobalVariable1.Vch_WrkbkSaveLocationStatus = "True" Then
+            If Not monthFailed AndAlso GlobalVariable1.Vch_WrkbkSaveLocationStatus = "True" Then
 
                 '' Excel Sheet Start ''
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -280,10 +284,12 @@ Partial Public Class Frm_SalesReg_Basic
         ' Close does not leave this handler, so the Excel settings below are still restored.
         Close()
 
-        ' Restores the settings turned off at the start. These lines are reached only if no error
+        Finally
+        ' Restores the settings turned off at the start. These lines run even if an error
         ' escaped the steps above.
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
 
 End Class
