@@ -51,6 +51,7 @@ Partial Public Class Frm_SalesReg_Basic
 
             File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", templist)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Private Function ConvertToLetter(ByVal num As Integer) As String
