@@ -421,13 +421,17 @@ Partial Public Class Frm_SalesReg_Basic
                     End Try
                     Dim str As String = ""
                     str = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-                    con.Open()
-                    Dim da As New Odbc.OdbcDataAdapter(str, con)
-                    da.Fill(dt)
-                    con.Close()
+                    Try
+                        con.Open()
+                        Dim da As New Odbc.OdbcDataAdapter(str, con)
+                        da.Fill(dt)
+                    Finally
+                        con.Close()
+                        con.Dispose()
+                    End Try
                     ' Every ledger row is compared with every grid row, case-insensitively on
                     ' column 1, so the cost grows with ledgers times rows. Any ODBC failure is
-                    ' swallowed and leaves Parent and PrimaryGroup empty.
+                    ' reported and leaves Parent and PrimaryGroup empty.
                     For Each rows As DataRow In dt.Rows
                         For i = 0 To DGV_Display_Vch.RowCount - 1
                             If LCase(rows.Item(0)) = LCase(DGV_Display_Vch.Rows(i).Cells(1).Value) Then
@@ -437,6 +441,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Next
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Parent and PrimaryGroup could not be read from Tally: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
             ' Amount cells are reduced to digits and "." only, so separators, currency symbols and
