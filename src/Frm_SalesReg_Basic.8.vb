@@ -20,6 +20,8 @@ Partial Public Class Frm_SalesReg_Basic
             ' reject an otherwise valid one-day range.
             If Dtp_StartDate_Vch.Value.Date > Dtp_EndDate_Vch.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
             STartProgressBar()
@@ -49,6 +51,7 @@ Partial Public Class Frm_SalesReg_Basic
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -61,6 +64,8 @@ Partial Public Class Frm_SalesReg_Basic
             ' end here.
             If Response = vbNullString Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -460,6 +465,7 @@ Partial Public Class Frm_SalesReg_Basic
             End If
             If DGV_Display_Vch.RowCount = 0 Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
