@@ -16,7 +16,7 @@ Partial Public Class Frm_SalesReg_Basic
                 End If
             Next nColLoop
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub TL_BlankColumn()
@@ -26,13 +26,13 @@ Partial Public Class Frm_SalesReg_Basic
             For nColLoop = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(nColLoop)) = 1 Then
                     ' Tests row 1 only, whichever row holds the single value.
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, nColLoop).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, nColLoop).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(nColLoop).EntireColumn.Delete
                     End If
                 End If
             Next nColLoop
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
