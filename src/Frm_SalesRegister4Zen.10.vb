@@ -576,6 +576,7 @@ Partial Public Class Frm_SalesRegister4Zen
 			Catch ex As Exception
 
 			End Try
+			If DGV_Display.RowCount > 0 Then
 			Try
 				' UsedRange starts at row 1 here, so its row count is the last row. With 25 data
 				' rows this fills B2:B26.
@@ -602,6 +603,7 @@ Partial Public Class Frm_SalesRegister4Zen
 				Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Delete()
 			Catch ex As Exception
 			End Try
+			End If
 			Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
 			' This runs after the column deletions. If the first five cells of row 2 are all
 			' empty, the whole sheet is cleared and only the message is left. That includes the
