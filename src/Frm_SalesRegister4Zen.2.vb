@@ -42,11 +42,14 @@ Partial Public Class Frm_SalesRegister4Zen
             ' The keys are opened read-only. OpenSubKey returns Nothing when a key is absent, so
             ' without the spreadsheet application the chained call throws, the Catch swallows it
             ' and msoffice keeps its previous value.
-            key = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-            ' An empty name reads the key's default value. If that value is missing, ToString
-            ' fails and this also ends in the Catch.
-            msoffice = key.GetValue("").ToString
-            key.Close()
+            Using appKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                key = appKey.OpenSubKey("CurVer", False)
+                Using key
+                    ' An empty name reads the key's default value. If that value is missing, ToString
+                    ' fails and this also ends in the Catch.
+                    msoffice = key.GetValue("").ToString
+                End Using
+            End Using
         Catch ex As Exception
 
         End Try
