@@ -9,14 +9,20 @@ Partial Public Class Frm_SalesRegister4Zen
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
 
-        ' A failure here only ends the progress bar. Later steps still run against whichever sheet
-        ' is active.
+        ' SalesBasic adds the register sheet and leaves it active. When it stops or fails before
+        ' that, the sheet that was active before is still active, and the run ends here.
+        Dim StartShtName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
         Try
             SalesBasic()
         Catch ex As Exception
             EndProgressBar()
         End Try
         SalesRegisterShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+        If SalesRegisterShtName = StartShtName Then
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
+        End If
         ' The row count is used as the last row number. This assumes the used range starts in row
         ' 1, so 500 used rows fill down to row 500.
         Dim RowCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
@@ -27,8 +33,14 @@ Partial Public Class Frm_SalesRegister4Zen
             EndProgressBar()
         End Try
         ' The sheet left active by Code4InventoryDetails is the lookup source. Its name is placed
-        ' unquoted into the formulas.
+        ' unquoted into the formulas. When it stops before adding that sheet, the register is
+        ' still active, and the run ends here, so the register is neither changed nor deleted.
         SalesRegisterColShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+        If SalesRegisterColShtName = SalesRegisterShtName Then
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
+        End If
 
         Dim RowColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
 
@@ -168,9 +180,12 @@ Partial Public Class Frm_SalesRegister4Zen
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
 
         Catch ex As Exception
-            ' On any failure, the register is still reselected at A2.
-            Globals.ThisAddIn.Application.Sheets(SalesRegisterShtName).Select
-            Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+            ' On any failure, the register is reselected at A2 where possible.
+            Try
+                Globals.ThisAddIn.Application.Sheets(SalesRegisterShtName).Select
+                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+            Catch ex2 As Exception
+            End Try
         End Try
 
         EndProgressBar()
