@@ -42,6 +42,7 @@ Partial Public Class Frm_SalesRegister4Zen
         Dim frmquicktip As Frm_TCAAT_TipOftheDay = New Frm_TCAAT_TipOftheDay
 
         frmquicktip.ShowDialog()
+        frmquicktip.Dispose()
     End Sub
 #End Region
 
@@ -140,7 +141,7 @@ Partial Public Class Frm_SalesRegister4Zen
 
     Private Sub TL_DeleteColumn()
         Try
-            Dim temprw As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim temprw As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             ' Runs from the last column back to the first, so a deletion shifts only columns that
             ' have already been checked.
             For i = temprw To 1 Step -1
@@ -160,7 +161,7 @@ Partial Public Class Frm_SalesRegister4Zen
             ' column holds exactly one non-empty cell.
             For i = temprw To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete
                     End If
                 End If
