@@ -19,12 +19,13 @@ Partial Public Class Frm_SalesRegister4Zen
                 ' with no data.
                 If (Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(I))) = 1 Then
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, I).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, I).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(I).EntireColumn.Delete()
                     End If
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub EmpRow()
@@ -45,6 +46,7 @@ Partial Public Class Frm_SalesRegister4Zen
         Catch ex As Exception
             ' Ends the progress bar on failure too, so it never stays running.
             EndPrb()
+            Throw
         End Try
        
     End Sub
