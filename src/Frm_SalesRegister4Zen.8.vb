@@ -313,7 +313,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         arssplitarray = AMOUNT.Split("=")
                                         ' The running total is written back after each entry, so a
                                         ' voucher with two IGST ledgers of 90 each shows 180.
-                                        IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                        IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                         DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(14).Value = IGSTAmountWithMultiple                               'Amount
 
                                     Else
@@ -339,7 +339,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                     If AMOUNT.Contains("=") Then
                                         Dim arssplitarray As String()
                                         arssplitarray = AMOUNT.Split("=")
-                                        CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                        CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                         DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(16).Value = CGSTAmountWithMultiple                               'Amount
 
                                     Else
@@ -367,7 +367,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                     If AMOUNT.Contains("=") Then
                                         Dim arssplitarray As String()
                                         arssplitarray = AMOUNT.Split("=")
-                                        SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                        SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
 
                                         DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(18).Value = SGSTAmountWithMultiple                               'Amount
 
@@ -396,7 +396,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                     If AMOUNT.Contains("=") Then
                                         Dim arssplitarray As String()
                                         arssplitarray = AMOUNT.Split("=")
-                                        CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                        CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                         DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(20).Value = CessAmountWithMultiple                               'Amount
 
                                     Else
