@@ -68,7 +68,7 @@ Partial Public Class Frm_SalesRegister4Zen
                     mobjCn.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -90,7 +90,7 @@ Partial Public Class Frm_SalesRegister4Zen
 
                 End Try
             Catch ex As Exception
-
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -115,14 +115,18 @@ Partial Public Class Frm_SalesRegister4Zen
             End Try
 
             ' Create a QueryTable for a Sheet
+            Try
             Qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(mob, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             cDs = New DataSet
             ' Refresh the QueryTable
             Qt.Refresh()
             ' The connection is closed only after Refresh has copied the rows into the sheet.
-            mobjCn.Close()
-            mobjCn = Nothing
+            Finally
+                mob.Close()
+                mobjCn.Close()
+                mobjCn = Nothing
+            End Try
 
 
             ' Autofit the Column
@@ -216,6 +220,7 @@ Partial Public Class Frm_SalesRegister4Zen
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
