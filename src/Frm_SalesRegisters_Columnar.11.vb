@@ -33,6 +33,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' An inverted date range is rejected before any request is sent. Both values are
             ' compared by date only.
             If Ext_StrDate.Value.Date > Ext_EndDate.Value.Date Then
+                EndProgressBar()
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -587,11 +588,11 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In Visual Basic, "=" with Nothing is also true for an empty string. An empty
-                ' reply for any ledger ends the run for all remaining ledgers, and no worksheet is
-                ' created.
+                ' reply for a ledger skips that ledger, and the remaining ledgers are still
+                ' read.
                 If aString = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim str2 As String = aString
@@ -926,7 +927,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                         End Try
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show("Error in reading " & Ledger & " Transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
 
@@ -1115,10 +1116,12 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
         EndProgressBar()
         Try
-            ' Alerts are turned off so deleting "Sheet1" shows no confirmation prompt. If no such
-            ' sheet exists, the error is ignored.
+            ' Alerts are turned off so deleting "Sheet1" shows no confirmation prompt. The sheet is
+            ' deleted only when it holds no values. If no such sheet exists, the error is ignored.
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").Cells) = 0 Then
+                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete
+            End If
         Catch ex As Exception
         End Try
 
@@ -1155,9 +1158,10 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 .Apply
             End With
         Catch ex As Exception
-            ' If the worksheet sort throws, the same keys are applied through the sheet's
-            ' AutoFilter sort object.
+            ' If the worksheet sort throws and the sheet has an AutoFilter, the same keys are
+            ' applied through the sheet's AutoFilter sort object.
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1:F" & totrows & "").Select
+            If Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(data & "").AutoFilter Is Nothing Then Exit Try
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(data & "").AutoFilter.Sort.SortFields.Clear
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(data & "").AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & totrows & ""), SortOn:=xlSortOnValues, Order:=xlAscending, DataOption:=xlSortNormal)
 
