@@ -385,6 +385,10 @@ Partial Public Class Frm_SalesRegisters_Columnar
                             'Binding with Dataset
                             If cDs.Tables(0).Rows.Count = 0 Then
                                 EndProgressBar()
+                                Try
+                                    Globals.ThisAddIn.Application.Sheets(newSheetName).Delete()
+                                Catch ex As Exception
+                                End Try
                                 MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Exit Sub
                             End If
