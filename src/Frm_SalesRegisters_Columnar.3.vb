@@ -151,7 +151,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' Selecting the placeholder raises SelectedIndexChanged, and that handler ignores it.
             Cb_PrimaryGroupList.SelectedIndex = 0
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' This runs after the inner catch, so the progress bar closes and Excel updating and
         ' alerts come back even when the query fails.
@@ -197,12 +197,15 @@ Partial Public Class Frm_SalesRegisters_Columnar
                     strsql = "Select $Name as [Name] From  ListofAllLedgers Where $_PrimaryGroup = '" & str1.Replace("'", "''") & "'"
                 End If
             End If
-            OdbcCon.Open()
-            ' Create OdbcDataAdapter. 
-            Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
-            ' Fill the DataTable. 
-            DataAdapter.Fill(DataSet)
-            OdbcCon.Close()
+            Try
+                OdbcCon.Open()
+                ' Create OdbcDataAdapter. 
+                Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
+                ' Fill the DataTable. 
+                DataAdapter.Fill(DataSet)
+            Finally
+                OdbcCon.Dispose()
+            End Try
             ' Get every DataRow in DataTable. 
             Dim Row As DataRow
             For Each Row In DataSet.Rows
@@ -234,7 +237,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' The combo is reset to the placeholder after each reload.
             Cbo_LedgerName.SelectedIndex = 0
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Call GlobalVariable1.EndProgressBar()
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -288,12 +291,15 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 strsql = ""
                 ' The query selects ledgers whose parent is any one of the chosen groups.
                 strsql = "Select $Name as [Name] from ListofAllLedgers Where " & strRep1 & ""
-                OdbcCon.Open()
-                ' Create OdbcDataAdapter. 
-                Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
-                ' Fill the DataTable. 
-                DataAdapter.Fill(DataSet)
-                OdbcCon.Close()
+                Try
+                    OdbcCon.Open()
+                    ' Create OdbcDataAdapter. 
+                    Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
+                    ' Fill the DataTable. 
+                    DataAdapter.Fill(DataSet)
+                Finally
+                    OdbcCon.Dispose()
+                End Try
                 ' Get every DataRow in DataTable. 
                 Dim Row As DataRow
                 For Each Row In DataSet.Rows
