@@ -57,6 +57,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
 
             Catch ex As Exception
+                Try : cn.Close() : Catch ex1 As Exception : End Try : cn = Nothing
                 ' This call is not wrapped. An error here skips the cleanup below and goes to the
                 ' outermost Catch.
                 HttpReplace()
@@ -84,9 +85,16 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Catch ex As Exception
 
             End Try
-            Table = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            Table.Refresh()
+            Try
+                Table = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                Table.Refresh()
+            Catch ex As Exception
+                Try : cn.Close() : Catch ex1 As Exception : End Try : cn = Nothing
+                Try : Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tempSheetName).delete : Catch ex1 As Exception : End Try
+                EndProgressBar() : Globals.ThisAddIn.Application.DisplayAlerts = True : Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End Try
 
             ' The connection is closed only after Refresh has written the rows to the sheet.
             cn.Close() : cn = Nothing
@@ -266,15 +274,15 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 Catch ex As Exception
                 End Try
                 Try
-                    Dim clText As String = Clipboard.GetText()
+                    Dim clText As String = Format(CDate(Globals.ThisAddIn.Application.ActiveSheet.Range("B46").Value), "MMM-dd-yyyy")
 
                     StartDate1 = clText
                     Try
                         clText = Format(CDate(clText), "dd-MM-yyyy")
                     Catch ex As Exception
                     End Try
-                    ' The form field is set from the clipboard text, not from the reformatted
-                    ' clText. If the clipboard holds no parsable date, CDate throws and the date
+                    ' The form field is set from the cell value text, not from the reformatted
+                    ' clText. If the cell holds no parsable date, CDate throws and the date
                     ' field keeps its previous value.
                     Ext_StrDate.Value = CDate(StartDate1)
 
@@ -292,6 +300,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
             Catch ex As Exception
                 EndProgressBar()
+                Try : Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tempSheetName).delete : Catch ex1 As Exception : End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
