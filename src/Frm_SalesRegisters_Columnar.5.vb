@@ -25,6 +25,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
     Private Sub GettingActiveFinYearEnd()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim mydbConnection1 As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim BlankMasterString As String
             Dim SubBlankMasterString As String
@@ -35,8 +37,6 @@ Partial Public Class Frm_SalesRegisters_Columnar
             SubBlankMasterString = "StatCompanyOperations"
 
             Dim MyData_QueryTable As Excel.QueryTable
-            Dim mydbConnection1 As Object
-            Dim rs As Object
             Dim ItemCount As Integer
 
             Try
@@ -323,6 +323,12 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
         Catch ex_outer As System.Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            ' 1 is the ADO constant adStateOpen.
+            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
+            If mydbConnection1 IsNot Nothing AndAlso mydbConnection1.State = 1 Then mydbConnection1.Close()
         End Try
     End Sub
 
