@@ -26,6 +26,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
         For i = 0 To (lst2.Count - 1)
             cellName1 = lst2(i).ToString
+            rowNumber = 0
             ' Headers are compared with everything except letters, digits and underscore removed,
             ' so "Ledger Name" matches "LedgerName".
             Dim outputString As String = Regex.Replace(cellName1, "[^A-Za-z0-9_]", "")
@@ -35,7 +36,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 Dim str As String = Nothing
                 For k = 1 To collastcount
 
-                    str = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, k).Value)
+                    str = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, k).Value)
                     str = Regex.Replace(str, "[^A-Za-z0-9_]", "")
                     If str = outputString Then
 
@@ -48,6 +49,8 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Catch ex As Exception
 
             End Try
+
+            If rowNumber = 0 Then Continue For
 
             Globals.ThisAddIn.Application.Worksheets(sheetNAme).Select
             Dim WindowsToFIllCol As excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, rowNumber), Globals.ThisAddIn.Application.Cells(lastrow, rowNumber))
@@ -204,13 +207,17 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 Else
                     query1 = "Select $Name as [Name] From  ListofAllLedgers Where $_PrimaryGroup = '" & Replace(PriGrp, "'", "''") & "' And $Name Contains '" & Replace(Contain, "'", "''") & "'"
                 End If
-
+            Else
+                query1 = "Select $Name as [Name] From  ListofAllLedgers Where $Name Contains '" & Replace(Contain, "'", "''") & "'"
             End If
 
-            odbcConnection.Open()
-            Dim adapter As New Odbc.OdbcDataAdapter(query1, odbcConnection)
-            adapter.Fill(table1)
-            odbcConnection.Close()
+            Try
+                odbcConnection.Open()
+                Dim adapter As New Odbc.OdbcDataAdapter(query1, odbcConnection)
+                adapter.Fill(table1)
+            Finally
+                odbcConnection.Close()
+            End Try
 
 
             For Each row As DataRow In table1.Rows
@@ -240,6 +247,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' Index 0 is the placeholder entry added above.
             Cbo_LedgerName.SelectedIndex = 0
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -256,7 +264,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
                 ' CountA of 1 means the column holds a single non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(count)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, count).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, count).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(count).EntireColumn.Delete
                     End If
                 End If
