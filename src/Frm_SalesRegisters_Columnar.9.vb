@@ -9,7 +9,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Dim Actrow As Long
             Dim lCount As Long
 
-            Actrow = Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Rows.Count
+            Actrow = Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Row + Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Rows.Count - 1
 
             ' Runs bottom-up because each delete shifts later rows up; counting upward would skip
             ' the row after a deleted one.
