@@ -17,7 +17,7 @@ Partial Public Class Frm_ScheduleIIIReports
     ''' </summary>
     Private Sub ExtractTrialBalance4Format3()
         ' On success both settings come back on the last line, and the outer Catch also restores
-        ' both. The early exits below turn ScreenUpdating back on but leave DisplayAlerts off.
+        ' both. The early exits below also turn both settings back on.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
@@ -38,6 +38,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Try : Call GlobalVariable1.HttpReplace() : Catch ex As Exception : End Try
             Catch ex As Exception
                 Call GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -91,6 +92,7 @@ Partial Public Class Frm_ScheduleIIIReports
             ' with no message.
             If Ledger1 = Nothing Then
                 Call GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
@@ -238,6 +240,7 @@ Partial Public Class Frm_ScheduleIIIReports
             Catch ex As Exception
                 Call GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -253,7 +256,7 @@ Partial Public Class Frm_ScheduleIIIReports
             If DGV_TBFormat3.RowCount = 0 Then
                 Call GlobalVariable1.EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Globals.ThisAddIn.Application.ScreenUpdating = True : Exit Sub
+                Globals.ThisAddIn.Application.DisplayAlerts = True : Globals.ThisAddIn.Application.ScreenUpdating = True : Exit Sub
             End If
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet references below write
             ' to it. DeleteShtName1 is the name deleted at the end of the method.
@@ -319,7 +322,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Catch ex As Exception
                 End Try
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Range("B5:B" & LastRow & "").Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Range("B5:B" & LastRow + 3 & "").Select()
                     With Globals.ThisAddIn.Application.Selection.Font
                         .Name = "Calibri"
                         .Size = 11
@@ -335,7 +338,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     End With
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.ActiveSheet.Range("D5:G" & LastRow & "").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("D5:G" & LastRow + 3 & "").Select()
                 With Globals.ThisAddIn.Application.Selection.Font
                     .Name = "Calibri"
                     .Size = 11
