@@ -41,9 +41,12 @@ Partial Public Class Frm_ScheduleIIIReports
             strv = "Select $_ThisYearBeg, $_ThisYearEnd, $_PrevYearBeg, $_PrevYearEnd From StatCompanyOperations"
 
             cn.Open()
-            da = New OdbcDataAdapter(strv, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                da = New OdbcDataAdapter(strv, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
 
             ' If several rows come back, the last row wins. If none come back, the four fields
             ' stay unset.
