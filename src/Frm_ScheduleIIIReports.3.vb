@@ -19,8 +19,8 @@ Partial Public Class Frm_ScheduleIIIReports
     ''' </summary>
     Private Sub Btn_CurrentFinancialYear_Click(sender As Object, e As EventArgs) Handles Btn_CurrentFinancialYear.Click
 
-        ' Alerts and screen updating stay off for the whole run and are turned back on only after
-        ' the form closes.
+        ' Alerts and screen updating stay off for the whole run and are turned back on after the
+        ' form closes, or at an early exit.
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -100,6 +100,8 @@ Partial Public Class Frm_ScheduleIIIReports
                 EndProgressBar()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+
+                Globals.ThisAddIn.Application.DisplayAlerts = True
 
                 Dim result1 As Integer = MessageBox.Show("Error in Tally Connection: " & ea.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -204,6 +206,12 @@ Partial Public Class Frm_ScheduleIIIReports
             If Str = Nothing Then
 
                 EndProgressBar()
+
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+
+                Dim result1 As Integer = MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Exit Sub
 
@@ -488,6 +496,8 @@ Partial Public Class Frm_ScheduleIIIReports
 
                 Dim result1 As Integer = MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+
                 Globals.ThisAddIn.Application.ScreenUpdating = True
 
                 Exit Sub
@@ -520,6 +530,8 @@ Partial Public Class Frm_ScheduleIIIReports
                 Dim result1 As Integer = MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+
+                Globals.ThisAddIn.Application.DisplayAlerts = True
 
                 Exit Sub
 
@@ -695,6 +707,8 @@ Partial Public Class Frm_ScheduleIIIReports
 
             Catch ex As Exception
 
+                Throw
+
             End Try
 
             Try
@@ -778,9 +792,11 @@ Partial Public Class Frm_ScheduleIIIReports
 
             EndProgressBar()
 
+            Exit Sub
+
         End Try
 
-        ' This runs whether or not the steps above succeeded, and its errors are ignored.
+        ' The exits above skip this, and its own errors are ignored.
         Try
 
             'TB Trial Balance Fields Actulas 
