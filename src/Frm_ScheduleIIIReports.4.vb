@@ -412,10 +412,11 @@ Partial Public Class Frm_ScheduleIIIReports
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Call EndProgressBar()
+            Return
         End Try
 
         ' The Return and Exit Sub paths above skip this and the success message. The outer Catch
-        ' does not, so both still run after it.
+        ' returns as well, so neither runs after it.
         Try
             Call Read_BillPayables_PY()
         Catch ex As Exception
