@@ -28,8 +28,11 @@ Partial Public Class Frm_ScheduleIIIReports
             objodbccon2.Open()
 
             Dim objodbcda As New OdbcDataAdapter(strsql, objodbccon2)
-            objodbcda.Fill(dt)
-            objodbccon2.Close()
+            Try
+                objodbcda.Fill(dt)
+            Finally
+                objodbccon2.Close()
+            End Try
             ' Only the last row's values survive, and with no rows every field stays Nothing.
             For Each dr As DataRow In dt.Rows
                 str_CompanyName = dr(0).ToString
@@ -45,9 +48,10 @@ Partial Public Class Frm_ScheduleIIIReports
                 str_CompanyAddress_Declaration = ""
             Next
         Catch ex As Exception
-
+            MessageBox.Show("Company details could not be read: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
-        ' This block has its own Try, so the sheet is still written after a failed read.
+        ' This block has its own Try, so a failed sheet write is handled separately.
         Try
             With Globals.ThisAddIn.Application
                 Call .Sheets("Company Details").Select
@@ -63,6 +67,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Call .ActiveSheet.Range("A1").Select
             End With
         Catch ex As Exception
+            MessageBox.Show("Company details could not be written: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             ' With no selection, ToString throws and MasterData is skipped.
