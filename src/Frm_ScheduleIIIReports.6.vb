@@ -121,8 +121,8 @@ Partial Public Class Frm_ScheduleIIIReports
             xmlDocument.Load(New StringReader(TallyResponseString))
             ' "/ENVELOPE" matches only the root element, so the outer loop runs once.
             Dim nodeList As XmlNodeList = xmlDocument.DocumentElement.SelectNodes("/ENVELOPE")
-            ' These fields are declared outside the loop. A bill that lacks a child element keeps
-            ' the previous bill's value in that column, because the failed lookup is swallowed.
+            ' These fields are declared outside the loop and cleared for each bill, so a bill that
+            ' lacks a child element leaves that column empty.
             Dim BillFixedDate As String = ""
             Dim BillFixedRefNo As String = ""
             Dim BillFixedPartyName As String = ""
@@ -133,6 +133,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Dim Sno As Integer = 0
                 Dim BillFixed As XmlNodeList = node.SelectNodes("BILLFIXED")
                 For Each BFnode As XmlNode In BillFixed
+                    BillFixedDate = "" : BillFixedRefNo = "" : BillFixedPartyName = "" : BillFixedClosingValue = "" : BillFixedDueon = ""
                     Try
                         BillFixedDate = BFnode.SelectSingleNode("BILLDATE").InnerText
                     Catch ex As Exception
@@ -235,12 +236,10 @@ Partial Public Class Frm_ScheduleIIIReports
 
             End Try
 
-            ' An empty receivables response ends the method here, before any worksheet is written,
-            ' even when payables rows are already in the grid.
+            ' An empty receivables response adds no rows, and the payables rows already in the
+            ' grid are still written.
             If TallyResponseString = Nothing Or TallyResponseString = Nothing Then
-                EndProgressBar()
-                Globals.ThisAddIn.Application.ScreenUpdating = True
-                Exit Sub
+                TallyResponseString = "<ENVELOPE></ENVELOPE>"
             End If
             Try
                 Dim reg = New Regex("&#13;&#10;|&#10;|&#13;|&quot;", RegexOptions.Compiled)
@@ -269,7 +268,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     Dim Sno As Integer = 0
                     Dim BillFixed As XmlNodeList = node.SelectNodes("BILLFIXED")
                     For Each BFnode As XmlNode In BillFixed
-
+                        BillFixedDate = "" : BillFixedRefNo = "" : BillFixedPartyName = "" : BillFixedClosingValue = "" : BillFixedDueon = ""
                         Try
                             BillFixedDate = BFnode.SelectSingleNode("BILLDATE").InnerText
                         Catch ex As Exception
@@ -407,8 +406,13 @@ Partial Public Class Frm_ScheduleIIIReports
             Globals.ThisAddIn.Application.Sheets("BS").Select
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets(DeleteShtName2 & "").Delete
-            Globals.ThisAddIn.Application.Sheets("BS").Select
+            Try
+                Globals.ThisAddIn.Application.Sheets(DeleteShtName2 & "").Delete
+                Globals.ThisAddIn.Application.Sheets("BS").Select
+            Catch ex1 As Exception
+            End Try
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
     End Sub
