@@ -29,8 +29,8 @@ Partial Public Class Frm_ScheduleIIIReports
     ''' </summary>
     Private Sub Read_BillPayables_PY()
 
-        ' Zero converts to False. Alerts and screen redraw stay off until they are restored
-        ' further down.
+        ' Zero converts to False. Alerts and screen redraw stay off until the caller,
+        ' Btn_PreviousFinancialYear_Click, restores them at its end.
         Globals.ThisAddIn.Application.DisplayAlerts = 0
         Globals.ThisAddIn.Application.ScreenUpdating = 0
         DGV_BillPayable.DataSource = Nothing
@@ -98,7 +98,7 @@ Partial Public Class Frm_ScheduleIIIReports
             ' fields up to BILLOVERDUE, which the child lookups on BILLDATE, BILLREF, BILLPARTY,
             ' BILLCL and BILLDUE rely on. The removal must run first, or it would also strip the
             ' inserted tags. A response with BILLFIXED but no BILLOVERDUE is left with unclosed
-            ' elements, so the load fails silently and adds no rows.
+            ' elements, so the load fails and adds no rows.
             Dim pattern = "</BILLFIXED>"
             Dim replacement = ""
             Dim rgx = New Regex(pattern, RegexOptions.Compiled)
@@ -163,9 +163,9 @@ Partial Public Class Frm_ScheduleIIIReports
             ' BILLFIXED elements are read only as its direct children.
             Dim ReceiptList8 As XmlNodeList = root8.SelectNodes("/ENVELOPE")
 
-            ' These are declared outside the loop. When a bill lacks a field, the lookup throws,
-            ' the empty catch swallows it, and the row repeats the previous bill's value for that
-            ' field.
+            ' These are declared outside the loop and cleared for each bill. When a bill lacks a
+            ' field, the lookup throws, the empty catch swallows it, and the row leaves that
+            ' field empty.
             Dim Date_XML As String = ""
             Dim Rec_Pay_XML As String = ""
             Dim Particulars_XML As String = ""
@@ -176,6 +176,11 @@ Partial Public Class Frm_ScheduleIIIReports
                 Dim count10 As Integer = 0
                 Dim ReceiptList9 As XmlNodeList = ReceiptNode8.SelectNodes("BILLFIXED")
                 For Each ReceiptNode9 As XmlNode In ReceiptList9
+                    Date_XML = ""
+                    Rec_Pay_XML = ""
+                    Particulars_XML = ""
+                    Voucher_Type_XML = ""
+                    AmountXML = ""
                     Try
                         Date_XML = ReceiptNode9.SelectSingleNode("BILLDATE").InnerText
                     Catch ex As Exception
@@ -211,6 +216,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         'Read Data for Bill Receivables
@@ -288,12 +294,10 @@ Partial Public Class Frm_ScheduleIIIReports
             Catch ex As Exception
 
             End Try
-            ' Returning here skips the worksheet output, even when payable rows are already in the
-            ' grid.
+            ' An empty receivables response adds no rows, and the payable rows already in the
+            ' grid are still written.
             If ReturnString = Nothing Or ReturnString = Nothing Then
-                EndProgressBar()
-                Globals.ThisAddIn.Application.ScreenUpdating = True
-                Exit Sub
+                ReturnString = "<ENVELOPE></ENVELOPE>"
             End If
             Try
 
@@ -333,6 +337,11 @@ Partial Public Class Frm_ScheduleIIIReports
                     Dim count10 As Integer = 0
                     Dim ReceiptList9 As XmlNodeList = ReceiptNode8.SelectNodes("BILLFIXED")
                     For Each ReceiptNode9 As XmlNode In ReceiptList9
+                        Date_XML = ""
+                        Rec_Pay_XML = ""
+                        Particulars_XML = ""
+                        Voucher_Type_XML = ""
+                        AmountXML = ""
                         Try
                             Date_XML = ReceiptNode9.SelectSingleNode("BILLDATE").InnerText
                         Catch ex As Exception
@@ -370,6 +379,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     Next
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
