@@ -9,8 +9,8 @@ Partial Public Class Frm_ScheduleIIIReports
     ''' ScheduleIII_LatestTemplates1.xlsx. Item text must match these strings exactly.
     ''' </summary>
     Private Sub Cbo_SelectTemplates_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cbo_SelectTemplates.SelectedIndexChanged
-        ' Excel prompts are turned off for every branch and stay off after this handler returns,
-        ' so closing the other workbooks below does not stop on a dialog.
+        ' Excel prompts are turned off while the chosen workbook is opened and turned back on
+        ' before the other workbooks below are closed, so unsaved changes there are asked about.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         If Cbo_SelectTemplates.SelectedItem.ToString = "Format 1" Then
             Try
@@ -25,6 +25,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     End If
                 ElseIf dlastTime = Windows.Forms.DialogResult.No Then
                 ElseIf dlastTime = Windows.Forms.DialogResult.Cancel Then
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -37,14 +38,16 @@ Partial Public Class Frm_ScheduleIIIReports
                 End If
 
                 ' This check is repeated so Open is tried only if writing the file worked. Any
-                ' failure in this Try is swallowed, and the close steps still run.
+                ' failure in this Try is reported, and the close steps still run.
                 If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\Schedule3Reports.xlsx") Then
                     Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\Schedule3Reports.xlsx")
                 Else
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             ' Windows looks a window up by workbook file name and throws when that workbook is not
             ' open. Each close sits in its own Try so that one missing window does not skip the
             ' rest.
@@ -75,6 +78,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     End If
                 ElseIf dlastTime = Windows.Forms.DialogResult.No Then
                 ElseIf dlastTime = Windows.Forms.DialogResult.Cancel Then
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -91,7 +95,9 @@ Partial Public Class Frm_ScheduleIIIReports
 
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             ' Closes the other two formats' workbooks, as in Format 1.
             Try
                 Globals.ThisAddIn.Application.Windows("Schedule3Reports.xlsx").Activate()
@@ -118,6 +124,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     End If
                 ElseIf dlastTime = Windows.Forms.DialogResult.No Then
                 ElseIf dlastTime = Windows.Forms.DialogResult.Cancel Then
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -134,7 +141,9 @@ Partial Public Class Frm_ScheduleIIIReports
 
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             ' Closes the other two formats' workbooks, as in Format 1.
             Try
                 Globals.ThisAddIn.Application.Windows("Schedule3Reports.xlsx").Activate()
