@@ -15,6 +15,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
     ''' </summary>
     Dim ds As New DataSet
     Dim ModuleName As String = Nothing
+    Dim DescToolTip As New ToolTip
     ''' <summary>
     ''' The catalogue is rebuilt and then the grid is filled for whichever plan flag holds the
     ''' string "True", with TCAAT_SearchBtn taking precedence. If neither flag is "True", the grid
@@ -112,6 +113,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
             'Deleting the Table stored in Local Machine.
             File.Delete(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             File.Delete(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
         End Try
     End Sub
@@ -151,7 +153,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
     End Sub
 
     Private Sub Rb_Frequent_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Frequent.CheckedChanged
-        ' Names come from the run history, and each one is matched with LIKE against the plan's
+        ' Names come from the run history, and each one is matched by exact name against the plan's
         ' catalogue in ID order.
         If Rb_Frequent.Checked = True Then
             Me.DGVResults1.DataSource = Nothing
@@ -184,14 +186,14 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Dim Params As New ArrayList
                 For j = 0 To (Fre_AryList.Count - 1)
                     ' OleDb ignores parameter names and binds strictly by position, so the order
-                    ' of Params.Add must match the order of the ? markers in Sqlst. The % wildcard
-                    ' is the ANSI form that the ACE provider expects through OleDb.
-                    Sqlst = Sqlst & "[Function] LIKE ?" & " " & "Or" & " "
-                    Params.Add("%" & Fre_AryList.Item(j).ToString & "%")
+                    ' of Params.Add must match the order of the ? markers in Sqlst. Each name is
+                    ' compared whole, ignoring trailing spaces.
+                    Sqlst = Sqlst & "RTrim([Function]) = ?" & " " & "Or" & " "
+                    Params.Add(Fre_AryList.Item(j).ToString.TrimEnd())
                 Next
                 ' These four trims strip the trailing " Or " left by the loop. For example,
-                ' "[Function] LIKE ? Or [Function] LIKE ? Or " becomes "[Function] LIKE ? Or
-                ' [Function] LIKE ?". The ? before it stops the "r" and "O" trims from eating
+                ' "RTrim([Function]) = ? Or RTrim([Function]) = ? Or " becomes
+                ' "RTrim([Function]) = ? Or RTrim([Function]) = ?". The ? before it stops the "r" and "O" trims from eating
                 ' further. With no names read, Sqlst is Nothing, the trim throws, the catch below
                 ' logs it, and the grid stays empty.
                 Sqlst = Sqlst.TrimEnd(" ")
@@ -210,7 +212,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Objdataadp.Fill(Dt)
                 Try
                     ' This makes rows distinct on Panel, Menu and Function, because one name can
-                    ' LIKE-match several catalogue rows. ToolTip is dropped, so the ToolTip line
+                    ' match several catalogue rows. ToolTip is dropped, so the ToolTip line
                     ' in the sizing block below throws after the three widths are already set.
                     Dt = Dt.DefaultView.ToTable(True, "Panel", "Menu", "Function")
                 Catch ex As Exception
@@ -218,16 +220,12 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Me.DGVResults1.DataSource = Dt
                 Try
                     ' The unbound column is named after the current column count: with three
-                    ' columns it is named "3" and headed "No of Times". Counts are written by
-                    ' position, so row q gets the q-th count read by FrequentlyUsedFunctions.
+                    ' columns it is named "3" and headed "No of Times". Each row gets the count
+                    ' whose name read by FrequentlyUsedFunctions equals the row's Function.
                     Me.DGVResults1.Columns.Add(DGVResults1.Columns.Count.ToString, "No of Times")
-                    For q = 0 To FreNoOfTimes_AryList.Count - 1
-                        Me.DGVResults1.Rows(q).Cells(Me.DGVResults1.Columns.Count - 1).Value = FreNoOfTimes_AryList.Item(q).ToString
-                    Next
+                    Write_Frequent_Counts()
                 Catch ex As Exception
-                    For q = 0 To FreNoOfTimes_AryList.Count - 1
-                        Me.DGVResults1.Rows(q).Cells(Me.DGVResults1.Columns.Count).Value = FreNoOfTimes_AryList.Item(q).ToString
-                    Next
+                    Write_Frequent_Counts()
                 End Try
                 Try
                     ' A DataTable can belong to only one DataSet, so a copy is stored and Dt stays
@@ -246,16 +244,28 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Con.Close()
             Catch err As Exception
                 Console.WriteLine(err.Message)
+            Finally
+                Con.Dispose()
             End Try
             Btn_AddToFavourite.Enabled = False
             Grp_Favourite.Enabled = False
         End If
     End Sub
 
+    Private Sub Write_Frequent_Counts()
+        For q = 0 To Me.DGVResults1.Rows.Count - 1
+            For k = 0 To Fre_AryList.Count - 1
+                If Not Me.DGVResults1.Rows(q).IsNewRow AndAlso Convert.ToString(Fre_AryList.Item(k)).TrimEnd() = Convert.ToString(Me.DGVResults1.Rows(q).Cells("Function").Value).TrimEnd() Then
+                    Me.DGVResults1.Rows(q).Cells(Me.DGVResults1.Columns.Count - 1).Value = FreNoOfTimes_AryList.Item(k).ToString
+                End If
+            Next
+        Next
+    End Sub
+
     ''' <summary>
     ''' This counts runs per ActualFuncName across the whole run-history table. Both plan branches
     ''' use the same query. A null name forms its own group with a count of 0, and its empty text
-    ''' produces the pattern %%, which matches every function. The form-level lists are cleared
+    ''' matches no function. The form-level lists are cleared
     ''' first so repeated visits do not accumulate.
     ''' </summary>
     Private Sub FrequentlyUsedFunctions()
@@ -655,6 +665,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
         ' In VB a String equal to Nothing also matches "", so an empty function cell counts as no
         ' selection.
         If FunctionName = Nothing Then
+            GlobalVariable1.EndProgressBar()
             MessageBox.Show("Please select a function to Run", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -681,6 +692,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
             End Try
         Next
         If FunctionName = Nothing Then
+            GlobalVariable1.EndProgressBar()
             MessageBox.Show("Please select a function to Run", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -965,7 +977,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
         Try
             If e.Button = MouseButtons.Right Then
                 If (e.RowIndex <> -1 And e.ColumnIndex = 2) Then
-                    Dim oToolTip As New ToolTip
+                    Dim oToolTip As ToolTip = DescToolTip
                     'Setting up the ToolTip text for the Object
                     oToolTip.SetToolTip(Panel1, "")
                     'Determine whether the ToolTip will be faded or shaded (OS Dependant).
@@ -996,8 +1008,13 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
     End Sub
 
     Private Sub DGVResults1_CellMouseLeave(sender As Object, e As DataGridViewCellEventArgs) Handles DGVResults1.CellMouseLeave
-        Dim oToolTip As New ToolTip
+        Dim oToolTip As ToolTip = DescToolTip
         oToolTip.SetToolTip(Panel1, "")
+        oToolTip.Hide(Panel1)
+    End Sub
+
+    Private Sub DescToolTip_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        DescToolTip.Dispose()
     End Sub
 
     ''' <summary>
@@ -1420,6 +1437,8 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 End Try
                 ' Setting Checked raises the chosen button's handler only when its state actually
                 ' changes.
+                Rb_AddFavourite.Checked = False
+                Rb_ViewFavourite.Checked = False
                 If AryList.Count = 0 Then
                     Rb_AddFavourite.Checked = True
                 Else
@@ -1626,11 +1645,11 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
     End Sub
 
     ''' <summary>
-    ''' The value is flipped in code. This acts on whatever column is last, and only in Add mode is
-    ''' that the checkbox column. Nothing compares as False, so the first click ticks the box.
+    ''' The value is flipped in code. This acts only when the last column is the checkbox column,
+    ''' as in Add mode. Nothing compares as False, so the first click ticks the box.
     ''' </summary>
     Private Sub DGVResults1_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGVResults1.CellClick
-        If Me.DGVResults1.CurrentCell.ColumnIndex = Me.DGVResults1.Columns.Count - 1 Then
+        If Me.DGVResults1.CurrentCell.ColumnIndex = Me.DGVResults1.Columns.Count - 1 AndAlso TypeOf Me.DGVResults1.Columns(Me.DGVResults1.CurrentCell.ColumnIndex) Is DataGridViewCheckBoxColumn Then
             If Me.DGVResults1.Rows(DGVResults1.CurrentCell.RowIndex).Cells(Me.DGVResults1.CurrentCell.ColumnIndex).Value = True Then
                 Me.DGVResults1.Rows(DGVResults1.CurrentCell.RowIndex).Cells(Me.DGVResults1.CurrentCell.ColumnIndex).Value = False
             Else
