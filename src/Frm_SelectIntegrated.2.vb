@@ -64,15 +64,15 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_DeleteLedgers.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_DeleteLedgers"
-                                ' Windows.Item looks the window up by name, so this string must
-                                ' match the window Excel creates for the file opened above. If the
-                                ' lookup throws, the Catch below absorbs it and the form still
-                                ' closes.
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_DeleteLedgers").Activate()
+                                ' The workbook just opened is the active one. It is activated as
+                                ' such, not looked up by a window caption that may carry the file
+                                ' extension, so the Catch below reports only a real failure.
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     ElseIf rb_ReadyToFill.Checked Then
