@@ -3,8 +3,8 @@ Partial Public Class Frm_SelectIntegrated
 
     ''' <summary>
     ''' Opens the template workbook that matches TypeOfTemplates, the modules in selectedModules,
-    ''' the emptyTemp and SampleData flags and the attendance check box. Every failure inside a
-    ''' block is swallowed, so the user may see no workbook and no error.
+    ''' the emptyTemp and SampleData flags and the attendance check box. Most failures inside a
+    ''' block are swallowed, so the user may see no workbook and no error.
     ''' </summary>
     Protected Sub ImportTemplates_Open()
 
@@ -91,12 +91,13 @@ Partial Public Class Frm_SelectIntegrated
                             ' openfilenametoactivate sees the template just opened, even if
                             ' activation fails.
                             openfilenametoactivate = "E2T_Accounting_Masters_Empty_Template"
-                            ' The window is looked up by the name without its extension. If no
-                            ' window has that caption, the call throws, the Catch hides it, and
-                            ' the workbook stays open but may not be in front.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            ' The workbook just opened is the active one. It is activated as
+                            ' such, not looked up by a window caption that may carry the file
+                            ' extension, so the Catch below reports only a real failure.
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -372,9 +373,10 @@ Partial Public Class Frm_SelectIntegrated
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template"
                             ' From this block on, the already-open window is brought to the front
-                            ' before the message is shown. If the caption lookup throws, the Catch
+                            ' before the message is shown. Here the active workbook itself is
+                            ' activated; in later blocks, if the caption lookup throws, the Catch
                             ' skips the message and Exit Sub, and the prompt below runs.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method, skipping the sample and attendance blocks.
                             Exit Sub
