@@ -88,12 +88,13 @@ Partial Public Class Frm_SelectIntegrated
                             ' The name is recorded before Activate, so it is set even if
                             ' activation fails.
                             openfilenametoactivate = "E2T_Accounting_Masters_Update_Empty_Template"
-                            ' Windows is indexed by caption, taken here as the file name without
-                            ' .xlsx, so this string must match the file name above. If the lookup
-                            ' throws, the workbook stays open and the Catch swallows the error.
-                            Globals.ThisAddIn.Application.Windows("E2T_Accounting_Masters_Update_Empty_Template").Activate()
+                            ' The workbook just opened is the active one. It is activated as
+                            ' such, not looked up by a window caption that may carry the file
+                            ' extension, so the Catch below reports only a real failure.
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -496,11 +497,10 @@ Partial Public Class Frm_SelectIntegrated
 
                     End Try
                 End If
-                ' For Masters, the form is disposed only on this path. When Attendance is
-                ' unchecked, or an earlier Exit Sub fired, the dialog is not disposed by this
-                ' method.
-                Me.Dispose()
             End If
+            ' For Masters, the form is disposed here, whether or not Attendance is checked.
+            ' When an earlier Exit Sub fired, the dialog is not disposed by this method.
+            Me.Dispose()
 
 
         ElseIf TypeOfTemplates = "Vouchers" Then
