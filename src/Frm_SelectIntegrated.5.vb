@@ -14,7 +14,7 @@ Partial Public Class Frm_SelectIntegrated
     Private Sub SavefromResources(filepath As String, file As Object)
         ' A non-Nothing value that is not a Byte array throws InvalidCastException.
         Dim bytes As Byte() = CType(file, Byte())
-        ' Append is True, so an existing file grows and saving twice duplicates the bytes.
-        My.Computer.FileSystem.WriteAllBytes(filepath, bytes, True)
+        ' Append is False, so an existing file is replaced by the new bytes.
+        My.Computer.FileSystem.WriteAllBytes(filepath, bytes, False)
     End Sub
 End Class
