@@ -34,9 +34,8 @@ Partial Public Class Frm_SelectIntegrated
 
         'Check and Delete if any template with same name is available
         Try
-            ' If any step in this block throws, the exception is discarded and the GoTo is not
-            ' reached. Execution then continues with the next check and can reach the module
-            ' recording below.
+            ' If any step in this block throws, the error is shown and execution goes to L0, so
+            ' the module recording below is not reached.
             If Rb_DeleteLedgers.Checked = True Then
                 ' Sample data is tested before ready-to-fill, so if both were checked the sample
                 ' workbook would win.
@@ -71,6 +70,8 @@ Partial Public Class Frm_SelectIntegrated
                 GoTo L0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo L0
         End Try
 
 
@@ -101,6 +102,8 @@ Partial Public Class Frm_SelectIntegrated
                 GoTo L0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo L0
         End Try
 
 
@@ -131,6 +134,8 @@ Partial Public Class Frm_SelectIntegrated
                 GoTo L0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo L0
         End Try
 
 
@@ -161,6 +166,8 @@ Partial Public Class Frm_SelectIntegrated
                 GoTo L0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo L0
         End Try
 
 
@@ -238,12 +245,16 @@ Partial Public Class Frm_SelectIntegrated
 
         ' Import is downloaded only when rb_Import is checked; any other state goes to the update
         ' download.
-        If rb_Import.Checked = True Then
-            ImportTemplates_Download()
+        Try
+            If rb_Import.Checked = True Then
+                ImportTemplates_Download()
 
-        Else
-            UpdateTemplates_Download()
-        End If
+            Else
+                UpdateTemplates_Download()
+            End If
+        Finally
+            Globals.ThisAddIn.Application.AutomationSecurity = lSecurity
+        End Try
 
 ' Reached both from the four single-workbook paths and after a download. AutomationSecurity is set
 ' back from lSecurity here.
