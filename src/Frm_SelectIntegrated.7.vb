@@ -6,8 +6,8 @@ Partial Public Class Frm_SelectIntegrated
     ''' <summary>
     ''' Writes each bundled workbook that matches the template type, the module selection and the
     ''' emptyTemp and SampleData flags into selectedPath, then opens it in the Excel instance
-    ''' hosting the add-in. Each file has its own Try with an empty Catch, so a failure on one file
-    ''' is silent and does not stop the files after it. A TypeOfTemplates value other than "Masters"
+    ''' hosting the add-in. Each file has its own Try, so a failure on one file does not stop the
+    ''' files after it, and most Catch blocks are empty and silent. A TypeOfTemplates value other than "Masters"
     ''' or "Vouchers" writes nothing and leaves the form open.
     ''' </summary>
     Protected Sub ImportTemplates_Download()
@@ -23,8 +23,8 @@ Partial Public Class Frm_SelectIntegrated
                 ' emptyTemp and SampleData are tested independently. When both are true, two
                 ' workbooks are written and opened, empty template first and sample data second.
                 If emptyTemp = True Then
-                    ' The empty Catch covers the delete, the write and the open together. Any
-                    ' exception from them is discarded, and execution moves on to the next block.
+                    ' The Catch covers the delete, the write and the open together. Any
+                    ' exception from them is shown in a message, and execution moves on to the next block.
                     Try
                         ' The global holds the base name without ".xlsx". It is set before the
                         ' write, so it names this file even when the write or open then fails.
@@ -34,8 +34,8 @@ Partial Public Class Frm_SelectIntegrated
                         ' The existing copy is deleted first so the bundled resource replaces it,
                         ' and any edits the user saved in that file are lost. If the delete
                         ' throws, for example because the workbook is still open in Excel and the
-                        ' file is locked, control jumps to the empty Catch. Nothing is written or
-                        ' opened, and no message is shown.
+                        ' file is locked, control jumps to the Catch. Nothing is written or
+                        ' opened, and the error message is shown.
                         If File.Exists(selectedPath & "\E2T_Accounting_Masters_Empty_Template.xlsx") Then
                             IO.File.Delete(selectedPath & "\E2T_Accounting_Masters_Empty_Template.xlsx")
 
@@ -60,7 +60,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex5 As Exception
-
+                        MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' This runs after the empty-template block. When both flags are set, the
@@ -459,7 +459,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex3 As Exception
-
+                        MessageBox.Show(ex3.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
