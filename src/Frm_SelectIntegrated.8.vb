@@ -41,6 +41,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Accounting_Masters_Update_Empty_Template.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 If SampleData Then
@@ -215,6 +216,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Turns Excel alerts and screen redraw back on; only the vouchers path does this.
