@@ -106,8 +106,9 @@ Partial Public Class Frm_SelectIntegrated
     ''' The tip dialog is modal, so this form waits until it closes.
     ''' </summary>
     Private Sub btn_QuickTip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_QuickTip.Click
-        Dim frm As New Frm_TCAAT_TipOftheDay
-        frm.ShowDialog()
+        Using frm As New Frm_TCAAT_TipOftheDay
+            frm.ShowDialog()
+        End Using
     End Sub
 
 
