@@ -20,6 +20,9 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
         Else
             LoadGroup()
         End If
+        ' Both loaders can return early, so screen updating and alerts are turned back on here.
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
     ''' <summary>
@@ -139,6 +142,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
 
                 Catch ex As Exception
+                    tallyConnection.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -153,18 +157,25 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Nothing
                 Try
-                    ' A failed rename is ignored, but the delete below looks the sheet up by the
-                    ' name "Groups".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        ' A failed rename is ignored, and the delete below uses the sheet added
+                        ' here.
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    Catch ex As Exception
+                    End Try
+                    ' The query table writes the recordset onto the new active sheet from A1: a header
+                    ' row, then one row per ledger.
+                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    CDs = New DataSet
+                    queryTable1.Refresh()
                 Catch ex As Exception
+                    If tmpSheet IsNot Nothing Then tmpSheet.Delete()
+                    tallyConnection.Close()
+                    Throw
                 End Try
-                ' The query table writes the recordset onto the new active sheet from A1: a header
-                ' row, then one row per ledger.
-                Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                CDs = New DataSet
-                queryTable1.Refresh()
 
                 ' The rows are already on the sheet after Refresh, so the connection is no longer
                 ' needed.
@@ -258,10 +269,10 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     Catch ex As Exception
                     End Try
 
-                    ' The temporary sheet is found by its name and deleted. With DisplayAlerts
+                    ' The temporary sheet added above is selected and deleted. With DisplayAlerts
                     ' off, Excel does not ask for confirmation.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     EndProgressBar()
@@ -328,6 +339,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
 
                 Catch ex As Exception
+                    tallyConnection.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -342,14 +354,21 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Nothing
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    Catch ex As Exception
+                    End Try
+                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    CDs = New DataSet
+                    queryTable1.Refresh()
                 Catch ex As Exception
+                    If tmpSheet IsNot Nothing Then tmpSheet.Delete()
+                    tallyConnection.Close()
+                    Throw
                 End Try
-                Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                CDs = New DataSet
-                queryTable1.Refresh()
 
                 tallyConnection.Close()
                 tallyConnection = Nothing
@@ -412,7 +431,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     EndProgressBar()
@@ -479,6 +498,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
 
                 Catch ex As Exception
+                    tallyConnection.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -491,14 +511,21 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet As Object = Nothing
                 Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                    Catch ex As Exception
+                    End Try
+                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    CDs = New DataSet
+                    queryTable1.Refresh()
                 Catch ex As Exception
+                    If tmpSheet IsNot Nothing Then tmpSheet.Delete()
+                    tallyConnection.Close()
+                    Throw
                 End Try
-                Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                CDs = New DataSet
-                queryTable1.Refresh()
 
                 tallyConnection.Close()
                 tallyConnection = Nothing
@@ -563,7 +590,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select
+                    tmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     EndProgressBar()
@@ -642,6 +669,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                 End Try
 
             Catch ex As Exception
+                tallyConnection.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -654,14 +682,21 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim tmpSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                Catch ex As Exception
+                End Try
+                Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                CDs = New DataSet
+                queryTable1.Refresh()
             Catch ex As Exception
+                If tmpSheet IsNot Nothing Then tmpSheet.Delete()
+                tallyConnection.Close()
+                Throw
             End Try
-            Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            CDs = New DataSet
-            queryTable1.Refresh()
 
             tallyConnection.Close()
             tallyConnection = Nothing
@@ -725,7 +760,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select
+                tmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 EndProgressBar()
