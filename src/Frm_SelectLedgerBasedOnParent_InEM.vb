@@ -74,6 +74,7 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
         MySource.Clear()
         Cbo_ParentName.Items.Add("--Please Select parent Name--")
         If DB_Ledgers_Status = "All" Then
+            Dim TmpSheet As Excel.Worksheet = Nothing
             Try
                 Dim DB_ColumnName As String = Nothing
                 Dim DB_ValueColumn As String = Nothing
@@ -102,6 +103,8 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                     ' Any failure to open, whatever its cause, shows this same message.
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -133,8 +136,11 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                     Catch e As Exception
                     End Try
                 Catch ex As Exception
+                    DB_cn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -146,20 +152,24 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' Sheets.Add makes the new sheet active. Every later ActiveSheet, Selection and
                 ' Cells call depends on it staying active.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     ' Renaming fails if the workbook already has a sheet called "Groups", and that
-                    ' error is ignored. The later Select and Delete find the sheet only by this
-                    ' name, so the name must be free before this dialog loads.
+                    ' error is ignored. The later Select and Delete use the sheet added here, so
+                    ' an existing sheet of that name is left alone.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch e As Exception
 
                 End Try
-                QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).
-                                    QueryTables.Add(Connection:=DB_rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                QT = TmpSheet.QueryTables.Add(Connection:=DB_rs, Destination:=TmpSheet.Range("A1"))
                 cDs = New DataSet()
-                QT.Refresh()
+                Try
+                    QT.Refresh()
+                Catch
+                    DB_cn.Close()
+                    Throw
+                End Try
                 ' The connection is closed only after Refresh, because the query table reads the
                 ' recordset through it.
                 DB_cn.Close()
@@ -246,7 +256,7 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    TmpSheet.Select()
                     ' DisplayAlerts is off so the delete does not ask the user to confirm.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
@@ -260,8 +270,16 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then
+                    Try
+                        TmpSheet.Delete()
+                    Catch e As Exception
+                    End Try
+                End If
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf DB_Ledgers_Status = "Expense" Then
+            Dim TmpSheet As Excel.Worksheet = Nothing
             Try
                 Dim DB_ColumnName As String = Nothing
                 Dim DB_ValueColumn As String = Nothing
@@ -288,6 +306,8 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -312,8 +332,11 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                     Catch e As Exception
                     End Try
                 Catch ex As Exception
+                    DB_cn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -323,17 +346,21 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch e As Exception
 
                 End Try
-                QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).
-                                    QueryTables.Add(Connection:=DB_rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                QT = TmpSheet.QueryTables.Add(Connection:=DB_rs, Destination:=TmpSheet.Range("A1"))
                 cDs = New DataSet()
-                QT.Refresh()
+                Try
+                    QT.Refresh()
+                Catch
+                    DB_cn.Close()
+                    Throw
+                End Try
                 DB_cn.Close()
                 DB_cn = Nothing
                 Try
@@ -401,7 +428,7 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception
@@ -412,6 +439,13 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then
+                    Try
+                        TmpSheet.Delete()
+                    Catch e As Exception
+                    End Try
+                End If
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
 
@@ -436,6 +470,7 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
         MySource.Clear()
         Cbo_ParentName.Items.Add("--Please Select parent Name--")
 
+        Dim TmpSheet As Excel.Worksheet = Nothing
         Try
             Dim DB_ColumnName As String = Nothing
             Dim DB_ValueColumn As String = Nothing
@@ -460,6 +495,8 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -475,8 +512,11 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
                 Catch e As Exception
                 End Try
             Catch ex As Exception
+                DB_cn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -486,17 +526,21 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
             Catch e As Exception
 
             End Try
-            QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).
-                                QueryTables.Add(Connection:=DB_rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            QT = TmpSheet.QueryTables.Add(Connection:=DB_rs, Destination:=TmpSheet.Range("A1"))
             cDs = New DataSet()
-            QT.Refresh()
+            Try
+                QT.Refresh()
+            Catch
+                DB_cn.Close()
+                Throw
+            End Try
             DB_cn.Close()
             DB_cn = Nothing
             Try
@@ -562,7 +606,7 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
 
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
             Catch ex As Exception
@@ -573,6 +617,13 @@ Public Class Frm_SelectLedgerBasedOnParent_InEM
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If TmpSheet IsNot Nothing Then
+                Try
+                    TmpSheet.Delete()
+                Catch e As Exception
+                End Try
+            End If
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
 
