@@ -43,6 +43,8 @@ Public Class Frm_SelectLedgerName
         If Trim(Txt_Containing.Text) = "" Then
             EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
 
@@ -61,6 +63,7 @@ Public Class Frm_SelectLedgerName
             Dim rs As Object = Nothing
             Dim rr As Integer = Nothing
             Dim qt As QueryTable
+            Dim wsTemp As Object = Nothing
             Try
                 ' The DSN must match the bitness of the Excel process, so a 4-byte pointer picks
                 ' the 32-bit driver and an 8-byte one the 64-bit driver.
@@ -74,6 +77,8 @@ Public Class Frm_SelectLedgerName
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             rr = 1
@@ -85,24 +90,35 @@ Public Class Frm_SelectLedgerName
                 ' Single quotes are doubled so the typed text stays inside the SQL string literal.
                 rs.Open("Select " & strObject & " from  " & strTable & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'", cConn, rr, 3)
             Catch ex As Exception
+                If cConn IsNot Nothing Then cConn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
                 HttpReplace()
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
+                wsTemp = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
+                Catch ex As Exception
+                End Try
+                ' The query table writes the recordset onto the new sheet, with the header in A1 and
+                ' the rows from A2 down.
+                qt = Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).Range("A1"))
+                cDs = New System.Data.DataSet
+                qt.Refresh()
             Catch ex As Exception
+                rs.Close()
+                cConn.Close()
+                Throw
             End Try
-            ' The query table writes the recordset onto the new sheet, with the header in A1 and
-            ' the rows from A2 down.
-            qt = Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).Range("A1"))
-            cDs = New System.Data.DataSet
-            qt.Refresh()
+            rs.Close()
+            rs = Nothing
             cConn.Close()
             cConn = Nothing
             Try
@@ -145,7 +161,7 @@ Public Class Frm_SelectLedgerName
                 End Try
                 ' Alerts are off so the sheet deletion below does not ask for confirmation.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select
+                wsTemp.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
