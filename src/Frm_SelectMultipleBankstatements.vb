@@ -25,12 +25,13 @@ Public Class Frm_SelectMultipleBankstatements
             txt_workbookLocation.Visible = True
             btn_SelectLocation.Visible = True
             btn_ok.Text = "Open"
+            chkl_SelectMultiple.Items.Clear()
+            If txt_workbookLocation.Text <> "" Then GetWorkbooksNameInSelectedLocation()
         End If
     End Sub
     Private Sub btn_SelectLocation_Click(sender As Object, e As EventArgs) Handles btn_SelectLocation.Click
-        FolderBrowserDialog1.ShowDialog()
-        ' The list is refilled even when the dialog is cancelled, and SelectedPath keeps its
-        ' earlier value.
+        If FolderBrowserDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+        ' Nothing changes when the dialog is cancelled.
         txt_workbookLocation.Text = FolderBrowserDialog1.SelectedPath
         GetWorkbooksNameInSelectedLocation()
     End Sub
@@ -95,7 +96,7 @@ Public Class Frm_SelectMultipleBankstatements
 
                 End Try
             End If
-            ' Both settings are restored only on the path that reaches the end of this handler.
+            ' Both settings are restored at the end of this handler and when it fails.
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -141,6 +142,13 @@ Public Class Frm_SelectMultipleBankstatements
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Me.Close()
         Catch ex As Exception
+            MultipleType = ""
+            ListOfSelectedItems.Clear()
+            EndPrb()
+            EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub btn_Close_Click(sender As Object, e As EventArgs) Handles btn_Close.Click
