@@ -21,6 +21,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
         XPos = ProgressBar1.Width / 2 - (sizetext.Width / 2)
         YPos = ProgressBar1.Height / 2 - (sizetext.Height / 2)
         grap.DrawString(txt, ProgressBar1.Font, Brushes.Black, XPos, YPos)
+        grap.Dispose()
     End Sub
 
     Private Sub UpdatePBar2()
@@ -37,6 +38,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
         XPos = ProgressBar2.Width / 2 - (sizetext.Width / 2)
         YPos = ProgressBar2.Height / 2 - (sizetext.Height / 2)
         grap.DrawString(txt, ProgressBar2.Font, Brushes.Black, XPos, YPos)
+        grap.Dispose()
     End Sub
 
     Protected Sub MakeColumnsVisibleBasedOnCountOfValues()
@@ -171,7 +173,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             End Try
 
             Dim BottomRowIndex As Integer = 0
-            BottomRowIndex = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            BottomRowIndex = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
             Try
                 ' This walks bottom-up so a deleted row never shifts a row the loop has still to
                 ' visit.
@@ -230,7 +232,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             ' Alerts are off so Save runs without a prompt. The save includes the copied sheet.
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
-            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
 
         Catch ex As Exception
 
