@@ -205,10 +205,11 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
 
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
-            ' Runs even if the loop stopped on an error, because that error is swallowed.
+            ' Reached only when the loop finished without an error.
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
 
