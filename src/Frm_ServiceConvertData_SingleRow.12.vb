@@ -198,7 +198,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                     Catch ex As Exception
                     End Try
                     Try
-                        If dtPreview.Rows(n).Item("Value Date").ToString <> Nothing Then
+                        If dtPreview.Rows(n).Item("Value Date").ToString <> Nothing AndAlso objpreview.dgv_PreviewData.Rows(n).Cells("ValueDate").Value Is Nothing Then
                             objpreview.dgv_PreviewData.Rows(n).Cells("ValueDate").Value = dtPreview.Rows(n).Item("Value Date").ToString
                         End If
                     Catch ex As Exception
@@ -238,7 +238,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                     End Try
                     Try
                         If dtPreview.Rows(n).Item("GST Registration Type").ToString <> Nothing Then
-                            objpreview.dgv_PreviewData.Rows(n).Cells("GSTRegisterationType").Value = "Unknown"
+                            objpreview.dgv_PreviewData.Rows(n).Cells("GSTRegisterationType").Value = dtPreview.Rows(n).Item("GST Registration Type").ToString
                         End If
                     Catch ex As Exception
                     End Try
@@ -368,7 +368,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         .Columns("Debit").HeaderCell.Style.ForeColor = System.Drawing.Color.Red
                         .Columns("Credit").HeaderCell.Style.ForeColor = System.Drawing.Color.Red
                         .Columns("TransType").HeaderCell.Style.ForeColor = System.Drawing.Color.Red
-                        .Columns("LedgerName").HeaderCell.Style.ForeColor = System.Drawing.Color.Red
+                        .Columns("Led_Name").HeaderCell.Style.ForeColor = System.Drawing.Color.Red
                     End With
                 Catch ex As Exception
 
@@ -409,6 +409,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 ' Blocks until the user closes the preview.
                 objpreview.ShowDialog()
+                objpreview.Dispose()
                 ' Control returns here only after the preview dialog has closed. A True value at
                 ' this point closes the whole convert screen as well.
                 If closeform = True Then
@@ -436,7 +437,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                     Exit Sub
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Catch ex As Exception
 
