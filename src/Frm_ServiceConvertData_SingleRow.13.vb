@@ -85,14 +85,14 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                 ' The amount is parsed as a number and then held as text, so 0, "0.00" and an
                 ' empty cell all become "0" and the Debit cell is left empty. For example,
                 ' "1500.50" becomes "1500.5" and is stored as 1500.5.
-                DebitAmt = Convert.ToDouble(dgvRow.Cells("DebitAmt").Value)
+                DebitAmt = CellToDouble(dgvRow.Cells("DebitAmt").Value)
                 If DebitAmt = "0" Then
                     newRow("Debit") = Nothing
                 Else
                     newRow("Debit") = Convert.ToDouble(dgvRow.Cells("DebitAmt").Value)
                 End If
                 ' Credit follows the same rule as Debit, so a zero credit leaves the cell empty.
-                CreditAmt = Convert.ToDouble(dgvRow.Cells("CreditAmt").Value)
+                CreditAmt = CellToDouble(dgvRow.Cells("CreditAmt").Value)
                 If CreditAmt = "0" Then
                     newRow("Credit") = Nothing
                 Else
@@ -105,8 +105,16 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
             GlobalVariable1.EndPrb()
         Catch ex As Exception
+            If dtPreview IsNot Nothing Then dtPreview.Rows.Clear()
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    Private Function CellToDouble(value As Object) As Double
+        If value Is Nothing OrElse IsDBNull(value) OrElse value.ToString().Trim() = "" Then Return 0
+        Return Convert.ToDouble(value)
+    End Function
 
     ''' <summary>
     ''' CheckedChanged fires on both checking and unchecking, and this handler sets the same enabled
