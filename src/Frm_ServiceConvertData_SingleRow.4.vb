@@ -22,14 +22,14 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             NewFileName = txt_BrowsePath.Text
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
-            Globals.ThisAddIn.Application.Workbooks(Path.GetFileNameWithoutExtension(txt_BrowsePath.Text)).Activate()
+            Globals.ThisAddIn.Application.Workbooks(Path.GetFileName(txt_BrowsePath.Text)).Activate()
             ' The name is kept so the copied sheet can be selected in the target after the source
             ' is closed.
             Dim strActiveSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             ' The copy goes before sheet 1, so on the first listing below, index 0 is the copied
             ' sheet.
             Globals.ThisAddIn.Application.ActiveSheet.Copy(Before:=Globals.ThisAddIn.Application.Workbooks(BankDataBook).Sheets.Item(1))
-            Globals.ThisAddIn.Application.Workbooks(Path.GetFileNameWithoutExtension(txt_BrowsePath.Text)).Close()
+            Globals.ThisAddIn.Application.Workbooks(Path.GetFileName(txt_BrowsePath.Text)).Close()
             Globals.ThisAddIn.Application.Workbooks(BankDataBook).Activate()
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(strActiveSheetName).Select()
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(strActiveSheetName).Activate()
@@ -50,6 +50,12 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             Me.Activate()
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Try
+                Globals.ThisAddIn.Application.Workbooks(Path.GetFileName(txt_BrowsePath.Text)).Close()
+            Catch ex2 As Exception
+            End Try
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -101,6 +107,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
         End If
     End Sub
     Protected Sub GetBankLedgers()
+        Dim Cnn As OdbcConnection = Nothing
         Try
             Try
                 ' DropDown lets the user type, so the custom autocomplete below can suggest ledger
@@ -111,7 +118,6 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             End Try
 
 
-            Dim Cnn As OdbcConnection = Nothing
             Dim GroupCommand As String
             Dim GroupCommandCmd As OdbcCommand
             Dim GroupCommandReader As OdbcDataReader
@@ -180,7 +186,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
             Cnn.Close()
         Catch ex As Exception
-
+            If Cnn IsNot Nothing Then Cnn.Close()
         End Try
     End Sub
     Protected Sub LoadLedgers()
