@@ -78,7 +78,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             cb_CreAmt.Items.Clear() : cb_DebAmt.Items.Clear() : cb_Description.Items.Clear() : cb_SelectDate.Items.Clear() : cb_Category.Items.Clear() : cb_CostCentre.Items.Clear() : cb_CCCredit.Items.Clear() : cb_CCDebit.Items.Clear() : cb_BillType.Items.Clear() : cb_BWDebit.Items.Clear() : cb_BWCredit.Items.Clear() : cb_CreditPeriod.Items.Clear() : cb_SalesRefNo.Items.Clear() : cb_TransType.Items.Clear()
             cb_BillDueDate.Items.Clear() : cb_PartyName.Items.Clear() : cb_ValueDate.Items.Clear() : cb_BuyerName.Items.Clear() : cb_EnteredBy.Items.Clear() : cb_RefName.Items.Clear() : cb_GSTIN.Items.Clear() : cb_GSTRegType.Items.Clear()
             cb_Pan.Items.Clear() : cb_VatTinNo.Items.Clear() : cb_CSTNo.Items.Clear() : cb_Address1.Items.Clear()
-            cb_Country.Items.Clear() : cb_StateName.Items.Clear() : cb_PlaceOfSupply.Items.Clear()
+            cb_Country.Items.Clear() : cb_StateName.Items.Clear() : cb_PlaceOfSupply.Items.Clear() : cb_CorrLedgerColumn.Items.Clear()
             cb_vchType.Items.Clear() : cb_VchNumber.Items.Clear() : cb_DrPartyName.Items.Clear() : cb_DrAmt.Items.Clear() : cb_CrPartyName.Items.Clear() : cb_CrAmt.Items.Clear()
 
             ' The placeholder sits at index 0, so a header taken from List(i) lands at index i +
@@ -91,14 +91,14 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             cb_BuyerName.Items.Add("----Select the column----") : cb_EnteredBy.Items.Add("----Select the column----") : cb_RefName.Items.Add("----Select the column----")
             cb_GSTIN.Items.Add("----Select the column----") : cb_GSTRegType.Items.Add("----Select the column----") : cb_Pan.Items.Add("----Select the column----")
             cb_VatTinNo.Items.Add("----Select the column----") : cb_CSTNo.Items.Add("----Select the column----") : cb_Address1.Items.Add("----Select the column----")
-            cb_Country.Items.Add("----Select the column----") : cb_StateName.Items.Add("----Select the column----") : cb_PlaceOfSupply.Items.Add("----Select the column----")
+            cb_Country.Items.Add("----Select the column----") : cb_StateName.Items.Add("----Select the column----") : cb_PlaceOfSupply.Items.Add("----Select the column----") : cb_CorrLedgerColumn.Items.Add("----Select the column----")
             cb_vchType.Items.Add("----Select the column----") : cb_VchNumber.Items.Add("----Select the Column----") : cb_DrPartyName.Items.Add("----Select the Column----") : cb_DrAmt.Items.Add("----Select the Column----") : cb_CrPartyName.Items.Add("----Select the Column----") : cb_CrAmt.Items.Add("----Select the Column----")
 
             '//Column//
             Dim DColCelladd As String = "" : Dim Columncnt As Integer = 0
-            ' This is a count, but the loop below uses it as the last column number. With the
-            ' anchor in column 3 and a count of 10, columns 3 to 10 are read.
-            Columncnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            ' The last used column number: where the used range starts plus its width. With the
+            ' range starting in column 3 and 10 columns wide, columns up to 12 are read.
+            Columncnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' This must be a valid A1 address. If it is not, Range throws, the outer catch ends
             ' the load, and the dropdowns hold only their placeholders.
@@ -116,10 +116,14 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                     Try
                         ' A repeated header is renamed on the sheet itself by appending "_1",
                         ' because datatab cannot take two columns with the same name. The suffix
-                        ' is always "_1": headers Amount, Amount, Amount become Amount, Amount_1,
-                        ' Amount_1.
+                        ' counts up until the name is unused: headers Amount, Amount, Amount become
+                        ' Amount, Amount_1, Amount_2.
                         If List.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc).Value) Then
-                            Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc) = Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc).Value & "_1"
+                            Dim dupNo As Integer = 1
+                            Do While List.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc).Value & "_" & dupNo)
+                                dupNo += 1
+                            Loop
+                            Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc) = Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc).Value & "_" & dupNo
                             List.Add(Globals.ThisAddIn.Application.ActiveSheet.Cells(frow, ivc).Value)
                             ' Splitting an absolute address on "$" leaves the column letter in
                             ' element 1: "$C$5" gives "C".
