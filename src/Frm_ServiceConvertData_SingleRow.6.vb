@@ -69,8 +69,8 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
             Dim startCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.Range(txt_CellAddress.Text).Column
             Dim startRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.Range(txt_CellAddress.Text).Row
-            Dim EndCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.USedRange.Columns.Count
-            Dim EndRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            Dim EndCol As Integer = Globals.ThisAddIn.Application.ActiveSheet.USedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.USedRange.Columns.Count - 1
+            Dim EndRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
             Dim lastrow As Integer = 0
             Dim getStartCol As Integer = 0
             Try
@@ -116,7 +116,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
 
 
                 EndingRangeData()
-                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = False
             Catch ex As Exception
 
