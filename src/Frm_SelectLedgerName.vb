@@ -115,6 +115,7 @@ Public Class Frm_SelectLedgerName
             Catch ex As Exception
                 rs.Close()
                 cConn.Close()
+                If wsTemp IsNot Nothing Then wsTemp.Delete()
                 Throw
             End Try
             rs.Close()
