@@ -168,7 +168,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     End Try
                     ' The query table writes the recordset onto the new active sheet from A1: a header
                     ' row, then one row per ledger.
-                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    Dim queryTable1 As QueryTable = tmpSheet.QueryTables.Add(Connection:=rsData, Destination:=tmpSheet.Range("A1"))
                     CDs = New DataSet
                     queryTable1.Refresh()
                 Catch ex As Exception
@@ -361,7 +361,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                     Catch ex As Exception
                     End Try
-                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    Dim queryTable1 As QueryTable = tmpSheet.QueryTables.Add(Connection:=rsData, Destination:=tmpSheet.Range("A1"))
                     CDs = New DataSet
                     queryTable1.Refresh()
                 Catch ex As Exception
@@ -518,7 +518,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                     Catch ex As Exception
                     End Try
-                    Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    Dim queryTable1 As QueryTable = tmpSheet.QueryTables.Add(Connection:=rsData, Destination:=tmpSheet.Range("A1"))
                     CDs = New DataSet
                     queryTable1.Refresh()
                 Catch ex As Exception
@@ -689,7 +689,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
                 End Try
-                Dim queryTable1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                Dim queryTable1 As QueryTable = tmpSheet.QueryTables.Add(Connection:=rsData, Destination:=tmpSheet.Range("A1"))
                 CDs = New DataSet
                 queryTable1.Refresh()
             Catch ex As Exception
