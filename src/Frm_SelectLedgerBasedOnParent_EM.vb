@@ -287,6 +287,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         ElseIf DB_Ledgers_Status = "Expense" Then
@@ -445,6 +446,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         ElseIf DB_Ledgers_Status = "Revenue" Then
@@ -604,6 +606,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
 
@@ -774,6 +777,7 @@ Public Class Frm_SelectLedgerBasedOnParent_EM
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
 
