@@ -109,7 +109,7 @@ Public Class Frm_SelectLedgerName
                 End Try
                 ' The query table writes the recordset onto the new sheet, with the header in A1 and
                 ' the rows from A2 down.
-                qt = Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets((Globals.ThisAddIn.Application.ActiveSheet.index)).Range("A1"))
+                qt = wsTemp.QueryTables.Add(Connection:=rs, Destination:=wsTemp.Range("A1"))
                 cDs = New System.Data.DataSet
                 qt.Refresh()
             Catch ex As Exception
