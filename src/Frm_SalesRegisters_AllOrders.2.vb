@@ -47,8 +47,9 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                 key = appKey.OpenSubKey("CurVer")
                 ' An empty name reads the key's default value. On any failure msoffice stays Nothing,
                 ' so code reading it must allow for that.
-                msoffice = key.GetValue("").ToString
-                key.Close()
+                Using key
+                    msoffice = key.GetValue("").ToString
+                End Using
             End Using
         Catch ex As Exception
 
