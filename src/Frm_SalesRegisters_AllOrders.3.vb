@@ -21,9 +21,12 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                 ' accepted.
                 If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                     MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
                 GlobalVariable1.STartProgressBar()
+                Me.DGV_DisplayAllOrders.Rows.Clear()
                 Dim mystr As String = vbNullString
 
                 GlobalVariable1.RequestXML = vbNullString
@@ -455,6 +458,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                         Catch ex As Exception
                         End Try
                     Catch ex As Exception
+                        MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                     Try
                         GlobalVariable1.HttpReplace()
@@ -462,10 +466,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                     End Try
 
                     If mystr = vbNullString Then
-                        GlobalVariable1.EndProgressBar()
-                        Globals.ThisAddIn.Application.ScreenUpdating = True
-                        Globals.ThisAddIn.Application.DisplayAlerts = True
-                        Exit Sub
+                        Exit Try
                     End If
 
 
