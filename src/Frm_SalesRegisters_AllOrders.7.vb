@@ -77,7 +77,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
 
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", sList)
         Catch ex As Exception
-
+            Throw
         End Try
 
 
