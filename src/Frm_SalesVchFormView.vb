@@ -34,14 +34,18 @@ Public Class Frm_SalesVchFormView
                 Me.txt_CostCategory.Visible = False
                 Me.cb_CostCentres.Visible = True
                 Me.txt_CostCentres.Visible = False
-                ' Each loader opens its own ODBC connection. If any of them throws, the outer
-                ' Catch skips the remaining loaders, LoadFormData and the tab check, and the form
-                ' shows with empty fields.
-                LoadLedgers()
-                LoadCostCategory()
-                LoadCostCentres()
-                Loaditems()
-                LoadUOM()
+                ' Each loader opens its own ODBC connection. If any of them throws, the remaining
+                ' loaders are skipped and a message is shown, but LoadFormData and the tab check
+                ' still run.
+                Try
+                    LoadLedgers()
+                    LoadCostCategory()
+                    LoadCostCentres()
+                    Loaditems()
+                    LoadUOM()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End Try
             Else
                 Me.txt_LedgerName.Visible = True
                 Me.cb_LedgerName.Visible = False
@@ -363,6 +367,9 @@ Public Class Frm_SalesVchFormView
         Me.txt_ReferenceNumber.Text = ""
         Me.txt_SupDate.Text = ""
         Me.txt_SupInvoice.Text = ""
+        Me.txt_PlaceOfSupply.Text = ""
+        Me.txt_LedgerWiseNarration.Text = ""
+        Me.txt_EnteredBy.Text = ""
         Me.txt_CostCategory.Text = ""
         Me.txt_CostCentres.Text = ""
         Me.cb_CostCategory.SelectedIndex = -1
