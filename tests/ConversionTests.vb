@@ -238,6 +238,29 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub MultipleStatementsTakeNoLeftoverSheetNamesForWorkbooks()
+        Dim open As Integer
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    open = host.Excel.Workbooks.Count
+                    OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                        Sub(f)
+                            f.rb_Workbooks.Checked = True
+                            f.chk_SelectAll.Checked = True
+                            f.btn_ok.PerformClick()
+                            f.Close()
+                        End Sub)
+                    Using f As New T_CAAT.Frm_SelectMultipleBankstatements
+                        f.ShowDialog()
+                    End Using
+                End Sub)
+            Assert.Equal({"T-CAAT: Please select atleast one workbook."}, answers.Texts)
+        End Using
+        host.Run(Sub() Assert.Equal(open, host.Excel.Workbooks.Count))
+    End Sub
+
+    <Fact>
     Public Sub MultipleRowsManualConfigurationWithoutACessColumnIsSaved()
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
