@@ -506,7 +506,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(14).Value = IGSTAmountWithMultiple                               'Amount
 
                                         Else
@@ -532,7 +532,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(16).Value = CGSTAmountWithMultiple                               'Amount
 
                                         Else
@@ -560,7 +560,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
 
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(18).Value = SGSTAmountWithMultiple                               'Amount
 
@@ -589,7 +589,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(20).Value = CessAmountWithMultiple                               'Amount
 
                                         Else
@@ -697,7 +697,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            IGSTAmountWithMultiple = IGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(14).Value = IGSTAmountWithMultiple                               'Amount
 
                                         Else
@@ -723,7 +723,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            CGSTAmountWithMultiple = CGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(16).Value = CGSTAmountWithMultiple                               'Amount
 
                                         Else
@@ -751,7 +751,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            SGSTAmountWithMultiple = SGSTAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
 
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(18).Value = SGSTAmountWithMultiple                               'Amount
 
@@ -780,7 +780,7 @@ Partial Public Class Frm_SalesRegister4Zen
                                         If AMOUNT.Contains("=") Then
                                             Dim arssplitarray As String()
                                             arssplitarray = AMOUNT.Split("=")
-                                            CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace(" ₹ ", "")
+                                            CessAmountWithMultiple = CessAmountWithMultiple + arssplitarray(1).Replace("-₹ ", "-").Replace(" ₹ ", "")
                                             DGV_Display_Vch.Rows(DGV_Display_Vch.RowCount - 1).Cells(20).Value = CessAmountWithMultiple                               'Amount
 
                                         Else
