@@ -156,7 +156,7 @@ Partial Public Class Frm_SalesRegister4Zen
 
     Private Sub TL_BlankColumn()
         Try
-            Dim temprw As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim temprw As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             ' Walks backwards so deletions do not shift unchecked columns; CountA = 1 means the
             ' column holds exactly one non-empty cell.
             For i = temprw To 1 Step -1

@@ -10,7 +10,7 @@ Partial Public Class Frm_SalesRegister4Zen
 #Region "COL REMOVE "
     Private Sub EmpCol()
         Try
-            Dim TotalColCount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim TotalColCount As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             Dim I As Long
             ' Walks from the last column back to the first, because deleting a column shifts the
             ' later ones left and would skip the column that moves into the deleted index.
