@@ -11,6 +11,7 @@ Partial Public Class Frm_SalesRegister4Zen
         ' off so the many Select calls below do not redraw.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Cn, rs As Object
         Try
 
             Dim FgString As String = Nothing
@@ -24,7 +25,6 @@ Partial Public Class Frm_SalesRegister4Zen
             Dim qS As Excel.QueryTable
 
             'Create Tally Collection Works begins 
-            Dim Cn, rs As Object
             Cn = Nothing
             rs = Nothing
             Try
@@ -351,6 +351,10 @@ Partial Public Class Frm_SalesRegister4Zen
             ' No failure is rethrown. The progress bar is ended and the caller gets no signal, so
             ' the picker and the years may keep their earlier values.
             GlobalVariable1.EndProgressBar()
+        Finally
+            If Cn IsNot Nothing AndAlso Cn.State <> 0 Then Cn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         End Try
 
