@@ -21,6 +21,7 @@ Partial Public Class Frm_SalesRegister4Zen
         ' Alerts stay off so the later sheet deletion does not stop for a confirmation prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim ADOConn As Object = Nothing
 
         Try
             Dim StrSelect, StrFrom As String
@@ -30,7 +31,6 @@ Partial Public Class Frm_SalesRegister4Zen
 
 
             Dim adoQT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim ADOConn As Object = Nothing
             Dim ADOCmd As Object = Nothing
             Dim i As Integer
 
@@ -325,6 +325,10 @@ Partial Public Class Frm_SalesRegister4Zen
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            If ADOConn IsNot Nothing AndAlso ADOConn.State <> 0 Then ADOConn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
