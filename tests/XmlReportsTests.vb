@@ -236,4 +236,32 @@ Public Class XmlReportsTests
                      host.Excel.DisplayAlerts = True
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub SalesRegister4ZenOfAPeriodWithoutSalesLeavesTheUsersSheet()
+        ' With no sales in the period the register ends on its message, and the sheet that was active keeps only the user's data.
+        Dim before As List(Of String) = Nothing
+        Dim ws As Object = Nothing
+        host.Run(Sub()
+                     ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     ws.Range("A1").Value = "Budget"
+                     before = host.SheetNames()
+                 End Sub)
+        Using dialogs = host.Answering(DialogResult.OK)
+            host.Run(Sub() Jobs.Click(Of T_CAAT.Frm_SalesRegister4Zen)(host.Ribbon.Mnu_SalesReg4Zen,
+                                                                        Sub(f)
+                                                                            f.Rb_Custom_Vch.Checked = True
+                                                                            f.Dtp_StartDate_Vch.Value = New Date(2020, 4, 1) : f.Dtp_EndDate_Vch.Value = New Date(2021, 3, 31)
+                                                                            f.Btn_OK.PerformClick()
+                                                                        End Sub))
+            Assert.Contains(dialogs.Texts, Function(t) t.Contains("No Records meet the Criteria"))
+        End Using
+        host.Run(Sub()
+                     Assert.Empty(host.SheetNames().Except(before))
+                     Assert.Equal("A1", CStr(ws.UsedRange.Address(False, False)))
+                     host.Excel.DisplayAlerts = False
+                     ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
 End Class
