@@ -48,17 +48,19 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 ' the progress message further down shows text like "A &amp; B" rather than "A &
                 ' B".
                 Ledger = lItem.ToString
-                ' The ledger name is placed inside the XML request, so "&" must become "&amp;" or
-                ' the envelope would not parse. A double quote is removed because the name is
-                ' wrapped in quotes inside CHILDOF. Accented capitals and small letters become
-                ' numeric character references, for example "ê" becomes "&#234;". Each check below
-                ' runs in turn, so every listed character found is converted.
+                ' The ledger name is placed inside the XML request, so "&", "<" and ">" must become
+                ' "&amp;", "&lt;" and "&gt;" or the envelope would not parse. A double quote is
+                ' removed because the name is wrapped in quotes inside CHILDOF. Accented capitals and
+                ' small letters become numeric character references, for example "ê" becomes
+                ' "&#234;". Each check below runs in turn, so every listed character found is
+                ' converted.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
