@@ -439,10 +439,14 @@ Partial Public Class Frm_SalesRegisters_Columnar
                     Dim frmResults As New FrmNavigate
                     With frmResults
                         If FrmResultsEarlyBinding() = True Then
-                            ' When there are no rows, the method returns here and leaves the
-                            ' copied sheet in place.
+                            ' When there are no rows, the copied sheet is deleted and the method
+                            ' returns here.
                             If cDs.Tables(0).Rows.Count = 0 Then
                                 EndProgressBar()
+                                Try
+                                    Globals.ThisAddIn.Application.Sheets(SheetNameLedger).Delete()
+                                Catch ex As Exception
+                                End Try
                                 MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Return
                             Else
