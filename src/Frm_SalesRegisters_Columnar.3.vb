@@ -119,12 +119,15 @@ Partial Public Class Frm_SalesRegisters_Columnar
             ' Only groups with an opening balance, a balance this year or a cash flow are listed.
             strsql = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
 
-            OdbcCon.Open()
-            ' Create OdbcDataAdapter. 
-            Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
-            ' Fill the DataTable. 
-            DataAdapter.Fill(DataSet)
-            OdbcCon.Close()
+            Try
+                OdbcCon.Open()
+                ' Create OdbcDataAdapter. 
+                Dim DataAdapter As New OdbcDataAdapter(strsql, OdbcCon)
+                ' Fill the DataTable. 
+                DataAdapter.Fill(DataSet)
+            Finally
+                OdbcCon.Dispose()
+            End Try
             ' Get every DataRow in DataTable. 
             Dim Row As DataRow
             For Each Row In DataSet.Rows
@@ -327,7 +330,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 End Try
                 Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Call GlobalVariable1.EndProgressBar()
             Globals.ThisAddIn.Application.DisplayAlerts = True
