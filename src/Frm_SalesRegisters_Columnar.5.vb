@@ -293,10 +293,9 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 End Try
 
                 Try
-                    ' The clipboard carries the cell's displayed text. If the copy failed or the
-                    ' text does not parse as a date, CDate throws and the picker keeps its
-                    ' previous value.
-                    Dim EndDateText As String = Clipboard.GetText()
+                    ' The date is read from the cell itself, in the same format. If the cell holds
+                    ' no parsable date, CDate throws and the picker keeps its previous value.
+                    Dim EndDateText As String = Format(CDate(Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Value), "MMM-dd-yyyy")
                     EndDate1 = EndDateText
                     Try
                         EndDateText = Format(CDate(EndDateText), "dd-MM-yyyy")
