@@ -45,13 +45,14 @@ Partial Public Class Frm_SalesRegisters_Columnar
                     ' Each check below runs in turn, so every listed character found is rewritten.
                     If Ledger.Contains("&") = True Then
                         Try
-                            ' Ledger is put as raw text inside the LEDGERNAME element. A bare "&"
-                            ' would make the request invalid XML.
+                            ' Ledger is put as raw text inside the LEDGERNAME element. A bare "&",
+                            ' "<" or ">" would make the request invalid XML.
                             Ledger = Ledger.Replace("&", "&amp;")
                         Catch ex As Exception
 
                         End Try
                     End If
+                    Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                     If Ledger.Contains("'") = True Then
                         ' An apostrophe leaves the name unchanged.
                         Try
@@ -626,8 +627,9 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
                     s = RTxt_XML1.Text
                     s = str
-                    ' Clipboard.SetText throws on Nothing or an empty string. The outer Catch then
-                    ' ends the ledger loop.
+                    ' Clipboard.SetText throws on Nothing or an empty string, so such a response
+                    ' moves on to the next ledger.
+                    If String.IsNullOrEmpty(s) Then Continue For
                     Clipboard.SetText(s)
 
                     ' The sheet added here becomes the active sheet, and it is the sheet that
@@ -832,7 +834,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                                         ' Catch adds nothing, and this list ends up shorter than
                                         ' the date list.
                                         Str_DSPEXPLVCHNUMBER = Str_DSPEXPLVCHNUMBER.Remove(0, 6) 'Remove Fiest <=> Character
-                                        Str_DSPEXPLVCHNUMBER = Str_DSPEXPLVCHNUMBER.Trim.Remove(Str_DSPEXPLVCHNUMBER.Length - 1)
+                                        Str_DSPEXPLVCHNUMBER = Str_DSPEXPLVCHNUMBER.Trim.Remove(Str_DSPEXPLVCHNUMBER.Trim.Length - 1)
                                     Else
                                         Str_DSPEXPLVCHNUMBER = "-"
                                     End If
@@ -883,10 +885,9 @@ Partial Public Class Frm_SalesRegisters_Columnar
                                 End Try
 
                                 Try
-                                    ' Only "&amp;" is turned back. Numeric references for accented
-                                    ' letters stay in the ledger column.
-                                    Ledger = Ledger.Replace("&amp;", "&")
-                                    DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                                    ' Character references in the ledger name are turned back for
+                                    ' the ledger column.
+                                    DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = System.Net.WebUtility.HtmlDecode(Ledger)
                                 Catch ex As Exception
 
                                 End Try
@@ -933,6 +934,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
 
                     Catch ex As Exception
                         GlobalVariable1.EndProgressBar()
+                        MessageBox.Show("Could not read the transactions of " & System.Net.WebUtility.HtmlDecode(Ledger) & ": " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
 
                 Next
