@@ -264,4 +264,34 @@ Public Class XmlReportsTests
                      host.Excel.DisplayAlerts = True
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub SalesColumnarLeavesTheUsersOwnSheet1()
+        ' The register removes a new workbook's empty Sheet1, not one holding the user's data.
+        Dim made As Boolean
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub()
+                     made = Not host.SheetNames().Contains("Sheet1")
+                     Dim ws = If(made, host.Excel.ActiveWorkbook.Worksheets.Add(), host.Excel.ActiveWorkbook.Worksheets("Sheet1"))
+                     ws.Name = "Sheet1"
+                     ws.Range("A1").Value = "Budget"
+                     before = host.SheetNames()
+                 End Sub)
+        Using dialogs = host.Answering()
+            host.Run(Sub() Jobs.Run(Of T_CAAT.Frm_SalesRegisters_Columnar)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Sales_Reg_Columnr.Execute(),
+                                                                            Sub(f)
+                                                                                f.Chk_SelectAll.Checked = True
+                                                                                f.cmdOK.PerformClick()
+                                                                            End Sub))
+        End Using
+        host.Run(Sub()
+                     Assert.Contains(host.SheetNames().Except(before), Function(n) n.StartsWith("SalesRegCol_SelLedgers"))
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets("Sheet1")
+                     Assert.Equal("Budget", CStr(ws.Range("A1").Value))
+                     ws.Range("A1").Value = Nothing
+                     host.Excel.DisplayAlerts = False
+                     If made Then ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
 End Class
