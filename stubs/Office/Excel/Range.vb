@@ -486,9 +486,8 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property Formula As Object
             Get
-                Dim c = Cell(FA.R1, FA.C1)
-                If c.HasFormula Then Return "=" & c.FormulaA1
-                Return RawText(c)
+                ' A block gives one entry a cell, as Excel does; setting that array back restores it.
+                Return GetValues(AddressOf FormulaOf)
             End Get
             Set(v As Object)
                 Dim s = If(v Is Nothing, "", v.ToString())
@@ -506,6 +505,11 @@ Namespace Microsoft.Office.Interop.Excel
                 End If
             End Set
         End Property
+
+        Private Function FormulaOf(c As IXLCell) As Object
+            If c.HasFormula Then Return "=" & c.FormulaA1
+            Return RawText(c)
+        End Function
 
         Public Property FormulaR1C1 As Object
             Get
