@@ -827,7 +827,7 @@ Partial Public Class Frm_SalesReg_Basic
                 End Try
             Next
             ' The ledger list is read over ODBC only when a group column was requested. Any
-            ' failure in this block is absorbed and leaves those columns empty.
+            ' failure in this block is shown and leaves those columns empty.
             If Chk_MW_Trans_Parent.Checked = True Or Chk_MW_Trans_PriGrp.Checked = True Then
                 Try
                     Dim con As New Odbc.OdbcConnection
@@ -848,9 +848,12 @@ Partial Public Class Frm_SalesReg_Basic
                     Dim str As String = ""
                     str = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     con.Open()
-                    Dim adapter1 As New OdbcDataAdapter(str, con)
-                    adapter1.Fill(dt)
-                    con.Close()
+                    Try
+                        Dim adapter1 As New OdbcDataAdapter(str, con)
+                        adapter1.Fill(dt)
+                    Finally
+                        con.Close()
+                    End Try
                     ' Fills column 8 (parent) and column 9 (primary group) by matching each ledger
                     ' name against column 1, ignoring case. The cost is the number of ledgers
                     ' times the number of grid rows.
@@ -863,6 +866,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Next
                     Next
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
             ' Leaves only digits and "." in both amount columns, e.g. "1,500.00" becomes

@@ -451,8 +451,8 @@ Partial Public Class Frm_SalesReg_Basic
 
                     Dim strSQL As String = ""
                     strSQL = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-                    ' If the connection cannot open, the empty Catch skips the lookup and the
-                    ' register is still exported without group data.
+                    ' If the connection cannot open, the Catch shows the error and the register
+                    ' is still exported without group data.
                     Dim da As OdbcDataAdapter = Nothing
                     Try
                         cn.Open()
@@ -478,7 +478,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Next
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             End If

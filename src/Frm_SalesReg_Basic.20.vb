@@ -1005,8 +1005,8 @@ Partial Public Class Frm_SalesReg_Basic
             Next
 
             ' The parent and primary-group columns are filled whenever either box is checked. The
-            ' one not wanted is deleted from the sheet further down. Any ODBC failure skips the
-            ' lookup and leaves both columns empty.
+            ' one not wanted is deleted from the sheet further down. Any ODBC failure is shown,
+            ' skips the lookup and leaves both columns empty.
             If Chk_MW_Trans_Parent.Checked = True Or Chk_MW_Trans_PriGrp.Checked = True Then
                 Try
                     Dim conn1 As OdbcConnection = New OdbcConnection
@@ -1026,9 +1026,12 @@ Partial Public Class Frm_SalesReg_Basic
                     Dim sqlQuery As String = ""
                     sqlQuery = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     conn1.Open()
-                    Dim da As OdbcDataAdapter = New OdbcDataAdapter(sqlQuery, conn1)
-                    da.Fill(dt_MstLedAll)
-                    conn1.Close()
+                    Try
+                        Dim da As OdbcDataAdapter = New OdbcDataAdapter(sqlQuery, conn1)
+                        da.Fill(dt_MstLedAll)
+                    Finally
+                        conn1.Close()
+                    End Try
 
                     ' Ledgers are matched by case-insensitive name against grid column 1. Every
                     ' master row is compared with every grid row, so the cost grows with ledgers
@@ -1046,7 +1049,7 @@ Partial Public Class Frm_SalesReg_Basic
 
 
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
 
