@@ -1024,9 +1024,12 @@ RequestXML = "<ENVELOPE>" & _
                     ' The connection is held open only for the single Fill that loads every
                     ' ledger's name, parent and primary group into Mydt.
                     MyConnection.Open()
-                    Dim mycmd1 As New OdbcDataAdapter(query1, MyConnection)
-                    mycmd1.Fill(Mydt)
-                    MyConnection.Close()
+                    Try
+                        Dim mycmd1 As New OdbcDataAdapter(query1, MyConnection)
+                        mycmd1.Fill(Mydt)
+                    Finally
+                        MyConnection.Close()
+                    End Try
 
                     ' Every Tally ledger is compared with every grid row, ignoring case. Each row
                     ' whose ledger name matches gets that ledger's parent and primary group. The
@@ -1041,7 +1044,7 @@ RequestXML = "<ENVELOPE>" & _
                         Next
                     Next
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
 
