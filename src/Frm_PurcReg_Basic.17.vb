@@ -11,11 +11,17 @@ Partial Public Class Frm_PurcReg_Basic
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Try
+                ' GettingActiveFinYearStart swallows its own errors, so a failed read is seen as an
+                ' empty year.
+                Mon_Year = Nothing
                 GettingActiveFinYearStart()
                 Try
                     Txt_FinYear.Text = Mon_Year
                 Catch ex As Exception
                 End Try
+                If Mon_Year = "" Then
+                    MessageBox.Show("The active financial year could not be read.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
 
             Catch ex As Exception
             End Try
@@ -35,7 +41,8 @@ Partial Public Class Frm_PurcReg_Basic
                 Try
                     ' IntPtr.Size is 4 in a 32-bit Excel process and 8 in a 64-bit one, so the DSN
                     ' of matching bitness is chosen. For any other size the empty connection above
-                    ' stays, Open throws, and the outer Catch skips loading ledgers.
+                    ' stays, Open throws, and the outer Catch shows the error and skips loading
+                    ' ledgers.
                     If IntPtr.Size = 4 Then
                         odbcconn = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
                     ElseIf IntPtr.Size = 8 Then
@@ -91,6 +98,7 @@ Partial Public Class Frm_PurcReg_Basic
                 Cbo_LedgerName1.SelectedIndex = 0
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
 
