@@ -27,6 +27,7 @@ Partial Public Class Frm_PurcReg_Basic
             Try
                 Dim SelectedMonths As New Frm_VouchersMonthly
                 SelectedMonths.ShowDialog()
+                SelectedMonths.Dispose()
             Catch ex As Exception
 
             End Try
