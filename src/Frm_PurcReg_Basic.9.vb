@@ -21,6 +21,7 @@ Partial Public Class Frm_PurcReg_Basic
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub TL_BlankColumn()
@@ -37,7 +38,7 @@ Partial Public Class Frm_PurcReg_Basic
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
