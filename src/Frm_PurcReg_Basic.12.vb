@@ -214,15 +214,14 @@ Partial Public Class Frm_PurcReg_Basic
                 creditCol = DB_Trendline3
                 For i As Integer = 1 To column
                     ' The header match ignores case and the first match wins. If no header
-                    ' matches, d_n keeps its earlier value. An empty header cell makes ToString
-                    ' throw; the Catch below then clears the new column and passes the error on.
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString()) = LCase(debitCol) Then
+                    ' matches, d_n keeps its earlier value. An empty header cell reads as "".
+                    If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(debitCol) Then
                         d_n = i
                         Exit For
                     End If
                 Next
                 For x As Integer = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, x).value.ToString()) = LCase(creditCol) Then
+                    If LCase(Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.cells(1, x).value)) = LCase(creditCol) Then
                         c_n = x
                         Exit For
                     End If
