@@ -21,6 +21,8 @@ Partial Public Class Frm_PurcReg_Basic
     Inherits System.Windows.Forms.Form
 
     Protected Sub AddTrendLine()
+        Dim savedRange As Excel.Range = Nothing
+        Dim savedFormulas As Object = Nothing
         Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -103,8 +105,11 @@ Partial Public Class Frm_PurcReg_Basic
 
             Try
                 ' The main column is pasted onto itself as values, so later copies to the trend
-                ' sheet carry numbers rather than formulas that would point elsewhere. If the
-                ' header was not found, the column letter is empty and the Try skips this step.
+                ' sheet carry numbers rather than formulas that would point elsewhere. Its
+                ' formulas are put back afterwards. If the header was not found, the column
+                ' letter is empty and the Try skips this step.
+                savedRange = Globals.ThisAddIn.Application.Intersect(RngActive, Globals.ThisAddIn.Application.Worksheets(StrSheet).Columns(strNewColumnValueType & ":" & strNewColumnValueType))
+                If savedRange IsNot Nothing Then savedFormulas = savedRange.Formula
                 Globals.ThisAddIn.Application.Worksheets(StrSheet).Columns(strNewColumnValueType & ":" & strNewColumnValueType).Select()
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Globals.ThisAddIn.Application.Worksheets(StrSheet).Columns(strNewColumnValueType & ":" & strNewColumnValueType).Select()
@@ -400,6 +405,8 @@ Partial Public Class Frm_PurcReg_Basic
 
             End If
 
+            If savedRange IsNot Nothing Then savedRange.Formula = savedFormulas
+
             ' NO RECORDS AVAILABLE
             Globals.ThisAddIn.Application.Worksheets(StrSheetnew).Activate()
 
@@ -615,16 +622,21 @@ Partial Public Class Frm_PurcReg_Basic
             End If
 
             ' The Catch below repeats this cleanup, so Excel is never left with screen updating
-            ' off. Errors are swallowed and the form closes either way.
+            ' off. It shows the error, and the form closes either way.
             GlobalVariable1.EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Me.Close()
 
         Catch ex As Exception
+            Try
+                If savedRange IsNot Nothing Then savedRange.Formula = savedFormulas
+            Catch ex2 As Exception
+            End Try
             GlobalVariable1.EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         End Try
 
