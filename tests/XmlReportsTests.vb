@@ -294,4 +294,42 @@ Public Class XmlReportsTests
                      host.Excel.DisplayAlerts = True
                  End Sub)
     End Sub
+
+    ''' <summary>Sales › Vouchers, Month-wise, February of the year 2023-24: a sale of 29 February 2024 is in the month's sheet.</summary>
+    <Fact>
+    Public Sub SalesVouchersMonthWiseFebruaryOfALeapYearKeepsThe29th()
+        Dim sale = <ENVELOPE><HEADER><TALLYREQUEST>Import Data</TALLYREQUEST></HEADER><BODY><IMPORTDATA><REQUESTDESC><REPORTNAME>Vouchers</REPORTNAME></REQUESTDESC>
+                       <REQUESTDATA><TALLYMESSAGE><VOUCHER VCHTYPE="Sales" ACTION="Create"><DATE>20240229</DATE><VOUCHERTYPENAME>Sales</VOUCHERTYPENAME>
+                           <VOUCHERNUMBER>29</VOUCHERNUMBER><PARTYLEDGERNAME>Alpha Retail</PARTYLEDGERNAME>
+                           <ALLLEDGERENTRIES.LIST><LEDGERNAME>Alpha Retail</LEDGERNAME><AMOUNT>-2900</AMOUNT></ALLLEDGERENTRIES.LIST>
+                           <ALLLEDGERENTRIES.LIST><LEDGERNAME>Sales - Local</LEDGERNAME><AMOUNT>2900</AMOUNT></ALLLEDGERENTRIES.LIST>
+                       </VOUCHER></TALLYMESSAGE></REQUESTDATA></IMPORTDATA></BODY></ENVELOPE>
+        Try
+            Using web As New Net.WebClient()
+                web.UploadString("http://localhost:9000", sale.ToString())
+            End Using
+            Dim before As List(Of String) = Nothing
+            Using dialogs = host.Answering()
+                host.Run(
+                    Sub()
+                        before = host.SheetNames()
+                        Jobs.Run(Of T_CAAT.Frm_SalesReg_Basic)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Sales_Reg_Vouchers.Execute(),
+                            Sub(f)
+                                f.TabControl1.SelectedTab = f.MonthWise
+                                Jobs.Run(Of T_CAAT.Frm_VouchersMonthly)(AddressOf f.cmdOK.PerformClick,
+                                    Sub(m)
+                                        m.Chk_Feb.Checked = True
+                                        m.cmdOK.PerformClick()
+                                    End Sub)
+                            End Sub)
+                    End Sub)
+                Assert.Empty(dialogs.Texts)
+            End Using
+            Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+            host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+            Assert.Contains(lines, Function(l) CDate(l("Date")) = New Date(2024, 2, 29) AndAlso CStr(l("Particulars")) = "Sales - Local" AndAlso Amount(l, "CreditAmount") = 2900D)
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
 End Class
