@@ -38,8 +38,9 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
             Using appKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
                 Dim key As Microsoft.Win32.RegistryKey = appKey.OpenSubKey("CurVer", False)
                 ' An empty name reads the key's default value.
-                msoffice = key.GetValue("").ToString
-                key.Close()
+                Using key
+                    msoffice = key.GetValue("").ToString
+                End Using
             End Using
         Catch ex As Exception
 
