@@ -25,6 +25,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                 End If
 
                 STartProgressBar()
+                DGV_DisplayAllOrders.Rows.Clear()
 
                 Dim xmlStringFromTally As String = Nothing
 
@@ -522,6 +523,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                         Catch ex As Exception
                         End Try
                     Catch ex As Exception
+                        MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
 
                     Try
@@ -529,10 +531,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                     Catch ex As Exception
                     End Try
                     If xmlStringFromTally = Nothing Then
-                        EndProgressBar()
-                        Globals.ThisAddIn.Application.ScreenUpdating = True
-                        Globals.ThisAddIn.Application.DisplayAlerts = True
-                        Exit Sub
+                        Exit Try
                     End If
                     Try ''''Comparing With Special Characters
                         Dim htmlstring As String = xmlStringFromTally
