@@ -58,9 +58,9 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                     XmlList.RemoveAt(i)
                 End If
             Next
-            ' Any exception here is caught, so the caller gets no sign that the write failed.
             System.IO.File.WriteAllLines(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", XmlList)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
