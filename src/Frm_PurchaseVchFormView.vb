@@ -27,13 +27,18 @@ Public Class Frm_PurchaseVchFormView
                 txt_CostCategory.Visible = False
                 cb_CostCentres.Visible = True
                 txt_CostCentres.Visible = False
-                ' Each loader opens its own ODBC connection. If any of them throws, the outer
-                ' Catch skips the remaining loaders, LoadFormData, the tab removal and TopMost.
-                LoadLedgers()
-                LoadCostCategory()
-                LoadCostCentres()
-                Loaditems()
-                LoadUOM()
+                ' Each loader opens its own ODBC connection. If any of them throws, the remaining
+                ' loaders are skipped and a message is shown, but LoadFormData, the tab removal and
+                ' TopMost still run.
+                Try
+                    LoadLedgers()
+                    LoadCostCategory()
+                    LoadCostCentres()
+                    Loaditems()
+                    LoadUOM()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End Try
             Else
                 txt_LedgerName.Visible = True
                 cb_LedgerName.Visible = False
@@ -342,9 +347,8 @@ Public Class Frm_PurchaseVchFormView
     End Sub
 
     ''' <summary>
-    ''' The reset below lets a null cell leave its field empty. Fields not reset here keep the
-    ''' previous row's values when their cell is null, because Value.ToString throws and the Catch
-    ''' skips the assignment. These are place of supply, ledger-wise narration and entered by.
+    ''' The reset below lets a null cell leave its field empty, because Value.ToString throws and
+    ''' the Catch skips the assignment.
     ''' </summary>
     Protected Sub LoadFormData(Ind As Integer)
         dtp_Date.Value = Today.Date
@@ -373,6 +377,9 @@ Public Class Frm_PurchaseVchFormView
         txt_ReferenceNumber.Text = ""
         txt_SupDate.Text = ""
         txt_SupInvoice.Text = ""
+        txt_PlaceOfSupply.Text = ""
+        txt_LedgerWiseNarration.Text = ""
+        txt_EnteredBy.Text = ""
         txt_CostCategory.Text = ""
         txt_CostCentres.Text = ""
         cb_CostCategory.SelectedIndex = -1
