@@ -23,7 +23,6 @@ Public Class Frm_ServicesVchFormView
             If (TallyDataConn = True) Then
                 cb_LedgerName.Visible = True
                 txt_LedgerName.Visible = False
-                LoadLedgers()
             Else
                 txt_LedgerName.Visible = True
                 cb_LedgerName.Visible = False
@@ -37,11 +36,17 @@ Public Class Frm_ServicesVchFormView
                 lbl_CAt.Visible = False
                 cb_CostCentres.Visible = True
                 txt_CostCentres.Visible = False
-                LoadLedgers()
-                LoadCostCategory()
-                LoadCostCentres()
-                Loaditems()
-                LoadUOM()
+                ' If a loader throws, the remaining loaders are skipped and a message is shown, but
+                ' LoadFormData and the tab check still run.
+                Try
+                    LoadLedgers()
+                    LoadCostCategory()
+                    LoadCostCentres()
+                    Loaditems()
+                    LoadUOM()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End Try
             Else
                 txt_LedgerName.Visible = True
                 cb_LedgerName.Visible = False
@@ -325,6 +330,25 @@ Public Class Frm_ServicesVchFormView
         txt_ReferenceNumber.Text = ""
         txt_SupDate.Text = ""
         txt_SupInvoice.Text = ""
+        txt_PlaceOfSupply.Text = ""
+        txt_LedgerWiseNarration.Text = ""
+        txt_EnteredBy.Text = ""
+        txt_CostCategory.Text = ""
+        txt_CostCentres.Text = ""
+        cb_CostCategory.SelectedIndex = -1
+        cb_CostCentres.SelectedIndex = -1
+        txt_CCDebit.Text = ""
+        txt_CCCredit.Text = ""
+        cb_BillType.SelectedIndex = -1
+        txt_RefName.Text = ""
+        txt_BillDebit.Text = ""
+        txt_BillCredit.Text = ""
+        txt_CreditPeriod.Text = ""
+        cb_ItemName.SelectedIndex = -1
+        cb_UOM.SelectedIndex = -1
+        txt_Rate.Text = ""
+        txt_LedgerItem.Text = ""
+        txt_godown.Text = ""
 
         Try
             dtp_Date.Value = CDate(dgv_SalesVchData.Rows(Ind).Cells("TrDate").Value.ToString)
@@ -529,6 +553,8 @@ Public Class Frm_ServicesVchFormView
         Do While reader.Read()
             imparted.Add(reader(0).ToString)
         Loop
+        reader.Close()
+        connection.Close()
         Dim impartedDistinct As List(Of String) = New List(Of String)()
         ' Distinct uses case-sensitive string equality, so names that differ only in case both
         ' appear in the list.
@@ -555,6 +581,8 @@ Public Class Frm_ServicesVchFormView
         Do While reader.Read()
             imparted.Add(reader(0).ToString)
         Loop
+        reader.Close()
+        connection.Close()
         Dim impartedDistinct As List(Of String) = New List(Of String)()
         impartedDistinct.AddRange(imparted.Distinct)
         For i = 0 To impartedDistinct.Count - 1
@@ -581,6 +609,8 @@ Public Class Frm_ServicesVchFormView
         Do While reader.Read()
             imparted.Add(reader(0).ToString)
         Loop
+        reader.Close()
+        connection.Close()
         Dim impartedDistinct As List(Of String) = New List(Of String)()
         impartedDistinct.AddRange(imparted.Distinct)
         For i = 0 To impartedDistinct.Count - 1
@@ -605,6 +635,8 @@ Public Class Frm_ServicesVchFormView
         Do While reader.Read()
             imparted.Add(reader(0).ToString)
         Loop
+        reader.Close()
+        connection.Close()
         Dim impartedDistinct As List(Of String) = New List(Of String)()
         impartedDistinct.AddRange(imparted.Distinct)
         For i = 0 To impartedDistinct.Count - 1
@@ -629,6 +661,8 @@ Public Class Frm_ServicesVchFormView
         Do While reader.Read()
             imparted.Add(reader(0).ToString)
         Loop
+        reader.Close()
+        connection.Close()
         Dim impartedDistinct As List(Of String) = New List(Of String)()
         impartedDistinct.AddRange(imparted.Distinct)
         For i = 0 To impartedDistinct.Count - 1
