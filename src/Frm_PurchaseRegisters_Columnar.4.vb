@@ -299,9 +299,8 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                     End Try
 
                     Try
-                        ' The clipboard carries the date text from the copied cell. Using it
-                        ' replaces whatever the user had on the clipboard.
-                        Dim fmtDate As String = System.Windows.Forms.Clipboard.GetText()
+                        ' The date text is read from the cell itself, in the same format.
+                        Dim fmtDate As String = Format(CDate(Globals.ThisAddIn.Application.ActiveSheet.Range("B46").Value), "MMM-dd-yyyy")
 
                         StartDate1 = fmtDate
 
