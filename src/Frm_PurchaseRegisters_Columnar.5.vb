@@ -328,9 +328,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 'For date conversion start
                 Try
                     ' B47 holds field 47, This Year End Date, only while the select list and the
-                    ' headers keep their order. The value is read back through the clipboard, so
-                    ' its text follows this number format (month abbreviation, day, four-digit
-                    ' year), and the user's clipboard contents are replaced.
+                    ' headers keep their order. The value is read back from the cell in this
+                    ' number format (month abbreviation, day, four-digit year); the copy replaces
+                    ' the user's clipboard contents.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Select()
                     Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
                     Globals.ThisAddIn.Application.Selection.Copy()
@@ -343,12 +343,11 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                     Dim Value_456 As String
 
-                    ' If the copy above failed, this returns whatever text was already on the
-                    ' clipboard.
-                    Value_456 = Clipboard.GetText()
+                    ' The date text is read from the cell itself, in the same format.
+                    Value_456 = Format(CDate(Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Value), "MMM-dd-yyyy")
 
-                    ' EndDate1 receives the raw text before any parsing, so it is set even when
-                    ' CDate fails below.
+                    ' EndDate1 receives the text before it is reformatted below, so it is set
+                    ' even when that reformatting fails.
                     EndDate1 = Value_456
 
                     Try
