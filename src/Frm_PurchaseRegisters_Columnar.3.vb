@@ -166,6 +166,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             ' real group is chosen.
             Cb_PrimaryGroupList.SelectedIndex = 0
         Catch ex As Exception
+            MessageBox.Show("Unable to load primary groups: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         'Close Progessbar
