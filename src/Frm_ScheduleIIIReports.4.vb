@@ -27,8 +27,7 @@ Partial Public Class Frm_ScheduleIIIReports
     ''' the pivots are refreshed, the temporary sheet is deleted, and payables are read.
     ''' </summary>
     Private Sub Btn_PreviousFinancialYear_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Btn_PreviousFinancialYear.Click
-        ' Kept off for the whole run and restored after the form closes. The early exits at the
-        ' empty-response and no-rows checks leave it as set here.
+        ' Kept off for the whole run and restored after the form closes, or at an early exit.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
@@ -65,6 +64,7 @@ Partial Public Class Frm_ScheduleIIIReports
             Catch ex As Exception
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End Try
@@ -115,6 +115,9 @@ Partial Public Class Frm_ScheduleIIIReports
             ' cases stop here.
             If ResponseXML = Nothing Then
                 Call EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try
@@ -263,6 +266,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Call EndProgressBar()
                 MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Return
             End Try
             Try
@@ -277,6 +281,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Call EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Dim xlWorkSheet3 As Object
@@ -375,6 +380,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 End Try
                 Call Globals.ThisAddIn.Application.ActiveSheet.Range("C3").Select()
             Catch ex As Exception
+                Throw
             End Try
             Try
                 Call Globals.ThisAddIn.Application.Sheets("TBPivot").Select()
