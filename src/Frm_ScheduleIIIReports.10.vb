@@ -88,12 +88,12 @@ Partial Public Class Frm_ScheduleIIIReports
                 End If
             Catch ex As Exception
             End Try
-            ' For a String, "= Nothing" is also true for "", so an empty response exits silently
-            ' with no message.
+            ' For a String, "= Nothing" is also true for "", so an empty response exits here too.
             If Ledger1 = Nothing Then
                 Call GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try
@@ -372,6 +372,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Catch ex As Exception
+                Throw
             End Try
             ' With alerts off, Delete removes the temporary sheet without the confirmation prompt.
             Globals.ThisAddIn.Application.DisplayAlerts = False
