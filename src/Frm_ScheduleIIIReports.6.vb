@@ -168,6 +168,7 @@ Partial Public Class Frm_ScheduleIIIReports
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         Try
@@ -300,6 +301,7 @@ Partial Public Class Frm_ScheduleIIIReports
                     Next
                 Next
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
         End Try
