@@ -472,7 +472,7 @@ Partial Public Class Frm_ScheduleIIIReports
             Globals.ThisAddIn.Application.Selection.Copy()
 
             ' If BillsOutstanding_PY is missing, this throws. The catch below then deletes the
-            ' temporary sheet and returns to BS.
+            ' temporary sheet, returns to BS and shows the error.
             Globals.ThisAddIn.Application.Sheets("BillsOutstanding_PY").Select()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Select()
             Globals.ThisAddIn.Application.ActiveSheet.Paste()
@@ -499,8 +499,13 @@ Partial Public Class Frm_ScheduleIIIReports
             Globals.ThisAddIn.Application.Sheets("BS").Select()
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.Sheets(DeleteShtName3 & "").Delete()
-            Globals.ThisAddIn.Application.Sheets("BS").Select()
+            Try
+                Globals.ThisAddIn.Application.Sheets(DeleteShtName3 & "").Delete()
+                Globals.ThisAddIn.Application.Sheets("BS").Select()
+            Catch ex1 As Exception
+            End Try
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
 
