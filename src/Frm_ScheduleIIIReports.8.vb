@@ -80,10 +80,10 @@ Partial Public Class Frm_ScheduleIIIReports
           lineList.RemoveAt(i)
         End If
       Next
-      ' Any error here is swallowed, so the caller gets no sign the file was not written.
+      ' Any error here goes on to the caller, which shows it.
       File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", lineList)
     Catch ex As Exception
-
+      Throw
     End Try
   End Sub
   ''' <summary>
@@ -125,8 +125,8 @@ Partial Public Class Frm_ScheduleIIIReports
 
   Private Sub Btn_Preview_Click(sender As Object, e As EventArgs) Handles Btn_Preview.Click
     Try
-      ' With nothing selected this throws, the error is swallowed and no workbook opens; any other
-      ' text also opens nothing.
+      ' With nothing selected, or the workbook missing, this throws and the error is shown; any
+      ' other text opens nothing.
       If Cbo_SelectTemplates.SelectedItem.ToString = "Format 1" Then
         Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\Schedule3Reports.xlsx")
       ElseIf Cbo_SelectTemplates.SelectedItem.ToString = "Format 2" Then
@@ -135,7 +135,7 @@ Partial Public Class Frm_ScheduleIIIReports
         Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\ScheduleIII_LatestTemplates1.xlsx")
       End If
     Catch ex As Exception
-
+      MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Try
   End Sub
 
