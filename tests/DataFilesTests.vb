@@ -73,6 +73,19 @@ Public Class DataFilesTests
     End Sub
 
     <Fact>
+    Public Sub ScheduleIIIWithNoTemplateOpenShowsTheErrorAndNoSuccess()
+        Using answers = host.Answering(DialogResult.Cancel)
+            host.Run(
+                Sub()
+                    host.Excel.Workbooks.Add()
+                    Jobs.Run(Of T_CAAT.Frm_ScheduleIIIReports)(AddressOf host.Ribbon.Mnu_TCAAT_ScheduleIII.PerformClick, Sub(f) f.Btn_CurrentFinancialYear.PerformClick())
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.EndsWith("Subscript out of range"))
+            Assert.DoesNotContain(answers.Texts, Function(t) t.Contains("Reports Generated Successfully."))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SearchAndRunListsTheLedgerFunctionsAndRunsTheChosenOne()
         Dim listed As List(Of String) = Nothing
         Dim opened As Boolean = False
