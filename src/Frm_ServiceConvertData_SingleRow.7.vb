@@ -389,7 +389,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             ProgressBar1.Visible = False
 
             btn_FillData.Visible = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             '############ Action Log #Start ################
             GlobalVariable1.GFName = "Bank Stmt"
