@@ -211,11 +211,15 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
         GroupCommand = "Select $Name from Ledger order by $Name"
         GroupCommandCmd = New OdbcCommand(GroupCommand)
         Cnn.Open()
-        GroupCommandCmd.Connection = Cnn
-        GroupCommandReader = GroupCommandCmd.ExecuteReader()
-        While GroupCommandReader.Read()
-            groupList.Add(GroupCommandReader.Item(0).ToString)
-        End While
+        Try
+            GroupCommandCmd.Connection = Cnn
+            GroupCommandReader = GroupCommandCmd.ExecuteReader()
+            While GroupCommandReader.Read()
+                groupList.Add(GroupCommandReader.Item(0).ToString)
+            End While
+        Finally
+            Cnn.Close()
+        End Try
         Dim LedName As New DataGridViewComboBoxColumn
         With LedName
             .HeaderText = "LedgerName"
