@@ -103,9 +103,9 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             datatab.Rows.Clear()
 
             Dim count As Integer = 0
-            ' The UsedRange column count is used as the last column index. The scan runs from the
-            ' start column up to it.
-            count = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            ' The last used column: where the used range starts plus its width. The scan runs from
+            ' the start column up to it.
+            count = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             Dim A As Integer = 0
             Dim B As Integer = 0
             Dim C As Integer = 0 ''JAN 8 2017 
