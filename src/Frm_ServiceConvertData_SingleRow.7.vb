@@ -167,14 +167,14 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
         Try
             ' The start cell gives the header row and first column. The end cell gives only the
             ' last data row. For example, start "B5" and end "B40" give header row 5, data rows 6
-            ' to 40, and columns 2 to the used-range column count.
+            ' to 40, and columns 2 to the last used column.
             Dim RB_Address As Integer = Globals.ThisAddIn.Application.ActiveSheet.Range(txt_CellAddress.Text).Column
 
 
             Dim RM_Address As Integer = Globals.ThisAddIn.Application.ActiveSheet.Range(txt_CellAddress.Text).Row
-            ' The used-range column count is the last column number scanned when looking for the
+            ' The last used column is the last column number scanned when looking for the
             ' selected headers.
-            Dim SH_Address As Integer = Globals.ThisAddIn.Application.ActiveSheet.USedRange.Columns.Count
+            Dim SH_Address As Integer = Globals.ThisAddIn.Application.ActiveSheet.USedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.USedRange.Columns.Count - 1
             Dim XS_Address As Integer = Globals.ThisAddIn.Application.ActiveSheet.Range(txt_EndRow.Text).Row
 
             '############## Date column #Start ##############
