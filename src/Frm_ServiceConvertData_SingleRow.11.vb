@@ -118,9 +118,9 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             Dim RowIndex As Integer
             Dim RowIndex2 As Integer
             RowIndex = 0
-            RowIndex = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            RowIndex = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
 
-            ' Starts two rows past the used-row count, so the last used rows are included.
+            ' Starts two rows past the last used row, so the last used rows are included.
             RowIndex = RowIndex + 2
 
             RowIndex2 = 1
