@@ -503,6 +503,33 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub DebitCreditSingleRowConversionLeavesExcelAlertsOn()
+        Dim alerts As Boolean
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Party", "Debit", "Credit"}, {New Date(2023, 4, 5), "Rent", 500, 0})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(Sub(f) f.Rb_ServiceJV_SingleRow.Checked = True)
+                    OnForm(Of T_CAAT.Frm_ServiceConvertData_SingleRow)(
+                        Sub(f)
+                            OnForm(Of Form)(
+                                Sub(box)
+                                    box.Controls.OfType(Of TextBox)().Single().Text = "$A$1:$D$1"
+                                    box.AcceptButton.PerformClick()
+                                End Sub, "SPECIFY RANGE")
+                            f.txt_CellAddress.Focus()
+                            f.txt_BankName.Text = "Cash" : f.rb_TwoColDrCr.Checked = True
+                            f.btn_FillData.PerformClick()
+                            alerts = host.Excel.DisplayAlerts
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.True(alerts)
+    End Sub
+
+    <Fact>
     Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
         Dim lines As New List(Of String)
         Dim debits As String = Nothing, credits As String = Nothing
