@@ -109,10 +109,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Try
                 debit_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Sum(Function(r) Convert.ToDouble(r.Cells("DebitAmt").Value))
             Catch ex As Exception
-                ' Convert.ToInt32 rounds the fallback sum to a whole number, so 1234.56 becomes
-                ' 1235 and the decimals are lost on this path. The other fallback sums below round
-                ' the same way.
-                debit_sum = Convert.ToInt32(dtSalesStatistics.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' "))
+                debit_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) IsNumeric(x("DebitAmt"))).Sum(Function(x) Convert.ToDouble(x("DebitAmt")))
             End Try
         Catch ex1 As Exception
 
@@ -132,7 +129,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             receipt_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Receipt").Sum(Function(r) Convert.ToDouble(r.Cells("DebitAmt").Value))
         Catch ex As Exception
-            receipt_sum = Convert.ToInt32(dtSalesStatistics.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Receipt' "))
+            receipt_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Receipt" AndAlso IsNumeric(x("DebitAmt"))).Sum(Function(x) Convert.ToDouble(x("DebitAmt")))
         End Try
 
         ' Get Cash Receipt Count
@@ -150,7 +147,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             cash_receipt_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Receipt" And r.Cells("PartyName").Value = "Cash").Sum(Function(r) Convert.ToDouble(r.Cells("DebitAmt").Value))
         Catch ex As Exception
-            cash_receipt_sum = Convert.ToInt32(dtSalesStatistics.Compute("SUM([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Receipt' and [PartyName] = 'Cash'"))
+            cash_receipt_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Receipt" AndAlso Convert.ToString(x("PartyName")) = "Cash" AndAlso IsNumeric(x("DebitAmt"))).Sum(Function(x) Convert.ToDouble(x("DebitAmt")))
         End Try
 
         ' Get Bank Receipt Count
@@ -165,7 +162,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             bank_receipt_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Receipt" And r.Cells("PartyName").Value <> "Cash").Sum(Function(r) Convert.ToDouble(r.Cells("DebitAmt").Value))
         Catch ex As Exception
-            bank_receipt_sum = Convert.ToInt32(dtSalesStatistics.Compute("SUM([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Receipt' and [PartyName] <> 'Cash'"))
+            bank_receipt_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Receipt" AndAlso Convert.ToString(x("PartyName")) <> "Cash" AndAlso IsNumeric(x("DebitAmt"))).Sum(Function(x) Convert.ToDouble(x("DebitAmt")))
         End Try
 
         ' Get Payment Count
@@ -181,7 +178,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             payment_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Payment").Sum(Function(r) Convert.ToDouble(r.Cells("CreditAmount").Value))
         Catch ex As Exception
-            payment_sum = Convert.ToInt32(dtSalesStatistics.Compute("Sum([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Payment' "))
+            payment_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Payment" AndAlso IsNumeric(x("CreditAmount"))).Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
         End Try
 
         ' Get Cash Payment Count
@@ -196,7 +193,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             cash_payment_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Payment" And r.Cells("PartyName").Value = "Cash").Sum(Function(r) Convert.ToDouble(r.Cells("CreditAmount").Value))
         Catch ex As Exception
-            cash_payment_sum = Convert.ToInt32(dtSalesStatistics.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Payment' and [PartyName] = 'Cash'"))
+            cash_payment_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Payment" AndAlso Convert.ToString(x("PartyName")) = "Cash" AndAlso IsNumeric(x("CreditAmount"))).Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
         End Try
 
         ' Get Bank Payment Count
@@ -211,7 +208,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             bank_payment_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Cells("VchType").Value = "Payment" And r.Cells("PartyName").Value <> "Cash").Sum(Function(r) Convert.ToDouble(r.Cells("CreditAmount").Value))
         Catch ex As Exception
-            bank_payment_sum = Convert.ToInt32(dtSalesStatistics.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' and [VchType] = 'Payment' and [PartyName] <> 'Cash'"))
+            bank_payment_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) Convert.ToString(x("VchType")) = "Payment" AndAlso Convert.ToString(x("PartyName")) <> "Cash" AndAlso IsNumeric(x("CreditAmount"))).Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
         End Try
 
         ' Get Credit Count
@@ -231,11 +228,10 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Try
                 credit_sum = dgv_SalesData.Rows.Cast(Of DataGridViewRow)().Sum(Function(r) Convert.ToDouble(r.Cells("CreditAmount").Value))
             Catch ex As Exception
-                credit_sum = Convert.ToInt32(dtSalesStatistics.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' "))
+                credit_sum = dtSalesStatistics.AsEnumerable().Where(Function(x) IsNumeric(x("CreditAmount"))).Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
             End Try
         Catch ex1 As Exception
-            ' Third attempt: sums the table copy directly, without the whole-number rounding of
-            ' the Compute fallback.
+            ' Third attempt: sums the table copy directly.
             credit_sum = dtSalesStatistics.AsEnumerable().Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
         End Try
 
