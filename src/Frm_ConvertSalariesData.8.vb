@@ -120,7 +120,7 @@ Partial Public Class Frm_ConvertSalariesData
                         ''DtTotal
                         DtTotl = CDbl((From r In dtG Select Convert.ToDouble(r("DebitAmt"))).Sum())
                     Catch ex As Exception
-                        DtTotl = Convert.ToInt32(dtTemp.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' "))
+                        DtTotl = (From r In dtG Where IsNumeric(r("DebitAmt")) Select Convert.ToDouble(r("DebitAmt"))).Sum()
                     End Try
                 Catch ex As Exception
                     DtTotl = 0.0
@@ -131,7 +131,7 @@ Partial Public Class Frm_ConvertSalariesData
                         ''CrTotal
                         CrTotl = CDbl((From r In dtG Select Convert.ToDouble(r("CreditAmount"))).Sum())
                     Catch ex As Exception
-                        CrTotl = Convert.ToInt32(dtTemp.Compute("SUM([CreditAmount])", "[CreditAmount] <> NULL "))
+                        CrTotl = (From r In dtG Where IsNumeric(r("CreditAmount")) Select Convert.ToDouble(r("CreditAmount"))).Sum()
                     End Try
                 Catch ex As Exception
                     CrTotl = 0.0
@@ -193,7 +193,7 @@ Partial Public Class Frm_ConvertSalariesData
                 Dim DebitsTotal As Double = (From r As DataGridViewRow In dgv_SalesData.Rows Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum()
                 SumDebits = DebitsTotal
             Catch ex As Exception
-                SumDebits = Convert.ToInt32(dtTemp.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' "))
+                SumDebits = (From x In dtTemp Where IsNumeric(x("DebitAmt")) Select Convert.ToDouble(x("DebitAmt"))).Sum()
             End Try
         Catch ex As Exception
 
@@ -217,7 +217,7 @@ Partial Public Class Frm_ConvertSalariesData
                 Dim CreditsTotal As Double = (From r As DataGridViewRow In dgv_SalesData.Rows Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum()
                 SumCredits = CreditsTotal
             Catch ex As Exception
-                SumCredits = Convert.ToInt32(dtTemp.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' "))
+                SumCredits = (From x In dtTemp Where IsNumeric(x("CreditAmount")) Select Convert.ToDouble(x("CreditAmount"))).Sum()
             End Try
         Catch ex As Exception
             ''Sum of credits
