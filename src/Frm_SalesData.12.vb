@@ -102,7 +102,7 @@ Partial Public Class Frm_SalesData
                                     Where Convert.ToDouble(r.Cells("DebitAmt").Value) <> 0.0
                                     Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                 Catch ex As Exception
-                    DrAmountUsingLINQ = Convert.ToInt32(dt.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' "))
+                    DrAmountUsingLINQ = (From row In dt.AsEnumerable() Where IsNumeric(row("DebitAmt")) Select Convert.ToDouble(row("DebitAmt"))).Sum
                 End Try
             Catch ex As Exception
             End Try
@@ -152,7 +152,7 @@ Partial Public Class Frm_SalesData
                                 Where Convert.ToDouble(r.Cells("CreditAmount").Value) <> 0.0
                                 Select Convert.ToDouble(r.Cells("CreditAmount").Value)).Sum
             Catch ex As Exception
-                CrAmountUsingLINQ = Convert.ToInt32(dt.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' "))
+                CrAmountUsingLINQ = (From row In dt.AsEnumerable() Where IsNumeric(row("CreditAmount")) Select Convert.ToDouble(row("CreditAmount"))).Sum
             End Try
         Catch ex As Exception
         End Try
