@@ -198,7 +198,7 @@ Partial Public Class Frm_SalesData
                     ' above. One non-numeric cell sends the whole sum to the fallback.
                     SumSales = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Sales" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                 Catch ex As Exception
-                    SumSales = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Sales' "))
+                    SumSales = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Sales" AndAlso IsNumeric(row("DebitAmt")) Select Convert.ToDouble(row("DebitAmt"))).Sum
                 End Try
             Catch ex As Exception
             End Try
@@ -212,7 +212,7 @@ Partial Public Class Frm_SalesData
                         ' value shown as "Sum of Purchases".
                         SumPurchRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Purchase" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                     Catch ex As Exception
-                        SumPurchRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Purchase' "))
+                        SumPurchRet = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Purchase" AndAlso IsNumeric(row("DebitAmt")) Select Convert.ToDouble(row("DebitAmt"))).Sum
                     End Try
                 Catch ex As Exception
                 End Try
@@ -225,7 +225,7 @@ Partial Public Class Frm_SalesData
                         ' value shown as "Sum of Sales Return".
                         SumSalesRet = (From r In dgv_SalesData.Rows.Cast(Of DataGridViewRow)() Where r.Cells("VchType").Value = "Credit Note" Select Convert.ToDouble(r.Cells("DebitAmt").Value)).Sum
                     Catch ex As Exception
-                        SumSalesRet = Convert.ToInt32(dt1.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' and [VchType] = 'Credit Note' "))
+                        SumSalesRet = (From row In dt1.AsEnumerable() Where Convert.ToString(row("VchType")) = "Credit Note" AndAlso IsNumeric(row("DebitAmt")) Select Convert.ToDouble(row("DebitAmt"))).Sum
                     End Try
                 Catch ex As Exception
                 End Try
