@@ -138,9 +138,7 @@ Partial Public Class Frm_ServicesConvertData
             Try
                 dblSumDebits = dgv_SalesData.Rows.Cast(Of DataGridViewRow).Sum(Function(r) Convert.ToDouble(r.Cells("DebitAmt").Value))
             Catch ex As Exception
-                ' The fallback total passes through Convert.ToInt32, so it holds whole units only.
-                ' For example, 1234.56 becomes 1235.
-                dblSumDebits = Convert.ToInt32(dtSalesStk.Compute("Sum([DebitAmt])", "[DebitAmt] <> '' "))
+                dblSumDebits = dtSalesStk.AsEnumerable().Where(Function(r) IsNumeric(r("DebitAmt"))).Sum(Function(r) Convert.ToDouble(r("DebitAmt")))
             End Try
         Catch ex As Exception
 
@@ -162,7 +160,7 @@ Partial Public Class Frm_ServicesConvertData
             Try
                 dblSumCredits = dgv_SalesData.Rows.Cast(Of DataGridViewRow).Sum(Function(r) Convert.ToDouble(r.Cells("CreditAmount").Value))
             Catch ex As Exception
-                dblSumCredits = Convert.ToInt32(dtSalesStk.Compute("SUM([CreditAmount])", "[CreditAmount] <> '' "))
+                dblSumCredits = dtSalesStk.AsEnumerable().Where(Function(r) IsNumeric(r("CreditAmount"))).Sum(Function(r) Convert.ToDouble(r("CreditAmount")))
             End Try
         Catch ex As Exception
 
