@@ -575,9 +575,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     End Try
                     Try
                         If dtPreview.Rows(row)("GST Registration Type").ToString <> "" Then
-                            ' Any non-blank registration type is shown as "Unknown". The source
-                            ' value is not copied.
-                            SF_PS.dgv_PreviewData.Rows(row).Cells("GSTRegisterationType").Value = "Unknown"
+                            SF_PS.dgv_PreviewData.Rows(row).Cells("GSTRegisterationType").Value = dtPreview.Rows(row)("GST Registration Type").ToString
                         End If
                     Catch ex As Exception
 
@@ -1485,7 +1483,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     End Try
                     Try
                         If dtPreview.Rows(row)("GST Registration Type").ToString <> Nothing Then
-                            SF_PS.dgv_PreviewData.Rows(row).Cells("GSTRegisterationType").Value = "Unknown"
+                            SF_PS.dgv_PreviewData.Rows(row).Cells("GSTRegisterationType").Value = dtPreview.Rows(row)("GST Registration Type").ToString
                         End If
                     Catch ex As Exception
 
