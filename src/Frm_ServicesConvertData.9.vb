@@ -680,9 +680,7 @@ Partial Public Class Frm_ServicesConvertData
                     End Try
                     Try
                         If dtPreview.Rows(rw)("GST Registration Type").ToString <> Nothing Then
-                            ' The fixed text "Unknown" is written whenever the source has any
-                            ' value; the source text itself is not copied.
-                            frm_PreviewFrm.dgv_PreviewData.Rows(rw).Cells("GSTRegisterationType").Value = "Unknown"
+                            frm_PreviewFrm.dgv_PreviewData.Rows(rw).Cells("GSTRegisterationType").Value = dtPreview.Rows(rw)("GST Registration Type").ToString
                         End If
                     Catch ex As Exception
                     End Try
@@ -1436,7 +1434,7 @@ Partial Public Class Frm_ServicesConvertData
                     End Try
                     Try
                         If dtPreview.Rows(rw)("GST Registration Type").ToString <> Nothing Then
-                            frm_PreviewFrm.dgv_PreviewData.Rows(rw).Cells("GSTRegisterationType").Value = "Unknown"
+                            frm_PreviewFrm.dgv_PreviewData.Rows(rw).Cells("GSTRegisterationType").Value = dtPreview.Rows(rw)("GST Registration Type").ToString
                         End If
                     Catch ex As Exception
                     End Try
