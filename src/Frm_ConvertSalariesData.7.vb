@@ -291,8 +291,8 @@ Partial Public Class Frm_ConvertSalariesData
                 Catch ex As Exception
                 End Try
                 Try
-                    ' Every row gets "Unknown", whatever the imported data holds.
-                    frm.dgv_PreviewData.Rows(i).Cells("GSTRegisterationType").Value = "Unknown"
+                    ' A row without a registration type gets "Unknown".
+                    frm.dgv_PreviewData.Rows(i).Cells("GSTRegisterationType").Value = If(dtPreview.Rows(i)("GST Registration Type").ToString() <> "", dtPreview.Rows(i)("GST Registration Type").ToString(), "Unknown")
                 Catch ex As Exception
                 End Try
                 Try
@@ -396,7 +396,7 @@ Partial Public Class Frm_ConvertSalariesData
                 frm.dgv_PreviewData.Columns("Debit").HeaderCell.Style.ForeColor = Color.Red
                 frm.dgv_PreviewData.Columns("Credit").HeaderCell.Style.ForeColor = Color.Red
                 frm.dgv_PreviewData.Columns("TransType").HeaderCell.Style.ForeColor = Color.Red
-                frm.dgv_PreviewData.Columns("LedgerName").HeaderCell.Style.ForeColor = Color.Red
+                frm.dgv_PreviewData.Columns("Led_Name").HeaderCell.Style.ForeColor = Color.Red
             Catch ex As Exception
 
             End Try
