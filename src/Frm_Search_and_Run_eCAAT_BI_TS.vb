@@ -327,8 +327,8 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Dim Sqlst As String = Nothing
                 Dim Params As New ArrayList
                 For j = 0 To (AryList.Count - 1)
-                    Sqlst = Sqlst & "[Function] LIKE ?" & " " & "Or" & " "
-                    Params.Add("%" & AryList.Item(j).ToString & "%")
+                    Sqlst = Sqlst & "RTrim([Function]) = ?" & " " & "Or" & " "
+                    Params.Add(AryList.Item(j).ToString.TrimEnd())
                 Next
                 Sqlst = Sqlst.TrimEnd(" ")
                 Sqlst = Sqlst.TrimEnd("r")
@@ -363,6 +363,8 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Con.Close()
             Catch err As Exception
                 Console.WriteLine(err.Message)
+            Finally
+                Con.Dispose()
             End Try
             Btn_AddToFavourite.Enabled = False
             Grp_Favourite.Enabled = False
