@@ -95,11 +95,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_DeleteLedgers_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_DeleteLedgers_ReadyToFill"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_DeleteLedgers_ReadyToFill").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -125,11 +126,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_ParentsOfLedgers.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_ParentsOfLedgers"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_ParentsOfLedgers").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     ElseIf rb_ReadyToFill.Checked Then
@@ -152,11 +154,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -185,11 +188,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_DeleteStockItems.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_DeleteStockItems"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_DeleteStockItems").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     ElseIf rb_ReadyToFill.Checked Then
@@ -212,11 +216,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_DeleteStockItems_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_DeleteStockItems_ReadyToFill"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_DeleteStockItems_ReadyToFill").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -242,11 +247,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_StockGrp4StockItems.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_StockGrp4StockItems"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_StockGrp4StockItems").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     ElseIf rb_ReadyToFill.Checked Then
@@ -269,11 +275,12 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill"
-                                Globals.ThisAddIn.Application.Windows.Item("E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill").Activate()
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
                         Catch ex As Exception
+                            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
