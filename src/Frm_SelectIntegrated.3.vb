@@ -3,8 +3,8 @@ Partial Public Class Frm_SelectIntegrated
 
     ''' <summary>
     ''' Opens the template workbook that matches TypeOfTemplates, the modules in selectedModules,
-    ''' the emptyTemp and SampleData flags and the attendance check box. Most failures inside a
-    ''' block are swallowed, so the user may see no workbook and no error.
+    ''' the emptyTemp and SampleData flags and the attendance check box. A failure to delete,
+    ''' write or open a template is shown in a message, and that block opens nothing.
     ''' </summary>
     Protected Sub ImportTemplates_Open()
 
@@ -58,8 +58,8 @@ Partial Public Class Frm_SelectIntegrated
                         If Tempdialogs = DialogResult.Yes Then
                             If IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Empty_Template.xlsx") = True Then
                                 ' If the file is open in Excel, the delete throws. The Catch then
-                                ' ends this block, so neither a fresh copy nor the old one is
-                                ' opened.
+                                ' shows the error and ends this block, so neither a fresh copy nor
+                                ' the old one is opened.
                                 IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Empty_Template.xlsx")
                             End If
 
@@ -149,11 +149,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Masters_Sample_Data"
-                            ' The caption lookup uses the name without ".xlsx". If it fails, the
-                            ' exception is swallowed after the workbook has already been opened.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -205,11 +204,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Masters_Empty_Template"
-                            ' Activation uses the recorded name. A mismatch with the window
-                            ' caption throws and is hidden by the Catch.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -258,9 +256,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -308,9 +307,10 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Masters_Empty_Template"
                             ' The window is activated by the name recorded on the line above.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -357,9 +357,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -372,10 +373,8 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template"
-                            ' From this block on, the already-open window is brought to the front
-                            ' before the message is shown. Here the active workbook itself is
-                            ' activated; in later blocks, if the caption lookup throws, the Catch
-                            ' skips the message and Exit Sub, and the prompt below runs.
+                            ' From this block on, the already-open workbook is activated before
+                            ' the message is shown.
                             Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method, skipping the sample and attendance blocks.
@@ -413,9 +412,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -426,9 +426,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data"
-                            ' If activation throws, the message and Exit Sub are skipped and the
-                            ' flow continues to the prompt.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -463,9 +461,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -478,7 +477,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Stops the whole method.
                             Exit Sub
@@ -514,9 +513,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -529,7 +529,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -564,9 +564,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -580,7 +581,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method entirely.
                             Exit Sub
@@ -616,9 +617,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -631,7 +633,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Only the active workbook's full path is compared.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -665,9 +667,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -679,7 +682,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Exit Sub here also skips the Me.Dispose() at the end of this branch.
                             Exit Sub
@@ -715,9 +718,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -730,7 +734,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -765,9 +769,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' The form is disposed once both flag blocks have run for this combination.
@@ -781,7 +786,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method before the dispose below.
                             Exit Sub
@@ -817,9 +822,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -833,7 +839,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Only the active workbook is compared.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -868,9 +874,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form after this combination. The attendance check still runs
@@ -890,7 +897,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method, so the sample block and the dispose below do not
                             ' run.
@@ -927,9 +934,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -944,7 +952,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -979,9 +987,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' The form is disposed after the attendance blocks. This is reached only when the
@@ -1000,9 +1009,8 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Empty_Template"
-                            ' Brought to the front before the message. A failed lookup throws and
-                            ' skips the message and the exit.
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            ' Brought to the front before the message.
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method; the dispose and attendance blocks are skipped.
                             Exit Sub
@@ -1038,9 +1046,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1053,7 +1062,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1088,9 +1097,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' The form is disposed here. The attendance voucher check below still runs.
@@ -1103,7 +1113,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1138,9 +1148,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1152,7 +1163,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1185,9 +1196,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form before the attendance check.
@@ -1200,7 +1212,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1233,9 +1245,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1247,7 +1260,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1279,9 +1292,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form before the attendance check.
@@ -1294,7 +1308,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1327,9 +1341,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1340,7 +1355,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1372,9 +1387,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form before the attendance check.
@@ -1387,7 +1403,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1420,9 +1436,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1434,7 +1451,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1466,9 +1483,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form before the attendance check.
@@ -1481,7 +1499,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1513,9 +1531,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1528,7 +1547,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1560,9 +1579,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form before the attendance check.
@@ -1575,7 +1595,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1607,9 +1627,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1621,7 +1642,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1653,9 +1674,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
 
                 End If
@@ -1669,7 +1691,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Exit Sub here also skips the settings restore at the end of this
                             ' branch.
@@ -1704,9 +1726,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1719,7 +1742,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1751,9 +1774,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
 
                 End If
@@ -1775,7 +1799,7 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method before the dispose below.
                             Exit Sub
@@ -1811,9 +1835,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -1828,7 +1853,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1862,9 +1887,10 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows(openfilenametoactivate).Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' Disposes the form after the attendance voucher blocks.
