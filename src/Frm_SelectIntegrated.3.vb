@@ -993,10 +993,10 @@ Partial Public Class Frm_SelectIntegrated
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
-                ' The form is disposed after the attendance blocks. This is reached only when the
-                ' attendance box is checked.
-                Me.Dispose()
             End If
+            ' The form is disposed after the attendance blocks, whether or not the attendance box
+            ' is checked. When an earlier Exit Sub fired, it is not disposed by this method.
+            Me.Dispose()
 
         ElseIf TypeOfTemplates = "Vouchers" Then
             ' Vouchers use the same module rules as masters. Selecting both Accounting and
