@@ -62,7 +62,7 @@ Partial Public Class Frm_SelectIntegrated
                                 ' Yes removes the saved copy and any edits the user made in it, so
                                 ' the missing-file check below extracts a fresh one from the
                                 ' resources. If the file is open in Excel and locked, Delete
-                                ' throws and the Catch skips opening altogether.
+                                ' throws and the Catch shows the error and skips opening.
                                 IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_Empty_Template.xlsx")
                             End If
                         ElseIf result = DialogResult.No Then
@@ -135,9 +135,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Accounting_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -179,9 +180,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Accounting_CostCentres_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -220,9 +222,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Accounting_CostCentres_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -238,10 +241,8 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_Empty_Template"
-                            ' The window is activated even though its workbook is already active.
-                            ' The caption used must equal the file name without .xlsx, or the
-                            ' Catch swallows the failure before the message is shown.
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_Masters_Update_Empty_Template").Activate()
+                            ' The workbook is activated even though it is already active.
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -269,9 +270,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -283,7 +285,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -311,16 +313,17 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
 
             ElseIf selectedModules.Contains("Inventories") And selectedModules.Contains("Cost Centres") And Not selectedModules.Contains("Accounting") Then
-                ' Inventories with Cost Centres likewise has its own combined workbook, resource
-                ' and window caption.
+                ' Inventories with Cost Centres likewise has its own combined workbook and
+                ' resource.
                 If emptyTemp Then
                     Try
                         Dim currentlyopenedfilename As String = Nothing
@@ -328,7 +331,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_CostCentres_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -356,9 +359,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_CostCentres_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -370,7 +374,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_CostCentres_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -398,9 +402,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.Windows("E2T_Inventories_CostCentres_Masters_Update_SampleData").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -418,7 +423,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Attendance_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -446,9 +451,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.Windows("E2T_Attendance_Masters_Update_Empty_Template").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -459,11 +465,11 @@ Partial Public Class Frm_SelectIntegrated
                         currentlyopenedfilename = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                         ' This file name is spelled Sample_Data, unlike SampleData in the other
-                        ' masters templates. The path, the resource and the window caption must
-                        ' keep the same spelling.
+                        ' masters templates. The path and the resource must keep the same
+                        ' spelling.
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows("E2T_Attendance_Masters_Update_Sample_Data").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -491,9 +497,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows("E2T_Attendance_Masters_Update_Sample_Data").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -517,7 +524,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_All_Vouchers_Mandatory_Fields_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows("E2T_All_Vouchers_Mandatory_Fields_Sample_Data").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -545,9 +552,10 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_All_Vouchers_Mandatory_Fields_Sample_Data"
-                            Globals.ThisAddIn.Application.Windows("E2T_All_Vouchers_Mandatory_Fields_Sample_Data").Activate()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
 
