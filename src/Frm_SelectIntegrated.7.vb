@@ -7,7 +7,7 @@ Partial Public Class Frm_SelectIntegrated
     ''' Writes each bundled workbook that matches the template type, the module selection and the
     ''' emptyTemp and SampleData flags into selectedPath, then opens it in the Excel instance
     ''' hosting the add-in. Each file has its own Try, so a failure on one file does not stop the
-    ''' files after it, and most Catch blocks are empty and silent. A TypeOfTemplates value other than "Masters"
+    ''' files after it, and its Catch shows the error. A TypeOfTemplates value other than "Masters"
     ''' or "Vouchers" writes nothing and leaves the form open.
     ''' </summary>
     Protected Sub ImportTemplates_Download()
@@ -83,6 +83,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex5 As Exception
+                        MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -109,6 +110,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex6 As Exception
+                        MessageBox.Show(ex6.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -130,6 +132,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex6 As Exception
+                        MessageBox.Show(ex6.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -154,6 +157,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex7 As Exception
+                        MessageBox.Show(ex7.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -173,6 +177,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex7 As Exception
+                        MessageBox.Show(ex7.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -197,6 +202,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex8 As Exception
+                        MessageBox.Show(ex8.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -218,6 +224,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex8 As Exception
+                        MessageBox.Show(ex8.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -243,6 +250,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex10 As Exception
+                        MessageBox.Show(ex10.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -259,6 +267,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_Masters_Sample_Data.xlsx")
                         End If
                     Catch ex10 As Exception
+                        MessageBox.Show(ex10.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -283,6 +292,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex11 As Exception
+                        MessageBox.Show(ex11.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -300,6 +310,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex11 As Exception
+                        MessageBox.Show(ex11.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -320,6 +331,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex12 As Exception
+                        MessageBox.Show(ex12.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -339,6 +351,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex12 As Exception
+                        MessageBox.Show(ex12.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -359,6 +372,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex13 As Exception
+                        MessageBox.Show(ex13.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -376,6 +390,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex13 As Exception
+                        MessageBox.Show(ex13.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -406,6 +421,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex4 As Exception
+                        MessageBox.Show(ex4.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -426,6 +442,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         End If
                     Catch ex5 As Exception
+                        MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     End Try
                 End If
@@ -496,6 +513,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex3 As Exception
+                            MessageBox.Show(ex3.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -515,6 +533,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex3 As Exception
+                            MessageBox.Show(ex3.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -537,6 +556,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex3 As Exception
+                            MessageBox.Show(ex3.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -557,6 +577,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex3 As Exception
+                            MessageBox.Show(ex3.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -578,6 +599,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex4 As Exception
+                            MessageBox.Show(ex4.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -599,6 +621,7 @@ Partial Public Class Frm_SelectIntegrated
                             End If
 
                         Catch ex4 As Exception
+                            MessageBox.Show(ex4.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -624,6 +647,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex5 As Exception
+                            MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -645,6 +669,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex5 As Exception
+                            MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -670,6 +695,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex6 As Exception
+                            MessageBox.Show(ex6.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -690,6 +716,7 @@ Partial Public Class Frm_SelectIntegrated
                                 Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_Vouchers_Sample_Data.xlsx")
                             End If
                         Catch ex6 As Exception
+                            MessageBox.Show(ex6.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -712,6 +739,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex7 As Exception
+                            MessageBox.Show(ex7.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -731,6 +759,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex8 As Exception
+                            MessageBox.Show(ex8.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -754,6 +783,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex9 As Exception
+                            MessageBox.Show(ex9.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -776,6 +806,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex9 As Exception
+                            MessageBox.Show(ex9.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -799,6 +830,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex10 As Exception
+                            MessageBox.Show(ex10.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -819,6 +851,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex10 As Exception
+                            MessageBox.Show(ex10.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -844,6 +877,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex5 As Exception
+                            MessageBox.Show(ex5.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If
@@ -867,6 +901,7 @@ Partial Public Class Frm_SelectIntegrated
 
                             End If
                         Catch ex6 As Exception
+                            MessageBox.Show(ex6.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
                     End If

@@ -7,7 +7,7 @@ Partial Public Class Frm_SelectIntegrated
 
     ''' <summary>
     ''' Writes each chosen built-in template from the resources into selectedPath and opens it in
-    ''' Excel. Each file has its own Try, so a failure on one template is swallowed silently and the
+    ''' Excel. Each file has its own Try, so a failure on one template is shown as an error and the
     ''' next one is still attempted.
     ''' </summary>
     Protected Sub UpdateTemplates_Download()
@@ -58,6 +58,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Accounting_Masters_Update_SampleData.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
             ElseIf selectedModules.Contains("Accounting") And selectedModules.Contains("Cost Centres") And Not selectedModules.Contains("Inventories") Then
@@ -75,6 +76,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Accounting_CostCentres_Masters_Update_Empty_Template.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -91,6 +93,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Accounting_CostCentres_Masters_Update_SampleData.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
 
                 End If
@@ -109,6 +112,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_Masters_Empty_Template.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 If SampleData Then
@@ -123,6 +127,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_Masters_Update_SampleData.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -140,6 +145,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 If SampleData Then
@@ -155,6 +161,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
             End If
@@ -175,6 +182,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Attendance_Masters_Update_Empty_Template.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 If SampleData Then
@@ -192,6 +200,7 @@ Partial Public Class Frm_SelectIntegrated
                             Globals.ThisAddIn.Application.Workbooks.Open(selectedPath & "\E2T_Attendance_Masters_Update_Sample_Data.xlsx")
                         End If
                     Catch ex As System.Exception
+                        MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
                 ' The form is disposed only when attendance is checked; the other masters paths
