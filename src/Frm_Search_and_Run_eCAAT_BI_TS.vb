@@ -218,15 +218,11 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
                 Catch ex As Exception
                 End Try
                 Me.DGVResults1.DataSource = Dt
-                Try
-                    ' The unbound column is named after the current column count: with three
-                    ' columns it is named "3" and headed "No of Times". Each row gets the count
-                    ' whose name read by FrequentlyUsedFunctions equals the row's Function.
-                    Me.DGVResults1.Columns.Add(DGVResults1.Columns.Count.ToString, "No of Times")
-                    Write_Frequent_Counts()
-                Catch ex As Exception
-                    Write_Frequent_Counts()
-                End Try
+                ' The unbound column is named after the current column count: with three
+                ' columns it is named "3" and headed "No of Times". Each row gets the count
+                ' whose name read by FrequentlyUsedFunctions equals the row's Function.
+                Me.DGVResults1.Columns.Add(DGVResults1.Columns.Count.ToString, "No of Times")
+                Write_Frequent_Counts()
                 Try
                     ' A DataTable can belong to only one DataSet, so a copy is stored and Dt stays
                     ' free to serve as the grid source. A table with an empty name gets the next
