@@ -64,10 +64,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_DeleteLedgers.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_DeleteLedgers"
-                                ' The workbook just opened is the active one. It is activated as
-                                ' such, not looked up by a window caption that may carry the file
-                                ' extension, so the Catch below reports only a real failure.
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -95,7 +91,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_DeleteLedgers_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_DeleteLedgers_ReadyToFill"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -126,7 +121,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_ParentsOfLedgers.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_ParentsOfLedgers"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -154,7 +148,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_ParentsOfLedgers_ReadyToFill"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -188,7 +181,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_DeleteStockItems.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_DeleteStockItems"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -216,7 +208,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_DeleteStockItems_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_DeleteStockItems_ReadyToFill"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -247,7 +238,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_StockGrp4StockItems.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_StockGrp4StockItems"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If
@@ -275,7 +265,6 @@ Partial Public Class Frm_SelectIntegrated
 
                                 Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill.xlsx")
                                 openfilenametoactivate = "E2T_Accounting_Masters_StockGrp4StockItems_ReadyToFill"
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             Else
 
                             End If

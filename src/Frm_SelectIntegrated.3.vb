@@ -87,14 +87,7 @@ Partial Public Class Frm_SelectIntegrated
                             ' Opening makes the new workbook the active one. On the next call, the
                             ' already-open check above can then recognise it by its full path.
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Empty_Template.xlsx")
-                            ' Recorded before activation so that other code reading
-                            ' openfilenametoactivate sees the template just opened, even if
-                            ' activation fails.
                             openfilenametoactivate = "E2T_Accounting_Masters_Empty_Template"
-                            ' The workbook just opened is the active one. It is activated as
-                            ' such, not looked up by a window caption that may carry the file
-                            ' extension, so the Catch below reports only a real failure.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -149,7 +142,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -204,7 +196,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -256,7 +247,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -306,8 +296,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Masters_Empty_Template"
-                            ' The window is activated by the name recorded on the line above.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -357,7 +345,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -373,9 +360,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template"
-                            ' From this block on, the already-open workbook is activated before
-                            ' the message is shown.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method, skipping the sample and attendance blocks.
                             Exit Sub
@@ -412,7 +396,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -426,7 +409,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -461,7 +443,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -477,7 +458,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Stops the whole method.
                             Exit Sub
@@ -513,7 +493,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -529,7 +508,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -564,7 +542,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -581,7 +558,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method entirely.
                             Exit Sub
@@ -617,7 +593,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -633,7 +608,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Only the active workbook's full path is compared.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -667,7 +641,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -682,7 +655,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Exit Sub here also skips the Me.Dispose() at the end of this branch.
                             Exit Sub
@@ -718,7 +690,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -734,7 +705,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -769,7 +739,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -786,7 +755,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method before the dispose below.
                             Exit Sub
@@ -822,7 +790,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -839,7 +806,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Only the active workbook is compared.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -874,7 +840,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -897,7 +862,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method, so the sample block and the dispose below do not
                             ' run.
@@ -934,7 +898,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -952,7 +915,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -987,7 +949,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1009,8 +970,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Empty_Template"
-                            ' Brought to the front before the message.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method; the dispose and attendance blocks are skipped.
                             Exit Sub
@@ -1046,7 +1005,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1062,7 +1020,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1097,7 +1054,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1113,7 +1069,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1148,7 +1103,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1163,7 +1117,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1196,7 +1149,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1212,7 +1164,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1245,7 +1196,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1260,7 +1210,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1292,7 +1241,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1308,7 +1256,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1341,7 +1288,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1355,7 +1301,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1387,7 +1332,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentre_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1403,7 +1347,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1436,7 +1379,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1451,7 +1393,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1483,7 +1424,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1499,7 +1439,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1531,7 +1470,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1547,7 +1485,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1579,7 +1516,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1595,7 +1531,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1627,7 +1562,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1642,7 +1576,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1674,7 +1607,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1691,7 +1623,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Exit Sub here also skips the settings restore at the end of this
                             ' branch.
@@ -1726,7 +1657,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1742,7 +1672,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1774,7 +1703,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_BillWise_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1799,7 +1727,6 @@ Partial Public Class Frm_SelectIntegrated
                         path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Leaves the method before the dispose below.
                             Exit Sub
@@ -1835,7 +1762,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1853,7 +1779,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' Exact full-path match against the active workbook.
                         If path = pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -1887,7 +1812,6 @@ Partial Public Class Frm_SelectIntegrated
                         Else
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\WINCER\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Vouchers_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Vouchers_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -10,7 +10,7 @@ Partial Public Class Frm_SelectIntegrated
     ''' Opens the import templates chosen by TypeOfTemplates, selectedModules, chk_Attendance and
     ''' the emptyTemp/SampleData flags, from the per-user Templates folder. Every block follows the
     ''' same order: detect an already active copy, ask fresh or saved, delete on Yes, extract if
-    ''' missing, open, record openfilenametoactivate, activate.
+    ''' missing, open, record openfilenametoactivate.
     ''' </summary>
     Protected Sub UpdateTemplates_Open()
 
@@ -36,8 +36,7 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_Empty_Template.xlsx" Then
                             ' The matched workbook is already the active one, so only its name is
-                            ' recorded. Unlike the Inventories and Attendance blocks, no window is
-                            ' activated here.
+                            ' recorded.
                             openfilenametoactivate = "E2T_Accounting_Masters_Update_Empty_Template"
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' Exit Sub leaves the whole method, not just this block. A following
@@ -85,13 +84,7 @@ Partial Public Class Frm_SelectIntegrated
                         ' when a file is actually present after extraction.
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_Empty_Template.xlsx")
-                            ' The name is recorded before Activate, so it is set even if
-                            ' activation fails.
                             openfilenametoactivate = "E2T_Accounting_Masters_Update_Empty_Template"
-                            ' The workbook just opened is the active one. It is activated as
-                            ' such, not looked up by a window caption that may carry the file
-                            ' extension, so the Catch below reports only a real failure.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -135,7 +128,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Accounting_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -180,7 +172,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -222,7 +213,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Accounting_CostCentres_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Accounting_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -241,8 +231,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_Empty_Template"
-                            ' The workbook is activated even though it is already active.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -270,7 +258,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -285,7 +272,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -313,7 +299,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Inventories_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -331,7 +316,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -359,7 +343,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -374,7 +357,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx" Then
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -402,7 +384,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Inventories_CostCentres_Masters_Update_SampleData.xlsx")
                             openfilenametoactivate = "E2T_Inventories_CostCentres_Masters_Update_SampleData"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -414,7 +395,7 @@ Partial Public Class Frm_SelectIntegrated
             ' Attendance follows the check box, not selectedModules, and runs after the module
             ' chain. It can therefore open in addition to an Accounting or Inventories template.
             If chk_Attendance.Checked Then
-                ' Attendance uses the same detect, prompt, extract, open and activate sequence as
+                ' Attendance uses the same detect, prompt, extract and open sequence as
                 ' the module templates, under its own file names.
                 If emptyTemp Then
                     Try
@@ -423,7 +404,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -451,7 +431,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Empty_Template.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Empty_Template"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -469,7 +448,6 @@ Partial Public Class Frm_SelectIntegrated
                         ' spelling.
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Masters template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -497,7 +475,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_Attendance_Masters_Update_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_Attendance_Masters_Update_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -524,7 +501,6 @@ Partial Public Class Frm_SelectIntegrated
 
                         If currentlyopenedfilename = pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx" Then
                             openfilenametoactivate = "E2T_All_Vouchers_Mandatory_Fields_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                             MessageBox.Show("Vouchers template already opened.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End If
@@ -552,7 +528,6 @@ Partial Public Class Frm_SelectIntegrated
                         If (IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx")) Then
                             Globals.ThisAddIn.Application.Workbooks.Open(pfFolderPath & "\PRISAREX\T_CAAT\" & Environment.UserName & "\Templates\E2T_All_Vouchers_Mandatory_Fields_Sample_Data.xlsx")
                             openfilenametoactivate = "E2T_All_Vouchers_Mandatory_Fields_Sample_Data"
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                         End If
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
