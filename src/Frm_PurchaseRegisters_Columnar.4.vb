@@ -289,11 +289,10 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                     Try
                         ' After the transpose, row 46 holds the 46th selected field, This Year
-                        ' Begin Date, with its value in column B. The number format is applied
-                        ' first so that the copied text has a known date layout.
+                        ' Begin Date, with its value in column B. It is shown in the same date
+                        ' layout that it is read in below.
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B46").Select()
                         Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
-                        Globals.ThisAddIn.Application.Selection.Copy()
                     Catch ex As Exception
 
                     End Try

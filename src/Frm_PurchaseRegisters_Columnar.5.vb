@@ -329,11 +329,9 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
                 Try
                     ' B47 holds field 47, This Year End Date, only while the select list and the
                     ' headers keep their order. The value is read back from the cell in this
-                    ' number format (month abbreviation, day, four-digit year); the copy replaces
-                    ' the user's clipboard contents.
+                    ' number format (month abbreviation, day, four-digit year).
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Select()
                     Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
-                    Globals.ThisAddIn.Application.Selection.Copy()
 
                 Catch nm As Exception
 

@@ -266,11 +266,9 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 End Try
                 Try
                     ' B46 is the This Year Begin Date field (46th in fld) after the transpose. The
-                    ' number format is applied before the copy, so the clipboard receives the cell
-                    ' text in that format rather than the serial number.
+                    ' cell is shown in the same format that the date is read in below.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B46").Select
                     Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
-                    Globals.ThisAddIn.Application.Selection.Copy
                 Catch ex As Exception
                 End Try
                 Try

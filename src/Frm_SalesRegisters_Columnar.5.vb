@@ -283,12 +283,10 @@ Partial Public Class Frm_SalesRegisters_Columnar
                 End Try
 
                 Try
-                    ' Row 47 holds This Year End Date. Formatting it with a month name before
-                    ' copying means the clipboard text has no ambiguity between day and month when
-                    ' CDate parses it.
+                    ' Row 47 holds This Year End Date. It is shown with a month name, in the same
+                    ' format that the date is read in below.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B47").Select()
                     Globals.ThisAddIn.Application.Selection.NumberFormat = "MMM-dd-yyyy"
-                    Globals.ThisAddIn.Application.Selection.Copy()
                 Catch ex_copy As Exception
                 End Try
 
