@@ -100,7 +100,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                 dblDebitAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Let a = Convert.ToDouble(r.Cells("DebitAmt").Value) Select a).Sum
             Catch ex As Exception
                 ' If the fallback also throws, the outer Try leaves the total at its initial 0.
-                dblDebitAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Where r.Cells("DebitAmt").Value IsNot Nothing AndAlso r.Cells("DebitAmt").Value IsNot DBNull.Value AndAlso r.Cells("DebitAmt").Value.ToString().Trim() <> "" Let a = Convert.ToDouble(r.Cells("DebitAmt").Value) Select a).Sum
+                dblDebitAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Let a = CellToDouble(r.Cells("DebitAmt").Value) Select a).Sum
             End Try
         Catch ex As Exception
 
@@ -119,7 +119,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
             Try
                 dblCreditAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Let a = Convert.ToDouble(r.Cells("CreditAmt").Value) Select a).Sum
             Catch ex As Exception
-                dblCreditAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Where r.Cells("CreditAmt").Value IsNot Nothing AndAlso r.Cells("CreditAmt").Value IsNot DBNull.Value AndAlso r.Cells("CreditAmt").Value.ToString().Trim() <> "" Let a = Convert.ToDouble(r.Cells("CreditAmt").Value) Select a).Sum
+                dblCreditAmt = (From r As DataGridViewRow In dgv_BankStatementTemplateStructure.Rows Let a = CellToDouble(r.Cells("CreditAmt").Value) Select a).Sum
             End Try
         Catch ex As Exception
 
