@@ -29,46 +29,45 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
         Try
             'for round off.
             Ary_RoundOff4ServiceJVs.Clear()
-            ' A combo with no selection makes ToString throw, and the single catch then ends this
-            ' whole block. Combos after it in this order are left out of the list. Only an empty
-            ' string is skipped; the placeholder text is added like any column name.
-            If cb_CrAmt_AdLeg.SelectedItem.ToString = "" Then
+            ' A combo with no selection is skipped, as is an empty string; the placeholder text is
+            ' added like any column name.
+            If cb_CrAmt_AdLeg.SelectedItem Is Nothing OrElse cb_CrAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CrAmt_AdLeg.SelectedItem.ToString)
             End If
-            If cb_IGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If cb_IGSTAmt_AdLeg.SelectedItem Is Nothing OrElse cb_IGSTAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_IGSTAmt_AdLeg.SelectedItem.ToString)
             End If
-            If cb_CGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If cb_CGSTAmt_AdLeg.SelectedItem Is Nothing OrElse cb_CGSTAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CGSTAmt_AdLeg.SelectedItem.ToString)
             End If
-            If cb_SGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If cb_SGSTAmt_AdLeg.SelectedItem Is Nothing OrElse cb_SGSTAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_SGSTAmt_AdLeg.SelectedItem.ToString)
             End If
-            If cb_CessAmt_AdLeg.SelectedItem.ToString = "" Then
+            If cb_CessAmt_AdLeg.SelectedItem Is Nothing OrElse cb_CessAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CessAmt_AdLeg.SelectedItem.ToString)
             End If
-            If cb_discountAmt_AdLeg.SelectedItem.ToString = "" Then
+            If cb_discountAmt_AdLeg.SelectedItem Is Nothing OrElse cb_discountAmt_AdLeg.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_discountAmt_AdLeg.SelectedItem.ToString)
             End If
-            If Cbo_LedgerNameAmt1.SelectedItem.ToString = "" Then
+            If Cbo_LedgerNameAmt1.SelectedItem Is Nothing OrElse Cbo_LedgerNameAmt1.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt1.SelectedItem.ToString)
             End If
-            If Cbo_LedgerNameAmt2.SelectedItem.ToString = "" Then
+            If Cbo_LedgerNameAmt2.SelectedItem Is Nothing OrElse Cbo_LedgerNameAmt2.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt2.SelectedItem.ToString)
             End If
-            If Cbo_LedgerNameAmt3.SelectedItem.ToString = "" Then
+            If Cbo_LedgerNameAmt3.SelectedItem Is Nothing OrElse Cbo_LedgerNameAmt3.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt3.SelectedItem.ToString)
             End If
-            If Cbo_LedgerNameAmt4.SelectedItem.ToString = "" Then
+            If Cbo_LedgerNameAmt4.SelectedItem Is Nothing OrElse Cbo_LedgerNameAmt4.SelectedItem.ToString = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt4.SelectedItem.ToString)
             End If
@@ -86,7 +85,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             Dim ary_Selection As New ArrayList
             Try
                 Dim str As String = cb_CrAmt_AdLeg.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_CrAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     ' Exit Sub leaves the whole handler, not just this Try, so nothing after it
                     ' runs and btnAddCr is not set.
@@ -102,7 +101,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                 Dim str As String = cb_IGSTAmt_AdLeg.SelectedItem.ToString
                 ' The error goes on the later control in the check order. For example, the same
                 ' column chosen in cb_CrAmt_AdLeg and cb_IGSTAmt_AdLeg marks cb_IGSTAmt_AdLeg.
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_IGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -114,7 +113,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_CGSTAmt_AdLeg.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_CGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -126,7 +125,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_SGSTAmt_AdLeg.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_SGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -138,7 +137,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_CessAmt_AdLeg.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_CessAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -150,7 +149,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_discountAmt_AdLeg.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_discountAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -162,7 +161,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerNameAmt1.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt1, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -174,7 +173,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerNameAmt2.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt2, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -186,7 +185,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerNameAmt3.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt3, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -198,7 +197,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerNameAmt4.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt4, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -217,7 +216,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             Dim ary_Selection As New ArrayList
             Try
                 Dim str As String = cb_GSTSales.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_GSTSales, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -229,7 +228,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_IGSTLedger.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_IGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -242,7 +241,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_CGSTLedger.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_CGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -254,7 +253,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_SGSTLedger.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_SGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -266,7 +265,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_CessLedger.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_CessLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -279,7 +278,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = cb_discountLedger.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(cb_discountLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -291,7 +290,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerName1.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerName1, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -303,7 +302,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerName2.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerName2, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -315,7 +314,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerName3.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerName3, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -327,7 +326,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
             Try
                 Dim str As String = Cbo_LedgerName4.SelectedItem.ToString
-                If ary_Selection.Contains(str) Then
+                If str <> "----Select the column----" AndAlso ary_Selection.Contains(str) Then
                     ErrorProvider1.SetError(Cbo_LedgerName4, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -512,7 +511,8 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
         Try
             ' An amount column counts as chosen only when its combo has a selection other than the
             ' placeholder. For each chosen column a ledger name must be supplied: from the
-            ' ledger-name combo when its option box is checked, otherwise from the text box.
+            ' ledger-name combo when its option box is checked, from the column header when the
+            ' header option is checked, otherwise from the text box.
             If cb_CrAmt_AdLeg.SelectedItem = Nothing Then
 
             Else
@@ -532,9 +532,9 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
                         End If
                     Else
-                        ' Whenever the column option is off, a non-empty text box is required,
-                        ' whichever other option is checked.
-                        If txt_GSTSales.Text = "" Then
+                        ' When the column option is off, a non-empty text box is required unless
+                        ' the header option is checked.
+                        If chk_GSTSalesasHeader.Checked = False AndAlso txt_GSTSales.Text = "" Then
                             ErrorProvider1.SetError(txt_GSTSales, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -558,7 +558,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If txt_IGSTLedger.Text = "" Then
+                        If chk_IGSTAsLedger.Checked = False AndAlso txt_IGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_IGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -583,7 +583,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If txt_CGSTLedger.Text = "" Then
+                        If chk_CGSTasHeader.Checked = False AndAlso txt_CGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_CGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -608,7 +608,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If txt_SGSTLedger.Text = "" Then
+                        If chk_SGSTAsLedger.Checked = False AndAlso txt_SGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_SGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -636,7 +636,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If txt_CessLedger.Text = "" Then
+                        If chk_CessAsHeader.Checked = False AndAlso txt_CessLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_CessLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -661,7 +661,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If txt_DiscountLedger.Text = "" Then
+                        If chk_discountAsHeader.Checked = False AndAlso txt_DiscountLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_DiscountLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -687,7 +687,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName1.Text = "" Then
+                        If Chk_LedgerNameAmt1.Checked = False AndAlso Txt_LedgerName1.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName1, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -711,7 +711,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName2.Text = "" Then
+                        If Chk_LedgerNameAmt2.Checked = False AndAlso Txt_LedgerName2.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName2, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -735,7 +735,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName3.Text = "" Then
+                        If Chk_LedgerNameAmt3.Checked = False AndAlso Txt_LedgerName3.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName3, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -760,7 +760,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName4.Text = "" Then
+                        If Chk_LedgerNameAmt4.Checked = False AndAlso Txt_LedgerName4.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName4, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
