@@ -56,9 +56,11 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             Dim objStockitemlist As New List(Of String)
             Dim query As String = "Select $Name From Ledger"
             Dim Cmd As OdbcCommand = New OdbcCommand(query)
+            Dim reader As OdbcDataReader = Nothing
+            Try
             TallyConn.Open()
             Cmd.Connection = TallyConn
-            Dim reader As OdbcDataReader = Cmd.ExecuteReader()
+            reader = Cmd.ExecuteReader()
             Dim objStockitem As String
             While reader.Read()
 
@@ -172,7 +174,10 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
 
 
-            TallyConn.Close()
+            Finally
+                If reader IsNot Nothing Then reader.Close()
+                TallyConn.Close()
+            End Try
 
         Catch ex As Exception
 
