@@ -416,15 +416,15 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
         Catch ex As Exception
         End Try
 
-        ' The extra ledger amount boxes reuse the cess test rather than a test of their own. All
-        ' four therefore start on the same column the cess box picks, for example "Cess Amount".
+        ' The extra ledger amount boxes have no keyword of their own. A cess column found by the
+        ' scans below leaves them unselected, so none starts on the column the cess box picks.
         Dim Str7 As String = ""
         Try
             For i As Integer = 0 To Cbo_LedgerNameAmt1.Items.Count - 1
                 Str7 = ""
                 Str7 = LCase(Cbo_LedgerNameAmt1.Items(i).ToString)
                 If (Str7.Contains(LCase("Cess")) And Str7.Contains(LCase("Amount"))) Or (Str7.Contains(LCase("Cess")) And Str7.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt1.SelectedIndex = i
+                    Cbo_LedgerNameAmt1.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -437,7 +437,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 Str8 = ""
                 Str8 = LCase(Cbo_LedgerNameAmt2.Items(i).ToString)
                 If (Str8.Contains(LCase("Cess")) And Str8.Contains(LCase("Amount"))) Or (Str8.Contains(LCase("Cess")) And Str8.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt2.SelectedIndex = i
+                    Cbo_LedgerNameAmt2.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -450,7 +450,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 Str9 = ""
                 Str9 = LCase(Cbo_LedgerNameAmt3.Items(i).ToString)
                 If (Str9.Contains(LCase("Cess")) And Str9.Contains(LCase("Amount"))) Or (Str9.Contains(LCase("Cess")) And Str9.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt3.SelectedIndex = i
+                    Cbo_LedgerNameAmt3.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -463,7 +463,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 Str10 = ""
                 Str10 = LCase(Cbo_LedgerNameAmt4.Items(i).ToString)
                 If (Str10.Contains(LCase("Cess")) And Str10.Contains(LCase("Amount"))) Or (Str10.Contains(LCase("Cess")) And Str10.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt4.SelectedIndex = i
+                    Cbo_LedgerNameAmt4.SelectedIndex = -1
                     Exit For
                 End If
             Next
