@@ -28,56 +28,55 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             Ary_RoundOff4ServiceJVs.Clear()
 
             ' Entries are added in this order: the six amount columns, then the four extra
-            ' ledger amount combos. Only an item whose text is empty is skipped; the
-            ' placeholder text is added like any column. A combo with no selection throws
-            ' here, and the single Catch below ends this whole step, so the combos after it
-            ' are not added.
-            If cb_CrAmt_AdLeg.SelectedItem.ToString = "" Then
+            ' ledger amount combos. A combo with no selection or with empty text is skipped;
+            ' the placeholder text is added like any column. The combos after a skipped one
+            ' are still added.
+            If Convert.ToString(cb_CrAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CrAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If cb_IGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If Convert.ToString(cb_IGSTAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_IGSTAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If cb_CGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If Convert.ToString(cb_CGSTAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CGSTAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If cb_SGSTAmt_AdLeg.SelectedItem.ToString = "" Then
+            If Convert.ToString(cb_SGSTAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_SGSTAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If cb_CessAmt_AdLeg.SelectedItem.ToString = "" Then
+            If Convert.ToString(cb_CessAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_CessAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If cb_discountAmt_AdLeg.SelectedItem.ToString = "" Then
+            If Convert.ToString(cb_discountAmt_AdLeg.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(cb_discountAmt_AdLeg.SelectedItem.ToString)
             End If
 
-            If Cbo_LedgerNameAmt1.SelectedItem.ToString = "" Then
+            If Convert.ToString(Cbo_LedgerNameAmt1.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt1.SelectedItem.ToString)
             End If
 
-            If Cbo_LedgerNameAmt2.SelectedItem.ToString = "" Then
+            If Convert.ToString(Cbo_LedgerNameAmt2.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt2.SelectedItem.ToString)
             End If
 
-            If Cbo_LedgerNameAmt3.SelectedItem.ToString = "" Then
+            If Convert.ToString(Cbo_LedgerNameAmt3.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt3.SelectedItem.ToString)
             End If
 
-            If Cbo_LedgerNameAmt4.SelectedItem.ToString = "" Then
+            If Convert.ToString(Cbo_LedgerNameAmt4.SelectedItem) = "" Then
             Else
                 Ary_RoundOff4ServiceJVs.Add(Cbo_LedgerNameAmt4.SelectedItem.ToString)
             End If
@@ -101,7 +100,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             Dim Ary_LedgersDr As New ArrayList
             Try
                 Dim val As String = cb_CrAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_CrAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -113,7 +112,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_IGSTAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_IGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -125,7 +124,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_CGSTAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_CGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -137,7 +136,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_SGSTAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_SGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -149,7 +148,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_CessAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_CessAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -161,7 +160,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_discountAmt_AdLeg.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_discountAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -173,7 +172,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerNameAmt1.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt1, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -185,7 +184,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerNameAmt2.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt2, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -197,7 +196,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerNameAmt3.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt3, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -209,7 +208,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerNameAmt4.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt4, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -863,7 +862,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_GSTSalesasHeader.Checked = True Then
                 ledgerName1 = cb_CrAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType1 = "headerasledgername"
-                ColLedger1 = cb_GSTSales.SelectedItem.ToString
+                ColLedger1 = Convert.ToString(cb_GSTSales.SelectedItem)
                 HeadrLedger1 = cb_CrAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger1)
                 SerJv_Dr2.Add(HeadrLedger1)
@@ -898,7 +897,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_IGSTAsLedger.Checked = True Then
                 ledgerName2 = cb_IGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType2 = "headerasledgername"
-                ColLedger2 = cb_IGSTLedger.SelectedItem.ToString
+                ColLedger2 = Convert.ToString(cb_IGSTLedger.SelectedItem)
                 HeadrLedger2 = cb_IGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger2)
                 SerJv_Dr2.Add(HeadrLedger2)
@@ -928,7 +927,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_CGSTasHeader.Checked = True Then
                 ledgerName3 = cb_CGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType3 = "headerasledgername"
-                ColLedger3 = cb_CGSTLedger.SelectedItem.ToString
+                ColLedger3 = Convert.ToString(cb_CGSTLedger.SelectedItem)
                 HeadrLedger3 = cb_CGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger3)
                 SerJv_Dr2.Add(HeadrLedger3)
@@ -958,7 +957,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_SGSTAsLedger.Checked = True Then
                 ledgerName4 = cb_SGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType4 = "headerasledgername"
-                ColLedger4 = cb_SGSTLedger.SelectedItem.ToString
+                ColLedger4 = Convert.ToString(cb_SGSTLedger.SelectedItem)
                 HeadrLedger4 = cb_SGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger4)
                 SerJv_Dr2.Add(HeadrLedger4)
@@ -988,7 +987,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_CessAsHeader.Checked = True Then
                 ledgerName5 = cb_CessAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType5 = "headerasledgername"
-                ColLedger5 = cb_CessLedger.SelectedItem.ToString
+                ColLedger5 = Convert.ToString(cb_CessLedger.SelectedItem)
                 HeadrLedger5 = cb_CessAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger5)
                 SerJv_Dr2.Add(HeadrLedger5)
@@ -1021,7 +1020,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf chk_discountAsHeader.Checked = True Then
                 ledgerName6 = cb_discountAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType6 = "headerasledgername"
-                ColLedger6 = cb_discountLedger.SelectedItem.ToString
+                ColLedger6 = Convert.ToString(cb_discountLedger.SelectedItem)
                 HeadrLedger6 = cb_discountAmt_AdLeg.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger6)
                 SerJv_Dr2.Add(HeadrLedger6)
@@ -1054,7 +1053,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf Chk_LedgerNameAmt1.Checked = True Then
                 ledgerName7 = Cbo_LedgerNameAmt1.SelectedItem.ToString
                 LedgerNameType7 = "headerasledgername"
-                ColLedger7 = Cbo_LedgerName1.SelectedItem.ToString
+                ColLedger7 = Convert.ToString(Cbo_LedgerName1.SelectedItem)
                 HeadrLedger7 = Cbo_LedgerNameAmt1.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger7)
                 SerJv_Dr2.Add(HeadrLedger7)
@@ -1085,7 +1084,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf Chk_LedgerNameAmt2.Checked = True Then
                 ledgerName8 = Cbo_LedgerNameAmt2.SelectedItem.ToString
                 LedgerNameType8 = "headerasledgername"
-                ColLedger8 = Cbo_LedgerName2.SelectedItem.ToString
+                ColLedger8 = Convert.ToString(Cbo_LedgerName2.SelectedItem)
                 HeadrLedger8 = Cbo_LedgerNameAmt2.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger8)
                 SerJv_Dr2.Add(HeadrLedger8)
@@ -1115,7 +1114,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf Chk_LedgerNameAmt3.Checked = True Then
                 ledgerName9 = Cbo_LedgerNameAmt3.SelectedItem.ToString
                 LedgerNameType9 = "headerasledgername"
-                ColLedger9 = Cbo_LedgerName3.SelectedItem.ToString
+                ColLedger9 = Convert.ToString(Cbo_LedgerName3.SelectedItem)
                 HeadrLedger9 = Cbo_LedgerNameAmt3.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger9)
                 SerJv_Dr2.Add(HeadrLedger9)
@@ -1145,7 +1144,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             ElseIf Chk_LedgerNameAmt4.Checked = True Then
                 ledgerName10 = Cbo_LedgerNameAmt4.SelectedItem.ToString
                 LedgerNameType10 = "headerasledgername"
-                ColLedger10 = Cbo_LedgerName4.SelectedItem.ToString
+                ColLedger10 = Convert.ToString(Cbo_LedgerName4.SelectedItem)
                 HeadrLedger10 = Cbo_LedgerNameAmt4.SelectedItem.ToString
                 SerJv_dr1.Add(ColLedger10)
                 SerJv_Dr2.Add(HeadrLedger10)
