@@ -56,6 +56,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             Dim cmd As New OdbcCommand(sqlquery)
 
             Connection.Open()
+            Try
             cmd.Connection = Connection
             Dim dtReader As OdbcDataReader = cmd.ExecuteReader()
             Do While dtReader.Read()
@@ -94,7 +95,8 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
             Try
                 ' One shared suggestion list serves every box, so a change to it shows up in all
                 ' of them.
-                MySource.AddRange(lst.ToArray)
+                MySource.Clear()
+                MySource.AddRange(lst.Distinct().ToArray)
                 cb_GSTSales.AutoCompleteCustomSource = MySource
                 cb_GSTSales.AutoCompleteMode = AutoCompleteMode.SuggestAppend
                 cb_GSTSales.AutoCompleteSource = AutoCompleteSource.CustomSource
@@ -149,7 +151,9 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 dgv_MutlipleColumnsEntry.Columns("LedgerName").SortMode = DataGridViewColumnSortMode.NotSortable
             Catch ex As Exception
             End Try
-            Connection.Close()
+            Finally
+                Connection.Close()
+            End Try
         Catch ex As Exception
 
         End Try
