@@ -11,13 +11,14 @@ Partial Public Class Frm_ServicesConvertData
     Protected Sub GetCompanyNames()
         Dim lst1 As New List(Of String)
         Dim com As New AutoCompleteStringCollection
+        Dim cn As OdbcConnection = Nothing
+        Dim Dptr As OdbcDataReader = Nothing
         Try
             ' DropDown style lets users type, which the autocomplete settings below need.
             cb_CompanyName.DropDownStyle = ComboBoxStyle.DropDown
             cb_CompanyName.Items.Clear()
 
 
-            Dim cn As OdbcConnection = Nothing
 
             ' A 32-bit process can only load a 32-bit ODBC driver, so the DSN is chosen to match
             ' the process bitness.
@@ -29,7 +30,6 @@ Partial Public Class Frm_ServicesConvertData
             Dim ldger As New List(Of String)
             Dim stmt As String = "Select $Name From Company"
             Dim Pcmd As New OdbcCommand(stmt)
-            Dim Dptr As OdbcDataReader
             cn.Open()
             Pcmd.Connection = cn
             Dptr = Pcmd.ExecuteReader
@@ -50,12 +50,17 @@ Partial Public Class Frm_ServicesConvertData
             cb_CompanyName.AutoCompleteSource = AutoCompleteSource.CustomSource
             cn.Close()
         Catch ex As Exception
+        Finally
+            If Dptr IsNot Nothing Then Dptr.Close()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Sub
     ''' <summary>
     ''' Fills the voucher type list with autocomplete. Errors are swallowed, as in GetCompanyNames.
     ''' </summary>
     Protected Sub GetVoucherTypes()
+        Dim cn As OdbcConnection = Nothing
+        Dim Dptr As OdbcDataReader = Nothing
         Try
 
             Try
@@ -65,7 +70,6 @@ Partial Public Class Frm_ServicesConvertData
 
             cb_vchType.Items.Clear()
             '-------------------------------------------Get VoucherTypes---------------------------------------
-            Dim cn As OdbcConnection = Nothing
 
             If IntPtr.Size = 4 Then
                 cn = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
@@ -75,7 +79,6 @@ Partial Public Class Frm_ServicesConvertData
             Dim ldger As New List(Of String)
             Dim stmt As String = "Select $Name From VoucherType"
             Dim Pcmd As New OdbcCommand(stmt)
-            Dim Dptr As OdbcDataReader
             cn.Open()
             Pcmd.Connection = cn
             Dptr = Pcmd.ExecuteReader
@@ -102,6 +105,9 @@ Partial Public Class Frm_ServicesConvertData
             cb_vchType.SelectedIndex = 0
             cn.Close()
         Catch ex As Exception
+        Finally
+            If Dptr IsNot Nothing Then Dptr.Close()
+            If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Sub
 End Class
