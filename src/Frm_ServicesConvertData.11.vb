@@ -208,6 +208,10 @@ Partial Public Class Frm_ServicesConvertData
             ' If neither voucher type option is checked, VoucherType stays Nothing and is saved as
             ' "".
             If RB_VoucherType_Column.Checked = True Then
+                If cb_vchType.SelectedItem Is Nothing Then
+                    MessageBox.Show("Please select the voucher type column.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 VoucherType = cb_vchType.SelectedItem.ToString
             ElseIf RB_VoucherType.Checked = True Then
                 VoucherType = Cbo_Conect2TallyVchType.Text.ToString
@@ -388,8 +392,8 @@ Partial Public Class Frm_ServicesConvertData
             Dim objCatalog2 As ADOX.Catalog = New ADOX.Catalog
             Dim sPath2 As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & fileName & "\E2TDB.mdb;Jet OLEDB:Database Password=;"
             Dim accessConnection3 As New OleDbConnection(sPath2)
-            ' An exception while opening reaches the outer Catch, which ends the method without
-            ' any message.
+            ' An exception while opening reaches the outer Catch, which ends the method with an
+            ' error message.
             accessConnection3.Open()
             Try
                 ' Deleting and then inserting keeps one row per company name. The two commands are
@@ -429,6 +433,7 @@ Partial Public Class Frm_ServicesConvertData
                 accessConnection3.Close()
             End Try
         Catch ex As Exception
+            MessageBox.Show("Could not save configuration. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
