@@ -519,8 +519,9 @@ Partial Public Class Frm_ServicesConvertData
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim frm As New Frm_TCAAT_TipOftheDay
-        frm.ShowDialog()
+        Using frm As New Frm_TCAAT_TipOftheDay
+            frm.ShowDialog()
+        End Using
     End Sub
 
 #Region "All Combobox Keydown Procedures"
