@@ -12,7 +12,7 @@ Partial Public Class Frm_ServicesConvertData
             CurrentSheet_Column_Names = New ArrayList
 
 
-            Col_Cout = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Col_Cout = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Col_Cout comes from UsedRange, so an empty sheet gives zero and an empty list.
             For j = 1 To Col_Cout
