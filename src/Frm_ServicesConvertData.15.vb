@@ -61,6 +61,7 @@ Try
 
                         'This Loop here searches for the value, the code then calculates where the row is based on the first value
                         Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+                        If foundCell Is Nothing Then Continue For
 
                         ' The search range covers only column A, from A1 to the last filled cell
                         ' found by going up from A65536. That makes foundCell.Column always 1, so
@@ -79,6 +80,7 @@ Try
                                     bolChecker = True
                                 Else
                                     bolChecker = False
+                                    Exit For
                                 End If
                             Catch ex As Exception
 
@@ -138,9 +140,9 @@ Try
                         ' Check ActiveSheet Name
                         For i = 0 To objList.Count - 1
                             ' In a newly activated workbook, the sheet that is active on
-                            ' activation has no Else branch, so it is neither searched nor
-                            ' converted.
-                            If Not Globals.ThisAddIn.Application.ActiveSheet.Name = objList(i).ToString Then
+                            ' activation is taken at i = 0 when it is first in the list, so it
+                            ' is searched and converted like the others.
+                            If i = 0 OrElse Not Globals.ThisAddIn.Application.ActiveSheet.Name = objList(i).ToString Then
 
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objList(i).ToString).Activate()
 
@@ -195,7 +197,7 @@ Try
                         ' Check ActiveSheet Name
                         For i = 0 To objList.Count - 1
                             ' In the starting workbook, the active sheet is the header source. It
-                            ' takes the Else branch and is converted with the starting counts.
+                            ' takes the Else branch and is converted from its header in row 1.
                             If Not Globals.ThisAddIn.Application.ActiveSheet.Name = objList(i).ToString Then
 
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(objList(i).ToString).Activate()
@@ -233,7 +235,10 @@ Try
                                     convertData_Multiple(iCount2, iCount1)
                                 End If
                             Else
-                                convertData_Multiple(intLastRow, intLastColumn)
+                                If chk_RemoveUnwantedRows.Checked Then
+                                    Remove_Empty_Rows_Mulitple(1)
+                                End If
+                                convertData_Multiple(1, 1)
                             End If
                         Next
                     End If
