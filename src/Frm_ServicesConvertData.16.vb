@@ -12,8 +12,8 @@ Partial Public Class Frm_ServicesConvertData
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Dim LastEndRowno As Integer = 0
         ' This count is taken before any deletion, so the second pass covers the original range.
-        ' It equals the last row number only when the used range starts at row 1.
-        LastEndRowno = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+        ' Adding the first row of the used range gives the last row number.
+        LastEndRowno = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
         Dim LastStartRowno As Integer = 0
         LastStartRowno = StartRowNo
         Dim i As Integer = 0
@@ -81,6 +81,7 @@ Partial Public Class Frm_ServicesConvertData
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = False
     End Sub
@@ -117,11 +118,11 @@ Partial Public Class Frm_ServicesConvertData
                     ' In VB a String compared with Nothing acts like a comparison with "", so both
                     ' tests agree.
                     If col3Value <> Nothing Or col3Value <> "" Then
-                        Dim CurDate As Date
+                        Dim CurDate As Date = Nothing
 
                         Try
-                            ' A Dim without an initializer inside a loop is not reset each pass. A
-                            ' failed conversion leaves whatever CurDate held before.
+                            ' CurDate is reset on each pass, so a failed conversion leaves the
+                            ' default date.
                             CurDate = col3Value
                         Catch ex As Exception
                         End Try
