@@ -62,6 +62,7 @@ Partial Public Class Frm_ServicesConvertData
                         ' e.g. "Date" and "date" count as the same heading.
                         columnvalue = LCase(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, intCount).Value.ToString())
                     Catch ex As Exception
+                        Continue For
                     End Try
                     ' A repeated heading adds the marker instead of the name, so the marker's
                     ' presence alone signals duplicates. A heading that appears three times is
