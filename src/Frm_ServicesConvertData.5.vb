@@ -122,6 +122,7 @@ Partial Public Class Frm_ServicesConvertData
 
                 For index As Integer = 1 To columnCount
 
+                    columnName = ""
                     Try
                         ' Header cells in row 1 are lower-cased so the match is case-insensitive.
                         columnName = LCase(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, index).Value.ToString())
@@ -131,7 +132,7 @@ Partial Public Class Frm_ServicesConvertData
                     End Try
 
                     Try
-                        If columnName.Contains("date") Or columnName.Contains(If(columnValue Is Nothing, "", columnValue)) Then
+                        If columnName.Contains("date") Or (Not String.IsNullOrEmpty(columnValue) AndAlso columnName.Contains(columnValue)) Then
 
                             ' Counts down because rows can be deleted inside this loop.
                             For rowIndex As Integer = rowsCount To 1 Step -1
