@@ -203,6 +203,7 @@ Partial Public Class Frm_ServicesConvertData
         Ary_DuplicateColumnAvailable_JVs.Clear()
         Ary_ListOfDuplicateColumns_JVs.Clear()
         Ary_ListOfDuplicateColumnsNo_JVs.Clear()
+        lst1.Clear()
 
 
         For i = 0 To gCFOrderFields.Count - 1
@@ -302,6 +303,7 @@ Partial Public Class Frm_ServicesConvertData
             If Ary_ListOfDuplicateColumns_JVs.Count = 0 Then
             Else
                 Duplicate_ColumnAvailable_JVs = "Yes"
+                EndPrb()
                 Exit Sub
 
             End If
@@ -314,6 +316,7 @@ Partial Public Class Frm_ServicesConvertData
             ' All pickers share one source that holds every header. Typing in the date or
             ' cost-centre ledger picker can therefore suggest a header that is not in that
             ' picker's own list.
+            MySource1.Clear()
             MySource1.AddRange(lst1.ToArray)
             cb_SelectJVDate.AutoCompleteCustomSource = MySource1
             cb_SelectJVDate.AutoCompleteMode = AutoCompleteMode.SuggestAppend
