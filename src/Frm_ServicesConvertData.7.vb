@@ -61,8 +61,8 @@ Partial Public Class Frm_ServicesConvertData
                     Exit Sub
                 End If
             End If
-            ' Runs whichever voucher-type option is chosen.
-            If Cbo_Conect2TallyVchType.Text = Nothing Then
+            ' Runs only when the voucher type is entered directly.
+            If RB_VoucherType.Checked = True AndAlso Cbo_Conect2TallyVchType.Text = Nothing Then
                 MessageBox.Show("Please select the voucher type column.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -137,7 +137,7 @@ Partial Public Class Frm_ServicesConvertData
                 ElseIf cb_CCCredit.SelectedItem = Nothing Or cb_CCCredit.SelectedItem = "----Select the column----" Then
                     ErrorProvider1.SetError(cb_CCCredit, "Select the Cost Centre Credit column name.")
                     Exit Sub
-                ElseIf Cbo_CC_LedgerName.SelectedItem = Nothing Or cb_Category.SelectedItem = "----Select the column----" Then
+                ElseIf Cbo_CC_LedgerName.SelectedItem = Nothing Or Cbo_CC_LedgerName.SelectedItem = "----Select the column----" Then
                     ErrorProvider1.SetError(Cbo_CC_LedgerName, "Select the CC Ledger.")
                     Exit Sub
                 End If
@@ -192,12 +192,12 @@ Partial Public Class Frm_ServicesConvertData
 
             Dim sheet_tab_name As String = Nothing
             Try
-                ' If this fails, sheet_tab_name stays Nothing and that value is what gets logged
-                ' as the worksheet name.
+                ' If this fails, the user is told and the conversion stops.
                 sheet_tab_name = ConvertTextFieldToNumeric()
                 Globals.ThisAddIn.Application.Worksheets(sheet_tab_name).Select()
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             Dim count As Integer = 0
@@ -276,7 +276,8 @@ Partial Public Class Frm_ServicesConvertData
             btn_FillData.Visible = False
             Me.Focus()
         Catch ex As Exception
-
+            ProgressBar1.Visible = False
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
