@@ -31,13 +31,13 @@ Partial Public Class Frm_Sparklines
 
             End Try
 
-            ' If gCFStr is empty, SelectedIndex = 0 below throws. The catch then skips the default
-            ' trend and result values too.
+            ' If gCFStr is empty, no column is selected below. The default trend and result
+            ' values are still set.
             For I = 0 To gCFStr.Count - 1
                 Me.cb_BaseColumn.Items.Add(gCFStr.Item(I))
             Next
 
-            Me.cb_BaseColumn.SelectedIndex = 0
+            If Me.cb_BaseColumn.Items.Count > 0 Then Me.cb_BaseColumn.SelectedIndex = 0
 
             Me.txt_TrendCondtion.Text = 0
             Me.txt_Resultcondition.Text = "25"
