@@ -174,10 +174,10 @@ Partial Public Class Frm_Sparklines
             ' this count.
             Dim lastColumncnt As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
 
-            ' Only the first data row of the selection, with "$" removed, so the address is
-            ' relative. FillDown then shifts it per row, so "C2:N2" in row 2 becomes "C3:N3" in
-            ' row 3.
-            Dim SparklineFormulaAddress As String = Globals.ThisAddIn.Application.Range(rowChracters & LastRowC1Row & ":" & secondrowChracters & LastRowC1Row).Address.ToString
+            ' The selected columns in row 2, where the formula is written, with "$" removed, so
+            ' the address is relative. FillDown then shifts it per row, so "C2:N2" in row 2
+            ' becomes "C3:N3" in row 3.
+            Dim SparklineFormulaAddress As String = Globals.ThisAddIn.Application.Range(rowChracters & 2 & ":" & secondrowChracters & 2).Address.ToString
             SparklineFormulaAddress = SparklineFormulaAddress.Replace("$", "")
 
             Try
@@ -190,11 +190,13 @@ Partial Public Class Frm_Sparklines
                 For i As Integer = lastRowC2Row To 2 Step -1
                     Dim Check As Integer = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, lastColumncnt + 1).Value
                     ' CInt rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4. A row is
-                    ' deleted when the rounded value is at or below the threshold. A threshold
-                    ' that is not a number throws, and this Try then skips the rest of the step.
-                    If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, lastColumncnt + 1).Value) <= CInt(txt_Resultcondition.Text) Then
+                    ' deleted when the rounded value is at or below the threshold. With the filter
+                    ' checked, a threshold that is not a number throws, and this Try then skips
+                    ' the rest of the step.
+                    If Chk_Variances.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, lastColumncnt + 1).Value) <= CInt(txt_Resultcondition.Text) Then
                         If Chk_Variances.Checked = True Then
                             Globals.ThisAddIn.Application.ActiveSheet.Rows(i).EntireRow.Delete()
+                            lastRowC2Row = lastRowC2Row - 1
                         End If
                     End If
                 Next
@@ -216,9 +218,10 @@ Partial Public Class Frm_Sparklines
                 For i As Integer = lastRowC2Row To 2 Step -1
                     ' Count uses the trend threshold and the occurrence checkbox, not the variance
                     ' ones.
-                    If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, lastColumncnt + 2).Value) <= CInt(txt_TrendCondtion.Text) Then
+                    If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(i, lastColumncnt + 2).Value) <= CInt(txt_TrendCondtion.Text) Then
                         If Chk_Count_Occurrence.Checked = True Then
                             Globals.ThisAddIn.Application.ActiveSheet.Rows(i).EntireRow.Delete()
+                            lastRowC2Row = lastRowC2Row - 1
                         End If
                     End If
                 Next
@@ -258,9 +261,10 @@ Partial Public Class Frm_Sparklines
                     Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, InsertColumn), Globals.ThisAddIn.Application.ActiveSheet.Cells(lastRowC2Row, InsertColumn)).FillDown()
                     For n = lastRowC2Row To 2 Step -1
 
-                        If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
+                        If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
                             If Chk_Count_Occurrence.Checked = True Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Rows(n).EntireRow.Delete()
+                                lastRowC2Row = lastRowC2Row - 1
                             End If
                         End If
                     Next
@@ -286,9 +290,10 @@ Partial Public Class Frm_Sparklines
                     Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, InsertColumn), Globals.ThisAddIn.Application.ActiveSheet.Cells(lastRowC2Row, InsertColumn)).FillDown()
                     For n As Integer = lastRowC2Row To 2 Step -1
 
-                        If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
+                        If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
                             If Chk_Count_Occurrence.Checked = True Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Rows(n).EntireRow.Delete()
+                                lastRowC2Row = lastRowC2Row - 1
                             End If
                         End If
                     Next
@@ -314,9 +319,10 @@ Partial Public Class Frm_Sparklines
                     Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, InsertColumn), Globals.ThisAddIn.Application.ActiveSheet.Cells(lastRowC2Row, InsertColumn)).FillDown()
                     For n As Integer = lastRowC2Row To 2 Step -1
 
-                        If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
+                        If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
                             If Chk_Count_Occurrence.Checked = True Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Rows(n).EntireRow.Delete()
+                                lastRowC2Row = lastRowC2Row - 1
                             End If
                         End If
                     Next
@@ -342,9 +348,10 @@ Partial Public Class Frm_Sparklines
                     Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, InsertColumn), Globals.ThisAddIn.Application.ActiveSheet.Cells(lastRowC2Row, InsertColumn)).FillDown()
                     For n As Integer = lastRowC2Row To 2 Step -1
 
-                        If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
+                        If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
                             If Chk_Count_Occurrence.Checked = True Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Rows(n).EntireRow.Delete()
+                                lastRowC2Row = lastRowC2Row - 1
                             End If
                         End If
                     Next
@@ -373,9 +380,10 @@ Partial Public Class Frm_Sparklines
                     Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, InsertColumn), Globals.ThisAddIn.Application.ActiveSheet.Cells(lastRowC2Row, InsertColumn)).FillDown()
                     For n = lastRowC2Row To 2 Step -1
 
-                        If CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
+                        If Chk_Count_Occurrence.Checked = True AndAlso CInt(Globals.ThisAddIn.Application.ActiveSheet.Cells(n, InsertColumn).Value) <= CInt(txt_TrendCondtion.Text) Then
                             If Chk_Count_Occurrence.Checked = True Then
                                 Globals.ThisAddIn.Application.ActiveSheet.Rows(n).EntireRow.Delete()
+                                lastRowC2Row = lastRowC2Row - 1
                             End If
                         End If
                     Next
@@ -406,8 +414,9 @@ Partial Public Class Frm_Sparklines
                     LastAllColumn = Split(LastAllColumn, ":")(1)
                     LastAllColumn = LastAllColumn.Replace("$", "")
                     ' The new column B pushes all data one column to the right, including the
-                    ' statistic columns.
+                    ' statistic columns, so the source is the selection one column further right.
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("B").Insert(Shift:=Excel.XlInsertShiftDirection.xlShiftToRight)
+                    Dim SourceRange As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(rowChracters & LastRowC1Row & ":" & secondrowChracters & lastRowC2Row).Offset(0, 1)
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Value = "Sparklines"
                     Globals.ThisAddIn.Application.ActiveSheet.Range("C" & LastRowC1Row & ":" & LastRowC2).Select()
@@ -415,12 +424,12 @@ Partial Public Class Frm_Sparklines
                     ' target cells must be selected before the group is added.
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B" & LastRowC1Row & ":B" & lastRowC2Row).Select()
                     If rb_Lines.Checked = True Then
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkLine, SourceData:=SparklineAddress)
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkLine, SourceData:=SourceRange.Address)
                     ElseIf rb_Column.Checked = True Then
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkColumn, SourceData:=SparklineAddress)
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkColumn, SourceData:=SourceRange.Address)
                     ElseIf rb_winLoss.Checked = True Then
                         ' xlSparkColumnStacked100 is Excel's win/loss sparkline type.
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkColumnStacked100, SourceData:=SparklineAddress)
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("$B$" & LastRowC1Row & ":" & "$B$" & lastRowC2Row).SparklineGroups.Add(Type:=Excel.XlSparkType.xlSparkColumnStacked100, SourceData:=SourceRange.Address)
                     End If
                     ' Item(1) is the group on the selected cells. If Add threw, the styling is
                     ' skipped by this Try.
@@ -503,6 +512,7 @@ Partial Public Class Frm_Sparklines
                         If GlobalVariable1.cDs.Tables(0).Rows.Count = 0 Then
                             EndProgressBar()
                             MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Me.Close()
                             Exit Sub
                         End If
                         .DataGridView1.DoubleBuffered(True)
@@ -539,6 +549,7 @@ Partial Public Class Frm_Sparklines
                                     End With
                                     EndProgressBar()
                                 Else
+                                    Me.Close()
                                     Exit Sub
                                 End If
                             Else
@@ -587,7 +598,7 @@ Partial Public Class Frm_Sparklines
                         Dim Rgn As Excel.Range
                         Rgn = Globals.ThisAddIn.Application.ActiveSheet.Range(FirstCol & "1" & ":" & SecondCol & "13")
                         Dim objChartObj As Excel.ChartObject
-                        objChartObj = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                        objChartObj = Globals.ThisAddIn.Application.ActiveChart.Parent
                         With objChartObj
                             .Top = Rgn(1).Top
                             .Left = Rgn(1).Left
@@ -601,7 +612,7 @@ Partial Public Class Frm_Sparklines
                         ' the data, 14 rows tall.
                         Rgn = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & LstRow + 2 & ":" & "G" & LstRow + 15)
                         Dim objChartObj As Excel.ChartObject
-                        objChartObj = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                        objChartObj = Globals.ThisAddIn.Application.ActiveChart.Parent
                         With objChartObj
                             .Top = Rgn(1).Top
                             .Left = Rgn(1).Left
