@@ -126,15 +126,15 @@ Partial Public Class Frm_Sparklines
                 creditCol = cmb_CreditColumn.SelectedItem.ToString
                 For j = 1 To column
                     ' The header match ignores case and takes the first hit. An empty header cell
-                    ' throws here and ends the merge through the outer Catch without saving.
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(debitCol) Then
+                    ' reads as "" and is passed over.
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(debitCol) Then
                         d_n = j
                         Exit For
                     End If
                 Next
                 'Put the credit column number found
                 For j = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(creditCol) Then
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(creditCol) Then
                         c_n = j
                         Exit For
                     End If
@@ -142,21 +142,21 @@ Partial Public Class Frm_Sparklines
 
                 'DP_Cr, Debit or Credit As selected by the user in case of opposite column, add the total column.
                 For i = 2 To row
-                    ' Amounts are held as Integer, so cells are rounded on read (12.5 becomes 12)
+                    ' Amounts are held as Double, so decimals are kept on read (12.5 stays 12.5)
                     ' and an empty cell reads as 0. Text that is not a number throws outside the
                     ' inner Try and ends the whole loop without saving.
-                    Dim dr, cr As Integer
+                    Dim dr, cr As Double
                     dr = Globals.ThisAddIn.Application.Cells(i, d_n).value
                     cr = Globals.ThisAddIn.Application.Cells(i, c_n).value
                     Try
                         'MinusCol is Debit so OtherCol is Credit
                         If Rb_minusdebit.Checked = True Then
-                            ' With dr 100, cr 40 this writes 60; dr 0, cr 40 writes 40; dr 100, cr
+                            ' With dr 100, cr 40 this writes -60; dr 0, cr 40 writes 40; dr 100, cr
                             ' 0 writes "-100", which Excel stores as -100. Both zero writes 0.
                             If dr <> 0 And cr <> 0 Then
-                                ' An overflow here is swallowed by the inner Catch and leaves that
+                                ' An error here is swallowed by the inner Catch and leaves that
                                 ' row's total cell as it was.
-                                Dim dr_cr_total As Integer = dr - cr
+                                Dim dr_cr_total As Double = cr - dr
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = dr_cr_total
                             ElseIf dr = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = cr
@@ -168,10 +168,10 @@ Partial Public Class Frm_Sparklines
                                 End If
                             End If
                         ElseIf Rb_minuscredit.Checked = True Then 'MinusCol is Credit so OtherCol is Debit
-                            ' Same rules with the roles swapped: cr 40, dr 100 writes -60; cr 0,
+                            ' Same rules with the roles swapped: cr 40, dr 100 writes 60; cr 0,
                             ' dr 100 writes 100; cr 40, dr 0 writes -40.
                             If cr <> 0 And dr <> 0 Then
-                                Dim cr_dr_total As Integer = cr - dr
+                                Dim cr_dr_total As Double = dr - cr
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = cr_dr_total
                             ElseIf cr = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = dr
@@ -193,7 +193,7 @@ Partial Public Class Frm_Sparklines
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 Me.Close()
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             Me.Close()
         End If
