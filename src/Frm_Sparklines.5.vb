@@ -24,6 +24,7 @@ Partial Public Class Frm_Sparklines
         T_Range = txt_selectRange.Text
         rngtemp = CType(Globals.ThisAddIn.Application.ActiveSheet.Range(T_Range), Excel.Range)
         Dim nColumns As Integer = rngtemp.Columns.Count
+        Dim startCol As Integer = rngtemp.Column
         Dim colCounter As Integer = 0
         Dim remainder As Integer
         ' Columns are handled as debit/credit pairs, so an odd count is rejected before anything
@@ -35,6 +36,8 @@ Partial Public Class Frm_Sparklines
 
         Else
             MessageBox.Show("Selected range columns are not even number.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ActiveSheet.Delete()
+            Globals.ThisAddIn.Application.Sheets(t_name2).Activate()
             Return
         End If
 
@@ -57,16 +60,16 @@ Partial Public Class Frm_Sparklines
 
         'Combina each two columns and create row count column
         For i As Integer = 1 To TotColCnt
-            ' Asc reads only the first character, so the pairs are stepped one letter at a time
-            ' from that letter.
-            ColLetter = Chr(Asc(ColLetter))
+            ' The pair letters are built from the range's first column number, so two-letter
+            ' columns are handled too.
+            ColLetter = ColName(startCol + (i - 1) * 2)
 
             debitCol1 = Globals.ThisAddIn.Application.Range(ColLetter & "1").Value
-            ColLatter1 = Chr(Asc(ColLetter) + 1)
+            ColLatter1 = ColName(startCol + (i - 1) * 2 + 1)
             creditCol1 = Globals.ThisAddIn.Application.Range(ColLatter1 & "1").Value
             Combine_Multiple_Column()
             ' This moves two letters on to the next pair: A/B, then C/D.
-            ColLetter = Chr(Asc(ColLatter1) + 1)
+            ColLetter = ColName(startCol + i * 2)
 
         Next
         'Delete those single columns
@@ -96,6 +99,15 @@ Partial Public Class Frm_Sparklines
             End If
         Next
         Return temp
+    End Function
+
+    Private Shared Function ColName(ByVal colNum As Integer) As String
+        Dim name As String = ""
+        While colNum > 0
+            name = Chr(65 + (colNum - 1) Mod 26) & name
+            colNum = (colNum - 1) \ 26
+        End While
+        Return name
     End Function
     'delete column if any column has 0 population
     Private Sub TL_DeleteColumn()
