@@ -54,8 +54,8 @@ Partial Class Frm_Sparklines
     Friend WithEvents Grp_Combine_MultipleCol As System.Windows.Forms.GroupBox
     Friend WithEvents Rb_minuscredit1 As System.Windows.Forms.RadioButton
     Friend WithEvents Rb_minusdebit1 As System.Windows.Forms.RadioButton
-    Friend WithEvents Chk_CombineMultipleDrCr As RadioButton
-    Friend WithEvents rad_OptionCombine As RadioButton
+    Friend WithEvents Chk_CombineMultipleDrCr As CheckBox
+    Friend WithEvents rad_OptionCombine As CheckBox
     Friend WithEvents Chk_Variances As CheckBox
     Friend WithEvents Chk_Count_Occurrence As CheckBox
     Friend WithEvents Chk_MVF As CheckBox

@@ -12,9 +12,9 @@ Partial Class Frm_Sparklines
         Me.Input = New System.Windows.Forms.TabPage()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.rb_PriDescending = New System.Windows.Forms.RadioButton()
-        Me.Chk_CombineMultipleDrCr = New System.Windows.Forms.RadioButton()
+        Me.Chk_CombineMultipleDrCr = New System.Windows.Forms.CheckBox()
         Me.rb_PriAscending = New System.Windows.Forms.RadioButton()
-        Me.rad_OptionCombine = New System.Windows.Forms.RadioButton()
+        Me.rad_OptionCombine = New System.Windows.Forms.CheckBox()
         Me.cb_BaseColumn = New System.Windows.Forms.ComboBox()
         Me.Grp_Combine_MultipleCol = New System.Windows.Forms.GroupBox()
         Me.Rb_minuscredit1 = New System.Windows.Forms.RadioButton()
@@ -123,9 +123,7 @@ Partial Class Frm_Sparklines
         Me.Input.AccessibleName = "tabCtrlNumericStratIndex"
         Me.Input.BackColor = System.Drawing.SystemColors.Control
         Me.Input.Controls.Add(Me.Label5)
-        Me.Input.Controls.Add(Me.rb_PriDescending)
         Me.Input.Controls.Add(Me.Chk_CombineMultipleDrCr)
-        Me.Input.Controls.Add(Me.rb_PriAscending)
         Me.Input.Controls.Add(Me.rad_OptionCombine)
         Me.Input.Controls.Add(Me.cb_BaseColumn)
         Me.Input.Controls.Add(Me.Grp_Combine_MultipleCol)
@@ -156,7 +154,7 @@ Partial Class Frm_Sparklines
         'rb_PriDescending
         '
         Me.rb_PriDescending.AutoSize = True
-        Me.rb_PriDescending.Location = New System.Drawing.Point(387, 66)
+        Me.rb_PriDescending.Location = New System.Drawing.Point(362, 55)
         Me.rb_PriDescending.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
         Me.rb_PriDescending.Name = "rb_PriDescending"
         Me.rb_PriDescending.Size = New System.Drawing.Size(101, 20)
@@ -179,7 +177,7 @@ Partial Class Frm_Sparklines
         '
         Me.rb_PriAscending.AutoSize = True
         Me.rb_PriAscending.Checked = True
-        Me.rb_PriAscending.Location = New System.Drawing.Point(241, 66)
+        Me.rb_PriAscending.Location = New System.Drawing.Point(216, 55)
         Me.rb_PriAscending.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
         Me.rb_PriAscending.Name = "rb_PriAscending"
         Me.rb_PriAscending.Size = New System.Drawing.Size(92, 20)
@@ -259,6 +257,8 @@ Partial Class Frm_Sparklines
         '
         'GroupBox1
         '
+        Me.GroupBox1.Controls.Add(Me.rb_PriDescending)
+        Me.GroupBox1.Controls.Add(Me.rb_PriAscending)
         Me.GroupBox1.Controls.Add(Me.Label3)
         Me.GroupBox1.Location = New System.Drawing.Point(25, 11)
         Me.GroupBox1.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
