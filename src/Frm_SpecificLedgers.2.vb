@@ -15,7 +15,7 @@ Partial Public Class Frm_SpecificLedgers
             lst.Clear()
 
             DB_Ledgers_Status = "All"
-            If Chk_PrimaryGroup.Checked Then
+            If Chk_PrimaryGroup.Checked AndAlso Cb_PrimaryGroupList.SelectedItem IsNot Nothing Then
 
                 DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
 
@@ -75,6 +75,7 @@ Partial Public Class Frm_SpecificLedgers
         Next
 
 
+        Dim cn
         Try
             Dim Fields As String = Nothing
             Dim Table As String = Nothing
@@ -92,7 +93,6 @@ Partial Public Class Frm_SpecificLedgers
             Filter = Filter.TrimEnd
 
             Dim rs
-            Dim cn
 
             Dim QT As Microsoft.Office.Interop.Excel.QueryTable
 
@@ -159,7 +159,7 @@ Partial Public Class Frm_SpecificLedgers
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -249,7 +249,7 @@ Partial Public Class Frm_SpecificLedgers
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                Globals.ThisAddIn.Application.Sheets("Groups").Select
+                TempSheet.Select()
                 ' Alerts are off, so Excel deletes the temporary sheet without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
@@ -271,6 +271,10 @@ Partial Public Class Frm_SpecificLedgers
 
             EndProgressBar()
 
+        Finally
+            If cn IsNot Nothing AndAlso cn.State = 1 Then cn.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
         EndProgressBar()
