@@ -52,6 +52,7 @@ Partial Public Class Frm_SpecificLedgers
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If TallyObj IsNot Nothing Then TallyObj.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -65,7 +66,7 @@ Partial Public Class Frm_SpecificLedgers
             Dim objQueryTable As QueryTable
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim StagingSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If the rename fails, for example because a "Groups" sheet already exists, the
                 ' error is ignored and the new sheet keeps its default name.
@@ -74,9 +75,14 @@ Partial Public Class Frm_SpecificLedgers
             End Try
             ' The recordset is written to the new sheet at A1, with a header row and then one
             ' group name per row.
-            objQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            objQueryTable.Refresh()
+            Try
+                objQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                objQueryTable.Refresh()
+            Catch
+                TallyObj.Close()
+                Throw
+            End Try
 
             TallyObj.Close()
             TallyObj = Nothing
@@ -127,15 +133,17 @@ Partial Public Class Frm_SpecificLedgers
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                StagingSheet.Select()
                 ' Deletes the staging sheet. DisplayAlerts is False, so Excel asks for no
                 ' confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                StagingSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("Unable to load the group list. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             EndProgressBar()
