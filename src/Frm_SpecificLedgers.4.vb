@@ -23,6 +23,8 @@ Partial Public Class Frm_SpecificLedgers
         lst.Clear()
         MySource.Clear()
         Cbo_LedgerName.Items.Add("--Please Select Ledger Name--")
+        Dim ODBCConnection As Object = Nothing
+        Dim ODBCRecordSet As Object = Nothing
         Try
             Dim Temp As String = Nothing
             Dim Group As String = Nothing
@@ -32,8 +34,6 @@ Partial Public Class Frm_SpecificLedgers
             Dim LedgerName As String = "$Name as [Name]"
             ListOfLedgers = "ListofAllLedgers"
             Dim Query As Microsoft.Office.Interop.Excel.QueryTable
-            Dim ODBCConnection As Object = Nothing
-            Dim ODBCRecordSet As Object = Nothing
             Dim l As Integer
             Try
                 ' A 32-bit process can only use a 32-bit ODBC driver and a 64-bit process only a
@@ -49,6 +49,8 @@ Partial Public Class Frm_SpecificLedgers
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             l = 1
@@ -85,6 +87,8 @@ Partial Public Class Frm_SpecificLedgers
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Try
@@ -95,7 +99,7 @@ Partial Public Class Frm_SpecificLedgers
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
             Catch ex As Exception
@@ -168,9 +172,9 @@ Err_Ledger:
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                ' The scratch sheet is found by the name set above and deleted with alerts off, so
+                ' The scratch sheet added above is selected and deleted with alerts off, so
                 ' no confirmation prompt appears.
-                Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 EndProgressBar()
@@ -183,6 +187,12 @@ Err_Ledger:
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Try
+                If ODBCRecordSet IsNot Nothing AndAlso ODBCRecordSet.State = 1 Then ODBCRecordSet.Close()
+                If ODBCConnection IsNot Nothing AndAlso ODBCConnection.State = 1 Then ODBCConnection.Close()
+            Catch ex As Exception
+            End Try
         End Try
 
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -235,7 +245,7 @@ Err_Ledger:
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Exit Sub
+            GoTo exiterr
         End Try
 
         Try
@@ -312,11 +322,11 @@ Err_Ledger:
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            Exit Sub
+            GoTo exiterr
         End Try
+exiterr:
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
-exiterr:
     End Sub
 
     Private Sub Cbo_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cbo_LedgerName.SelectedIndexChanged
