@@ -19,6 +19,7 @@ Partial Public Class Frm_SpecificLedgers
         Else
             STartProgressBar()
         Chk_Containing.Items.Clear()
+        Dim tempSheet As Object = Nothing
         Try
             Dim Contains As String = Nothing
             Dim ContainsAs As String = Nothing
@@ -44,6 +45,8 @@ Partial Public Class Frm_SpecificLedgers
                     command = CreateObject("ADODB.Connection") : command.Open("DSN=TallyODBC_9000;") 'ODBC 32-bit
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -54,6 +57,8 @@ Partial Public Class Frm_SpecificLedgers
                     command = CreateObject("ADODB.Connection") : command.Open("DSN=TallyODBC64_9000;") 'ODBC 64-bit
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -92,6 +97,14 @@ Partial Public Class Frm_SpecificLedgers
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If command IsNot Nothing Then
+                    Try
+                        command.close()
+                    Catch
+                    End Try
+                End If
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End Try
@@ -100,7 +113,7 @@ Partial Public Class Frm_SpecificLedgers
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            tempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If the rename fails, the error is ignored and the sheet keeps its default name.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
@@ -167,20 +180,37 @@ Partial Public Class Frm_SpecificLedgers
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 ' The temporary sheet is removed once its names are in the list. DisplayAlerts is
                 ' off so Excel does not ask to confirm the delete.
-                Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                tempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                tempSheet = Nothing
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
                 EndProgressBar()
+                If tempSheet IsNot Nothing Then
+                    Try
+                        tempSheet.Delete()
+                    Catch
+                    End Try
+                End If
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("Ledger list could not be loaded.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If tempSheet IsNot Nothing Then
+                Try
+                    tempSheet.Delete()
+                Catch
+                End Try
+            End If
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show("Ledger list could not be loaded.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
