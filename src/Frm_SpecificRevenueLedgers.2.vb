@@ -59,6 +59,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             End If
             Dim _Frm_SelectLedgerBasedOnParent As New Frm_SelectLedgerBasedOnParent()
             _Frm_SelectLedgerBasedOnParent.ShowDialog()
+            _Frm_SelectLedgerBasedOnParent.Dispose()
 
             ' When the dialog leaves Close_LoadingBox as "Close", the ledger lists stay empty and
             ' only the panel visibility changes.
@@ -92,6 +93,8 @@ Partial Public Class Frm_SpecificRevenueLedgers
             filterCon = filterCon & "$Parent = '" & filterPriGrp.Replace("'", "''") & "' Or "
 
         Next
+        Dim conn As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim test_1, Tblname As String
             test_1 = "$Name as [Name]"
@@ -104,9 +107,6 @@ Partial Public Class Frm_SpecificRevenueLedgers
             filterCon = filterCon.TrimEnd("O"c)
             filterCon = filterCon.TrimEnd(" "c)
             Dim conExcel As Excel.QueryTable
-
-            Dim conn As Object = Nothing
-            Dim rs As Object = Nothing
 
             Try
                 ' The DSN must match the bitness of the Excel process: a 4-byte IntPtr means
@@ -144,7 +144,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()    ' add a new worksheet
+            Dim tempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()    ' add a new worksheet
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"   ' name the worksheet
             Catch
@@ -223,18 +223,38 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 ' Alerts are off so that deleting the temporary "Groups" sheet does not show
                 ' Excel's confirmation prompt.
-                Globals.ThisAddIn.Application.Sheets("Groups").Select
-                Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
+                tempSheet.Delete()
+                tempSheet = Nothing
                 GlobalVariable1.EndProgressBar()
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If tempSheet IsNot Nothing Then
+                    Try
+                        tempSheet.Delete()
+                    Catch
+                    End Try
+                End If
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Try
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            Catch
+            End Try
+            Try
+                If conn IsNot Nothing AndAlso conn.State <> 0 Then conn.Close()
+            Catch
+            End Try
+            rs = Nothing
+            conn = Nothing
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
         GlobalVariable1.EndProgressBar()
     End Sub
