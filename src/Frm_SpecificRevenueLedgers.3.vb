@@ -41,13 +41,13 @@ Partial Public Class Frm_SpecificRevenueLedgers
         MySource1.Clear()
         Cbo_LedgerName.Items.Add("--Please Select Ledger Name--")
 
+        Dim oCon As Object = Nothing
         Try
 
             Dim cmd As String = Nothing
             Dim cmd1 As String = Nothing
             Dim cmd2 As String = Nothing
             Dim qry As Excel.QueryTable
-            Dim oCon As Object = Nothing
             Dim oRs As Object = Nothing
             Dim flg As Integer
 
@@ -65,6 +65,8 @@ Partial Public Class Frm_SpecificRevenueLedgers
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -99,8 +101,11 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 End Try
 
             Catch ex As Exception
+                If oCon IsNot Nothing Then oCon.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -113,7 +118,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             Globals.ThisAddIn.Application.ScreenUpdating = False
 
             ' Sheets.Add makes the new sheet active, and the later steps work on the active sheet.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim stgSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             ' If a sheet named "Groups" already exists, the rename fails and the new sheet keeps
             ' its default name.
@@ -219,7 +224,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 ' DisplayAlerts is off, so Excel deletes the staging sheet without asking for
                 ' confirmation.
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                stgSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 EndProgressBar()
@@ -231,7 +236,9 @@ Partial Public Class Frm_SpecificRevenueLedgers
 
             EndProgressBar()
         Catch ex As Exception
+            If oCon IsNot Nothing Then oCon.Close()
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
 
@@ -260,7 +267,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
     Private Sub EmpRow()
 
         Try
-            Dim number As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim number As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             Dim emptyrow As Long
             ' Rows are walked bottom-up so a deletion does not shift rows that are still to be
             ' checked.
