@@ -91,6 +91,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    objConn.Close()
                     Exit Sub
 
                 End Try
@@ -100,7 +101,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 End Try
                 ' Results pass through a temporary worksheet and the clipboard. That sheet is
                 ' deleted again at the end.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim tmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -112,6 +113,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 Parentxl1.Refresh()
                 ' The connection is closed only after Refresh, because the QueryTable reads the
                 ' recordset during Refresh.
+                objRs.Close()
                 objConn.Close()
                 objConn = Nothing
 
@@ -158,7 +160,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     ' Alerts are turned off again so that deleting the sheet asks for no
                     ' confirmation.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    tmpSheet.Select()
 
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -166,8 +168,13 @@ Partial Public Class Frm_SpecificRevenueLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Try
+                        tmpSheet.Delete()
+                    Catch
+                    End Try
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 EndProgressBar()
             Catch ex As Exception
