@@ -49,8 +49,8 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 ' ="A" OR $Name ="B" OR ` becomes `$Name ="A" OR $Name ="B" `. Each TrimEnd
                 ' removes every trailing copy of its character, which is harmless here because the
                 ' clause then ends in a closing quote. With nothing checked, whereClause is still
-                ' Nothing and TrimEnd throws. The outer Catch then skips to the column move at the
-                ' end, with no new sheet and no message.
+                ' Nothing and TrimEnd throws. The outer Catch then reports the error and leaves the
+                ' method, with no new sheet.
                 whereClause = whereClause.TrimEnd(" "c)
                 whereClause = whereClause.TrimEnd("R"c)
                 whereClause = whereClause.TrimEnd("O"c)
@@ -79,11 +79,12 @@ Partial Public Class Frm_SpecificRevenueLedgers
 
                 Catch ex As Exception
                     ' Any failure to open is reported with the same message as a failed query.
-                    ' ScreenUpdating is restored here because Exit Sub skips the restore at the
-                    ' end of the method.
+                    ' Screen updating and alerts are restored here because Exit Sub skips the
+                    ' restore at the end of the method.
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -103,9 +104,11 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    connection.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -142,13 +145,14 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 queryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
                 GlobalVariable1.cDs = New DataSet
-                queryTable.Refresh()
-
-
-                ' The connection is closed only after Refresh, which reads the rows from the
-                ' recordset opened on it.
-                connection.Close()
-                connection = Nothing
+                Try
+                    queryTable.Refresh()
+                Finally
+                    ' The connection is closed only after Refresh, which reads the rows from the
+                    ' recordset opened on it.
+                    connection.Close()
+                    connection = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -739,13 +743,16 @@ Partial Public Class Frm_SpecificRevenueLedgers
             End If
             Globals.ThisAddIn.Application.Cells(1, 1).Select()
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            Exit Sub
         End Try
         Try
             ' Primary_Group is in G only when both balance pairs are kept. With one pair deleted
-            ' it sits in E, and with both deleted in C. This step runs even when the main block
-            ' failed, on whatever sheet is active.
-            Globals.ThisAddIn.Application.Columns("G:G").Select()
+            ' it sits in E, and with both deleted in C. The column is found by its header, and
+            ' this step is skipped when the main block failed.
+            Globals.ThisAddIn.Application.ActiveSheet.Rows(1).Find(What:="Primary_Group", LookAt:=XlLookAt.xlWhole).EntireColumn.Select()
             Globals.ThisAddIn.Application.Selection.Cut()
             Globals.ThisAddIn.Application.Columns("C:C").Select()
             Globals.ThisAddIn.Application.Selection.Insert(Shift:=XlDirection.xlToRight)
