@@ -73,6 +73,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             ' "$Parent = 'A' Or $Parent = 'B' Or ".
             lstr &= "$Parent = '" & TmpStrLst.Replace("'", "''") & "' Or "
         Next
+        Dim odbcConn, rs As Object
         Try
 
             Dim fields, table As String
@@ -86,7 +87,6 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             lstr = lstr.TrimEnd(" ")
 
             Dim qt As Excel.QueryTable
-            Dim odbcConn, rs As Object
             Try
                 ' The DSN must match the process bitness: 4-byte pointers use the 32-bit DSN,
                 ' 8-byte pointers the 64-bit one.
@@ -130,7 +130,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             With Globals.ThisAddIn.Application
                 .ScreenUpdating = False
             End With
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim GrpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.name = "Groups"
@@ -213,8 +213,8 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                ' The sheet is deleted by name, so this relies on the earlier rename to "Groups".
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                ' The sheet added above is deleted through its reference.
+                GrpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 GlobalVariable1.EndProgressBar()
@@ -226,6 +226,11 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If odbcConn IsNot Nothing AndAlso odbcConn.State <> 0 Then odbcConn.Close()
         End Try
         GlobalVariable1.EndProgressBar()
     End Sub
