@@ -42,6 +42,8 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 End If
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -80,7 +82,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 End Try
 
             Catch ex As Exception
+                objConnection.Close()
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -91,15 +96,16 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             End Try
 
+            Dim tmpSheet As Excel.Worksheet = Nothing
             With Globals.ThisAddIn.Application
                 .DisplayAlerts = False
                 .ScreenUpdating = False
-                .ActiveWorkbook.Sheets.Add()
+                tmpSheet = CType(.ActiveWorkbook.Sheets.Add(), Excel.Worksheet)
             End With
 
             Try
-                ' The sheet has to be named "Groups" because it is later found and deleted by that
-                ' name.
+                ' The sheet is named "Groups"; it is later deleted through the reference kept
+                ' when it was added.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
             Catch ex As Exception
 
@@ -114,6 +120,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             qt.Refresh()
             objRecordSet.Close()
             objRecordSet = Nothing
+            objConnection.Close()
 
             Try
                 With Globals.ThisAddIn.Application
@@ -173,13 +180,20 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     End Try
 
                     .DisplayAlerts = False
-                    .Sheets("Groups").Select()
+                    tmpSheet.Select()
                     ' DisplayAlerts is False so the delete runs without a confirmation prompt.
                     .ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 End With
             Catch ex As Exception
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    If tmpSheet IsNot Nothing Then tmpSheet.Delete()
+                Catch exDel As Exception
+
+                End Try
                 EndProgressBar()
+                MessageBox.Show("The ledger list could not be loaded completely. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
