@@ -13,6 +13,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
         If Trim(Txt_Containing.Text) = "" Then
             EndProgressBar()
+            With Globals.ThisAddIn.Application
+                .ScreenUpdating = True
+                .DisplayAlerts = True
+            End With
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -38,6 +42,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 End If
             Catch ex As Exception
                 EndProgressBar()
+                With Globals.ThisAddIn.Application
+                    .ScreenUpdating = True
+                    .DisplayAlerts = True
+                End With
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -54,12 +62,12 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     SelectedItem = Cb_PrimaryGroupList.SelectedItem.ToString()
                     If SelectedItem = "All" Then
 
-                        rs.Open("Select " & SelectedFields1 & " from  " & Tbl1 & " where $Name Contains '" & ContainsLedger & "'", CN1, 1, 3)
+                        rs.Open("Select " & SelectedFields1 & " from  " & Tbl1 & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'", CN1, 1, 3)
                     Else
-                        rs.Open("Select " & SelectedFields1 & " From " & Tbl1 & " Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & SelectedItem & "'", CN1, 1, 3)
+                        rs.Open("Select " & SelectedFields1 & " From " & Tbl1 & " Where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $_PrimaryGroup = '" & SelectedItem & "'", CN1, 1, 3)
                     End If
                 Else
-                    rs.Open("Select " & SelectedFields1 & " from  " & Tbl1 & " where $Name Contains '" & ContainsLedger & "'", CN1, 1, 3)
+                    rs.Open("Select " & SelectedFields1 & " from  " & Tbl1 & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'", CN1, 1, 3)
                 End If
                 Try
                     HttpReplace()
@@ -69,6 +77,11 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             Catch ex As Exception
                 EndProgressBar()
+                With Globals.ThisAddIn.Application
+                    .ScreenUpdating = True
+                    .DisplayAlerts = True
+                End With
+                If CN1 IsNot Nothing Then CN1.Close()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -91,6 +104,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 QT = .Worksheets(.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=.Worksheets(.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
                 QT.Refresh()
+                rs.Close()
                 CN1.Close()
                 CN1 = Nothing
 
