@@ -24,6 +24,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
         ' handler.
         ThisAddIn.Application.DisplayAlerts = False
         ThisAddIn.Application.ScreenUpdating = False
+        Dim LSheetAdded As Boolean = False
         Try
             Dim LQuery As String = Nothing
             Dim LCriteria As String = Nothing
@@ -73,6 +74,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -95,7 +97,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    oConnection.Close()
+                    oConnection = Nothing
                     Exit Sub
                 End Try
                 ' Errors from HttpReplace are ignored at every call so the import continues.
@@ -107,6 +112,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 ' Sheets.Add makes the new sheet active. Every later ActiveSheet, Cells and
                 ' Selection call relies on it staying active.
                 ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                LSheetAdded = True
                 Try
                     ' Sheet names must be unique in a workbook, so a repeated run clashes and
                     ' falls back to a millisecond suffix, e.g. Exp_Led_Parent_437. That fallback
@@ -276,6 +282,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -295,7 +302,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    oConnection.Close()
+                    oConnection = Nothing
                     Exit Sub
                 End Try
                 Try
@@ -304,6 +314,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
                 End Try
                 ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                LSheetAdded = True
                 Try
                     ThisAddIn.Application.ActiveSheet.Name = "Exp_Ledger"
                 Catch
@@ -437,6 +448,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -456,7 +468,10 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     HttpReplace()
                     EndProgressBar()
                     ThisAddIn.Application.ScreenUpdating = True
+                    ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    oConnection.Close()
+                    oConnection = Nothing
                     Exit Sub
                 End Try
                 Try
@@ -465,6 +480,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
                 End Try
                 ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                LSheetAdded = True
                 Try
                     ThisAddIn.Application.ActiveSheet.Name = "Exp_Led_Contains"
                 Catch
@@ -617,17 +633,27 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             End If
             ThisAddIn.Application.Cells(1, 1).Select
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             ' With both balance pairs kept, G holds Primary_Group, and cutting it into C places it
             ' right after Parent. This moves the four balance columns to D:G along with their
-            ' formatting. It runs even when the main Try above ended early.
-            ThisAddIn.Application.Columns("G:G").Select
-            ThisAddIn.Application.Selection.Cut()
-            ThisAddIn.Application.Columns("C:C").Select
-            ThisAddIn.Application.Selection.Insert(Shift:=XlDirection.xlToRight)
-            ThisAddIn.Application.Range("A2").Select()
+            ' formatting. It runs even when the main Try above ended early, but only once a sheet
+            ' has been added. The column is found by its header, so a removed balance pair does
+            ' not leave it behind.
+            If LSheetAdded Then
+                Dim LGroupCol As Integer = 7
+                For col As Integer = 20 To 1 Step -1
+                    If ThisAddIn.Application.ActiveSheet.Cells(1, col).Value = "Primary_Group" Then LGroupCol = col
+                Next
+                If LGroupCol > 3 Then
+                    ThisAddIn.Application.Columns(LGroupCol).Select
+                    ThisAddIn.Application.Selection.Cut()
+                    ThisAddIn.Application.Columns("C:C").Select
+                    ThisAddIn.Application.Selection.Insert(Shift:=XlDirection.xlToRight)
+                End If
+                ThisAddIn.Application.Range("A2").Select()
+            End If
         Catch ex As Exception
 
         End Try
