@@ -160,6 +160,8 @@ Public Class Frm_StaleCheque
             ' the dates do not reach the server.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
         Catch ex As Exception
@@ -218,6 +220,8 @@ Public Class Frm_StaleCheque
             ' both a null and an empty response end the run here without a message.
             If StaleCheque_ActiveRes = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -239,17 +243,17 @@ Public Class Frm_StaleCheque
 
                 doc = New System.Xml.XmlDocument
                 Try
-                    ' This Load only checks that the text parses. If it fails, the UDF tag lines
+                    ' This Load parses the text. If it fails, the UDF tag lines
                     ' are stripped into test_Db.XML and that file is parsed instead. A second
                     ' failure falls to the outer Catch, which shows a warning and ends the run.
-                    ' The DataSet below is still read from the response string itself.
+                    ' The DataSet below is read from whichever document loaded.
                     doc.Load(New System.IO.StringReader(StaleCheque_ActiveRes))
                 Catch ex8 As Exception
                     GetNewXMLFile(StaleCheque_ActiveRes)
                     doc.Load(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")  '<-- reloaded document properly
                 End Try
                 ds = New DataSet
-                ds.ReadXml(New System.IO.StringReader(StaleCheque_ActiveRes))
+                ds.ReadXml(New System.Xml.XmlNodeReader(doc))
                 dt = New DataTable
                 dt = ds.Tables(0)
 
@@ -259,10 +263,10 @@ Public Class Frm_StaleCheque
                 ' 1 or 2 is shorter or missing, the failed cell assignment is swallowed and that
                 ' cell stays blank. If the DataSet has no tables at all, ds.Tables(0) throws and
                 ' the Catch below shows a warning and ends the run.
+                GlobalVariable1.GFName = "StaleCheque_Active"
                 For i = 0 To dt.Rows.Count - 1
-                    ' GFName is set only when at least one row comes back. With no rows it keeps
-                    ' whatever value an earlier run left, and the log entry below records that
-                    ' value.
+                    ' GFName is also set before the loop, so the log entry below records this
+                    ' function even when no rows come back.
                     GlobalVariable1.GFName = "StaleCheque_Active"
                     Me.Dgv_Display.Rows.Add()
 
@@ -328,6 +332,11 @@ Public Class Frm_StaleCheque
             End Try
 
             If Me.Dgv_Display.RowCount = 0 Then
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(GlobalVariable1.GFName & ": No records meet the criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             Else
                 ' -------------------------------------
                 ' Create New Sheet
@@ -563,6 +572,8 @@ Public Class Frm_StaleCheque
 
             If StaleCheque1_ActiveRes = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -587,7 +598,7 @@ Public Class Frm_StaleCheque
                     doc.Load(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")  '<-- reloaded document properly
                 End Try
                 ds = New DataSet
-                ds.ReadXml(New System.IO.StringReader(StaleCheque1_ActiveRes))
+                ds.ReadXml(New System.Xml.XmlNodeReader(doc))
                 dt = New DataTable
                 dt = ds.Tables(0)
 
@@ -599,7 +610,7 @@ Public Class Frm_StaleCheque
 
                     Try
                         Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ds.Tables(0).Rows(i)(0)
-                        If Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ds.Tables(0).Rows(i)(0) = "" Then
+                        If Convert.ToString(Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value) = "" Then
                             MessageBox.Show(GlobalVariable1.GFName & ": No Records Exists", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                         End If
@@ -663,6 +674,11 @@ Public Class Frm_StaleCheque
             End Try
 
             If Me.Dgv_Display.RowCount = 0 Then
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show("No records meet the criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             Else
 
                 ' -------------------------------------
@@ -1125,7 +1141,7 @@ Public Class Frm_StaleCheque
 
                     Try
                         Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ds.Tables(0).Rows(i)(0)
-                        If Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ds.Tables(0).Rows(i)(0) = "" Then
+                        If Convert.ToString(Me.Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value) = "" Then
                             MessageBox.Show(GlobalVariable1.GFName & ": No Records Exists", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                         End If
