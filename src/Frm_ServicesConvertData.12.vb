@@ -173,14 +173,12 @@ Partial Public Class Frm_ServicesConvertData
                 Dim SelectedOptionsList As New List(Of String)
                 ' The details field holds column names joined by "*". For example,
                 ' "Date*Narration" checks only the items whose text is exactly "Date" or
-                ' "Narration". Items already checked are never unchecked here.
+                ' "Narration"; every other item is unchecked.
                 For Each s As String In Split(DrDetails, "*")
                     SelectedOptionsList.Add(s)
                 Next
                 For i As Integer = 0 To chkl_AdditionalDetails.Items.Count - 1
-                    If SelectedOptionsList.Contains(chkl_AdditionalDetails.Items(i).ToString) Then
-                        chkl_AdditionalDetails.SetItemChecked(i, True)
-                    End If
+                    chkl_AdditionalDetails.SetItemChecked(i, SelectedOptionsList.Contains(chkl_AdditionalDetails.Items(i).ToString))
                 Next
             End If
 
@@ -354,29 +352,26 @@ Partial Public Class Frm_ServicesConvertData
 
             Try
                 ' CBool accepts "True", "False" or numeric text. Empty or other text throws and
-                ' leaves the box as it was. The box is only ever turned on here, never off.
-                If CBool(AddLed_Dr) Then
-                    Chk_AdditionalLedgers_Dr.Checked = True
-                End If
+                ' leaves the box as it was.
+                Chk_AdditionalLedgers_Dr.Checked = CBool(AddLed_Dr)
             Catch ex As Exception
 
             End Try
             Try
-                If CBool(AddLed_Cr) Then
-                    Chk_AdditionalLedgers_Cr.Checked = True
-                End If
+                Chk_AdditionalLedgers_Cr.Checked = CBool(AddLed_Cr)
             Catch ex As Exception
 
             End Try
             EndPrb()
         Catch ex As Exception
-
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
     Private Sub cb_DrPartyName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_DrPartyName.SelectedIndexChanged
         Try
-            If cb_DrPartyName.SelectedItem.ToString() = "----Select the column----" Or cb_DrPartyName.SelectedItem = Nothing Then
+            If cb_DrPartyName.SelectedItem Is Nothing OrElse cb_DrPartyName.SelectedItem.ToString() = "----Select the column----" Then
                 Chk_AdditionalLedgers_Dr.Visible = False
             Else
                 Chk_AdditionalLedgers_Dr.Visible = True
@@ -489,7 +484,7 @@ Partial Public Class Frm_ServicesConvertData
             Catch ex As Exception
 
             End Try
-            cb_CompanyName.SelectedIndex = 0
+            If cb_CompanyName.Items.Count > 0 Then cb_CompanyName.SelectedIndex = 0
         Else
             ' The off state restores the default voucher type and company text that are shown when
             ' no connection is used.
