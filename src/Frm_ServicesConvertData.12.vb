@@ -194,9 +194,7 @@ Partial Public Class Frm_ServicesConvertData
                     SelectedOptionsList.Add(s)
                 Next
                 For i As Integer = 0 To chkl_DrOrCr.Items.Count - 1
-                    If SelectedOptionsList.Contains(chkl_DrOrCr.Items(i).ToString) Then
-                        chkl_DrOrCr.SetItemChecked(i, True)
-                    End If
+                    chkl_DrOrCr.SetItemChecked(i, SelectedOptionsList.Contains(chkl_DrOrCr.Items(i).ToString))
                 Next
             End If
 
