@@ -74,10 +74,12 @@ Partial Public Class Frm_ServicesConvertData
             ' its earlier items.
             conn.Open()
 
-            Dim adapter As New OdbcDataAdapter(Str_Query, conn)
-            adapter.Fill(dt)
-
-            conn.Close()
+            Try
+                Dim adapter As New OdbcDataAdapter(Str_Query, conn)
+                adapter.Fill(dt)
+            Finally
+                conn.Close()
+            End Try
 
             Cbo_Conect2TallyVchType.Items.Clear()
             For Each row As DataRow In dt.Rows
@@ -87,7 +89,7 @@ Partial Public Class Frm_ServicesConvertData
                 End If
 
                 ' Skip the row if the value in the first column (index 0) is null
-                If row(0) = Nothing Then
+                If IsDBNull(row(0)) OrElse row(0) = Nothing Then
                     Continue For
                 End If
                 Cbo_Conect2TallyVchType.Items.Add(row(0))
@@ -211,6 +213,7 @@ Partial Public Class Frm_ServicesConvertData
         End Try
 
 
+        Dim HelperCol As String = ""
         Try
             Dim str_RoundOf As String = Trim(Txt_RoundOff.Text)
             ' This counts rows in the used range. It equals the last row only when the used range
@@ -227,8 +230,7 @@ Partial Public Class Frm_ServicesConvertData
                         With Globals.ThisAddIn.Application.Selection
                             ' The search covers row 1 only, matching the whole header without
                             ' regard to case. If no header matches, Find returns Nothing, Select
-                            ' throws, and the outer Catch ends the loop for every remaining
-                            ' column.
+                            ' throws, and the outer Catch hands the error to the caller.
                             .Find(What:=CmpCol, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:= _
                             Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:= _
                             Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select()
@@ -243,6 +245,7 @@ Partial Public Class Frm_ServicesConvertData
                             ' through RC[1].
                             .Insert(Shift:=Excel.XlDirection.xlToRight, CopyOrigin:=Excel.XlInsertFormatOrigin.xlFormatFromLeftOrAbove)
                         End With
+                        HelperCol = CurrentAddress
                         Globals.ThisAddIn.Application.Selection.NumberFormat = "General"
 
                         Globals.ThisAddIn.Application.ActiveSheet.Range(CurrentAddress & "1").Select()
@@ -293,6 +296,7 @@ Partial Public Class Frm_ServicesConvertData
 
                         ' Removing the helper column restores the sheet's original layout.
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(CurrentAddress & ":" & CurrentAddress & "").Delete()
+                        HelperCol = ""
 
                     End If
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
@@ -300,7 +304,9 @@ Partial Public Class Frm_ServicesConvertData
 
             Next
         Catch ex As Exception
-
+            ' The helper column is taken out again and the caller tells the user and stops.
+            If HelperCol <> "" Then Globals.ThisAddIn.Application.ActiveSheet.Columns(HelperCol & ":" & HelperCol).Delete()
+            Throw
         End Try
     End Sub
 
