@@ -16,10 +16,9 @@ Partial Public Class Frm_ServicesConvertData
 
 Try
 
-            ' These are counts from UsedRange, not the last row and column numbers. A used range
-            ' of C3:F10 gives 4 columns and 8 rows.
+            ' This is a count from UsedRange, not the last column number. A used range of C3:F10
+            ' gives 4 columns.
             Dim intLastColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
-            Dim intLastRow = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count)
 
             'Validation added
             'Loop here is to store the items from the first row into RowValues list
@@ -48,8 +47,8 @@ Try
             Dim jMult As Integer = GlobalVariable1.ListOfSelectedItems.Count - 1
 
                 For iMult = 0 To jMult
-                    ' The sheet the headers came from is not searched. It is converted with its
-                    ' own measured row and column counts.
+                    ' The sheet the headers came from is not searched. It is converted from its
+                    ' header in row 1.
                     If Not Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSelectedItems(iMult).ToString Then
                         ' Activate must come first, because every ActiveSheet call below reads the
                         ' sheet it makes active.
@@ -98,11 +97,10 @@ Try
 
                     Else
                         If chk_RemoveUnwantedRows.Checked Then
-                            Remove_Empty_Rows_Mulitple(intLastRow)
+                            Remove_Empty_Rows_Mulitple(1)
                         End If
-                        ' This uses the counts taken from the starting sheet before any other
-                        ' sheet was activated.
-                        convertData_Multiple(intLastRow, intLastColumn)
+                        ' The starting sheet's header is row 1, where the headers were read.
+                        convertData_Multiple(1, 1)
                     End If
                 Next
                 ' The grid is filled once, after every selected item has been processed, not once
