@@ -150,6 +150,7 @@ Try
 
                                 'This Loop here searches for the value, the code then calculates where the row is based on the first value
                                 Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+                                If foundCell Is Nothing Then Continue For
 
                                 Dim intLastGColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
                                 Dim iCount1 As Integer = foundCell.Column
@@ -163,6 +164,7 @@ Try
                                             bolChecker = True
                                         Else
                                             bolChecker = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
 
@@ -206,6 +208,7 @@ Try
 
                                 'This Loop here searches for the value, the code then calculates where the row is based on the first value
                                 Dim foundCell As Microsoft.Office.Interop.Excel.Range = mySelection.Find(RowValues(0).ToString, , Microsoft.Office.Interop.Excel.XlFindLookIn.xlValues, Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, , Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext)
+                                If foundCell Is Nothing Then Continue For
 
                                 Dim intLastGColumn = CInt(Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count)
                                 Dim iCount1 As Integer = foundCell.Column
@@ -219,6 +222,7 @@ Try
                                             bolChecker = True
                                         Else
                                             bolChecker = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
 
