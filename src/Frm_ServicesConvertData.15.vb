@@ -278,7 +278,7 @@ End Try
                 HeaderRow123 = rowStartNum
                 iRows = numOfCandidateCols
 
-                numOfRows = .Application.ActiveSheet.UsedRange.Rows.Count
+                numOfRows = .Application.ActiveSheet.UsedRange.Row + .Application.ActiveSheet.UsedRange.Rows.Count - 1
 
                 Dim listValues As New List(Of String)
                 rowStartNum = rowStartNum + 1
