@@ -40,23 +40,23 @@ Partial Public Class Frm_ConvertSalariesData
                         Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
                         Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
                         ' This matches the whole cell value of the first non-empty header label.
-                        ' If no cell matches, Find returns Nothing and FoundCell.Column throws.
-                        ' The outer Catch then ends the whole run without a message.
+                        ' A sheet where no cell matches is passed over.
                         Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                        If FoundCell Is Nothing Then Continue For
 
                         Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                         Dim foundFirstRowIndex As Integer = FoundCell.Column
                         Dim foundFirstRowIndrowex As Integer = FoundCell.Row
                         Dim foundsecondflag As Boolean = False
-                        ' The flag is overwritten for every column it reads. Only the last column
-                        ' whose cell has a value decides whether the sheet is converted, because
-                        ' empty cells throw and leave the flag unchanged.
+                        ' Empty cells throw and leave the flag unchanged; the first filled cell
+                        ' that is not a header clears it and ends the check.
                         For Col2 As Integer = foundFirstRowIndex To pintColCount
                             Try
                                 If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(foundFirstRowIndrowex, Col2).Value.ToString()) Then
                                     foundsecondflag = True
                                 Else
                                     foundsecondflag = False
+                                    Exit For
                                 End If
                             Catch ex As Exception
                             End Try
@@ -121,6 +121,7 @@ Partial Public Class Frm_ConvertSalariesData
                                 Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
                                 Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
                                 Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                If FoundCell Is Nothing Then Continue For
                                 Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim foundFirstRowIndex As Integer = FoundCell.Column
                                 Dim foundFirstRowIndrowex As Integer = FoundCell.Row
@@ -131,6 +132,7 @@ Partial Public Class Frm_ConvertSalariesData
                                             foundsecondflag = True
                                         Else
                                             foundsecondflag = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -166,6 +168,7 @@ Partial Public Class Frm_ConvertSalariesData
                                 Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
                                 Dim tempSearchWorsheet As Excel.Range = CType(LastUsedRow, Excel.Range)
                                 Dim FoundCell As Excel.Range = tempSearchWorsheet.Find(RowValues(0).ToString, , Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, , Excel.XlSearchDirection.xlNext)
+                                If FoundCell Is Nothing Then Continue For
                                 Dim pintColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim foundFirstRowIndex As Integer = FoundCell.Column
                                 Dim foundFirstRowIndrowex As Integer = FoundCell.Row
@@ -176,6 +179,7 @@ Partial Public Class Frm_ConvertSalariesData
                                             foundsecondflag = True
                                         Else
                                             foundsecondflag = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
                                     End Try
