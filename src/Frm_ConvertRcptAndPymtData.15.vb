@@ -41,25 +41,26 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         ' Only column A is searched, from A1 down to the last filled cell above
                         ' row 65536, the row limit of the older .xls format.
                         Dim vRange1 As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
-                        ' Whole-cell match on the first header text. If nothing matches, Find
-                        ' returns Nothing, vRange2.Column throws, and the outer Catch stops all
-                        ' remaining items.
+                        ' Whole-cell match on the first header text. A sheet where nothing matches
+                        ' is passed over.
                         Dim vRange2 As Excel.Range = vRange1.Find(RowValues(0).ToString, System.Reflection.Missing.Value, Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, System.Reflection.Missing.Value, Excel.XlSearchDirection.xlNext, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+                        If vRange2 Is Nothing Then Continue For
                         p31 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                         Dim p31found As Boolean
                         Dim c, r, p41 As Integer
                         c = vRange2.Column
                         r = vRange2.Row
                         p31found = False
-                        ' Each cell overwrites p31found, and empty cells throw before the
-                        ' assignment. The result therefore reflects only the last non-empty cell
-                        ' from the header column to the used column count, not the whole row.
+                        ' Empty cells throw before the assignment; the first filled cell from the
+                        ' header column to the used column count that is not a header clears
+                        ' p31found and ends the check.
                         For p41 = c To p31
                             Try
                                 If RowValues.Contains(Globals.ThisAddIn.Application.ActiveSheet.Cells(r, p41).Value.ToString) Then
                                     p31found = True
                                 Else
                                     p31found = False
+                                    Exit For
                                 End If
                             Catch ex As Exception
                             End Try
@@ -124,6 +125,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
                                 Dim vRange3 As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
                                 Dim vRange4 As Excel.Range = vRange3.Find(RowValues(0).ToString, System.Reflection.Missing.Value, Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, System.Reflection.Missing.Value, Excel.XlSearchDirection.xlNext, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+                                If vRange4 Is Nothing Then Continue For
                                 p31 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim p31found As Boolean
                                 Dim c, r, p41 As Integer
@@ -136,6 +138,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                                             p31found = True
                                         Else
                                             p31found = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -167,6 +170,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(wsName2(p22).ToString).Activate
                                 Dim vRange3 As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))
                                 Dim vRange4 As Excel.Range = vRange3.Find(RowValues(0).ToString, System.Reflection.Missing.Value, Excel.XlFindLookIn.xlValues, Excel.XlLookAt.xlWhole, System.Reflection.Missing.Value, Excel.XlSearchDirection.xlNext, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+                                If vRange4 Is Nothing Then Continue For
                                 p31 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                                 Dim p31found As Boolean
                                 Dim c, r, p41 As Integer
@@ -179,6 +183,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                                             p31found = True
                                         Else
                                             p31found = False
+                                            Exit For
                                         End If
                                     Catch ex As Exception
                                     End Try
