@@ -37,7 +37,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 HeaderRow123 = rowStartNum
                 iRows = numOfCandidateCols
 
-                numOfRows = .Application.ActiveSheet.UsedRange.Rows.Count
+                numOfRows = .Application.ActiveSheet.UsedRange.Row + .Application.ActiveSheet.UsedRange.Rows.Count - 1
 
                 Dim listValues As New List(Of String)
                 rowStartNum = rowStartNum + 1

@@ -132,7 +132,7 @@ Partial Public Class Frm_SalesData
             totalDateRow = startRowNum
             DateRow = totalDateRow
             Dim totalFieldCount As Integer = ColumnCount
-            totalRowCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            totalRowCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
 
             Dim objArray As New List(Of String)
             totalDateRow += 1
