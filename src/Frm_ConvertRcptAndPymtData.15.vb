@@ -117,10 +117,9 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         Catch ex As Exception
                         End Try
                         For p22 = 0 To wsName.Count - 1 Step 1
-                            ' A sheet that is already active here is skipped with no conversion.
-                            ' The matching branch for the workbook that was active at the start
-                            ' converts it with p8 and p7 instead.
-                            If Globals.ThisAddIn.Application.ActiveSheet.Name <> wsName(p22).ToString Then
+                            ' The sheet active on activation is taken at p22 = 0 when it is
+                            ' first, like the others.
+                            If p22 = 0 OrElse Globals.ThisAddIn.Application.ActiveSheet.Name <> wsName(p22).ToString Then
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(wsName(p22).ToString).Activate
 
                                 Dim vRange3 As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))

@@ -114,8 +114,8 @@ Partial Public Class Frm_ConvertSalariesData
                         End Try
                         For io As Integer = 0 To pob.Count - 1
                             ' In another workbook, the sheet that is active when that workbook is
-                            ' activated takes the empty Else branch and is not converted.
-                            If Globals.ThisAddIn.Application.ActiveSheet.Name <> pob(io).ToString() Then
+                            ' activated is taken at io = 0 when it is first, like the others.
+                            If io = 0 OrElse Globals.ThisAddIn.Application.ActiveSheet.Name <> pob(io).ToString() Then
 
                                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(pob(io).ToString).Activate()
                                 Dim LastUsedRow = Globals.ThisAddIn.Application.ActiveSheet.Range("A1", Globals.ThisAddIn.Application.ActiveSheet.Range("A65536").End(Excel.XlDirection.xlUp))

@@ -529,6 +529,67 @@ Public Class ConversionTests
         Assert.True(alerts)
     End Sub
 
+    Private Shared ReadOnly JvHeader As Object() = {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value"}
+
+    ''' <summary>A user's JV sheet "Data" and, after it, sheets of these names whose rows start at the given row.</summary>
+    Private Sub JvWorkbook(ParamArray sheets As Tuple(Of String, Integer, Object()())())
+        UserSheet(host.Excel, JvHeader, {New Date(2023, 5, 9), "JV-1", "Alpha Retail", 1180, "Sales - Local", 1000})
+        Dim wb = host.Excel.ActiveWorkbook
+        For Each s In sheets
+            Dim ws = wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count))
+            ws.Name = s.Item1
+            For r As Integer = 0 To s.Item3.Length - 1
+                For c As Integer = 0 To s.Item3(r).Length - 1
+                    ws.Cells(s.Item2 + r, c + 1).Value = s.Item3(r)(c)
+                Next
+            Next
+        Next
+        wb.Worksheets("Data").Activate()
+    End Sub
+
+    ''' <summary>Converts every sheet of the workbook together (Multiple, all ticked) from the Data sheet, as a user does; gives the grid's voucher numbers.</summary>
+    Private Function VouchersOfAllSheets() As String()
+        Dim vouchers As New List(Of String)
+        host.Run(
+            Sub()
+                OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                    Sub(f)
+                        MapJournal(f)
+                        OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                            Sub(d)
+                                d.chk_SelectAll.Checked = True
+                                d.btn_ok.PerformClick()
+                            End Sub)
+                        DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                        f.btn_FillData.PerformClick()
+                        For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                            vouchers.Add(CStr(r.Cells("VchNumber").Value))
+                        Next
+                        f.Close()
+                    End Sub)
+                host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+            End Sub)
+        Return vouchers.Distinct().ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ServicesJvOfSeveralSheetsGoesOnPastASheetWithoutTheHeaders()
+        Using answers = host.Answering()
+            host.Run(Sub() JvWorkbook(Tuple.Create("Notes", 1, {New Object() {"Checked by"}, New Object() {"Audit team"}}),
+                                      Tuple.Create("Feb", 1, {JvHeader, New Object() {New Date(2023, 2, 3), "JV-2", "Gamma Mart", 590, "Sales - Local", 500}})))
+            Assert.Equal({"JV-1", "JV-2"}, VouchersOfAllSheets())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ServicesJvOfSeveralSheetsTakesTheRowsOfASheetWhoseHeadersAreLowerDown()
+        Using answers = host.Answering()
+            host.Run(Sub() JvWorkbook(Tuple.Create("Feb", 3, {JvHeader, New Object() {New Date(2023, 2, 3), "JV-2", "Gamma Mart", 590, "Sales - Local", 500}}),
+                                      Tuple.Create("Mar", 1, {JvHeader, New Object() {New Date(2023, 3, 3), "JV-3", "Beta Stores", 236, "Sales - Local", 200}})))
+            Assert.Equal({"JV-1", "JV-2", "JV-3"}, VouchersOfAllSheets())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
         Dim lines As New List(Of String)
