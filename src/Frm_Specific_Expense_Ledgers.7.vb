@@ -158,7 +158,8 @@ Partial Public Class Frm_Specific_Expense_Ledgers
         Cb_PrimaryGroupList.Items.Add("--Please Select Pri.Group--")
         Cb_PrimaryGroupList.Items.Add("All")
 
-
+        Dim ActConnection As Object
+        Dim Rs1 As Object
         Try
 
             Dim StrCom1 As String = Nothing
@@ -169,8 +170,6 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             StrCom1 = "$Name as [Name]"
 
             StrCom = "Groups"
-            Dim ActConnection As Object
-            Dim Rs1 As Object
             Dim qt As Excel.QueryTable
             ActConnection = Nothing
             Rs1 = Nothing
@@ -223,7 +222,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' Sheets.Add makes the new sheet active, and every ActiveSheet reference below relies
             ' on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "PrimaryGroup"
             Catch ex As Exception
@@ -308,7 +307,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 ' Alerts stay off so deleting the temporary sheet raises no confirmation prompt.
-                Globals.ThisAddIn.Application.Sheets("PrimaryGroup").Select()
+                TmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -326,9 +325,12 @@ Partial Public Class Frm_Specific_Expense_Ledgers
         Catch ex As Exception
             EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Rs1 IsNot Nothing AndAlso Rs1.State <> 0 Then Rs1.Close()
+            If ActConnection IsNot Nothing AndAlso ActConnection.State <> 0 Then ActConnection.Close()
         End Try
-        Globals.ThisAddIn.Application.ScreenUpdating = True
-        Globals.ThisAddIn.Application.DisplayAlerts = True
 
 
     End Sub
