@@ -92,9 +92,9 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             End Try
             With Globals.ThisAddIn.Application
-                .ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = .ActiveWorkbook.Sheets.Add()
                 Try
-                    ' This sheet is found by this name at the end and deleted.
+                    ' The sheet is deleted at the end through the reference kept when it was added.
                     .ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
 
@@ -157,7 +157,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                     ' Alerts are turned off so that Excel deletes the temporary sheet without
                     ' asking the user to confirm.
                     .DisplayAlerts = False
-                    .Sheets("ContainsLedger").Select()
+                    TmpSheet.Select()
                     .ActiveWindow.SelectedSheets.Delete()
                     .ScreenUpdating = True
                     .DisplayAlerts = True
