@@ -1,4 +1,4 @@
-''' <summary>Query-Masters jobs (Group Config, Revenue Ledgers, Expense Ledgers) run from the ribbon as a user does.</summary>
+''' <summary>Query-Masters jobs (Group Config, Revenue Ledgers, Expense Ledgers, Specific Expense Ledgers) run from the ribbon as a user does.</summary>
 <Collection("Host")>
 Public Class QueryMasters2Tests
     Private ReadOnly host As HostFixture
@@ -8,7 +8,7 @@ Public Class QueryMasters2Tests
     End Sub
 
     ''' <summary>Clicks the ribbon button, lets fill tick the form's boxes and presses OK; returns the sheets added.</summary>
-    Private Function RunJob(Of TForm As Form)(button As Microsoft.Office.Tools.Ribbon.RibbonButton, fill As Action(Of TForm), ok As Func(Of TForm, Button)) As List(Of String)
+    Private Function RunJob(Of TForm As Form)(button As Microsoft.Office.Tools.Ribbon.RibbonButton, fill As Action(Of TForm), ok As Func(Of TForm, Button), Optional messages As Integer = 0) As List(Of String)
         Dim before As List(Of String) = Nothing
         Dim added As List(Of String) = Nothing
         Using answers = host.Answering()
@@ -30,7 +30,7 @@ Public Class QueryMasters2Tests
                     driver.Dispose()
                     added = host.SheetNames().Except(before).ToList()
                 End Sub)
-            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+            Assert.True(answers.Texts.Count = messages, String.Join(" | ", answers.Texts))
         End Using
         Return added
     End Function
@@ -103,5 +103,64 @@ Public Class QueryMasters2Tests
         Dim all = SheetRows(added, "Exp_Led_All")
         Assert.Equal(expected, all.Select(Function(l) CStr(l("LedgerName"))).OrderBy(Function(n) n))
         Assert.DoesNotContain(all, Function(l) {"Sales - Local", "Interest Received", "Job Work Income"}.Contains(CStr(l("LedgerName"))))
+    End Sub
+
+    <Fact>
+    Public Sub SpecificExpenseLedgersKeepTheUsersOwnGroupsSheet()
+        host.Run(Sub()
+                     host.Excel.ActiveWorkbook.Worksheets.Add().Name = "Groups"
+                     host.Excel.ActiveSheet.Range("A1").Value = "Mine"
+                 End Sub)
+        Dim added = RunJob(Of T_CAAT.Frm_Specific_Expense_Ledgers)(host.Ribbon.Mnu_TCAAT_SpecificExpenseLedgers,
+                                                                   Sub(f)
+                                                                       f.Rb_Ledger.Checked = True
+                                                                       f.Chk_SelectAll.Checked = True
+                                                                   End Sub,
+                                                                   Function(f) f.Btn_OK)
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets("Groups")
+                     Assert.Equal("Mine", CStr(ws.Range("A1").Value))
+                     host.Excel.DisplayAlerts = False
+                     ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+        Assert.StartsWith("Exp_Ledger", Assert.Single(added))
+    End Sub
+
+    <Fact>
+    Public Sub SpecificExpenseLedgersWithoutOpeningBalancesPutThePrimaryGroupAfterTheParent()
+        Dim added = RunJob(Of T_CAAT.Frm_Specific_Expense_Ledgers)(host.Ribbon.Mnu_TCAAT_SpecificExpenseLedgers,
+                                                                   Sub(f)
+                                                                       f.Rb_Ledger.Checked = True
+                                                                       f.Chk_SelectAll.Checked = True
+                                                                       f.Chk_ShowOpBal.Checked = False
+                                                                   End Sub,
+                                                                   Function(f) f.Btn_OK)
+        Dim lines = SheetRows(added, "Exp_Ledger")
+        Assert.Equal({"Name", "Parent", "Primary_Group", "Cb_Debit", "Cb_Credit"}, lines(0).Keys)
+        Assert.Equal("Indirect Expenses", CStr(lines.Single(Function(l) CStr(l("Name")) = "Rent")("Primary_Group")))
+    End Sub
+
+    <Fact>
+    Public Sub SpecificExpenseLedgersWithNoLedgerTickedLeaveTheActiveSheetAlone()
+        Dim ws As Object = Nothing
+        host.Run(Sub()
+                     ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     For c = 1 To 7
+                         ws.Cells(1, c).Value = "C" & c
+                     Next
+                 End Sub)
+        Dim added = RunJob(Of T_CAAT.Frm_Specific_Expense_Ledgers)(host.Ribbon.Mnu_TCAAT_SpecificExpenseLedgers,
+                                                                   Sub(f) f.Rb_Ledger.Checked = True,
+                                                                   Function(f) f.Btn_OK, 1)
+        Assert.Empty(added)
+        host.Run(Sub()
+                     For c = 1 To 7
+                         Assert.Equal("C" & c, CStr(ws.Cells(1, c).Value))
+                     Next
+                     host.Excel.DisplayAlerts = False
+                     ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
     End Sub
 End Class
