@@ -109,11 +109,11 @@ Partial Public Class Frm_ConsolidateLedgers
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' Sheets.Add makes the new sheet active. The ActiveSheet references below rely on
                 ' this, so nothing may activate another sheet in between.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
-                    ' At the end the temporary sheet is found by this name and deleted, so no
-                    ' other sheet in the workbook may already use it.
+                    ' At the end the temporary sheet is deleted through the reference kept when it
+                    ' was added, not found by this name.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "PrimaryGroup"
                 Catch ex As Exception
 
@@ -206,9 +206,9 @@ Partial Public Class Frm_ConsolidateLedgers
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    ' The sheet is selected by name and deleted through the window's selected
-                    ' sheets, so it has to be the only sheet selected.
-                    Globals.ThisAddIn.Application.Sheets("PrimaryGroup").Select()
+                    ' The sheet is selected through its reference and deleted through the window's
+                    ' selected sheets, so it has to be the only sheet selected.
+                    TmpSheet.Select()
                     ' With alerts off, Excel deletes the sheet without asking for confirmation.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
@@ -284,7 +284,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "PrimaryGroup"
@@ -356,7 +356,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("PrimaryGroup").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception
@@ -432,7 +432,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "PrimaryGroup"
@@ -502,7 +502,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("PrimaryGroup").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception

@@ -122,10 +122,11 @@ Partial Public Class Frm_ConsolidateLedgers
             Catch ex As Exception
 
             End Try
+            Dim TmpSheet As Object
             With Globals.ThisAddIn.Application
                 .DisplayAlerts = False
                 .ScreenUpdating = False
-                .ActiveWorkbook.Sheets.Add()
+                TmpSheet = .ActiveWorkbook.Sheets.Add()
             End With
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -199,7 +200,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ' DisplayAlerts is False, so the delete runs without Excel's confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
