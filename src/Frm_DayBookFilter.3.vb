@@ -326,10 +326,10 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
-                ' The sheet's name is what the cleanup below uses to find and delete it. A failed
-                ' rename is ignored.
+                ' The cleanup below deletes the sheet through the reference kept when it was
+                ' added. A failed rename is ignored.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
             Catch ex As Exception
 
@@ -369,7 +369,7 @@ Partial Public Class Frm_DayBookFilter
                 For Each word As String In strs
                     Cbo_Group.Items.Add(word)
                 Next
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ' Deleting a sheet normally asks for confirmation. DisplayAlerts, set to False
                 ' above, suppresses that prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
