@@ -341,11 +341,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     ' If the rename fails, the sheet keeps its default name; the delete below
-                    ' looks the sheet up by "Groups".
+                    ' goes through the reference kept when the sheet was added.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
                 End Try
@@ -426,7 +426,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     ' Alerts are off, so deleting the temporary sheet shows no confirmation
                     ' prompt.
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
 

@@ -91,7 +91,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' The added sheet becomes the active one, which the QueryTable and the later
             ' selections rely on.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(, , , )
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(, , , )
             Try
                 ' The rename fails silently if a sheet named "Groups" already exists.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -168,7 +168,7 @@ Jump:
 
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ' DisplayAlerts is False, so Excel deletes the staging sheet without asking.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
