@@ -283,7 +283,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' The new sheet becomes the active sheet, and the QueryTable below is placed at A1
                 ' of whichever sheet is active.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     ' If a sheet named "Groups" already exists, the rename fails and the error is
                     ' ignored.
@@ -350,7 +350,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     Catch ex As Exception
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    TmpSheet.Select()
                     ' The temporary sheet exists only to receive the query result; DisplayAlerts
                     ' is off so Excel deletes it without a confirmation prompt.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -87,7 +87,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -169,7 +169,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ' DisplayAlerts is off, so the temporary sheet is deleted without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
