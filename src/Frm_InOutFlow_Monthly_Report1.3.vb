@@ -301,7 +301,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 				Globals.ThisAddIn.Application.ScreenUpdating = False
 				' The new sheet is only scratch space for the query result and is deleted again
 				' further down.
-				Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+				Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 				Try
 					Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
 				Catch ex As Exception
@@ -385,7 +385,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 					Catch ex As Exception
 					End Try
 					Globals.ThisAddIn.Application.DisplayAlerts = False
-					Globals.ThisAddIn.Application.Sheets("Groups").Select()
+					TmpSheet.Select()
 					' With DisplayAlerts off, Excel deletes the sheet without asking for
 					' confirmation.
 					Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

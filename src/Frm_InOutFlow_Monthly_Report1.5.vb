@@ -105,7 +105,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             End Try
             ThisAddIn.Application.DisplayAlerts = False
             ThisAddIn.Application.ScreenUpdating = False
-            ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If a sheet named "Groups" already exists, the rename fails silently.
                 ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -178,7 +178,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 ThisAddIn.Application.DisplayAlerts = False
                 ' DisplayAlerts is False so that deleting the sheet does not ask for confirmation.
-                ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
             Catch ex As Exception
