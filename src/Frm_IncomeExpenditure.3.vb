@@ -290,11 +290,11 @@ Partial Public Class Frm_IncomeExpenditure
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
 
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     ' If the rename fails, for example because a sheet named "Groups" already
-                    ' exists, the error is ignored. The cleanup further down deletes whichever
-                    ' sheet has that name.
+                    ' exists, the error is ignored. The cleanup further down deletes the added
+                    ' sheet through its reference.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
 
@@ -399,7 +399,7 @@ Partial Public Class Frm_IncomeExpenditure
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select
+                    TmpSheet.Select
                     ' DisplayAlerts is off, so Excel deletes the temporary sheet without asking
                     ' for confirmation.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

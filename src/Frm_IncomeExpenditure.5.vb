@@ -98,7 +98,7 @@ Partial Public Class Frm_IncomeExpenditure
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming fails if a sheet called Groups already exists. The error is ignored and
                 ' the new sheet keeps its default name.
@@ -168,7 +168,7 @@ Partial Public Class Frm_IncomeExpenditure
                 End Try
                 ' Alerts stay off so deleting the temporary sheet raises no confirmation prompt.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").select
+                TmpSheet.select
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
                 EndProgressBar()
             Catch ex As Exception
