@@ -276,7 +276,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' The new sheet becomes the active sheet, and every ActiveSheet and Selection call
                 ' below relies on that.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
                 Catch ex As Exception
@@ -356,7 +356,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                    TmpSheet.Select()
                     ' DisplayAlerts is off, so Excel deletes the temporary sheet without asking
                     ' for confirmation.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -119,7 +119,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' The names are staged on a throwaway sheet. If renaming it to "Groups" fails, the
             ' error is ignored and the sheet keeps Excel's default name.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
             Catch ex As Exception
@@ -197,7 +197,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 ' DisplayAlerts is False, so the staging sheet is deleted without Excel's
                 ' confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
