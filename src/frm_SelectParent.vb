@@ -100,7 +100,7 @@ Public Class frm_SelectParent
 
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
@@ -182,7 +182,7 @@ Public Class frm_SelectParent
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 ' With alerts off, Excel deletes the temporary sheet without asking for
                 ' confirmation.
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
             Catch ex As System.Exception
