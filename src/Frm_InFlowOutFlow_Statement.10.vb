@@ -70,7 +70,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -128,7 +128,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     ' Alerts stay off so deleting the temporary sheet does not ask for
                     ' confirmation.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
