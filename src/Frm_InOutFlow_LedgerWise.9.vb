@@ -83,9 +83,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Catch ex As Exception
                 End Try
 
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()  'Add SHEET
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()  'Add SHEET
                 Try
-                    ' The cleanup below finds this temporary sheet by this name.
+                    ' The cleanup below deletes this temporary sheet through its reference.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger" 'Sheet Name
                 Catch ex As Exception
                 End Try
@@ -154,7 +154,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     ' Alerts are off so that deleting the sheet raises no confirmation prompt.
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
