@@ -99,10 +99,10 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
 
 
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
-                    ' The later delete finds this sheet by its name.
+                    ' The later delete goes through the reference kept when the sheet was added.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
                 End Try
@@ -174,7 +174,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     ' Alerts are off so Excel deletes the sheet without asking for confirmation.
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
