@@ -85,7 +85,7 @@ Partial Public Class Frm_IncomeExpenditure
 
                     End Try
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                     Try
                         ' Excel rejects a sheet name already in use. The error is ignored and the
                         ' sheet keeps its default name.
@@ -162,7 +162,7 @@ Partial Public Class Frm_IncomeExpenditure
                         End Try
 
                         Globals.ThisAddIn.Application.DisplayAlerts = False
-                        Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select
+                        TmpSheet.Select
                         ' DisplayAlerts is False here, so Excel deletes the sheet without asking.
                         Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
@@ -232,7 +232,7 @@ Partial Public Class Frm_IncomeExpenditure
 
                     End Try
 
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                     Catch ex As Exception
@@ -295,7 +295,7 @@ Partial Public Class Frm_IncomeExpenditure
 
                         Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                        Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select
+                        TmpSheet.Select
                         Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                         Globals.ThisAddIn.Application.ScreenUpdating = True
