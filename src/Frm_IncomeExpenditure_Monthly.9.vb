@@ -85,13 +85,14 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 '==================================================================  
 
 
+                Dim TmpSheet As Object
                 With Globals.ThisAddIn.Application.ActiveWorkbook
-                    .Sheets.Add()
+                    TmpSheet = .Sheets.Add()
                 End With
 
                 Try
                     ' Sheets.Add leaves the new sheet active. A failed rename is ignored, and the
-                    ' delete further down looks the sheet up by this name.
+                    ' delete further down goes through the reference kept above.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
                 End Try
@@ -170,7 +171,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     ' Alerts are turned off again just before the delete so Excel does not ask for
                     ' confirmation when the temporary sheet is removed.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select
+                    TmpSheet.Select
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -247,8 +248,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Catch ex As Exception
                 End Try
 
+                Dim TmpSheet As Object
                 With Globals.ThisAddIn.Application.ActiveWorkbook
-                    .Sheets.Add()
+                    TmpSheet = .Sheets.Add()
                 End With
 
                 Try
@@ -316,7 +318,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select
+                    TmpSheet.Select
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
