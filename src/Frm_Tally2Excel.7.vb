@@ -100,7 +100,7 @@ Partial Public Class Frm_Tally2Excel
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch exp As Exception
@@ -174,7 +174,7 @@ Partial Public Class Frm_Tally2Excel
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     ' The temporary sheet is deleted while DisplayAlerts is off, so Excel asks for
                     ' no confirmation.
-                    Globals.ThisAddIn.Application.Sheets("ContainsLedger").Select()
+                    TmpSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
