@@ -813,10 +813,9 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                 ' example, a column headed Freight gives ledgerName1 = Freight.
                 ledgerName1 = cb_CrAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType1 = "headerasledgername"
-                ' In header mode the ledger-name combo is still read. If it has no selection,
-                ' ToString throws after ledgerName1 and LedgerNameType1 are already set, and no
-                ' pair is added. The two lists stay the same length.
-                ColLedger1 = cb_GSTSales.SelectedItem.ToString
+                ' In header mode the ledger-name combo is still read; with no selection it gives
+                ' an empty name and the pair is still added.
+                ColLedger1 = Convert.ToString(cb_GSTSales.SelectedItem)
                 HeadrLedger1 = cb_CrAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger1)
                 SerJv_Cr2.Add(HeadrLedger1)
@@ -848,7 +847,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf chk_IGSTAsLedger.Checked = True Then
                 ledgerName2 = cb_IGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType2 = "headerasledgername"
-                ColLedger2 = cb_IGSTLedger.SelectedItem.ToString
+                ColLedger2 = Convert.ToString(cb_IGSTLedger.SelectedItem)
                 HeadrLedger2 = cb_IGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger2)
                 SerJv_Cr2.Add(HeadrLedger2)
@@ -879,7 +878,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf chk_CGSTasHeader.Checked = True Then
                 ledgerName3 = cb_CGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType3 = "headerasledgername"
-                ColLedger3 = cb_CGSTLedger.SelectedItem.ToString
+                ColLedger3 = Convert.ToString(cb_CGSTLedger.SelectedItem)
                 HeadrLedger3 = cb_CGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger3)
                 SerJv_Cr2.Add(HeadrLedger3)
@@ -910,7 +909,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf chk_SGSTAsLedger.Checked = True Then
                 ledgerName4 = cb_SGSTAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType4 = "headerasledgername"
-                ColLedger4 = cb_SGSTLedger.SelectedItem.ToString
+                ColLedger4 = Convert.ToString(cb_SGSTLedger.SelectedItem)
                 HeadrLedger4 = cb_SGSTAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger4)
                 SerJv_Cr2.Add(HeadrLedger4)
@@ -943,7 +942,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf chk_CessAsHeader.Checked = True Then
                 ledgerName5 = cb_CessAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType5 = "headerasledgername"
-                ColLedger5 = cb_CessLedger.SelectedItem.ToString
+                ColLedger5 = Convert.ToString(cb_CessLedger.SelectedItem)
                 HeadrLedger5 = cb_CessAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger5)
                 SerJv_Cr2.Add(HeadrLedger5)
@@ -974,7 +973,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf chk_discountAsHeader.Checked = True Then
                 ledgerName6 = cb_discountAmt_AdLeg.SelectedItem.ToString
                 LedgerNameType6 = "headerasledgername"
-                ColLedger6 = cb_discountLedger.SelectedItem.ToString
+                ColLedger6 = Convert.ToString(cb_discountLedger.SelectedItem)
                 HeadrLedger6 = cb_discountAmt_AdLeg.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger6)
                 SerJv_Cr2.Add(HeadrLedger6)
@@ -1006,7 +1005,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf Chk_LedgerNameAmt1.Checked = True Then
                 ledgerName7 = Cbo_LedgerNameAmt1.SelectedItem.ToString
                 LedgerNameType7 = "headerasledgername"
-                ColLedger7 = Cbo_LedgerName1.SelectedItem.ToString
+                ColLedger7 = Convert.ToString(Cbo_LedgerName1.SelectedItem)
                 HeadrLedger7 = Cbo_LedgerNameAmt1.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger7)
                 SerJv_Cr2.Add(HeadrLedger7)
@@ -1036,7 +1035,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf Chk_LedgerNameAmt2.Checked = True Then
                 ledgerName8 = Cbo_LedgerNameAmt2.SelectedItem.ToString
                 LedgerNameType8 = "headerasledgername"
-                ColLedger8 = Cbo_LedgerName2.SelectedItem.ToString
+                ColLedger8 = Convert.ToString(Cbo_LedgerName2.SelectedItem)
                 HeadrLedger8 = Cbo_LedgerNameAmt2.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger8)
                 SerJv_Cr2.Add(HeadrLedger8)
@@ -1066,7 +1065,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf Chk_LedgerNameAmt3.Checked = True Then
                 ledgerName9 = Cbo_LedgerNameAmt3.SelectedItem.ToString
                 LedgerNameType9 = "headerasledgername"
-                ColLedger9 = Cbo_LedgerName3.SelectedItem.ToString
+                ColLedger9 = Convert.ToString(Cbo_LedgerName3.SelectedItem)
                 HeadrLedger9 = Cbo_LedgerNameAmt3.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger9)
                 SerJv_Cr2.Add(HeadrLedger9)
@@ -1096,7 +1095,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             ElseIf Chk_LedgerNameAmt4.Checked = True Then
                 ledgerName10 = Cbo_LedgerNameAmt4.SelectedItem.ToString
                 LedgerNameType10 = "headerasledgername"
-                ColLedger10 = Cbo_LedgerName4.SelectedItem.ToString
+                ColLedger10 = Convert.ToString(Cbo_LedgerName4.SelectedItem)
                 HeadrLedger10 = Cbo_LedgerNameAmt4.SelectedItem.ToString
                 SerJv_Cr1.Add(ColLedger10)
                 SerJv_Cr2.Add(HeadrLedger10)
