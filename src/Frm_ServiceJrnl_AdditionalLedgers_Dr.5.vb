@@ -232,7 +232,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 ' An unselected combo throws on this line and is skipped, so several ledger
                 ' combos may be left empty without counting as duplicates of each other.
                 Dim val As String = cb_GSTSales.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_GSTSales, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -245,7 +245,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_IGSTLedger.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_IGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -258,7 +258,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_CGSTLedger.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_CGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -271,7 +271,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_SGSTLedger.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_SGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -283,7 +283,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_CessLedger.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_CessLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -295,7 +295,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = cb_discountLedger.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(cb_discountLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -307,7 +307,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerName1.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerName1, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -319,7 +319,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerName2.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerName2, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -332,7 +332,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerName3.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerName3, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -345,7 +345,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
             Try
                 Dim val As String = Cbo_LedgerName4.SelectedItem.ToString
-                If Ary_LedgersDr.Contains(val) Then
+                If val <> "----Select the column----" AndAlso Ary_LedgersDr.Contains(val) Then
                     ErrorProvider1.SetError(Cbo_LedgerName4, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
