@@ -534,7 +534,8 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
 
         ' A slot needs a ledger name only when its amount combo has a real column chosen,
         ' meaning something other than the placeholder text. The name must then come from the
-        ' ledger combo when the slot's option box is checked, and from the text box otherwise.
+        ' ledger combo when the slot's option box is checked, from the column header when the
+        ' header option is checked, and from the text box otherwise.
         ' Slots whose amount combo is empty or on the placeholder are not checked at all.
         Try
             If cb_CrAmt_AdLeg.SelectedItem = Nothing Then
@@ -559,7 +560,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                     Else
                         ' This is an exact comparison with the empty string, so only a text
                         ' box with no characters at all stops the press here.
-                        If txt_GSTSales.Text = "" Then
+                        If chk_GSTSalesasHeader.Checked = False AndAlso txt_GSTSales.Text = "" Then
                             ErrorProvider1.SetError(txt_GSTSales, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -587,7 +588,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                         End If
                     Else
 
-                        If txt_IGSTLedger.Text = "" Then
+                        If chk_IGSTAsLedger.Checked = False AndAlso txt_IGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_IGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -615,7 +616,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If txt_CGSTLedger.Text = "" Then
+                        If chk_CGSTasHeader.Checked = False AndAlso txt_CGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_CGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -642,7 +643,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If txt_SGSTLedger.Text = "" Then
+                        If chk_SGSTAsLedger.Checked = False AndAlso txt_SGSTLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_SGSTLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -672,7 +673,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If txt_CessLedger.Text = "" Then
+                        If chk_CessAsHeader.Checked = False AndAlso txt_CessLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_CessLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -698,7 +699,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If txt_DiscountLedger.Text = "" Then
+                        If chk_discountAsHeader.Checked = False AndAlso txt_DiscountLedger.Text = "" Then
                             ErrorProvider1.SetError(txt_DiscountLedger, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -727,7 +728,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName1.Text = "" Then
+                        If Chk_LedgerNameAmt1.Checked = False AndAlso Txt_LedgerName1.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName1, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -754,7 +755,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName2.Text = "" Then
+                        If Chk_LedgerNameAmt2.Checked = False AndAlso Txt_LedgerName2.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName2, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -781,7 +782,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName3.Text = "" Then
+                        If Chk_LedgerNameAmt3.Checked = False AndAlso Txt_LedgerName3.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName3, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
@@ -807,7 +808,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                             End If
                         End If
                     Else
-                        If Txt_LedgerName4.Text = "" Then
+                        If Chk_LedgerNameAmt4.Checked = False AndAlso Txt_LedgerName4.Text = "" Then
                             ErrorProvider1.SetError(Txt_LedgerName4, "Ledgernames as per Tally should be entered")
                             Exit Sub
                         End If
