@@ -426,15 +426,15 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
         Catch ex As Exception
         End Try
 
-        ' The four extra amount pickers use the same "cess" plus "amount"/"amt" test as the cess
-        ' picker. When a matching column exists, all five therefore start on the same column.
+        ' The four extra amount pickers have no keyword of their own. A cess column found by the
+        ' scans below leaves them unselected, so none starts on the column the cess picker picks.
         Dim ledgerAmt1Text As String = ""
         Try
             For iBind As Integer = 0 To Cbo_LedgerNameAmt1.Items.Count - 1
                 ledgerAmt1Text = ""
                 ledgerAmt1Text = LCase(Cbo_LedgerNameAmt1.Items(iBind).ToString())
                 If (ledgerAmt1Text.Contains(LCase("Cess")) And ledgerAmt1Text.Contains(LCase("Amount"))) Or (ledgerAmt1Text.Contains(LCase("Cess")) And ledgerAmt1Text.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt1.SelectedIndex = iBind
+                    Cbo_LedgerNameAmt1.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -447,7 +447,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                 ledgerAmt2Text = ""
                 ledgerAmt2Text = LCase(Cbo_LedgerNameAmt2.Items(iBind).ToString())
                 If (ledgerAmt2Text.Contains(LCase("Cess")) And ledgerAmt2Text.Contains(LCase("Amount"))) Or (ledgerAmt2Text.Contains(LCase("Cess")) And ledgerAmt2Text.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt2.SelectedIndex = iBind
+                    Cbo_LedgerNameAmt2.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -460,7 +460,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                 ledgerAmt3Text = ""
                 ledgerAmt3Text = LCase(Cbo_LedgerNameAmt3.Items(iBind).ToString())
                 If (ledgerAmt3Text.Contains(LCase("Cess")) And ledgerAmt3Text.Contains(LCase("Amount"))) Or (ledgerAmt3Text.Contains(LCase("Cess")) And ledgerAmt3Text.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt3.SelectedIndex = iBind
+                    Cbo_LedgerNameAmt3.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -473,7 +473,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
                 ledgerAmt4Text = ""
                 ledgerAmt4Text = LCase(Cbo_LedgerNameAmt4.Items(iBind).ToString())
                 If (ledgerAmt4Text.Contains(LCase("Cess")) And ledgerAmt4Text.Contains(LCase("Amount"))) Or (ledgerAmt4Text.Contains(LCase("Cess")) And ledgerAmt4Text.Contains(LCase("Amt"))) Then
-                    Cbo_LedgerNameAmt4.SelectedIndex = iBind
+                    Cbo_LedgerNameAmt4.SelectedIndex = -1
                     Exit For
                 End If
             Next
