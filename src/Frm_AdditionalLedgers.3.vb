@@ -485,10 +485,10 @@ Partial Public Class Frm_AdditionalLedgers
             For i = 0 To Cbo_LedgerNameAmt1.Items.Count - 1
                 LdgAmt1 = ""
                 LdgAmt1 = LCase(Cbo_LedgerNameAmt1.Items(i).ToString)
-                ' The ledger amount dropdowns use the same Cess test as cb_CessAmt_AdLeg. When a
-                ' cess amount column exists, all four start on that same column.
+                ' The ledger amount dropdowns have no keyword of their own. A cess amount column
+                ' found here leaves them unselected, so none starts on the cess column.
                 If LdgAmt1.Contains(LCase("Cess")) And LdgAmt1.Contains(LCase("Amount")) Or LdgAmt1.Contains(LCase("Cess")) And LdgAmt1.Contains(LCase("Amt")) Then
-                    Cbo_LedgerNameAmt1.SelectedIndex = i
+                    Cbo_LedgerNameAmt1.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -501,7 +501,7 @@ Partial Public Class Frm_AdditionalLedgers
                 LdgAmt2 = ""
                 LdgAmt2 = LCase(Cbo_LedgerNameAmt2.Items(i).ToString)
                 If LdgAmt2.Contains(LCase("Cess")) And LdgAmt2.Contains(LCase("Amount")) Or LdgAmt2.Contains(LCase("Cess")) And LdgAmt2.Contains(LCase("Amt")) Then
-                    Cbo_LedgerNameAmt2.SelectedIndex = i
+                    Cbo_LedgerNameAmt2.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -514,7 +514,7 @@ Partial Public Class Frm_AdditionalLedgers
                 LdgAmt3 = ""
                 LdgAmt3 = LCase(Cbo_LedgerNameAmt3.Items(i).ToString)
                 If LdgAmt3.Contains(LCase("Cess")) And LdgAmt3.Contains(LCase("Amount")) Or LdgAmt3.Contains(LCase("Cess")) And LdgAmt3.Contains(LCase("Amt")) Then
-                    Cbo_LedgerNameAmt3.SelectedIndex = i
+                    Cbo_LedgerNameAmt3.SelectedIndex = -1
                     Exit For
                 End If
             Next
@@ -527,7 +527,7 @@ Partial Public Class Frm_AdditionalLedgers
                 LdgAmt4 = ""
                 LdgAmt4 = LCase(Cbo_LedgerNameAmt4.Items(i).ToString)
                 If LdgAmt4.Contains(LCase("Cess")) And LdgAmt4.Contains(LCase("Amount")) Or LdgAmt4.Contains(LCase("Cess")) And LdgAmt4.Contains(LCase("Amt")) Then
-                    Cbo_LedgerNameAmt4.SelectedIndex = i
+                    Cbo_LedgerNameAmt4.SelectedIndex = -1
                     Exit For
                 End If
             Next
