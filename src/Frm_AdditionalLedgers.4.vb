@@ -24,7 +24,7 @@ Partial Public Class Frm_AdditionalLedgers
                 ' Contains uses ordinary string equality, so the match is exact and
                 ' case-sensitive.
                 Dim sdsdfsddsdf = cb_CrAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_CrAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     ' Leave with the dialog still open and nothing stored. Example: sales on
                     ' "Taxable", IGST on "IGST", CGST on "Taxable" marks cb_CGSTAmt_AdLeg and
@@ -39,7 +39,7 @@ Partial Public Class Frm_AdditionalLedgers
             ' it from being checked.
             Try
                 Dim sdsdfsddsdf = cb_IGSTAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_IGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -49,7 +49,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_CGSTAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_CGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -59,7 +59,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_SGSTAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_SGSTAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -69,7 +69,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_CessAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_CessAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -79,7 +79,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_discountAmt_AdLeg.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_discountAmt_AdLeg, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -91,7 +91,7 @@ Partial Public Class Frm_AdditionalLedgers
             ' ledger cannot reuse a column already taken by slots 1 to 6.
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerNameAmt1.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt1, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -102,7 +102,7 @@ Partial Public Class Frm_AdditionalLedgers
 
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerNameAmt2.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt2, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -112,7 +112,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerNameAmt3.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt3, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -122,7 +122,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerNameAmt4.SelectedItem.ToString()
-                If LedgerAmount_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerAmount_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerNameAmt4, "Selected specific amount column for ledgernames already exist")
                     Exit Sub
                 Else
@@ -144,7 +144,7 @@ Partial Public Class Frm_AdditionalLedgers
                 ' A selected item is counted as it stands. Only the typed-text fallback skips
                 ' blanks.
                 Dim sdsdfsddsdf = cb_GSTSales.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_GSTSales, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -169,7 +169,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_IGSTLedger.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_IGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -189,7 +189,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_CGSTLedger.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_CGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -209,7 +209,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_SGSTLedger.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_SGSTLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -229,7 +229,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_CessLedger.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_CessLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -249,7 +249,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = cb_discountLedger.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(cb_discountLedger, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -272,7 +272,7 @@ Partial Public Class Frm_AdditionalLedgers
             ' list with them, so a free ledger cannot reuse a tax ledger name.
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerName1.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerName1, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -293,7 +293,7 @@ Partial Public Class Frm_AdditionalLedgers
 
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerName2.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerName2, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -313,7 +313,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerName3.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerName3, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
@@ -333,7 +333,7 @@ Partial Public Class Frm_AdditionalLedgers
             End Try
             Try
                 Dim sdsdfsddsdf = Cbo_LedgerName4.SelectedItem.ToString()
-                If LedgerNames_arl.Contains(sdsdfsddsdf) Then
+                If sdsdfsddsdf <> "----Select the column----" AndAlso LedgerNames_arl.Contains(sdsdfsddsdf) Then
                     ErrorProvider1.SetError(Cbo_LedgerName4, "Selected ledgernames as per tally already exist")
                     Exit Sub
                 Else
