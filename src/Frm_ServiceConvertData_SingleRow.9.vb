@@ -306,11 +306,11 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         For cols As Integer = 0 To dgv_BankStatementTemplateStructure.ColumnCount - 1
                             dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells(cols).Value = dgv_BankStatementTemplateStructure.Rows(loopnumber - 1).Cells(cols).Value
                         Next
-                        ' Lookups here use the column name with "." replaced by "#", so datatab
-                        ' columns must carry that form of the name. Blank amounts were set to "0"
+                        ' Lookups here use the column name as headed on the sheet, as datatab
+                        ' columns carry it. Blank amounts were set to "0"
                         ' when read, so this conversion succeeds for them. Any other non-numeric
                         ' amount throws to the outer Catch and ends the whole loop.
-                        singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                        singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                         ' When the debit amount is 0, only one party line is added: credit party,
                         ' with the credit amount in DebitAmt. Otherwise two lines are added: debit
                         ' party with the debit amount, then credit party with the credit amount,
@@ -318,22 +318,22 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         ' 500 and credit 0 gives a 500 debit line and a 500 credit line.
                         If CDbl(singledebit_single_gs) = 0 Or singledebit_single_gs = "" Then
                             '' FOR THE Year 2020-2021
-                            If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                            If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> Nothing Then
                                 Try
-                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString
+                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString).ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
                                     dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Nothing
-                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                     If singledebit_single_gs = "" Or singledebit_single_gs = "0" Or singledebit_single_gs = Nothing Then
                                         dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = single_net_amt
                                     Else
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -341,22 +341,22 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         Else
                             singledebit_single_gs = Nothing
                             single_net_amt = Nothing
-                            If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                            If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> Nothing Then
                                 Try
-                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString
+                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString).ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
                                     dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Nothing
-                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                     If singledebit_single_gs = "" Or singledebit_single_gs = "0" Or singledebit_single_gs = Nothing Then
                                         dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = single_net_amt
                                     Else
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -368,22 +368,22 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                             For cols As Integer = 0 To dgv_BankStatementTemplateStructure.ColumnCount - 1
                                 dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells(cols).Value = dgv_BankStatementTemplateStructure.Rows(loopnumber - 1).Cells(cols).Value
                             Next
-                            If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                            If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> Nothing Then
                                 Try
-                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString
+                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString).ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
                                     dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Nothing
-                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                     If single_net_amt = "" Or single_net_amt = Nothing Or single_net_amt = "0" Then
                                         dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = singledebit_single_gs
                                     Else
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -399,18 +399,18 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         For cols As Integer = 0 To dgv_BankStatementTemplateStructure.ColumnCount - 1
                             dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells(cols).Value = dgv_BankStatementTemplateStructure.Rows(loopnumber - 1).Cells(cols).Value
                         Next
-                        If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                        If datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString <> Nothing Then
                             Try
-                                dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString ''nov 14 2016
+                                dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString).ToString ''nov 14 2016
                             Catch ex As Exception
                             End Try
                             Try
                                 dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Nothing
-                                single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                             Catch ex As Exception
                             End Try
                             Try
-                                dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                             Catch ex As Exception
                             End Try
 
@@ -430,22 +430,22 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                             Next
                             singledebit_single_gs = Nothing
                             single_net_amt = Nothing
-                            If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                            If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> Nothing Then
                                 Try
-                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString
+                                    dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_DrPartyName.SelectedItem.ToString).ToString
                                 Catch ex As Exception
                                 End Try
                                 Try
                                     dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("DebitAmt").Value = Nothing
-                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    singledebit_single_gs = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_DrAmt.SelectedItem.ToString).ToString)
                                 Catch ex As Exception
                                 End Try
                                 Try
-                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                    single_net_amt = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                     If single_net_amt = "" Or single_net_amt = Nothing Or single_net_amt = "0" Then
                                         dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = singledebit_single_gs
                                     Else
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -458,9 +458,9 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                                 For cols As Integer = 0 To dgv_BankStatementTemplateStructure.ColumnCount - 1
                                     dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells(cols).Value = dgv_BankStatementTemplateStructure.Rows(loopnumber - 1).Cells(cols).Value
                                 Next
-                                If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString <> Nothing Then
+                                If datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> "" Or datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString <> Nothing Then
                                     Try
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString.Replace(".", "#")).ToString ''nov 14 2016
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyName").Value = datatab.Rows(j_dt - 1).Item(cb_CrPartyName.SelectedItem.ToString).ToString ''nov 14 2016
                                     Catch ex As Exception
                                     End Try
                                     Try
@@ -468,7 +468,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString.Replace(".", "#")).ToString)
+                                        dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CreditAmt").Value = Convert.ToDouble(datatab.Rows(j_dt - 1).Item(cb_CrAmt.SelectedItem.ToString).ToString)
                                     Catch ex As Exception
                                     End Try
                                 End If
@@ -486,147 +486,147 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         If cb_PartyName.SelectedItem <> "" Or cb_PartyName.SelectedItem <> "----Select the column----" Then
                             ' These detail columns are written only on the grid row at loopnumber,
                             ' which is the last line added for this source row.
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyLedgerName").Value = datatab.Rows(loopnumber).Item(cb_PartyName.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PartyLedgerName").Value = datatab.Rows(j_dt - 1).Item(cb_PartyName.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_BuyerName.SelectedItem <> "" Or cb_BuyerName.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BuyerName").Value = datatab.Rows(loopnumber).Item(cb_BuyerName.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BuyerName").Value = datatab.Rows(j_dt - 1).Item(cb_BuyerName.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_SalesRefNo.SelectedItem <> "" Or cb_SalesRefNo.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("InvoiceNo").Value = datatab.Rows(loopnumber).Item(cb_SalesRefNo.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("InvoiceNo").Value = datatab.Rows(j_dt - 1).Item(cb_SalesRefNo.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_EnteredBy.SelectedItem <> "" Or cb_EnteredBy.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("EnteredBy").Value = datatab.Rows(loopnumber).Item(cb_EnteredBy.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("EnteredBy").Value = datatab.Rows(j_dt - 1).Item(cb_EnteredBy.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_BillDueDate.SelectedItem <> "" Or cb_BillDueDate.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillDueDate").Value = datatab.Rows(loopnumber).Item(cb_BillDueDate.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillDueDate").Value = datatab.Rows(j_dt - 1).Item(cb_BillDueDate.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_GSTIN.SelectedItem <> "" Or cb_GSTIN.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("GSTIN").Value = datatab.Rows(loopnumber).Item(cb_GSTIN.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("GSTIN").Value = datatab.Rows(j_dt - 1).Item(cb_GSTIN.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_GSTRegType.SelectedItem <> "" Or cb_GSTRegType.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("GSTRegType").Value = datatab.Rows(loopnumber).Item(cb_GSTRegType.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("GSTRegType").Value = datatab.Rows(j_dt - 1).Item(cb_GSTRegType.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_Pan.SelectedItem <> "" Or cb_Pan.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PAN").Value = datatab.Rows(loopnumber).Item(cb_Pan.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PAN").Value = datatab.Rows(j_dt - 1).Item(cb_Pan.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_VatTinNo.SelectedItem <> "" Or cb_VatTinNo.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("VATTinNo").Value = datatab.Rows(loopnumber).Item(cb_VatTinNo.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("VATTinNo").Value = datatab.Rows(j_dt - 1).Item(cb_VatTinNo.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_CSTNo.SelectedItem <> "" Or cb_CSTNo.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CSTNo").Value = datatab.Rows(loopnumber).Item(cb_CSTNo.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CSTNo").Value = datatab.Rows(j_dt - 1).Item(cb_CSTNo.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_Address1.SelectedItem <> "" Or cb_Address1.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("Address1").Value = datatab.Rows(loopnumber).Item(cb_Address1.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("Address1").Value = datatab.Rows(j_dt - 1).Item(cb_Address1.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_Country.SelectedItem <> "" Or cb_Country.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("Country").Value = datatab.Rows(loopnumber).Item(cb_Country.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("Country").Value = datatab.Rows(j_dt - 1).Item(cb_Country.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_StateName.SelectedItem <> "" Or cb_StateName.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("StateName").Value = datatab.Rows(loopnumber).Item(cb_StateName.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("StateName").Value = datatab.Rows(j_dt - 1).Item(cb_StateName.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_PlaceOfSupply.SelectedItem <> "" Or cb_PlaceOfSupply.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PlaceofSupply").Value = datatab.Rows(loopnumber).Item(cb_PlaceOfSupply.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("PlaceofSupply").Value = datatab.Rows(j_dt - 1).Item(cb_PlaceOfSupply.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_Category.SelectedItem <> "" Or cb_Category.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CostCategory").Value = datatab.Rows(loopnumber).Item(cb_Category.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CostCategory").Value = datatab.Rows(j_dt - 1).Item(cb_Category.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_CostCentre.SelectedItem <> "" Or cb_CostCentre.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CostCentre").Value = datatab.Rows(loopnumber).Item(cb_CostCentre.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CostCentre").Value = datatab.Rows(j_dt - 1).Item(cb_CostCentre.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_CCDebit.SelectedItem <> "" Or cb_CCDebit.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CCDebit").Value = datatab.Rows(loopnumber).Item(cb_CCDebit.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CCDebit").Value = datatab.Rows(j_dt - 1).Item(cb_CCDebit.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_CCCredit.SelectedItem <> "" Or cb_CCCredit.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CCCredit").Value = datatab.Rows(loopnumber).Item(cb_CCCredit.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("CCCredit").Value = datatab.Rows(j_dt - 1).Item(cb_CCCredit.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
 
                     Try
                         If cb_BillType.SelectedItem <> "" Or cb_BillType.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillType").Value = datatab.Rows(loopnumber).Item(cb_BillType.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillType").Value = datatab.Rows(j_dt - 1).Item(cb_BillType.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_RefName.SelectedItem <> "" Or cb_RefName.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillRefName").Value = datatab.Rows(loopnumber).Item(cb_RefName.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillRefName").Value = datatab.Rows(j_dt - 1).Item(cb_RefName.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_CreditPeriod.SelectedItem <> "" Or cb_CreditPeriod.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillCreditPeriod").Value = datatab.Rows(loopnumber).Item(cb_CreditPeriod.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BillCreditPeriod").Value = datatab.Rows(j_dt - 1).Item(cb_CreditPeriod.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_BWDebit.SelectedItem <> "" Or cb_BWDebit.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BWDebit").Value = datatab.Rows(loopnumber).Item(cb_BWDebit.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BWDebit").Value = datatab.Rows(j_dt - 1).Item(cb_BWDebit.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
                     Try
                         If cb_BWCredit.SelectedItem <> "" Or cb_BWCredit.SelectedItem <> "----Select the column----" Then
-                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BWCredit").Value = datatab.Rows(loopnumber).Item(cb_BWCredit.SelectedItem.ToString).ToString
+                            dgv_BankStatementTemplateStructure.Rows(loopnumber).Cells("BWCredit").Value = datatab.Rows(j_dt - 1).Item(cb_BWCredit.SelectedItem.ToString).ToString
                         End If
                     Catch ex As Exception
                     End Try
