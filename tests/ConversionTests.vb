@@ -591,6 +591,39 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub DebitCreditSingleRowPostsEachRowWithItsOwnDetails()
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Vch No", "Dr Party", "Dr. Amt", "Cr Party", "Cr Amt", "Inv"},
+                              {New Date(2023, 4, 5), "J1", "Rent", 500, "Cash", 0, "I-1"}, {New Date(2023, 4, 9), "J2", "Rent", 0, "Cash", 300, "I-2"})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(Sub(f) f.Rb_ServiceJV_SingleRow.Checked = True)
+                    OnForm(Of T_CAAT.Frm_ServiceConvertData_SingleRow)(
+                        Sub(f)
+                            OnForm(Of Form)(
+                                Sub(box)
+                                    box.Controls.OfType(Of TextBox)().Single().Text = "$A$1:$G$1"
+                                    box.AcceptButton.PerformClick()
+                                End Sub, "SPECIFY RANGE")
+                            f.txt_CellAddress.Focus()
+                            f.txt_BankName.Text = "Cash" : f.rb_TwoColDrCr.Checked = True : f.cb_VchNumber.SelectedItem = "Vch No"
+                            f.cb_DebAmt.SelectedItem = "Dr. Amt" : f.cb_CreAmt.SelectedItem = "Cr Amt" : f.cb_SalesRefNo.SelectedItem = "Inv"
+                            f.cb_DrPartyName.SelectedItem = "Dr Party" : f.cb_DrAmt.SelectedItem = "Dr. Amt"
+                            f.cb_CrPartyName.SelectedItem = "Cr Party" : f.cb_CrAmt.SelectedItem = "Cr Amt"
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_BankStatementTemplateStructure.Rows
+                                lines.Add(String.Join("|", r.Cells("VchrNo").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmt").Value, r.Cells("InvoiceNo").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal({"J1|Rent|500||", "J1|Cash||500|I-1", "J2|Cash|300||", "J2|Rent||300|I-2"}, lines.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
         Dim lines As New List(Of String)
         Dim debits As String = Nothing, credits As String = Nothing
@@ -665,4 +698,6 @@ Public Class ConversionTests
         Assert.Contains("TDS Payable", offered)
         Assert.Contains(expected, lines)
     End Sub
+
+
 End Class
