@@ -699,5 +699,34 @@ Public Class ConversionTests
         Assert.Contains(expected, lines)
     End Sub
 
+    <Fact>
+    Public Sub ServicesJvCreditLedgerNamedByItsAmountHeaderIsPosted()
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "TDS"},
+                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 9800, "Sales - Local", 10000, 200})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            MapJournal(f)
+                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Cr)(
+                                Sub(d)
+                                    d.Cbo_LedgerNameAmt1.SelectedItem = "TDS" : d.Chk_LedgerNameAmt1.Checked = True
+                                    d.Btn_OK.PerformClick()
+                                    If d.Visible Then d.Close()
+                                End Sub)
+                            f.Chk_AdditionalLedgers_Cr.Checked = True
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Contains("JV-3|TDS|0|200", lines)
+    End Sub
 
 End Class
