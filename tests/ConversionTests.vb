@@ -729,4 +729,33 @@ Public Class ConversionTests
         Assert.Contains("JV-3|TDS|0|200", lines)
     End Sub
 
+    <Fact>
+    Public Sub ServicesJvCessColumnIsPostedOnceWithAdditionalDebitLedgers()
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "Cess Amount"},
+                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 10100, "Sales - Local", 10000, 100})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            MapJournal(f)
+                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Dr)(
+                                Sub(d)
+                                    d.txt_CessLedger.Text = "Cess Payable"
+                                    d.Btn_OK.PerformClick()
+                                    If d.Visible Then d.Close()
+                                End Sub)
+                            f.Chk_AdditionalLedgers_Dr.Checked = True
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal({"JV-3|Alpha Retail|10100|0", "JV-3|Sales - Local|0|10000", "JV-3|Cess Payable|100|0"}, lines.ToArray())
+    End Sub
 End Class
