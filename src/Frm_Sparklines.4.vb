@@ -224,14 +224,14 @@ Partial Public Class Frm_Sparklines
             totalCol1 = Globals.ThisAddIn.Application.ActiveSheet.usedrange.columns.count
             'Put the debit column number
             For j = 1 To column1
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(debitCol1) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(debitCol1) Then
                     d_n1 = j
                     Exit For
                 End If
             Next
             'Put the credit column number found
             For j = 1 To column1
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(creditCol1) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(creditCol1) Then
                     c_n1 = j
                     Exit For
                 End If
@@ -239,14 +239,14 @@ Partial Public Class Frm_Sparklines
 
             'DP_Cr, Debit or Credit As selected by the user in case of opposite column, add the total column.
             For i = 2 To row1
-                Dim dr1, cr1 As Integer
+                Dim dr1, cr1 As Double
                 dr1 = Globals.ThisAddIn.Application.Cells(i, d_n1).value
                 cr1 = Globals.ThisAddIn.Application.Cells(i, c_n1).value
                 Try
                     'MinusCol is Debit so OtherCol is Credit
                     If Rb_minusdebit1.Checked = True Then
                         If dr1 <> 0 And cr1 <> 0 Then
-                            Dim dr_cr_total1 As Integer = dr1 - cr1
+                            Dim dr_cr_total1 As Double = cr1 - dr1
                             Globals.ThisAddIn.Application.Cells(i, totalCol1).value = dr_cr_total1
                         ElseIf dr1 = 0 Then
                             Globals.ThisAddIn.Application.Cells(i, totalCol1).value = cr1
@@ -259,7 +259,7 @@ Partial Public Class Frm_Sparklines
                         End If
                     ElseIf Rb_minuscredit1.Checked = True Then 'MinusCol is Credit so OtherCol is Debit
                         If cr1 <> 0 And dr1 <> 0 Then
-                            Dim cr_dr_total1 As Integer = cr1 - dr1
+                            Dim cr_dr_total1 As Double = dr1 - cr1
                             Globals.ThisAddIn.Application.Cells(i, totalCol1).value = cr_dr_total1
                         ElseIf cr1 = 0 Then
                             Globals.ThisAddIn.Application.Cells(i, totalCol1).value = dr1
@@ -279,7 +279,7 @@ Partial Public Class Frm_Sparklines
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             Me.Close()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Me.Close()
     End Sub
