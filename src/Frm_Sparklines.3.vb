@@ -37,10 +37,10 @@ Partial Public Class Frm_Sparklines
                     Dim RangeAddress As String = REMOVEALPHA(Range1)
                     Dim split1() As String = RangeAddress.Split(":")
                     Range_str1 = split1(1)
-                    ' Only the first character of Range_str1 is shifted by TotColCnt character
-                    ' codes. If it starts with "F" and TotColCnt is 2, the result is "D". Any
-                    ' error in this block is swallowed and the address is left as typed.
-                    Range_str2 = Chr(Asc(Range_str1) - TotColCnt)
+                    ' The last column moves back by TotColCnt columns: "F" with TotColCnt 2 gives
+                    ' "D", and "AB" gives "Z". Any error in this block is swallowed and the address
+                    ' is left as typed.
+                    Range_str2 = ColName(Globals.ThisAddIn.Application.ActiveSheet.Range(Range_str1 & "1").Column - TotColCnt)
                     ' Replace changes every occurrence of Range_str1 in the address, not only the
                     ' part after the colon.
                     SparklineAddress = SparklineAddress.Replace(Range_str1 & "", Range_str2 & "")
