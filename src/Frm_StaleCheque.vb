@@ -606,6 +606,7 @@ Public Class Frm_StaleCheque
 
                 ' Rows are paired by position across tables 0, 1 and 2, as in StaleCheque; table 0
                 ' sets the row count.
+                GlobalVariable1.GFName = "StaleCheque_Custom"
                 For i = 0 To dt.Rows.Count - 1
                     GlobalVariable1.GFName = "StaleCheque_Custom"
                     Me.Dgv_Display.Rows.Add()
