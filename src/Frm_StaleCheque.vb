@@ -885,7 +885,7 @@ Public Class Frm_StaleCheque
                     doc.Load(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")  '<-- reloaded document properly
                 End Try
                 ds = New DataSet
-                ds.ReadXml(New System.IO.StringReader(StaleCheque_ActiveRes))
+                ds.ReadXml(New System.Xml.XmlNodeReader(doc))
                 dt = New DataTable
                 dt = ds.Tables(0)
 
@@ -1134,7 +1134,7 @@ Public Class Frm_StaleCheque
                     doc.Load(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")  '<-- reloaded document properly
                 End Try
                 ds = New DataSet
-                ds.ReadXml(New System.IO.StringReader(StaleCheque_CustomRes))
+                ds.ReadXml(New System.Xml.XmlNodeReader(doc))
                 dt = New DataTable
                 dt = ds.Tables(0)
 
