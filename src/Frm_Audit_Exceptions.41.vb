@@ -104,7 +104,7 @@ Partial Public Class Frm_Audit_Exceptions
                 ' Column j of grid row k is read from row k of Tables(j), so the five tables must
                 ' list their records in the same order. The number of rows comes from Tables(0)
                 ' alone. A shorter table leaves that cell blank through its empty Catch.
-                result.ReadXml(New System.IO.StringReader(TxtResponse))
+                result.ReadXml(New XmlNodeReader(doc))
 
                 Dim objDatatable As System.Data.DataTable = New System.Data.DataTable
                 objDatatable = result.Tables(0)

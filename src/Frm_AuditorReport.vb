@@ -136,8 +136,8 @@ Public Class Frm_AuditorReport
                 End Try
 
                 Dim ds As New DataSet
-                ' The DataSet is read from Result itself, not from the stripped file.
-                ds.ReadXml(New StringReader(Result))
+                ' The DataSet is read from whichever document loaded.
+                ds.ReadXml(New XmlNodeReader(xmlDoc1))
                 Dim dt As New DataTable
                 dt = ds.Tables(0)
 

@@ -66,7 +66,7 @@ Public Class Frm_IntRec
                 Dim DS As DataSet = New DataSet
                 ' DataSet.ReadXml numbers its tables in the order the elements are inferred, and
                 ' the grid cells depend on that order.
-                DS.ReadXml(New IO.StringReader(requestData))
+                DS.ReadXml(New Xml.XmlNodeReader(doc))
                 Dim dt As DataTable = New DataTable
                 dt = DS.Tables(0)
 

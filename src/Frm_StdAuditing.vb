@@ -133,7 +133,7 @@ Public Class Frm_StdAuditing
             End Try
 
             Dim ds As New Data.DataSet
-            ds.ReadXml(New System.IO.StringReader(Response))
+            ds.ReadXml(New XmlNodeReader(doc))
             Dim dt As New DataTable
             dt = ds.Tables(0)
             For L = 0 To dt.Rows.Count - 1

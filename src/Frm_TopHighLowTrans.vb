@@ -106,9 +106,8 @@ Public Class Frm_TopHighLowTrans
             Try
                 Dim xmlFile As XmlReader
                 Dim doc As XmlDocument = New XmlDocument()
-                ' This load only tests that the reply is well-formed XML. On failure, the lines
-                ' with UDF tags are stripped into test_Db.XML and that file is loaded instead. The
-                ' DataSet below still reads the raw reply text.
+                ' On failure, the lines with UDF tags are stripped into test_Db.XML and that file
+                ' is loaded instead. The DataSet below is read from whichever document loaded.
                 Try
                     doc.Load(New StringReader(httpsResponse))
                 Catch ex As Exception
@@ -123,7 +122,7 @@ Public Class Frm_TopHighLowTrans
                 ' table leaves that cell empty through the Try around it. A reply with no tables
                 ' throws here, the outer Catch swallows it, and the run goes on with an empty
                 ' grid.
-                ds.ReadXml(New StringReader(httpsResponse))
+                ds.ReadXml(New XmlNodeReader(doc))
                 dt = ds.Tables(0)
                 For i = 0 To dt.Rows.Count - 1
                     ' GFName is both the base sheet name and the logged function name; this method
@@ -453,7 +452,7 @@ Public Class Frm_TopHighLowTrans
                 End Try
                 Dim ds As DataSet = New DataSet()
                 Dim dt As DataTable = New DataTable()
-                ds.ReadXml(New StringReader(httpsResponse))
+                ds.ReadXml(New XmlNodeReader(doc))
                 dt = ds.Tables(0)
                 For i = 0 To dt.Rows.Count - 1
                     ' This method and Rerun_TopHighTrans1 both use "TopHighLowTrans_Custom", so
@@ -813,7 +812,7 @@ Public Class Frm_TopHighLowTrans
                 End Try
                 Dim ds As DataSet = New DataSet()
                 Dim dt As DataTable = New DataTable()
-                ds.ReadXml(New StringReader(httpsResponse))
+                ds.ReadXml(New XmlNodeReader(doc))
                 dt = ds.Tables(0)
                 For i = 0 To dt.Rows.Count - 1
                     GFName = "TopHighLowTrans"
@@ -1032,7 +1031,7 @@ Public Class Frm_TopHighLowTrans
                 End Try
                 Dim ds As DataSet = New DataSet()
                 Dim dt As DataTable = New DataTable()
-                ds.ReadXml(New StringReader(httpsResponse))
+                ds.ReadXml(New XmlNodeReader(doc))
                 dt = ds.Tables(0)
                 For i = 0 To dt.Rows.Count - 1
                     GFName = "TopHighLowTrans_Custom"
