@@ -439,9 +439,7 @@ Partial Public Class Frm_CashBankTransation
                     addressTL = Split(Globals.ThisAddIn.Application.Worksheets(curshtName).Cells(1, rowcount + 1).Address, "$")(1)
                     addressTL1 = Split(Globals.ThisAddIn.Application.Worksheets(curshtName).Cells(1, rowcount + 7).Address, "$")(1)
                     Dim myRange As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(addressTL & "1:" & addressTL1 & "13")
-                    ' ChartObjects(1) is the chart just added. The sheet holding it is newly
-                    ' created, or a copy of one, and got no other chart.
-                    Dim chtObj As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chtObj As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With chtObj
                         .Top = myRange(1).Top
                         .Left = myRange(1).Left
@@ -454,7 +452,7 @@ Partial Public Class Frm_CashBankTransation
                     ' The chart starts one blank row below the data. Example: 20 used rows give
                     ' A22:G35.
                     Dim myRange As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & CStr(rowcount + 2) & ":" & "G" & CStr(rowcount + 15))
-                    Dim chtObj As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chtObj As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With chtObj
                         .Top = myRange(1).Top
                         .Left = myRange(1).Left

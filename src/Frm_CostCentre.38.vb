@@ -466,9 +466,7 @@ Partial Public Class Frm_CostCentre
                     ' only to turn an index into a letter.
                     ArrFinal = Split(Globals.ThisAddIn.Application.Worksheets(base_sheet).Cells(1, ChartLastCol + 7).Address, "$")(1)     'return col_name from last index col
                     Dim Rng_top As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(ArrStr & "1:" & ArrFinal & "13")   'range for the selected place
-                    ' ChartObjects(1) is the chart just added, because this sheet was created in
-                    ' this call and had no chart before.
-                    Dim Chartcont2 As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)                 'chart scale
+                    Dim Chartcont2 As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent                 'chart scale
                     With Chartcont2                                                                                                 'with itherwise message crashing
                         .Top = Rng_top(1).Top
                         .Left = Rng_top(1).Left
@@ -482,7 +480,7 @@ Partial Public Class Frm_CostCentre
                     ' The chart sits one blank row below the data, in columns A to G over 14 rows.
                     ' With 12 used rows it fills A14:G27.
                     Dim Rng_Bottom As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & ChartLastRow + 2 & ":" & "G" & ChartLastRow + 15)
-                    Dim Chartcont1 As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim Chartcont1 As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With Chartcont1
                         .Top = Rng_Bottom(1).Top
                         .Left = Rng_Bottom(1).Left

@@ -657,9 +657,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                     Dim targetRange As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(starras & "1:" & endras & "13")
 
-                    ' The sheet had no charts before AddChart, so index 1 is the chart just
-                    ' created.
-                    Dim chartObject As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chartObject As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
 
                     ' Set the chart's position and size to fit the target range
                     With chartObject
@@ -678,7 +676,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim targetRange As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & Tcount + 2 & ":G" & Tcount + 15)
 
 
-                    Dim chartObject As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chartObject As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
 
                     ' Set the chart's position and size to fit the target range
                     With chartObject

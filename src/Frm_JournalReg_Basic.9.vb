@@ -477,9 +477,7 @@ Partial Public Class Frm_JournalReg_Basic
                     ' The chart covers 7 columns to the right of the data, from rows 1 to 13. With
                     ' 5 used columns this is F1:L13.
                     Dim myRng As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(StrPosition & "1" & ":" & StrPosition2 & "13")
-                    ' The sheet was created in this run, so the chart just added is its only chart
-                    ' object.
-                    Dim myChart As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim myChart As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
 
 
                     With myChart
@@ -493,7 +491,7 @@ Partial Public Class Frm_JournalReg_Basic
                     ' The chart is placed below the data, leaving one blank row, and covers
                     ' columns A to G over 14 rows. With 10 used rows this is A12:G25.
                     Dim myRng As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & (RowCosss + 2) & ":" & "G" & (RowCosss + 15))
-                    Dim myChart As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim myChart As Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With myChart
                         .Top = myRng(1).Top
                         .Left = myRng(1).Left

@@ -514,9 +514,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                     Dim tableRange As Microsoft.Office.Interop.Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range(LastColumn1 & "1:" & LastColumn & "13")
 
-                    ' Index 1 is the chart just added, because the sheet it sits on had no chart
-                    ' before.
-                    Dim chartob As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chartob As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With chartob
                         .Top = tableRange(1).Top
                         .Left = tableRange(1).Left
@@ -528,7 +526,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ' The chart leaves one blank row below the data. With LastRow 20 it covers
                     ' A22:G35.
                     Dim tableRange As Excel.Range = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & LastRow + 2 & ":G" & LastRow + 15)
-                    Dim chartob As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveSheet.ChartObjects(1)
+                    Dim chartob As Microsoft.Office.Interop.Excel.ChartObject = Globals.ThisAddIn.Application.ActiveChart.Parent
                     With chartob
                         .Top = tableRange(1).Top
                         .Left = tableRange(1).Left
