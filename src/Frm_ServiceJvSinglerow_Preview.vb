@@ -136,6 +136,7 @@ Public Class Frm_ServiceJvSinglerow_Preview
     ''' </summary>
     Public Sub LoadLedgers()
         listOfledgerstoTest.Clear()
+        ListofLedgers.Clear()
 
         Try
             dgv_PreviewData.Columns.Remove("Led_Name")
@@ -165,15 +166,18 @@ Public Class Frm_ServiceJvSinglerow_Preview
         TallyDataReader = TallyCommand.ExecuteReader()
 
         While (TallyDataReader.Read())
-            listOfledgerstoTest.Add(TallyDataReader.Item(0).ToString())
+            ListofLedgers.Add(TallyDataReader.Item(0).ToString())
+            listOfledgerstoTest.Add(LCase(TallyDataReader.Item(0).ToString()))
         End While
+        TallyDataReader.Close()
+        TallyConnection.Close()
         Dim LedgCol As New DataGridViewComboBoxColumn
         LedgCol.HeaderText = "LedgerName"
         LedgCol.Name = "Led_Name"
         ' Duplicates are removed so each name appears once in the drop-down. A value written to
         ' the cell that is not in Items makes the grid raise DataError when it paints.
         Dim dirtyList As New List(Of String)
-        dirtyList.AddRange(listOfledgerstoTest.Distinct())
+        dirtyList.AddRange(ListofLedgers.Distinct())
         For i = 0 To dirtyList.Count - 1
             LedgCol.Items.AddRange(New Object() {dirtyList(i)})
 
@@ -267,6 +271,8 @@ Public Class Frm_ServiceJvSinglerow_Preview
         While (TallyDataReader.Read())
             ListofVoucherTypes.Add(TallyDataReader.Item(0).ToString())
         End While
+        TallyDataReader.Close()
+        TallyConnection.Close()
         Dim VchCol As New DataGridViewComboBoxColumn
         VchCol.HeaderText = "VchType"
         VchCol.Name = "VchType"
@@ -342,7 +348,7 @@ Public Class Frm_ServiceJvSinglerow_Preview
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -513,7 +519,8 @@ Public Class Frm_ServiceJvSinglerow_Preview
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             EndPrb()
         Catch ex As Exception
-
+            EndPrb()
+            Throw
         End Try
 
     End Sub
@@ -670,7 +677,11 @@ Public Class Frm_ServiceJvSinglerow_Preview
         frm.Grp_ImportTo.Enabled = True
         frm.ShowDialog()
         Me.Focus()
-        LoadLedgers()
+        Try
+            LoadLedgers()
+        Catch ex As Exception
+            LedgerColforExcel()
+        End Try
         For j = 0 To LedgerList.Count - 1
             dgv_PreviewData.Rows(j).Cells("Led_Name").Value = LedgerList(j).ToString
 
@@ -715,10 +726,10 @@ Public Class Frm_ServiceJvSinglerow_Preview
             Dim allVchTypes As New List(Of String)
             Dim distinctVchType As New List(Of Object)
             Try
-                ' Captured before LoadVoucherTypes removes the VchType column. After that the cell
+                ' Captured before LoadLedgers removes the Led_Name column. After that the cell
                 ' values are gone.
                 distinctVchType = (From row As DataGridViewRow In dgv_PreviewData.Rows
-                                   Select row.Cells("VchType").Value).ToList()
+                                   Select row.Cells("Led_Name").Value).ToList()
             Catch ex As Exception
 
             End Try
@@ -747,10 +758,12 @@ Public Class Frm_ServiceJvSinglerow_Preview
                     Else
 
                         LoadVoucherTypes()
+                        VoucherColforExcel()
                         Dim count As Integer = allLedgerNames.Count - 1
                         Dim i As Integer
                         For i = 0 To count
                             Try
+                                dgv_PreviewData.Rows(i).Cells("VchType").Value = allLedgerNames(i)
                                 ' A row whose VchType cell is empty throws on ToString. The catch
                                 ' skips it, so it is counted as neither found nor missing.
                                 If ListofVoucherTypes.Contains(allLedgerNames(i).ToString) Then
@@ -802,18 +815,20 @@ Public Class Frm_ServiceJvSinglerow_Preview
 
                             btn_CreateLedgers.Visible = True
                             LoadLedgers()
+                            LedgerColforExcel()
 
 
                             Dim countledger As Integer = distinctVchType.Count - 1
                             For i = 0 To countledger
                                 Try
+                                    dgv_PreviewData.Rows(i).Cells("Led_Name").Value = LedgerList(i)
                                     If listOfledgerstoTest.Contains(LCase(Trim(distinctVchType(i).ToString()))) Then
                                         rowCount = rowCount + 1
                                         dgv_PreviewData.Rows(i).Cells("Led_Name").Style.BackColor = ColorTranslator.FromHtml("#ffffff")
                                         Try
                                             Dim ind As Integer = listOfledgerstoTest.IndexOf(LCase(Trim(distinctVchType(i).ToString())))
                                             Dim K As String = ListofLedgers(ind).ToString()
-                                            distinctVchType(i) = K
+                                            LedgerList(i) = K
                                         Catch ex As Exception
 
                                         End Try
@@ -1295,6 +1310,9 @@ Public Class Frm_ServiceJvSinglerow_Preview
         Try
             PasteRowIndex = dgv_PreviewData.CurrentRow.Index
             dgv_PreviewData.Rows.Insert(PasteRowIndex)
+            If CopyRowIndex >= PasteRowIndex Then
+                CopyRowIndex = CopyRowIndex + 1
+            End If
 
             For i = 0 To dgv_PreviewData.ColumnCount - 1
                 dgv_PreviewData.Rows(PasteRowIndex).Cells(i).Value = dgv_PreviewData.Rows(CopyRowIndex).Cells(i).Value
@@ -1332,7 +1350,11 @@ Public Class Frm_ServiceJvSinglerow_Preview
         frm.Grp_ImportTo.Enabled = True
         frm.ShowDialog()
 
-        LoadLedgers()
+        Try
+            LoadLedgers()
+        Catch ex As Exception
+            LedgerColforExcel()
+        End Try
         For j = 0 To LedgerList.Count - 1
             dgv_PreviewData.Rows(j).Cells("Led_Name").Value = LedgerList(j).ToString
 
