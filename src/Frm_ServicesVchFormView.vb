@@ -33,7 +33,7 @@ Public Class Frm_ServicesVchFormView
                 cb_LedgerName.Visible = True
                 txt_LedgerName.Visible = False
                 cb_CostCategory.Visible = True
-                lbl_CAt.Visible = False
+                txt_CostCategory.Visible = False
                 cb_CostCentres.Visible = True
                 txt_CostCentres.Visible = False
                 ' If a loader throws, the remaining loaders are skipped and a message is shown, but
@@ -79,8 +79,8 @@ Public Class Frm_ServicesVchFormView
         Try
             btn_Previous.Enabled = True
             ErrorProvider1.Clear()
-            ' In connected mode this text box is hidden. It is filled only from cb_LedgerName, so
-            ' this check is also what requires a ledger to be picked from the list.
+            ' In connected mode this text box is hidden. It holds the row's ledger or the one
+            ' picked from cb_LedgerName.
             If txt_LedgerName.Text = ("") Then
                 ErrorProvider1.SetError(txt_LedgerName, "Please select/enter the Ledger name.")
                 Exit Sub
@@ -102,15 +102,14 @@ Public Class Frm_ServicesVchFormView
             Catch ex As Exception
 
             End Try
+            ' For example, with 5 rows a click on row 4 saves it and stays on it.
+            If (Indx >= (dgv_SalesVchData.Rows.Count - 1)) Then
+                Exit Sub
+            End If
             ' lastViewedIndex is updated only here, so a form opened later resumes at this record.
             Indx = Indx + 1
             lastViewedIndex = Indx
             LoadFormData(Indx)
-            ' For example, with 5 rows Next is disabled once Indx reaches 4. Previous enables it
-            ' again.
-            If (Indx >= (dgv_SalesVchData.Rows.Count - 1)) Then
-                btn_saveAndNext.Enabled = False
-            End If
         Catch ex As Exception
 
         End Try
@@ -236,13 +235,21 @@ Public Class Frm_ServicesVchFormView
         Catch ex As Exception
         End Try
         Try
-            ' These two values come from the text boxes even in connected mode, where the cost
-            ' combos are shown.
-            dgv_SalesVchData.Rows(Ind).Cells("CostCategory").Value = txt_CostCategory.Text
+            ' In connected mode these two values come from the cost combos, and no selection or
+            ' the prompt entry keeps the cell's old value.
+            If TallyDataConn Then
+                If cb_CostCategory.SelectedIndex > 0 Then dgv_SalesVchData.Rows(Ind).Cells("CostCategory").Value = cb_CostCategory.SelectedItem.ToString
+            Else
+                dgv_SalesVchData.Rows(Ind).Cells("CostCategory").Value = txt_CostCategory.Text
+            End If
         Catch ex As Exception
         End Try
         Try
-            dgv_SalesVchData.Rows(Ind).Cells("CostCentre").Value = txt_CostCentres.Text
+            If TallyDataConn Then
+                If cb_CostCentres.SelectedIndex > 0 Then dgv_SalesVchData.Rows(Ind).Cells("CostCentre").Value = cb_CostCentres.SelectedItem.ToString
+            Else
+                dgv_SalesVchData.Rows(Ind).Cells("CostCentre").Value = txt_CostCentres.Text
+            End If
         Catch ex As Exception
         End Try
         Try
@@ -298,9 +305,8 @@ Public Class Frm_ServicesVchFormView
         End Try
     End Sub
     ''' <summary>
-    ''' Only the fields reset below start blank. Cost-centre, bill-wise, stock, ledger-wise
-    ''' narration and entered-by fields keep the previous record's values when their cell is missing
-    ''' or holds Nothing.
+    ''' Every field is reset below first, so a missing cell or one holding Nothing leaves its field
+    ''' blank, not the previous record's value.
     ''' </summary>
     Protected Sub LoadFormData(ByVal Ind As Integer)
         ' This stays today's date when the TrDate cell cannot be parsed by CDate.
@@ -678,7 +684,6 @@ Public Class Frm_ServicesVchFormView
             ' lastViewedIndex, so unsaved edits on this record are dropped.
             Indx = Indx - 1
             LoadFormData(Indx)
-            btn_saveAndNext.Enabled = True
             ' Reaching row 0 disables Previous. An exception from a negative index is caught
             ' silently.
             If (Indx = 0) Then
