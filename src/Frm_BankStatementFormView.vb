@@ -26,15 +26,19 @@ Public Class Frm_BankStatementFormView
                 cb_LedgerName.Visible = True
                 txt_LedgerName.Visible = False
                 cb_CostCategory.Visible = True
-                lbl_CAt.Visible = False
+                txt_CostCategory.Visible = False
                 cb_CostCentres.Visible = True
                 txt_CostCentres.Visible = False
 
-                ' These loaders let connection errors propagate. A failure jumps to the empty
-                ' Catch below and skips LoadFormData and every step after it.
-                LoadLedgers()
-                LoadCostCategory()
-                LoadCostCentres()
+                ' If a loader throws, the remaining loaders are skipped and a message is shown, but
+                ' LoadFormData and the steps after it still run.
+                Try
+                    LoadLedgers()
+                    LoadCostCategory()
+                    LoadCostCentres()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End Try
             Else
                 txt_LedgerName.Visible = True
                 cb_LedgerName.Visible = False
@@ -104,24 +108,26 @@ Public Class Frm_BankStatementFormView
 
             End Try
 
+            ' Example: with 10 rows, a click on row 9 (Rows.Count - 1) saves it and stays on it.
+            If Indx >= dgv_BankData.Rows.Count - 1 Then
+                Exit Sub
+            End If
+
             Indx = Indx + 1
             ' This keeps the shared resume position in step with the row now shown.
             lastViewedIndex = Indx
 
-            ' Rows whose ledger equals BankName are stepped over, but only one at a time. If that
-            ' row was the last one, Indx passes the end. LoadFormData then leaves the fields
-            ' cleared, and the equality check below no longer matches.
+            ' Rows whose ledger equals BankName are stepped over, but only one at a time. When that
+            ' row is the last one, the row just saved stays shown.
             If dgv_BankData.Rows(Indx).Cells("Led_Name").Value = BankName Then
-                Indx = Indx + 1
+                If Indx = dgv_BankData.Rows.Count - 1 Then
+                    Indx = Indx - 1
+                Else
+                    Indx = Indx + 1
+                End If
                 lastViewedIndex = Indx
             End If
             LoadFormData(Indx)
-
-            ' Example: with 10 rows, saving row 8 moves to row 9, which is Rows.Count - 1, so Save
-            ' & Next is disabled.
-            If Indx = dgv_BankData.Rows.Count - 1 Then
-                btn_saveAndNext.Enabled = False
-            End If
         Catch ex As Exception
 
         End Try
@@ -319,8 +325,8 @@ Public Class Frm_BankStatementFormView
     End Sub
 
     ''' <summary>
-    ''' The fields reset here come back blank when their cell is Nothing or missing. Fields not
-    ''' reset here keep the previous row's value in that case.
+    ''' Every field is reset here first, so a missing cell or one holding Nothing leaves its field
+    ''' blank, not the previous row's value.
     ''' </summary>
     Protected Sub LoadFormData(ByVal Ind As Integer)
         dtp_Date.Value = Today.Date
@@ -350,6 +356,20 @@ Public Class Frm_BankStatementFormView
         txt_ReferenceNumber.Text = ""
         txt_SupDate.Text = ""
         txt_SupInvoice.Text = ""
+        txt_PlaceOfSupply.Text = ""
+        txt_LedgerWiseNarration.Text = ""
+        txt_EnteredBy.Text = ""
+        txt_CostCategory.Text = ""
+        txt_CostCentres.Text = ""
+        cb_CostCategory.SelectedIndex = -1
+        cb_CostCentres.SelectedIndex = -1
+        txt_CCDebit.Text = ""
+        txt_CCCredit.Text = ""
+        cb_BillType.SelectedIndex = -1
+        txt_RefName.Text = ""
+        txt_BillDebit.Text = ""
+        txt_BillCredit.Text = ""
+        txt_CreditPeriod.Text = ""
 
         Try
             ' An empty or unparsable TrDate leaves today's date from the reset above.
@@ -359,10 +379,11 @@ Public Class Frm_BankStatementFormView
         End Try
         Try
             If TallyDataConn Then
-                ' txt_LedgerName was cleared above and is refilled only by
-                ' cb_LedgerName_SelectedIndexChanged. That handler runs only when the selected
-                ' index actually changes.
+                ' The combo shows the row's ledger, and the hidden txt_LedgerName takes it from
+                ' the grid even when it is not in the list or equals the previous row's.
+                cb_LedgerName.SelectedIndex = -1
                 cb_LedgerName.SelectedItem = dgv_BankData.Rows(Ind).Cells("Led_Name").Value.ToString
+                txt_LedgerName.Text = dgv_BankData.Rows(Ind).Cells("Led_Name").Value.ToString
             Else
                 txt_LedgerName.Text = dgv_BankData.Rows(Ind).Cells("Led_Name").Value.ToString
             End If
@@ -500,6 +521,7 @@ Public Class Frm_BankStatementFormView
         Try
             If TallyDataConn Then
                 cb_CostCategory.SelectedItem = dgv_BankData.Rows(Ind).Cells("CostCategory").Value.ToString
+                txt_CostCategory.Text = dgv_BankData.Rows(Ind).Cells("CostCategory").Value.ToString
             Else
                 txt_CostCategory.Text = dgv_BankData.Rows(Ind).Cells("CostCategory").Value.ToString
             End If
@@ -509,6 +531,7 @@ Public Class Frm_BankStatementFormView
         Try
             If TallyDataConn Then
                 cb_CostCentres.SelectedItem = dgv_BankData.Rows(Ind).Cells("CostCentre").Value.ToString
+                txt_CostCentres.Text = dgv_BankData.Rows(Ind).Cells("CostCentre").Value.ToString
             Else
                 txt_CostCentres.Text = dgv_BankData.Rows(Ind).Cells("CostCentre").Value.ToString
             End If
@@ -578,6 +601,8 @@ Public Class Frm_BankStatementFormView
         While reader.Read()
             LedName.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        connString.Close()
         Dim uniques = New List(Of String)
         ' Distinct keeps the first occurrence of each name in its original order, so the sorted
         ' order from the query survives.
@@ -610,6 +635,8 @@ Public Class Frm_BankStatementFormView
         While reader.Read()
             LedName.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        connString.Close()
         Dim uniques = New List(Of String)
         uniques.AddRange(LedName.Distinct)
 
@@ -639,6 +666,8 @@ Public Class Frm_BankStatementFormView
         While reader.Read()
             LedName.Add(reader.Item(0).ToString)
         End While
+        reader.Close()
+        connString.Close()
         Dim uniques = New List(Of String)
         uniques.AddRange(LedName.Distinct)
 
@@ -671,8 +700,8 @@ Public Class Frm_BankStatementFormView
     Private Sub cb_LedgerName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_LedgerName.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
-            ' Choosing the placeholder is copied as well, since its text is not empty.
-            If cb_LedgerName.SelectedItem <> "" Then
+            ' A cleared selection or the placeholder leaves the text box unchanged.
+            If cb_LedgerName.SelectedIndex > 0 Then
                 txt_LedgerName.Text = cb_LedgerName.SelectedItem.ToString
             End If
         Catch ex As Exception
@@ -720,8 +749,8 @@ Public Class Frm_BankStatementFormView
     Private Sub cb_CostCategory_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_CostCategory.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
-            If cb_CostCategory.SelectedItem <> "" Then
-                lbl_CAt.Text = cb_CostCategory.SelectedItem.ToString
+            If cb_CostCategory.SelectedIndex > 0 Then
+                txt_CostCategory.Text = cb_CostCategory.SelectedItem.ToString
             End If
         Catch ex As Exception
 
@@ -735,7 +764,7 @@ Public Class Frm_BankStatementFormView
     Private Sub cb_CostCentres_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_CostCentres.SelectedIndexChanged
         ErrorProvider1.Clear()
         Try
-            If cb_CostCentres.SelectedItem <> "" Then
+            If cb_CostCentres.SelectedIndex > 0 Then
                 txt_CostCentres.Text = cb_CostCentres.SelectedItem.ToString
             End If
         Catch ex As Exception
