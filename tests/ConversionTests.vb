@@ -624,6 +624,34 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub DebitCreditSingleRowPreviewKeepsItsLedgersWhenItConnectsToTheBooks()
+        Dim lines As New List(Of String)
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Using p As New T_CAAT.Frm_ServiceJvSinglerow_Preview
+                        p.LedgerColforExcel()
+                        For Each ledger In {"Rent", "Cash"}
+                            Dim r = p.dgv_PreviewData.Rows(p.dgv_PreviewData.Rows.Add())
+                            r.Cells("SlNo").Value = "1" : r.Cells("VchType").Value = "Payment" : r.Cells("Led_Name").Value = ledger
+                        Next
+                        OnForm(Of T_CAAT.Frm_ServiceJvSinglerow_Preview)(
+                            Sub(f)
+                                f.rb_LoadTallyData.Checked = True
+                                For Each r As DataGridViewRow In f.dgv_PreviewData.Rows
+                                    lines.Add(r.Cells("VchType").Value & "|" & r.Cells("Led_Name").Value)
+                                Next
+                                f.Close()
+                            End Sub)
+                        p.ShowDialog()
+                    End Using
+                End Sub)
+            Assert.DoesNotContain(answers.Texts, Function(t) t.Contains("not available"))
+        End Using
+        Assert.Equal({"Payment|Rent", "Payment|Cash"}, lines.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
         Dim lines As New List(Of String)
         Dim debits As String = Nothing, credits As String = Nothing
