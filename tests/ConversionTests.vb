@@ -652,6 +652,32 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub ServicesVoucherViewConnectedToTheBooksKeepsTheRowsCostCentre()
+        Dim saved As String = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim grid As New DataGridView With {.AllowUserToAddRows = False}
+                    For Each c In {"Led_Name", "VchType", "VchNumber", "CostCategory", "CostCentre"}
+                        grid.Columns.Add(c, c)
+                    Next
+                    grid.Rows.Add("Rent", "Journal", "J1", "Primary Cost Category", "Head Office")
+                    grid.Rows.Add("Cash", "Journal", "J1", "", "")
+                    Using v As New T_CAAT.Frm_ServicesVchFormView With {.TallyDataConn = True, .CCAvailable = True, .dgv_SalesVchData = grid, .Indx = 0}
+                        OnForm(Of T_CAAT.Frm_ServicesVchFormView)(
+                            Sub(f)
+                                f.btn_saveAndNext.PerformClick()
+                                f.Close()
+                            End Sub)
+                        v.ShowDialog()
+                    End Using
+                    saved = grid.Rows(0).Cells("CostCategory").Value & "|" & grid.Rows(0).Cells("CostCentre").Value
+                End Sub)
+        End Using
+        Assert.Equal("Primary Cost Category|Head Office", saved)
+    End Sub
+
+    <Fact>
     Public Sub ServicesJvWithAdditionalCreditLedgersBalances()
         Dim lines As New List(Of String)
         Dim debits As String = Nothing, credits As String = Nothing
