@@ -34,6 +34,7 @@ Partial Public Class Frm_ServicesConvertData
 
         ' Insert text in progress bar.
         objGraphics.DrawString(strPercent, ProgressBar1.Font, Brushes.Black, fLeft, fTop)
+        objGraphics.Dispose()
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -73,7 +74,7 @@ Partial Public Class Frm_ServicesConvertData
             dtSalesStk.Columns(col.Name).Caption = col.HeaderText
         Next
 
-        For Each rowSel As DataGridViewRow In dgv_SalesData.Rows
+        For Each rowSel As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow).ToList()
             Dim NewRow As DataRow = dtSalesStk.NewRow
             For Each col As DataColumn In dtSalesStk.Columns
                 ' SlNo is left unset, so it never counts toward the blank test. A row holding only
@@ -407,18 +408,9 @@ Partial Public Class Frm_ServicesConvertData
                 ' strVchType holds only the last row's voucher type, so that one row decides
                 ' whether the whole preview gets sorted.
                 If strVchType = "Purchase" Or strVchType = "Purchases" Or strVchType = "Credit Note" Then
-                    Dim dtSortTable As New DataTable
-                    ' Both names refer to the same table, so the sort is set on the original
-                    ' table's DefaultView. ToTable then builds a new, sorted table that replaces
-                    ' dtPreview.
-                    dtSortTable = dtPreview
-                    Dim dvSortedView As DataView = New DataView
-                    ' Every preview column was added without a type, so this sorts as text: SlNo
-                    ' "10" comes before "2", and Credit "90" ranks above "100".
-                    dtSortTable.DefaultView.Sort = "SlNo Asc, Credit DESC"
-                    dvSortedView = dtSortTable.DefaultView
-                    dtPreview = New DataTable
-                    dtPreview = dvSortedView.ToTable
+                    ' Every preview column was added without a type, so SlNo and Credit are sorted by
+                    ' their numeric values: SlNo 2 comes before 10, and Credit 100 ranks above 90.
+                    dtPreview = dtPreview.AsEnumerable().OrderBy(Function(r) Val(r("SlNo").ToString)).ThenByDescending(Function(r) Val(r("Credit").ToString)).CopyToDataTable()
                 End If
 
             Catch ex As Exception
@@ -427,6 +419,8 @@ Partial Public Class Frm_ServicesConvertData
             GlobalVariable1.EndPrb()
 
         Catch ex As Exception
+            GlobalVariable1.EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
