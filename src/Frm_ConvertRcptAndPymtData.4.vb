@@ -108,6 +108,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
                     End Try
 
+                    rowhead0 = ""
                     Try
                         rowhead0 = LCase(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value.ToString)
                         rowhead = LCase(cb_SelectDate.SelectedItem.ToString)
@@ -116,9 +117,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     End Try
 
                     Try
-                        ' Appending "" keeps Contains from getting Nothing when no date is
-                        ' selected.
-                        If rowhead0.Contains("date") Or rowhead0.Contains(rowhead & "") Then
+                        ' With no date column selected, only headings containing "date" qualify.
+                        If rowhead0.Contains("date") Or (Not String.IsNullOrEmpty(rowhead) AndAlso rowhead0.Contains(rowhead)) Then
                             ' Bottom-up because matching rows can be deleted below.
                             For y = ronHead To 1 Step -1
 

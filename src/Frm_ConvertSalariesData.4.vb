@@ -110,6 +110,7 @@ Partial Public Class Frm_ConvertSalariesData
 
                     ' Loop through all columns
                     For colNumber = 1 To iColNum
+                        headerText = ""
                         Try
                             Const rowIndex As Integer = 1
                             headerText = LCase(Globals.ThisAddIn.Application.ActiveSheet.Cells(rowIndex, colNumber).Value.ToString())
@@ -121,7 +122,7 @@ Partial Public Class Frm_ConvertSalariesData
                         Try
                             ' A column qualifies if its header contains "date" or the column name
                             ' chosen in cb_SelectDate.
-                            If headerText.Contains("date") Or headerText.Contains(If(ColValue, "")) Then
+                            If headerText.Contains("date") Or (Not String.IsNullOrEmpty(ColValue) AndAlso headerText.Contains(ColValue)) Then
                                 ' Runs from the bottom because the step below may delete rows.
                                 For rowNumber = iRowNum To 1 Step -1
 
