@@ -93,12 +93,12 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     Protected Sub GetCompanyNames()
         Dim myList As New List(Of String)
         Dim src As AutoCompleteStringCollection = New AutoCompleteStringCollection()
+        Dim odbcConTally As OdbcConnection = Nothing
         Try
             ' DropDown style allows typing, which the autocomplete settings below need in order to
             ' suggest names.
             cb_CompanyName.DropDownStyle = ComboBoxStyle.DropDown
             cb_CompanyName.Items.Clear()
-            Dim odbcConTally As OdbcConnection = Nothing
             ' IntPtr.Size is 4 in a 32-bit Excel process and 8 in a 64-bit one, so the DSN chosen
             ' must match the bitness of the host Excel.
             If IntPtr.Size = 4 Then
@@ -132,6 +132,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             odbcConTally.Close()
         Catch ex As Exception
 
+        Finally
+            If odbcConTally IsNot Nothing Then odbcConTally.Close()
         End Try
     End Sub
 

@@ -408,11 +408,11 @@ Partial Public Class Frm_ConvertSalariesData
     Protected Sub GetCompanyNames()
         Dim compName As New List(Of String)
         Dim autoComp As New AutoCompleteStringCollection()
+        Dim cnTallySales As OdbcConnection = Nothing
         Try
             cb_CompanyName.DropDownStyle = ComboBoxStyle.DropDown
             cb_CompanyName.Items.Clear()
 
-            Dim cnTallySales As OdbcConnection = Nothing
             ' IntPtr.Size is the pointer size of the running process, not of Windows, so a 32-bit
             ' Excel on 64-bit Windows still picks the 32-bit DSN. Any other size leaves the
             ' connection Nothing, the Open call throws, and the list stays empty.
@@ -448,6 +448,8 @@ Partial Public Class Frm_ConvertSalariesData
             cnTallySales.Close()
 
         Catch ex As Exception
+        Finally
+            If cnTallySales IsNot Nothing Then cnTallySales.Close()
         End Try
     End Sub
 
