@@ -242,9 +242,9 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Else
                 GlobalVariable1.Duplicate_ColumnAvailable_Rct = "Yes"
 
-                ' This Return skips autocomplete, every preselection and the EndPrb call at the
-                ' end, so with any repeated heading the pickers keep only their lists with nothing
-                ' preselected.
+                ' This Return skips autocomplete and every preselection, so with any repeated
+                ' heading the pickers keep only their lists with nothing preselected.
+                GlobalVariable1.EndPrb()
                 Return
             End If
         Catch ex As Exception

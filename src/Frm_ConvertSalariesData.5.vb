@@ -112,6 +112,7 @@ Partial Public Class Frm_ConvertSalariesData
         GlobalVariable1.Ary_DuplicateColumnAvailable_Salaries.Clear()
         GlobalVariable1.Ary_ListOfDuplicateColumns_Salaries.Clear()
         GlobalVariable1.Ary_ListOfDuplicateColumnsNo_Salaries.Clear()
+        lst1.Clear()
         ' With no fields the loop does not run, so the combo boxes hold only the placeholder and
         ' no duplicate is recorded.
         For k As Integer = 0 To GlobalVariable1.gCFOrderFields.Count - 1
@@ -181,9 +182,9 @@ Partial Public Class Frm_ConvertSalariesData
             If GlobalVariable1.Ary_ListOfDuplicateColumns_Salaries.Count = 0 Then
             Else
                 GlobalVariable1.Duplicate_ColumnAvailable_Salaries = "Yes"
-                ' Any repeated header stops the setup here. Autocomplete, the default selections
-                ' and the GlobalVariable1.EndPrb() call below are all skipped, and the flag set
-                ' above is the only sign of why.
+                ' Any repeated header stops the setup here. Autocomplete and the default selections
+                ' are skipped, and the flag set above is the only sign of why.
+                GlobalVariable1.EndPrb()
                 Return
             End If
         Catch ex As Exception
@@ -191,6 +192,7 @@ Partial Public Class Frm_ConvertSalariesData
         Try
             ' One collection is shared by every picker, so each one suggests every worksheet
             ' column, including columns that are not in its own item list.
+            MySource1.Clear()
             MySource1.AddRange(lst1.ToArray())
             cb_SelectDate.AutoCompleteCustomSource = MySource1
             cb_SelectDate.AutoCompleteMode = AutoCompleteMode.SuggestAppend

@@ -235,6 +235,7 @@ Partial Public Class Frm_SalesData
         Ary_DuplicateColumnAvailable.Clear()
         Ary_ListOfDuplicateColumns.Clear()
         Ary_ListOfDuplicateColumnsNo.Clear()
+        lst1.Clear()
 
 
         ' Headers are added in the order of gCFOrderFields. That order becomes the order in every
@@ -384,6 +385,7 @@ Partial Public Class Frm_SalesData
         ' Every box shares the one MySource1 collection, so anything added to it appears in all of
         ' them. A failure part-way through leaves the boxes after that point without autocomplete.
         Try
+            MySource1.Clear()
             MySource1.AddRange(lst1.ToArray)
             cb_SelectDate.AutoCompleteCustomSource = MySource1
             cb_SelectDate.AutoCompleteMode = AutoCompleteMode.SuggestAppend
