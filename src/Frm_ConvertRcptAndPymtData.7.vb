@@ -199,11 +199,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
             Dim ActiveSheetName As String = Nothing
             Try
-                ' The returned sheet name is also logged. If this throws, the name stays Nothing
-                ' and the log records Nothing.
+                ' The returned sheet name is also logged. If this throws, the user is told and the
+                ' conversion stops.
                 ActiveSheetName = ConvertTextFieldToNumeric()
                 Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Select()
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             Dim llast As Integer = 0
@@ -304,6 +306,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Me.Focus()
 
         Catch ex As Exception
+            ProgressBar1.Visible = False
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 

@@ -131,16 +131,17 @@ Partial Public Class Frm_ConvertSalariesData
 
             Dim ActiveSheetName As String = Nothing
 
-            ' Failures are ignored, so ActiveSheetName can stay Nothing. In that case the activity
-            ' log records no sheet name.
+            ' A failure here is shown and the conversion stops.
             Try
                 ActiveSheetName = ConvertTextFieldToNumeric()
                 Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Select()
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             ' This assumes the grid has at least ten columns. Any exception in this method reaches
-            ' the empty outer Catch and ends the conversion without a message.
+            ' the outer Catch, which shows it and ends the conversion.
             dgv_SalesData.Columns(8).Visible = True
             dgv_SalesData.Columns(9).Visible = True
             Dim sheetRows As Integer = 0
@@ -227,7 +228,8 @@ Partial Public Class Frm_ConvertSalariesData
             btn_FillData.Visible = False
 
         Catch ex As Exception
-
+            ProgressBar1.Visible = False
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub btn_FillData_Click(sender As Object, e As EventArgs) Handles btn_FillData.Click
