@@ -59,6 +59,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Dim gy As Single = (ProgressBar1.Height / 2) - (grafik_boyut.Height / 2)
 
         grafik.DrawString(perc_str, ProgressBar1.Font, Brushes.Black, gx, gy)
+        grafik.Dispose()
     End Sub
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         ProgressBar1.Increment(1)

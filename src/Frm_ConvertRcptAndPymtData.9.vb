@@ -35,7 +35,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             dtSalesStatistics.Columns(col.Name).Caption = col.HeaderText
         Next
 
-        For Each row As DataGridViewRow In dgv_SalesData.Rows
+        For Each row As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow).ToList()
             Dim dr As DataRow = dtSalesStatistics.NewRow
             For Each column As DataColumn In dtSalesStatistics.Columns
                 ' SlNo is left empty in the copy, so a row holding nothing but its serial number

@@ -40,6 +40,7 @@ Partial Public Class Frm_ConvertSalariesData
         Dim xloc As Single = CSng(Me.ProgressBar1.Width / 2 - strLength.Width / 2)
         Dim yloc As Single = CSng(Me.ProgressBar1.Height / 2 - strLength.Height / 2)
         objGraphic.DrawString(percent, Me.ProgressBar1.Font, Brushes.Black, xloc, yloc)
+        objGraphic.Dispose()
     End Sub
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         ' Increment stops at Maximum, so the equality test below is always reached and stops the
@@ -76,7 +77,7 @@ Partial Public Class Frm_ConvertSalariesData
         Next
 
         ' ''Removing all blank lines which will have only sl.no
-        For Each rw As DataGridViewRow In dgv_SalesData.Rows
+        For Each rw As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow).ToList()
             Dim dtRw As DataRow = dtTemp.NewRow
             For Each dc As DataColumn In dtTemp.Columns
                 ' SlNo is left out so a row holding only its serial number reads as empty.
