@@ -14,8 +14,8 @@ Partial Public Class Frm_ConvertSalariesData
     '*******************************************************
     Private Sub btn_saveConfiguration_Click(sender As Object, e As EventArgs) Handles btn_saveConfiguration.Click
 
-        ' Any exception not caught by an inner block ends up here and is dropped without a
-        ' message, including a failure to open the database.
+        ' Any exception not caught by an inner block ends up here and is shown, including a
+        ' failure to open the database.
         Try
 
             ' The browse path is required only when importing a bank statement. Otherwise the
@@ -430,7 +430,7 @@ Partial Public Class Frm_ConvertSalariesData
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show("Could not save configuration. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
