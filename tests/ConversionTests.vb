@@ -812,4 +812,30 @@ Public Class ConversionTests
         End Using
         Assert.Equal({"JV-3|Alpha Retail|10100|0", "JV-3|Sales - Local|0|10000", "JV-3|Cess Payable|100|0"}, lines.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub ServicesJvOpensOnASheetWithAColumnWithoutHeading()
+        Dim opened As Boolean
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", Nothing, "Vch No", "Party Name", "Invoice Value"},
+                              {New Date(2023, 5, 9), "urgent", "JV-3", "Alpha Retail", 1180})
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_ServicesConvertData)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            opened = True
+                            f.Close()
+                        End Sub
+                    driver.Start()
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                    driver.Dispose()
+                End Sub)
+            Assert.DoesNotContain(answers.Texts, Function(t) t.Contains("Duplicates"))
+        End Using
+        Assert.True(opened)
+    End Sub
 End Class
