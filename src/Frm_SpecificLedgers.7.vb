@@ -162,6 +162,7 @@ Partial Public Class Frm_SpecificLedgers
         ' These two fixed entries always take indexes 0 and 1 ahead of the loaded groups.
         Cb_PrimaryGroupList.Items.Add("--Please Select Pri.Group--")
         Cb_PrimaryGroupList.Items.Add("All")
+        Dim objConn1 As Object = Nothing
         Try
             Dim Xmlcontent As String = Nothing
             Dim sqlstr As String = Nothing
@@ -169,7 +170,6 @@ Partial Public Class Frm_SpecificLedgers
             Xmlcontent = "$Name as [Name]"
             MasterType = "Groups"
             Dim QT As Excel.QueryTable
-            Dim objConn1 As Object = Nothing
             Dim adoRs1 As Object = Nothing
             Dim RecordsAffected As Integer = 1
             Try
@@ -299,9 +299,11 @@ Partial Public Class Frm_SpecificLedgers
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            If objConn1 IsNot Nothing AndAlso objConn1.State = 1 Then objConn1.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
-        Globals.ThisAddIn.Application.ScreenUpdating = True
-        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
     ''' <summary>
     ''' Ledger lists loaded for the previous group no longer apply, so every dependent list is
