@@ -214,7 +214,7 @@ Partial Public Class Frm_SpecificLedgers
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' The recordset is dumped into a scratch sheet and read back through the clipboard,
             ' and the sheet is deleted at the end.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim PrimarySheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "PrimaryGroup"
             Catch ex As Exception
@@ -286,7 +286,7 @@ Partial Public Class Frm_SpecificLedgers
                 Catch ex As Exception
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.Sheets("PrimaryGroup").Select()
+                PrimarySheet.Select()
                 ' DisplayAlerts is False, so Excel does not ask to confirm the sheet deletion.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 EndProgressBar()
