@@ -71,7 +71,7 @@ Partial Public Class Frm_SpecificLedgers
 
     Private Sub EmpRow()
         Try
-            Dim rCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim rCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             Dim i As Long
             ' Deletes from the bottom up, because deleting a row moves the rows below it up and a
             ' forward loop would skip the row after each deletion.
