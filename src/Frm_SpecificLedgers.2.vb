@@ -26,6 +26,7 @@ Partial Public Class Frm_SpecificLedgers
 
             Dim Select_LedgerbasedonParent As New Frm_SelectLedgerBasedOnParent
             Select_LedgerbasedonParent.ShowDialog()
+            Select_LedgerbasedonParent.Dispose()
 
 
             ' The ledger list loads only when the selection dialog did not set Close_LoadingBox to
