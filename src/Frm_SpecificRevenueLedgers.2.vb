@@ -50,11 +50,11 @@ Partial Public Class Frm_SpecificRevenueLedgers
             Chk_Grpledger.Items.Clear()
             lst.Clear()
             GlobalVariable1.DB_Ledgers_Status = "SpecificRevenueLedgers"
-            If Chk_PrimaryGroup.Checked = True Then
+            If Chk_PrimaryGroup.Checked = True AndAlso Cb_PrimaryGroupList.SelectedItem IsNot Nothing Then
                 ' This reads the selected group text, which is still the placeholder if the user
                 ' has not changed the selection.
                 GlobalVariable1.DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
-            ElseIf Chk_PrimaryGroup.Checked = False Then
+            Else
                 GlobalVariable1.DB_PriGrp_Name = Nothing
             End If
             Dim _Frm_SelectLedgerBasedOnParent As New Frm_SelectLedgerBasedOnParent()
