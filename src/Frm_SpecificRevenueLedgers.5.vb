@@ -327,6 +327,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -344,9 +345,11 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    ledgerConnection.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -528,6 +531,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -545,9 +549,11 @@ Partial Public Class Frm_SpecificRevenueLedgers
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    ledgerConnection.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Exit Sub
 
@@ -743,6 +749,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             End If
             Globals.ThisAddIn.Application.Cells(1, 1).Select()
         Catch ex As Exception
+            If ledgerConnection IsNot Nothing AndAlso ledgerConnection.State = 1 Then ledgerConnection.Close()
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
