@@ -684,16 +684,18 @@ Partial Public Class Frm_SpecificLedgers
             End If
 
             Globals.ThisAddIn.Application.Cells(1, 1).Select
-        Catch
-
+        Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
 
-            ' Moves column G in front of C. With all columns kept, G is Primary_Group, so the
-            ' final order is Name, Parent, Primary_Group, then the four debit and credit columns.
-            ' G holds Primary_Group only when both balance pairs were kept.
-            Globals.ThisAddIn.Application.Columns("G:G").Select
+            ' Moves the Primary_Group column, found by its header, in front of C, so the final
+            ' order is Name, Parent, Primary_Group, then the debit and credit columns kept.
+            Globals.ThisAddIn.Application.ActiveSheet.Rows(1).Find(What:="Primary_Group", LookAt:=Excel.XlLookAt.xlWhole).EntireColumn.Select()
 
             Globals.ThisAddIn.Application.Selection.Cut
             Globals.ThisAddIn.Application.Columns("C:C").Select
