@@ -13,9 +13,10 @@ Partial Public Class Frm_SpecificLedgers
     Private Sub Btn_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_OK.Click
 
         ' Alerts and screen updates stay off through the sheet edits. Every early Exit Sub
-        ' restores ScreenUpdating itself, because it skips the restore at the end of this method.
+        ' restores both itself, because it skips the restore at the end of this method.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cn As Object = Nothing
         Try
             Dim fld As String = Nothing
             Dim Cond As String = Nothing
@@ -53,7 +54,6 @@ Partial Public Class Frm_SpecificLedgers
 
                 ' Every exit path after this point must call EndProgressBar.
                 GlobalVariable1.STartProgressBar()
-                Dim cn = Nothing
                 Dim rs = Nothing
 
                 Try
@@ -71,6 +71,7 @@ Partial Public Class Frm_SpecificLedgers
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -95,9 +96,11 @@ Partial Public Class Frm_SpecificLedgers
                     End Try
 
                 Catch ex As Exception
+                    cn.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -264,7 +267,6 @@ Partial Public Class Frm_SpecificLedgers
                 End With
 
                 GlobalVariable1.STartProgressBar()
-                Dim cn = Nothing
                 Dim rs = Nothing
 
                 Try
@@ -281,6 +283,7 @@ Partial Public Class Frm_SpecificLedgers
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -302,9 +305,11 @@ Partial Public Class Frm_SpecificLedgers
                     End Try
 
                 Catch ex As Exception
+                    cn.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -448,7 +453,6 @@ Partial Public Class Frm_SpecificLedgers
                 End With
 
                 GlobalVariable1.STartProgressBar()
-                Dim cn = Nothing
                 Dim rs = Nothing
 
                 Try
@@ -465,6 +469,7 @@ Partial Public Class Frm_SpecificLedgers
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -486,9 +491,11 @@ Partial Public Class Frm_SpecificLedgers
                     End Try
 
                 Catch ex As Exception
+                    cn.Close()
                     GlobalVariable1.HttpReplace()
                     GlobalVariable1.EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -685,6 +692,7 @@ Partial Public Class Frm_SpecificLedgers
 
             Globals.ThisAddIn.Application.Cells(1, 1).Select
         Catch ex As Exception
+            If cn IsNot Nothing AndAlso cn.State = 1 Then cn.Close()
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
