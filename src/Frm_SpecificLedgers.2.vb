@@ -260,9 +260,11 @@ Partial Public Class Frm_SpecificLedgers
             Catch ex As Exception
 
                 EndProgressBar()
+                TempSheet.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
 

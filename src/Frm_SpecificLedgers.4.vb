@@ -180,8 +180,10 @@ Err_Ledger:
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             EndProgressBar()

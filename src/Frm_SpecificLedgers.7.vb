@@ -292,9 +292,11 @@ Partial Public Class Frm_SpecificLedgers
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                PrimarySheet.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception

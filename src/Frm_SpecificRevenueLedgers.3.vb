@@ -230,8 +230,10 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                stgSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             EndProgressBar()
