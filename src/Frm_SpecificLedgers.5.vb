@@ -20,6 +20,7 @@ Partial Public Class Frm_SpecificLedgers
             STartProgressBar()
         Chk_Containing.Items.Clear()
         Dim tempSheet As Object = Nothing
+        Dim command As Object = Nothing
         Try
             Dim Contains As String = Nothing
             Dim ContainsAs As String = Nothing
@@ -33,7 +34,6 @@ Partial Public Class Frm_SpecificLedgers
             ContainsLedger = Trim(Txt_Containing.Text)
 
             Dim queryTable As Excel.QueryTable
-            Dim command As Object = Nothing
             Dim recordSet As Object = Nothing
             'Open connection to Tally
             If IntPtr.Size = 4 Then
@@ -202,6 +202,7 @@ Partial Public Class Frm_SpecificLedgers
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If command IsNot Nothing AndAlso command.State = 1 Then command.close()
             If tempSheet IsNot Nothing Then
                 Try
                     tempSheet.Delete()

@@ -19,7 +19,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
-
+            Dim objConn = Nothing
             Try
                 STartProgressBar()
                 ' The list is cleared so that results from an earlier search do not build up.
@@ -35,7 +35,6 @@ Partial Public Class Frm_SpecificRevenueLedgers
 
                 Dim Parentxl1 As Excel.QueryTable
 
-                Dim objConn = Nothing
                 Dim objRs = Nothing
                 Dim i As Integer
 
@@ -178,6 +177,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
                 End Try
                 EndProgressBar()
             Catch ex As Exception
+                If objConn IsNot Nothing AndAlso objConn.State = 1 Then objConn.Close()
                 EndProgressBar()
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
