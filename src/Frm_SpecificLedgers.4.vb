@@ -189,6 +189,7 @@ Err_Ledger:
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             Try
                 If ODBCRecordSet IsNot Nothing AndAlso ODBCRecordSet.State = 1 Then ODBCRecordSet.Close()

@@ -301,6 +301,7 @@ Partial Public Class Frm_SpecificLedgers
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             If objConn1 IsNot Nothing AndAlso objConn1.State = 1 Then objConn1.Close()
             Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -179,6 +179,7 @@ Partial Public Class Frm_SpecificRevenueLedgers
             Catch ex As Exception
                 If objConn IsNot Nothing AndAlso objConn.State = 1 Then objConn.Close()
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
