@@ -95,4 +95,28 @@ Public Class QueryMastersTests
         Next
         Assert.DoesNotContain(added, Function(n) n.StartsWith("VchType_All"))
     End Sub
+
+    <Fact>
+    Public Sub SpecificLedgersByNameLeaveTheUsersOwnLedgersSheet()
+        ' The ledger list is read through a scratch sheet of its own, named Ledgers only when no sheet has that name.
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     ws.Name = "Ledgers"
+                     ws.Range("A1").Value = "Budget"
+                 End Sub)
+        Dim listed As Integer
+        Dim added = RunJob(Of T_CAAT.Frm_SpecificLedgers)(Function() host.Ribbon.Mnu_TCAAT_SpecificLedgers,
+                                                          Sub(f)
+                                                              f.Rb_Ledger.Checked = True
+                                                              listed = f.Chk_SelectLedger.Items.Count
+                                                          End Sub)
+        host.Run(Sub()
+                     Assert.Equal("Budget", CStr(host.Excel.ActiveWorkbook.Worksheets("Ledgers").Range("A1").Value))
+                     host.Excel.DisplayAlerts = False
+                     host.Excel.ActiveWorkbook.Worksheets("Ledgers").Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+        Assert.Empty(added)
+        Assert.NotEqual(0, listed)
+    End Sub
 End Class
