@@ -119,4 +119,27 @@ Public Class QueryMastersTests
         Assert.Empty(added)
         Assert.NotEqual(0, listed)
     End Sub
+
+    <Fact>
+    Public Sub SpecificLedgersWithNoOptionChosenLeaveTheActiveSheet()
+        Dim headers As New List(Of String)
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     For c = 1 To 7
+                         ws.Cells(1, c).Value = "H" & c
+                     Next
+                 End Sub)
+        Dim added = RunJob(Of T_CAAT.Frm_SpecificLedgers)(Function() host.Ribbon.Mnu_TCAAT_SpecificLedgers, Sub(f) f.Btn_OK.PerformClick())
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveSheet
+                     For c = 1 To 7
+                         headers.Add(CStr(ws.Cells(1, c).Value))
+                     Next
+                     host.Excel.DisplayAlerts = False
+                     ws.Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+        Assert.Empty(added)
+        Assert.Equal({"H1", "H2", "H3", "H4", "H5", "H6", "H7"}, headers)
+    End Sub
 End Class
