@@ -142,4 +142,25 @@ Public Class QueryMastersTests
         Assert.Empty(added)
         Assert.Equal({"H1", "H2", "H3", "H4", "H5", "H6", "H7"}, headers)
     End Sub
+
+    <Fact>
+    Public Sub SpecificRevenueLedgersWithoutOpeningBalancesPutThePrimaryGroupThird()
+        Dim added = RunJob(Of T_CAAT.Frm_SpecificRevenueLedgers)(Function() host.Ribbon.Mnu_TCAAT_SpecificRevenueLedgers,
+                                                                 Sub(f)
+                                                                     f.Rb_Ledger.Checked = True
+                                                                     f.Chk_SelectAll.Checked = True
+                                                                     f.Chk_ShowOpBal.Checked = False
+                                                                     f.Btn_OK.PerformClick()
+                                                                 End Sub)
+        Dim headers As New List(Of String)
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets(added.Single(Function(n) n.StartsWith("Spec_Revn_Ledgers")))
+                     For c = 1 To ws.UsedRange.Columns.Count
+                         headers.Add(CStr(ws.Cells(1, c).Value))
+                     Next
+                 End Sub)
+        Assert.Equal({"Name", "Parent", "Primary_Group", "Cb_Debit", "Cb_Credit"}, headers)
+        Dim revenueGroups = {"Direct Expenses", "Direct Incomes", "Indirect Expenses", "Indirect Incomes", "Purchase Accounts", "Sales Accounts"}
+        Assert.All(SheetRows(added, "Spec_Revn_Ledgers"), Sub(l) Assert.Contains(CStr(l("Primary_Group")), revenueGroups))
+    End Sub
 End Class
