@@ -345,6 +345,7 @@ Partial Public Class Frm_BillWiseTrans
 
             Dim frm As New Frm_SelectLedgerBasedOnParent
             frm.ShowDialog()
+            frm.Dispose()
             ' When Close_LoadingBox is "Close" after the dialog, the ledgers are not loaded.
             If Close_LoadingBox = "Close" Then
             Else

@@ -31,6 +31,7 @@ Partial Public Class Frm_ConsolidateLedgers
             End If
             Dim f As New Frm_SelectLedgerBasedOnParent
             f.ShowDialog()
+            f.Dispose()
             ' "Close" means the parent-selection dialog was dismissed, so the group list is not
             ' reloaded.
             If Close_LoadingBox = "Close" Then

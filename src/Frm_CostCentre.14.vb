@@ -33,6 +33,7 @@ Partial Public Class Frm_CostCentre
             End If
             Dim f As New Frm_SelectLedgerBasedOnParent
             f.ShowDialog()
+            f.Dispose()
             ' When the dialog leaves Close_LoadingBox as "Close", no ledgers are loaded; otherwise
             ' LoadValidLedgerGroup builds its filter from DB_PriGrp_List.
             If Close_LoadingBox = "Close" Then

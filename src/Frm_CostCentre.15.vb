@@ -448,6 +448,7 @@ Partial Public Class Frm_CostCentre
             End If
             Dim D As New Frm_SelectLedgerBasedOnParent
             D.ShowDialog()
+            D.Dispose()
             ' A value of "Close" skips loading, and the group lists stay empty after the clears
             ' above.
             If (Close_LoadingBox = "Close") Then

@@ -154,6 +154,7 @@ Partial Public Class Frm_DailyBreakup
 
             Dim Ld_Grp As New Frm_SelectLedgerBasedOnParent
             Ld_Grp.ShowDialog()
+            Ld_Grp.Dispose()
             ' When Close_LoadingBox is "Close", the ledger list is left empty and is not reloaded.
             If Close_LoadingBox = "Close" Then
             Else

@@ -80,6 +80,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Dim FBNG As Frm_SelectLedgerBasedOnParent
             FBNG = New Frm_SelectLedgerBasedOnParent()
             FBNG.ShowDialog()
+            FBNG.Dispose()
             ' The ledger list is reloaded only when the parent dialog has not set Close_LoadingBox
             ' to "Close".
             If Close_LoadingBox <> "Close" Then LoadValidLedgerGroup()

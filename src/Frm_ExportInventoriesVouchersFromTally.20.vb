@@ -52,6 +52,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             End If
             Dim openfrm As New Frm_SelectLedgerBasedOnParent
             openfrm.ShowDialog()
+            openfrm.Dispose()
 
             ' When the dialog leaves Close_LoadingBox as "Close", the group ledger list is not
             ' reloaded and keeps whatever it held before.

@@ -64,6 +64,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Dim SelectLedgers As New Frm_SelectLedgerBasedOnParent
             ' The dialog is modal, so LoadValidLedgerGroup runs only after it closes.
             SelectLedgers.ShowDialog()
+            SelectLedgers.Dispose()
             LoadValidLedgerGroup()
             Grp_Equal.Visible = False
             Grp_Containing.Visible = False

@@ -76,6 +76,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             End If
             Dim Frm_SelectLedgerBasedOnParent As New Frm_SelectLedgerBasedOnParent
             Frm_SelectLedgerBasedOnParent.ShowDialog()
+            Frm_SelectLedgerBasedOnParent.Dispose()
             LoadValidLedgerGroup()
             Grp_Equal.Visible = False
             Grp_Containing.Visible = False

@@ -76,6 +76,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 			' ShowDialog blocks, so the ledger list loads only after the parent-selection dialog
 			' closes.
 			obj.ShowDialog()
+			obj.Dispose()
 			
 			LoadValidLedgerGroup()
 			

@@ -70,6 +70,7 @@ Partial Public Class Frm_IncomeExpenditure
             ' ShowDialog blocks until the parent-selection form closes, and only then are the
             ' ledgers for the group loaded.
             Frm_AB.ShowDialog()
+            Frm_AB.Dispose()
             LoadValidLedgerGroup()
             Grp_Equal.Visible = False
             Grp_Containing.Visible = False

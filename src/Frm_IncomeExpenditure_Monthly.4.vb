@@ -61,6 +61,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             DB_Ledgers_Status = "Expense"
             Dim frm As New Frm_SelectLedgerBasedOnParent
             frm.ShowDialog()
+            frm.Dispose()
             LoadValidLedgerGroup()
             Grp_Equal.Visible = False
             Grp_Containing.Visible = False

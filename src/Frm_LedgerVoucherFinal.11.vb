@@ -61,6 +61,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             End If
             Dim DB_Ledger = New Frm_SelectLedgerBasedOnParent()
             DB_Ledger.ShowDialog()
+            DB_Ledger.Dispose()
             ' When Close_LoadingBox is "Close" after the modal dialog returns, the ledger group
             ' list is not loaded.
             If (Close_LoadingBox = "Close") Then

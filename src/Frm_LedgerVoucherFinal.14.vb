@@ -61,6 +61,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' reads them while it is open sees the current choice.
                 Dim loading As New Frm_SelectLedgerBasedOnParent
                 loading.ShowDialog()
+                loading.Dispose()
                 ' "Close" marks a cancelled dialog; in that case the ledger list is not loaded,
                 ' but the other panels are still hidden and the progress bar is ended.
                 If Close_LoadingBox = "Close" Then

@@ -110,6 +110,7 @@ Partial Public Class Frm_LedgersWithDailyBreakUps
 
             Dim SLBOFF As Frm_SelectLedgerBasedOnParent = New Frm_SelectLedgerBasedOnParent
             SLBOFF.ShowDialog()
+            SLBOFF.Dispose()
             ' When the dialog leaves Close_LoadingBox as "Close", the grouped list stays empty
             ' because it was cleared above.
             If Close_LoadingBox = "Close" Then

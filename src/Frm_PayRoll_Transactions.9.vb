@@ -55,6 +55,7 @@ Partial Public Class Frm_PayRoll_Transactions
 
             Dim ChkParent As New Frm_SelectLedgerBasedOnParent
             ChkParent.ShowDialog()
+            ChkParent.Dispose()
 
             ' When the dialog leaves Close_LoadingBox as "Close", no ledgers are loaded. The
             ' panels are still switched and the progress bar still ended below.

@@ -126,6 +126,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString()
             Dim Obj = New Frm_SelectLedgerBasedOnParent()
             Obj.ShowDialog()
+            Obj.Dispose()
             ' When Close_LoadingBox is "Close", the ledger lists are not reloaded. EndProgressBar
             ' runs in both cases.
             If Close_LoadingBox = "Close" Then

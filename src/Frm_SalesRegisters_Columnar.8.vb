@@ -142,6 +142,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Dim ofrm As New Frm_SelectLedgerBasedOnParent
 
             ofrm.ShowDialog()
+            ofrm.Dispose()
             If Close_LoadingBox <> "Close" Then
                 LoadValidLedgerGroup()
                 Chk_SelectAll.Checked = True
