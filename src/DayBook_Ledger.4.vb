@@ -12,7 +12,7 @@ Partial Public Class DayBook_Ledger
     Private Sub EmpRow()
         Try
             StartPrB()
-            Dim n As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim n As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Walk bottom-up, because deleting a row shifts the rows below it up one; going
             ' top-down would skip the row after each deleted one.
             For empty_row = n To 1 Step -1

@@ -7,7 +7,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
     Private Sub EmpRow()
         Try
-            Dim LastRowAff As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim LastRowAff As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Walk upward so each deletion only shifts rows already checked, never rows still to
             ' visit.
             For J As Long = LastRowAff To 1 Step -1

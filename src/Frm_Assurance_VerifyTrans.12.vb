@@ -27,7 +27,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
     Private Sub EmpRow()
         Try
             Dim lIntToNum As Long, lIntDltCnt As Long
-            lIntToNum = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            lIntToNum = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Walks from the last row upward so each deletion shifts only rows already checked;
             ' counting up would skip the row after each deleted one.
             For lIntDltCnt = lIntToNum To 1 Step -1

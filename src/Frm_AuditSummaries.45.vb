@@ -95,7 +95,7 @@ Partial Public Class Frm_AuditSummaries
         Try
             Dim i As Long
             Dim LastRow As Long
-            LastRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            LastRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Goes bottom-up so a deleted row does not shift rows still to be checked.
             For i = LastRow To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then

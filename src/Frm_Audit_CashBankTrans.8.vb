@@ -5,7 +5,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             Dim Rws As Long
             Dim TotRws As Long
-            TotRws = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            TotRws = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Walk upward so deleting a row never shifts a row that is still to be checked.
             For Rws = TotRws To 1 Step -1
                 ' A count of zero means every cell in the row is empty.

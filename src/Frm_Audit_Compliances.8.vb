@@ -4,7 +4,7 @@ Partial Public Class Frm_Audit_Compliances
     Private Sub EmpRow()
         Try
             ' Walks bottom up, so deleting a row never shifts the rows still to be checked.
-            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(i).entirerow.delete
                 End If

@@ -16,7 +16,7 @@ Partial Public Class Frm_Audit_Exceptions
         Try
             ' select empty  row and delete
             Dim Rw As Long
-            Rw = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Rw = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Deleting a row shifts the rows below it up, so the loop runs bottom-up to keep the
             ' remaining indices valid.
             For i As Long = Rw To 1 Step -1

@@ -6,7 +6,7 @@ Partial Public Class Frm_Audit_MISDetails
         Try
             ' Works bottom-up because deleting a row shifts the rows below it up; a forward loop
             ' would skip the row after each deletion.
-            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(i).entirerow.delete
                 End If

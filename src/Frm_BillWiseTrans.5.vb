@@ -27,7 +27,7 @@ Partial Public Class Frm_BillWiseTrans
     Private Sub EmpRow()
         Try
             ' Rows are deleted bottom-up for the same reason, so the remaining indexes stay valid.
-            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(i).entirerow.delete
                 End If

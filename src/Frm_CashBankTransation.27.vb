@@ -139,7 +139,7 @@ Partial Public Class Frm_CashBankTransation
             Dim irow1 As Long
             Dim LRow111 As Long
             With Globals.ThisAddIn.Application
-                irow1 = .ActiveSheet.usedrange.rows.count
+                irow1 = .ActiveSheet.usedrange.row + .ActiveSheet.usedrange.rows.count - 1
                 ' Runs from the bottom up so a deleted row does not cause the next row to be
                 ' skipped. A row is removed only when CountA finds no value in it.
                 For LRow111 = irow1 To 1 Step -1

@@ -80,7 +80,7 @@ Partial Public Class Frm_ConsolidateLedgers
     Private Sub EmpRow()
         Try
             Dim iRow As Long
-            iRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            iRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             ' Walks from the bottom up because deleting a row shifts the rows below it upward, so
             ' counting down keeps the remaining indices valid.

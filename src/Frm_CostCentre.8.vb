@@ -107,7 +107,7 @@ Partial Public Class Frm_CostCentre
     Private Sub EmpRow()
         Try
 
-            Dim SizeVar As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim SizeVar As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Deleting from the bottom up keeps the rows not yet checked at their original index.
             For LRowIndex = SizeVar To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(LRowIndex)) = 0 Then

@@ -391,14 +391,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         End With
     End Sub
     ''' <summary>
-    ''' Deletes every completely blank row of the active sheet, checking up to the row count of its
+    ''' Deletes every completely blank row of the active sheet, checking up to the last row of its
     ''' used range. EndPrb runs whether the loop finishes or fails.
     ''' </summary>
     Private Sub EmpRow()
         Try
-            ' This is the number of rows in the used range, not its last row number. If the used
-            ' range covers rows 5 to 14, the count is 10, so only rows 1 to 10 are checked.
-            Dim lastrow As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim lastrow As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Rows are walked bottom-up because deleting a row shifts the rows below it up. Going
             ' top-down, deleting row 3 would move row 4 into row 3 and skip it.
             For iRow As Long = lastrow To 1 Step -1

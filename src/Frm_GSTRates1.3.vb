@@ -116,7 +116,7 @@ Partial Public Class Frm_GSTRates1
             StartPrB()
             '===Delete blank rows
 
-            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 ' Rows are visited from the bottom up so that deleting a row does not shift rows
                 ' that are still to be checked.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then

@@ -12,7 +12,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
         Try
             Dim lasrow As Long
-            lasrow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            lasrow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             Dim R As Long
             ' Walk from the bottom up: deleting a row shifts the rows below it upward, so a

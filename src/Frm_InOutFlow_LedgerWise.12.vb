@@ -27,7 +27,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
         Try
 
-            Dim r As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim r As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             ' Walks from the last row upward, so each deletion only shifts rows that were already
             ' checked.

@@ -10,7 +10,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
     Private Sub EmpRow()
         Try
-            Dim LastRowNum As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim LastRowNum As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Counts down so that deleting row r shifts only rows already checked; counting up
             ' would skip the row that moves into r.
             For r As Long = LastRowNum To 1 Step -1

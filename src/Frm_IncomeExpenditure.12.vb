@@ -6,7 +6,7 @@ Partial Public Class Frm_IncomeExpenditure
         Try
             ' Counts down because deleting a row shifts later rows up; counting upward would skip
             ' the row that moves into the deleted one's place.
-            For index As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For index As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 ' CountA is zero only when no cell in the row holds anything.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(index)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(index).entirerow.delete

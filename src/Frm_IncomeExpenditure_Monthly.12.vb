@@ -65,7 +65,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         Try
 
             Dim Ben_lr As Long, Ben_Lr1 As Long
-            Ben_lr = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Ben_lr = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             ' Walk from the last used row upward, because deleting a row shifts every row below it
             ' up by one; going downward would skip the row that moves into the deleted slot.

@@ -118,7 +118,7 @@ Partial Public Class Frm_JournalType1
         Try
             StartPrB()
             ' Go from the bottom up so that deleting a row does not skip the row below it.
-            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(i).entirerow.delete()
                 End If

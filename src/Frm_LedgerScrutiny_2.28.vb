@@ -417,8 +417,8 @@ Partial Public Class Frm_LedgerScrutiny_2
         Try
             Dim r As Long
             Dim r1 As Long
-            ' The used row count is read once, before any row is deleted.
-            r = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            ' The used range's last row is read once, before any row is deleted.
+            r = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Rows are walked from the bottom up so deleting a row does not shift rows not yet
             ' checked; with 10 used rows, row 10 is tested first.
             For r1 = r To 1 Step -1

@@ -69,7 +69,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
     Private Sub EmpRow()
         Try
-            Dim iRowCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim iRowCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             ' Walks from the bottom up so deleting a row never shifts rows that are still to be
             ' checked.

@@ -456,12 +456,12 @@ Partial Public Class Frm_LedgerVoucherFinal
         Txt_Criteria1.Text = ""
     End Sub
     ''' <summary>
-    ''' Deletes every completely empty row from row 1 down to the row count of the active sheet's
+    ''' Deletes every completely empty row from row 1 down to the last row of the active sheet's
     ''' used range. EndPrb runs whether or not a deletion fails.
     ''' </summary>
     Private Sub EmpRow()
         Try
-            Dim Counter As Int64 = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim Counter As Int64 = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Rows are checked from the bottom up, so deleting row J never shifts a row that is
             ' still to be checked.
             For J = Counter To 1 Step -1

@@ -125,7 +125,7 @@ Partial Public Class Frm_LedgerVoucherNew
     Private Sub EmpRow()
         Try
             StartPrB()
-            Dim UsedRowsCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim UsedRowsCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             Dim i As Long
             For i = UsedRowsCount To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then

@@ -974,7 +974,7 @@ Public Class Frm_PartyGSTIN
     Private Sub EmpRow()
         Try
             StartPrB()
-            Dim introw As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim introw As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             Dim x As Long
             ' Rows are deleted from the bottom up, so each deletion leaves the rows above it at
             ' the same indices.

@@ -134,7 +134,7 @@ Partial Public Class Frm_PurchaseRegType2
             GlobalVariable1.StartPrB()
             ' Bottom-up for the same reason; a row is deleted only when CountA finds no non-empty
             ' cell.
-            For idx As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For idx As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(idx)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(idx).entirerow.delete
                 End If

@@ -17,7 +17,7 @@ Partial Public Class Frm_PurchaseRegisters
 
             StartPrB()
             ' Counts down so a deletion only shifts rows already checked.
-            For r As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For r As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
                 ' CountA returns zero only when no cell in the row holds anything.
                 If (Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(r))) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.rows(r).entirerow.delete

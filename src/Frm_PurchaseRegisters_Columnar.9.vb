@@ -10,7 +10,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
             Dim i As Long
             ' Runs bottom up so deleting a row never shifts rows not yet checked.
-            For i = Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Rows.Count To 1 Step -1
+            For i = Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Row + Globals.ThisAddIn.Application.ActiveSheet.Usedrange.Rows.Count - 1 To 1 Step -1
                 ' CountA of zero means the row holds no values at all.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Rows(i).entirerow.delete

@@ -145,7 +145,7 @@ Partial Public Class Frm_SalesRegType2
         Dim MaxCol As Long
         Try
             GlobalVariable1.StartPrB()
-            MaxCol = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            MaxCol = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
 
             ' Go from the bottom up so that deleting a row does not skip the row below it.
             For r = MaxCol To 1 Step -1

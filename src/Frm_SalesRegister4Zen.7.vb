@@ -31,7 +31,7 @@ Partial Public Class Frm_SalesRegister4Zen
     Private Sub EmpRow()
         Try
             StartPrB()
-            Dim TotalRowCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim TotalRowCount As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             Dim I As Long
             ' Goes bottom-up so deleting a row does not shift rows not yet checked.
             For I = TotalRowCount To 1 Step -1

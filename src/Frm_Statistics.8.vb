@@ -120,7 +120,7 @@ Partial Public Class Frm_Statistics
 
             StartPrB()
 
-            Dim count As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+            Dim count As Long = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
             ' Go bottom-up so deleting a row does not shift the rows still to be checked.
             For i As Long = count To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.rows(i)) = 0 Then
