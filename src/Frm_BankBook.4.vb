@@ -179,7 +179,7 @@ Partial Public Class Frm_BankBook
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -237,7 +237,7 @@ Partial Public Class Frm_BankBook
                     Next
 
                 End If
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 ' DisplayAlerts is off at this point, so deleting the temporary Ledger sheet shows
                 ' no confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

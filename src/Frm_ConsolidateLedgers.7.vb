@@ -94,7 +94,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' Sheets.Add makes the new sheet active, so the ActiveSheet references below all
                 ' point at it.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -186,7 +186,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     ' With alerts off, deleting the temporary sheet does not ask the user to
                     ' confirm.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet1.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
 
@@ -266,7 +266,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet2 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -335,7 +335,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet2.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
 
@@ -417,7 +417,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet3 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -486,7 +486,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     End Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet3.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
 

@@ -55,10 +55,9 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
-                ' The later delete finds the sheet by this name. If the rename fails, the new
-                ' sheet keeps its default name.
+                ' If the rename fails, the new sheet keeps its default name.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
 
@@ -113,7 +112,7 @@ Partial Public Class Frm_DayBookFilter
                         CboValue1.Items.Add(t)
                     Next
 
-                    .Sheets("VoucherType").Select()
+                    TempSheet.Select()
                     ' Alerts are off here, so Excel deletes the sheet without asking.
                     .ActiveWindow.SelectedSheets.Delete()
                     .ScreenUpdating = True
@@ -180,7 +179,7 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -224,7 +223,7 @@ Partial Public Class Frm_DayBookFilter
                         CboValue2.Items.Add(t)
                     Next
 
-                    .Sheets("VoucherType").Select()
+                    TempSheet.Select()
                     .ActiveWindow.SelectedSheets.Delete()
                     .ScreenUpdating = True
                     .DisplayAlerts = True

@@ -77,7 +77,7 @@ Partial Public Class Frm_DayBookFilter
 
             ' Sheets.Add makes the new sheet active, and the steps below reach it only through
             ' ActiveSheet and Selection.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -140,7 +140,7 @@ Partial Public Class Frm_DayBookFilter
                 Next
                 ' The temporary sheet must be the selected one because the next line deletes
                 ' whatever sheets are selected.
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
 
                 ' With DisplayAlerts off, Excel deletes the sheet without asking for confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
@@ -224,7 +224,7 @@ Partial Public Class Frm_DayBookFilter
                 Exit Sub
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -277,7 +277,7 @@ Partial Public Class Frm_DayBookFilter
                 Next
                 ' The temporary sheet is selected first because the next line deletes whatever
                 ' sheets are selected.
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
 
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 

@@ -62,7 +62,7 @@ Partial Public Class Frm_DayBookFilter
                 Return
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If a sheet with this name already exists, the rename error is ignored and the
                 ' new sheet keeps its default name.
@@ -118,7 +118,7 @@ Partial Public Class Frm_DayBookFilter
                     CboValue5.Items.Add(member)
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' DisplayAlerts is False here, so Excel deletes the sheet without asking for
                 ' confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
@@ -190,7 +190,7 @@ Partial Public Class Frm_DayBookFilter
                 Return
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -233,7 +233,7 @@ Partial Public Class Frm_DayBookFilter
                     CboValue6.Items.Add(member)
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' With DisplayAlerts off, the temporary sheet is deleted without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -59,9 +59,8 @@ Partial Public Class Frm_DayBookFilter
             End Try
             ' The new sheet becomes the active sheet, and every ActiveSheet reference below relies
             ' on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
-                ' The sheet is later looked up by this name for deletion.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
             End Try
@@ -104,7 +103,7 @@ Partial Public Class Frm_DayBookFilter
                     ' Items are added after whatever the list already holds.
                     CboValue7.Items.Add(line)
                 Next
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' The selected sheet is the temporary one chosen just above. No confirmation
                 ' appears because DisplayAlerts is False.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
@@ -166,7 +165,7 @@ Partial Public Class Frm_DayBookFilter
                 Exit Sub
             End Try
             ' The added sheet becomes active, and ActiveSheet below refers to it.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -202,7 +201,7 @@ Partial Public Class Frm_DayBookFilter
                 For Each line As String In lst
                     CboValue8.Items.Add(line)
                 Next
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' Alerts are off, so this delete does not prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True

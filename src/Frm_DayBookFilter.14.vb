@@ -76,7 +76,7 @@ Partial Public Class Frm_DayBookFilter
             End Try
 
             ' create new worksheet in the workbook
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming throws if a sheet named VoucherType already exists. The error is
                 ' ignored and the new sheet keeps Excel's default name.
@@ -141,7 +141,7 @@ Partial Public Class Frm_DayBookFilter
 
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' Alerts are still off here, so Excel deletes the sheet without asking for
                 ' confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -118,7 +118,7 @@ Partial Public Class Frm_DayBookFilter
                 Exit Sub
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -171,7 +171,7 @@ Partial Public Class Frm_DayBookFilter
                     CboValue1.Items.Add(line)
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True

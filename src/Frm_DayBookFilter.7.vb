@@ -69,7 +69,7 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' Rename Sheet
             Try
                 ' Renaming fails if a sheet named Ledger already exists; the error is ignored and
@@ -128,9 +128,7 @@ Partial Public Class Frm_DayBookFilter
                 For Each aString As String In lines
                     CboValue2.Items.Add(aString)
                 Next
-                ' Selects by name, so this is whichever sheet is called Ledger, not necessarily
-                ' the one added above.
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -205,7 +203,7 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' Rename Sheet
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -248,7 +246,7 @@ Partial Public Class Frm_DayBookFilter
                 For Each aString As String In lines
                     CboValue3.Items.Add(aString)
                 Next
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -69,7 +69,7 @@ Partial Public Class Frm_DayBookFilter
             End Try
 
             ' --- INSERT QUERY DATA INTO WORKSHEET ---
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' The rename fails if the workbook already has a sheet with this name. The error is
             ' ignored, and the new sheet keeps its default name.
             Try
@@ -136,9 +136,9 @@ Partial Public Class Frm_DayBookFilter
                     CboValue4.Items.Add(line)
                 Next
 
-                ' The temporary sheet is found again by the name "Ledger" and deleted.
-                ' DisplayAlerts is off, so Excel does not ask for confirmation.
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                ' The temporary sheet is deleted. DisplayAlerts is off, so Excel does not ask for
+                ' confirmation.
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -210,7 +210,7 @@ Partial Public Class Frm_DayBookFilter
             End Try
 
             ' --- INSERT QUERY DATA INTO WORKSHEET ---
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -259,7 +259,7 @@ Partial Public Class Frm_DayBookFilter
                     CboValue5.Items.Add(line)
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True

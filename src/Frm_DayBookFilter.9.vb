@@ -49,7 +49,7 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -93,7 +93,7 @@ Partial Public Class Frm_DayBookFilter
                     CboValue8.Items.Add(line)
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -153,7 +153,7 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -195,7 +195,7 @@ Partial Public Class Frm_DayBookFilter
                 For Each line In array__1
                 Next
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True

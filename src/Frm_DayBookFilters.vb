@@ -77,7 +77,7 @@ Partial Public Class Frm_DayBookFilter
             End Try
             ' Sheets.Add makes the new sheet active. Every ActiveSheet, Cells and Selection call
             ' below relies on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Excel rejects a sheet name that is already taken. The error is ignored and the
                 ' sheet keeps its default name.
@@ -138,7 +138,7 @@ Partial Public Class Frm_DayBookFilter
                     For Each gplist As String In cGroup
                         CboValue6.Items.Add(gplist)
                     Next
-                    Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                    TempSheet.Select()
                     ' DisplayAlerts is off, so Excel deletes the temporary sheet without asking
                     ' for confirmation.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
@@ -227,7 +227,7 @@ Partial Public Class Frm_DayBookFilter
             End Try
 
             ' The new sheet becomes active, and the ActiveSheet calls below rely on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -274,7 +274,7 @@ Partial Public Class Frm_DayBookFilter
                     For Each gplist As String In cGroup
                         CboValue7.Items.Add(gplist)
                     Next
-                    Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                    TempSheet.Select()
                     ' With DisplayAlerts off, the temporary sheet is deleted without a
                     ' confirmation prompt.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -89,7 +89,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             End Try
 
             Dim myCustomQueryTable As QueryTable
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming fails if a sheet with this name already exists. The error is ignored.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -151,7 +151,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     Next
                 End If
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 ' Because DisplayAlerts is off, the sheet is deleted without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

@@ -74,7 +74,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = strFrmTablename
@@ -134,7 +134,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     Next
                 End If
 
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select
+                TempSheet.Select()
 
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 

@@ -87,7 +87,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 ' The new sheet becomes the active sheet. The following steps address it through
                 ' ActiveSheet.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
@@ -177,7 +177,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                     ' The scratch sheet is removed once the names are in the lists. DisplayAlerts
                     ' is False, so Excel deletes it without asking.
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
 

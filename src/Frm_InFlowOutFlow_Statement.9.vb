@@ -79,7 +79,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             ''''' Query Table Add to Ledger Sheet ''''
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -151,7 +151,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 End If
 
                 ''''''''' Ledger Sheet Delete '''''' 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -73,7 +73,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Missing.Value, Missing.Value, Missing.Value, Missing.Value)
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Missing.Value, Missing.Value, Missing.Value, Missing.Value)
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
 
@@ -137,7 +137,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 End If
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
 

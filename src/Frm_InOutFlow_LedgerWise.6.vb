@@ -60,7 +60,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 HttpReplace()
             Catch
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -116,7 +116,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 End If
 
 
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
 
                 ' DisplayAlerts is False here, so the delete runs without the confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

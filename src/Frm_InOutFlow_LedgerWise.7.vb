@@ -77,7 +77,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -171,7 +171,7 @@ Invalid_Ledger:
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet.Select()
                     ' With DisplayAlerts off, the staging sheet is deleted without Excel asking
                     ' for confirmation.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

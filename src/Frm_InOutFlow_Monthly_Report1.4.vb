@@ -73,7 +73,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             End Try
             ' The added sheet becomes the active sheet, and every ActiveSheet reference below
             ' depends on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -124,7 +124,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                         Chk_Grpledger.Items.Add(Row)
                     Next
                 End If
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -56,7 +56,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
 
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
@@ -102,7 +102,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                         Chk_Ext_VchType.Items.Add(S)
                     Next
                 End If
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True

@@ -91,7 +91,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' Sheets.Add makes the new sheet active, so every ActiveSheet call below refers to
                 ' it.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 'ADDING NEW WORKSHEET
                 Try
@@ -180,7 +180,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                     ' DisplayAlerts is False so that deleting the temporary sheet does not stop on
                     ' Excel's confirmation prompt.
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet.Select()
 
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 

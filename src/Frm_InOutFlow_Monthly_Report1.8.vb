@@ -93,7 +93,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' The rename fails when a sheet with that name already exists, and that error is
                 ' ignored.
@@ -169,7 +169,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                     Cbo_LedgerName.SelectedIndex = 0
                 End If
 
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 ' Alerts are off, so the staging sheet is deleted without a confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete
 

@@ -72,7 +72,7 @@ Partial Public Class Frm_IncomeExpenditure
                 GlobalVariable1.HttpReplace()
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If renaming fails, the sheet keeps the name Excel gave it.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -122,7 +122,7 @@ Partial Public Class Frm_IncomeExpenditure
                 End If
                 ' DisplayAlerts is off, so Excel asks for no confirmation before deleting the
                 ' sheet.
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -61,7 +61,7 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming fails if a sheet of that name already exists; the error is ignored and
                 ' the new sheet keeps its default name.
@@ -114,7 +114,7 @@ Partial Public Class Frm_IncomeExpenditure
                     Next
 
                 End If
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select
+                TempSheet.Select()
                 ' Alerts are off, so the delete runs without a confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 

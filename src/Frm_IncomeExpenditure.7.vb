@@ -80,7 +80,7 @@ Partial Public Class Frm_IncomeExpenditure
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 ' Sheets.Add makes the new sheet active, and every later Cells, Range and
                 ' Selection call works on the active sheet. A failed rename is ignored.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -167,7 +167,7 @@ Partial Public Class Frm_IncomeExpenditure
                     Catch ex As Exception
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select
+                    TempSheet1.Select()
                     ' DisplayAlerts is False so Excel deletes the temporary sheet without asking.
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
@@ -233,7 +233,7 @@ Partial Public Class Frm_IncomeExpenditure
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet2 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -293,7 +293,7 @@ Partial Public Class Frm_IncomeExpenditure
                     Catch ex As Exception
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select
+                    TempSheet2.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception

@@ -169,7 +169,7 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
             End Try
             'Adding and defining query table
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' The name Ledger is what the deletion step uses to find this sheet.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -232,7 +232,7 @@ Partial Public Class Frm_IncomeExpenditure
                     Cbo_LedgerName.SelectedIndex = 0
                 End If
                 'Deleting Sheet
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select()
+                TempSheet.Select()
                 ' DisplayAlerts was set to False above, so the delete runs without a confirmation
                 ' prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()

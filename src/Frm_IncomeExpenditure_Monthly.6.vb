@@ -69,7 +69,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             '######################################################
             '######## Copy data from tally to excel #### **********
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
             Catch ex As Exception
@@ -117,7 +117,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                         Chk_Ext_VchType.Items.Add(clr)
                     Next
                 End If
-                Globals.ThisAddIn.Application.Sheets("VoucherType").Select()
+                TempSheet.Select()
                 ' DisplayAlerts is off, so the delete runs without a confirmation prompt.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True

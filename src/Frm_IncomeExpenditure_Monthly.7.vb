@@ -77,7 +77,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' Sheets.Add makes the new sheet active. Every later step works on ActiveSheet,
                 ' Selection and Cells, so nothing may activate another sheet before the delete
                 ' below.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet1 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -167,7 +167,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     ' DisplayAlerts is off, so Excel deletes the temporary sheet without asking
                     ' for confirmation.
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet1.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception
@@ -228,7 +228,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TempSheet2 As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
                 Catch ex As Exception
@@ -294,7 +294,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                     End Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    Globals.ThisAddIn.Application.Sheets("Ledgers").Select()
+                    TempSheet2.Select()
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
 

@@ -160,7 +160,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' If the rename fails, the new sheet keeps its default name.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -221,7 +221,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 ' DisplayAlerts is False, so deleting the temporary sheet does not ask for
                 ' confirmation.
-                Globals.ThisAddIn.Application.Sheets("Ledger").Select
+                TempSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
