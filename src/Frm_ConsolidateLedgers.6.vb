@@ -27,7 +27,7 @@ Partial Public Class Frm_ConsolidateLedgers
             End If
 
             If Chk_PrimaryGroup.Checked = True Then
-                DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
+                DB_PriGrp_Name = CStr(Cb_PrimaryGroupList.SelectedItem)
             End If
             Dim f As New Frm_SelectLedgerBasedOnParent
             f.ShowDialog()

@@ -29,7 +29,7 @@ Partial Public Class Frm_CostCentre
                 DB_Ledgers_Status = "Revenue"
             End If
             If Chk_PrimaryGroup.Checked Then
-                DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
+                DB_PriGrp_Name = CStr(Cb_PrimaryGroupList.SelectedItem)
             End If
             Dim f As New Frm_SelectLedgerBasedOnParent
             f.ShowDialog()

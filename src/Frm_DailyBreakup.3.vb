@@ -142,7 +142,7 @@ Partial Public Class Frm_DailyBreakup
             If Chk_PrimaryGroup.Checked = True Then
                 ' This text must match the placeholder added in LoadPrimaryGroup exactly, or the
                 ' placeholder would be taken as a real group.
-                If Cb_PrimaryGroupList.SelectedItem.ToString = "Please Select PrimaryGroup" Then
+                If Cb_PrimaryGroupList.SelectedItem Is Nothing OrElse Cb_PrimaryGroupList.SelectedItem.ToString = "Please Select PrimaryGroup" Then
                     MessageBox.Show("Please Select Primary Group", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 Else

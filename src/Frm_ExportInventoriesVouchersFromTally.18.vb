@@ -73,7 +73,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' When the filter is on, the current combo text is passed on as-is, including the
             ' placeholder or "All" if that is what is showing.
             If Chk_PrimaryGroup.Checked = True Then
-                DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
+                DB_PriGrp_Name = CStr(Cb_PrimaryGroupList.SelectedItem)
             End If
 
 

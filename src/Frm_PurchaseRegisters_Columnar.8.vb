@@ -123,7 +123,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
             DB_Ledgers_Status = "All"
             ' These shared values are set before the dialog opens.
             DB_PriGrp_Status = "True"
-            DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString()
+            DB_PriGrp_Name = CStr(Cb_PrimaryGroupList.SelectedItem)
             Dim Obj = New Frm_SelectLedgerBasedOnParent()
             Obj.ShowDialog()
             Obj.Dispose()

@@ -136,9 +136,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
             Btn_Show.Enabled = False
             DB_Ledgers_Status = "All"
             DB_PriGrp_Status = "True"
-            ' A primary group must be selected here, or SelectedItem is Nothing and ToString
-            ' fails.
-            DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString()
+            DB_PriGrp_Name = CStr(Cb_PrimaryGroupList.SelectedItem)
             Dim ofrm As New Frm_SelectLedgerBasedOnParent
 
             ofrm.ShowDialog()
