@@ -22,15 +22,16 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             GlobalVariable1.DB_Ledgers_Status = "Expense"
 
-            ' The primary group from the drop-down is used only while its check box is ticked;
-            ' otherwise the shared name is reset to Nothing.
-            If Chk_PrimaryGroup.Checked = True Then
+            ' The primary group from the drop-down is used only while its check box is ticked and
+            ' a group is selected; otherwise the shared name is reset to Nothing.
+            If Chk_PrimaryGroup.Checked = True AndAlso Cb_PrimaryGroupList.SelectedItem IsNot Nothing Then
                 GlobalVariable1.DB_PriGrp_Name = Cb_PrimaryGroupList.SelectedItem.ToString
-            ElseIf Chk_PrimaryGroup.Checked = False Then
+            Else
                 GlobalVariable1.DB_PriGrp_Name = Nothing
             End If
             Dim frm As New Frm_SelectLedgerBasedOnParent
             frm.ShowDialog()
+            frm.Dispose()
             ' A "Close" result skips loading, so the lists stay empty after the clears above.
             If GlobalVariable1.Close_LoadingBox = "Close" Then
             Else

@@ -66,7 +66,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             ' Rows are walked from the bottom up because deleting a row shifts the rows below it
             ' up. A forward loop would skip the row that moves into the deleted row's place.
-            For i = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count To 1 Step -1
+            For i = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1 To 1 Step -1
 
                 ' CountA of zero means the row has no non-empty cell, so only fully blank rows are
                 ' deleted.
