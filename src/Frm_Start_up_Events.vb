@@ -108,9 +108,10 @@ Public Class Frm_Start_up_Events
                         Dim temVersion As String = ""
                         temVersion = myVersion
                         temp = temp.Replace("C:\ProgramData\PRISAREX\T_CAAT\Application Files\T_CAAT", "")
-                        temp = temp.Replace("_", "")
-                        temVersion = temVersion.Replace(".", "")
-                        If temVersion > temp Then
+                        temp = temp.Replace("_", ".")
+                        Dim curVer As Version = Nothing
+                        Dim dirVer As Version = Nothing
+                        If Version.TryParse(temVersion, curVer) AndAlso Version.TryParse(temp, dirVer) AndAlso curVer > dirVer Then
                             'Old file will be remove to the arraylist.
                             al.Add(Dir)
                         End If
@@ -145,7 +146,7 @@ Public Class Frm_Start_up_Events
                         Try
                             Dim lstDirs() As String = System.IO.Directory.GetDirectories(al(i).ToString() & "\")
                             For Each stDir As String In lstDirs
-                                System.IO.Directory.Delete(stDir)
+                                System.IO.Directory.Delete(stDir, True)
                             Next
                         Catch ex As Exception
 
@@ -844,13 +845,13 @@ Public Class Frm_Start_up_Events
                 _oleDbCommand.ExecuteNonQuery()
                 _oleDbCommand.Cancel()
 
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('AnalyTIcs Tests'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('AnalyTIcs Tests',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Business Process Tests'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Business Process Tests',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Compliance Tests'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Compliance Tests',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Audit Tests'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Audit Tests',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
 
             Catch ex As Exception
@@ -897,17 +898,17 @@ Public Class Frm_Start_up_Events
                 Dim _oleDbCommand As New OleDbCommand("Create Table [Template_Criteria] (CID counter(1,1), [Criteria_Name] varchar(255) NOT NULL, [Create_Date] datetime NULL,  PRIMARY KEY(CID));", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
                 _oleDbCommand.Cancel()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Completeness'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Completeness',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Existence'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Existence',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Valuation'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Valuation',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Correctness'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Correctness',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Disclosure'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Disclosure',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Cut Off'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Cut Off',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
 
 
@@ -920,11 +921,11 @@ Public Class Frm_Start_up_Events
                 Dim _oleDbCommand As New OleDbCommand("Create Table [Template_Risk] (RID counter(1,1), [Risk_Name] varchar(255) NOT NULL, [Create_Date] datetime NULL,  PRIMARY KEY(RID));", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
                 _oleDbCommand.Cancel()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('High (3)'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('High (3)',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Medium (2)'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Medium (2)',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
-                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Low (1)'," & wdate.ToString("MM/dd/yyyy") & ");", _oleDbConnection)
+                _oleDbCommand = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Low (1)',#" & wdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", _oleDbConnection)
                 _oleDbCommand.ExecuteNonQuery()
             Catch ex As Exception
 
@@ -1156,7 +1157,9 @@ Public Class Frm_Start_up_Events
                 gReBoot = "MicrosoftWave3XL\\JavaVM"
                 YourRegKey = Registry.CurrentUser.OpenSubKey("Software", True)
                 ' add any subkey
+                Dim softKey As RegistryKey = YourRegKey
                 YourRegKey = YourRegKey.CreateSubKey(gReBoot)
+                softKey.Close()
                 YourRegKey.SetValue("gReP1", "1")
                 YourRegKey.SetValue("gReP2", "1")
                 YourRegKey.SetValue("gReP3", "1")
@@ -1167,6 +1170,7 @@ Public Class Frm_Start_up_Events
                 YourRegKey.SetValue("gReP8", "1")
                 YourRegKey.SetValue("gReP9", "1")
                 YourRegKey.SetValue("gReP10", "1")
+                YourRegKey.Close()
             Catch ex As Exception
 
             End Try
@@ -1712,21 +1716,6 @@ Public Class Frm_Start_up_Events
                 Catch myException As Exception
 
                 End Try
-            End Try
-            'Error check ----Deleting WinCAAT_Menu_List.xlsx file for eCAAT---
-            Try
-                Try
-                    File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
-                    If Not (File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")) Then
-
-                    End If
-
-                Catch ex As Exception
-                    File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
-                End Try
-
-            Catch ex As Exception
-
             End Try
             '----Check for Moved data from The existing table to new table---
             Try
