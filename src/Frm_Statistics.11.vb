@@ -69,6 +69,9 @@ Partial Public Class Frm_Statistics
                 EndProgressBar()
                 ' Any failure to open the recordset is reported as Tally not being open, and the
                 ' form is closed.
+                If objConnection IsNot Nothing Then objConnection.Close()
+                objConnection = Nothing
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
                 Exit Sub
@@ -105,10 +108,15 @@ Partial Public Class Frm_Statistics
             QryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet()
 
-            QryTbl.Refresh()
-            ' The connection is closed only after Refresh has written the data onto the sheet.
-            objConnection.Close()
-            objConnection = Nothing
+            Try
+                QryTbl.Refresh()
+            Finally
+                ' The recordset and connection are closed once Refresh has finished, whether or
+                ' not it succeeded.
+                objRecordSet.Close()
+                objConnection.Close()
+                objConnection = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -304,15 +312,25 @@ Partial Public Class Frm_Statistics
             Catch ex As Exception
 
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete()
+                Catch ex2 As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
 
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         End Try
 
