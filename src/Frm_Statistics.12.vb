@@ -16,12 +16,14 @@ Partial Class Frm_Statistics
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         Dim Frm As New Frm_TCAAT_TipOftheDay
         Frm.ShowDialog()
+        Frm.Dispose()
     End Sub
 
 	Private Sub Chk_MonthWise_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_MonthWise.CheckedChanged
 		If Chk_MonthWise.Checked Then
 			Dim frm As New Frm_AllVchMonthly
 			frm.ShowDialog()
+			frm.Dispose()
 		End If
 	End Sub
 
