@@ -20,6 +20,8 @@ Partial Public Class Frm_Statistics
                 If Chk_Equal.Checked = False And Chk_Greater.Checked = False And Chk_All.Checked = False Then
                     MessageBox.Show("Please select at least one option to perform this function", "T-CAAT",
                                         MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
                 Dim iCount As Integer
@@ -83,13 +85,14 @@ Partial Public Class Frm_Statistics
                     Next
                     Try
                         ' Runs once after every selected month is processed, and any failure here
-                        ' is ignored.
+                        ' is reported and stops the remaining steps.
                         StatisticsMonthly_AllExcelSheet()
                     Catch ex As Exception
-
+                        Throw
                     End Try
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Throw
                 End Try
                 Try
                     'sheets
@@ -168,10 +171,14 @@ Partial Public Class Frm_Statistics
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
                         End Try
                         Try
-                            ' Column B goes here whatever the month count, whereas the Greater and
-                            ' combined sheets drop it only when one month is selected.
-                            Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Delete()
-                            Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+                            ' Column B goes only when one month is selected, as on the Greater and
+                            ' combined sheets.
+                            If Ary_SelectedMonthList.Count > 1 Then
+
+                            Else
+                                Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Delete()
+                                Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
+                            End If
                         Catch ex As Exception
                         End Try
                         ' Saving after each copy keeps the finished work if a later step fails.
@@ -321,7 +328,7 @@ Partial Public Class Frm_Statistics
         Catch ex As Exception
 
         End Try
-        ' Every handler above swallows its error, so the close and restore run after any failure
+        ' The outer handler swallows any error, so the close and restore run after any failure
         ' inside the outer block.
         Me.Close()
         Globals.ThisAddIn.Application.ScreenUpdating = True
