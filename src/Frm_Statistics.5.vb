@@ -350,7 +350,7 @@ Partial Public Class Frm_Statistics
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
                     .Columns("A:A").Select()
-                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     Try
@@ -589,7 +589,7 @@ Partial Public Class Frm_Statistics
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
                     .Columns("A:A").Select()
-                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     Try
@@ -819,7 +819,7 @@ Partial Public Class Frm_Statistics
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
                     .Columns("A:A").Select()
-                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+                    Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=WINEXCEL.XlLookAt.xlPart, SearchOrder:=WINEXCEL.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.DisplayAlerts = True
 
                     Try
@@ -869,11 +869,11 @@ Partial Public Class Frm_Statistics
             Catch ex As Exception
 
             End Try
-            ' Acts on the sheet created by the last pass, under the same toggle rule as the
-            ' per-pass call.
+            ' Acts on the sheet created by the all-entries pass, which sets no filter of its own,
+            ' under the same toggle rule as the per-pass call.
             Try
                 Globals.ThisAddIn.Application.Range("A1").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
+                If Chk_All.Checked Then Globals.ThisAddIn.Application.Selection.AutoFilter()
             Catch ex As Exception
             End Try
             Try
