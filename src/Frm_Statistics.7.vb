@@ -19,6 +19,8 @@ Partial Public Class Frm_Statistics
         Globals.ThisAddIn.Application.DisplayAlerts = False
         If Chk_Equal.Checked = False And Chk_Greater.Checked = False And Chk_All.Checked = False Then
             MessageBox.Show("Please select at least one option to perform this function", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
         Try
@@ -133,6 +135,9 @@ Partial Public Class Frm_Statistics
             ' reply also stops here.
             If ExportData = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -288,7 +293,9 @@ Partial Public Class Frm_Statistics
                 If DGV_Display.RowCount = 0 Then
                     EndProgressBar()
                     MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    If Chk_Greater.Checked = True Or Chk_All.Checked = True Then GoTo Equal_Done
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
                 ' The sheet is added after the active sheet and becomes active itself. Every
@@ -433,6 +440,7 @@ Partial Public Class Frm_Statistics
 
 
             End If
+Equal_Done:
             ' The same steps as the Equal option, but filling DGV_Display1 so the two lists never
             ' share rows.
             If Chk_Greater.Checked = True Then
@@ -921,7 +929,7 @@ Partial Public Class Frm_Statistics
             ' last sheet created.
             Try
                 Globals.ThisAddIn.Application.Range("A1").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFilter()
+                If Not Globals.ThisAddIn.Application.ActiveSheet.AutoFilterMode Then Globals.ThisAddIn.Application.Selection.AutoFilter()
             Catch ex As Exception
             End Try
             Try
