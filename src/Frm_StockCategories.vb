@@ -195,11 +195,11 @@ Public Class Frm_StockCategories
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
-        ' Reverses change_symbol in the same order, so a cell that held "A & B" reads "A & B"
+        ' Reverses change_symbol in the opposite order, so a cell that held "A & B" reads "A & B"
         ' again. Every path that ran change_symbol must reach this, or the escaped text stays in
         ' the workbook.
-        Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
     End Sub
@@ -404,6 +404,10 @@ Public Class Frm_StockCategories
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    undo_change_symbol()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+                    Globals.ThisAddIn.Application.ScreenUpdating = Not all
+                    Globals.ThisAddIn.Application.DisplayAlerts = Not all
                     Return
                 End If
             ElseIf rb_TAlly.Checked = True Then
@@ -547,6 +551,10 @@ Public Class Frm_StockCategories
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    undo_change_symbol()
+                    Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+                    Globals.ThisAddIn.Application.ScreenUpdating = Not all
+                    Globals.ThisAddIn.Application.DisplayAlerts = Not all
                     Return
 
                 End If
