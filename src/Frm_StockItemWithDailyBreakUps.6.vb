@@ -59,6 +59,10 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Next
         Catch ex As Exception
 
+        Finally
+            If Ocn IsNot Nothing Then
+                Ocn.Close()
+            End If
         End Try
         Try
             Dim TallyResponse As String
@@ -484,6 +488,8 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
         Catch ex As Exception
 
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
         EndProgressBar()
     End Sub
 
