@@ -96,11 +96,18 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                 End If
             Catch ex As Exception
             End Try
+            If String.IsNullOrEmpty(Str_ParentNames) Then
+                Chlb_Inv_Parent_New.Items.Clear()
+                Exit Sub
+            End If
             Dim SQL As String = "Select $Name from StockItem Where " + Str_ParentNames + ""
             CDB.Open()
-            Dim DTA As New OdbcDataAdapter(SQL, CDB)
-            DTA.Fill(DTB)
-            CDB.Close()
+            Try
+                Dim DTA As New OdbcDataAdapter(SQL, CDB)
+                DTA.Fill(DTB)
+            Finally
+                CDB.Close()
+            End Try
             ' The list is cleared only after the query has filled, so a failed open or fill leaves
             ' the previous names in place.
             Chlb_Inv_Parent_New.Items.Clear()
@@ -143,9 +150,12 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             ' driver.
             SQL = "Select $Name from StockItem Where $Name Contains '" & Trim(Txt_Inv_Contains_New.Text).Replace("'", "''") & "'"
             CDB.Open()
-            Dim DTA As New OdbcDataAdapter(SQL, CDB)
-            DTA.Fill(DTB)
-            CDB.Close()
+            Try
+                Dim DTA As New OdbcDataAdapter(SQL, CDB)
+                DTA.Fill(DTB)
+            Finally
+                CDB.Close()
+            End Try
             Chlb_Inv_Contains_New.Items.Clear()
             For Each R As DataRow In DTB.Rows
                 Chlb_Inv_Contains_New.Items.Add(R(0))
@@ -186,16 +196,21 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Dim SQL As String
             SQL = "Select $Name from StockItem"
             CDB.Open()
-            Dim DTA As New OdbcDataAdapter(SQL, CDB)
-            DTA.Fill(DTB)
-            CDB.Close()
+            Try
+                Dim DTA As New OdbcDataAdapter(SQL, CDB)
+                DTA.Fill(DTB)
+            Finally
+                CDB.Close()
+            End Try
             Chlb_inv_StockItem_New.Items.Clear()
             Cbo_Inv_StockItem_New.Items.Clear()
             ' Index 0 of the combo and of Inv_lst is a placeholder. Setting SelectedIndex to 0
             ' below matches no checklist entry, so nothing is checked.
             Cbo_Inv_StockItem_New.Items.Add("--Please select stock item(s)--")
-            ' Inv_lst and Inv_MySource are not cleared here, so each reload appends another full
-            ' copy of the names to the autocomplete source.
+            ' Inv_lst and Inv_MySource are cleared here, so each reload rebuilds the autocomplete
+            ' source from one copy of the names.
+            Inv_lst.Clear()
+            Inv_MySource.Clear()
             Inv_lst.Add("--Please select stock item(s)--")
             For Each R As DataRow In DTB.Rows
                 Chlb_inv_StockItem_New.Items.Add(R(0))
@@ -332,6 +347,9 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
         ' EndProgressBar is called again after closing, in case a progress box is still showing.
         Me.Close()
