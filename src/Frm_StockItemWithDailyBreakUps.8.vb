@@ -44,7 +44,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                       "<DSPSHOWOUTWARDS>Yes</DSPSHOWOUTWARDS>" & _
                       "<SVPERIODICITY>Daily</SVPERIODICITY>" & _
                       "<DSPSHOWDAILY>Yes</DSPSHOWDAILY>" & _
-                      "<STOCKITEMNAME>" & Selected_Item & "</STOCKITEMNAME>" & _
+                      "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME>" & _
                       "</STATICVARIABLES>" & _
                       "<REPORTNAME>Item Daily</REPORTNAME>" & _
                       "</REQUESTDESC>" & _
@@ -70,7 +70,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                                               "<DSPSHOWDAILY>Yes</DSPSHOWDAILY>" & _
                                               "<SVFROMDATE TYPE=""Date"">""" & Me.Dtp_StartDate_Inv_New.Value.Day & "/" & Me.Dtp_StartDate_Inv_New.Value.Month & "/" & Me.Dtp_StartDate_Inv_New.Value.Year & """</SVFROMDATE>" & _
                                               "<SVTODATE TYPE=""Date"">""" & Me.Dtp_EndDate_Inv_New.Value.Day & "/" & Me.Dtp_EndDate_Inv_New.Value.Month & "/" & Me.Dtp_EndDate_Inv_New.Value.Year & """</SVTODATE>" & _
-                                              "<STOCKITEMNAME>" & Selected_Item & "</STOCKITEMNAME>" & _
+                                              "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME>" & _
                                         "</STATICVARIABLES>" & _
                                                   "<REPORTNAME>Item Daily</REPORTNAME>" & _
                                     "</REQUESTDESC>" & _
@@ -229,7 +229,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                             Dim str As String = dspdramtalist(i).ToString
                             If str.Contains("-") Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(2).Value = str.Replace("-", "")
-                            Else
+                            ElseIf str.Trim() <> "" Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(2).Value = "-" & str
                             End If
                         Catch ex As Exception
@@ -242,7 +242,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                             Dim str As String = DspNetTcramtalist(i).ToString
                             If str.Contains("-") Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(4).Value = str.Replace("-", "")
-                            Else
+                            ElseIf str.Trim() <> "" Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(4).Value = "-" & str
                             End If
                         Catch ex As Exception
@@ -255,7 +255,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                             Dim str As String = DspClamtalist(i).ToString
                             If str.Contains("-") Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(6).Value = str.Replace("-", "")
-                            Else
+                            ElseIf str.Trim() <> "" Then
                                 Me.DGV_ExtractMonthly.Rows(Me.DGV_ExtractMonthly.RowCount - 1).Cells(6).Value = "-" & str
                             End If
                         Catch ex As Exception
@@ -290,7 +290,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                 Catch ex As Exception
                     ' Renaming can fail, for example when the name is already taken. The current
                     ' second (0 to 59) is then appended.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = WorkSheetName & "_" & Now().Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Strings.Left(WorkSheetName, 25) & "_" & Now().Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -310,7 +310,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                     Globals.ThisAddIn.Application.ActiveSheet.Name = WorkSheetName1
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = WorkSheetName1 & "_" & Now().Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Strings.Left(WorkSheetName1, 25) & "_" & Now().Second
             End Try
             IndexName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Try
