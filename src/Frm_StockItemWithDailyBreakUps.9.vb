@@ -14,6 +14,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
         Dim Obj_Frm_TCAAT_TipOftheDay As Frm_TCAAT_TipOftheDay
         Obj_Frm_TCAAT_TipOftheDay = New Frm_TCAAT_TipOftheDay
         Obj_Frm_TCAAT_TipOftheDay.ShowDialog()
+        Obj_Frm_TCAAT_TipOftheDay.Dispose()
     End Sub
 
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
