@@ -57,6 +57,7 @@ Partial Public Class Frm_StockSummary
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -68,7 +69,7 @@ Partial Public Class Frm_StockSummary
             End Try
             ' In Visual Basic, a Nothing string also equals "", so an empty response ends the run
             ' here as well.
-            If rValue = Nothing Then EndProgressBar() : Exit Sub
+            If rValue = Nothing Then EndProgressBar() : Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True : Exit Sub
             Try
                 Dim value As String = rValue
                 ' Encoded line breaks are stripped, and quote entities are dropped entirely, so
@@ -173,6 +174,8 @@ Partial Public Class Frm_StockSummary
                 Next tnode
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End Try
@@ -204,6 +207,7 @@ Partial Public Class Frm_StockSummary
             If DGV_Display.RowCount = 0 Then
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
