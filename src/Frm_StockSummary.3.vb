@@ -74,7 +74,7 @@ Partial Public Class Frm_StockSummary
             File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML", theList)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
