@@ -53,10 +53,13 @@ Partial Public Class Frm_StockSummary
 
             End Try
 
-            odbccon.Open()
-            Dim doo As New OdbcDataAdapter(gruq, odbccon)
-            doo.Fill(PLDT)
-            odbccon.Close()
+            Try
+                odbccon.Open()
+                Dim doo As New OdbcDataAdapter(gruq, odbccon)
+                doo.Fill(PLDT)
+            Finally
+                odbccon.Close()
+            End Try
             ' Grouplist is the only filter applied to the XML rows further down, so only known
             ' stock groups reach the sheet.
             Grouplist.Clear()
@@ -276,7 +279,7 @@ Partial Public Class Frm_StockSummary
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets(bt).Select()
+                ws.Select()
                 DirectCast(Globals.ThisAddIn.Application, Excel.Application).Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
