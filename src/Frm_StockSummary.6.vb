@@ -42,9 +42,12 @@ Partial Public Class Frm_StockSummary
             End Try
             Tally_SQLQuery = "Select $Name from StockGroup"
             conDatabase.Open()
-            Dim adapter As New OdbcDataAdapter(Tally_SQLQuery, conDatabase)
-            adapter.Fill(tbGetTable)
-            conDatabase.Close()
+            Try
+                Dim adapter As New OdbcDataAdapter(Tally_SQLQuery, conDatabase)
+                adapter.Fill(tbGetTable)
+            Finally
+                conDatabase.Close()
+            End Try
 
             arr.Clear()
             For Each dRow As DataRow In tbGetTable.Rows
@@ -299,7 +302,7 @@ Partial Public Class Frm_StockSummary
                 Catch ex As Exception
 
                 End Try
-                Globals.ThisAddIn.Application.Sheets(tmpGfName).Select()
+                ReadLastTemplateDtlID.Select()
 
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
