@@ -21,6 +21,9 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
             ' The date check applies to both sources, although only Custom requests carry the
             ' dates.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
+                Call EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -156,6 +159,7 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 ' parsing takes place.
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Exit Sub
@@ -217,9 +221,12 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
 
             End If
             ' In Visual Basic, comparing a String to Nothing with = is also true for an empty
-            ' string. Both a missing reply and an empty reply end the run here without a message.
+            ' string. Both a missing reply and an empty reply end the run here with a message.
             If lStrReply = Nothing Then
                 Call EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("No data was received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -268,9 +275,9 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 Dim lXmlNodes As XmlNodeList
                 Dim lXmlChildNodes As XmlNodeList
 
-                ' These holders are declared once for the whole parse and are never reset per row.
-                ' A missing element throws inside its own Try, so the value from the previous row
-                ' stays in place rather than a blank.
+                ' These holders are declared once for the whole parse. The figure holders are
+                ' cleared for each info node, so a missing figure element leaves a blank, while the
+                ' name holder keeps the previous row's value.
                 Dim lStrFieldName1 As String
                 lStrFieldName1 = Nothing
 
@@ -363,6 +370,21 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                                 End If
                             End If
 
+                            lStrFieldName10 = Nothing
+                            lStrFieldName11 = Nothing
+                            lStrFieldName12 = Nothing
+                            lStrFieldName13 = Nothing
+                            lStrFieldName14 = Nothing
+                            lStrFieldName15 = Nothing
+                            lStrFieldName16 = Nothing
+                            lStrFieldName17 = Nothing
+                            lStrFieldName18 = Nothing
+                            lStrFieldName19 = Nothing
+                            lStrFieldName20 = Nothing
+                            lStrFieldName2 = Nothing
+                            lStrFieldName3 = Nothing
+                            lStrFieldName5 = Nothing
+                            lStrFieldName7 = Nothing
                             Try
                                 lStrFieldName10 = lXmlChildNode1.SelectSingleNode("DSPSTKOP/DSPOPQTY").InnerText
 
@@ -981,6 +1003,7 @@ line4:
 
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             ' Worksheets.Add with the first argument omitted and the second given places the new
