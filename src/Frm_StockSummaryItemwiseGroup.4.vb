@@ -105,10 +105,11 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 End If
 
             Next
-            ' Any error in the split or the write is swallowed, so the file may be missing or
-            ' stale afterwards.
+            ' Any error in the split or the write is passed on to the caller, so later steps
+            ' do not run on a missing or stale file.
             System.IO.File.WriteAllLines(pfFolderPath & "\" & "WINCER" & "\" & "T_CAAT" & "\" & "test_Db.XML", sublist)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Private Sub releaseObject1(ByVal obj As Object)
