@@ -167,6 +167,7 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
 
                     For Each node As XmlNode In nodeSearch.SelectNodes("DSPACCNAME")
 
+                        DSPACCName = Nothing
                         Try
                             DSPACCName = node.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
@@ -207,6 +208,9 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                                 End If
                             End If
 
+                            OPQty = Nothing : OPRate = Nothing : OPAmt = Nothing : INQty = Nothing : INRate = Nothing : INAmt = Nothing
+                            OutQty = Nothing : OutRate = Nothing : OutAmt = Nothing : OutCons = Nothing : OutGRSProft = Nothing : OutGRSProftPer = Nothing
+                            CLSQty = Nothing : CLSRate = Nothing : CLSAmt = Nothing
                             Try
                                 OPQty = node2.SelectSingleNode("DSPSTKOP/DSPOPQTY").InnerText
                             Catch ex As Exception
