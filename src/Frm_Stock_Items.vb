@@ -390,7 +390,11 @@ Public Class Frm_Stock_Items
                 ' Duty heads are written in a fixed order: central, state, integrated, cess. A
                 ' head whose rate cell is empty is still emitted, just without GSTRATE.
                 strXML = strXML & "<GSTDETAILS.LIST>" & vbCrLf
-                strXML = strXML & "<APPLICABLEFROM>20210909</APPLICABLEFROM>" & vbCrLf
+                If ApplicableFrom <> "" Then
+                    strXML = strXML & "<APPLICABLEFROM>" & ApplicableFrom & "</APPLICABLEFROM>" & vbCrLf
+                Else
+                    strXML = strXML & "<APPLICABLEFROM>20210909</APPLICABLEFROM>" & vbCrLf
+                End If
                 strXML = strXML & "<CALCULATIONTYPE>On Value</CALCULATIONTYPE>" & vbCrLf
                 If itemHsnCode <> Nothing Then
                     strXML = strXML & "<HSNCODE>" & itemHsnCode & "</HSNCODE>" & vbCrLf
@@ -398,7 +402,11 @@ Public Class Frm_Stock_Items
                 If Me.Hsndesc <> Nothing Then
                     strXML = strXML & "<HSN>" & Me.Hsndesc & "</HSN>" & vbCrLf
                 End If
-                strXML = strXML & "<TAXABILITY>Taxable</TAXABILITY>" & vbCrLf
+                If TAxability <> Nothing Then
+                    strXML = strXML & "<TAXABILITY>" & TAxability & "</TAXABILITY>" & vbCrLf
+                Else
+                    strXML = strXML & "<TAXABILITY>Taxable</TAXABILITY>" & vbCrLf
+                End If
                 strXML = strXML & "<ISREVERSECHARGEAPPLICABLE>No</ISREVERSECHARGEAPPLICABLE>" & vbCrLf
                 strXML = strXML & "<ISNONGSTGOODS>No</ISNONGSTGOODS>" & vbCrLf
                 strXML = strXML & "<GSTINELIGIBLEITC>No</GSTINELIGIBLEITC>" & vbCrLf
@@ -496,7 +504,7 @@ Public Class Frm_Stock_Items
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
+                    GoTo lastline
                 End If
 
             ElseIf rb_TAlly.Checked = True Then
@@ -525,6 +533,7 @@ lastline:
             ' Same cleanup as the normal path, so the cells are restored even when building or
             ' sending fails.
             EndPrb()
+            MessageBox.Show("Stock Items could not be imported." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             undo_change_symbol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
             If all Then
@@ -741,7 +750,7 @@ lastline:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
+                    GoTo lastline
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 TallyPushData_Masters(strXML, "Stock Items", all)
@@ -765,6 +774,7 @@ lastline:
             Me.Close()
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show("Stock Items could not be imported." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             undo_change_symbol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
             If all Then
@@ -781,8 +791,8 @@ lastline:
 
     ''' <summary>
     ''' Rewrites every cell of the used range: &amp; becomes &amp;amp; first, then " becomes
-    ''' &amp;quot;. The order matters, because doing quotes first would turn the ampersand of
-    ''' &amp;quot; into &amp;amp;quot;. Matching is partial and case-insensitive.
+    ''' &amp;quot; and &lt; becomes &amp;lt;. The order matters, because doing quotes first would
+    ''' turn the ampersand of &amp;quot; into &amp;amp;quot;. Matching is partial and case-insensitive.
     ''' </summary>
     Protected Sub change_symbol()
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -790,6 +800,7 @@ lastline:
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
         Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:=Chr(34), Replacement:="&quot;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="<", Replacement:="&lt;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
     End Sub
@@ -801,6 +812,7 @@ lastline:
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&lt;", Replacement:="<", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:=Chr(34), LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -888,11 +900,10 @@ lastline:
                     Dim str1 As String = Nothing
                     Dim str2 As String = Nothing
                     For j = 2 To 3
-                        ' An empty cell in A2:B3 makes Value Nothing and ToString throws. The
-                        ' Catch then shows the template message and the function returns False, so
-                        ' the import still goes ahead.
-                        str1 = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & CType(j, String)).Value.ToString
-                        str2 = Globals.ThisAddIn.Application.ActiveSheet.Range("B" & CType(j, String)).Value.ToString
+                        ' An empty cell in A2:B3 makes Value Nothing, which converts to Nothing
+                        ' and simply does not match a sample row.
+                        str1 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & CType(j, String)).Value)
+                        str2 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("B" & CType(j, String)).Value)
                         If str1 = "Assembled PIV" And str2 = "Computers" Then
                             sampleData = sampleData + 1
                         ElseIf str1 = "CDROM Disks 100s" And str2 = "Accessories" Then
