@@ -62,6 +62,7 @@ Partial Public Class Frm_TCAATRSF
                     GlobalVariable1.EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True '17953
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Me.Close()
                     Exit Sub
                 End If
@@ -70,6 +71,7 @@ Partial Public Class Frm_TCAATRSF
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()  '17953
             Globals.ThisAddIn.Application.ScreenUpdating = True '17953
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) '11484, 17953
             Me.Close()
             Exit Sub
@@ -148,6 +150,13 @@ Partial Public Class Frm_TCAATRSF
                     Dim cunt As Integer = 0
                     Dim xnod As XmlNodeList = envNode.SelectNodes("SAACCNAME")
                     For Each lNode As XmlNode In xnod
+                        on_val = ""
+                        or_val = ""
+                        pt_val = ""
+                        qt_val = ""
+                        rb_val = ""
+                        rm_val = ""
+                        sh_val = ""
                         Try
                             on_val = lNode.SelectSingleNode("SADISPNAME").InnerText
                         Catch ex As Exception
@@ -198,6 +207,13 @@ Partial Public Class Frm_TCAATRSF
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Try
+                    If System.IO.File.Exists(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML") Then
+                        System.IO.File.Delete(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML")
+                    End If
+                Catch ex2 As Exception
+                End Try
                 Exit Sub
             End Try
             '---------- To Remove '-' in value
