@@ -56,6 +56,8 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                         Cbo_CompanyName.Items.Add(odbcReader.Item(0))
                         Cbo_CompanyNo.Items.Add(odbcReader.Item(1))
                     End While
+                    odbcReader.Close()
+                    Tally_odbcconn.Close()
                 Catch ex As Exception
                     HttpReplace()
                     EndProgressBar()
@@ -363,8 +365,8 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
         Txt_TemplateName.Enabled = False
     End Sub
     ''' <summary>
-    ''' Shared by Next and Previous. It re-reads the row for Modify_SavedTemplateName into the
-    ''' fields.
+    ''' Shared by Next and Previous. It re-reads the row for Modify_SavedTemplateName and
+    ''' SelectedFuncName into the fields.
     ''' </summary>
     Private Sub Next_Button_ClickEvent()
         Control_Disabled()
@@ -380,11 +382,12 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
                 Dim Wincer_cmd As OleDbCommand = Nothing
                 Dim Wincer_da As OleDbDataAdapter = Nothing
                 Dim Wincer_ds As New DataSet()
-                resString = "Select [Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber],[SavedTemplateName] From [TC_Auto_SaveTemplate] Where [SavedTemplateName] = ?"
+                resString = "Select [Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber],[SavedTemplateName] From [TC_Auto_SaveTemplate] Where [SavedTemplateName] = ? And [Function_Name] = ?"
                 Dim Wincer_odbcReader As OleDbDataReader
                 Using Wincer_SelectCmd As New OleDbCommand(resString)
                     Wincer_SelectCmd.Connection = Wincer_odbcconn
                     Wincer_SelectCmd.Parameters.AddWithValue("@SavedTemplateName", If(Modify_SavedTemplateName, String.Empty))
+                    Wincer_SelectCmd.Parameters.AddWithValue("@Function_Name", If(SelectedFuncName, String.Empty))
                     Wincer_odbcReader = Wincer_SelectCmd.ExecuteReader
                     While Wincer_odbcReader.Read = True
                         Txt_FunctionName.Text = Wincer_odbcReader.Item(0).ToString()
@@ -407,9 +410,12 @@ Public Class Frm_TCAAT_ModifySavedTemplate_Vertical
             Catch ex As Exception
             End Try
         End If
-        ' This line is outside any Try. With no company selected, the exception reaches the
-        ' Next or Previous click handler.
-        Del_CompanyName = Cbo_CompanyName.SelectedItem.ToString
+        ' With no company selected, SelectedItem is Nothing. The exception is swallowed
+        ' and Del_CompanyName keeps its earlier value.
+        Try
+            Del_CompanyName = Cbo_CompanyName.SelectedItem.ToString
+        Catch ex As Exception
+        End Try
         Del_FunctionName = Trim(Txt_FunctionName.Text)
         Try
             SavedTemplate_UpdateTblName = Del_CompanyName
