@@ -45,9 +45,11 @@ Public Class Frm_TCAAT_Sparklines_2nd3rdConditions
 
         End Try
         Try
-            ' This list has no selection unless the Debit / Credit column option was chosen.
-            ' Otherwise ToString on Nothing throws, and the value stays Nothing.
-            TCAAT_TL4Column = Cbo_ColumnForTrendlines.SelectedItem.ToString
+            ' The column is saved only when the Debit / Credit column option was chosen.
+            ' Otherwise the value stays Nothing.
+            If Rb_DebitOrCreditColumn.Checked = True Then
+                TCAAT_TL4Column = Cbo_ColumnForTrendlines.SelectedItem.ToString
+            End If
         Catch ex As Exception
 
         End Try
