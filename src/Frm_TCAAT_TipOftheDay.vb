@@ -680,10 +680,9 @@ Public Class Frm_TCAAT_TipOftheDay
                 TipNavigation.Value = Tip_Number
                 ShowTip_ofTheDay()
             End If
-            ' This returns whether or not QuickTip matched a name. The registry read and the reset
-            ' below run only when something in the block above throws. When no name matches,
-            ' nothing is loaded here.
-            Exit Sub
+            ' This returns only when QuickTip matched a name. Otherwise the registry read below
+            ' restores the saved tip and the show-tips setting.
+            If Tip_Number IsNot Nothing Then Exit Sub
         Catch ex As Exception
 
         End Try
@@ -716,9 +715,8 @@ Public Class Frm_TCAAT_TipOftheDay
             TipNavigation.Value = CInt(Tip_Number)
             lbl_TipNo.Text = Tip_Number
         Catch ex As Exception
-
+            Tip_Number = 1
         End Try
-        Tip_Number = 1
         ShowTip_ofTheDay()
     End Sub
 
@@ -728,7 +726,7 @@ Public Class Frm_TCAAT_TipOftheDay
     ''' </summary>
     Private Sub ShowTip_ofTheDay()
         Dim cn As New OleDbCommand
-        Dim qry As OleDbDataReader
+        Dim qry As OleDbDataReader = Nothing
         Dim sqlcmd As String = Nothing
         Dim pass As String = "<db-password>"
         ' The ACE 12.0 provider must be installed with the same bitness as the host process. If it
@@ -824,7 +822,7 @@ Public Class Frm_TCAAT_TipOftheDay
                     ' This block runs after the tip 127 block. For tip 127, a non-null Link2
                     ' therefore replaces the fixed brochure address set above.
                     Lbl_VideoLink2.Tag = qry.Item(4)
-                    Lbl_VideoLink1.Visible = True
+                    Lbl_VideoLink2.Visible = qry.Item(3) IsNot DBNull.Value
                 End If
                 If qry.Item(5) Is DBNull.Value Then
                     Lbl_LocateUs.Visible = False
@@ -844,6 +842,9 @@ Public Class Frm_TCAAT_TipOftheDay
             ' includes a missing file, a bad column or a null description.
             MessageBox.Show("Cannot read file. Download & install AccessDatabaseEngine from Microsoft's website to open this file.", "TCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Console.WriteLine(ex.Message)
+        Finally
+            If qry IsNot Nothing Then qry.Close()
+            con.Close()
         End Try
 
 
