@@ -569,9 +569,13 @@ Public Class Frm_TC_AddFunctionsToScheduler
                 Set_RegistryKey_For_UserLocation(curr_directory)
             End If
 
+            If Txt_FileName.Text = Nothing Then
+                Me.ErrorProvider1.SetError(Txt_FileName, "Please Enter Template Name")
+                Exit Sub
+            End If
+
             WINCER_PF.processThread.Show("validating.... Please wait")
-            ' Txt_FileName is not checked for empty here. An empty box gives ".xlsx" and goes on
-            ' to the checks.
+            ' Txt_FileName is checked for empty above, before the progress display is shown.
             wb_filename = Txt_FileName.Text + ".xlsx"
             'Check if template file already exist in directory
             If System.IO.File.Exists(curr_directory & wb_filename) = True Then
@@ -625,6 +629,9 @@ Public Class Frm_TC_AddFunctionsToScheduler
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Finally
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
             End If
         Catch ex As Exception
@@ -760,9 +767,14 @@ Public Class Frm_TC_AddFunctionsToScheduler
                 ' CellClick handler keeps them on the same row.
                 Dim row_index As Integer = dgv_Temp_TableFlds.CurrentCell.RowIndex
                 Dim cellIndex_Func_name As Integer = 3
-                Dim Sheet_Name As String = dgv_Temp_TableFlds.Rows(row_index).Cells(cellIndex_Func_name).Value
+                Dim Sheet_Name As String = Convert.ToString(dgv_Temp_TableFlds.Rows(row_index).Cells(cellIndex_Func_name).Value)
                 ' If this delete throws, the name and row stay, so the three remain aligned.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(CStr(temp_sheetnames(row_index))).Delete
+                For Each sh As Object In Globals.ThisAddIn.Application.ActiveWorkbook.Sheets
+                    If String.Equals(CStr(sh.Name), CStr(temp_sheetnames(row_index)), StringComparison.OrdinalIgnoreCase) Then
+                        sh.Delete()
+                        Exit For
+                    End If
+                Next
                 temp_sheetnames.RemoveAt(row_index)
                 ' The grid is bound, so this also drops the row from
                 ' TCT_Insert_Template_Datatable.
@@ -771,6 +783,9 @@ Public Class Frm_TC_AddFunctionsToScheduler
                 MessageBox.Show("Please select atleast one row for delete", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
