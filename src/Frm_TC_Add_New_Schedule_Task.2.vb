@@ -289,12 +289,12 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
     End Function
     ''' <summary>
     ''' DirectCast throws InvalidCastException unless file is a Byte array. WriteAllBytes is called
-    ''' with append set to True, so an existing file is extended, not replaced.
+    ''' with append set to False, so an existing file is replaced, not extended.
     ''' </summary>
     Sub SavefromResources(ByVal filepath As String, ByVal file As Object)
         Dim content As Byte() = DirectCast(file, Byte())
 
-        My.Computer.FileSystem.WriteAllBytes(filepath, content, True)
+        My.Computer.FileSystem.WriteAllBytes(filepath, content, False)
     End Sub
     ''' <summary>
     ''' This handler does not test Checked, so it runs both when One Time is selected and when it is
