@@ -371,14 +371,14 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
                             waittime = Cbo_Conditions_Idle_Settings_wait_idle_time.SelectedValue.ToString
                             TaskScheduler.Computer_Idle_Value = idlestatusval
                             TaskScheduler.Computer_Wait_Idle_Value = waittime
-                            TaskScheduler.Ceases_To_be_Idle = False
-                            TaskScheduler.Restart_idle_resumes = False
+                            TaskScheduler.Ceases_To_be_Idle = Chk_Conditions_Idle_Settings_Stop_if_the_computer.Checked
+                            TaskScheduler.Restart_idle_resumes = Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked
                         Else
                             TaskScheduler.Idle_Status = False
                             TaskScheduler.Computer_Idle_Value = idlestatusval
                             TaskScheduler.Computer_Wait_Idle_Value = waittime
-                            TaskScheduler.Ceases_To_be_Idle = False
-                            TaskScheduler.Restart_idle_resumes = False
+                            TaskScheduler.Ceases_To_be_Idle = Chk_Conditions_Idle_Settings_Stop_if_the_computer.Checked
+                            TaskScheduler.Restart_idle_resumes = Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked
                         End If
                         ' Because Nothing equals "" in this comparison, the check passes only when
                         ' the idle fragment was actually built.
@@ -389,7 +389,7 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
                         End If
                         ' The task-level Enabled is always true and Hidden always false. Only the
                         ' trigger-level Enabled follows the checkbox.
-                        xmlData = xmlData + vbNewLine + "<AllowStartOnDemand>" + LCase(chk_Settings_Allow_task_to_be_run_on_demand.Checked) + "</AllowStartOnDemand>" + vbNewLine + "<AllowHardTerminate>" + LCase(chk_Settings_force_it_to_stop.Checked) + "</AllowHardTerminate>" + vbNewLine + "<StartWhenAvailable>" + LCase(Chk_Settings_Run_task_as_soon_as_possible.Checked) + "</StartWhenAvailable>" + vbNewLine + "<Enabled>true</Enabled>" + vbNewLine + "<Hidden>false</Hidden>" + vbNewLine + "<RunOnlyIfIdle>" + LCase(Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked) + "</RunOnlyIfIdle>"
+                        xmlData = xmlData + vbNewLine + "<AllowStartOnDemand>" + LCase(chk_Settings_Allow_task_to_be_run_on_demand.Checked) + "</AllowStartOnDemand>" + vbNewLine + "<AllowHardTerminate>" + LCase(chk_Settings_force_it_to_stop.Checked) + "</AllowHardTerminate>" + vbNewLine + "<StartWhenAvailable>" + LCase(Chk_Settings_Run_task_as_soon_as_possible.Checked) + "</StartWhenAvailable>" + vbNewLine + "<Enabled>true</Enabled>" + vbNewLine + "<Hidden>false</Hidden>" + vbNewLine + "<RunOnlyIfIdle>" + LCase(Chk_Conditions_Idle_Settings_Start_the_task.Checked) + "</RunOnlyIfIdle>"
 
                         Try
                             If chk_Settings_Allow_task_to_be_run_on_demand.Checked = True Then
@@ -494,7 +494,7 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
                         End If
                         ' Disposing the writer flushes and closes the file before schtasks reads
                         ' it.
-                        Using outfile As StreamWriter = New StreamWriter(strFile)
+                        Using outfile As StreamWriter = New StreamWriter(strFile, False, Encoding.Unicode)
                             outfile.Write(xmlData)
                         End Using
                         Try
@@ -509,11 +509,11 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
                             ' observed here.
                             Shell(strCmdText, AppWinStyle.Hide, False, -1)
                             Try
-                                ' Errors while saving to the database are swallowed, so the
-                                ' success message still appears.
+                                ' Errors while saving to the database are passed on to the
+                                ' handler below, which reports them.
                                 Save_Task_Details_To_DB()
                             Catch ex As Exception
-
+                                Throw
                             End Try
                             EndProgressBar()
                             MessageBox.Show("Task Created Successfully", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
