@@ -80,7 +80,7 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
             End Using
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Private Function Get_Monthly_WeekDays_Values() As String
@@ -561,7 +561,7 @@ Partial Public Class Frm_TC_Add_New_Schedule_Task
             End Using
             Return Validation_For_Task_Name
         Catch ex As Exception
-
+            Throw
         End Try
         Validation_For_Task_Name = Validation_For_Task_Name
     End Function
