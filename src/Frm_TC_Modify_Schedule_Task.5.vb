@@ -23,7 +23,7 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
 
             Try
                 If GlobalVariable1.CheckVal = 1 Then
-
+                    GlobalVariable1.EndProgressBar()
 
                 Else
                     ' CheckVal and Template_ID are reset before the new definition is built.
@@ -296,8 +296,10 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                                 TaskScheduler.SCH_Days = Monthly_Day_Values_Names
                                 Triggers = Triggers & vbNewLine & Day_values & "</DaysOfMonth>" & vbNewLine & "<Months>" & vbNewLine & Month_Values & "</Months>" & vbNewLine & "</ScheduleByMonth>"
                             ElseIf rb_Triggers_Monthly_on.Checked = True Then
-                                ' Unlike the day-of-month branch, this branch does not assign
-                                ' SCH_Month_Names or SCH_Days, so they keep their earlier values.
+                                ' This branch stores the selected month names and clears SCH_Days,
+                                ' which only holds days of the month.
+                                TaskScheduler.SCH_Month_Names = Get_Monthly_MonthNames_Selected()
+                                TaskScheduler.SCH_Days = Nothing
                                 Triggers = Triggers & vbNewLine & "<ScheduleByMonthDayOfWeek>" & vbNewLine & "<Weeks>"
                                 Dim Week_values As String = Nothing
                                 Week_values = Get_Monthly_Week_Values()
@@ -327,10 +329,12 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                         End Try
                         Try
                             If Chk_Conditions_Power_Settings_wake_the_computer_to_run_this_task.Checked = True Then
-                                ' Wakeup_Mode is assigned only when the wake box is checked.
-                                ' Otherwise it keeps whatever value it held before, and that value
-                                ' is still appended to Arguments in the Actions block.
+                                ' Wakeup_Mode takes the combo value when the wake box is checked
+                                ' and is cleared otherwise. It is appended to Arguments in the
+                                ' Actions block.
                                 TaskScheduler.Wakeup_Mode = Cbo_Conditions_System_Mode.SelectedValue.ToString()
+                            Else
+                                TaskScheduler.Wakeup_Mode = Nothing
                             End If
                         Catch ex As Exception
                         End Try
@@ -357,8 +361,8 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                         Dim wait_Idle_Value As String = Nothing
                         Dim Task_Idle_Settings As String = Nothing
                         ' Duration and WaitTimeout are written only when idle start is checked.
-                        ' Ceases_To_be_Idle and Restart_idle_resumes are stored as False in both
-                        ' cases, whatever the idle checkboxes show.
+                        ' Ceases_To_be_Idle and Restart_idle_resumes follow the idle checkboxes in
+                        ' both cases.
                         If Chk_Conditions_Idle_Settings_Start_the_task.Checked = True Then
                             TaskScheduler.Idle_Status = True
                             Task_Idle_Settings = Task_Idle_Settings & "<Duration>" & Cbo_Conditions_Idle_Settings_Start_the_task_Time.SelectedValue.ToString() & "</Duration>" & vbNewLine
@@ -368,14 +372,14 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
 
                             TaskScheduler.Computer_Idle_Value = Idle_Value
                             TaskScheduler.Computer_Wait_Idle_Value = wait_Idle_Value
-                            TaskScheduler.Ceases_To_be_Idle = False
-                            TaskScheduler.Restart_idle_resumes = False
+                            TaskScheduler.Ceases_To_be_Idle = Chk_Conditions_Idle_Settings_Stop_if_the_computer.Checked
+                            TaskScheduler.Restart_idle_resumes = Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked
                         Else
                             TaskScheduler.Idle_Status = False
                             TaskScheduler.Computer_Idle_Value = Idle_Value
                             TaskScheduler.Computer_Wait_Idle_Value = wait_Idle_Value
-                            TaskScheduler.Ceases_To_be_Idle = False
-                            TaskScheduler.Restart_idle_resumes = False
+                            TaskScheduler.Ceases_To_be_Idle = Chk_Conditions_Idle_Settings_Stop_if_the_computer.Checked
+                            TaskScheduler.Restart_idle_resumes = Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked
                         End If
                         ' The test is true only when the idle branch above added elements.
                         If Task_Idle_Settings <> Nothing Then
@@ -385,7 +389,7 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                         End If
                         ' The Settings-level Enabled is always true. Turning the job off is
                         ' carried by the trigger-level Enabled, which follows the checkbox.
-                        Triggers = Triggers & vbNewLine & "<AllowStartOnDemand>" & LCase(chk_Settings_Allow_task_to_be_run_on_demand.Checked) & "</AllowStartOnDemand>" & vbNewLine & "<AllowHardTerminate>" & LCase(chk_Settings_force_it_to_stop.Checked) & "</AllowHardTerminate>" & vbNewLine & "<StartWhenAvailable>" & LCase(Chk_Settings_Run_task_as_soon_as_possible.Checked) & "</StartWhenAvailable>" & vbNewLine & "<Enabled>true</Enabled>" & vbNewLine & "<Hidden>false</Hidden>" & vbNewLine & "<RunOnlyIfIdle>" & LCase(Chk_Conditions_Idle_Settings_restart_if_the_idle_state.Checked) & "</RunOnlyIfIdle>"
+                        Triggers = Triggers & vbNewLine & "<AllowStartOnDemand>" & LCase(chk_Settings_Allow_task_to_be_run_on_demand.Checked) & "</AllowStartOnDemand>" & vbNewLine & "<AllowHardTerminate>" & LCase(chk_Settings_force_it_to_stop.Checked) & "</AllowHardTerminate>" & vbNewLine & "<StartWhenAvailable>" & LCase(Chk_Settings_Run_task_as_soon_as_possible.Checked) & "</StartWhenAvailable>" & vbNewLine & "<Enabled>true</Enabled>" & vbNewLine & "<Hidden>false</Hidden>" & vbNewLine & "<RunOnlyIfIdle>" & LCase(Chk_Conditions_Idle_Settings_Start_the_task.Checked) & "</RunOnlyIfIdle>"
 
                         Try
                             If chk_Settings_Allow_task_to_be_run_on_demand.Checked = True Then
@@ -486,7 +490,7 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                         End If
 
                         ' This constructor replaces any earlier contents of the file.
-                        Using writer As StreamWriter = New StreamWriter(wfilepath)
+                        Using writer As StreamWriter = New StreamWriter(wfilepath, False, Encoding.Unicode)
                             writer.Write(Triggers)
 
                         End Using
@@ -505,17 +509,21 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
                             psi.UseShellExecute = False
                             psi.CreateNoWindow = True
                             psi.WindowStyle = ProcessWindowStyle.Hidden
-                            ' The method does not wait for schtasks or read its exit code. The
-                            ' details are saved and the success message is shown as soon as the
-                            ' process has started.
-                            Process.Start(psi)
+                            ' The method waits for schtasks and stops with an error when its exit
+                            ' code is not zero, before any details are saved.
+                            Using proc As Process = Process.Start(psi)
+                                proc.WaitForExit()
+                                If proc.ExitCode <> 0 Then
+                                    Throw New Exception("Task registration returned exit code " & proc.ExitCode & ".")
+                                End If
+                            End Using
 
                             Try
-                                ' Errors while saving are swallowed, so the success message still
+                                ' Errors while saving are passed on, so no success message
                                 ' appears when the details were not stored.
                                 Save_Task_Details_To_DB()
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                             GlobalVariable1.EndProgressBar()
