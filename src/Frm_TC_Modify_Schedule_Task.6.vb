@@ -5,14 +5,14 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
 
 #Region "Database-Update Task Scheduler Information"
     Private Sub Save_Task_Details_To_DB()
-        ' Any exception, from opening the database or from the update, ends this method with no
-        ' message and no rethrow. The caller cannot tell whether the row was saved.
+        ' Any exception, from opening the database or from the update, is passed on to the
+        ' caller, which reports it.
         Try
             ' The database file is always Prisarex.mdb under the PRISAREX\eCAAT folder inside
             ' GlobalVariable1.pfFolderPath.
             Dim prisarex_path As String = GlobalVariable1.pfFolderPath & "\PRISAREX\eCAAT"
             ' Open needs the ACE 12.0 OLE DB provider installed with the same bitness as the
-            ' running process. Without it, Open throws and the failure is swallowed below.
+            ' running process. Without it, Open throws and the failure is passed on.
             Dim APP_path As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & prisarex_path & "\Prisarex.mdb;Jet OLEDB:Database Password=" & ";"
             Dim query_task_update As String = Nothing
 
@@ -139,7 +139,7 @@ Partial Public Class Frm_TC_Modify_Schedule_Task
             End Using
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 #End Region
