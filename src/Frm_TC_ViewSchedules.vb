@@ -61,11 +61,13 @@ Public Class Frm_TC_ViewSchedules
         Try
             ' TCTemp reads "Yes" only while the new-task dialog is open.
             GlobalVariable1.TCTemp = "Yes"
-            Dim Sched As New Frm_TC_Add_New_Schedule_Task
-            Sched.ShowDialog()
-            GlobalVariable1.TCTemp = "No"
+            Using Sched As New Frm_TC_Add_New_Schedule_Task
+                Sched.ShowDialog()
+            End Using
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            GlobalVariable1.TCTemp = "No"
         End Try
         ' Reloads whatever the dialog's outcome, so a newly saved task appears at once.
         Call Load_Schedule_Details()
@@ -81,17 +83,19 @@ Public Class Frm_TC_ViewSchedules
         Else
 
             Dim TaskName As String = Nothing
-            Dim Template_Form As New Frm_TC_Modify_Schedule_Task
-            For Each DR As DataGridViewRow In DGVTasks.SelectedRows
-                ' Task_ID has to be set before ShowDialog so the modify form knows which row to
-                ' edit.
-                Template_Form.Task_ID = DR.Cells("SL_NO").Value.ToString()
-                TaskName = Convert.ToString(DR.Cells(1).Value)
-            Next
+            Using Template_Form As New Frm_TC_Modify_Schedule_Task
+                For Each DR As DataGridViewRow In DGVTasks.SelectedRows
+                    ' Task_ID has to be set before ShowDialog so the modify form knows which row to
+                    ' edit.
+                    Template_Form.Task_ID = DR.Cells("SL_NO").Value.ToString()
+                    TaskName = Convert.ToString(DR.Cells(1).Value)
+                Next
 
-            If MessageBox.Show("Are you Sure you want to Modify the Task " & TaskName & "?", Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
-                Template_Form.ShowDialog()
-            End If
+                If MessageBox.Show("Are you Sure you want to Modify the Task " & TaskName & "?", Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
+                    Template_Form.ShowDialog()
+                    Call Load_Schedule_Details()
+                End If
+            End Using
 
         End If
 
@@ -253,7 +257,7 @@ Public Class Frm_TC_ViewSchedules
 
 
         Catch ex As Exception
-
+            MessageBox.Show("The status of the Task could not be saved: " & ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
