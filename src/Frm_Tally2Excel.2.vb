@@ -47,7 +47,8 @@ Partial Public Class Frm_Tally2Excel
             End Try
 
         Catch ex As Exception
-
+            GlobalVariable1.ArySelectLedgerName.Clear()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
