@@ -333,11 +333,14 @@ Partial Public Class Frm_Tally2Excel
             Catch ex As Exception
 
             End Try
+        Else
+            MessageBox.Show("Please select GSTR1 or GSTR2", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End If
 
         'Formatting summary sheet
         Try
-            ' Everything below runs whichever return type was picked, or if neither was. If the
+            ' Everything below runs whichever return type was picked. If the
             ' MasterDetailsName sheet is missing, this call throws and the catch skips the whole
             ' summary.
             Globals.ThisAddIn.Application.Sheets(MasterDetailsName).Select()
@@ -357,7 +360,7 @@ Partial Public Class Frm_Tally2Excel
             ' The merge runs after alignment so the title is centred across A18:D18. ActiveCell is
             ' still A18, the top-left cell, which takes the title text.
             Globals.ThisAddIn.Application.Selection.Merge()
-            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Summary - GSTR2 All Trans"
+            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = If(Rb_GSTR1.Checked, "Summary - GSTR1 All Trans", "Summary - GSTR2 All Trans")
             Globals.ThisAddIn.Application.Range("A19").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Particulars"
             Globals.ThisAddIn.Application.Range("A20").Select()
@@ -379,8 +382,8 @@ Partial Public Class Frm_Tally2Excel
             Globals.ThisAddIn.Application.Range("A28").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Cess"
             Globals.ThisAddIn.Application.Range("B19").Select()
-            ' Only column C receives values below. The GSTR 1 and GSTR 3 columns are written as
-            ' headings only.
+            ' Only column B (GSTR1) or column C (GSTR2) receives values below. The GSTR 3 column is
+            ' written as a heading only.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "GSTR 1"
             Globals.ThisAddIn.Application.Range("C19").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "GSTR 2"
@@ -410,34 +413,35 @@ Partial Public Class Frm_Tally2Excel
             ' range.
             Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
             Globals.ThisAddIn.Application.Selection.Font.Bold = True
-            Globals.ThisAddIn.Application.Range("C20").Select()
+            Dim SumCol As String = If(Rb_GSTR1.Checked, "B", "C")
+            Globals.ThisAddIn.Application.Range(SumCol & "20").Select()
             ' These values come from the shared globals the import fills in, so the summary must
             ' stay after the import call. Assigning through FormulaR1C1 means a text value
             ' starting with "=" would be read as a formula.
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = RowCnt1
-            Globals.ThisAddIn.Application.Range("C21").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "21").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = Supplier1
-            Globals.ThisAddIn.Application.Range("C22").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "22").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = NoInvoices1
-            Globals.ThisAddIn.Application.Range("C23").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "23").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = TransVal1
-            Globals.ThisAddIn.Application.Range("C24").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "24").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = TaxVal1
-            Globals.ThisAddIn.Application.Range("C25").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "25").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = IGST1
-            Globals.ThisAddIn.Application.Range("C26").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "26").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CGST1
-            Globals.ThisAddIn.Application.Range("C27").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "27").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = SGST1
-            Globals.ThisAddIn.Application.Range("C28").Select()
+            Globals.ThisAddIn.Application.Range(SumCol & "28").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = Cess1
             ' Leaves the summary sheet active with A1 selected when the dialog closes.
             Globals.ThisAddIn.Application.Cells(1, 1).Select()
         Catch ex As Exception
-
+            MessageBox.Show("Summary could not be written: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
-        ' Reached after any import path, including when neither return type was chosen.
+        ' Reached after either import path.
         Me.Close()
 
     End Sub
