@@ -19,11 +19,12 @@ Partial Public Class Frm_Tally2Excel
 
                 ' ShowDialog is modal, so this handler waits here until the picker closes. The tax
                 ' fields are made visible before it opens, so they already show behind it.
-                Dim _Form = New Frm_SelectLedgerName
-                _Form.ShowDialog()
+                Using _Form = New Frm_SelectLedgerName
+                    _Form.ShowDialog()
+                End Using
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
