@@ -17,11 +17,13 @@ Partial Public Class Frm_TallyBalanceSheet
         Try
             GettingActiveFinYearStart()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Try
             GettingActiveFinYearEnd()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -50,9 +52,10 @@ Partial Public Class Frm_TallyBalanceSheet
                 GenereateProfitAndLoss()
             End If
         Catch ex As Exception
-            ' A failure only ends the progress bar. The error is not shown, and the dialog still
+            ' A failure ends the progress bar and shows the error, and the dialog still
             ' closes and turns Excel alerts and screen updating back on below.
             Call EndProgressBar()
+            MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Me.Close()
         Globals.ThisAddIn.Application.DisplayAlerts = True
