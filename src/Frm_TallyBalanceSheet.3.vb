@@ -89,8 +89,8 @@ Partial Public Class Frm_TallyBalanceSheet
 
                 '------------------Foreach starts here----------------
                 Dim DSPACCNAME As String = Nothing
-                ' These are declared outside the loops, so a missing child node leaves the
-                ' previous row's value in that cell.
+                ' These are declared outside the loops and cleared before each read, so a
+                ' missing child node leaves that cell empty.
                 Dim BSMAINAMT As String = Nothing
                 Dim BSSUBAMT As String = Nothing
                 For Each xmlnode2 As Xml.XmlNode In xmlnode
@@ -100,6 +100,7 @@ Partial Public Class Frm_TallyBalanceSheet
                     For Each xmlnode_Accounts As Xml.XmlNode In xmlnode2.SelectNodes("BSNAME/DSPACCNAME")
 
                         Try
+                            DSPACCNAME = Nothing
                             DSPACCNAME = xmlnode_Accounts.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
 
@@ -111,11 +112,13 @@ Partial Public Class Frm_TallyBalanceSheet
                             For Each xmlnode_Amounts As Xml.XmlNode In xmlnode2.SelectNodes("BSAMT")
                                 If RowAccounts = RowAmounts Then
                                     Try
+                                        BSMAINAMT = Nothing
                                         BSMAINAMT = xmlnode_Amounts.SelectSingleNode("BSMAINAMT").InnerText
                                     Catch ex As Exception
 
                                     End Try
                                     Try
+                                        BSSUBAMT = Nothing
                                         BSSUBAMT = xmlnode_Amounts.SelectSingleNode("BSSUBAMT").InnerText
                                     Catch ex As Exception
 
