@@ -269,7 +269,7 @@ Partial Public Class Frm_TallyBalanceSheet
                         Try
                             ' If a value is missing, the exception is swallowed and the
                             ' variable keeps the previous row's value. A gap in the response
-                            ' therefore repeats the last name or amount rather than leaving
+                            ' therefore repeats the last name rather than leaving
                             ' the cell blank.
                             ledDisPLNAME = NodeTnx.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
@@ -291,6 +291,7 @@ Partial Public Class Frm_TallyBalanceSheet
                                 End If
 
                                 'CURRENT YEAR CLOSING BAL
+                                ledCurYearBAL = Nothing
                                 Try
                                     ledCurYearBAL = VchNodeGn.SelectSingleNode("BSMAINAMT").InnerText
                                 Catch ex As Exception
@@ -298,6 +299,7 @@ Partial Public Class Frm_TallyBalanceSheet
                                 End Try
 
                                 'LEDGER PARENT
+                                ledParentprimary = Nothing
                                 Try
                                     ledParentprimary = VchNodeGn.SelectSingleNode("PLSUBAMT").InnerText
                                 Catch ex As Exception
@@ -521,10 +523,15 @@ Partial Public Class Frm_TallyBalanceSheet
                     With Globals.ThisAddIn.Application.ActiveSheet
                         .Range("$A$1:$C$" & RowVal & "").AutoFilter(Field:=3, Criteria1:="<>")
 
-                        With Globals.ThisAddIn.Application.Selection.Font
-                            .Bold = True
+                        Try
+                            .Range("A2" & ":A" & RowVal & "").SpecialCells(Excel.XlCellType.xlCellTypeVisible).Select()
+                            With Globals.ThisAddIn.Application.Selection.Font
+                                .Bold = True
 
-                        End With
+                            End With
+                        Catch ex As Exception
+
+                        End Try
 
                     End With
 
@@ -533,8 +540,13 @@ Partial Public Class Frm_TallyBalanceSheet
                     With Globals.ThisAddIn.Application.ActiveSheet
                         .Range("$A$1:$C$" & RowVal & "").AutoFilter(Field:=3, Criteria1:="=")
                         'INDENT
-                        Globals.ThisAddIn.Application.Selection.InsertIndent(1)
-                        Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+                        Try
+                            .Range("A2" & ":A" & RowVal & "").SpecialCells(Excel.XlCellType.xlCellTypeVisible).Select()
+                            Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+                            Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+                        Catch ex As Exception
+
+                        End Try
                     End With
 
                     Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
