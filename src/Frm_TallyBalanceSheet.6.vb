@@ -41,7 +41,7 @@ Partial Public Class Frm_TallyBalanceSheet
             Next
             System.IO.File.WriteAllLines(GlobalVariable1.pfFolderPath & "\PRISAREX" & "\T_CAAT\" & "test_Db.XML", list)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
