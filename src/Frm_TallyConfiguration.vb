@@ -9,8 +9,8 @@ Public Class Frm_TallyConfiguration
     End Sub
 
     ''' <summary>
-    ''' One handler serves the links on both tabs. Any exception is swallowed, so the dialog stays
-    ''' open and shows nothing.
+    ''' One handler serves the links on both tabs. It writes the guide out afresh and opens it; any
+    ''' exception is shown in a message box, and the dialog stays open.
     ''' </summary>
     Private Sub lbl_Link_TrobShot_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lbl_Link_TrobShot_tallyPrime.LinkClicked, lbl_Link_TrobShot.LinkClicked
         Try
@@ -25,12 +25,13 @@ Public Class Frm_TallyConfiguration
                 Process.Start(pfFolderPath & "\PRISAREX\T_CAAT\T_CAAT_Troubleshooting_Guide.pdf")
 
             Else
+                SavefromResources(pfFolderPath & "\PRISAREX\T_CAAT\T_CAAT_Troubleshooting_Guide.pdf", My.Resources.T_CAAT_Troubleshooting_Guide)
                 Process.Start(pfFolderPath & "\PRISAREX\T_CAAT\T_CAAT_Troubleshooting_Guide.pdf")
 
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
