@@ -39,7 +39,7 @@ Public Class Frm_TallyDSNTables
                     SelectedTblName = CheckedListBox1.Items(i).ToString
                     For j As Integer = 0 To Tbl_FldList.Count - 1 Step 1
                         ' The " -:- " separator must match the one built in Btn_LoadTable_Click.
-                        If Tbl_FldList(j).ToString.Contains(CheckedListBox1.Items(i).ToString & " -:- ") Then
+                        If Tbl_FldList(j).ToString.StartsWith(CheckedListBox1.Items(i).ToString & " -:- ") Then
                             CheckedListBox2.Items.Add(FLdList(j))
                         End If
                     Next
@@ -56,7 +56,7 @@ Public Class Frm_TallyDSNTables
 
     ''' <summary>
     ''' ItemCheck is raised before the new state is applied, so GetItemChecked here still shows the
-    ''' old state. SelectedIndexChanged and Btn_LoadTable_Click load the field list again.
+    ''' old state, so the field list is loaded after the new state has been applied.
     ''' </summary>
     Private Sub CheckedListBox1_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles CheckedListBox1.ItemCheck
         ' First check whether only one option can be checked
@@ -68,7 +68,7 @@ Public Class Frm_TallyDSNTables
             Next
 
         End If
-        Load_FieldNamelist()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Load_FieldNamelist))
 
     End Sub
 
@@ -133,7 +133,7 @@ Public Class Frm_TallyDSNTables
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
             Me.Close()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     ''' <summary>
@@ -160,8 +160,9 @@ Public Class Frm_TallyDSNTables
     End Sub
 
     Private Sub Btn_LoadTable_Click(sender As Object, e As EventArgs) Handles Btn_LoadTable.Click
+        Dim con As ADODB.Connection = Nothing
         Try
-            Dim con As New ADODB.Connection
+            con = New ADODB.Connection
 
             con.Open("DSN=TallyODBC_9000;", "", "", -1)
 
@@ -174,6 +175,11 @@ Public Class Frm_TallyDSNTables
             StartProgressBar()
             Dim cntr As Integer = 0
             tbls = cats.Tables()
+            Tbl_FldList.Clear()
+            FLdList.Clear()
+            TblList.Clear()
+            Tbl_ArrayList.Clear()
+            CheckedListBox1.Items.Clear()
             For Each tbl As ADOX.Table In tbls
                 cols = tbl.Columns
                 For Each col As ADOX.Column In cols
@@ -196,6 +202,7 @@ Public Class Frm_TallyDSNTables
             con.Close()
         Catch ex As Exception
             EndProgressBar()
+            If con IsNot Nothing AndAlso con.State <> 0 Then con.Close()
             MessageBox.Show("Cannot able to connect Tally. Please check Tally is open or not.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
@@ -214,7 +221,7 @@ Public Class Frm_TallyDSNTables
 
 
             ' With no field checked FIELDS stays Nothing, TrimEnd throws, and the outer handler
-            ' ends the method silently.
+            ' shows the error.
             For CntR = 0 To CheckedListBox2.Items.Count - 1 Step 1
                 If CheckedListBox2.GetItemChecked(CntR) Then
                     FLCntr = FLCntr + 1
@@ -225,9 +232,11 @@ Public Class Frm_TallyDSNTables
             FIELDS = FIELDS.TrimEnd(","c)
 
             Try
-                ' A failed query exits before any sheet is added.
+                ' A failed query is shown and exits before any sheet is added.
                 objRec.Open("Select " & FIELDS & " from " & SelectedTblName & "" & "", objCn, 1, 3)
             Catch ex As Exception
+                objCn.Close()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
 
@@ -244,6 +253,7 @@ Public Class Frm_TallyDSNTables
                    Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             m_qt.Refresh()
+            objRec.Close()
             objCn.Close()
             objCn = Nothing
             Try
@@ -264,7 +274,7 @@ Public Class Frm_TallyDSNTables
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
