@@ -101,6 +101,7 @@ Public Class Frm_Tally_TBReport
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -117,9 +118,11 @@ Public Class Frm_Tally_TBReport
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                objCmd1.Close()
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -267,6 +270,8 @@ Public Class Frm_Tally_TBReport
                     ' In VB, comparing with vbNullString is true for both Nothing and "". An empty
                     ' or missing response therefore removes the staging sheet and stops.
                     If GetRequestStr = vbNullString Then
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.DisplayAlerts = False
                         Globals.ThisAddIn.Application.Sheets(NewWorksheet).delete()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -642,11 +647,17 @@ Public Class Frm_Tally_TBReport
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
                     Catch ex As Exception
+                        EndProgressBar()
+                        Try
+                            Globals.ThisAddIn.Application.DisplayAlerts = False
+                            Globals.ThisAddIn.Application.Sheets(NewWorksheet).delete()
+                        Catch delEx As Exception
+                        End Try
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
 
                         ' A failure while parsing or building the sheet is shown with its message;
-                        ' the staging sheet is not removed on this path.
+                        ' the staging sheet is removed first if it is still there.
                         MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                 End If
@@ -723,6 +734,7 @@ Public Class Frm_Tally_TBReport
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -738,9 +750,11 @@ Public Class Frm_Tally_TBReport
 
                 End Try
             Catch ex As Exception
+                objCmd1.Close()
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -858,6 +872,8 @@ Public Class Frm_Tally_TBReport
                     Catch ex As Exception
                     End Try
                     If GetRequestStr = vbNullString Then
+                        EndProgressBar()
+                        Globals.ThisAddIn.Application.DisplayAlerts = False
                         Globals.ThisAddIn.Application.Sheets(NewWorksheet).delete()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
