@@ -125,9 +125,8 @@ Partial Public Class Frm_TemplateForConvertData
         ' DirectCast throws InvalidCastException for any other type, and no conversion is
         ' attempted.
         Dim bFile As Byte() = DirectCast([file], Byte())
-        ' Append is True, so an existing file at filepath is added to rather than replaced. Saving
-        ' twice to the same path gives a file of twice the length.
-        My.Computer.FileSystem.WriteAllBytes(filepath, bFile, True)
+        ' Append is False, so an existing file at filepath is replaced rather than added to.
+        My.Computer.FileSystem.WriteAllBytes(filepath, bFile, False)
     End Sub
 
 End Class
