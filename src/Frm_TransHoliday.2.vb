@@ -56,9 +56,10 @@ Partial Public Class Frm_TransHoliday
 
             End Try
             ' In Visual Basic a string compared with Nothing by = also matches "", so an empty
-            ' response ends the run here as well. The progress bar closes with no message.
+            ' response ends the run here as well. The progress bar closes and a message is shown.
             If XmlOut = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try
