@@ -50,10 +50,10 @@ Partial Public Class Frm_TransHoliday
                 ResponseFromTally = GlobalVariable1.Response_TallyRequest()
                 Try
                     ' Every ampersand is dropped so that a bare & in the data cannot break
-                    ' parsing. This also cuts entity references, so "A &amp; B" becomes "A amp;
-                    ' B". If the response is Nothing, the exception is swallowed and the check
-                    ' below handles it.
-                    ResponseFromTally = ResponseFromTally.Replace("&", "")
+                    ' parsing, except where it starts &amp;, &lt;, &gt;, &quot; or &apos;, so "A
+                    ' &amp; B" stays intact. If the response is Nothing, the exception is
+                    ' swallowed and the check below handles it.
+                    ResponseFromTally = System.Text.RegularExpressions.Regex.Replace(ResponseFromTally, "&(?!(?:amp|lt|gt|quot|apos);)", "")
                 Catch ex As Exception
                 End Try
                 Try
@@ -94,8 +94,7 @@ Partial Public Class Frm_TransHoliday
                 Catch ex As Exception
                     ' If the in-memory text will not parse, GetNewXMLFile builds a file and that
                     ' file is loaded instead. If this load fails too, the catch near the end of
-                    ' the block only ends the progress bar, and the run goes on to logging and
-                    ' sheet output with whatever rows exist.
+                    ' the block reports the error and ends the run.
                     GetNewXMLFile(ResponseFromTally)
                     xmlDoc.Load(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
@@ -394,6 +393,8 @@ Partial Public Class Frm_TransHoliday
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Transactions on Holidays: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             GFName = "Trans_Holiday_Custom"
             Try
