@@ -480,6 +480,8 @@ Partial Public Class Frm_TransHoliday
             Catch ex As Exception
 
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
             EndProgressBar()
         Catch ex As Exception
