@@ -530,6 +530,8 @@ Partial Public Class Frm_TransHoliday
 
             End Try
 
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
