@@ -1098,12 +1098,14 @@ Partial Public Class Frm_TranwithOption
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(shtnme).AutoFilter.Sort.SortFields.Clear()
                 Try
                     ' Comparing a Boolean with Nothing tests for False, so this key is added only
-                    ' when the box is ticked. Keys are added in the order C, B, A, which makes
-                    ' column C the first sort level and column A the last.
+                    ' when the box is ticked. Keys are added in the order primary group, B, A,
+                    ' which makes the primary group column the first sort level and column A the
+                    ' last. The primary group is in column B when the Parent column was deleted.
                     If Chk_PriGroup.Checked = Nothing Then
                         'nothing
                     Else
-                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(shtnme).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:" & "C" & Nme_RowNumber), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues _
+                        Dim PriGrpCol As String = If(Chk_Parent.Checked, "C", "B")
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(shtnme).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range(PriGrpCol & "2:" & PriGrpCol & Nme_RowNumber), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues _
                       , Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
                     End If
 
