@@ -112,9 +112,14 @@ Partial Public Class Frm_TranwithOption
 
 
             ' An existing file is never overwritten, and no message says so.
-            If System.IO.File.Exists(FullFilePath) = False Then
-                System.IO.File.WriteAllText(FullFilePath, TD)
-            End If
+            Try
+                If System.IO.File.Exists(FullFilePath) = False Then
+                    System.IO.File.WriteAllText(FullFilePath, TD)
+                End If
+            Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End Try
 
         ElseIf Rb_ExportXMLToExcel.Checked = True Then
 
@@ -962,10 +967,11 @@ Partial Public Class Frm_TranwithOption
 
 
                                 ' Sort fields take effect in the order they are added, so rows are
-                                ' ordered by column C, then column B, then column A. The letters
-                                ' are fixed, so they refer to whatever columns sit at C and B
-                                ' after the deletions.
-                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(activeSheet).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:C" & CountRows), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:= _
+                                ' ordered by primary group, then parent, then column A. The
+                                ' primary group sits in column B when the parent column was
+                                ' deleted, and in column C otherwise.
+                                Dim PriCol As String = If(Chk_Parent.Checked = True, "C", "B")
+                                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(activeSheet).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range(PriCol & "2:" & PriCol & CountRows), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:= _
                                 Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
                             End If
                         Catch ex As Exception
