@@ -242,12 +242,12 @@ Partial Public Class Frm_TranwithOption
 
                         End Try
                         Try
-                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = PARENTList.Item(intGrid)
+                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = PARENTList.Item(intGrid + 1)
                         Catch ex As Exception
 
                         End Try
                         Try
-                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = PRIMARYGROUPList.Item(intGrid)
+                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = PRIMARYGROUPList.Item(intGrid + 1)
                         Catch ex As Exception
 
                         End Try
