@@ -25,6 +25,7 @@ Partial Public Class Frm_TranwithOption
     ''' </summary>
     Private Sub EmptyRows()
 
+        Dim prevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             Dim avRows As Long, crnt As Long
             avRows = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
@@ -40,7 +41,9 @@ Partial Public Class Frm_TranwithOption
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = prevAlerts
         End Try
     End Sub
 
