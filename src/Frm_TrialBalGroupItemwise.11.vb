@@ -13,7 +13,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
             ' Runs from the last used column down to 1, because deleting a column shifts every
             ' column to its right one place left; counting upward would skip the column that moves
             ' into the deleted slot.
-            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
+            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn).EntireColumn.Delete
                 End If
@@ -28,7 +28,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
                 ' CountA of 1 means exactly one non-empty cell, such as a header with no data
                 ' beneath it.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, iColumn).value Is DBNull.Value = False Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, iColumn).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn).EntireColumn.Delete
                     End If
                 End If
@@ -48,9 +48,10 @@ Partial Public Class Frm_TrialBalGroupItemwise
     End Sub
 
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
-        Dim frmTCAAT_Tip As New Frm_TCAAT_TipOftheDay
-        ' Modal: blocks this form until the tip dialog closes.
-        frmTCAAT_Tip.ShowDialog()
+        Using frmTCAAT_Tip As New Frm_TCAAT_TipOftheDay
+            ' Modal: blocks this form until the tip dialog closes.
+            frmTCAAT_Tip.ShowDialog()
+        End Using
     End Sub
 
 End Class
