@@ -22,6 +22,7 @@ Partial Public Class Frm_Tally2Excel
         ' prompt do not show while the data is built.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cn As Object = Nothing
         Try
             Dim WFldList, WTbl As String
             WFldList = Nothing : WTbl = Nothing
@@ -34,7 +35,7 @@ Partial Public Class Frm_Tally2Excel
             WTbl = "StatCompanyOperations"
 
             Dim qtStartYear As Excel.QueryTable
-            Dim cn, rsCatStk As Object
+            Dim rsCatStk As Object
             Dim x As Integer
             Try
                 'For 32 Bit
@@ -305,6 +306,10 @@ Partial Public Class Frm_Tally2Excel
         Catch ex As Exception
             EndProgressBar()
 
+        Finally
+            If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
