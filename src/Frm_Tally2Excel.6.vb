@@ -19,6 +19,7 @@ Partial Public Class Frm_Tally2Excel
         ' prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim oODBCConn As Object = Nothing
 
         Try
 
@@ -87,7 +88,7 @@ Partial Public Class Frm_Tally2Excel
             sTables = "StatCompanyOperations"
 
             ' i is reused later as the row counter in the delete loop.
-            Dim oODBCConn As Object, clsODBC As Object, i As Integer
+            Dim clsODBC As Object, i As Integer
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
 
             oODBCConn = Nothing
@@ -368,14 +369,18 @@ Partial Public Class Frm_Tally2Excel
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
-                ' On any failure in the sheet steps, the temporary sheet may remain, and only
-                ' alerts and the progress bar are restored.
+                ' On any failure in the sheet steps, the temporary sheet may remain; screen
+                ' updating is restored by the Finally below.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            If oODBCConn IsNot Nothing AndAlso oODBCConn.State <> 0 Then oODBCConn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
