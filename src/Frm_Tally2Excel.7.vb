@@ -47,13 +47,12 @@ Partial Public Class Frm_Tally2Excel
             With Chk_Containing
                 .Items.Clear()
             End With
+            Dim cn As Object = Nothing
+            Dim rs As Object = Nothing
             Try
                 Dim cols As String
                 Dim wc As String
                 Dim tbls As String
-
-                Dim cn As Object
-                Dim rs As Object
 
                 Dim qt As Excel.QueryTable
                 cols = "$Name as [Name]"
@@ -181,6 +180,11 @@ Partial Public Class Frm_Tally2Excel
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 Catch exp As Exception
                     EndProgressBar()
+                    Try
+                        TmpSheet.Delete()
+                    Catch ex As Exception
+
+                    End Try
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -189,6 +193,11 @@ Partial Public Class Frm_Tally2Excel
 
             Catch ex As Exception
                 EndProgressBar()
+            Finally
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         End If
         Globals.ThisAddIn.Application.ScreenUpdating = True
