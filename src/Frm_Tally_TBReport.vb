@@ -1156,6 +1156,12 @@ Public Class Frm_Tally_TBReport
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
                     Catch ex As Exception
+                        EndProgressBar()
+                        Try
+                            Globals.ThisAddIn.Application.DisplayAlerts = False
+                            Globals.ThisAddIn.Application.Sheets(NewWorksheet).delete()
+                        Catch delEx As Exception
+                        End Try
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
 
