@@ -37,4 +37,25 @@ Public Class StandInStoppedTests
             Accounting.StandIn("start")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LedgersAndGroupsLeavesExcelAlertsOnWhenTheAccountingProgramIsNotOpen()
+        Dim alerts As Boolean
+        Accounting.StandIn("stop")
+        Try
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        host.Excel.DisplayAlerts = True
+                        Dim form As New T_CAAT.Frm_Tally_TBReport()
+                        form.Load_Records()
+                        alerts = host.Excel.DisplayAlerts
+                    End Sub)
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Tally is not opened"))
+            End Using
+        Finally
+            Accounting.StandIn("start")
+        End Try
+        Assert.True(alerts)
+    End Sub
 End Class
