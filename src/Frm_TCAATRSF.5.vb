@@ -78,6 +78,7 @@ Partial Public Class Frm_TCAATRSF
                 End Try
             Catch ex As Exception
                 HttpReplace()
+                Con3.Close()
                 EndProgressBar()
                 Exit Sub
             End Try
@@ -324,6 +325,9 @@ Partial Public Class Frm_TCAATRSF
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
