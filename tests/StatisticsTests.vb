@@ -39,4 +39,25 @@ Public Class StatisticsTests
         ' The sample company's 43 vouchers of that year were all entered by admin.
         Assert.Contains(admin.Values, Function(v) CStr(v) = "43")
     End Sub
+
+    <Fact>
+    Public Sub RelativeSizeFactorLeavesTheUsersOwnStartYearSheet()
+        ' Opening the form reads the year's start through a sheet of its own, named StartYear_... when the user already has a StartYear.
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     ws.Name = "StartYear"
+                     ws.Range("A1").Value = "Budget"
+                 End Sub)
+        Using answers = host.Answering()
+            host.Run(Sub() Jobs.Click(Of T_CAAT.Frm_TCAATRSF)(host.Ribbon.Mnu_TCAAT_RelativeSizeFactor, Sub(f) f.cmdCancel.PerformClick()))
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        host.Run(Sub()
+                     Assert.Equal("Budget", CStr(host.Excel.ActiveWorkbook.Worksheets("StartYear").Range("A1").Value))
+                     Assert.DoesNotContain(host.SheetNames(), Function(n) n.StartsWith("StartYear_"))
+                     host.Excel.DisplayAlerts = False
+                     host.Excel.ActiveWorkbook.Worksheets("StartYear").Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
 End Class
