@@ -70,10 +70,10 @@ Partial Public Class Frm_TranwithOption
             ' Walks from the last used column down to 1 so that deleting a column does not shift
             ' the columns still waiting to be checked.
             For i = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
-                ' CountA of 1 means the column holds exactly one non-empty cell, such as a lone
-                ' heading; such columns are deleted.
+                ' CountA of 1 means the column holds exactly one non-empty cell; it is deleted
+                ' when that cell is the heading.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
                 End If
