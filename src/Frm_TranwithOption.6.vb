@@ -20,6 +20,8 @@ Partial Public Class Frm_TranwithOption
         'This sub Procedure is used to get the Starting active financial year 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim CdbCon = Nothing
+        Dim rs = Nothing
         Try
             Dim FieldNames As String = Nothing
             Dim TDLNames As String = Nothing
@@ -84,8 +86,6 @@ Partial Public Class Frm_TranwithOption
 
             TDLNames = "StatCompanyOperations"
 
-            Dim CdbCon = Nothing
-            Dim rs = Nothing
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
 
             Try
@@ -364,6 +364,10 @@ Partial Public Class Frm_TranwithOption
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    objTempSheet.delete()
+                Catch ex1 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             End Try
@@ -372,6 +376,12 @@ Partial Public Class Frm_TranwithOption
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Try
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If CdbCon IsNot Nothing AndAlso CdbCon.State <> 0 Then CdbCon.Close()
+            Catch ex As Exception
+            End Try
         End Try
 
     End Sub
