@@ -22,6 +22,8 @@ Partial Public Class Frm_TranwithOption
         ' prompt the user.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim conn2 As Object = Nothing
+        Dim rs2 As Object = Nothing
         Try
             Dim strSQL As String = Nothing
             Dim RecSet As String = Nothing
@@ -44,8 +46,6 @@ Partial Public Class Frm_TranwithOption
 
             RecSet = "StatCompanyOperations"
             Dim QT As QueryTable
-            Dim conn2 As Object = Nothing
-            Dim rs2 As Object = Nothing
 
             Try
 
@@ -61,6 +61,7 @@ Partial Public Class Frm_TranwithOption
                 End If
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -317,6 +318,12 @@ Partial Public Class Frm_TranwithOption
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Try
+                If rs2 IsNot Nothing AndAlso rs2.State <> 0 Then rs2.Close()
+                If conn2 IsNot Nothing AndAlso conn2.State <> 0 Then conn2.Close()
+            Catch ex As Exception
+            End Try
         End Try
     End Sub
 
