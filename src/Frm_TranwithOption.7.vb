@@ -310,9 +310,13 @@ Partial Public Class Frm_TranwithOption
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
-                ' Any failure while laying out the sheet ends the progress bar and restores
-                ' alerts. The temporary sheet is only deleted if the code reaches that step.
+                ' Any failure while laying out the sheet ends the progress bar, deletes the
+                ' temporary sheet and restores alerts.
                 EndProgressBar()
+                Try
+                    objTempSheet.delete()
+                Catch ex1 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
