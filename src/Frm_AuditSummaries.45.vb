@@ -119,7 +119,7 @@ Partial Public Class Frm_AuditSummaries
             For i = LastCol To 1 Step -1
                 ' A count of 1 means the column holds a single non-empty cell, usually the header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete
                     End If
                 End If

@@ -778,7 +778,7 @@ Public Class Frm_ContraRegisters
             For i = ColCount To 1 Step -1
                 ' A count of 1 means the header is the only filled cell in the column.
                 If wsFunc.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete
                     End If
                 End If

@@ -71,7 +71,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             For i As Long = colls To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
 
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
 
