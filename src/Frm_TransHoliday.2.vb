@@ -66,8 +66,7 @@ Partial Public Class Frm_TransHoliday
                 Dim doc As New XmlDocument
                 ' If the response text fails to parse, GetNewXMLFile(XmlOut) is called and the
                 ' file at the path below is loaded instead. If that load also fails, the outer
-                ' Catch closes the progress bar, the grid stays empty, and the run continues to
-                ' the "No Records Found" branch.
+                ' Catch reports the error and ends the run.
                 Try
                     doc.Load(New System.IO.StringReader(XmlOut))
                 Catch ex As Exception
@@ -298,6 +297,8 @@ Partial Public Class Frm_TransHoliday
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Transactions on Holidays: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             ' GFName drives both the log entry name and the sheet name from ListOfSheetNames.
             GFName = "Trans_Holiday"
