@@ -110,6 +110,31 @@ Public Class TrialBalanceTests
     End Sub
 
     <Fact>
+    Public Sub LedgersWithGroupsWithoutParentAreSortedByPrimaryGroup()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim form As New T_CAAT.Frm_TranwithOption()
+                    form.Show()
+                    form.Dtp_StartDate.Value = New Date(2023, 4, 1)
+                    form.Dtp_EndDate.Value = New Date(2024, 3, 31)
+                    form.Chk_Parent.Checked = False
+                    form.cmdOK.PerformClick()
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        ' With the Parent column gone the primary group sits in column B: each group's ledgers stand together.
+        Dim groups = lines.Select(Function(l) CStr(l("Primary_Group"))).ToList()
+        Assert.True(groups.Distinct().Count() > 1)
+        Dim runs = groups.Where(Function(g, i) i = 0 OrElse g <> groups(i - 1)).ToList()
+        Assert.Equal(runs.Distinct().Count(), runs.Count)
+    End Sub
+
+    <Fact>
     Public Sub ForMultipleCompaniesConsolidatesEachLoadedCompanysTrialBalance()
         Dim companies = Accounting.Query("Select $Name from ListOfCompanies").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
         Assert.Equal(2, companies.Count)
