@@ -288,9 +288,13 @@ Public Class Frm_TCAAT_ActivitiesLog
             Globals.ThisAddIn.Application.Selection.entirecolumn.select()
             Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
             ' The hidden column is not in the copied text, so the dates land in column C. This
-            ' header is set to match them, and D1 is blanked.
+            ' header is set to match them, the later headers move one column left, and the last
+            ' header cell is blanked.
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 3).Value = "Performed At"
-            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 4).Value = ""
+            For c As Integer = 4 To DGVResults.Columns.Count - 1
+                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, c).Value = DGVResults.Columns(c).HeaderText.ToString
+            Next
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, DGVResults.Columns.Count).Value = ""
             Globals.ThisAddIn.Application.Cells(1, 1).select()
         Catch ex As Exception
         End Try
@@ -373,10 +377,18 @@ Public Class Frm_TCAAT_ActivitiesLog
         Dim dirpath As String = "C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\"
         ' Only files directly in the current Windows user's TemporaryFiles folder are deleted.
         ' Subfolders are left alone.
-        Dim Files As String() = Directory.GetFiles(dirpath, "*.*", SearchOption.TopDirectoryOnly)
-        For Each file In Files
-            IO.File.Delete(file)
-        Next
+        Try
+            Dim Files As String() = Directory.GetFiles(dirpath, "*.*", SearchOption.TopDirectoryOnly)
+            For Each file In Files
+                Try
+                    IO.File.Delete(file)
+                Catch ex As Exception
+                    Console.WriteLine(ex.Message)
+                End Try
+            Next
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+        End Try
         'Code ends here 
         Me.Close()
         EndProgressBar()
