@@ -390,6 +390,7 @@ Public Class Frm_SysInfo
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                EndProgressBar()
                 Exit Sub
             End Try
             Try
@@ -594,6 +595,8 @@ Public Class Frm_SysInfo
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
     ''' <summary>
