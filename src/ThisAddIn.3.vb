@@ -289,13 +289,13 @@ Partial Public NotInheritable Class ThisAddIn
                 cmd.Cancel()
                 ' On a fresh table, counter(1,1) gives these four categories CAT_ID 1, 2, 3 and 4
                 ' in insert order. Template_Type.Test_Type refers to those ids.
-                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('AnalyTIcs Tests'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('AnalyTIcs Tests',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Business Process Tests'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Business Process Tests',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Compliance Tests'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Compliance Tests',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Audit Tests'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Category] ([Category_Name],[Create_Date]) values ('Audit Tests',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
             End Try
@@ -336,17 +336,17 @@ Partial Public NotInheritable Class ThisAddIn
                 Dim cmd As OleDbCommand = New OleDbCommand("Create Table [Template_Criteria] (CID counter(1,1), [Criteria_Name] varchar(255) NOT NULL, [Create_Date] datetime NULL,  PRIMARY KEY(CID));", connection)
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Completeness'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Completeness',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Existence'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Existence',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Valuation'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Valuation',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Correctness'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Correctness',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Disclosure'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Disclosure',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Cut Off'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Criteria] ([Criteria_Name],[Create_Date]) values ('Cut Off',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
             End Try
@@ -358,11 +358,11 @@ Partial Public NotInheritable Class ThisAddIn
                 Dim cmd As OleDbCommand = New OleDbCommand("Create Table [Template_Risk] (RID counter(1,1), [Risk_Name] varchar(255) NOT NULL, [Create_Date] datetime NULL,  PRIMARY KEY(RID));", connection)
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
-                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('High (3)'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('High (3)',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Medium (2)'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Medium (2)',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
-                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Low (1)'," & date_Creation.ToString("MM/dd/yyyy") & ");", connection)
+                cmd = New OleDbCommand("Insert into [Template_Risk] ([Risk_Name],[Create_Date]) values ('Low (1)',#" & date_Creation.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#);", connection)
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
             End Try

@@ -29,4 +29,22 @@ Public Class StartTests
             Assert.Contains("SavedTemplate_Creation", tables)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub StartUpStoresTodayAsTheTemplateCategoriesCreationDate()
+        Dim mdb = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "PRISAREX", "T_CAAT", "Prisarex.mdb")
+        Dim dates As New List(Of Date)
+        Using con As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & mdb & ";")
+            con.Open()
+            Using cmd As New OleDbCommand("Select [Create_Date] From [Template_Category]", con)
+                Using reader = cmd.ExecuteReader()
+                    While reader.Read()
+                        dates.Add(CDate(reader(0)))
+                    End While
+                End Using
+            End Using
+        End Using
+        Assert.Equal(4, dates.Count)
+        Assert.All(dates, Sub(d) Assert.InRange(d, Date.Today.AddDays(-1), Date.Today))
+    End Sub
 End Class
