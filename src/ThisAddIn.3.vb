@@ -661,17 +661,6 @@ Partial Public NotInheritable Class ThisAddIn
                 End Try
             End Try
 
-            Try
-                Try
-                    File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
-                    If Not File.Exists(GlobalVariable1.pfFolderPath + "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx") Then
-                    End If
-                Catch ex As Exception
-                    File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\WinCAAT_Menu_List.xlsx")
-                End Try
-            Catch ex As Exception
-            End Try
-
             ' The menu data is kept only if eCAAT_MostUsedFunctions exists, has a [Panel] column
             ' and holds at least one row. In every other case the table is dropped and re-imported
             ' from the workbook.
