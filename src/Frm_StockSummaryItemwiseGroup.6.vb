@@ -24,6 +24,8 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
         ' prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cnt As Object = Nothing
+        Dim rst As Object = Nothing
 
         Try
 
@@ -35,8 +37,6 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
             tblName = "StatCompanyOperations"
 
             Dim QT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim cnt As Object = Nothing
-            Dim rst As Object = Nothing
             Dim cntr As Integer
 
             Try
@@ -430,6 +430,11 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
             Exit Sub
+        Finally
+            If rst IsNot Nothing AndAlso rst.State <> 0 Then rst.Close()
+            If cnt IsNot Nothing AndAlso cnt.State <> 0 Then cnt.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
