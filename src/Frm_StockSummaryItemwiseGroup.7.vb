@@ -13,6 +13,8 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
         ' updating stays off so that the add, transpose and delete steps are not drawn.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim tCn As Object = Nothing
+        Dim rs As Object = Nothing
 
         Try
             Dim FieldList As String = Nothing
@@ -31,8 +33,6 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
             TableList = "StatCompanyOperations"
 
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim tCn As Object = Nothing
-            Dim rs As Object = Nothing
             Try
                 ' The DSN must match the bitness of the Excel process. IntPtr.Size is 4 in a
                 ' 32-bit process and 8 in a 64-bit one.
@@ -303,6 +303,11 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If tCn IsNot Nothing AndAlso tCn.State <> 0 Then tCn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
