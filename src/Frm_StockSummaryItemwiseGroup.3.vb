@@ -275,9 +275,9 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 Dim lXmlNodes As XmlNodeList
                 Dim lXmlChildNodes As XmlNodeList
 
-                ' These holders are declared once for the whole parse. The figure holders are
-                ' cleared for each info node, so a missing figure element leaves a blank, while the
-                ' name holder keeps the previous row's value.
+                ' These holders are declared once for the whole parse. The name holder is cleared
+                ' for each name node and the figure holders for each info node, so a missing
+                ' element leaves a blank.
                 Dim lStrFieldName1 As String
                 lStrFieldName1 = Nothing
 
@@ -320,9 +320,9 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                     Dim slno As Integer = 0
                     lXmlChildNodes = lXmlNode.SelectNodes("DSPACCNAME")
                     For Each lXmlChildNode As XmlNode In lXmlChildNodes
+                        lStrFieldName1 = Nothing
                         Try
-                            ' A name node without DSPDISPNAME keeps the previous name in
-                            ' lStrFieldName1.
+                            ' A name node without DSPDISPNAME leaves lStrFieldName1 empty.
                             lStrFieldName1 = lXmlChildNode.SelectSingleNode("DSPDISPNAME").InnerText
 
                         Catch ex As Exception
