@@ -81,6 +81,27 @@ Public Class TrialBalanceTests
     End Sub
 
     <Fact>
+    Public Sub StockSummaryWithTheDatesReversedLeavesExcelAlertsOn()
+        Dim alerts, updating As Boolean
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim form As New T_CAAT.Frm_StockSummaryItemwiseGroup()
+                    form.Show()
+                    form.Dtp_StartDate.Value = New Date(2024, 3, 31)
+                    form.Dtp_EndDate.Value = New Date(2023, 4, 1)
+                    form.cmdOK.PerformClick()
+                    alerts = host.Excel.DisplayAlerts
+                    updating = host.Excel.ScreenUpdating
+                    form.Close()
+                End Sub)
+            Assert.Equal({"eCAAT: Check the Start and End Period Dates."}, answers.Texts)
+        End Using
+        Assert.True(alerts)
+        Assert.True(updating)
+    End Sub
+
+    <Fact>
     Public Sub LedgersWithGroupsListsEveryLedgerWithABalance()
         Dim withBalance = Accounting.Query("Select $Name from Ledger Where $OpeningBalance <> 0 Or $_ClosingBalance <> 0").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
         Dim before As List(Of String) = Nothing
