@@ -102,6 +102,22 @@ Public Class TrialBalanceTests
     End Sub
 
     <Fact>
+    Public Sub StockSummaryForACustomPeriodLeavesExcelScreenUpdatingOn()
+        Dim alerts, updating As Boolean
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_StockSummaryItemwiseGroup()
+                form.Show()
+                form.Rb_Custom.Checked = True
+                alerts = host.Excel.DisplayAlerts
+                updating = host.Excel.ScreenUpdating
+                form.Close()
+            End Sub)
+        Assert.True(alerts)
+        Assert.True(updating)
+    End Sub
+
+    <Fact>
     Public Sub LedgersWithGroupsListsEveryLedgerWithABalance()
         Dim withBalance = Accounting.Query("Select $Name from Ledger Where $OpeningBalance <> 0 Or $_ClosingBalance <> 0").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
         Dim before As List(Of String) = Nothing
