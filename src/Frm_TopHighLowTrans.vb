@@ -716,8 +716,8 @@ Public Class Frm_TopHighLowTrans
     End Function
     ''' <summary>
     ''' Writes a copy of the reply, minus the lines holding UDF tags, to test_Db.XML under
-    ''' pfFolderPath, replacing any earlier copy. All errors are swallowed; if the write fails, the
-    ''' caller's load of the file throws instead.
+    ''' pfFolderPath, replacing any earlier copy. A failed write is passed on to the caller, so it
+    ''' never loads a missing or earlier copy.
     ''' </summary>
     Private Sub GetNewXMLFile(XmlStr As String)
         Try
@@ -741,6 +741,7 @@ Public Class Frm_TopHighLowTrans
 
             File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", linesList)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
