@@ -9,9 +9,12 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
     ''' </summary>
     Private Sub GettingActiveFinYearStart()
         ' Alerts and screen updates stay off while the scratch sheet is built and removed, so the
-        ' user sees neither prompts nor the temporary sheet.
+        ' user sees neither prompts nor the temporary sheet. GettingActiveFinYearEnd, which the
+        ' caller runs next, turns both back on when it ends.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim rsCon As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim Fields1 As String = Nothing
             Dim Table1 As String = Nothing
@@ -22,8 +25,6 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Table1 = "StatCompanyOperations"
 
             'ADODB Conncetion
-            Dim rsCon As Object = Nothing
-            Dim rs As Object = Nothing
             Try
                 ' ODBC data source names are registered separately for 32-bit and 64-bit
                 ' processes, so the DSN is chosen by the process's pointer size.
@@ -298,6 +299,9 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If rsCon IsNot Nothing AndAlso rsCon.State <> 0 Then rsCon.Close()
         End Try
     End Sub
 End Class
