@@ -14,15 +14,15 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
         ' confirmation prompts.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim MyConn As Object
+        MyConn = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim colNames As String
             Dim TableName As String
             colNames = "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3"
             TableName = "StatCompanyOperations"
             Dim QT_CompanyInfo As Excel.QueryTable
-            Dim MyConn As Object
-            MyConn = Nothing
-            Dim rs As Object = Nothing
             Try
                 ' A 32-bit process can only use a 32-bit ODBC data source, and a 64-bit process
                 ' only a 64-bit one, so the DSN follows the process bitness.
@@ -280,8 +280,8 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                     objTempSheet.delete()
                 End Try
 
-                ' Alerts are turned back on only here and in the catch below. Screen updating is
-                ' not restored in this method except on the failed-connection path.
+                ' Alerts are turned back on here, and again with screen updating when the method
+                ' ends.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
@@ -295,6 +295,11 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
 
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If MyConn IsNot Nothing AndAlso MyConn.State <> 0 Then MyConn.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
