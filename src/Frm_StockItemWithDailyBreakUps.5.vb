@@ -35,7 +35,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Next
             System.IO.File.WriteAllLines(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", lst)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -106,9 +106,12 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
             Dim strSQL = "Select $Name from StockItem Where " & ssql & ""
             Dim Mcmd As OdbcDataAdapter
             Mconn1.Open()
-            Mcmd = New OdbcDataAdapter(strSQL, Mconn1)
-            Mcmd.Fill(Mdt1)
-            Mconn1.Close()
+            Try
+                Mcmd = New OdbcDataAdapter(strSQL, Mconn1)
+                Mcmd.Fill(Mdt1)
+            Finally
+                Mconn1.Close()
+            End Try
             Chlb_Inv_Category_New.Items.Clear()
             Cbo_Inv_Category_New.Items.Clear()
             ' The prompt sits at index 0 of the picker and the auto-complete list, but not in the
