@@ -188,6 +188,7 @@ Partial Public Class Frm_StockItemWithDailyBreakUps
                 Globals.ThisAddIn.Application.Sheets(ActSheetName).Delete()
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndProgressBar()
         End If
     End Sub
