@@ -267,20 +267,20 @@ Partial Public Class Frm_ImportIntegratedVouchers
     End Sub
 
     ''' <summary>
-    ''' &amp;amp; is undone before &amp;quot;. A cell that held the literal text &amp;quot; before
-    ''' escaping therefore ends up as a quote mark.
+    ''' &amp;quot; is undone before &amp;amp;, so a cell that held the literal text &amp;quot; before
+    ''' escaping keeps it.
     ''' </summary>
     Protected Sub undo_change_symbol(ByVal SheetName As String)
         With Globals.ThisAddIn.Application
             .ScreenUpdating = False
             .DisplayAlerts = False
             .Worksheets(SheetName).UsedRange.Select()
-            .Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart,
-                              SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
-                             SearchFormat:=False, ReplaceFormat:=False)
             .Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Excel.XlLookAt.xlPart,
                         SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
                        SearchFormat:=False, ReplaceFormat:=False)
+            .Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart,
+                              SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False,
+                             SearchFormat:=False, ReplaceFormat:=False)
             .ScreenUpdating = False
             .DisplayAlerts = False
         End With
