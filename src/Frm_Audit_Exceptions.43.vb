@@ -58,14 +58,14 @@ Partial Public Class Frm_Audit_Exceptions
 "<BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & _
  "<SVFROMDATE TYPE=""Date"">""01/04/" & GlobalVariable1.gReMinVal & """</SVFROMDATE>" & _
  "<SVTODATE TYPE=""Date"">""31/03/" & GlobalVariable1.gReMaxVal & """</SVTODATE>" & _
- "<STOCKITEMNAME>" & Selected_StockItem & "</STOCKITEMNAME></STATICVARIABLES>" & _
+ "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_StockItem) & "</STOCKITEMNAME></STATICVARIABLES>" & _
  "<REPORTNAME>Stock Vouchers</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
                 ElseIf Rb_Custom.Checked = True Then
                     GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER>" & _
 "<BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" & _
  "<SVFROMDATE TYPE=""Date"">""01/04/" & GlobalVariable1.gReMinVal & """</SVFROMDATE>" & _
  "<SVTODATE TYPE=""Date"">""31/03/" & GlobalVariable1.gReMaxVal & """</SVTODATE>" & _
- "<STOCKITEMNAME>" & Selected_StockItem & "</STOCKITEMNAME></STATICVARIABLES>" & _
+ "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_StockItem) & "</STOCKITEMNAME></STATICVARIABLES>" & _
  "<REPORTNAME>Stock Vouchers</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
                 End If
 

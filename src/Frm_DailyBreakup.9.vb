@@ -52,7 +52,7 @@ Partial Public Class Frm_DailyBreakup
                             "<DSPSHOWOUTWARDS>Yes</DSPSHOWOUTWARDS>" & _
                             "<SVPERIODICITY>Daily</SVPERIODICITY>" & _
                             "<DSPSHOWDAILY>Yes</DSPSHOWDAILY>" & _
-                            "<STOCKITEMNAME>" & Selected_Item & "</STOCKITEMNAME>" & _
+                            "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME>" & _
                             "</STATICVARIABLES>" & _
                             "<REPORTNAME>Item Daily</REPORTNAME>" & _
                         "</REQUESTDESC>" & _
@@ -78,7 +78,7 @@ Partial Public Class Frm_DailyBreakup
                          "<DSPSHOWDAILY>Yes</DSPSHOWDAILY>" & _
                          "<SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate_Inv_New.Value.Day & "/" & Dtp_StartDate_Inv_New.Value.Month & "/" & Dtp_StartDate_Inv_New.Value.Year & """</SVFROMDATE>" & _
                          "<SVTODATE TYPE=""Date"">""" & Dtp_EndDate_Inv_New.Value.Day & "/" & Dtp_EndDate_Inv_New.Value.Month & "/" & Dtp_EndDate_Inv_New.Value.Year & """</SVTODATE>" & _
-                            "<STOCKITEMNAME>" & Selected_Item & "</STOCKITEMNAME>" & _
+                            "<STOCKITEMNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</STOCKITEMNAME>" & _
                             "</STATICVARIABLES>" & _
                             "<REPORTNAME>Item Daily</REPORTNAME>" & _
                         "</REQUESTDESC>" & _
