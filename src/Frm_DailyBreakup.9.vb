@@ -361,7 +361,7 @@ Partial Public Class Frm_DailyBreakup
                     ' second is appended, as in "Item_42". If that rename throws too, the error
                     ' escapes to the outer Catch and the method ends without writing "No Records
                     ' Found".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = shtname & "_" & Now.Second
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Strings.Left(shtname, 25) & "_" & Now.Second
                 End Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Records Found"
@@ -388,7 +388,7 @@ Partial Public Class Frm_DailyBreakup
                     Globals.ThisAddIn.Application.ActiveSheet.Name = sheetnames
                 End If
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sheetnames & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Strings.Left(sheetnames, 25) & "_" & Now.Second
             End Try
             'Set the reference of new sheet to your worksheet
             Sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
