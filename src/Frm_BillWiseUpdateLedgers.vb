@@ -106,10 +106,9 @@ Public Class Frm_BillWiseUpdateLedgers
                 Dim Parent As String = Nothing
 
                 For i = 2 To 3
-                    ' An empty cell gives Nothing, and ToString on it throws outside the inner
-                    ' Try. The outer catch then shows its message and the function returns False.
-                    NameOfLedger = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & i).Value.ToString
-                    Parent = Globals.ThisAddIn.Application.ActiveSheet.Range("B" & i).Value.ToString
+                    ' An empty cell gives Nothing, which reads as "" and matches no sample row.
+                    NameOfLedger = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & i).Value)
+                    Parent = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("B" & i).Value)
                     Try
 
                         If NameOfLedger = "Accum. Dep. on Airconditioner" And Parent = "Accumulated Depreciation on Fixed Assets" Then

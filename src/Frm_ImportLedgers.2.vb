@@ -86,10 +86,9 @@ Partial Public Class Frm_ImportLedgers
                     Dim ColumnCheck As String = Nothing
                     Dim ColumnCheckValue As String = Nothing
                     For x As Integer = 2 To 3
-                        ' An empty cell has no Value, so ToString throws and the Catch block
-                        ' reports the template error.
-                        ColumnCheck = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & x).Value.ToString()
-                        ColumnCheckValue = Globals.ThisAddIn.Application.ActiveSheet.Range("B" & x).Value.ToString()
+                        ' An empty cell has no Value and reads as "", which matches no sample row.
+                        ColumnCheck = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & x).Value)
+                        ColumnCheckValue = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("B" & x).Value)
                         ' The first row needs only Contains, but the second needs an exact match.
                         If ColumnCheck = "Accum. Dep. on Airconditioner" And ColumnCheckValue.Contains("Accumulated Depreciation on Fixed Assets") Then
                             sampleColumns = sampleColumns + 1

@@ -259,10 +259,9 @@ Public Class Frm_StockCategories
                     ' sheets with the header. One sheet with Accessories and Consumables under
                     ' Primary gives 2 and returns True. Two such sheets give 4 and return False.
                     For rcount As Integer = 2 To 3
-                        ' An empty cell has no Value, so ToString throws and the Catch reports a
-                        ' template problem. The function then returns False.
-                        col1 = Globals.ThisAddIn.Application.ActiveSheet.Range("A" & rcount).Value.ToString
-                        col2 = Globals.ThisAddIn.Application.ActiveSheet.Range("B" & rcount).Value.ToString
+                        ' An empty cell has no Value and reads as "", which matches no sample row.
+                        col1 = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & rcount).Value)
+                        col2 = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Range("B" & rcount).Value)
                         If col1 = "Accessories" And col2.Contains("Primary") Then
                             isSample = isSample + 1
                         ElseIf col1 = "Consumables" And col2.Contains("Primary") Then
