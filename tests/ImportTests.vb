@@ -46,6 +46,36 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub MastersStockItemNamedWithALessThanSignImportsAndStaysOnTheSheet()
+        Try
+            Dim cell As String = Nothing
+            Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Jobs.Run(Of T_CAAT.Frm_SelectIntegrated)(AddressOf host.Ribbon.Mnu_TCAAT_MastersTemplate.PerformClick,
+                            Sub(f)
+                                f.rb_Inventories.Checked = True
+                                f.rb_SampleData.Checked = True
+                                f.btn_OpenTemplates.PerformClick()
+                            End Sub)
+                        Dim ws = host.Excel.ActiveWorkbook.Worksheets("StockItems")
+                        ws.Range("A2").Value = "Wireless Mouse <2.4 GHz>"
+                        Jobs.Click(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_ImportMasters, Sub(f) f.btn_Ok.PerformClick())
+                        cell = CStr(ws.Range("A2").Value)
+                    End Sub)
+            End Using
+            Dim made = Accounting.Query("Select $Name, $Parent from StockItem Where $Name In ('Wireless Mouse <2.4 GHz>', 'Bluetooth Speaker')").Rows.Cast(Of DataRow)().
+                ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)))
+            Assert.Equal(2, made.Count)
+            Assert.Equal("Accessories", made("Wireless Mouse <2.4 GHz>"))
+            ' The sheet gets back the name as it was typed.
+            Assert.Equal("Wireless Mouse <2.4 GHz>", cell)
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VouchersInventoriesCostCentresSampleDataImportsItsSale()
         Dim stock = Function() CDec(Accounting.Query("Select $_ClosingBalance from StockItem Where $Name = 'USB Cable'").Rows(0)(0))
         Dim centres = Function() CDec(Accounting.Query("Select $_ClosingBalance from CostCategory Where $Name = 'Primary Cost Category'").Rows(0)(0))
