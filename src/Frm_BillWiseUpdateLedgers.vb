@@ -618,7 +618,6 @@ SkipLedger:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-                    Exit Sub
                 End If
             Else
                 TallyPushData(strXml)

@@ -458,7 +458,6 @@ Public Class Frm_ImportCostCategory
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Cost Categories", all)
@@ -591,7 +590,6 @@ jm:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Cost Categories", all)
@@ -718,7 +716,6 @@ jm:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Attendance Types", all)
@@ -845,7 +842,6 @@ jm:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Attendance Types", all)
@@ -1105,7 +1101,6 @@ jm:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Employee Info", all)
@@ -1357,7 +1352,6 @@ jm:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 TallyPushData_Masters(Strxml, "Employee Info", all)

@@ -365,7 +365,6 @@ Public Class Frm_ImportCostCentres
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 TallyPushData_Masters(reqData, "Cost Centres", all)
@@ -533,7 +532,6 @@ FINISH:
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 TallyPushData_Masters(reqData, "Cost Centres", all)

@@ -493,7 +493,6 @@ Public Class Frm_ImportGodowns
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 TallyPushData_Masters(strXML, "Godowns", all)
@@ -696,7 +695,6 @@ Public Class Frm_ImportGodowns
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 TallyPushData_Masters(strXML, "Godowns", all)

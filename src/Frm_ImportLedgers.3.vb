@@ -293,7 +293,6 @@ Partial Public Class Frm_ImportLedgers
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-                    Exit Sub
                 End If
 
             Else

@@ -460,7 +460,6 @@ Public Class Frm_ImportStockItems
                 Else
                     GlobalVariable1.EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 GlobalFunctions.TallyPushData_Masters(FtallyXML, "Stock Groups", all)
@@ -715,7 +714,6 @@ Public Class Frm_ImportStockItems
                 Else
                     GlobalVariable1.EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked Then
                 GlobalFunctions.TallyPushData_Masters(FtallyXML, "Stock Groups", all)

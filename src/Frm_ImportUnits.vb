@@ -536,8 +536,6 @@ Public Class Frm_ImportUnits
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                    Return
-
                 End If
             ElseIf rb_TAlly.Checked = True Then
 
@@ -735,8 +733,6 @@ Public Class Frm_ImportUnits
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
-                    Return
 
                 End If
             ElseIf rb_TAlly.Checked = True Then

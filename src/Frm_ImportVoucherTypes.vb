@@ -422,7 +422,6 @@ Public Class Frm_ImportVoucherTypes
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
 
                 End If
 
@@ -663,7 +662,6 @@ Public Class Frm_ImportVoucherTypes
                 Else
                     EndPrb()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
 
                 End If
 

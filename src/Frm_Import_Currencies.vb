@@ -368,7 +368,6 @@ Public Class Frm_Import_Currencies
                 Else
                     GlobalVariable1.EndPrB()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 Call GlobalFunctions.TallyPushData_Masters(marker, "Currencies", all)
@@ -506,7 +505,6 @@ exitsHere:
                 Else
                     GlobalVariable1.EndPrB()
                     MessageBox.Show("File already exists", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
                 End If
             ElseIf rb_TAlly.Checked = True Then
                 Call GlobalFunctions.TallyPushData_Masters(marker, "Currencies", all)
