@@ -8,6 +8,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
     Private Sub TallyCrush()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim myADODBConnection As Object = Nothing
         Try
             Dim mystring As String = Nothing
             Dim mytable As String = Nothing
@@ -15,7 +16,6 @@ Partial Public Class Frm_TrialBalGroupItemwise
             mytable = "StatCompanyOperations"
             Call STartProgressBar()
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim myADODBConnection As Object = Nothing
             Dim myRset As Object = Nothing
             Try
                 ' A 32-bit process opens the 32-bit DSN and a 64-bit process opens the 64-bit one.
@@ -30,6 +30,8 @@ Partial Public Class Frm_TrialBalGroupItemwise
             Catch ex As Exception
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                CrushTally = "Yes"
+                MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
             Try
@@ -50,9 +52,11 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
                 End Try
             Catch ex As Exception
+                myADODBConnection.Close()
+                myADODBConnection = Nothing
                 Call HttpReplace()
                 Call EndProgressBar()
-                ' Only a failed query sets this flag.
+                ' A failed connection or query sets this flag.
                 CrushTally = "Yes"
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -162,6 +166,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
             Call EndProgressBar()
         Catch ex As Exception
             Call EndProgressBar()
+            If myADODBConnection IsNot Nothing Then myADODBConnection.Close()
         End Try
     End Sub
     Private Sub Txt_StartYear_KeyPress(sender As Object, ByVal e As KeyPressEventArgs) Handles Txt_StartYear.KeyPress
