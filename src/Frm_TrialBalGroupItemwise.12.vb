@@ -57,6 +57,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                conn.Close : conn = Nothing
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -86,7 +87,9 @@ Partial Public Class Frm_TrialBalGroupItemwise
             AdoTallyQuerytTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
             AdoTallyQuerytTable.Refresh()
-            ' The connection can be closed once Refresh has copied the rows onto the sheet.
+            ' The recordset and connection can be closed once Refresh has copied the rows onto
+            ' the sheet.
+            rs.Close : rs = Nothing
             conn.Close : conn = Nothing
 
             Try
