@@ -80,9 +80,11 @@ Partial Public Class Frm_TrialBalGroupItemwise
             End Try
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=myRset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
-            ' Refresh copies the recordset rows into the sheet. The connection is closed only
-            ' after that.
+            ' Refresh copies the recordset rows into the sheet. The recordset and connection are
+            ' closed only after that.
             qt.Refresh()
+            myRset.Close()
+            myRset = Nothing
             myADODBConnection.Close()
             myADODBConnection = Nothing
             Try

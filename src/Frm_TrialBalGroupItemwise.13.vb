@@ -69,6 +69,8 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
                 End Try
             Catch ex As Exception
+                strConn.Close()
+                strConn = Nothing
                 HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -104,7 +106,10 @@ Partial Public Class Frm_TrialBalGroupItemwise
             oQryTbl = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=adoRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             oQryTbl.Refresh()
-            ' The connection is closed only after Refresh has copied the rows onto the sheet.
+            ' The recordset and connection are closed only after Refresh has copied the rows
+            ' onto the sheet.
+            adoRS.Close()
+            adoRS = Nothing
             strConn.Close()
             strConn = Nothing
             Try
