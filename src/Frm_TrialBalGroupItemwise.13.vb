@@ -17,6 +17,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
         ' prompt. Screen updating stays off so the temporary sheet is not shown while it is built.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim strConn As Object = Nothing
 
         Try
             Dim strfields As String = Nothing
@@ -25,7 +26,6 @@ Partial Public Class Frm_TrialBalGroupItemwise
             strtables = "StatCompanyOperations"
 
             Dim oQryTbl As Microsoft.Office.Interop.Excel.QueryTable = Nothing
-            Dim strConn As Object = Nothing
             Dim adoRS As Object = Nothing
             Dim i As Integer
 
@@ -316,6 +316,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If strConn IsNot Nothing Then strConn.Close()
         End Try
 
     End Sub
