@@ -24,7 +24,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
     Private Sub TL_BlankColumn()
         Try
-            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
+            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1 To 1 Step -1
                 ' CountA of 1 means exactly one non-empty cell, such as a header with no data
                 ' beneath it.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn)) = 1 Then
@@ -38,7 +38,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
     End Sub
     Private Sub Del_EmpCol()
         Try
-            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
+            For iColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn).EntireColumn.Delete
                 End If
