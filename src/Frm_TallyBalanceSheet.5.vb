@@ -266,11 +266,10 @@ Partial Public Class Frm_TallyBalanceSheet
                     For Each NodeTnx As XmlNode In NodeGn
 
                         'GROUP NAME
+                        ledDisPLNAME = Nothing
                         Try
-                            ' If a value is missing, the exception is swallowed and the
-                            ' variable keeps the previous row's value. A gap in the response
-                            ' therefore repeats the last name rather than leaving
-                            ' the cell blank.
+                            ' If a value is missing, the exception is swallowed and the cell
+                            ' is left blank.
                             ledDisPLNAME = NodeTnx.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
 
