@@ -10,20 +10,30 @@ Partial Public Class Frm_TallyBalanceSheet
         ' Rows.Count equals the last row number only when the used range starts at row 1.
         Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
         Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
-        ' This selection is still active during both filters below, so the indent and the bold are
-        ' applied to it.
+        ' After each filter below, the visible cells of this range are selected, so the indent and
+        ' the bold reach only the rows the filter shows.
         Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & LastRow & "").Select()
         ' A criterion of "=" keeps only rows whose column C is blank.
         Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$C$" & LastRow & "").AutoFilter(Field:=3, Criteria1:="=")
         Globals.ThisAddIn.Application.CutCopyMode = False
-        Globals.ThisAddIn.Application.Selection.InsertIndent(1)
-        ' Two calls give an indent level of 2.
-        Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & LastRow & "").SpecialCells(oExcel.XlCellType.xlCellTypeVisible).Select()
+            Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+            ' Two calls give an indent level of 2.
+            Globals.ThisAddIn.Application.Selection.InsertIndent(1)
+        Catch ex As Exception
+
+        End Try
         Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
 
 
         Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$C$" & LastRow & "").AutoFilter(Field:=2, Criteria1:="=")
-        Globals.ThisAddIn.Application.Selection.Font.Bold = True
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & LastRow & "").SpecialCells(oExcel.XlCellType.xlCellTypeVisible).Select()
+            Globals.ThisAddIn.Application.Selection.Font.Bold = True
+        Catch ex As Exception
+
+        End Try
         Globals.ThisAddIn.Application.ActiveSheet.Range("B1").Select()
         Globals.ThisAddIn.Application.ActiveSheet.ShowAllData()
         Globals.ThisAddIn.Application.ActiveSheet.Columns("B:C").Select()
