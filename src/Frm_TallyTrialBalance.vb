@@ -120,6 +120,8 @@ Public Class Frm_TallyTrialBalance
                 End Try
 
             Catch ex As Exception
+                connection.Close()
+                connection = Nothing
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
