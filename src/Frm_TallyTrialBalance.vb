@@ -591,13 +591,14 @@ Public Class Frm_TallyTrialBalance
         End If
 
 
+        Dim connection As Object = Nothing
+
         Try
 
             StartProgressBar()
 
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
 
-            Dim connection As Object = Nothing
             Dim recordSet As Object = Nothing
             Dim row As Integer
 
@@ -771,14 +772,18 @@ Public Class Frm_TallyTrialBalance
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                    Globals.ThisAddIn.Application.Selection.Find(What:="Profit & Loss A/c", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas,
+                    Dim plCell As Object = Globals.ThisAddIn.Application.Selection.Find(What:="Profit & Loss A/c", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas,
                         LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext,
-                        MatchCase:=False, SearchFormat:=False).Select()
+                        MatchCase:=False, SearchFormat:=False)
 
-                    Dim NameInARange As String = Globals.ThisAddIn.Application.Selection.Address
-                    NameInARange = NameInARange.Replace("$", "")
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(NameInARange).Select()
-                    Globals.ThisAddIn.Application.Selection.EntireRow.Delete
+                    If plCell IsNot Nothing Then
+                        plCell.Select()
+
+                        Dim NameInARange As String = Globals.ThisAddIn.Application.Selection.Address
+                        NameInARange = NameInARange.Replace("$", "")
+                        Globals.ThisAddIn.Application.ActiveSheet.Range(NameInARange).Select()
+                        Globals.ThisAddIn.Application.Selection.EntireRow.Delete
+                    End If
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
 
                 End If
@@ -792,9 +797,9 @@ Public Class Frm_TallyTrialBalance
 
                     Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count, 6).value = Txt_StockInTrade.Text.ToString()
 
-                    Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count, 8).value = Txt_StockInTrade.Text.ToString()
+                    Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count, sheetLastCol - 1).value = Txt_StockInTrade.Text.ToString()
 
-                    Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count, 9).value = Txt_StockInTrade.Text.ToString()
+                    Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count, sheetLastCol).value = Txt_StockInTrade.Text.ToString()
 
                 End If
 
@@ -823,14 +828,14 @@ Public Class Frm_TallyTrialBalance
 
                 ' Same moves as in cmdOK_Click, ending with opening, movement and closing pairs in
                 ' D:I.
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("H:H").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(sheetLastCol - 1).Select()
                 Globals.ThisAddIn.Application.Selection.Cut
 
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("F:F").Select()
                 Globals.ThisAddIn.Application.Selection.Insert(Shift:=Microsoft.Office.Interop.Excel.XlDirection.xlToRight)
                 Globals.ThisAddIn.Application.CutCopyMode = False
 
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("I:I").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(sheetLastCol).Select()
                 Globals.ThisAddIn.Application.Selection.Cut
 
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("G:G").Select()
@@ -854,6 +859,18 @@ Public Class Frm_TallyTrialBalance
         Catch ex As Exception
 
             EndProgressBar()
+
+            Try
+                If connection IsNot Nothing Then connection.Close()
+            Catch closeEx As Exception
+
+            End Try
+            connection = Nothing
+
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("Closing Ledger Balances could not be completed. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
 
         End Try
 
