@@ -62,6 +62,8 @@ Partial Public Class Frm_TallyBalanceSheet
 
                 End Try
             Catch ex As Exception
+                cn.Close
+                cn = Nothing
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -354,6 +356,8 @@ Partial Public Class Frm_TallyBalanceSheet
 
                 End Try
             Catch ex As Exception
+                cn.Close
+                cn = Nothing
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
