@@ -69,8 +69,9 @@ Partial Public Class Frm_TallyBalanceSheet
     End Sub
 
     Private Sub Btn_QuickTip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_QuickTip.Click
-        Dim FrmTCAAT_TipOftheday As Frm_TCAAT_TipOftheDay = New Frm_TCAAT_TipOftheDay
-        FrmTCAAT_TipOftheday.ShowDialog()
+        Using FrmTCAAT_TipOftheday As Frm_TCAAT_TipOftheDay = New Frm_TCAAT_TipOftheDay
+            FrmTCAAT_TipOftheday.ShowDialog()
+        End Using
     End Sub
 
     Private Sub Btn_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Help.Click

@@ -884,8 +884,9 @@ Public Class Frm_TallyTrialBalance
 
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
 
-        Dim Frm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
-        Frm_TCAAT_TipOftheDay.ShowDialog()
+        Using Frm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
+            Frm_TCAAT_TipOftheDay.ShowDialog()
+        End Using
 
     End Sub
 
