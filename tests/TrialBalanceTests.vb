@@ -63,6 +63,36 @@ Public Class TrialBalanceTests
     End Sub
 
     <Fact>
+    Public Sub ClosingLedgerBalancesWithThisYearBalanceKeepsTheMovementColumnsInPlace()
+        Dim before As List(Of String) = Nothing
+        Dim headers As New List(Of String)
+        Dim stock As Dictionary(Of String, Object) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim form As New T_CAAT.Frm_TallyTrialBalance()
+                    form.Show()
+                    form.Chk_ThisYearBalance.Checked = True
+                    form.Chk_StockInTrade.Checked = True
+                    form.Txt_StockInTrade.Text = "1000"
+                    form.cmdOK.PerformClick()
+                    Dim name = host.SheetNames().Except(before).Single()
+                    Dim ws = host.Excel.ActiveWorkbook.Worksheets(name)
+                    For c As Integer = 1 To ws.UsedRange.Columns.Count
+                        headers.Add(CStr(ws.Cells(1, c).Value))
+                    Next
+                    stock = Sheets.Rows(host.Excel, name).Single(Function(l) CStr(l("LedgerName")) = "Stock In Trade")
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Assert.Equal({"LedgerName", "ParentName", "PrimaryGroup", "Opening_Debit", "Opening_Credit", "Trans_Dr", "Trans_Cr", "Closing_Debit", "Closing_Credit", "ThisYearBalance"}, headers)
+        ' The stock-in-trade amount goes to the same columns as without a year column, not to the year's balance.
+        Assert.Equal(1000D, Amount(stock, "Trans_Cr"))
+        Assert.Equal(0D, Amount(stock, "ThisYearBalance"))
+    End Sub
+
+    <Fact>
     Public Sub StockSummaryWritesEachItemsOpeningQuantity()
         Dim items = Accounting.Query("Select $Name, $OpeningBalance from StockItem").Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
         host.Run(
