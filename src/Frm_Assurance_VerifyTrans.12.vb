@@ -70,7 +70,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
             For lIntDltCnt = lIntToNum To 1 Step -1
                 ' CountA counts text, numbers and error values, but not empty cells.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(lIntDltCnt)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, lIntDltCnt).value IsNot System.DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, lIntDltCnt).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(lIntDltCnt).EntireColumn.Delete()
                     End If
                 End If

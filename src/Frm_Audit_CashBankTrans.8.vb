@@ -30,7 +30,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' A count of one means the column has a single filled cell. It is removed only
                 ' when its row-1 header names a ledger-detail column.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Clms)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Clms).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Clms).value IsNot Nothing Then
                         Dim CheckLdgr As String = Nothing
                         CheckLdgr = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, Clms).Value
                         ' Category and CostCentre headers match anywhere in the text, while Debit

@@ -39,7 +39,7 @@ Partial Public Class Frm_Audit_Exceptions
                 ' keeps the indices stable after deletes.
                 If Globals.ThisAddIn.Application.worksheetfunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot System.DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
                         Dim str As String = Nothing
                         str = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value
                         ' An empty cell yields Nothing, so it becomes "" before Contains is

@@ -23,7 +23,7 @@ Partial Public Class Frm_Audit_MISDetails
             For j As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 ' Exactly one non-blank cell means a column that holds nothing but its header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(j)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value IsNot Nothing Then
                         Dim ColName As String = Nothing
                         ColName = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, j).Value
                         ' Category and CostCentre match anywhere in the header; Debit and Credit 1

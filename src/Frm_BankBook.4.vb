@@ -102,7 +102,7 @@ Partial Public Class Frm_BankBook
             ' yet.
             For iCntr = iNumCols To 1 Step -1
                 If CDbl(Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iCntr))) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCntr).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCntr).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(iCntr).EntireColumn.Delete()
                     End If
                 End If

@@ -145,7 +145,7 @@ Partial Public Class Frm_BankSummary
             For Counter2 = Col_Count To 1 Step -1
                 ' A column with exactly one non-blank cell, such as only a header, is deleted.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Counter2)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Counter2).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Counter2).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(Counter2).EntireColumn.Delete()
                     End If
                 End If

@@ -16,7 +16,7 @@ Partial Public Class Frm_BillWiseTrans
             For Col As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 ' A CountA of 1 means the column holds exactly one non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Col)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Col).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Col).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(Col).EntireColumn.Delete()
                     End If
                 End If
@@ -68,7 +68,7 @@ Partial Public Class Frm_BillWiseTrans
         Try
             For Col As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Col)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Col).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Col).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(Col).EntireColumn.Delete()
                     End If
                 End If

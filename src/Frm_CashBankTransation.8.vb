@@ -97,7 +97,7 @@ Partial Public Class Frm_CashBankTransation
             For iCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 ' A CountA of 1 means the whole column holds a single non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iCol)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCol).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCol).value IsNot Nothing Then
                         Call Globals.ThisAddIn.Application.ActiveSheet.Columns(iCol).EntireColumn.Delete()
                     End If
                 End If

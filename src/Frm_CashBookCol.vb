@@ -796,7 +796,7 @@ Public Class Frm_CashBookCol
             Dim CurrentColumn As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             For k As Long = CurrentColumn To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(k)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, k).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, k).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(k).EntireColumn.Delete()
                     End If
                 End If

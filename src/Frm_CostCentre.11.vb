@@ -25,7 +25,7 @@ Partial Public Class Frm_CostCentre
             Lint_TLMaxCol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             For i As Long = Lint_TLMaxCol To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is System.DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
                 End If

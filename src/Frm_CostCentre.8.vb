@@ -128,7 +128,7 @@ Partial Public Class Frm_CostCentre
             For LRowIndex = SizeVar To 1 Step -1
                 ' A count of one means the column holds a single non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(LRowIndex)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, LRowIndex).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, LRowIndex).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(LRowIndex).EntireColumn.Delete()
                     End If
                 End If

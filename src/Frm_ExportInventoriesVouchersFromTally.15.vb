@@ -35,7 +35,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
                 ' CountA of 1 means the column holds exactly one non-empty cell, such as a
                 ' lone header, so the column is removed.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
                 End If

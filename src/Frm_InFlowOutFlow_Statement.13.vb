@@ -47,7 +47,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             For K = lastcoL To 1 Step -1
                 ' Deletes columns with exactly one filled cell, which is often a lone header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(K)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, K).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, K).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(K).EntireColumn.Delete
                     End If
                 End If

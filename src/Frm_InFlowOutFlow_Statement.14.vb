@@ -31,7 +31,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             For intColIndex As Long = Excelcolumnscount To 1 Step -1
                 ' A count of 1 means the column holds a single non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(intColIndex)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intColIndex).value IsNot System.DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intColIndex).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(intColIndex).EntireColumn.Delete()
                     Else
                         Continue For

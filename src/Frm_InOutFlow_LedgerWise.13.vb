@@ -20,7 +20,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             ' that is still to be checked.
             For i As Long = vCount To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()
                     End If
                 End If

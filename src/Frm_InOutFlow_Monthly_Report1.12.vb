@@ -34,7 +34,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 ' Deletes columns with exactly one non-blank cell, such as a lone heading. Columns
                 ' with none are left to Del_EmpCol.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(C)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, C).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, C).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(C).EntireColumn.Delete()
                     End If
                 End If

@@ -30,7 +30,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             ' forward would skip the column after each deletion.
             For J = ColumnCount To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(J)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, J).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, J).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(J).EntireColumn.Delete()
                     End If
                 End If

@@ -25,7 +25,7 @@ Partial Public Class Frm_IncomeExpenditure
             For index As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
                 ' Exactly one non-empty cell; the column goes only if the row-1 test also passes.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(index)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, index).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, index).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(index).EntireColumn.Delete()
                     End If
                 End If

@@ -18,7 +18,7 @@ Partial Public Class Frm_IncomeExpenditure
                 ' CountA counts non-empty cells, so this picks columns that hold exactly one
                 ' entry.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(index)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, index).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, index).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(index).EntireColumn.Delete()
                     End If
                 End If

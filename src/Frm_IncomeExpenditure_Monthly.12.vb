@@ -103,7 +103,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 ' A count of 1 means the column holds exactly one non-blank cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Ben_Lr1)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, Ben_Lr1).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, Ben_Lr1).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(Ben_Lr1).EntireColumn.Delete
                     End If
                 End If

@@ -43,7 +43,7 @@ Partial Public Class Frm_JournalReg_Basic
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(lv_Count)) = 1 Then
 
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, lv_Count).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, lv_Count).value IsNot Nothing Then
 
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(lv_Count).EntireColumn.Delete
                     End If

@@ -20,7 +20,7 @@ Partial Public Class Frm_LedgerVoucherFinal
             ' skip the column that moves into the freed index.
             For c = Column To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(c)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(c).EntireColumn.Delete()
                     End If
                 End If

@@ -160,7 +160,7 @@ Partial Public Class Frm_PayRoll_Transactions
                 ' A column counts as empty when exactly one cell in it is filled, such as a lone
                 ' header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Columnnumber)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Columnnumber).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, Columnnumber).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(Columnnumber).EntireColumn.Delete()
                     End If
                 End If

@@ -48,7 +48,7 @@ Partial Public Class Frm_PurchaseRegisters
                 If searchValue.Contains("Stock_Item") Or searchValue.Contains("Qty") Or searchValue.Contains("RateValue") Or searchValue.Contains("Value") Then
                     ' A count of 1 means the header is the column's only non-empty cell.
                     If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(iCounter)) = 1 Then
-                        If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCounter).value Is DBNull.Value Then
+                        If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, iCounter).value Is Nothing Then
                             Globals.ThisAddIn.Application.ActiveSheet.Columns(iCounter).EntireColumn.Delete()
 
                         End If

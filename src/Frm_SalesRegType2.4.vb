@@ -130,7 +130,7 @@ Partial Public Class Frm_SalesRegType2
             For c = MaxCol To 1 Step -1
                 ' A column with exactly one non-blank cell is treated as holding only a header.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(c)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value IsNot DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(c).EntireColumn.Delete()
                     End If
                 End If

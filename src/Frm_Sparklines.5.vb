@@ -134,7 +134,7 @@ Partial Public Class Frm_Sparklines
                 ' The loop runs right to left for the same reason as the empty-column check.
                 For intLoop = .Count To 1 Step -1
                     If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(intLoop)) = 1 Then
-                        If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intLoop).value IsNot DBNull.Value Then
+                        If Globals.ThisAddIn.Application.ActiveSheet.cells(1, intLoop).value IsNot Nothing Then
                             Globals.ThisAddIn.Application.ActiveSheet.Columns(intLoop).EntireColumn.Delete()
                         End If
                     End If

@@ -134,7 +134,7 @@ Partial Public Class Frm_StockSummaryItemwiseGroup
                 ' A CountA of 1 means the column holds exactly one non-empty cell.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
 
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot System.DBNull.Value Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing Then
 
 
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(i).EntireColumn.Delete()

@@ -345,7 +345,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
             ' Goes from right to left, because deleting a column shifts every column after it.
             For column = lastColumn To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(column)) = 1 Then
-                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, column).value Is DBNull.Value Then
+                    If Not Globals.ThisAddIn.Application.ActiveSheet.cells(1, column).value Is Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(column).EntireColumn.Delete()
                     End If
                 End If
