@@ -20,13 +20,13 @@ Partial Public Class Frm_Statistics
         ' stays off so the many selections below do not redraw.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        'For Connection
+        Dim conn As Object = Nothing
 
         Try
 
             Dim QueryString1 As String = Nothing
             Dim TableName As String = Nothing
-            'For Connection
-            Dim conn As Object = Nothing
             Dim Rs As Object = Nothing
 
             ' The order of these 57 fields fixes the column positions. The headers written to
@@ -53,6 +53,7 @@ Partial Public Class Frm_Statistics
                 ' so the method just returns.
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -308,7 +309,7 @@ Partial Public Class Frm_Statistics
                 Try
                     ' This reads the text copied from B46 just above. If that copy failed, the
                     ' clipboard holds whatever was there before.
-                    Dim pastetext As String = Windows.Forms.Clipboard.GetText()
+                    Dim pastetext As String = Windows.Forms.Clipboard.GetText().Trim()
                     StartDate1 = pastetext
                     Try
                         ' Reformatting to dd-MM-yyyy puts the year in the last four characters. If
@@ -349,6 +350,9 @@ Partial Public Class Frm_Statistics
         Catch ex As Exception
             Call EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        If conn IsNot Nothing Then conn.Close()
 
     End Sub
 
