@@ -83,6 +83,7 @@ Partial Public Class Frm_Statistics
             Next
             System.IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", linesList)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
