@@ -43,6 +43,7 @@ Partial Public Class Frm_Statistics
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -72,6 +73,7 @@ Partial Public Class Frm_Statistics
                 If objConnection IsNot Nothing Then objConnection.Close()
                 objConnection = Nothing
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
                 Exit Sub
@@ -331,6 +333,7 @@ Partial Public Class Frm_Statistics
         Catch ex As Exception
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
 
         End Try
 
