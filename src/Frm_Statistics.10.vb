@@ -340,7 +340,12 @@ Partial Public Class Frm_Statistics
 
             Catch ex As Exception
                 Call EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ' This also runs on the normal path, so the progress bar is closed whether or not the
