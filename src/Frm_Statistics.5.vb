@@ -268,6 +268,7 @@ Partial Public Class Frm_Statistics
                 If DGV_Display.RowCount = 0 Then
                     EndProgressBar()
                     MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If Chk_Greater.Checked Or Chk_All.Checked Then GoTo Equal_Done
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End If
@@ -408,6 +409,7 @@ Partial Public Class Frm_Statistics
                     EndProgressBar()
                 End With
             End If
+Equal_Done:
             ' Works like the zero-count pass with the test reversed: zero is blanked and other
             ' counts are kept, so zero-count rows are deleted after pasting.
             If Chk_Greater.Checked Then
