@@ -375,7 +375,7 @@ Partial Public Class Frm_Statistics
                 ' stop the run.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ",
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ",
                                              Replacement:="-",
                                              LookAt:=Excel.XlLookAt.xlPart,
                                              SearchOrder:=Excel.XlSearchOrder.xlByRows,
@@ -632,7 +632,7 @@ Equal_Done:
                 Next
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ",
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ",
                                              Replacement:="-",
                                              LookAt:=Excel.XlLookAt.xlPart,
                                              SearchOrder:=Excel.XlSearchOrder.xlByRows,
@@ -871,7 +871,7 @@ Equal_Done:
                 Next
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ",
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ",
                                              Replacement:="-",
                                              LookAt:=Excel.XlLookAt.xlPart,
                                              SearchOrder:=Excel.XlSearchOrder.xlByRows,

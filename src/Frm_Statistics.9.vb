@@ -265,11 +265,9 @@ B1:
                 ' Keeps Excel from showing a dialog when Replace finds nothing.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                ' Excel's Replace treats ? as a wildcard for any one character. This therefore
-                ' turns any single character set off by spaces in column A into a dash, for
-                ' example "Debit & Credit" into "Debit-Credit". Literal question marks were
-                ' already stripped from the reply text before parsing.
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
+                ' The tilde makes ? a literal question mark rather than Excel's one-character
+                ' wildcard, so a name such as "Debit & Credit" keeps its single character.
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
                                                   SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                                                   ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -448,7 +446,7 @@ B2:
                 Next
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
                                                   SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                                                   ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -616,7 +614,7 @@ B3:
                 Next
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
-                Globals.ThisAddIn.Application.Selection.Replace(What:=" ? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
+                Globals.ThisAddIn.Application.Selection.Replace(What:=" ~? ", Replacement:="-", LookAt:=XlLookAt.xlPart,
                                                   SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False,
                                                   ReplaceFormat:=False)
                 Globals.ThisAddIn.Application.DisplayAlerts = True
