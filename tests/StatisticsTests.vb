@@ -60,4 +60,45 @@ Public Class StatisticsTests
                      host.Excel.DisplayAlerts = True
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub MonthWiseZeroCountCopyKeepsEveryMonth()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Dim months As New Timer With {.Interval = 200}
+                    AddHandler months.Tick,
+                        Sub()
+                            Dim m = Application.OpenForms.OfType(Of T_CAAT.Frm_AllVchMonthly)().FirstOrDefault(Function(x) x.Visible)
+                            If m Is Nothing Then Exit Sub
+                            months.Stop()
+                            m.Chk_April.Checked = True
+                            m.Chk_May.Checked = True
+                            m.cmdOK.PerformClick()
+                        End Sub
+                    months.Start()
+                    Jobs.Click(Of T_CAAT.Frm_Statistics)(host.Ribbon.Mnu_TCAAT_ImportStatistics,
+                        Sub(f)
+                            f.Chk_Equal.Checked = True
+                            f.Chk_MonthWise.Checked = True
+                            f.cmdOK.PerformClick()
+                        End Sub)
+                    months.Dispose()
+                End Sub)
+            ' Workbooks that earlier jobs left open only bring up the open-workbooks question.
+            Dim others = answers.Texts.Where(Function(t) Not t.Contains("Multiple instances")).ToList()
+            Assert.True(others.Count = 0, String.Join(" | ", others))
+        End Using
+        Dim added As List(Of String) = Nothing
+        host.Run(Sub() added = host.SheetNames().Except(before).ToList())
+        Dim equal = added.Single(Function(n) n.StartsWith("AllVchStatistics_Equal"))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, equal))
+        ' Attendance has no vouchers in either month; with two months the copy keeps both.
+        Dim attendance = lines.Single(Function(l) CStr(l("Types of Vouchers")) = "Attendance")
+        Assert.True(attendance.ContainsKey("TotalNos_April"), String.Join(";", attendance.Keys))
+        Assert.True(attendance.ContainsKey("TotalNos_May"), String.Join(";", attendance.Keys))
+    End Sub
 End Class
