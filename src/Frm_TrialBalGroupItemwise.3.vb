@@ -161,10 +161,13 @@ Partial Public Class Frm_TrialBalGroupItemwise
                         Try
                             GName = (dispnamenode.SelectSingleNode("DSPDISPNAME").InnerText)
                         Catch ex As Exception
+                            GName = Nothing
                         End Try
                         Dim j As Integer = 0
                         Dim XAccInfoNode1 As XmlNodeList = Xnode1.SelectNodes("DSPACCINFO")
                         For Each Accinfonode1 As XmlNode In XAccInfoNode1
+                            OPBAlAmt = Nothing : NetBalAmt = Nothing : ClosBalAmt = Nothing : DrAmt = Nothing
+                            CrAmt = Nothing : OPDrAmt = Nothing : OPCrAmt = Nothing
                             If Rb_ItemWise.Checked = True Then
                                 If i <> j Then
                                     GoTo SkipRow
