@@ -210,11 +210,13 @@ Partial Public Class Frm_TrialBalGroupItemwise
                     ' am = 1) opens the second row.
                     xcn = xmlNode.SelectNodes("DSPACCINFO")
                     For Each xp As XmlNode In xcn
+                        v1 = Nothing : v2 = Nothing : v3 = Nothing : v4 = Nothing
+                        v5 = Nothing : v6 = Nothing : v7 = Nothing
 
                         ' The amounts read depend on the check boxes. With both transaction boxes:
                         ' opening, net and closing. With transactions only: opening, debit, credit
                         ' and closing. Otherwise: opening and closing debit and credit. A missing
-                        ' element throws and is skipped, so that variable is not set from this
+                        ' element throws and is skipped, so that variable stays Nothing for this
                         ' node.
                         If Chk_ShowTrans.Checked = True And Chk_ShowNetTrans.Checked = True Then
                             Try
