@@ -15,10 +15,10 @@ Partial Public Class Frm_TrialBalGroupItemwise
     Inherits System.Windows.Forms.Form
 
     Private Sub ListOfLedgers()
+        Dim varConn As Object = Nothing
         Try
             Dim Cnt As Integer
             Dim StkCommoditiesQT As Excel.QueryTable
-            Dim varConn As Object = Nothing
             Dim varRS As Object = Nothing
 
             'Connect to Tally; if not found show a message
@@ -65,6 +65,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                varConn.Close()
                 Exit Sub
             End Try
 
@@ -162,7 +163,12 @@ Partial Public Class Frm_TrialBalGroupItemwise
             End Try
 
         Catch ex As Exception
-
+            Try
+                If varConn IsNot Nothing Then varConn.Close()
+            Catch
+            End Try
+            EndProgressBar()
+            MessageBox.Show("Unable to create the list of ledgers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
