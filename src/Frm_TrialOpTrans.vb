@@ -237,7 +237,7 @@ Public Class Frm_TrialOpTrans
                                     ' unsigned into Opening_Debit. Any other value goes unchanged
                                     ' into Opening_Credit, so each row fills only one of the two
                                     ' opening columns.
-                                    If Debit_Opening.Contains("-") Then
+                                    If Debit_Opening IsNot Nothing AndAlso Debit_Opening.Contains("-") Then
 
                                         Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(1).Value = Debit_Opening.Replace("-", "")
                                     Else
@@ -558,7 +558,7 @@ Public Class Frm_TrialOpTrans
                                     Dgv_TrailBalance.Rows.Add()
                                     Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(0).Value = D_Name
 
-                                    If Debit_Opening.Contains("-") Then
+                                    If Debit_Opening IsNot Nothing AndAlso Debit_Opening.Contains("-") Then
 
                                         Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(1).Value = Debit_Opening.Replace("-", "")
                                     Else
