@@ -81,7 +81,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     AccountName = ""
                     Try : AccountName = xSubNode.SelectSingleNode("DSPDISPNAME").InnerText : Catch ex As Exception : End Try
                     Dim NodesAccountInfo As Integer = 0
-                    ' A missing opening, debit or closing amount throws once it is used. The Catch
+                    ' A missing opening or closing amount throws once it is used. The Catch
                     ' then ends the pass for this account name, and its row keeps whatever was
                     ' filled in so far.
                     Try
@@ -101,7 +101,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = AccountName
                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = OpBalance
                             ' Debit amounts arrive signed, and the minus is dropped for display.
-                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = ClDrAmt.Replace("-", "")
+                            Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = If(ClDrAmt, "").Replace("-", "")
                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = ClCrAmt
                             Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = ClBalance
 
