@@ -120,7 +120,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                 Dgv_Display.Rows.Add()
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = ledger
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = opBalAmount
-                                Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = dramount.Replace("-", "")
+                                Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = If(dramount, "").Replace("-", "")
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = cramount
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = clbalance
 
@@ -169,13 +169,13 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                 ' column A stays blank. A leading minus sends the amount to column
                                 ' 1 or 5 with the sign dropped; any other amount goes to column 2
                                 ' or 6.
-                                If (opBalAmount.Contains("-")) Then
+                                If (If(opBalAmount, "").Contains("-")) Then
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = opBalAmount.Replace("-", "")
                                 Else
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = opBalAmount
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = ""
                                 End If
-                                If (clbalance.Contains("-")) Then
+                                If (If(clbalance, "").Contains("-")) Then
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = clbalance.Replace("-", "")
                                 Else
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = clbalance
