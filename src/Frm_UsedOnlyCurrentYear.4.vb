@@ -315,8 +315,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     End Try
 
                     Try
-                        ' Deletes sheet row 2, the first pasted grid row.
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
+                        ' Deletes sheet row 2 only when its column A is empty.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
                     Catch ex As Exception
 
                     End Try
@@ -361,10 +361,10 @@ Partial Public Class Frm_UsedOnlyCurrentYear
 
 
                     Try
-                        ' An empty A1 means nothing was left to show. The sheet is deleted by its
-                        ' GFName name and the user is told.
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                            Globals.ThisAddIn.Application.Worksheets(GFName).Delete()
+                        ' An empty A2 means nothing was left below the header. The report sheet is
+                        ' deleted and the user is told.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Delete()
                             EndProgressBar()
                             MessageBox.Show("A/cs used only in Current Year: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -373,6 +373,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     Catch ex As Exception
 
                     End Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
