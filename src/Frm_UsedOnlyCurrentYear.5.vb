@@ -121,7 +121,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = Dispname
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = OpBal
                                 ' The debit amount is stored without its minus sign.
-                                Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = drAMT.Replace("-", "")
+                                Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = If(drAMT, "").Replace("-", "")
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = CrAmt
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = ClsBal
 
@@ -167,7 +167,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                 ' Rows already blanked above are refilled here with balances,
                                 ' but their name cell stays empty. That empty column A is what
                                 ' marks them for removal on the sheet.
-                                If OpBal.Contains("-") Then
+                                If OpBal IsNot Nothing AndAlso OpBal.Contains("-") Then
                                     ' A signed opening such as "-1500.00" goes to column 1 as
                                     ' "1500.00". An unsigned "1500.00" goes to column 2 and
                                     ' column 1 is cleared. The closing balance is split the
@@ -256,8 +256,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     WS.Range("A2:" & ConvertToLetter(Dgv_Display.ColumnCount) & Dgv_Display.RowCount + 1).Select()
                     WS.Paste
                     Clipboard.Clear()
-                    WS = Nothing
                     releaseObject1(WS)
+                    WS = Nothing
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                     Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
                     Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
@@ -335,8 +335,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     End Try
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
                     Try
-                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                            Globals.ThisAddIn.Application.Worksheets(GFName).Delete
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = VariantType.Empty Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Delete
 
                             EndProgressBar()
                             MessageBox.Show("A/cs used only in Current Year: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
@@ -362,6 +362,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                 End Try
 
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
             End If
 
         Catch ex As Exception
