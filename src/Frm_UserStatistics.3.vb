@@ -76,6 +76,7 @@ Partial Public Class Frm_UserStatistics
             Next
             System.IO.File.WriteAllLines((pfFolderPath & "\WINCER\T_CAAT\test_Db.XML"), list)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
