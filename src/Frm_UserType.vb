@@ -48,10 +48,11 @@ Public Class Frm_UserType
     End Sub
 
     ''' <summary>
-    ''' The OS check runs before the Checked test.
+    ''' The Checked test runs before the OS check.
     ''' </summary>
     Private Sub Rb_Multiple_User_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Multiple_User.CheckedChanged
         Try
+            If Rb_Multiple_User.Checked = False Then Exit Sub
             Dim str As String = My.Computer.Info.OSFullName
             ' OSFullName is matched on plain, case-sensitive substrings. Any edition name
             ' containing "Server" or "Virtual" is forced to current-user mode.
@@ -881,7 +882,7 @@ Public Class Frm_UserType
 
                 Dim workbookName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim workbooksname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                If workbookName.Contains("\") Then
+                If Not workbookName.Contains("\") Then
                 Else
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 End If
