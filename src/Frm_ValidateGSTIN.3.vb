@@ -91,6 +91,7 @@ Partial Public Class Frm_ValidateGSTIN
             If Rb_Select_StateCode.Checked = True Then
                 Dim StateCode As New Frm_StateCode
                 StateCode.ShowDialog()
+                StateCode.Dispose()
             End If
         Catch ex As Exception
 
@@ -163,6 +164,8 @@ Partial Public Class Frm_ValidateGSTIN
                 Dim TRimClean As New Frm_TrimAndClean
                 TRimClean.ShowDialog()
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
     End Sub
