@@ -175,7 +175,7 @@ Partial Public Class Frm_ValidateTemplate
                         ' DATE is read as yyyyMMdd. Characters 6-7 give the day, 4-5 the month
                         ' and 0-3 the year. Both this branch and the Catch produce "day
                         ' month-name year", so the CDate result is never kept.
-                        If VCHDate IsNot Nothing Or Not VCHDate = "" Then
+                        If VCHDate IsNot Nothing AndAlso Not VCHDate = "" Then
                             VCHDate1 = CDate(VCHDate.Substring(6, 2) & "/" & VCHDate.Substring(4, 2) & "/" & VCHDate.Substring(0, 4))
                             VCHDate1 = VCHDate.Substring(6, 2) & " " & getMonthName(VCHDate.Substring(4, 2)) & " " & VCHDate.Substring(0, 4)
                         End If
@@ -311,22 +311,21 @@ Partial Public Class Frm_ValidateTemplate
                                             If PAYAMOUNT.Contains("-") Then
                                                 If PAYAMOUNT.Contains("=") Then
                                                     Dim x As String() = PAYAMOUNT.Split("=")
-                                                    ' CInt rounds each side to a whole number with
-                                                    ' banker's rounding, so 1500.50 becomes 1500 and
-                                                    ' merged totals carry no fractional part. An empty
+                                                    ' CDec keeps each side's fractional part, so
+                                                    ' 1500.50 stays 1500.50 in the merged total. An empty
                                                     ' cell converts to 0. Example: Basic 1000 for the
                                                     ' first employee and 1200 for the second give one
                                                     ' Basic row of 2200.
-                                                    DGV_Display_old.Rows(ctrRW).Cells(4).Value = CInt(DGV_Display_old.Rows(ctrRW).Cells(4).Value) + CInt(x(1).Replace("-₹ ", ""))
+                                                    DGV_Display_old.Rows(ctrRW).Cells(4).Value = CDec(DGV_Display_old.Rows(ctrRW).Cells(4).Value) + CDec(x(1).Replace("-₹ ", ""))
                                                 Else
-                                                    DGV_Display_old.Rows(ctrRW).Cells(4).Value = CInt(DGV_Display_old.Rows(ctrRW).Cells(4).Value) + CInt(PAYAMOUNT.Replace("-", ""))
+                                                    DGV_Display_old.Rows(ctrRW).Cells(4).Value = CDec(DGV_Display_old.Rows(ctrRW).Cells(4).Value) + CDec(PAYAMOUNT.Replace("-", ""))
                                                 End If
                                             Else
                                                 If PAYAMOUNT.Contains("=") Then
                                                     Dim x As String() = PAYAMOUNT.Split("=")
-                                                    DGV_Display_old.Rows(ctrRW).Cells(5).Value = CInt(DGV_Display_old.Rows(ctrRW).Cells(5).Value) + CInt(x(1).Replace(" ₹ ", ""))
+                                                    DGV_Display_old.Rows(ctrRW).Cells(5).Value = CDec(DGV_Display_old.Rows(ctrRW).Cells(5).Value) + CDec(x(1).Replace(" ₹ ", ""))
                                                 Else
-                                                    DGV_Display_old.Rows(ctrRW).Cells(5).Value = CInt(DGV_Display_old.Rows(ctrRW).Cells(5).Value) + CInt(PAYAMOUNT)
+                                                    DGV_Display_old.Rows(ctrRW).Cells(5).Value = CDec(DGV_Display_old.Rows(ctrRW).Cells(5).Value) + CDec(PAYAMOUNT)
                                                 End If
                                             End If
                                         Else
@@ -784,6 +783,10 @@ Partial Public Class Frm_ValidateTemplate
                     End If
                 Next
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show("Error while reading vouchers: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
             ' Amount columns are reduced to digits and "." so Excel can read them as numbers.
             ' Example: "1,200.50 Dr" becomes "1200.50". Empty cells are left alone.
@@ -1090,6 +1093,8 @@ Partial Public Class Frm_ValidateTemplate
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show("Error while creating the sheet: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
