@@ -8,7 +8,7 @@ Partial Public Class Frm_ValidateTemplate
     ''' Requests every voucher from the accounting package and keeps those matching
     ''' Validate_VchType. It lists type and number in DGV_Display_old, then copies the grid to a new
     ''' formatted worksheet. Sets norecords to True only when the grid ends up empty; any other
-    ''' failure ends silently.
+    ''' failure ends with a message.
     ''' </summary>
     Public Sub Accounting_Transaction_New()
 
@@ -386,8 +386,14 @@ Partial Public Class Frm_ValidateTemplate
 
 
         Catch ex As Exception
-            ' Errors from any step end the method without a message, and norecords stays False.
+            ' Errors from any step end the method with a message, and norecords stays False.
+            MessageBox.Show("Error: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
+        Finally
+            Try
+                If IO.File.Exists(pfFolderPath & "\WINCER\" & "T_CAAT" & "\" & System.Environment.UserName & "\" & "test_" & "Db" & ".XML") Then IO.File.Delete(pfFolderPath & "\WINCER\" & "T_CAAT" & "\" & System.Environment.UserName & "\" & "test_" & "Db" & ".XML")
+            Catch ex As Exception
+            End Try
         End Try
 
     End Sub
