@@ -344,7 +344,7 @@ Partial Public Class Frm_ValidateTemplate
 
             Try
                 ' The filter goes on the heading row, so row 1 must already hold the headings.
-                Globals.ThisAddIn.Application("A1").Select()
+                Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.AutoFilter()
             Catch ex As Exception
 
