@@ -16,6 +16,8 @@ Partial Public Class Frm_VerifyBalance
             ' Only the date parts are compared, so the same day with different times passes.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Call STartProgressBar()
@@ -162,7 +164,7 @@ Partial Public Class Frm_VerifyBalance
                                             .Rows(.RowCount - 1).Cells(2).Value = Opening
                                             ' Strips every minus sign, so "-1500.00" shows as
                                             ' "1500.00".
-                                            .Rows(.RowCount - 1).Cells(3).Value = Debit.Replace("-", "")
+                                            .Rows(.RowCount - 1).Cells(3).Value = If(Debit Is Nothing, Nothing, Debit.Replace("-", ""))
                                             .Rows(.RowCount - 1).Cells(4).Value = Credit
                                             .Rows(.RowCount - 1).Cells(5).Value = Closing
                                         End With
