@@ -192,6 +192,7 @@ Partial Public Class Frm_VerifyBalance
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
 
             GFName = "Verification_Balance"
