@@ -53,8 +53,7 @@ Partial Public Class Frm_VerifyBalance
 
                 Dim xmlfile As New XmlDocument()
                 ' If the text will not parse, the file written by GetNewXMLFile is loaded instead.
-                ' If that fails too, the outer catch leaves the grid empty and the sheet reports
-                ' no records.
+                ' If that fails too, the error is reported and no sheet is added.
                 Try
                     xmlfile.Load(New StringReader(Response))
                 Catch ex As Exception
@@ -141,6 +140,7 @@ Partial Public Class Frm_VerifyBalance
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
             GFName = Nothing : GFName = "Verification_Balance_Custom"
             Try
