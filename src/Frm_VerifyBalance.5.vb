@@ -138,11 +138,9 @@ Partial Public Class Frm_VerifyBalance
                                 If Occurence = occur3 Then
 
 
-                                    ' A missing element leaves its value Nothing, and the Contains
-                                    ' or Replace call on it below throws. The catch after this
-                                    ' loop then skips the remaining balance blocks for this name,
-                                    ' after the row has already been added.
-                                    Dim OpeningBal As String = Nothing : Dim DrAmt As String = Nothing : Dim CrAmt As String = Nothing : Dim ClosingBal As String = Nothing
+                                    ' A missing element leaves its value empty, so its cell stays
+                                    ' blank and the other figures of the block are still written.
+                                    Dim OpeningBal As String = "" : Dim DrAmt As String = "" : Dim CrAmt As String = "" : Dim ClosingBal As String = ""
                                     Try
                                         OpeningBal = node3.SelectSingleNode("TNETSAOPBAL").InnerText()
                                     Catch ex As Exception
@@ -375,6 +373,9 @@ Partial Public Class Frm_VerifyBalance
             MessageBox.Show("Verification of Balances: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
