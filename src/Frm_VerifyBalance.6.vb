@@ -41,6 +41,7 @@ Partial Public Class Frm_VerifyBalance
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Try
@@ -53,6 +54,7 @@ Partial Public Class Frm_VerifyBalance
             If Report = Nothing Then
 
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -356,6 +358,7 @@ Partial Public Class Frm_VerifyBalance
             End Try
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Try
                 ' The temporary XML file exists only if direct parsing failed, so it is deleted
