@@ -74,13 +74,15 @@ Public Class Frm_VouchersMonthly
             Else
                 GlobalVariable1.Vch_ConsolidateStatus = "False"
             End If
-            ' The status becomes "True" before the folder dialog is shown, whatever button closes
-            ' that dialog.
+            ' The status becomes "True" only when a folder is chosen; cancelling the folder dialog
+            ' falls back to the default location.
             If Rb_UserLocation.Checked Then
-                GlobalVariable1.Vch_WrkbkSaveLocationStatus = "True"
                 If FolderBrowserDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-
+                    GlobalVariable1.Vch_WrkbkSaveLocationStatus = "True"
                     GlobalVariable1.Vch_WrkbkSaveLocation = FolderBrowserDialog1.SelectedPath
+                Else
+                    GlobalVariable1.Vch_WrkbkSaveLocationStatus = "False"
+                    GlobalVariable1.Vch_WrkbkSaveLocation = ""
                 End If
                 GlobalVariable1.Vch_WrkbkName = Trim(Txt_WorkbookName.Text)
             ElseIf Rb_DefaultLocation.Checked Then
