@@ -13,6 +13,10 @@ Public Class Frm_WorkNBackground
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
 
         '------------SET FINAL SAVE LOCATION VARIABLE----------
+        If String.IsNullOrWhiteSpace(Txt_ExistingLocation.Text) Then
+            MessageBox.Show("Please select a save location.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
         WNB_SaveLocation = Txt_ExistingLocation.Text & "\"
 
 
