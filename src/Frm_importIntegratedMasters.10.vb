@@ -110,6 +110,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                             End Try
                         Catch ex As Exception
+                            tcn.Close
+                            tcn = Nothing
                             Call EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             newForms.MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", newForms.MessageBoxButtons.OK, newForms.MessageBoxIcon.Information)
@@ -144,10 +146,16 @@ Partial Public Class Frm_importIntegratedMasters
 
                         End Try
 
-                        With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Excel.QueryTable)
-                            cDs = New DataSet
-                            .Refresh(BackgroundQuery:=Missing.Value)
-                        End With
+                        Try
+                            With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Excel.QueryTable)
+                                cDs = New DataSet
+                                .Refresh(BackgroundQuery:=Missing.Value)
+                            End With
+                        Catch
+                            tcn.Close
+                            tcn = Nothing
+                            Throw
+                        End Try
 
                         ' The connection is closed only after Refresh, since the query table reads
                         ' from the open recordset.
@@ -496,6 +504,14 @@ Partial Public Class Frm_importIntegratedMasters
                                     If cDs.Tables(0).Rows.Count <> 0 Then
                                         .DataGridView1.DataSource = cDs.Tables(0)
                                         dstable = cDs.Tables(0)
+                                    End If
+                                    If Globals.ThisAddIn.Application.ActiveSheet.Name = CostCentreSheetName Then
+                                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Before:=Missing.Value, After:=Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet, Count:=Missing.Value, Type:=Missing.Value)
+                                        Try
+                                            Globals.ThisAddIn.Application.ActiveSheet.Name = GlobalVariable1.ListOfSheetNames("CostCentre_NA")
+                                        Catch ex As Exception
+
+                                        End Try
                                     End If
 
                                     Try
