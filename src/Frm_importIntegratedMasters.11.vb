@@ -17,8 +17,13 @@ Partial Public Class Frm_importIntegratedMasters
         Try
             For i = 0 To chkl_ModulesMasters.CheckedItems.Count - 1
                 ' The sheet is found by the checked item's text. A name not in the workbook
-                ' throws, and the outer Catch then ends the whole loop.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(chkl_ModulesMasters.CheckedItems.Item(i).ToString).Activate()
+                ' is reported and that item is skipped.
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(chkl_ModulesMasters.CheckedItems.Item(i).ToString).Activate()
+                Catch ex As Exception
+                    MessageBox.Show(Me, "Sheet '" & chkl_ModulesMasters.CheckedItems.Item(i).ToString & "' could not be opened." + vbCrLf + ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Continue For
+                End Try
                 Dim val_IsBillWiseOn As String
                 val_IsBillWiseOn = Nothing
                 val_IsBillWiseOn = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 3).Value
@@ -77,6 +82,7 @@ Partial Public Class Frm_importIntegratedMasters
                         End Try
                     Catch ex As Exception
                         EndProgressBar()
+                        If objConnection1 IsNot Nothing Then objConnection1.Close()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -103,10 +109,14 @@ Partial Public Class Frm_importIntegratedMasters
                     End Try
                     ' The query table writes the recordset from A1 of the new sheet. The
                     ' connection is closed only after Refresh has pulled the rows.
-                    Dim objQueryTable As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                    cDs = New DataSet
-                    objQueryTable.Refresh()
-                    objConnection1.Close()
+                    Try
+                        Dim objQueryTable As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                        cDs = New DataSet
+                        objQueryTable.Refresh()
+                    Finally
+                        If objRecordset1 IsNot Nothing AndAlso objRecordset1.State <> 0 Then objRecordset1.Close()
+                        objConnection1.Close()
+                    End Try
                     objConnection1 = Nothing
                     Try
                         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -167,6 +177,8 @@ Partial Public Class Frm_importIntegratedMasters
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Continue For
                 End Try
                 Try
                     ' The trailing "$" turns each sheet name into a worksheet table reference for
@@ -184,11 +196,11 @@ Partial Public Class Frm_importIntegratedMasters
                     Dim sh As New FrmNavigate
                     With sh
                         If FrmResultsEarlyBinding() = True Then
-                            ' Zero rows means every ledger's group exists in Tally. Exit Sub here
-                            ' also ends the loop over the remaining checked sheets.
+                            ' Zero rows means every ledger's group exists in Tally. The loop then
+                            ' moves on to the remaining checked sheets.
                             If cDs.Tables(0).Rows.Count = 0 Then
                                 EndProgressBar()
-                                Exit Sub
+                                Continue For
                             Else
                                 ' Records that this sheet failed the check.
                                 ListOfValidOrNot.Add(False)
@@ -253,6 +265,9 @@ Partial Public Class Frm_importIntegratedMasters
             Next
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 End Class
