@@ -24,7 +24,7 @@ Partial Public Class Frm_importIntegratedMasters
             ShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ShtName).Select()
 
-            ' Any error while removing blank rows is ignored, and the sheet still goes on to
+            ' Any error while removing blank rows is reported and stops the import before
             ' validation.
             Try
 
@@ -58,7 +58,9 @@ Partial Public Class Frm_importIntegratedMasters
                     EndPrb()
                 End If
             Catch ex As Exception
-
+                EndPrb()
+                System.Windows.Forms.MessageBox.Show("Blank rows could not be removed from sheet " & ShtName & ": " & ex.Message)
+                Exit Sub
             End Try
 
             ValidateMandatoryField()
@@ -155,7 +157,9 @@ Partial Public Class Frm_importIntegratedMasters
                     EndPrb()
                 End If
             Catch ex As Exception
-
+                EndPrb()
+                System.Windows.Forms.MessageBox.Show("Blank rows could not be removed from sheet " & ShtName & ": " & ex.Message)
+                Exit Sub
             End Try
 
             ValidateMandatoryField()
