@@ -307,6 +307,10 @@ Partial Public Class Frm_importIntegratedMasters
                 GlobalVariable1.EndProgressBar()
 
             Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
 
             '''' ******** End HERE ***************************************************************
