@@ -63,10 +63,10 @@ Partial Public Class Frm_importIntegratedMasters
 
             Globals.ThisAddIn.Application.Sheets(CurrentShtName & "").Select()
             LastRow1 = 0
+            Dim cnADO
+            Dim rsADO
 
             Try
-                Dim cnADO
-                Dim rsADO
 
                 Try
                     ' IntPtr.Size is 4 in a 32-bit Excel process and 8 in a 64-bit one. An ODBC
@@ -128,6 +128,11 @@ Partial Public Class Frm_importIntegratedMasters
                     End Try
 
                 Catch ex As Exception
+                    Try
+                        cnADO.Close()
+                    Catch ex1 As Exception
+
+                    End Try
                     Call GlobalVariable1.EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -166,6 +171,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                 r.Refresh()
 
+                rsADO.Close()
+                rsADO = Nothing
                 cnADO.Close()
                 cnADO = Nothing
 
@@ -198,7 +205,20 @@ Partial Public Class Frm_importIntegratedMasters
                 Call GlobalVariable1.EndProgressBar()
 
             Catch ex As Exception
+                Try
+                    rsADO.Close()
+                Catch ex1 As Exception
 
+                End Try
+                Try
+                    cnADO.Close()
+                Catch ex1 As Exception
+
+                End Try
+                Call GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
 
 
@@ -340,12 +360,12 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.Sheets(CurrentShtName & "_Existing").select
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                ' End(xlDown) stops at the first blank cell in column A, so a blank name ends the
-                ' selected block early.
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                ' The selection runs from row 2 to the last used row, so a blank name does not
+                ' end the selected block early.
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
 
-                ' Rows from 2 to the end of the block in column A are selected before the filter
+                ' Rows from 2 to the last used row are selected before the filter
                 ' is set. Deleting whole rows of a filtered selection removes only the visible
                 ' ones. Here the visible rows are the #N/A ones, so this sheet keeps the names
                 ' found in the company. Example: last column E and 120 rows give $A$1:$E$120, and
@@ -398,11 +418,11 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.Sheets(CurrentShtName & "_Altered").Select
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
-                ' Deleting the visible rows here removes names found in the company and leaves
-                ' those not found.
-                Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & LastRow1AlphabetColumn & "$" & booklastcolumn & "").AutoFilter(Field:=3, Criteria1:="<>#N/A", Operator:=Excel.XlAutoFilterOperator.xlAnd)
+                ' Deleting the visible rows here removes names not found in the company and leaves
+                ' those found.
+                Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & LastRow1AlphabetColumn & "$" & booklastcolumn & "").AutoFilter(Field:=3, Criteria1:="#N/A")
                 Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
                 '------------------------------------------------------
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("C:C").Delete()
@@ -436,7 +456,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                     Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
                     ' The lookup is recomputed on the rows that remain, and rows now showing #N/A
                     ' are deleted.
@@ -477,7 +497,7 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.Sheets(CurrentShtName & "_NotExisting").Select
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
                 ' Rows found in the company are deleted, leaving names not yet in the company.
                 Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & LastRow1AlphabetColumn & "$" & booklastcolumn & "").AutoFilter(Field:=3, Criteria1:="<>#N/A", Operator:=Excel.XlAutoFilterOperator.xlAnd)
@@ -519,7 +539,7 @@ Partial Public Class Frm_importIntegratedMasters
                     ' ############### filter Ledgers Not Found ###############'
                     Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
                     ' The same filter is applied again to freshly computed values, deleting any
                     ' row that now finds a match.
@@ -558,7 +578,7 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.Sheets(CurrentShtName & "").Select()
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & LastRow1AlphabetColumn & "$" & booklastcolumn & "").AutoFilter(Field:=3, Criteria1:="<>#N/A", Operator:=Excel.XlAutoFilterOperator.xlAnd)
                 Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
@@ -598,7 +618,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                     Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & booklastcolumn & "").Select()
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & LastRow1AlphabetColumn & "$" & booklastcolumn & "").AutoFilter(Field:=3, Criteria1:="#N/A")
                     Globals.ThisAddIn.Application.Selection.Delete(Shift:=Excel.XlDirection.xlUp)
@@ -642,7 +662,9 @@ FinalizeSheets:
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
         Catch ex As Exception
-
+            Call GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
