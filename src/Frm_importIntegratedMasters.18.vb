@@ -18,6 +18,8 @@ Partial Public Class Frm_importIntegratedMasters
     Private Sub DeleteLedgersInTally()
         Org_ActShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
         ListOfLedgers2Delete()
+        ' ListOfLedgers2Delete leaves its list sheet active only when it has marked the ledgers.
+        If Globals.ThisAddIn.Application.ActiveSheet.Name <> DupShtName Then Exit Sub
         Dim lastrow As Integer
         If ValidateOrImport = "Validate" Then
             Try

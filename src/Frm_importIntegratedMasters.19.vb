@@ -12,11 +12,11 @@ Partial Public Class Frm_importIntegratedMasters
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
         Dim Ledgers2Delete As String = Nothing
+        Dim MyCnn As Object = Nothing
 
         Try
             Call STartProgressBar()
             Dim oCnn As Microsoft.Office.Interop.Excel.QueryTable
-            Dim MyCnn As Object = Nothing
             Dim m_Rst As Object = Nothing
             Try
                 'Make the ADO connection.
@@ -49,6 +49,7 @@ Partial Public Class Frm_importIntegratedMasters
             Catch ex As Exception
                 Call HttpReplace()
                 Call EndProgressBar()
+                If MyCnn IsNot Nothing Then MyCnn.Close()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
@@ -157,7 +158,10 @@ Partial Public Class Frm_importIntegratedMasters
                     Globals.ThisAddIn.Application.CutCopyMode = False
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Catch ex As Exception
-
+                    Call EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    DupShtName = Nothing
+                    Return
                 End Try
 
                 Try
@@ -216,6 +220,8 @@ Partial Public Class Frm_importIntegratedMasters
             Call EndProgressBar()
         Catch ex As Exception
             Call EndProgressBar()
+            If MyCnn IsNot Nothing AndAlso MyCnn.State <> 0 Then MyCnn.Close()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
