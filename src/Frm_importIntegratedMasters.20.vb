@@ -30,6 +30,8 @@ Partial Public Class Frm_importIntegratedMasters
     Private Sub DeleteStockItemsIntally()
         Org_ActShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
         ListOfStockItems2Delete()
+        ' ListOfStockItems2Delete leaves its list sheet active only when it has marked the stock items.
+        If Globals.ThisAddIn.Application.ActiveSheet.Name <> DupShtName Then Exit Sub
         If ValidateOrImport = "Validate" Then
             Try
                 Globals.ThisAddIn.Application.Sheets(Org_ActShtName).Select()

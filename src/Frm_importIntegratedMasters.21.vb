@@ -48,6 +48,7 @@ Partial Public Class Frm_importIntegratedMasters
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                dataConn.Close()
                 Return
             End Try
 
@@ -58,6 +59,7 @@ Partial Public Class Frm_importIntegratedMasters
             End Try
             ' Sheets.Add makes the new sheet active, and everything below works through
             ' ActiveSheet.
+            Try
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItems2Delete"
@@ -76,6 +78,17 @@ Partial Public Class Frm_importIntegratedMasters
             xlQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=dataRset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
             xlQt.Refresh()
+            Catch
+                Try
+                    dataRset.Close()
+                Catch
+                End Try
+                Try
+                    dataConn.Close()
+                Catch
+                End Try
+                Throw
+            End Try
             dataConn.Close()
             dataConn = Nothing
             Try
@@ -161,7 +174,7 @@ Partial Public Class Frm_importIntegratedMasters
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("B:B").Select
@@ -213,6 +226,8 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                DupShtName = Nothing
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
