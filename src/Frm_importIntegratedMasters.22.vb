@@ -21,10 +21,13 @@ Partial Public Class Frm_importIntegratedMasters
             strIPAddress = iphe.AddressList.FirstOrDefault(Function(ip) ip.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork)?.ToString()
             objRequest = WebRequest.Create("http://" & strIPAddress & ":9000")
         Catch ex As Exception
+            EndPrb()
+            WinForms.MessageBox.Show("Unable to connect to the tally server", "Ledgers", WinForms.MessageBoxButtons.OK, WinForms.MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
-            ' This runs outside both Try blocks. If the address lookup above failed, objRequest is
-            ' still Nothing at this point.
+            ' This runs outside both Try blocks. The routine has already returned if the address
+            ' lookup above failed.
             CType(objRequest, HttpWebRequest).UserAgent = ".NET Framework Example Client"
             objRequest.Method = "POST"
             Dim myData As String = StrXml
@@ -44,6 +47,8 @@ Partial Public Class Frm_importIntegratedMasters
             ' This is an exact match that includes the trailing CRLF. A reply that differs even in
             ' whitespace will not match and continues to the checks below.
             If StrResult = "<RESPONSE>Unknown Request, cannot be processed</RESPONSE>" & vbCrLf Then
+                objSR.Close()
+                objResponse.Close()
                 EndPrb()
                 exitStatusG = True
                 WinForms.MessageBox.Show("Unknown Request, cannot be processed.", "Ledgers", WinForms.MessageBoxButtons.OK, WinForms.MessageBoxIcon.Information)
@@ -64,8 +69,8 @@ Partial Public Class Frm_importIntegratedMasters
             Dim ColumnCount As Integer = 1
             Dim ColumnCountXml As Integer = 1
             Dim XmlColumnName As String = Nothing
-            ' If either marker is present, this block is skipped: the reply is not parsed, the
-            ' reader is not closed here, and execution continues to the status messages.
+            ' If either marker is present, this block is skipped: the reply is not parsed and the
+            ' Else branch below closes the reader and reports the rejection.
             If intLinePos = 0 And IsCreated = False Then
                 Try
                     Dim ds As New DataSet
@@ -76,6 +81,8 @@ Partial Public Class Frm_importIntegratedMasters
                     ' before any status message is shown.
                     dt = ds.Tables(0)
                 Catch ex As Exception
+                    objSR.Close()
+                    objResponse.Close()
                     EndPrb()
                     WinForms.MessageBox.Show("Please check tally.imp file for details", "Ledgers", WinForms.MessageBoxButtons.OK, WinForms.MessageBoxIcon.Information)
                     Exit Sub
@@ -96,6 +103,12 @@ Partial Public Class Frm_importIntegratedMasters
                 Catch ex As Exception
                 End Try
 
+            Else
+                objSR.Close()
+                objResponse.Close()
+                EndPrb()
+                WinForms.MessageBox.Show("Please check tally.imp file for details", "Ledgers", WinForms.MessageBoxButtons.OK, WinForms.MessageBoxIcon.Information)
+                Exit Sub
             End If
         Catch ex As Exception
             EndPrb()
@@ -201,12 +214,12 @@ Partial Public Class Frm_importIntegratedMasters
         Dim QueryText As String
         QueryText = Nothing
 
+        Dim Cn As Object = Nothing
+        Dim Rs As Object = Nothing
         Try
             Dim aft As Excel.QueryTable
             STartProgressBar()
             Dim aftIntegration As Excel.QueryTable
-            Dim Cn As Object = Nothing
-            Dim Rs As Object = Nothing
             Dim y As Integer
             y = 1
             Try
@@ -238,6 +251,7 @@ Partial Public Class Frm_importIntegratedMasters
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If Cn IsNot Nothing Then Cn.Close()
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -270,7 +284,8 @@ Partial Public Class Frm_importIntegratedMasters
             aft = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New System.Data.DataSet
             aft.Refresh()
-            ' The connection is closed only after Refresh has pulled the rows.
+            ' The recordset and connection are closed only after Refresh has pulled the rows.
+            Rs.Close()
             Cn.Close()
             Cn = Nothing
             Try
@@ -301,7 +316,10 @@ Partial Public Class Frm_importIntegratedMasters
             End Try
             EndProgressBar()
         Catch ex As Exception
+            If Rs IsNot Nothing AndAlso Rs.State <> 0 Then Rs.Close()
+            If Cn IsNot Nothing AndAlso Cn.State <> 0 Then Cn.Close()
             EndProgressBar()
+            WinForms.MessageBox.Show("Unable to create the ledger list.", "eCAAT", WinForms.MessageBoxButtons.OK, WinForms.MessageBoxIcon.Information)
         End Try
 
     End Sub
