@@ -58,6 +58,7 @@ Partial Public Class Frm_importIntegratedMasters
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
 
+                conn.Close()
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
 
@@ -98,6 +99,8 @@ Partial Public Class Frm_importIntegratedMasters
             query.Refresh()
             rst.Close()
             rst = Nothing
+            conn.Close()
+            conn = Nothing
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -139,6 +142,7 @@ Partial Public Class Frm_importIntegratedMasters
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
