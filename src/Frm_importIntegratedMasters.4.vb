@@ -102,6 +102,9 @@ Partial Public Class Frm_importIntegratedMasters
             If chk_CostCentres.Checked = True And listOfNamesOfSheetContainingCCs.Count() = 0 Then
                 MessageBox.Show(Me, "Current workbook does not contain Cost Centre masters.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 chk_CostCentres.Checked = False
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -112,6 +115,9 @@ Partial Public Class Frm_importIntegratedMasters
             If chk_BillWise.Checked = True And listOfNamesOfSheetContainingBWs.Count() = 0 Then
                 MessageBox.Show(Me, "Current workbook does not contain Bill-Wise masters.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 chk_BillWise.Checked = False
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -122,6 +128,9 @@ Partial Public Class Frm_importIntegratedMasters
             If chk_Attendance.Checked = True And listOfNamesOfSheetContainingAttenRel.Count() = 0 Then
                 MessageBox.Show(Me, "Current workbook does not contain Attendance masters.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 chk_Attendance.Checked = False
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -132,8 +141,8 @@ Partial Public Class Frm_importIntegratedMasters
             ' This is reached only when every ticked category found at least one sheet.
             chk_AllModuleMasters.Checked = True
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
-            Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
@@ -205,8 +214,8 @@ Partial Public Class Frm_importIntegratedMasters
                 End If
             Next
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
-            Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate()
