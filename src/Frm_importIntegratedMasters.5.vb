@@ -92,7 +92,7 @@ Partial Public Class Frm_importIntegratedMasters
                 Next
             End If
             If rb_Inventories.Checked Then
-                If sheetNamescontainingInvMasters.Count = 0 Then
+                If sheetNamescontainingInvMasters_Alter.Count = 0 Then
                     MessageBox.Show(Me, "Current workbook does not contain Inventories masters.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     If sheetNamescontainingAccMasters_Alter.Count <> 0 Then
                         rb_Accounting.Checked = True
@@ -107,8 +107,8 @@ Partial Public Class Frm_importIntegratedMasters
             End If
             chk_SelectAll.Checked = True
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate
-            Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate
@@ -119,6 +119,9 @@ Partial Public Class Frm_importIntegratedMasters
     Public Sub Load_Sheets_With_Masters_CC_Or_BW_Alter()
         DictToArrangeSheets.Clear()
         chkl_ModulesMasters.Items.Clear()
+        sheetNamescontainingModules_CC_alter.Clear()
+        sheetNamescontainingModules_BW_alter.Clear()
+        sheetNamescontainingModules_Attendance_alter.Clear()
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -178,6 +181,8 @@ Partial Public Class Frm_importIntegratedMasters
                 Next
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             ' Categories are reported in a fixed order: cost centre, then bill-wise, then
             ' attendance. A Return for an empty category leaves the later categories unlisted and
             ' chk_AllModuleMasters unchanged.
@@ -208,8 +213,8 @@ Partial Public Class Frm_importIntegratedMasters
             Next
             chk_AllModuleMasters.Checked = True
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate
-            Globals.ThisAddIn.Application.DisplayAlerts = False
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(1).Activate
             Globals.ThisAddIn.Application.DisplayAlerts = True
