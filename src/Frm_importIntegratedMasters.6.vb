@@ -94,11 +94,13 @@ Partial Public Class Frm_importIntegratedMasters
 
             End If
         Catch ex As Exception
-
+            DeleteLedgers_Status = "False"
+            Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
-        ' Each mode block has its own Try with an empty Catch. An exception inside one block is
-        ' swallowed, and control moves on to the next block and then to the validate/import flow.
+        ' The mode blocks below each have their own Try with an empty Catch. An exception inside one
+        ' block is swallowed, and control moves on to the next block and then to the validate/import flow.
         Try
             If GlobalVariable1.ValidateOrImport = "Validate" Then
                 '''''''''''''''''''''''
@@ -310,9 +312,13 @@ Partial Public Class Frm_importIntegratedMasters
         ' the active sheet is still the one that was active when OK was clicked.
         DB_WorkSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
         DB_WorkBookPath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-        ' FileLen reads the size of the file on disk, so the workbook must already be saved to a
-        ' real path. This call is outside any Try, so a failure here leaves the handler.
-        DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+        ' FileLen reads the size of the file on disk. A workbook not yet saved to a real path has
+        ' no file, so its size is taken as 0.
+        If System.IO.File.Exists(DB_WorkBookPath) Then
+            DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+        Else
+            DB_SizeOfTheFile = 0
+        End If
         Dim str As String = ""
         Dim SizeoftheFileinkb As Integer = Convert.ToInt32(DB_SizeOfTheFile)
         ' Dividing an Integer with "/" gives a Double, and assigning it back to an Integer rounds
@@ -331,19 +337,21 @@ Partial Public Class Frm_importIntegratedMasters
             conn.Open()
             Dim command As OleDbCommand = New OleDbCommand()
             command.Connection = conn
-            ' Only the workbook name is filtered here. Sheet and path are compared later, at 429
+            ' Workbook name, sheet and path are filtered here, and compared again later, at 429
             ' and 722.
             command.CommandText =
-                "Select [WorkBookName],[WorkSheetName],[WorkBookPath],[PerformedDate],[SizeOfTheFile],[ValidationStatus] From [e2T_DB_ValidationStatus4Masters] Where [WorkBookName] = ?"
+                "Select [WorkBookName],[WorkSheetName],[WorkBookPath],[PerformedDate],[SizeOfTheFile],[ValidationStatus] From [e2T_DB_ValidationStatus4Masters] Where [WorkBookName] = ? And [WorkSheetName] = ? And [WorkBookPath] = ? Order By [PerformedDate]"
             ' The "?" placeholder is positional, so the "@WorkBookName" label is not used. The
             ' If() turns a Nothing name into "" before it is sent.
             command.Parameters.AddWithValue("@WorkBookName", If(DB_WorkBookName, ""))
+            command.Parameters.AddWithValue("@WorkSheetName", If(DB_WorkSheetName, ""))
+            command.Parameters.AddWithValue("@WorkBookPath", If(DB_WorkBookPath, ""))
             Try
                 Dim reader As OleDbDataReader = command.ExecuteReader()
 
                 ' Every matching row is read and each one overwrites the FromTable fields, so they
-                ' end up holding the last row the provider returns. The query has no ORDER BY. If
-                ' no row matches, the FromTable fields are not touched.
+                ' end up holding the last row the provider returns. The query is ordered by
+                ' PerformedDate, so that is the latest. If no row matches, the FromTable fields are not touched.
                 While (reader.Read())
 
                     DB_WorkBookNameFromTable = reader(0)
@@ -498,8 +506,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                 End Try
 
-                ' At least one validation type is required. Only "both checked" and "mandatory
-                ' only" lead to validation routines.
+                ' At least one validation type is required. "with Tally data" leads to the Tally
+                ' validators, and "mandatory only" to the mandatory-data check.
                 If chk_MandatoryData.Checked = False And chk_withTallyData.Checked = False Then
 
                     Windows.Forms.MessageBox.Show(Me, "Please select the type of validation to be performed.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -595,10 +603,9 @@ Partial Public Class Frm_importIntegratedMasters
                                 Globals.ThisAddIn.Application.Workbooks.Open(NewWBpath)
                             End If
 
-                            ' The Tally-linked validators run only when both boxes are checked.
-                            ' With only "with Tally data" checked, the prompts, logging and
-                            ' new-workbook save still happen, but no validator runs.
-                            If chk_MandatoryData.Checked = True And chk_withTallyData.Checked = True Then
+                            ' The Tally-linked validators run whenever "with Tally data" is
+                            ' checked.
+                            If chk_withTallyData.Checked = True Then
 
                                 If rb_Import.Checked = True Then '2
 
@@ -943,13 +950,14 @@ Partial Public Class Frm_importIntegratedMasters
 
                         End If
 
-                        ' After this message execution continues into the statistics below, and
-                        ' EndPrb is called again at 928.
+                        ' After this message the form closes and the handler ends.
                         If exitsub = True Then
                             GlobalVariable1.EndPrb()
                             Windows.Forms.MessageBox.Show("The highlighted cells are mandatory. Please fill data and import.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Me.Close()
+                            Exit Sub
 
 
                         End If
