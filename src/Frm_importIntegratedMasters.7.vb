@@ -60,7 +60,11 @@ Partial Public Class Frm_importIntegratedMasters
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
+                MstersMandate = False
+                ListOfValidOrNot.Add(False)
+
                 Me.Close()
+                Exit For
 
             End Try
 
@@ -166,6 +170,10 @@ Partial Public Class Frm_importIntegratedMasters
             EndPrb()
 
         Catch ex As Exception
+
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            exitsub = True
 
         End Try
 
