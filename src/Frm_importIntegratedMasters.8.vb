@@ -102,6 +102,7 @@ GName:
 
                         Catch ex As Exception
                             EndProgressBar()
+                            cn.Close()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Globals.ThisAddIn.Application.DisplayAlerts = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -394,6 +395,7 @@ LName:
 
                         Catch ex As Exception
                             EndProgressBar()
+                            cn.Close()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Globals.ThisAddIn.Application.DisplayAlerts = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -466,7 +468,7 @@ LName:
                                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found in Tally"
                                     Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
                                     Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
-                                    Globals.ThisAddIn.Application.Worksheets(ShtName).Delete()
+                                    Globals.ThisAddIn.Application.Worksheets(sheetNam1).Delete()
                                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                                     Continue For
                                 End If
@@ -567,6 +569,7 @@ LName:
                                 Globals.ThisAddIn.Application.ActiveSheet.Tab.Color = RGB(255, 0, 0)
                                 EndProgressBar()
                             Else
+                                ListOfValidOrNot.Add(False)
                                 EndProgressBar()
                                 MessageBox.Show(Me, "Error in Result Binding" & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Continue For
@@ -630,6 +633,7 @@ VName:
 
                         Catch ex As Exception
                             EndProgressBar()
+                            cn.Close()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Globals.ThisAddIn.Application.DisplayAlerts = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -807,6 +811,7 @@ VName:
                                 Globals.ThisAddIn.Application.ActiveSheet.Tab.Color = RGB(255, 0, 0)
                                 EndProgressBar()
                             Else
+                                ListOfValidOrNot.Add(False)
                                 EndProgressBar()
                                 MessageBox.Show(Me, "Voucher Types could not be validated. Please check if the data is in correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Continue For
