@@ -61,6 +61,8 @@ Partial Public Class Frm_importIntegratedMasters
                             ' from it and delete the sheet. It stays Nothing if the fetch fails
                             ' before the sheet is named.
                             Dim NewTable As String = Nothing
+                            Dim GODBCConn As Object = Nothing
+                            Dim GODBCRS As Object = Nothing
                             Try
                                 Dim strNew As String = Nothing
                                 Dim strNew1 As String = Nothing
@@ -71,9 +73,6 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 EndPrb()
                                 processThread.Show("Validating Groups...Please wait")
-
-                                Dim GODBCConn As Object = Nothing
-                                Dim GODBCRS As Object = Nothing
                                 Try
                                     ' The DSN must match the process bitness. A 32-bit Excel
                                     ' process (IntPtr.Size 4) can load only a 32-bit ODBC driver,
@@ -121,6 +120,10 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 Catch ex As Exception
                                     EndProgressBar()
+                                    Try
+                                        GODBCConn.Close()
+                                    Catch
+                                    End Try
                                     Globals.ThisAddIn.Application.ScreenUpdating = True
                                     Globals.ThisAddIn.Application.DisplayAlerts = True
                                     MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -266,6 +269,14 @@ Partial Public Class Frm_importIntegratedMasters
 
                             Catch ex As Exception
                                 EndProgressBar()
+                                Try
+                                    If GODBCRS IsNot Nothing Then GODBCRS.Close()
+                                Catch
+                                End Try
+                                Try
+                                    If GODBCConn IsNot Nothing Then GODBCConn.Close()
+                                Catch
+                                End Try
                             End Try
 
                             Try
