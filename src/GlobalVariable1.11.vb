@@ -277,7 +277,10 @@ Partial Public Class GlobalVariable1
                             ' function again.
                             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                         Catch ex As Exception
-
+                            EndProgressBar()
+                            MessageBox.Show("Special characters could not be removed from the selected worksheet name. Please rename the worksheet and re-perform the function.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            AppendFileStatus = "False"
+                            Return (0)
                         End Try
 
 
@@ -384,10 +387,13 @@ Partial Public Class GlobalVariable1
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(s.Substring(0, ExtPos) + "_Copy.XLSX")
-                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                Dim CopyPath As String = s.Substring(0, ExtPos) + "_Copy.XLSX"
+                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(CopyPath)
+                If Not Globals.ThisAddIn.Application.ActiveWorkbook.ReadOnly Then Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                Globals.ThisAddIn.Application.Workbooks.Open(CopyPath)
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                GoTo F2
             Else
 
                 ' Cancel skips the row count and the field probing, but the field checks at F2
@@ -417,6 +423,7 @@ Partial Public Class GlobalVariable1
             ' with a new or unsaved sheet.
             If ex.Message.Contains("Make sure the object exists and that you spell its name and the path name correctly") Then
                 CheckVal = 1
+                DB_con.Close()
                 ' Scheduled runs skip the message and return silently.
                 If Schedule_STatus = True Then
                     GoTo F1
