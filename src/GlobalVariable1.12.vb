@@ -130,6 +130,10 @@ Partial Public Class GlobalVariable1
 
             Sheet_Details = cn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname})
 
+            For tr = 0 To DT.Rows.Count - 1
+                If DT.Rows(tr)("TABLE_NAME").ToString() = tabname Then dr = tr
+            Next
+
             For Dc = 0 To Sheet_Details.Rows.Count - 1
 
                 If DT.Rows(dr)("TABLE_TYPE").ToString = "TABLE" Then
@@ -183,13 +187,14 @@ Partial Public Class GlobalVariable1
         Catch ex As Exception
             cn.Close()
             If MessageBox.Show("Read Only Excel File ! You can not perform any eCAAT Functionality in this file. " & vbNewLine & " If you want to perform any eCAAT Functions on this file, " & vbNewLine & " Please create a Copy of the File. " & vbNewLine & " Click OK to Create a Copy of this file. ", "eCAAT", MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = DialogResult.OK Then
-                ' The path is cut at its first dot. For example, Book.xlsx gives Book_Copy.XLSX,
-                ' and a.b.xlsx gives a_Copy.XLSX.
-                Dim FileParts() As String = s.Split(".")
+                ' The file name is cut at its first dot, in the same folder. For example, Book.xlsx
+                ' gives Book_Copy.XLSX, and a.b.xlsx gives a_Copy.XLSX.
+                Dim FileParts() As String = IO.Path.GetFileName(s).Split(".")
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(FileParts(0) + "_Copy.XLSX")
+                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(IO.Path.Combine(IO.Path.GetDirectoryName(s), FileParts(0) + "_Copy.XLSX"))
                 Globals.ThisAddIn.Application.ActiveWorkbook().Save()
+                GoTo CheckFields
             Else
                 ' Cancel skips the row count and the field probes. With gCFAllFields left empty,
                 ' CheckFields then sets CheckVal to 1.
@@ -223,6 +228,7 @@ Partial Public Class GlobalVariable1
                     EndProgressBar()
                     MessageBox.Show("This function cannot be performed on a blank/unsaved worksheet. Please open a worksheet with relevant data to perform this function.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
+                cn.Close()
                 LV_LoadGlobalVariables = 0
                 Exit Function
             Else
