@@ -408,12 +408,13 @@ Partial Public Class GlobalVariable1
 
             For i = 0 To Flds.Count - 1
                 str = Nothing
+                curVal = Nothing
                 ' Row 1 headers are matched with trailing spaces trimmed on both sides. The
                 ' matching column gives the value in the active cell's row.
                 Dim lastCol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.columns.count
-                Dim strCol = Flds(i).TrimEnd(" ")
+                Dim strCol = Replace(Replace(Flds(i), "[", ""), "]", "").TrimEnd(" ")
                 For j = 1 To lastCol
-                    Dim tmpVal As String = Globals.ThisAddIn.Application.Cells(1, j).value.ToString()
+                    Dim tmpVal As String = Convert.ToString(Globals.ThisAddIn.Application.Cells(1, j).value)
                     tmpVal = tmpVal.TrimEnd(" ")
                     If strCol.ToString() = tmpVal.ToString() Then
                         curVal = Globals.ThisAddIn.Application.Cells(Globals.ThisAddIn.Application.ActiveCell.Row, j).value
