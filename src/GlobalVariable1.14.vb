@@ -125,7 +125,10 @@ ReCheck:
         ' must be set first.
         Dim Column As DataTable = cnn.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
         For j = 0 To Column.Rows.Count - 1
-            If (Table.Rows(i).Item("TABLE_TYPE").ToString <> "TABLE") Then
+            For i = 0 To Table.Rows.Count - 1
+                If Table.Rows(i).Item("TABLE_NAME").ToString = Column.Rows(j).Item("TABLE_NAME").ToString Then Exit For
+            Next
+            If (i >= Table.Rows.Count OrElse Table.Rows(i).Item("TABLE_TYPE").ToString <> "TABLE") Then
                 Continue For
             End If
             Dim cs = Column.Rows(j).Item("DATA_TYPE")
