@@ -209,8 +209,8 @@ Partial Public Class GlobalVariable1
     End Sub
 
     ''' <summary>
-    ''' Resets the audit-log fields to empty strings between steps. ALgReGrowthFactorStatus is
-    ''' not cleared here, so its last value is carried into the next InsertToAuditLog row.
+    ''' Resets the audit-log fields to empty strings between steps, including
+    ''' ALgReGrowthFactorStatus.
     ''' </summary>
     Public Shared Sub EmptyAuditLogVariables()
         ALgReTblNo = "" : ALgReReviewNo = "" : ALgReTskno = "" : ALgRechkFunc = "" : ALgRetypofFunc = "" : ALgReFirstFld = "" : ALgReSecFld = "" : ALgReMinVal = "" : ALgReMaxVal = "" : ALgReIncrVal = "" : ALgRePeriodType = "" : ALgReCondtoDisp = "" : ALgReActualcond = "" : ALgReRngFrom = "" : ALgReRngTo = ""
@@ -222,6 +222,7 @@ Partial Public Class GlobalVariable1
         ALgReintFld = ""
         ALgLowerBound = ""
         AlgUpperBound = ""
+        ALgReGrowthFactorStatus = ""
     End Sub
 
     Public Shared Sub AddToAuditLog(Optional Count As Integer = 0)
@@ -610,8 +611,9 @@ Partial Public Class GlobalVariable1
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
             Dim subKeyName5 As String = "MicrosoftWave3XL\\JavaVM"
-            regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
-            regKey = regKey.CreateSubKey(subKeyName5)
+            Dim softwareKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software", True)
+            regKey = softwareKey.CreateSubKey(subKeyName5)
+            softwareKey.Close()
             Dim regvalue1 As String = Nothing
             regvalue1 = regKey.GetValue("gReNAvgPos", "")
             ' A missing value comes back as the "" default, which "= Nothing" also matches.
@@ -696,10 +698,10 @@ Partial Public Class GlobalVariable1
                 regKey.SetValue("gReCStartZ", "0")
 
 
-                regKey.Close()
 
 
             End If
+            regKey.Close()
         Catch ex As Exception
 
         End Try
