@@ -122,11 +122,12 @@ Partial Public Class GlobalVariable1
                 Dim dt As New DataTable
                 dt = cDs.Tables(0)
                 For d As Integer = 0 To cDs.Tables.Count - 1
+                    dt = cDs.Tables(d)
                     For i As Integer = 0 To dt.Rows.Count - 1
                         For j As Integer = 0 To dt.Columns.Count - 1
                             Try
-                                ' Row and column bounds come from the first table for every
-                                ' table d, and a cell that cannot be read or written is
+                                ' Row and column bounds come from table d, and a cell
+                                ' that cannot be read or written is
                                 ' skipped by the empty Catch.
                                 cDs.Tables(d).Rows(i).Item(j) = cDs.Tables(d).Rows(i).Item(j).ToString.Replace("1020304050", "")
 
