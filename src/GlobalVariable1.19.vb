@@ -163,6 +163,7 @@ Partial Public Class GlobalVariable1
         ' Unlike the logging subs, nothing here catches errors. A failed open, insert or read
         ' reaches the caller.
         cn_1.Open()
+        Try
         Dim todaysdate As Date = DateTime.Now.Date
         str = Nothing
         ' Performed_Date is written as a MM/dd/yyyy text literal rather than a parameter. The
@@ -189,7 +190,7 @@ Partial Public Class GlobalVariable1
         str = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = cdate('" & todaysdate.ToString("MM/dd/yyyy") & "')  "
         Dim cmd As OleDbCommand
         cmd = New OleDbCommand(str)
-        Dim objreader As OleDbDataReader
+        Dim objreader As OleDbDataReader = Nothing
         Try
             cmd.Connection = cn_1
             objreader = cmd.ExecuteReader
@@ -199,6 +200,7 @@ Partial Public Class GlobalVariable1
             Loop
             objreader.Close()
         Finally
+            If objreader IsNot Nothing Then objreader.Close()
             If Not cmd Is Nothing Then
                 CType(cmd, IDisposable).Dispose()
             End If
@@ -227,7 +229,9 @@ Partial Public Class GlobalVariable1
                 comm.ExecuteNonQuery()
             End Using
         End Using
-        cn_1.Close()
+        Finally
+            cn_1.Close()
+        End Try
     End Sub
     Public Shared Sub AddTo_TemplateLog(Optional Count As Integer = 0)
         ' In rerun mode the progress bar is not closed here.
@@ -291,12 +295,16 @@ Partial Public Class GlobalVariable1
             Regpath = "MicrosoftWave3XL\\JavaVM"
             Dim crRegKey As RegistryKey
             'opening subkey
-            crRegKey = Registry.LocalMachine.OpenSubKey("Software\" & Regpath, False)
+            crRegKey = Registry.CurrentUser.OpenSubKey("Software\" & Regpath, False)
             'Reading value of Subkey-ULOC that contains the location of the folder containing the User provided Investigation and analysis
             Dim locationVal As String = Nothing
 
             ' GetValue returns Nothing when ULOC is absent.
-            locationVal = crRegKey.GetValue("ULOC")
+            If crRegKey IsNot Nothing Then locationVal = crRegKey.GetValue("ULOC")
+            If locationVal Is Nothing Then
+                crRegKey = Registry.LocalMachine.OpenSubKey("Software\" & Regpath, False)
+                locationVal = crRegKey.GetValue("ULOC")
+            End If
             If locationVal = Nothing Then
                 locationOut = Nothing
             Else
