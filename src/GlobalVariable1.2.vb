@@ -1385,7 +1385,7 @@ Partial Public Class GlobalVariable1
     ''' <summary>
     ''' SqlClient reads the number after the comma in Data Source as the TCP port.
     ''' </summary>
-    Public Shared CRM_Connection_String As String = "Data Source=crm-db.example,1433;Initial Catalog=CustomerInfo_DB;User Id=admin;Password=YOUR_DB_PASSWORD"
+    Public Shared CRM_Connection_String As String = "Data Source=crm-db.example,1433;Initial Catalog=CustomerInfo_DB;User Id=" & If(Environment.GetEnvironmentVariable("CRM_DB_USER"), "admin") & ";Password=" & If(Environment.GetEnvironmentVariable("CRM_DB_PASSWORD"), "YOUR_DB_PASSWORD")
     Public Shared Time_2_add_For_server As Integer = 750
     Public Shared Time_2_add_For_Azure_server As Integer = 330
     Public Shared Mixpanel_TokenId As String = "YOUR_MIXPANEL_TOKEN"
