@@ -20,6 +20,7 @@ Imports System.Management
 Imports System.Net.Mail
 Imports Mixpanel
 Imports System.Text.RegularExpressions
+Imports System.Globalization
 Partial Public Class GlobalVariable1
 #Region "Global Variable"
 #End Region
@@ -37,7 +38,7 @@ Partial Public Class GlobalVariable1
                 Call GetCompanyNumber()
             Catch ex As Exception
             End Try
-            Dim oledb_cn As New OleDbConnection
+            Using oledb_cn As New OleDbConnection
             oledb_cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
 
             oledb_cn.Open()
@@ -46,7 +47,7 @@ Partial Public Class GlobalVariable1
             Dim Acdr As OleDbDataReader
             Sql = Nothing
 
-            Sql = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,'" & myDate.ToString("MM/dd/yyyy") & "'," & FileInfo & "," & Enterpriseinfo & "," & IndexSheet & ",1,?," & ResultWorkbookOpenStatus & ")"
+            Sql = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#," & FileInfo & "," & Enterpriseinfo & "," & IndexSheet & ",1,?," & ResultWorkbookOpenStatus & ")"
 
             Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
 
@@ -63,7 +64,7 @@ Partial Public Class GlobalVariable1
             ''Fetch Temp_ID
 
             Sql = Nothing
-            Sql = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = cdate('" & myDate.ToString("MM/dd/yyyy") & "') "
+            Sql = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "# "
 
             Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
 
@@ -92,7 +93,9 @@ Partial Public Class GlobalVariable1
                 End Using
             Next
             oledb_cn.Close()
+            End Using
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
@@ -119,6 +122,7 @@ Partial Public Class GlobalVariable1
                 While myodbcdatareader.Read()
                     CNumber = CNumber & myodbcdatareader(0) & ","
                 End While
+                myodbcdatareader.Close()
 
                 CNumber = CNumber.TrimEnd(",")
 
@@ -130,6 +134,9 @@ Partial Public Class GlobalVariable1
                 Dim Tally() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("tally")
                 If Tally.Length = 0 Then
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    GoTo Jump
+                ElseIf oldb_cn.State = ConnectionState.Open Then
+                    MessageBox.Show("Please Select atleast one Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     GoTo Jump
                 Else
                     ''''''Checking for bit mismatch
@@ -164,6 +171,8 @@ Partial Public Class GlobalVariable1
                     GoTo Jump
                 End If
 
+            Finally
+                oldb_cn.Close()
             End Try
         Catch ex As Exception
 
@@ -177,8 +186,8 @@ Jump:
     Public Shared Function DB_Summary() As String
         Dim FirstSql1 As String
         FirstSql1 = Nothing
+        Dim OleConnection1 As New OleDbConnection
         Try
-            Dim OleConnection1 As New OleDbConnection
             If gREeCAATDemo = True Then
                 OleConnection1 = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             Else
@@ -253,6 +262,8 @@ Jump:
 
         Catch ex As Exception
 
+        Finally
+            OleConnection1.Close()
         End Try
 
         DrilFileName = tabname
@@ -262,8 +273,8 @@ Jump:
     Public Shared Function InOut_Flow() As String
         Dim FirstSql1 As String
         FirstSql1 = Nothing
+        Dim OleConnection1 As New OleDbConnection
         Try
-            Dim OleConnection1 As New OleDbConnection
             If gREeCAATDemo = True Then
                 OleConnection1 = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             Else
@@ -332,6 +343,8 @@ Jump:
             End If
         Catch ex As Exception
 
+        Finally
+            OleConnection1.Close()
         End Try
 
         DrilFileName = tabname
@@ -369,8 +382,8 @@ Jump:
     Public Shared Function IEB_Summary() As String
         Dim FirstSql1 As String
         FirstSql1 = Nothing
+        Dim OleConnection1 As New OleDbConnection
         Try
-            Dim OleConnection1 As New OleDbConnection
             If gREeCAATDemo = True Then
                 OleConnection1 = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;")
             Else
@@ -445,6 +458,8 @@ Jump:
 
         Catch ex As Exception
 
+        Finally
+            OleConnection1.Close()
         End Try
 
         DrilFileName = tabname
