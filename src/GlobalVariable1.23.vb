@@ -35,7 +35,8 @@ Partial Public Class GlobalVariable1
     Shared Sub AddSelectedColumnFromExcel(ByVal TrendDatatable As DataTable, ByVal PrimaryCol As String, ByVal TransposeCol As String, ByVal sortType1 As String, ByVal sortType2 As String)
 
 
-        ' Any failure here is swallowed, and cDs then keeps whatever it held before this call.
+        ' Any failure here is swallowed, and cDs is then left as an empty dataset.
+        cDs = New DataSet()
         Try
 
 
@@ -100,7 +101,7 @@ Partial Public Class GlobalVariable1
 
                 Next
             ElseIf dataType.Contains("Int") Then
-                Dim groups = From row As DataRow In dT.AsEnumerable() Group row By dateGroup = New With {Key .Value = row.Field(Of Integer)(primaryColumn)} Into Group
+                Dim groups = From row As DataRow In dT.AsEnumerable() Group row By dateGroup = New With {Key .Value = row(primaryColumn)} Into Group
 
 
                 For Each dateGroup In groups
@@ -126,7 +127,7 @@ Partial Public Class GlobalVariable1
 
                 Next
                 ' If there were no rows, this column does not exist and the line throws. The catch
-                ' below then leaves cDs unchanged.
+                ' below then leaves cDs empty.
                 dttable.Columns(primaryColumn).SetOrdinal(0)
 
                 Try
@@ -159,9 +160,9 @@ Partial Public Class GlobalVariable1
     Shared Function Transpose(ByVal table As DataTable, ByVal colname As String) As DataTable
         Dim newTable As New DataTable()
 
-        ' DirectCast does no conversion, so every cell in the first column must already be a
-        ' String.
-        newTable.Columns.AddRange(table.Select().[Select](Function(dr) New DataColumn(DirectCast(dr(0), String))).ToArray())
+        ' Each cell in the first column is converted to a String; repeated names get a number
+        ' suffix.
+        newTable.Columns.AddRange(KeyColumns(table.Select()))
         Dim e As DataTable = table
         Dim r As DataRowCollection = newTable.Rows
         r.Add(table.Select().Select(Function(dr) dr(1)).ToArray)
@@ -186,6 +187,21 @@ Partial Public Class GlobalVariable1
 
 
         Return newTable
+    End Function
+
+    Private Shared Function KeyColumns(ByVal rows As DataRow()) As DataColumn()
+        Dim scratch As New DataTable()
+        For Each dr As DataRow In rows
+            Dim baseName As String = Convert.ToString(dr(0))
+            Dim name As String = baseName
+            Dim n As Integer = 1
+            While scratch.Columns.Contains(name)
+                name = baseName & " " & n.ToString()
+                n += 1
+            End While
+            scratch.Columns.Add(name)
+        Next
+        Return scratch.Columns.Cast(Of DataColumn)().Select(Function(c) New DataColumn(c.ColumnName)).ToArray()
     End Function
 
 End Class
