@@ -7,8 +7,8 @@ Imports System.Security.Principal
 Partial Public Class GlobalVariable1
     'Add Function
     Public Shared Sub AddSelectedColumnFromExcelWithGrpBy(ByVal TrendDatatableGrpBy As DataTable, ByVal PrimaryColGrpBy As String, ByVal TransposeColGrpBy As String, ByVal GrpColGrpBy As String, ByVal sortType1GrpBy As String, ByVal sortType2GrpBy As String)
-        ' Every failure in this routine is caught and dropped without a message. When that happens
-        ' cDs is not reassigned, so callers keep the DataSet from the previous successful call.
+        ' Every failure in this routine is caught and dropped without a message. When a failure
+        ' reaches the outer handler, cDs is replaced with an empty DataSet so no earlier result remains.
         Try
             Dim dataview As DataView
             Dim PrimaryCol As String = PrimaryColGrpBy
@@ -86,7 +86,7 @@ Partial Public Class GlobalVariable1
                     Next
                 ElseIf (datatype1Grp.Contains("Int")) Then
                     ds = New DataSet
-                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of DateTime)(PrimaryColGrpBy), Key .GroupValue = row.Field(Of Int32)(GrpColGrpBy)} Into Group
+                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of DateTime)(PrimaryColGrpBy), Key .GroupValue = Convert.ToInt64(row(GrpColGrpBy))} Into Group
                     For Each drConbin In dr
                         Dim table = New DataTable
                         table = drConbin.Group.CopyToDataTable
@@ -122,7 +122,7 @@ Partial Public Class GlobalVariable1
                     Next
                 ElseIf (datatype1Grp.Contains("Int")) Then
                     ds = New DataSet
-                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of String)(PrimaryColGrpBy), Key .GroupValue = row.Field(Of Int32)(GrpColGrpBy)} Into Group
+                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of String)(PrimaryColGrpBy), Key .GroupValue = Convert.ToInt64(row(GrpColGrpBy))} Into Group
                     For Each drConbin In dr
                         Dim table = New DataTable
                         table = drConbin.Group.CopyToDataTable
@@ -158,7 +158,7 @@ Partial Public Class GlobalVariable1
                     Next
                 ElseIf (datatype1Grp.Contains("Int")) Then
                     ds = New DataSet
-                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryKeyValue = row.Field(Of Double)(PrimaryColGrpBy), Key .GroupKeyValue = row.Field(Of Int32)(GrpColGrpBy)} Into Group
+                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryKeyValue = row.Field(Of Double)(PrimaryColGrpBy), Key .GroupKeyValue = Convert.ToInt64(row(GrpColGrpBy))} Into Group
                     For Each drConbin In dr
                         Dim table = New DataTable
                         table = drConbin.Group.CopyToDataTable
@@ -195,7 +195,7 @@ Partial Public Class GlobalVariable1
                     Next
                 ElseIf (datatype1Grp.Contains("Int")) Then
                     ds = New DataSet
-                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of Int32)(PrimaryColGrpBy), Key .GroupValue = row.Field(Of Int32)(GrpColGrpBy)} Into Group
+                    Dim dr = From row In TrendDatatable.AsEnumerable() Group By dateGroup = New With {Key .PrimaryValue = row.Field(Of Int32)(PrimaryColGrpBy), Key .GroupValue = Convert.ToInt64(row(GrpColGrpBy))} Into Group
                     For Each drConbin In dr
                         Dim table = New DataTable
                         table = drConbin.Group.CopyToDataTable
@@ -236,6 +236,7 @@ Partial Public Class GlobalVariable1
 
             End Try
         Catch ex As Exception
+            cDs = New DataSet
         End Try
     End Sub
 End Class
