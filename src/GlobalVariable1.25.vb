@@ -117,13 +117,13 @@ Partial Public Class GlobalVariable1
             temp_Insert_Template_Datatable.Rows(i).Item("Template_Heading") = TemplateHead
         Next
         Dim Tdate As DateTime = DateTime.Now.Date
-        Dim conmain As New OleDbConnection
+        Using conmain As New OleDbConnection
         conmain.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
         conmain.Open()
         Sql_stmt = Nothing
         ' The date is embedded as month/day/year text, the order Access expects in SQL date
         ' literals. The select below uses the same format so it matches this row.
-        Sql_stmt = "Insert Into [Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status],[TrendLine_Status]) values (?,'By Menu','Analyse','" & Tdate.ToString("MM/dd/yyyy") & "',0,0,0,1,?,1,1)"
+        Sql_stmt = "Insert Into [Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status],[TrendLine_Status]) values (?,'By Menu','Analyse','" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',0,0,0,1,?,1,1)"
         Using cmd As New OleDbCommand(Sql_stmt)
             Using da As New OleDbDataAdapter()
                 cmd.Connection = conmain
@@ -138,7 +138,7 @@ Partial Public Class GlobalVariable1
         Sql_stmt = Nothing
         ' Taking the highest Temp_ID for this name, type, heading and date picks the row just
         ' inserted. If nothing is read, Temp_ID keeps its earlier value.
-        Sql_stmt = "Select max(Temp_ID) from [Template_Creation] where [Template_Name] = ? and [Template_Type] = 'By Menu' and [Template_Heading] = 'Analyse' and [Performed_Date] = cdate('" & Tdate.ToString("MM/dd/yyyy") & "') and [Test_Type] = '1' "
+        Sql_stmt = "Select max(Temp_ID) from [Template_Creation] where [Template_Name] = ? and [Template_Type] = 'By Menu' and [Template_Heading] = 'Analyse' and [Performed_Date] = cdate('" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "') and [Test_Type] = '1' "
         Dim cmd1 As New OleDbCommand(Sql_stmt)
         Try
             cmd1.Connection = conmain
@@ -231,6 +231,7 @@ Partial Public Class GlobalVariable1
         Next
 
         conmain.Close()
+        End Using
 
 
     End Sub
