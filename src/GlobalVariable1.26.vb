@@ -14,8 +14,8 @@ Partial Public Class GlobalVariable1
         ' can match several and the last matching block wins. For example, "Total Count" is first
         ' set to left alignment, then to right alignment with the Comma style.
         For i = NoOfColumns To 1 Step -1
-            ColumnLetter = Globals.ThisAddIn.Application.ActiveSheet.Cells(2, i).value.ToString 'Defining the Column Letter as a variable. 
-            Val = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value
+            ColumnLetter = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(2, i).value) 'Defining the Column Letter as a variable. 
+            Val = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value)
             ' Contains is case-sensitive, so "count" or "COUNT" in a header does not match.
             If Val.Contains("Count") = True Or Val.Contains("Cnt") = True Then
                 Globals.ThisAddIn.Application.ActiveSheet.Columns(i).Select()
@@ -109,8 +109,10 @@ Partial Public Class GlobalVariable1
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(iColumn).EntireColumn.Delete()
                 End If
             Next iColumn
-            ' If this call throws, the empty Catch also skips the AutoFit on the next line.
-            Globals.ThisAddIn.Application.ActiveSheet.AutoFilter.ShowAllData()
+            ' The autofilter is cleared only when one exists and hides rows.
+            If Globals.ThisAddIn.Application.ActiveSheet.AutoFilterMode AndAlso Globals.ThisAddIn.Application.ActiveSheet.AutoFilter.FilterMode Then
+                Globals.ThisAddIn.Application.ActiveSheet.AutoFilter.ShowAllData()
+            End If
             Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
         Catch ex As Exception
         End Try
