@@ -240,6 +240,10 @@ Partial Public Class GlobalVariable1
                 End Try
                 TallyNtOpen = "No"
             Catch ex As Exception
+                Try
+                    objConnectAdo.Close()
+                Catch
+                End Try
                 HttpReplace()
                 EndProgressBar()
                 TallyNtOpen = "Yes"
@@ -251,6 +255,8 @@ Partial Public Class GlobalVariable1
             Catch ex As Exception
 
             End Try
+            objRecordSet.Close()
+            objConnectAdo.Close()
 
         Catch ex As Exception
             EndProgressBar()
@@ -273,7 +279,7 @@ Partial Public Class GlobalVariable1
             Dim workBookname1 As String = alist(j).ToString
             Globals.ThisAddIn.Application.DisplayAlerts = False
             If workBookname1.Contains("xls") Then
-                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                Globals.ThisAddIn.Application.Workbooks(workBookname1).Save()
             End If
             Try
 
