@@ -49,9 +49,9 @@ Partial Public Class GlobalVariable1
 
                 ' The sheet is looked up by its old name, which must be read before the rename on
                 ' the next line.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(sheet).Activate()
+                If Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(sheet).Visible = Excel.XlSheetVisibility.xlSheetVisible Then Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(sheet).Activate()
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(sheet).Name = PreString
-                Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
+                If TypeOf Globals.ThisAddIn.Application.ActiveSheet Is Excel.Worksheet Then Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
             Next
 
         Catch ex As Exception
@@ -62,7 +62,7 @@ Partial Public Class GlobalVariable1
 
         Try
             Dim sheet_inc As Long = 1
-            ' After the loop the last renamed sheet is active, and the index is inserted after it
+            ' After the loop the last visible renamed sheet is active, and the index is inserted after it
             ' (second argument of Add).
             Dim my_sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
             Dim headSheet As String
@@ -213,6 +213,7 @@ Partial Public Class GlobalVariable1
             EnableDisableMenuAfterExcelView()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' Runs whether or not the block above failed, so alerts and screen updating are always
         ' restored.
