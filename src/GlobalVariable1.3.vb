@@ -135,7 +135,7 @@ Partial Public Class GlobalVariable1
             ' If pfFolderPath is Nothing, Replace throws and the function returns the string "0"
             ' instead of a connection string.
             Dim folderPath As String = pfFolderPath.Replace("\License", Nothing)
-            conStr = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pfFolderPath & "\PRISAREX\T_CAAT\Tree_DB.mdb;Jet OLEDB:Database Password=" & gWinPwd & ";"
+            conStr = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & folderPath & "\PRISAREX\T_CAAT\Tree_DB.mdb;Jet OLEDB:Database Password=" & gWinPwd & ";"
         Catch ex As Exception
             conStr = 0
         End Try
@@ -155,14 +155,18 @@ Partial Public Class GlobalVariable1
             data_cn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + strFileName + ";Extended Properties=""Excel 12.0;HDR=YES;""")
         End If
         data_cn.Open()
-        Dim cmd As New OleDbCommand(strSQLStatement, data_cn)
-        cmd.CommandType = CommandType.Text
-        Dim reader As OleDbDataReader = cmd.ExecuteReader()
-        While reader.Read()
-            resultqry = reader(0).ToString
-        End While
-        reader.Close()
-        data_cn.Close()
+        Dim reader As OleDbDataReader = Nothing
+        Try
+            Dim cmd As New OleDbCommand(strSQLStatement, data_cn)
+            cmd.CommandType = CommandType.Text
+            reader = cmd.ExecuteReader()
+            While reader.Read()
+                resultqry = reader(0).ToString
+            End While
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            data_cn.Close()
+        End Try
         Return 0
     End Function
 
@@ -175,7 +179,6 @@ Partial Public Class GlobalVariable1
         Else
             strConn = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strFileName & ";Extended Properties=""Excel 12.0 Xml;HDR=YES"""
         End If
-        strConn = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strFileName & ";Extended Properties=""Excel 12.0 Xml;HDR=YES"""
         strSQL = strSQLStatement
         rs = New ADODB.Recordset
         Try
@@ -191,8 +194,10 @@ Partial Public Class GlobalVariable1
             ' On any failure the message is shown and the previous resultqry is returned
             ' unchanged.
             MessageBox.Show(PRISAREX_Err_Msg, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            If rs.State <> 0 Then rs.Close()
+            If cn.State <> 0 Then cn.Close()
         End Try
-        cn.Close()
         Return resultqry
     End Function
 
@@ -202,19 +207,23 @@ Partial Public Class GlobalVariable1
         Dim rs As Object = Nothing
         cn = CreateObject("ADODB.Connection")
         cn.Open("DRIVER={Microsoft Excel Driver (*.xls)};DBQ=" & strFileName & ";Readonly=True")
-        rs = CreateObject("ADODB.Recordset")
-        ' 3 is adUseClient; the Open below uses 1 (adOpenKeyset) and 3 (adLockOptimistic).
-        rs.CursorLocation = 3
-        rs.Open(strSQLStatement, cn, 1, 3)
-        Dim sheetIndex As Integer
-        ' SNo is zero-based and the Worksheets collection is one-based, so SNo 0 targets the first
-        ' sheet.
-        sheetIndex = SNo + 1
-        qt = Globals.ThisAddIn.Application.Worksheets(sheetIndex).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(sheetIndex).Range("A1"))
-        ' Refresh pulls the rows into the sheet starting at A1, before the connection is closed
-        ' below.
-        qt.Refresh()
-        cn.Close()
+        Try
+            rs = CreateObject("ADODB.Recordset")
+            ' 3 is adUseClient; the Open below uses 1 (adOpenKeyset) and 3 (adLockOptimistic).
+            rs.CursorLocation = 3
+            rs.Open(strSQLStatement, cn, 1, 3)
+            Dim sheetIndex As Integer
+            ' SNo is zero-based and the Worksheets collection is one-based, so SNo 0 targets the first
+            ' sheet.
+            sheetIndex = SNo + 1
+            qt = Globals.ThisAddIn.Application.Worksheets(sheetIndex).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(sheetIndex).Range("A1"))
+            ' Refresh pulls the rows into the sheet starting at A1, before the connection is closed
+            ' below.
+            qt.Refresh()
+        Finally
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            cn.Close()
+        End Try
         cn = Nothing
         Return 0
     End Function
