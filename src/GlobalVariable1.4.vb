@@ -45,9 +45,10 @@ Partial Public Class GlobalVariable1
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
             End If
         Catch
+            Throw
         End Try
 
-        ' Errors are caught and ignored, so this always returns 0.
+        ' Errors are passed on to the caller; on success this returns 0.
         Return (0)
     End Function
     Public Shared Function T_NewSheet1(ByVal recordset As Object)
