@@ -143,10 +143,10 @@ Partial Public Class GlobalVariable1
 
         Try
 
-            ' A failed Fill is ignored, and the caller gets an empty or partly filled table.
+            ' A failed Fill is passed on to the caller.
             objDA.Fill(objDT, objRS)
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return objDT
@@ -242,10 +242,11 @@ Partial Public Class GlobalVariable1
             objRec.CursorLocation = 3
             objRec.Open(strSQLStatement, objConn, 1, 3)
         Catch ex As Exception
-            ' State 1 is adStateOpen. On failure the recordset returned is the unopened one, or
-            ' Nothing if it was never created.
-            If objConn.state = 1 Then objConn.Close()
+            ' State 1 is adStateOpen. On failure the connection is closed and the error is passed
+            ' on to the caller.
+            If objConn IsNot Nothing AndAlso objConn.state = 1 Then objConn.Close()
             objConn = Nothing
+            Throw
         End Try
 
         Return objRec
@@ -284,7 +285,7 @@ Partial Public Class GlobalVariable1
                     rs.Open(strSQL, cnnStr, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
 
                 Catch ex As Exception
-
+                    MessageBox.Show(WINCER_Err_Msg, "eCAAT", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 End Try
 
             Catch ex As Exception
