@@ -57,6 +57,7 @@ Partial Public Class GlobalVariable1
         Dim i, IMed As Integer
         Dim smal, large, med As Object
         xl = CreateObject("Excel.Application")
+        Try
         R = New ADODB.Recordset
         ' The whole table named by the shared tabname is read, so tabname must be set first. A
         ' keyset cursor is used because it reports a real RecordCount for sizing the array.
@@ -72,9 +73,11 @@ Partial Public Class GlobalVariable1
         ' k must lie between 0 and 1. Percentile interpolates between ranks: for 10, 20, 30, 40
         ' and k = 0.5 the position is (4 - 1) * 0.5 = 1.5, which gives 20 + 0.5 * 10 = 25.
         smal = xl.WorksheetFunction.Percentile(Val_Array, k)
-        R.Close()
-        R = Nothing
-        xl = Nothing
+        R.MoveFirst()
+        Finally
+            xl.Quit()
+            xl = Nothing
+        End Try
         GetContentFromDB_QueryByFormula = R
     End Function
     ''' <summary>
