@@ -22,7 +22,7 @@ Partial Public Class GlobalVariable1
         ' Major version is the text before the first dot, so "16.0" gives 16 and rows are copied;
         ' at 8 or below only the header row is written.
         If Val(Mid(Globals.ThisAddIn.Application.Version, 1, InStr(1, Globals.ThisAddIn.Application.Version, ".") - 1)) > 8 Then
-            Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).CopyFromRecordset(rs.DataSource)
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).CopyFromRecordset(rs)
         Else
         End If
         Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
@@ -56,8 +56,11 @@ Partial Public Class GlobalVariable1
             result.MoveNext()
         Next
 
-        ' The cursor is left past the last row, so a caller reading from the current position must
-        ' move to the first record.
+        ' The cursor is moved back to the first record, so a caller can read from the current
+        ' position.
+        If inTable.Rows.Count > 0 Then
+            result.MoveFirst()
+        End If
         Return result
     End Function
 
