@@ -12,9 +12,9 @@ Partial Public Class GlobalVariable1
     Public Shared Function NewSheet1(recordset)
         Dim firstRow As Object
         Dim lastRow As Object
-        ' This is the count of used rows. Output starts on the row after it, so existing rows are
+        ' This is the last used row. Output starts on the row after it, so existing rows are
         ' kept.
-        firstRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+        firstRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
         Dim iFieldCount As Integer
         Dim iRecordcount As Integer
         iFieldCount = recordset.Fields.Count
@@ -40,7 +40,7 @@ Partial Public Class GlobalVariable1
                     Next
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
         ElseIf GFName = "CombineSheets" Then
@@ -106,7 +106,7 @@ Partial Public Class GlobalVariable1
 
                 ' Measured after the data is written, so the label is filled down through the last
                 ' data row.
-                lastRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+                lastRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(firstRow + 1, 1).Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CombineSheet_ColName
                 Try
@@ -162,7 +162,7 @@ Partial Public Class GlobalVariable1
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return 0
