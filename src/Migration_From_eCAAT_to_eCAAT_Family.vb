@@ -325,9 +325,9 @@ Public Class Migration_From_eCAAT_to_eCAAT_Family
                         Current_Date = Offline_Check_For_Date_format_License_CurrentDate()
 
                     Catch ex As Exception
-                        ' This fallback builds dd/MM/yyyy text, which CDate then reads in the
-                        ' current culture.
-                        Current_Date = CDate(Now.Date.ToString("dd/MM/yyyy"))
+                        ' This fallback uses today's date directly, whatever the current
+                        ' culture.
+                        Current_Date = Now.Date
                     End Try
 
 
