@@ -89,6 +89,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                             End Try
                         Catch ex As Exception
+                            If cn IsNot Nothing Then cn.Close()
                             EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -122,10 +123,13 @@ Partial Public Class Frm_importIntegratedMasters
                         ' above made the active one.
                         Dim gt3 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                         cDs = New DataSet
-                        gt3.Refresh()
-                        ' The connection is closed only after Refresh has copied the rows into the
-                        ' sheet.
-                        cn.Close()
+                        Try
+                            gt3.Refresh()
+                        Finally
+                            ' The connection is closed once Refresh has finished copying the rows
+                            ' into the sheet, or has failed.
+                            cn.Close()
+                        End Try
                         cn = Nothing
                         Try
                             Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -338,6 +342,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                             End Try
                         Catch ex As Exception
+                            If cn IsNot Nothing Then cn.Close()
                             EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -477,6 +482,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                             End Try
                         Catch ex As Exception
+                            If cn IsNot Nothing Then cn.Close()
                             EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
