@@ -42,6 +42,7 @@ Public Class MyDataGridView
 
 
         Dim drawSize As SizeF = e.Graphics.MeasureString(rowNumber.ToString(), defaultFont)
+        defaultFont.Dispose()
         ' The header width only grows, to the text width plus 30 pixels. It never shrinks when
         ' rows are removed.
         If Me.RowHeadersWidth < CInt(drawSize.Width + 30) Then
