@@ -36,7 +36,8 @@ Public Class OpenAIAssistantClient
         body.Add("role", "user")
         body.Add("content", message)
         Dim content = New StringContent(body.ToString(), Encoding.UTF8, "application/json")
-        Await client.PostAsync($"{APIbaseUrl}/threads/{threadId}/messages", content)
+        Dim response = Await client.PostAsync($"{APIbaseUrl}/threads/{threadId}/messages", content)
+        response.EnsureSuccessStatusCode()
     End Function
 
     Private Async Function RunAssistantAsync(threadId As String) As Task(Of String)
