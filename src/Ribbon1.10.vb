@@ -104,6 +104,7 @@ Partial Public Class Ribbon1
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -136,6 +137,8 @@ Partial Public Class Ribbon1
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                    ADO_Connection.Close()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -192,6 +195,7 @@ Partial Public Class Ribbon1
 
                 ' Sheets.Add makes the new sheet active. Every ActiveSheet reference below means
                 ' this new sheet.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     ' Renaming throws if the name is already taken. The retry appends the
@@ -213,6 +217,10 @@ Partial Public Class Ribbon1
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
                 qt.Refresh()
+                Catch ex As Exception
+                    ADO_Connection.Close()
+                    Throw
+                End Try
 
                 ' The connection is closed once the rows are on the sheet. The pricing query opens
                 ' a fresh one.
@@ -236,19 +244,18 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.Cells(1, 2).value = "Parent"
                     Globals.ThisAddIn.Application.Cells(1, 3).value = "Base Units"
                     Globals.ThisAddIn.Application.Cells(1, 4).value = "Opening Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Inward"
-                    Globals.ThisAddIn.Application.Cells(1, 6).value = "Outward"
-                    Globals.ThisAddIn.Application.Cells(1, 7).value = "Closing Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 8).value = "Opening Value"
-                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Inward Value"
-                    Globals.ThisAddIn.Application.Cells(1, 10).value = "Outward Value"
-                    Globals.ThisAddIn.Application.Cells(1, 11).value = "Consumption"
-                    Globals.ThisAddIn.Application.Cells(1, 12).value = "Closing Value"
-                    Globals.ThisAddIn.Application.Cells(1, 13).value = "This Year Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 14).value = "Previous Year Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 15).value = "This Quarter Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 16).value = "Previous Quarter Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 17).value = "Alias"
+                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Credit Totals"
+                    Globals.ThisAddIn.Application.Cells(1, 6).value = "Closing Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 7).value = "Opening Value"
+                    Globals.ThisAddIn.Application.Cells(1, 8).value = "Inward Value"
+                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Outward Value"
+                    Globals.ThisAddIn.Application.Cells(1, 10).value = "Consumption"
+                    Globals.ThisAddIn.Application.Cells(1, 11).value = "Closing Value"
+                    Globals.ThisAddIn.Application.Cells(1, 12).value = "This Year Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 13).value = "Previous Year Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 14).value = "This Quarter Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 15).value = "Previous Quarter Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 16).value = "Alias"
                     Dim lastRowNum As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                     Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
@@ -366,6 +373,8 @@ Partial Public Class Ribbon1
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                    ADO_Connection.Close()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -377,6 +386,7 @@ Partial Public Class Ribbon1
 
                 ' Same active-sheet rule as the first sheet. Sheets.Add runs again, so this sheet
                 ' is created next to the balances sheet.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "InvBal_PricingConfig"
@@ -397,6 +407,10 @@ Partial Public Class Ribbon1
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
                 qt.Refresh()
+                Catch ex As Exception
+                    ADO_Connection.Close()
+                    Throw
+                End Try
 
                 ADO_Connection.Close()
                 ADO_Connection = Nothing
