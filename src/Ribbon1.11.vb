@@ -73,6 +73,7 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -93,6 +94,8 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    con.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -163,11 +166,14 @@ Partial Public Class Ribbon1
 
                 cDs = New DataSet()
 
-                ' The connection is closed only after Refresh has read the recordset into the
-                ' sheet.
-                qt.Refresh()
-                con.Close()
-                con = Nothing
+                ' The connection is closed only once Refresh has finished with the recordset,
+                ' whether or not it succeeded.
+                Try
+                    qt.Refresh()
+                Finally
+                    con.Close()
+                    con = Nothing
+                End Try
 
                 Try ' ''''''''''''''''''''''''''''''''cell formatiing() '''''''''''''''''''''''
 
@@ -274,6 +280,7 @@ Partial Public Class Ribbon1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Category Analysis could not be imported: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' Screen updating and alerts are restored here even when the import or formatting
             ' failed and was caught above.
