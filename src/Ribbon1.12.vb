@@ -54,6 +54,7 @@ Partial Public Class Ribbon1
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         ' Both settings are restored whether the import succeeded or threw, because exceptions
