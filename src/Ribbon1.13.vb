@@ -214,15 +214,17 @@ Partial Public Class Ribbon1
                     Catch ex As Exception
                     End Try
 
-                    qtTally = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                    cDs = New DataSet
-                    ' The connection is closed only after Refresh has copied the rows to the
-                    ' sheet.
-                    qtTally.Refresh()
-                    ' This Close is reached only when Refresh succeeds. If Refresh throws, the
-                    ' connection is left open.
-                    Const_Conn_MS_Access_97_2003.Close()
-                    Const_Conn_MS_Access_97_2003 = Nothing
+                    Try
+                        qtTally = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                        cDs = New DataSet
+                        ' The connection is closed after Refresh has copied the rows to the
+                        ' sheet.
+                        qtTally.Refresh()
+                    Finally
+                        ' This Close runs whether or not the query table steps succeed.
+                        Const_Conn_MS_Access_97_2003.Close()
+                        Const_Conn_MS_Access_97_2003 = Nothing
+                    End Try
                     'Formatting
                     Try
                         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -366,6 +368,7 @@ Partial Public Class Ribbon1
 
                 Catch ex As Exception
                     EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
                 ' The screen and alerts are restored here even when the inner import failed,
