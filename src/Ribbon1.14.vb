@@ -45,11 +45,13 @@ Partial Public Class Ribbon1
                 End If
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True
+                Exit Sub
             End Try
 
 S_L:
-            ' This runs on every confirmed path, including the skip and after swallowed errors.
+            ' This runs on every confirmed path that does not fail, including the skip and after swallowed save errors.
             Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True
             Try
                 ' Task.Run keeps analytics off the ribbon thread. The Try only catches failures to
