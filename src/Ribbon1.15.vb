@@ -58,6 +58,7 @@ Partial Public Class Ribbon1
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
+            Dim strConnection As Object = Nothing
             Try
                 Dim FldList As String = Nothing
                 Dim TdlName As String = Nothing
@@ -67,7 +68,6 @@ Partial Public Class Ribbon1
                 FldList = "$Name,$Parent,$_BaseUnits,$_OpeningBalance,$_OpeningValue,$_InwardQuantity,$_InwardValue,$_OutwardQuantity,$_OutwardValue,$_ClosingBalance,$_ClosingValue,$_Consumption,$_ThisYearBalance,$_HSNDescription,$_HSNCode,$_IntegratedTax,$_CentralTax,$_StateTax,$_Cess"
                 TdlName = "StockGroup"
                 Dim Qt As Excel.QueryTable
-                Dim strConnection As Object = Nothing
                 Dim rs As Object = Nothing
                 Dim isrun As Integer
                 Try
@@ -86,6 +86,7 @@ Partial Public Class Ribbon1
                     Call HttpReplace()
                     Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Exits before Out2, so a failed connection is not recorded as usage.
                     Exit Sub
@@ -105,7 +106,10 @@ Partial Public Class Ribbon1
                     Call HttpReplace()
                     Call EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    strConnection.Close()
+                    strConnection = Nothing
                     Exit Sub
                 End Try
                 Try
@@ -307,6 +311,12 @@ aaa:
 
             Catch ex As Exception
                 Call EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Stock Group Details report could not be imported from Tally. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If strConnection IsNot Nothing Then
+                    strConnection.Close()
+                    strConnection = Nothing
+                End If
 
             End Try
         Catch ex As Exception
