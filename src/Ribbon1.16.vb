@@ -86,6 +86,7 @@ Partial Public Class Ribbon1
                         Call EndProgressBar()
 
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                         Exit Sub
@@ -105,7 +106,9 @@ Partial Public Class Ribbon1
                     Catch ex As Exception
                         HttpReplace()
                         Call EndProgressBar()
+                        If con IsNot Nothing Then con.Close()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
@@ -153,6 +156,7 @@ Partial Public Class Ribbon1
                     End Try
                     ' Sheets.Add activates the new sheet, so every ActiveSheet reference below
                     ' means the imported sheet.
+                    Try
                     Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Godowns"
@@ -171,10 +175,13 @@ Partial Public Class Ribbon1
                     GlobalVariable1.cDs = New System.Data.DataSet
 
                     QrtName.Refresh()
-                    ' The connection is closed only after Refresh has written the rows to the
-                    ' sheet.
+                    Finally
+                    ' The recordset and connection are closed once Refresh has run, whether
+                    ' or not it wrote the rows to the sheet.
+                    rs.Close
                     con.Close
                     con = Nothing
+                    End Try
                     Try
 
                         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -264,6 +271,7 @@ Partial Public Class Ribbon1
                     Call EndProgressBar()
                 Catch ex As Exception
                     Call EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
