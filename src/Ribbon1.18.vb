@@ -18,8 +18,8 @@ Partial Public Class Ribbon1
 
 
     ''' <summary>
-    ''' Imports the cost-centre master from Tally into a new sheet. Any error after the confirmation
-    ''' prompt is swallowed, so the user sees no message for failures past the connection step.
+    ''' Imports the cost-centre master from Tally into a new sheet. Errors raised by the import
+    ''' steps past the connection step are shown to the user in a message.
     ''' </summary>
     Private Sub Mnu_tCAAT_Cost_CostBreakup_Click(ByVal sender As Object, ByVal e As RibbonControlEventArgs) Handles Mnu_TCAAT_BreakUp_CostCentre.Click
 
@@ -102,6 +102,7 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
 
@@ -131,7 +132,9 @@ Partial Public Class Ribbon1
 
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    objConn.Close()
                     Exit Sub
 
                 End Try
@@ -191,6 +194,7 @@ Partial Public Class Ribbon1
 
                 End Try
 
+                Try
                 ' Sheets.Add activates the new sheet, and every later step works on ActiveSheet.
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
@@ -217,6 +221,10 @@ Partial Public Class Ribbon1
                 qt.Refresh()
                 objConn.Close()
                 objConn = Nothing
+                Finally
+                    If objRs IsNot Nothing AndAlso objRs.State <> 0 Then objRs.Close()
+                    If objConn IsNot Nothing AndAlso objConn.State <> 0 Then objConn.Close()
+                End Try
 
                 Try
 
@@ -319,6 +327,7 @@ Partial Public Class Ribbon1
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
