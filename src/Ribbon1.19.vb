@@ -62,10 +62,13 @@ Partial Public Class Ribbon1
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Exit Sub
         End Try
 
-        ' Reached on every path past the prompt, including errors and the skipped import.
+        ' Reached on every path past the prompt, except errors, including the skipped import.
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
