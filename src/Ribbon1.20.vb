@@ -43,6 +43,7 @@ Partial Public Class Ribbon1
             End If
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim MyConnection As Object = Nothing
             Try
                 Dim TB1 As String
                 Dim TB2 As String
@@ -53,7 +54,6 @@ Partial Public Class Ribbon1
                 TB2 = "CostCategory"
                 STartProgressBar()
 
-                Dim MyConnection As Object
                 Dim MyRecordset As Object
                 Dim Index As Integer
                 Dim QT As Microsoft.Office.Interop.Excel.QueryTable
@@ -74,6 +74,7 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -96,6 +97,8 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    If MyConnection IsNot Nothing Then MyConnection.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -167,6 +170,8 @@ Partial Public Class Ribbon1
                 ' only afterwards.
                 QT.Refresh()
 
+                MyRecordset.Close()
+                MyRecordset = Nothing
                 MyConnection.Close()
                 MyConnection = Nothing
 
@@ -256,6 +261,11 @@ Partial Public Class Ribbon1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    If MyConnection IsNot Nothing Then MyConnection.Close()
+                Catch
+                End Try
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
