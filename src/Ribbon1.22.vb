@@ -21,7 +21,11 @@ Partial Public Class Ribbon1
         Try
             TallyCrush()
             ' Leaves before any prompt or import when TallyCrush has set CrushTally to "Yes".
-            If CrushTally = "Yes" Then Exit Sub
+            If CrushTally = "Yes" Then
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
+            End If
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim ActwbkPathss As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
@@ -76,6 +80,7 @@ Partial Public Class Ribbon1
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -97,7 +102,10 @@ Partial Public Class Ribbon1
                 Catch ex As Exception
                     HttpReplace()
                     EndProgressBar()
+                    CnX.Close()
+                    CnX = Nothing
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -163,11 +171,15 @@ Partial Public Class Ribbon1
                 End Try
                 ' The QueryTable is bound to the open recordset and writes its header and rows
                 ' from A1. The connection is closed only after Refresh has copied the data.
+                Try
                 QT = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RsX, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), QueryTable)
                 cDs = New DataSet
                 QT.Refresh()
-                CnX.Close()
-                CnX = Nothing
+                Finally
+                    RsX.Close()
+                    CnX.Close()
+                    CnX = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -397,6 +409,7 @@ Partial Public Class Ribbon1
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' Restores the Excel settings on the success path as well as after the inner handlers.
             Globals.ThisAddIn.Application.ScreenUpdating = True
