@@ -17,7 +17,11 @@ Partial Public Class Ribbon1
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Try
             TallyCrush()
-            If CrushTally = "Yes" Then Exit Sub
+            If CrushTally = "Yes" Then
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Exit Sub
+            End If
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim FileFullName As String
@@ -68,6 +72,7 @@ Partial Public Class Ribbon1
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -84,8 +89,11 @@ Partial Public Class Ribbon1
 
                     End Try
                 Catch ex As Exception
+                    oConn.Close()
+                    oConn = Nothing
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -147,9 +155,12 @@ Partial Public Class Ribbon1
                 ' only after Refresh has pulled the rows.
                 oQT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
-                oQT.Refresh()
-                oConn.Close()
-                oConn = Nothing
+                Try
+                    oQT.Refresh()
+                Finally
+                    oConn.Close()
+                    oConn = Nothing
+                End Try
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -244,6 +255,7 @@ Partial Public Class Ribbon1
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
