@@ -99,8 +99,8 @@ Partial Public Class Frm_importIntegratedMasters
             Exit Sub
         End Try
 
-        ' The mode blocks below each have their own Try with an empty Catch. An exception inside one
-        ' block is swallowed, and control moves on to the next block and then to the validate/import flow.
+        ' The mode blocks below each have their own Try. An exception inside one block resets its
+        ' status, is reported, and ends the handler.
         Try
             If GlobalVariable1.ValidateOrImport = "Validate" Then
                 '''''''''''''''''''''''
@@ -168,7 +168,9 @@ Partial Public Class Frm_importIntegratedMasters
                 End If
             End If
         Catch ex As Exception
-
+            AlterParentAsPerLedgers_Status = "False"
+            Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
 
@@ -234,7 +236,9 @@ Partial Public Class Frm_importIntegratedMasters
             End If
 
         Catch ex As Exception
-
+            DeleteStockItems_Status = "False"
+            Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
 
@@ -301,7 +305,9 @@ Partial Public Class Frm_importIntegratedMasters
                 End If
             End If
         Catch ex As Exception
-
+            AlterStockGrpAsPerStockItems_Status = "False"
+            Windows.Forms.MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
 
