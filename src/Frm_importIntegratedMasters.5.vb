@@ -99,6 +99,8 @@ Partial Public Class Frm_importIntegratedMasters
                     Else
                         rb_Inventories.Checked = False
                     End If
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Return
                 End If
                 For j As Integer = 0 To sheetNamescontainingInvMasters_Alter.Count - 1
