@@ -252,6 +252,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                             End Try
                         Catch ex As Exception
+                            tcn.Close
+                            tcn = Nothing
                             Call EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             newForms.MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", newForms.MessageBoxButtons.OK, newForms.MessageBoxIcon.Information)
@@ -270,10 +272,16 @@ Partial Public Class Frm_importIntegratedMasters
                         ' The active sheet is still the Tally sheet created above, so the category
                         ' list lands in column B beside the cost-centre list in column A. Anything
                         ' that activates another sheet between the two imports would split them.
-                        With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("B1")), Excel.QueryTable)
-                            cDs = New DataSet
-                            .Refresh(BackgroundQuery:=Missing.Value)
-                        End With
+                        Try
+                            With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("B1")), Excel.QueryTable)
+                                cDs = New DataSet
+                                .Refresh(BackgroundQuery:=Missing.Value)
+                            End With
+                        Catch
+                            tcn.Close
+                            tcn = Nothing
+                            Throw
+                        End Try
 
                         tcn.Close
                         tcn = Nothing

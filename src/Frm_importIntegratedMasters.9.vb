@@ -537,6 +537,8 @@ Partial Public Class Frm_importIntegratedMasters
                             Dim NewTable As String = Nothing
                             ' As in the group case, NewTable above holds the fetched sheet's
                             ' actual name for both ledger checks.
+                            Dim GODBCConn As Object = Nothing
+                            Dim GODBCRS As Object = Nothing
                             Try
 
 
@@ -549,8 +551,6 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 processThread.Show("Validating Ledgers...Please wait")
 
-                                Dim GODBCConn As Object = Nothing
-                                Dim GODBCRS As Object = Nothing
                                 Try
                                     If IntPtr.Size = 4 Then
                                         GODBCConn = CreateObject("ADODB.Connection")
@@ -587,6 +587,10 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 Catch ex As Exception
                                     EndProgressBar()
+                                    Try
+                                        GODBCConn.Close()
+                                    Catch
+                                    End Try
                                     Globals.ThisAddIn.Application.ScreenUpdating = True
                                     Globals.ThisAddIn.Application.DisplayAlerts = True
                                     MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -692,6 +696,14 @@ Partial Public Class Frm_importIntegratedMasters
 
                             Catch ex As Exception
                                 EndProgressBar()
+                                Try
+                                    If GODBCRS IsNot Nothing Then GODBCRS.Close()
+                                Catch
+                                End Try
+                                Try
+                                    If GODBCConn IsNot Nothing Then GODBCConn.Close()
+                                Catch
+                                End Try
                             End Try
 
                             ' This is declared outside the checks because the ledger parent check
@@ -831,8 +843,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 processThread.Show("Validating Ledgers...Please wait")
 
-                                Dim GODBCConn As Object = Nothing
-                                Dim GODBCRS As Object = Nothing
+                                GODBCConn = Nothing
+                                GODBCRS = Nothing
                                 Try
                                     If IntPtr.Size = 4 Then
                                         GODBCConn = CreateObject("ADODB.Connection")
@@ -870,6 +882,10 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 Catch ex As Exception
                                     EndProgressBar()
+                                    Try
+                                        GODBCConn.Close()
+                                    Catch
+                                    End Try
                                     Globals.ThisAddIn.Application.ScreenUpdating = True
                                     Globals.ThisAddIn.Application.DisplayAlerts = True
                                     MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -975,6 +991,14 @@ Partial Public Class Frm_importIntegratedMasters
 
                             Catch ex As Exception
                                 EndProgressBar()
+                                Try
+                                    If GODBCRS IsNot Nothing Then GODBCRS.Close()
+                                Catch
+                                End Try
+                                Try
+                                    If GODBCConn IsNot Nothing Then GODBCConn.Close()
+                                Catch
+                                End Try
                             End Try
 
                             Try
@@ -1089,6 +1113,8 @@ Partial Public Class Frm_importIntegratedMasters
                             '-----------------------------------------Accounting Voucher Types------------------------------------------------
                             Dim VTSheetName As String = Nothing
 
+                            Dim GODBCConn As Object = Nothing
+                            Dim GODBCRS As Object = Nothing
                             Try
                                 Dim strNew As String = Nothing
                                 Dim strNew1 As String = Nothing
@@ -1099,8 +1125,6 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 processThread.Show("Validating Voucher Types...Please wait")
 
-                                Dim GODBCConn As Object = Nothing
-                                Dim GODBCRS As Object = Nothing
                                 Try
                                     If IntPtr.Size = 4 Then
                                         GODBCConn = CreateObject("ADODB.Connection")
@@ -1137,6 +1161,10 @@ Partial Public Class Frm_importIntegratedMasters
 
                                 Catch ex As Exception
                                     EndProgressBar()
+                                    Try
+                                        GODBCConn.Close()
+                                    Catch
+                                    End Try
                                     Globals.ThisAddIn.Application.ScreenUpdating = True
                                     Globals.ThisAddIn.Application.DisplayAlerts = True
                                     MessageBox.Show(Me, "Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1241,6 +1269,14 @@ Partial Public Class Frm_importIntegratedMasters
                                 EndProgressBar()
                             Catch ex As Exception
                                 EndProgressBar()
+                                Try
+                                    If GODBCRS IsNot Nothing Then GODBCRS.Close()
+                                Catch
+                                End Try
+                                Try
+                                    If GODBCConn IsNot Nothing Then GODBCConn.Close()
+                                Catch
+                                End Try
                             End Try
 
                             Try
