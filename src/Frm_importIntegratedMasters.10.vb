@@ -457,6 +457,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     GlobalVariable1.EndProgressBar()
                                 End If
                             Else
+                                Call ListOfValidOrNot.Add(False)
                                 newForms.MessageBox.Show(Me, "Parent of the cost centre could not be validated. Please check if the data is in the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", newForms.MessageBoxButtons.OK, newForms.MessageBoxIcon.Information)
                                 GlobalVariable1.EndProgressBar()
                                 ' Exit Try skips ahead to the category check; it does not skip
@@ -551,6 +552,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     GlobalVariable1.EndProgressBar()
                                 End If
                             Else
+                                Call ListOfValidOrNot.Add(False)
                                 newForms.MessageBox.Show(Me, "Cost Category could not be validated. Please check if the data is in the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", newForms.MessageBoxButtons.OK, newForms.MessageBoxIcon.Information)
                                 GlobalVariable1.EndProgressBar()
                                 ' Continue For skips the rest of this master and moves to the next

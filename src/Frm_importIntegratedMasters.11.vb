@@ -176,6 +176,7 @@ Partial Public Class Frm_importIntegratedMasters
                         EndProgressBar()
                     End Try
                 Catch ex As Exception
+                    ListOfValidOrNot.Add(False)
                     EndProgressBar()
                     MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Continue For
@@ -250,6 +251,7 @@ Partial Public Class Frm_importIntegratedMasters
                             Globals.ThisAddIn.Application.ActiveSheet.Tab.Color = 255
                             EndProgressBar()
                         Else
+                            ListOfValidOrNot.Add(False)
                             EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -421,6 +421,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                                         EndProgressBar()
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         MessageBox.Show(Me, "Group Name could not be validated. Please check if the data is the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         EndProgressBar()
                                         ' Exit Try leaves only this Try, so the group parent check
@@ -519,6 +520,7 @@ Partial Public Class Frm_importIntegratedMasters
                                         End If
                                         EndProgressBar()
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         MessageBox.Show(Me, "Parent of the Group Name could not be validated. Please check if the data is the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         EndProgressBar()
                                         ' Unlike the Exit Try of the name check, this Continue For
@@ -817,6 +819,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                                         EndProgressBar()
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         EndProgressBar()
                                         MessageBox.Show(Me, "Ledgers could not be validated. Please check if the data is in correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         Exit Try
@@ -1096,6 +1099,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                                         End If
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         EndProgressBar()
                                         MessageBox.Show(Me, "Parent of the ledgers could not be validated. Please check if the data is in the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         ' A failed parent check ends the work on this master.
@@ -1387,6 +1391,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                                         EndProgressBar()
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         EndProgressBar()
                                         MessageBox.Show(Me, "Voucher Types could not be validated. Please check if the data is in the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         Exit Try
@@ -1489,6 +1494,7 @@ Partial Public Class Frm_importIntegratedMasters
                                         End If
                                         EndProgressBar()
                                     Else
+                                        ListOfValidOrNot.Add(False)
                                         EndProgressBar()
                                         MessageBox.Show(Me, "Parent of the voucher types could not be validated. Please check if the data is in the correct format." & vbNewLine & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         ' A failed parent check ends the work on this master.
