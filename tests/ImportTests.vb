@@ -76,6 +76,34 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub MastersTypedIntoANewWorkbookNotYetSavedImportTheirLedgers()
+        Try
+            Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+            Using answers = host.Answering(DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Dim ws = host.Excel.Workbooks.Add().ActiveSheet
+                        ws.Name = "Ledgers"
+                        Dim cells = {({"Ledger Name", "Parent", "Opening Balance", "Dr/Cr"}), ({"Mu " & tag, "Sundry Debtors", "300", "Dr"}), ({"Nu " & tag, "Sundry Creditors", "300", "Cr"})}
+                        For r = 0 To cells.Length - 1
+                            For c = 0 To cells(r).Length - 1
+                                ws.Cells(r + 1, c + 1).Value = If(r > 0 And c = 2, CObj(CDec(cells(r)(c))), cells(r)(c))
+                            Next
+                        Next
+                        Jobs.Click(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_ImportMasters, Sub(f) f.btn_Ok.PerformClick())
+                    End Sub)
+            End Using
+            Dim made = Accounting.Query("Select $Name, $Parent from Ledger Where $Name Like '%" & tag & "'").Rows.Cast(Of DataRow)().
+                ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)))
+            Assert.Equal(2, made.Count)
+            Assert.Equal("Sundry Debtors", made("Mu " & tag))
+            Assert.Equal("Sundry Creditors", made("Nu " & tag))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VouchersInventoriesCostCentresSampleDataImportsItsSale()
         Dim stock = Function() CDec(Accounting.Query("Select $_ClosingBalance from StockItem Where $Name = 'USB Cable'").Rows(0)(0))
         Dim centres = Function() CDec(Accounting.Query("Select $_ClosingBalance from CostCategory Where $Name = 'Primary Cost Category'").Rows(0)(0))
