@@ -15,8 +15,12 @@ Partial Public Class Frm_ImportIntegratedVouchers
         DB_WorkSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
         DB_WorkBookPath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
         ' FileLen measures the file as last saved on disk. Unsaved edits in the open workbook are
-        ' not counted.
-        DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+        ' not counted, and a workbook not yet saved to a real path has no file, so its size is 0.
+        If System.IO.File.Exists(DB_WorkBookPath) Then
+            DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+        Else
+            DB_SizeOfTheFile = 0
+        End If
         Dim Filesize As String = ""
         ' Convert.ToInt32 throws OverflowException for a size above 2,147,483,647 bytes.
         Dim tempinthold As Integer = Convert.ToInt32(DB_SizeOfTheFile)
