@@ -144,6 +144,31 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub VouchersTypedIntoANewWorkbookNotYetSavedArePosted()
+        Try
+            Dim before = Accounting.ClosingBalances()
+            Using host.Answering(DialogResult.Yes, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Dim ws = host.Excel.Workbooks.Add().ActiveSheet
+                        Dim cells = {({"Trans Id", "Date", "VchType", "VchNumber", "LedgerName", "Debit", "Credit"}), ({"1", "31-01-2024", "Journal", "N-1", "Printing & Stationery", "150", ""}), ({"1", "31-01-2024", "Journal", "N-1", "Cash", "", "150"})}
+                        For r = 0 To cells.Length - 1
+                            For c = 0 To cells(r).Length - 1
+                                If cells(r)(c) <> "" Then ws.Cells(r + 1, c + 1).Value = cells(r)(c)
+                            Next
+                        Next
+                        Jobs.Click(Of T_CAAT.Frm_ImportIntegratedVouchers)(host.Ribbon.Mnu_TCAAT_ImportVouchers, Sub(f) f.btn_Ok.PerformClick())
+                    End Sub)
+            End Using
+            Dim after = Accounting.ClosingBalances()
+            Assert.Equal(-150D, after("Printing & Stationery") - before("Printing & Stationery"))
+            Assert.Equal(150D, after("Cash") - before("Cash"))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UnbalancedJournalStopsTheImportAtTheValidationSummary()
         Try
             Dim before = Accounting.ClosingBalances()
