@@ -467,7 +467,11 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         Globals.ThisAddIn.Application.DisplayAlerts = False
                         Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                         DB_ValidationStatus = "Yes"
-                        DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+                        If System.IO.File.Exists(DB_WorkBookPath) Then
+                            DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+                        Else
+                            DB_SizeOfTheFile = 0
+                        End If
                         Dim tempinthold1 As Integer = Convert.ToInt32(DB_SizeOfTheFile)
                         tempinthold1 = tempinthold1 / 1024
                         DB_SizeOfTheFile = tempinthold1.ToString

@@ -773,7 +773,11 @@ Partial Public Class Frm_importIntegratedMasters
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                     DB_ValidationStatus = "Yes"
                     ' Same rounding as at 294. The size is stored as text, for example "12 KB".
-                    DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+                    If System.IO.File.Exists(DB_WorkBookPath) Then
+                        DB_SizeOfTheFile = FileLen(DB_WorkBookPath)
+                    Else
+                        DB_SizeOfTheFile = 0
+                    End If
                     Dim SizeoftheFileinkbt As Integer = Convert.ToInt32(DB_SizeOfTheFile)
                     SizeoftheFileinkbt = SizeoftheFileinkbt / 1024
                     DB_SizeOfTheFile = SizeoftheFileinkbt.ToString
