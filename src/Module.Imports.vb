@@ -547,7 +547,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     Globals.ThisAddIn.Application.Selection.ClearContents()
                                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found in Tally"
                                     Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
-                                    Globals.ThisAddIn.Application.Worksheets(ShtName).Delete
+                                    Globals.ThisAddIn.Application.Worksheets(CCShtName).Delete
                                     Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
                                 Else
                                     Try
