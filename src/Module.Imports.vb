@@ -271,6 +271,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     Continue For
                                 End If
                             Else
+                                ListOfValidOrNot.Add(False)
                                 ' The check is skipped for this sheet, and the loop moves to the
                                 ' next checked item.
                                 MessageBox.Show(Me, "Cost category could not be validated. Please check if the data is in the correct format." & vbCrLf & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -665,6 +666,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     Exit Try
                                 End If
                             Else
+                                ListOfValidOrNot.Add(False)
                                 MessageBox.Show(Me, "Cost centre could not be validated. Please check if the data is in the correct format." & vbCrLf & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 EndProgressBar()
                                 Exit Try
@@ -745,6 +747,7 @@ Partial Public Class Frm_importIntegratedMasters
                                     Exit Try
                                 End If
                             Else
+                                ListOfValidOrNot.Add(False)
                                 MessageBox.Show(Me, "Cost Centre with parent could not be validated. Please check if the data is in correct format." & vbCrLf & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 EndProgressBar()
                                 Exit Try
@@ -824,6 +827,7 @@ Partial Public Class Frm_importIntegratedMasters
                                 Continue For
                             End If
                         Else
+                            ListOfValidOrNot.Add(False)
                             MessageBox.Show(Me, "Cost Category could not be validated. Please check if the data is in the correct format." & vbCrLf & WINCER_Err_Msg, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             EndProgressBar()
                             Continue For
