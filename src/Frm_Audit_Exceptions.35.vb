@@ -360,8 +360,8 @@ Partial Public Class Frm_Audit_Exceptions
                     End Try
 
                     Try
-                        ' This deletes the first data row that remains after the filtering above.
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
+                        ' Removes the first row under the header only when it holds no account name.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
                     Catch ex As Exception
                     End Try
 

@@ -334,7 +334,7 @@ GoTo1:
 
                         Try
                             With Globals.ThisAddIn.Application.ActiveSheet
-                                .Rows("2:2").EntireRow.Delete()
+                                If .Cells(2, 1).Value Is Nothing Then .Rows("2:2").EntireRow.Delete()
                             End With
 
                         Catch ex As Exception

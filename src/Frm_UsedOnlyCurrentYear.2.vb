@@ -280,7 +280,7 @@ PLAMTPLAMT:
                     End Try
 
                     Try
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete()
                     Catch ex As Exception
                     End Try
 

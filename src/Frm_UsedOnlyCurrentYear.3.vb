@@ -348,8 +348,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
 
                     End Try
                     Try
-                        ' Row 2 holds the first grid row and is deleted whatever it contains.
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                        ' Deletes sheet row 2 only when its column A is empty.
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
                     Catch ex As Exception
                     End Try
 

@@ -307,7 +307,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                         Dim Exc1 As Exception = ex
                     End Try
                     Try
-                        Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
+                        If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value Is Nothing Then Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").EntireRow.Delete
                     Catch ex As Exception
                         Dim Exc1 As Exception = ex
                     End Try
