@@ -104,10 +104,7 @@ Partial Public Class Frm_Audit_Exceptions
                                 If Dummy <> Dummy0 Then
                                     GoTo GoTo1
                                 End If
-                                ' A missing amount node leaves its variable Nothing. The Replace
-                                ' or Contains calls below then throw, and the catch after this
-                                ' loop ends the loop for this name. The row already added keeps
-                                ' only the values written so far.
+                                ' A missing amount node leaves its variable Nothing.
                                 Dim Op_Amt As String = Nothing
                                 Dim Cl_Amt As String = Nothing
                                 Dim Dr_Amt As String = Nothing
@@ -140,7 +137,7 @@ Partial Public Class Frm_Audit_Exceptions
                                 DGV_UsedCurrentYear.Rows.Add()
                                 DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(0).Value = Dummy1
                                 DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(1).Value = Op_Amt
-                                DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(3).Value = Dr_Amt.Replace("-", "")
+                                DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(3).Value = If(Dr_Amt, "").Replace("-", "")
                                 DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(4).Value = Cr_Amt
                                 DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(5).Value = Cl_Amt
 
@@ -192,14 +189,14 @@ Partial Public Class Frm_Audit_Exceptions
                                 ' stay. With a minus sign, the unsigned opening goes in column 1;
                                 ' otherwise it goes in column 2. So "-1500.00" gives column 1 =
                                 ' "1500.00", and "2000.00" gives column 2 = "2000.00".
-                                If Op_Amt.Contains("-") Then
+                                If If(Op_Amt, "").Contains("-") Then
                                     DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(1).Value = Op_Amt.Replace("-", "")
                                 Else
                                     DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(2).Value = Op_Amt
                                     DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(1).Value = ""
                                 End If
 
-                                If Cl_Amt.Contains("-") Then
+                                If If(Cl_Amt, "").Contains("-") Then
                                     DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(5).Value = Cl_Amt.Replace("-", "")
                                 Else
                                     DGV_UsedCurrentYear.Rows(DGV_UsedCurrentYear.RowCount - 1).Cells(6).Value = Cl_Amt

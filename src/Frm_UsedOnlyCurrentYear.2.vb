@@ -81,9 +81,8 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                     AccountName = ""
                     Try : AccountName = xSubNode.SelectSingleNode("DSPDISPNAME").InnerText : Catch ex As Exception : End Try
                     Dim NodesAccountInfo As Integer = 0
-                    ' A missing opening or closing amount throws once it is used. The Catch
-                    ' then ends the pass for this account name, and its row keeps whatever was
-                    ' filled in so far.
+                    ' An error ends the pass for this account name, and its row keeps whatever
+                    ' was filled in so far.
                     Try
                         For Each xSubNode2 As Xml.XmlNode In xNode.SelectNodes("DSPACCINFO")
                             If Not NodesAccountName = NodesAccountInfo Then GoTo PLAMTPLAMT
@@ -147,7 +146,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                             ' 1 as "1500.00", and "2000.00" goes to column 2 with column 1
                             ' cleared. Column 0 stays blank for a row blanked above, so it is
                             ' still removed later.
-                            If OpBalance.Contains("-") Then
+                            If If(OpBalance, "").Contains("-") Then
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = OpBalance.Replace("-", "")
                             Else
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = OpBalance
@@ -155,7 +154,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                             End If
                             ' Closing amounts are split the same way: negative values go to column
                             ' 5 and all others to column 6.
-                            If ClBalance.Contains("-") Then
+                            If If(ClBalance, "").Contains("-") Then
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = ClBalance.Replace("-", "")
                             Else
                                 Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = ClBalance

@@ -125,7 +125,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = _Name1
                                     ' Debit loses its minus sign here. Credit keeps whatever sign
                                     ' the response carries.
-                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = Dr.Replace("-", "")
+                                    Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(3).Value = If(Dr, "").Replace("-", "")
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(4).Value = Cr
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = Tot
 
@@ -171,7 +171,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                     ' column 1 is cleared. This runs even on blanked rows and
                                     ' refills amount cells, but column A stays empty, so those
                                     ' rows are still removed.
-                                    If _Name1.Contains("-") Then
+                                    If If(_Name1, "").Contains("-") Then
                                         Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = _Name1.Replace("-", "")
                                     Else
                                         Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(2).Value = _Name1
@@ -179,7 +179,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                     End If
                                     ' The closing amount is split the same way, into column 5
                                     ' (with a minus sign) or column 6 (without).
-                                    If Tot.Contains("-") Then
+                                    If If(Tot, "").Contains("-") Then
                                         Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = Tot.Replace("-", "")
                                     Else
                                         Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = Tot

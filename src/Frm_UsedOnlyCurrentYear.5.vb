@@ -178,7 +178,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = ""
                                 End If
 
-                                If ClsBal.Contains("-") Then
+                                If If(ClsBal, "").Contains("-") Then
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(5).Value = ClsBal.Replace("-", "")
                                 Else
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(6).Value = ClsBal
