@@ -278,6 +278,23 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsAccountsWithNoTransactionsKeepTheFirstOfThem()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
+            Sub(f)
+                f.Chk_AcsWithNoTransactions.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' The one report sheet, whatever name it got beside an earlier run's; renamed so a later run gets the name.
+        Dim ledgers = made.Values.Single().Select(Function(r) CStr(r("Particulars"))).ToList()
+        host.Run(Sub() host.Excel.ActiveWorkbook.Worksheets(made.Keys.Single()).Name = "NoTransFirstKept")
+        ' General Reserve, the first ledger with an opening balance and no voucher, stays with the others.
+        Assert.Contains("General Reserve", ledgers)
+        Assert.Contains("Proprietor Capital", ledgers)
+    End Sub
+
+    <Fact>
     Public Sub SummariesListTheCashAndSalesVouchersOfTheYear()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
