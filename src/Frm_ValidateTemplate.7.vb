@@ -51,15 +51,16 @@ Partial Public Class Frm_ValidateTemplate
             ' case-sensitive.
             SearchCol = System.Text.RegularExpressions.Regex.Replace(SearchColumnName, "[^A-Za-z0-9_]", "")
 
+            Col = 0
             Try
                 Dim TempEndRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                 Dim TempString As String = Nothing
 
                 For nn As Integer = 1 To TempEndRow
-                    ' An empty header cell makes Regex.Replace throw, which ends the search for
-                    ' this heading.
+                    ' An empty header cell is read as an empty string and the search goes on
+                    ' for this heading.
                     TempString = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, nn).Value
-                    TempString = System.Text.RegularExpressions.Regex.Replace(TempString, "[^A-Za-z0-9_]", "")
+                    TempString = System.Text.RegularExpressions.Regex.Replace(If(TempString, ""), "[^A-Za-z0-9_]", "")
                     If TempString = SearchCol Then
                         Col = nn
                         Exit For
@@ -68,6 +69,8 @@ Partial Public Class Frm_ValidateTemplate
             Catch ex As Exception
 
             End Try
+
+            If Col = 0 Then Continue For
 
             Globals.ThisAddIn.Application.Worksheets(SheetName).Select()
 
@@ -115,7 +118,7 @@ Partial Public Class Frm_ValidateTemplate
 
             Globals.ThisAddIn.Application.Worksheets(SheetName).Select()
             ' If no blank was found, ValueFilled stays 1. SpecialCells then finds no blanks and
-            ' throws, which skips the rest of this pass, including the heading replacements.
+            ' throws, which skips the fill for this heading; the heading replacements still run.
             Dim blanks As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(ValueFilled, Col), Globals.ThisAddIn.Application.Cells(EndRow, Col))
             blanks.Select()
             Try
@@ -128,6 +131,10 @@ Partial Public Class Frm_ValidateTemplate
                 ' constants.
                 blanks.Value = blanks.Value
                 Globals.ThisAddIn.Application.Selection.NumberFormat = RawColNumberFormat
+            Catch ex As Exception
+
+            End Try
+            Try
 
                 Globals.ThisAddIn.Application.Columns("A:A").Select()
                 ' Column A gets this date format whichever heading is being processed.
@@ -136,13 +143,14 @@ Partial Public Class Frm_ValidateTemplate
                 ' This is not switched back on in this method.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
-                ' xlPart replaces inside any cell on the sheet, not only the headings, so
+                ' xlPart replaces inside any heading cell in row 1, so
                 ' "Debit10" becomes "CC_Debit0".
-                Globals.ThisAddIn.Application.Cells.Replace("Category1", "Category", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
-                Globals.ThisAddIn.Application.Cells.Replace("CostCentre1", "CostCentre", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
+                Dim headRow As Excel.Range = CType(Globals.ThisAddIn.Application.Rows(1), Excel.Range)
+                headRow.Replace("Category1", "Category", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
+                headRow.Replace("CostCentre1", "CostCentre", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
 
-                Globals.ThisAddIn.Application.Cells.Replace("Debit1", "CC_Debit", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
-                Globals.ThisAddIn.Application.Cells.Replace("Credit1", "CC_Credit", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
+                headRow.Replace("Debit1", "CC_Debit", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
+                headRow.Replace("Credit1", "CC_Credit", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows, False, , False, False)
 
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
 
