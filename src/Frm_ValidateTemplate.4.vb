@@ -40,6 +40,7 @@ Partial Public Class Frm_ValidateTemplate
                 End Try
             Catch pex As Exception
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Error in Tally Connection: " & pex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -52,6 +53,8 @@ Partial Public Class Frm_ValidateTemplate
             ' as well.
             If response = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
             Try
@@ -173,10 +176,9 @@ Partial Public Class Frm_ValidateTemplate
                         Date_ = DateString.Substring(6, 2) & " " & getMonthName(DateString.Substring(4, 2)) & " " & DateString.Substring(0, 4)
                     End Try
                     Dim VoucherChilds As XmlNodeList = VchNode.SelectNodes("LEDGERENTRIES.LIST")
-                    ' A voucher without LEDGERENTRIES.LIST gets no row at all, even if it has
-                    ' ALLLEDGERENTRIES.LIST or inventory entries, because those loops sit inside
-                    ' this block.
-                    If VoucherChilds.Count <> 0 Then
+                    ' A voucher with no ledger, all-ledger or allocation entries gets no row at
+                    ' all, because those loops sit inside this block.
+                    If VoucherChilds.Count <> 0 OrElse VchNode.SelectNodes("ALLLEDGERENTRIES.LIST").Count <> 0 OrElse VchNode.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST").Count <> 0 Then
                         ' The first row of a voucher also carries the narration in cell 12. Later
                         ' rows repeat date, type, number and party but not the narration.
                         DGV_Display2_.Rows.Add()
@@ -452,6 +454,7 @@ Partial Public Class Frm_ValidateTemplate
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
