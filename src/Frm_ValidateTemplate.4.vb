@@ -163,7 +163,7 @@ Partial Public Class Frm_ValidateTemplate
                         ' A DATE such as "20240401" is read as year, month and day. The result is
                         ' day, the month name from getMonthName and year, for example "01",
                         ' getMonthName("04"), "2024".
-                        If DateString IsNot Nothing Or DateString <> "" Then
+                        If DateString IsNot Nothing AndAlso DateString <> "" Then
                             ' CDate only checks that the date is valid. Its result is overwritten
                             ' on the next line, and the catch builds the same text when CDate
                             ' fails.

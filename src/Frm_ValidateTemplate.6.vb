@@ -154,12 +154,11 @@ Partial Public Class Frm_ValidateTemplate
 
                     Try
 
-                        ' date1 starts as "", so this test is always true and Substring runs even
-                        ' when DATE was missing. A DATE shorter than 8 characters throws here and
-                        ' again in the catch below. That leaves the voucher loop through the outer
-                        ' handler, so no further vouchers are read and the sheet ends up as "No
-                        ' Records Found".
-                        If date1 IsNot Nothing Or date1 <> "" Then
+                        ' date1 starts as "", so a voucher whose DATE was missing skips this. A DATE
+                        ' shorter than 8 characters throws here and again in the catch below. That
+                        ' leaves the voucher loop through the outer handler, so no further vouchers
+                        ' are read and the sheet ends up as "No Records Found".
+                        If date1 IsNot Nothing AndAlso date1 <> "" Then
 
                             ' DATE is read as yyyymmdd, so "20240315" gives day "15", month "03"
                             ' and year "2024". The CDate result is replaced on the next line.
