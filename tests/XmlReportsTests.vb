@@ -332,4 +332,54 @@ Public Class XmlReportsTests
             Accounting.StandIn("reset")
         End Try
     End Sub
+    ''' <summary>Sales › Vouchers, Month-wise, User Location with the folder dialog cancelled: no save to an unchosen folder is tried, and the month's sheet stays in the workbook.</summary>
+    <Fact>
+    Public Sub SalesVouchersMonthWiseWithTheFolderDialogCancelledKeepsTheMonthsSheet()
+        Dim book As Object = Nothing
+        Dim before As List(Of String) = Nothing
+        Dim failure As Exception = Nothing
+        Using dialogs = host.Answering()
+            host.Run(
+                Sub()
+                    book = host.Excel.ActiveWorkbook
+                    before = host.SheetNames()
+                    Jobs.Run(Of T_CAAT.Frm_SalesReg_Basic)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Sales_Reg_Vouchers.Execute(),
+                        Sub(f)
+                            f.TabControl1.SelectedTab = f.MonthWise
+                            Jobs.Run(Of T_CAAT.Frm_VouchersMonthly)(
+                                Sub()
+                                    Try
+                                        f.cmdOK.PerformClick()
+                                    Catch ex As Exception
+                                        failure = ex
+                                    End Try
+                                End Sub,
+                                Sub(m)
+                                    m.Chk_April.Checked = True
+                                    m.Rb_UserLocation.Checked = True
+                                    ' The folder dialog is a form of its own: cancel it as a user does.
+                                    Dim cancel As New Timer With {.Interval = 200}
+                                    AddHandler cancel.Tick,
+                                        Sub()
+                                            For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm").ToList()
+                                                d.DialogResult = DialogResult.Cancel
+                                                d.Close()
+                                            Next
+                                        End Sub
+                                    cancel.Start()
+                                    m.cmdOK.PerformClick()
+                                    cancel.Dispose()
+                                End Sub)
+                        End Sub)
+                End Sub)
+        End Using
+        Assert.Null(failure)
+        Dim names As New List(Of String)
+        host.Run(Sub()
+                     For Each ws In book.Worksheets
+                         names.Add(ws.Name)
+                     Next
+                 End Sub)
+        Assert.Single(names.Except(before))
+    End Sub
 End Class
