@@ -126,10 +126,10 @@ Partial Public Class Frm_VerifyBalance
                                 ' envelope, so with gIntvar = 2 the third name gets the third
                                 ' balance and every other balance block is skipped.
                                 If gIntvar = gIntCountin Then
-                                    Dim vStrOpBal As String = Nothing
-                                    Dim vStrDebit As String = Nothing
-                                    Dim vStrCredit As String = Nothing
-                                    Dim vStrClBal As String = Nothing
+                                    Dim vStrOpBal As String = ""
+                                    Dim vStrDebit As String = ""
+                                    Dim vStrCredit As String = ""
+                                    Dim vStrClBal As String = ""
 
 
                                     Try
@@ -159,10 +159,9 @@ Partial Public Class Frm_VerifyBalance
                                     Dgv_Display.Rows.Add()
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = gStrName1
                                     ' The sign picks the column: "-1500.00" goes to cell 1 as
-                                    ' "1500.00", while "1500.00" goes to cell 2. A missing opening
-                                    ' balance leaves vStrOpBal as Nothing, so this throws, and the
-                                    ' Try around the scan ends this account with only its name in
-                                    ' the row.
+                                    ' "1500.00", while "1500.00" goes to cell 2. A missing balance
+                                    ' element leaves its cell blank; the other figures are still
+                                    ' written.
                                     If vStrOpBal.Contains("-") Then
                                         Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(1).Value = vStrOpBal.Replace("-", "")
                                     Else

@@ -89,7 +89,7 @@ Partial Public Class Frm_VerifyBalance
                             Dim nodesBalance As XmlNodeList = node.SelectNodes("TNETSABAL")
                             For Each nodeBalance As XmlNode In nodesBalance
                                 If index = elementIndex Then
-                                    Dim tb_Op_bal As String = Nothing, tb_dr_bal As String = Nothing, tb_cr_bal As String = Nothing, tb_Cl_bal As String = Nothing
+                                    Dim tb_Op_bal As String = "", tb_dr_bal As String = "", tb_cr_bal As String = "", tb_Cl_bal As String = ""
                                     Try
                                         tb_Op_bal = nodeBalance.SelectSingleNode("TNETSAOPBAL").InnerText
                                     Catch ex As Exception
@@ -107,10 +107,8 @@ Partial Public Class Frm_VerifyBalance
                                     Catch ex As Exception
                                     End Try
                                     GFName = Nothing : GFName = "Verification_Balance_Custom"
-                                    ' The row is added before any balance is read. If a balance
-                                    ' element is missing, its string stays Nothing and the next
-                                    ' Contains or Replace throws. The catch below then leaves this
-                                    ' row with only the cells filled so far.
+                                    ' If a balance element is missing, its string stays empty and
+                                    ' its cell blank; the other figures are still written.
                                     Dgv_Display.Rows.Add()
                                     Dgv_Display.Rows(Dgv_Display.RowCount - 1).Cells(0).Value = OpBal
                                     ' The sign picks the column. "-1500.00" is written as 1500.00

@@ -130,13 +130,12 @@ Partial Public Class Frm_VerifyBalance
                                 If NewCounter = TNETSABALCounter Then
                                     ' These are reset so a missing element cannot carry the
                                     ' previous account's value forward. A missing element leaves
-                                    ' its variable Nothing. The Contains or Replace call below
-                                    ' then throws, and the catch after this loop ends the loop.
-                                    ' The row already added keeps only the account name.
-                                    OpBal = Nothing
-                                    Debit = Nothing
-                                    Credit = Nothing
-                                    ClBal = Nothing
+                                    ' its variable empty and its cell blank; the other figures
+                                    ' are still written.
+                                    OpBal = ""
+                                    Debit = ""
+                                    Credit = ""
+                                    ClBal = ""
                                     Try
                                         OpBal = xnode.SelectSingleNode("TNETSAOPBAL").InnerText
                                     Catch ex As Exception
