@@ -55,6 +55,9 @@ Partial Public Class Frm_importIntegratedMasters
 
                 End If
             Catch ex As Exception
+                EndPrb()
+                System.Windows.Forms.MessageBox.Show("Blank rows could not be removed from sheet " & ShtName & ": " & ex.Message)
+                Exit Sub
             End Try
 
             ' If exitsub is True after validation, the whole method returns. Any remaining checked

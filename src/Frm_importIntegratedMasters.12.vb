@@ -41,8 +41,8 @@ Partial Public Class Frm_importIntegratedMasters
 
                 '''''''''''---code to Delete Blank record lines 
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ShtName).Select()
-                ' Any error while deleting blank rows is swallowed, and validation still runs on
-                ' the sheet as it stands.
+                ' Any error while deleting blank rows is reported and stops the import before
+                ' validation.
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
                     Dim rng As Excel.Range = Globals.ThisAddIn.Application.Selection
@@ -78,6 +78,9 @@ Partial Public Class Frm_importIntegratedMasters
                     End If
 
                 Catch ex As Exception
+                    GlobalVariable1.EndPrb()
+                    System.Windows.Forms.MessageBox.Show("Blank rows could not be removed from sheet " & GlobalVariable1.ShtName & ": " & ex.Message)
+                    Exit Sub
                 End Try
                 '''''''''''---code to Delete Blank record lines ends ***"
 

@@ -52,6 +52,9 @@ Partial Public Class Frm_importIntegratedMasters
                         GlobalVariable1.EndPrb()
                     End If
                 Catch ex As Exception
+                    GlobalVariable1.EndPrb()
+                    System.Windows.Forms.MessageBox.Show("Blank rows could not be removed from sheet " & GlobalVariable1.ShtName & ": " & ex.Message)
+                    Exit Sub
                 End Try
 
                 ValidateMandatoryField()
