@@ -104,6 +104,33 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub AlterParentsToAGroupTheCompanyLacksIsNotReportedAsAltered()
+        Try
+            Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Jobs.Run(Of T_CAAT.Frm_SelectIntegrated)(AddressOf host.Ribbon.Mnu_TCAAT_MastersTemplate.PerformClick,
+                            Sub(f)
+                                f.Rb_ParentsOfLedgers.Checked = True
+                                f.rb_SampleData.Checked = True
+                                f.btn_OpenTemplates.PerformClick()
+                            End Sub)
+                        host.Excel.ActiveWorkbook.Worksheets("Ledgers").Range("B2").Value = "Direct Incomez"
+                        Jobs.Click(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_ImportMasters,
+                            Sub(f)
+                                f.Rb_AlterParentsOfLedgers.Checked = True
+                                f.btn_Ok.PerformClick()
+                            End Sub)
+                    End Sub)
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Please check tally.imp file for details"))
+                Assert.DoesNotContain(answers.Texts, Function(t) t.Contains("altered successfully"))
+            End Using
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VouchersInventoriesCostCentresSampleDataImportsItsSale()
         Dim stock = Function() CDec(Accounting.Query("Select $_ClosingBalance from StockItem Where $Name = 'USB Cable'").Rows(0)(0))
         Dim centres = Function() CDec(Accounting.Query("Select $_ClosingBalance from CostCategory Where $Name = 'Primary Cost Category'").Rows(0)(0))
