@@ -505,7 +505,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                 Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & EndRow & "").Select()
 
                 ' Deleting whole rows while an AutoFilter is on removes only the visible rows.
                 ' With the #N/A rows shown, the delete drops the names not found, so _Altered
@@ -624,7 +624,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                     Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & EndRow & "").Select()
 
                     ' Here the filter shows the rows that matched, so deleting the visible rows
                     ' leaves only #N/A rows. _Copy keeps the names still to be created.
@@ -734,7 +734,7 @@ Partial Public Class Frm_importIntegratedMasters
 
                     Globals.ThisAddIn.Application.ActiveSheet.Rows("2:2").Select()
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
+                    Globals.ThisAddIn.Application.ActiveSheet.Rows("2:" & EndRow & "").Select()
 
                     Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$" & EndColumn & "$" & EndRow & "").AutoFilter(Field:=3, Criteria1:="<>#N/A", Operator:=XlAutoFilterOperator.xlAnd)
 
