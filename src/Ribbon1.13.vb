@@ -128,6 +128,7 @@ Partial Public Class Ribbon1
                         EndProgressBar()
 
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
 
@@ -150,6 +151,8 @@ Partial Public Class Ribbon1
                         HttpReplace()
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        If Const_Conn_MS_Access_97_2003 IsNot Nothing Then Const_Conn_MS_Access_97_2003.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
