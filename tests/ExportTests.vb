@@ -267,4 +267,22 @@ Public Class ExportTests
                 Assert.Equal("31", closing("Mobile Phones"))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub InventoryBalancesLabelsTheClosingBalanceColumn()
+        Dim closing = CDec(Accounting.Query("Select $_ClosingBalance from StockItem Where $Name = 'LED TV 32 inch'").Rows(0)(0))
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub() before = host.SheetNames())
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_InventoryBalances.PerformClick())
+        End Using
+        host.Run(
+            Sub()
+                Dim name = host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_Inventory_Balances"))
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets(name)
+                Dim col = Enumerable.Range(1, ws.UsedRange.Columns.Count).Single(Function(c) CStr(ws.Cells(1, c).Value).Replace(" ", "") = "ClosingBalance")
+                Dim row = Enumerable.Range(2, ws.UsedRange.Rows.Count - 1).Single(Function(r) CStr(ws.Cells(r, 1).Value) = "LED TV 32 inch")
+                Assert.Equal(closing, CDec(ws.Cells(row, col).Value))
+            End Sub)
+    End Sub
 End Class
