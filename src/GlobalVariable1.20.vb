@@ -240,6 +240,7 @@ Partial Public Class GlobalVariable1
                 While rder.Read()
                     st = rder(0)
                 End While
+                rder.Close()
                 gReFirstFld = st
 
             Catch ex As Exception
@@ -280,6 +281,8 @@ Partial Public Class GlobalVariable1
                 End Try
 
                 Exit Sub
+            Finally
+                con.Dispose()
             End Try
         Catch ex As Exception
             HttpReplace()
