@@ -252,6 +252,10 @@ Partial Public Class GlobalVariable1
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
+                If con.State = ConnectionState.Open Then
+                    MessageBox.Show("Please Select atleast one Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
 
                 Try
                     Dim x As Integer
