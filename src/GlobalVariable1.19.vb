@@ -166,9 +166,9 @@ Partial Public Class GlobalVariable1
         Try
         Dim todaysdate As Date = DateTime.Now.Date
         str = Nothing
-        ' Performed_Date is written as a MM/dd/yyyy text literal rather than a parameter. The
-        ' select below rebuilds the same text through cdate to find this row again.
-        str = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,'" & todaysdate.ToString("MM/dd/yyyy") & "',?,?,?,1,?,?)"
+        ' Performed_Date is written as a #MM/dd/yyyy# date literal rather than a parameter. The
+        ' select below rebuilds the same literal to find this row again.
+        str = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#,?,?,?,1,?,?)"
         Using comm As New OleDbCommand(str)
             Using da As New OleDbDataAdapter
                 comm.Connection = cn_1
@@ -187,7 +187,7 @@ Partial Public Class GlobalVariable1
         ' Temp_ID is taken as the highest Temp_ID carrying today's Performed_Date, so it picks up
         ' the row inserted just above. The date string here must be built exactly as in that
         ' insert, or the rows will not match.
-        str = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = cdate('" & todaysdate.ToString("MM/dd/yyyy") & "')  "
+        str = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#  "
         Dim cmd As OleDbCommand
         cmd = New OleDbCommand(str)
         Dim objreader As OleDbDataReader = Nothing
