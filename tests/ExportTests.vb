@@ -17,6 +17,35 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub IndexSheetKeepsAHiddenSheetHiddenAndRenamesTheSheetsAfterIt()
+        Dim names As List(Of String) = Nothing
+        Dim hidden As Object = Nothing
+        Dim listed As Object = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Add()
+                    wb.ActiveSheet.Name = "Notes"
+                    Dim old = wb.Worksheets.Add(After:=wb.Worksheets("Notes"))
+                    old.Name = "Old Data"
+                    wb.Worksheets.Add(After:=old).Name = "Sales Q1"
+                    old.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetHidden
+                    host.Ribbon.Mnu_TCAAT_IndexSheet.PerformClick()
+                    names = host.SheetNames()
+                    hidden = wb.Worksheets("OldData").Visible
+                    Dim index = wb.Worksheets(1)
+                    For r As Integer = 2 To 4
+                        If CStr(index.Cells(r, 1).Value) = "OldData" Then listed = index.Cells(r, 2).Value
+                    Next
+                    wb.Close(False)
+                End Sub)
+        End Using
+        Assert.Contains("SalesQ1", names)
+        Assert.Equal(Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetHidden, hidden)
+        Assert.Equal("Hidden Sheet", listed)
+    End Sub
+
+    <Fact>
     Public Sub OpenTallySaysTheCompanyIsAlreadyOpen()
         Using answers = host.Answering()
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_Open_Tally.PerformClick())
