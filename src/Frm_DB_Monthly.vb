@@ -687,9 +687,10 @@ Public Class Frm_DB_Monthly
             dt = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
             dt1 = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.tabname, Nothing})
             Dim PriTblColumnCount As Integer = dt1.Rows.Count
+            For j = 0 To dt.Rows.Count - 1
+                If dt.Rows(j)("TABLE_NAME").ToString = GlobalVariable1.tabname Then i = j
+            Next
             For j = 0 To dt1.Rows.Count - 1
-                ' i is never assigned in this method, so this test always reads the first row of
-                ' the tables schema. Either every column below is classified or none is.
                 If dt.Rows(i)("TABLE_TYPE").ToString = "TABLE" Then
                     Dim Dt1Value = dt1.Rows(j)("DATA_TYPE")
 

@@ -341,6 +341,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             _ColSchema = _Connection.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
             Dim i As Integer
             Dim count As Integer = _ColSchema.Rows.Count
+            For q As Integer = 0 To _Schema.Rows.Count - 1
+                If _Schema.Rows(q)("TABLE_NAME").ToString = tabname Then i = q
+            Next
             For q As Integer = 0 To _ColSchema.Rows.Count - 1
 
                 If _Schema.Rows(i)("TABLE_TYPE").ToString = "TABLE" Then

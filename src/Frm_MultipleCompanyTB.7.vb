@@ -73,6 +73,9 @@ Partial Public Class Frm_MultipleCompanyTB
             Dim x, i As Integer
             i = ColDataTable.Rows.Count
 
+            For x = 0 To objDataTable.Rows.Count - 1
+                If objDataTable.Rows(x)("TABLE_NAME").ToString = tabname Then k = x
+            Next
             For x = 0 To ColDataTable.Rows.Count - 1
                 If objDataTable.Rows(k)("TABLE_TYPE").ToString = "TABLE" Then
                     Dim FetchId1 As Object = ColDataTable.Rows(x)("DATA_TYPE")

@@ -323,6 +323,10 @@ Partial Public Class GlobalVariable1
 
             Table1 = DB_con.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New [Object]() {Nothing, Nothing, tabname})
 
+            For n As Integer = 0 To Table.Rows.Count - 1
+                If Table.Rows(n)("TABLE_NAME").ToString() = tabname Then Fcnt = n
+            Next
+
             For n As Integer = 0 To Table1.Rows.Count - 1
                 If Table.Rows(Fcnt)("TABLE_TYPE").ToString() = "TABLE" Then
                     ' DATA_TYPE holds OLE DB DBTYPE codes. 131 (numeric) appears in two cases, but

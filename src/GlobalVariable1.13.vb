@@ -74,14 +74,15 @@ Partial Public Class GlobalVariable1
         Dim count As Integer
 
         Dbtables1 = Connection.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname, Nothing})
+        For p = 0 To Dbtables.Rows.Count - 1
+            If Dbtables.Rows(p)("TABLE_NAME").ToString() = tabname Then table = p
+        Next p
         For p = 0 To Dbtables1.Rows.Count - 1
             Dim f As Boolean
             Dim g As Boolean
             Dim h As Boolean
             Dim i As Boolean
             Dim DataType As Object
-            ' table is never assigned, so it stays 0. Every column is therefore gated on the
-            ' TABLE_TYPE of the first row of the tables schema, not on the active sheet's row.
             If Dbtables.Rows(table)("TABLE_TYPE").ToString = "TABLE" Then
                 DataType = Dbtables1.Rows(p).Item("DATA_TYPE")
 

@@ -163,8 +163,9 @@ Partial Public Class GlobalVariable1
 
                 'load columns in sheet to Dt_Cols
                 dtColumnList = ObjCon.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, tabname})
-                ' Sheetindex is never assigned and stays 0, so every column is tested against the
-                ' TABLE_TYPE of the first schema row.
+                For i = 0 To dtDatasets.Rows.Count - 1
+                    If dtDatasets.Rows(i)("TABLE_NAME").ToString() = tabname Then Sheetindex = i
+                Next
                 For J = 0 To dtColumnList.Rows.Count - 1
                     'availablesheets to store only sheets which has Header and not regular tables
                     If dtDatasets.Rows(Sheetindex)("TABLE_TYPE").ToString() = "TABLE" Then
