@@ -192,8 +192,10 @@ Partial Public Class GlobalVariable1
                 Dim FileParts() As String = IO.Path.GetFileName(s).Split(".")
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
-                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(IO.Path.Combine(IO.Path.GetDirectoryName(s), FileParts(0) + "_Copy.XLSX"))
-                Globals.ThisAddIn.Application.ActiveWorkbook().Save()
+                Dim CopyPath As String = IO.Path.Combine(IO.Path.GetDirectoryName(s), FileParts(0) + "_Copy.XLSX")
+                Globals.ThisAddIn.Application.ActiveWorkbook.SaveCopyAs(CopyPath)
+                If Not Globals.ThisAddIn.Application.ActiveWorkbook.ReadOnly Then Globals.ThisAddIn.Application.ActiveWorkbook().Save()
+                Globals.ThisAddIn.Application.Workbooks.Open(CopyPath)
                 GoTo CheckFields
             Else
                 ' Cancel skips the row count and the field probes. With gCFAllFields left empty,
