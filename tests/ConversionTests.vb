@@ -529,6 +529,27 @@ Public Class ConversionTests
         Assert.True(alerts)
     End Sub
 
+    <Fact>
+    Public Sub ServicesSaysTheSheetNameWasNotCleanedWhenTheCleanNameIsTaken()
+        Dim texts As List(Of String)
+        Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes, DialogResult.OK, DialogResult.No)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Party", "Debit", "Credit"}, {New Date(2023, 4, 5), "Rent", 500, 0})
+                    Dim wb = host.Excel.ActiveWorkbook
+                    wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count)).Name = "Data1"
+                    wb.Worksheets("Data").Activate()
+                    wb.ActiveSheet.Name = "Data-1"
+                    wb.Save()
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(Sub(f) f.Close())
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+            texts = answers.Texts.ToList()
+        End Using
+        Assert.Contains(texts, Function(t) t.Contains("could not be removed"))
+        Assert.DoesNotContain(texts, Function(t) t.Contains("Special character removed"))
+    End Sub
+
     Private Shared ReadOnly JvHeader As Object() = {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value"}
 
     ''' <summary>A user's JV sheet "Data" and, after it, sheets of these names whose rows start at the given row.</summary>
