@@ -26,12 +26,10 @@ Partial Public Class GlobalVariable1
                 cn.Open()
                 Try
                     ' The recordset opens its own connection from strCon rather than using cn, so
-                    ' closing cn below does not close it. A failing query is swallowed here and
-                    ' the caller gets a recordset that never opened, so check its State before
-                    ' reading.
+                    ' closing cn below does not close it.
                     rs.Open(strSQL, strCon, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
                 Catch ex As Exception
-                    ' do nothing
+                    MessageBox.Show(PRISAREX_Err_Msg, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Catch ex As Exception
                 MessageBox.Show(PRISAREX_Err_Msg, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
