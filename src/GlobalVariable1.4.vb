@@ -55,9 +55,8 @@ Partial Public Class GlobalVariable1
         Dim ncols, rcount, cnt As Integer
         Dim rowcount As Object
 
-        ' The used-range row count is taken as the last filled row, e.g. 10 rows means new data
-        ' starts at row 11.
-        rowcount = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count
+        ' This is the last used row, e.g. 10 means new data starts at row 11.
+        rowcount = Globals.ThisAddIn.Application.ActiveSheet.usedrange.row + Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count - 1
         ncols = recordset.Fields.Count
         rcount = recordset.recordcount
 
