@@ -66,7 +66,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
         Globals.ThisAddIn.Application.Selection.Replace(What:="#N/A", Replacement:="", LookAt:=XlLookAt.xlPart, SearchOrder _
            :=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, _
            ReplaceFormat:=False)
-        Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="", LookAt:=XlLookAt.xlPart, SearchOrder _
+        Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="", LookAt:=XlLookAt.xlWhole, SearchOrder _
             :=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, _
             ReplaceFormat:=False)
 
