@@ -237,7 +237,7 @@ Partial Public Class Frm_MultipleCompanyTB
                                 ' "-" goes to index 1 with the sign removed; any other value goes
                                 ' to index 2. For example, "-1500.00" is written to index 1 as
                                 ' "1500.00".
-                                If stropbla.Contains("-") Then
+                                If stropbla IsNot Nothing AndAlso stropbla.Contains("-") Then
                                     Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(1).Value = stropbla.Replace("-", "")
                                 Else
                                     Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(2).Value = stropbla

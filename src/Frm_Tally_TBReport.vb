@@ -384,11 +384,11 @@ Public Class Frm_Tally_TBReport
                                             ' A "-" in the opening amount marks it as a debit.
                                             ' "-1500.00" goes to Op Bal Debit as "1500.00", while
                                             ' "1500.00" goes to Op Bal Credit unchanged. If
-                                            ' OpDebit or ClDebit is Nothing, the call on it
+                                            ' ClDebit is Nothing, the call on it
                                             ' throws. The Try above catches it, the row keeps only
                                             ' the cells filled so far, and the remaining infos for
                                             ' this name are skipped.
-                                            If OpDebit.Contains("-") Then
+                                            If OpDebit IsNot Nothing AndAlso OpDebit.Contains("-") Then
                                                 Me.Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(1).Value = OpDebit.Replace("-", "")
                                             Else
                                                 Me.Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(2).Value = OpDebit
@@ -959,9 +959,8 @@ Public Class Frm_Tally_TBReport
 
                                             ' A "-" marks the opening amount as a debit; the sign
                                             ' is dropped and the value goes to Op Bal Debit,
-                                            ' otherwise it goes to Op Bal Credit. A missing amount
-                                            ' throws into the Try above and leaves a partial row.
-                                            If OpDebit.Contains("-") Then
+                                            ' otherwise it goes to Op Bal Credit.
+                                            If OpDebit IsNot Nothing AndAlso OpDebit.Contains("-") Then
                                                 Me.Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(1).Value = OpDebit.Replace("-", "")
                                             Else
                                                 Me.Dgv_TrailBalance.Rows(Dgv_TrailBalance.RowCount - 1).Cells(2).Value = OpDebit
