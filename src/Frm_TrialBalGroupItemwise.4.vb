@@ -323,9 +323,10 @@ Partial Public Class Frm_TrialBalGroupItemwise
                     ' name that failed to read in the loop above shifts every later name by one
                     ' row.
                     For Each AccName_1 As XmlNode In AccNames
-                        ' The amount variables are declared outside this loop and never reset, so
-                        ' a node missing from one entry leaves the previous entry's value in
-                        ' place. Which nodes are read depends on the same checkboxes that set
+                        strOpAmt = Nothing : strNettAmt = Nothing : strClAmt = Nothing : OpDrAmt = Nothing
+                        OpCrAmt = Nothing : ClDrAmt = Nothing : ClCrAmt = Nothing
+                        ' A node missing from one entry leaves its variable Nothing for that
+                        ' entry. Which nodes are read depends on the same checkboxes that set
                         ' DSPShowTrans and DSPShowNett in the request.
                         If Chk_ShowTrans.Checked = True And Chk_ShowNetTrans.Checked = True Then
                             Try
