@@ -46,6 +46,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try
@@ -68,6 +69,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try

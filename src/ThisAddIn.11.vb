@@ -69,6 +69,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
@@ -88,6 +89,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try

@@ -55,6 +55,7 @@ Partial Public NotInheritable Class ThisAddIn
                     HttpReplace()
                     EndProgressBar()
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -81,6 +82,7 @@ Partial Public NotInheritable Class ThisAddIn
                     HttpReplace()
                     EndProgressBar()
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -253,6 +255,7 @@ Partial Public NotInheritable Class ThisAddIn
                     ' If this fails, the balances sheet already created stays in the workbook.
                     EndProgressBar()
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -272,6 +275,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Catch ex As Exception
                     EndProgressBar()
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try

@@ -53,6 +53,7 @@ Partial Public Class ThisAddIn
                             GlobalVariable1.HttpReplace()
                             GlobalVariable1.EndProgressBar()
                             Me.Application.ScreenUpdating = True
+                            Me.Application.DisplayAlerts = True
                             MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                             Exit Sub
                         End Try
@@ -80,6 +81,7 @@ Partial Public Class ThisAddIn
                             GlobalVariable1.HttpReplace()
                             GlobalVariable1.EndProgressBar()
                             Me.Application.ScreenUpdating = True
+                            Me.Application.DisplayAlerts = True
                             MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                             Exit Sub
                         End Try

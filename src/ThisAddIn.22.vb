@@ -94,6 +94,7 @@ Partial Public NotInheritable Class ThisAddIn
                     GlobalVariable1.EndProgressBar()
 
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -120,6 +121,7 @@ Partial Public NotInheritable Class ThisAddIn
                     GlobalVariable1.EndProgressBar()
 
                     Application.ScreenUpdating = True
+                    Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try

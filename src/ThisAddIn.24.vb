@@ -81,6 +81,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
 
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
@@ -108,6 +109,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
 
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try

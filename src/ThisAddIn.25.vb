@@ -53,6 +53,7 @@ Partial Public NotInheritable Class ThisAddIn
                         Catch ex As Exception
                             EndProgressBar()
                             Me.Application.ScreenUpdating = True
+                            Me.Application.DisplayAlerts = True
                             MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End Try
@@ -63,6 +64,7 @@ Partial Public NotInheritable Class ThisAddIn
                         Catch ex As Exception
                             EndProgressBar()
                             Me.Application.ScreenUpdating = True
+                            Me.Application.DisplayAlerts = True
                             MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         End Try
@@ -85,6 +87,7 @@ Partial Public NotInheritable Class ThisAddIn
                     Catch ex As Exception
                         EndProgressBar()
                         Me.Application.ScreenUpdating = True
+                        Me.Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
 

@@ -44,6 +44,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try
@@ -64,6 +65,7 @@ Partial Public NotInheritable Class ThisAddIn
                         HttpReplace()
                         EndProgressBar()
                         Application.ScreenUpdating = True
+                        Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try
