@@ -70,6 +70,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
+                        If Db IsNot Nothing Then Db.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try

@@ -83,6 +83,7 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                     Application.ScreenUpdating = True
                     Application.DisplayAlerts = True
+                    If cn IsNot Nothing Then cn.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -276,6 +277,7 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                     Application.ScreenUpdating = True
                     Application.DisplayAlerts = True
+                    If cn IsNot Nothing Then cn.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try

@@ -89,6 +89,7 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                     Application.ScreenUpdating = True
                     Application.DisplayAlerts = True
+                    If conODBC IsNot Nothing Then conODBC.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try

@@ -82,6 +82,7 @@ Partial Public Class ThisAddIn
                             GlobalVariable1.EndProgressBar()
                             Me.Application.ScreenUpdating = True
                             Me.Application.DisplayAlerts = True
+                            If cn IsNot Nothing Then cn.Close()
                             MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                             Exit Sub
                         End Try

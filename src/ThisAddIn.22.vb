@@ -122,6 +122,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                     Application.ScreenUpdating = True
                     Application.DisplayAlerts = True
+                    If ConnectionCCat IsNot Nothing Then ConnectionCCat.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try

@@ -110,6 +110,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                         Application.ScreenUpdating = True
                         Application.DisplayAlerts = True
+                        If cNtObject IsNot Nothing Then cNtObject.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try

@@ -88,6 +88,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
                         Me.Application.ScreenUpdating = True
                         Me.Application.DisplayAlerts = True
+                        If connn IsNot Nothing Then connn.Close()
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
 

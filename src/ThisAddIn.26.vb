@@ -110,6 +110,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
+                        If conn IsNot Nothing Then conn.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try

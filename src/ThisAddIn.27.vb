@@ -66,6 +66,7 @@ Partial Public NotInheritable Class ThisAddIn
                         EndProgressBar()
                         Application.ScreenUpdating = True
                         Application.DisplayAlerts = True
+                        If Conn IsNot Nothing Then Conn.Close()
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Return
                     End Try

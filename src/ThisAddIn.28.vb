@@ -82,6 +82,7 @@ Partial Public NotInheritable Class ThisAddIn
                         Call EndProgressBar()
                         Application.ScreenUpdating = True
                         Application.DisplayAlerts = True
+                        If xmlPTVAL IsNot Nothing Then xmlPTVAL.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
