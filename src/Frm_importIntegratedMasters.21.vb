@@ -60,24 +60,24 @@ Partial Public Class Frm_importIntegratedMasters
             ' Sheets.Add makes the new sheet active, and everything below works through
             ' ActiveSheet.
             Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-            Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItems2Delete"
-            Catch ex As Exception
-                ' Renaming fails if the name is already taken, so a millisecond suffix (0 to 999)
-                ' is added instead.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItems2Delete_" & Now.Millisecond
-            End Try
-            ' The actual name is kept for the MATCH formula and for switching back to this sheet
-            ' later.
-            DupShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
-            Try
-                GlobalVariable1.Delimiters()
-            Catch ex As Exception
-            End Try
-            xlQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=dataRset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            GlobalVariable1.cDs = New DataSet()
-            xlQt.Refresh()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItems2Delete"
+                Catch ex As Exception
+                    ' Renaming fails if the name is already taken, so a millisecond suffix (0 to 999)
+                    ' is added instead.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "StockItems2Delete_" & Now.Millisecond
+                End Try
+                ' The actual name is kept for the MATCH formula and for switching back to this sheet
+                ' later.
+                DupShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Try
+                    GlobalVariable1.Delimiters()
+                Catch ex As Exception
+                End Try
+                xlQt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=dataRset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                GlobalVariable1.cDs = New DataSet()
+                xlQt.Refresh()
             Catch
                 Try
                     dataRset.Close()

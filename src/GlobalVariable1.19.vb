@@ -164,71 +164,71 @@ Partial Public Class GlobalVariable1
         ' reaches the caller.
         cn_1.Open()
         Try
-        Dim todaysdate As Date = DateTime.Now.Date
-        str = Nothing
-        ' Performed_Date is written as a #MM/dd/yyyy# date literal rather than a parameter. The
-        ' select below rebuilds the same literal to find this row again.
-        str = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#,?,?,?,1,?,?)"
-        Using comm As New OleDbCommand(str)
-            Using da As New OleDbDataAdapter
-                comm.Connection = cn_1
-                comm.Parameters.AddWithValue("?", If(GFName, ""))
-                comm.Parameters.AddWithValue("?", If(TemplateType, ""))
-                comm.Parameters.AddWithValue("?", If(Template_Heading, ""))
-                comm.Parameters.AddWithValue("?", FileInfo)
-                comm.Parameters.AddWithValue("?", Enterpriseinfo)
-                comm.Parameters.AddWithValue("?", IndexSheet)
-                comm.Parameters.AddWithValue("?", If(ResultWorkBookPath, ""))
-                comm.Parameters.AddWithValue("?", ResultWorkbookOpenStatus)
-                comm.ExecuteNonQuery()
+            Dim todaysdate As Date = DateTime.Now.Date
+            str = Nothing
+            ' Performed_Date is written as a #MM/dd/yyyy# date literal rather than a parameter. The
+            ' select below rebuilds the same literal to find this row again.
+            str = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#,?,?,?,1,?,?)"
+            Using comm As New OleDbCommand(str)
+                Using da As New OleDbDataAdapter
+                    comm.Connection = cn_1
+                    comm.Parameters.AddWithValue("?", If(GFName, ""))
+                    comm.Parameters.AddWithValue("?", If(TemplateType, ""))
+                    comm.Parameters.AddWithValue("?", If(Template_Heading, ""))
+                    comm.Parameters.AddWithValue("?", FileInfo)
+                    comm.Parameters.AddWithValue("?", Enterpriseinfo)
+                    comm.Parameters.AddWithValue("?", IndexSheet)
+                    comm.Parameters.AddWithValue("?", If(ResultWorkBookPath, ""))
+                    comm.Parameters.AddWithValue("?", ResultWorkbookOpenStatus)
+                    comm.ExecuteNonQuery()
+                End Using
             End Using
-        End Using
-        str = Nothing
-        ' Temp_ID is taken as the highest Temp_ID carrying today's Performed_Date, so it picks up
-        ' the row inserted just above. The date string here must be built exactly as in that
-        ' insert, or the rows will not match.
-        str = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#  "
-        Dim cmd As OleDbCommand
-        cmd = New OleDbCommand(str)
-        Dim objreader As OleDbDataReader = Nothing
-        Try
-            cmd.Connection = cn_1
-            objreader = cmd.ExecuteReader
-            ' The max() query returns a single row, so Temp_ID ends up with that value.
-            Do While objreader.Read
-                Temp_ID = objreader(0)
-            Loop
-            objreader.Close()
-        Finally
-            If objreader IsNot Nothing Then objreader.Close()
-            If Not cmd Is Nothing Then
-                CType(cmd, IDisposable).Dispose()
-            End If
-        End Try
+            str = Nothing
+            ' Temp_ID is taken as the highest Temp_ID carrying today's Performed_Date, so it picks up
+            ' the row inserted just above. The date string here must be built exactly as in that
+            ' insert, or the rows will not match.
+            str = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & todaysdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#  "
+            Dim cmd As OleDbCommand
+            cmd = New OleDbCommand(str)
+            Dim objreader As OleDbDataReader = Nothing
+            Try
+                cmd.Connection = cn_1
+                objreader = cmd.ExecuteReader
+                ' The max() query returns a single row, so Temp_ID ends up with that value.
+                Do While objreader.Read
+                    Temp_ID = objreader(0)
+                Loop
+                objreader.Close()
+            Finally
+                If objreader IsNot Nothing Then objreader.Close()
+                If Not cmd Is Nothing Then
+                    CType(cmd, IDisposable).Dispose()
+                End If
+            End Try
 
 
-        str = Nothing
-        ' Temp_ID is concatenated into the SQL. It links this queued task to the template row
-        ' created above, so this insert must run after the max(Temp_ID) read.
-        str = "Insert into [TCAAT_MultiThread] ([Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber]) Values (?,?,?,?,?,?,?,?,Now(),?,?," & Temp_ID & ",?)"
+            str = Nothing
+            ' Temp_ID is concatenated into the SQL. It links this queued task to the template row
+            ' created above, so this insert must run after the max(Temp_ID) read.
+            str = "Insert into [TCAAT_MultiThread] ([Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber]) Values (?,?,?,?,?,?,?,?,Now(),?,?," & Temp_ID & ",?)"
 
-        Using comm As New OleDbCommand(str)
-            Using da As New OleDbDataAdapter
-                comm.Connection = cn_1
-                comm.Parameters.AddWithValue("?", If(GFName, ""))
-                comm.Parameters.AddWithValue("?", If(ALgReFirstFld, ""))
-                comm.Parameters.AddWithValue("?", If(ALgReSecFld, ""))
-                comm.Parameters.AddWithValue("?", If(gReintFld, ""))
-                comm.Parameters.AddWithValue("?", If(ALgRePeriodType, ""))
-                comm.Parameters.AddWithValue("?", If(gReGroupBy, ""))
-                comm.Parameters.AddWithValue("?", If(ALgReIncrVal, ""))
-                comm.Parameters.AddWithValue("?", If(ALgReCondtoDisp, ""))
-                comm.Parameters.AddWithValue("?", If(gReMaxVal, ""))
-                comm.Parameters.AddWithValue("?", If(gReMinVal, ""))
-                comm.Parameters.AddWithValue("?", If(TCAAT_CompanyNumber, ""))
-                comm.ExecuteNonQuery()
+            Using comm As New OleDbCommand(str)
+                Using da As New OleDbDataAdapter
+                    comm.Connection = cn_1
+                    comm.Parameters.AddWithValue("?", If(GFName, ""))
+                    comm.Parameters.AddWithValue("?", If(ALgReFirstFld, ""))
+                    comm.Parameters.AddWithValue("?", If(ALgReSecFld, ""))
+                    comm.Parameters.AddWithValue("?", If(gReintFld, ""))
+                    comm.Parameters.AddWithValue("?", If(ALgRePeriodType, ""))
+                    comm.Parameters.AddWithValue("?", If(gReGroupBy, ""))
+                    comm.Parameters.AddWithValue("?", If(ALgReIncrVal, ""))
+                    comm.Parameters.AddWithValue("?", If(ALgReCondtoDisp, ""))
+                    comm.Parameters.AddWithValue("?", If(gReMaxVal, ""))
+                    comm.Parameters.AddWithValue("?", If(gReMinVal, ""))
+                    comm.Parameters.AddWithValue("?", If(TCAAT_CompanyNumber, ""))
+                    comm.ExecuteNonQuery()
+                End Using
             End Using
-        End Using
         Finally
             cn_1.Close()
         End Try

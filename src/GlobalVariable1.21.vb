@@ -39,60 +39,60 @@ Partial Public Class GlobalVariable1
             Catch ex As Exception
             End Try
             Using oledb_cn As New OleDbConnection
-            oledb_cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
+                oledb_cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
 
-            oledb_cn.Open()
-            Dim myDate As Date
-            myDate = Date.Now.Date
-            Dim Acdr As OleDbDataReader
-            Sql = Nothing
-
-            Sql = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#," & FileInfo & "," & Enterpriseinfo & "," & IndexSheet & ",1,?," & ResultWorkbookOpenStatus & ")"
-
-            Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
-
-                Using AccDA As OleDbDataAdapter = New OleDbDataAdapter
-                    Acccmd.Connection = oledb_cn
-                    Acccmd.Parameters.AddWithValue("@TemplateName", If(TemplateName, ""))
-                    Acccmd.Parameters.AddWithValue("@TemplateType", If(TemplateType, ""))
-                    Acccmd.Parameters.AddWithValue("@TemplateHeading", If(Template_Heading, ""))
-                    Acccmd.Parameters.AddWithValue("@ResultWorkBookPath", If(ResultWorkBookPath, ""))
-                    Acccmd.ExecuteNonQuery()
-                End Using
-            End Using
-
-            ''Fetch Temp_ID
-
-            Sql = Nothing
-            Sql = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "# "
-
-            Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
-
-                Acccmd.Connection = oledb_cn
-                Acdr = Acccmd.ExecuteReader()
-                While Acdr.Read()
-                    Temp_ID = Acdr(0)
-                End While
-                Acdr.Close()
-            End Using
-
-            '''' Insert into table TCAAT_MultiThread
-            For Each row As DataRow In TCT_Insert_Template_Datatable.Rows
+                oledb_cn.Open()
+                Dim myDate As Date
+                myDate = Date.Now.Date
+                Dim Acdr As OleDbDataReader
                 Sql = Nothing
-                Sql = "Insert into [TCAAT_MultiThread] ([Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber]) Values (?,?,?,?,?,?,?,?,Now(),?,?," & Temp_ID & ",?)"
+
+                Sql = "Insert Into [TCT_Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status]) values (?,?,?,#" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "#," & FileInfo & "," & Enterpriseinfo & "," & IndexSheet & ",1,?," & ResultWorkbookOpenStatus & ")"
+
                 Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
 
                     Using AccDA As OleDbDataAdapter = New OleDbDataAdapter
                         Acccmd.Connection = oledb_cn
-                        For p = 0 To 9
-                            Acccmd.Parameters.AddWithValue("@p" & p, row.Item(p).ToString())
-                        Next
-                        Acccmd.Parameters.AddWithValue("@CompanyNumber", If(TCAAT_CompanyNumber, ""))
+                        Acccmd.Parameters.AddWithValue("@TemplateName", If(TemplateName, ""))
+                        Acccmd.Parameters.AddWithValue("@TemplateType", If(TemplateType, ""))
+                        Acccmd.Parameters.AddWithValue("@TemplateHeading", If(Template_Heading, ""))
+                        Acccmd.Parameters.AddWithValue("@ResultWorkBookPath", If(ResultWorkBookPath, ""))
                         Acccmd.ExecuteNonQuery()
                     End Using
                 End Using
-            Next
-            oledb_cn.Close()
+
+                ''Fetch Temp_ID
+
+                Sql = Nothing
+                Sql = "Select max(Temp_ID) from [TCT_Template_Creation] where  [Performed_Date] = #" & myDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & "# "
+
+                Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
+
+                    Acccmd.Connection = oledb_cn
+                    Acdr = Acccmd.ExecuteReader()
+                    While Acdr.Read()
+                        Temp_ID = Acdr(0)
+                    End While
+                    Acdr.Close()
+                End Using
+
+                '''' Insert into table TCAAT_MultiThread
+                For Each row As DataRow In TCT_Insert_Template_Datatable.Rows
+                    Sql = Nothing
+                    Sql = "Insert into [TCAAT_MultiThread] ([Function_Name],[CompanyName],[Query_SOAP_Req],[Cond],[CheckOptions],[MonthWise],[IncrVal],[VchType],[Task_Date],[StartDate],[EndDate],[TCT_Temp_ID],[CompanyNumber]) Values (?,?,?,?,?,?,?,?,Now(),?,?," & Temp_ID & ",?)"
+                    Using Acccmd As OleDbCommand = New OleDbCommand(Sql)
+
+                        Using AccDA As OleDbDataAdapter = New OleDbDataAdapter
+                            Acccmd.Connection = oledb_cn
+                            For p = 0 To 9
+                                Acccmd.Parameters.AddWithValue("@p" & p, row.Item(p).ToString())
+                            Next
+                            Acccmd.Parameters.AddWithValue("@CompanyNumber", If(TCAAT_CompanyNumber, ""))
+                            Acccmd.ExecuteNonQuery()
+                        End Using
+                    End Using
+                Next
+                oledb_cn.Close()
             End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)

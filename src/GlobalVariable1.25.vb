@@ -118,119 +118,119 @@ Partial Public Class GlobalVariable1
         Next
         Dim Tdate As DateTime = DateTime.Now.Date
         Using conmain As New OleDbConnection
-        conmain.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
-        conmain.Open()
-        Sql_stmt = Nothing
-        ' The date is embedded as month/day/year text, the order Access expects in SQL date
-        ' literals. The select below uses the same format so it matches this row.
-        Sql_stmt = "Insert Into [Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status],[TrendLine_Status]) values (?,'By Menu','Analyse','" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',0,0,0,1,?,1,1)"
-        Using cmd As New OleDbCommand(Sql_stmt)
-            Using da As New OleDbDataAdapter()
-                cmd.Connection = conmain
-                ' OLE DB parameters are positional. Each AddWithValue must follow the order of the
-                ' ? marks, not the names.
-                cmd.Parameters.AddWithValue("?", templateName)
-                cmd.Parameters.AddWithValue("?", If(Workbookpath, ""))
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-        ''***********getting Template Id
-        Sql_stmt = Nothing
-        ' Taking the highest Temp_ID for this name, type, heading and date picks the row just
-        ' inserted. If nothing is read, Temp_ID keeps its earlier value.
-        Sql_stmt = "Select max(Temp_ID) from [Template_Creation] where [Template_Name] = ? and [Template_Type] = 'By Menu' and [Template_Heading] = 'Analyse' and [Performed_Date] = cdate('" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "') and [Test_Type] = '1' "
-        Dim cmd1 As New OleDbCommand(Sql_stmt)
-        Try
-            cmd1.Connection = conmain
-            cmd1.Parameters.AddWithValue("?", templateName)
-            rr = cmd1.ExecuteReader
-            While rr.Read
-                Temp_ID = rr.Item(0)
-            End While
-            rr.Close()
-        Finally
-            If cmd1 IsNot Nothing Then DirectCast(cmd1, IDisposable).Dispose()
-        End Try
-        Sql_stmt = Nothing
-        ' The Boolean arguments are concatenated as the text True or False, which Access SQL reads
-        ' as Boolean literals.
-        Sql_stmt = "Insert Into [Template_Creation_TrendLine] ([Temp_ID],[Count],[Variance],[PeriodType],[SummaryField],[DrawOption],[ChartWrkSheetOption],[ChartWrkSheetPosition],[PriMaryFldOrderby],[SecMaryFldOrderby],[Result_TabName],[TrendLine_Count],[TrendLine_Sum],[TrendLine_Average],[TrendLine_Min],[TrendLine_Max],[TrendLine_MVF],[TrendLine_SparklineOption]) values ('" & Temp_ID & "'," & Count & "," & Variance & " ,?,?,?,?,?,?,?,?," & TrendLineCount & "," & TrendLinesum & "," & TrendLineavg & "," & TrendLinemin & "," & TrendLinemax & "," & TrendLinemvf & ",?)"
-        Using cmd2 As New OleDbCommand(Sql_stmt)
-            Using da As New OleDbDataAdapter()
-                cmd2.Connection = conmain
-                ' Nothing is replaced by an empty string so every positional parameter carries a
-                ' value.
-                cmd2.Parameters.AddWithValue("?", If(PeriodType, ""))
-                cmd2.Parameters.AddWithValue("?", If(SummaryField, ""))
-                cmd2.Parameters.AddWithValue("?", If(ChartOption, ""))
-                cmd2.Parameters.AddWithValue("?", If(ChartWorkSheetOption, ""))
-                cmd2.Parameters.AddWithValue("?", If(ChartWorkSheetPosition, ""))
-                cmd2.Parameters.AddWithValue("?", If(Prim_Orderby, ""))
-                cmd2.Parameters.AddWithValue("?", If(Sec_OrderbY, ""))
-                cmd2.Parameters.AddWithValue("?", If(BG_TrendLine_ResultTabNAme, ""))
-                cmd2.Parameters.AddWithValue("?", If(TrendLineSparkLineOption, ""))
-                cmd2.ExecuteNonQuery()
-            End Using
-        End Using
-        ' Cleared so the next run does not reuse this run's result tab name.
-        BG_TrendLine_ResultTabNAme = Nothing
-        For i As Integer = 0 To temp_Insert_Template_Datatable.Rows.Count - 1
+            conmain.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
+            conmain.Open()
             Sql_stmt = Nothing
-
-            ' There are 34 placeholders after Temp_ID, one per staged column. The parameters below
-            ' follow this column list, not the column order of the staged table.
-            Sql_stmt = "INSERT INTO [Template_ReRunMst] ([Temp_ID],[TemplateName],[FilePath],[TblNo]  ,[ReviewNo]  ,[TaskNo],[chkFunc],[typofFunc],[FirstFld],[SecFld],[MinVal],[MaxVal],[IncrVal],[PeriodType],[CondtoDisp],[Actualcond],[RngFrom],[RngTo],[ResultType],[TblName],[ActualTblName],[ActualFuncName],[GroupBy],[TaskDate],[intFld],[gTopSummaryChk],[gRESelFld_ToDis],[gLowerBound],[gUpperBound],[Template_FuncName],[Template_Type],[Template_Heading],[T_ID],[AID],[Test_ID]) VALUES    (" & Temp_ID & "," &
-                       "?,?,?,?,?,?,?,?,?,?," &
-                       "?,?,?,?,?,?,?,?,?,?," &
-                       "?,?,?,?,?,?,?,?,?,?," &
-                       "?,?,?,?)"
-
-
-            Using cmd3 As New OleDbCommand(Sql_stmt)
+            ' The date is embedded as month/day/year text, the order Access expects in SQL date
+            ' literals. The select below uses the same format so it matches this row.
+            Sql_stmt = "Insert Into [Template_Creation] ([Template_Name],[Template_Type],[Template_Heading],[Performed_Date],[File_Info],[Enterprise_Info],[Index_Sheet],[Test_Type],[Result_WorkBook_Path],[Result_WorkBook_Open_Status],[TrendLine_Status]) values (?,'By Menu','Analyse','" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "',0,0,0,1,?,1,1)"
+            Using cmd As New OleDbCommand(Sql_stmt)
                 Using da As New OleDbDataAdapter()
-                    cmd3.Connection = conmain
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template Name").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("FilePath").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TblNo").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ReviewNo").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TaskNo").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("chkFunc").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("typofFunc").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("FirstFld").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("SecFld").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("MinVal").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("MaxVal").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("IncrVal").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("PeriodType").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("CondtoDisp").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Actualcond").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("RngFrom").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("RngTo").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ResultType").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TblName").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ActualTblName").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ActualFuncName").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("GroupBy").ToString())
-                    ' TaskDate is the only DateTime column. It is converted to text here like the
-                    ' other values.
-                    cmd3.Parameters.AddWithValue("?", CStr(temp_Insert_Template_Datatable.Rows(i).Item("TaskDate") & ""))
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("intFld").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gTopSummaryChk").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gRESelFld_ToDis").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gLowerBound").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gUpperBound").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_FuncName").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_Type").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_Heading").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("T_ID").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("AID").ToString())
-                    cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Test_ID").ToString())
-                    cmd3.ExecuteNonQuery()
+                    cmd.Connection = conmain
+                    ' OLE DB parameters are positional. Each AddWithValue must follow the order of the
+                    ' ? marks, not the names.
+                    cmd.Parameters.AddWithValue("?", templateName)
+                    cmd.Parameters.AddWithValue("?", If(Workbookpath, ""))
+                    cmd.ExecuteNonQuery()
                 End Using
             End Using
-        Next
+            ''***********getting Template Id
+            Sql_stmt = Nothing
+            ' Taking the highest Temp_ID for this name, type, heading and date picks the row just
+            ' inserted. If nothing is read, Temp_ID keeps its earlier value.
+            Sql_stmt = "Select max(Temp_ID) from [Template_Creation] where [Template_Name] = ? and [Template_Type] = 'By Menu' and [Template_Heading] = 'Analyse' and [Performed_Date] = cdate('" & Tdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "') and [Test_Type] = '1' "
+            Dim cmd1 As New OleDbCommand(Sql_stmt)
+            Try
+                cmd1.Connection = conmain
+                cmd1.Parameters.AddWithValue("?", templateName)
+                rr = cmd1.ExecuteReader
+                While rr.Read
+                    Temp_ID = rr.Item(0)
+                End While
+                rr.Close()
+            Finally
+                If cmd1 IsNot Nothing Then DirectCast(cmd1, IDisposable).Dispose()
+            End Try
+            Sql_stmt = Nothing
+            ' The Boolean arguments are concatenated as the text True or False, which Access SQL reads
+            ' as Boolean literals.
+            Sql_stmt = "Insert Into [Template_Creation_TrendLine] ([Temp_ID],[Count],[Variance],[PeriodType],[SummaryField],[DrawOption],[ChartWrkSheetOption],[ChartWrkSheetPosition],[PriMaryFldOrderby],[SecMaryFldOrderby],[Result_TabName],[TrendLine_Count],[TrendLine_Sum],[TrendLine_Average],[TrendLine_Min],[TrendLine_Max],[TrendLine_MVF],[TrendLine_SparklineOption]) values ('" & Temp_ID & "'," & Count & "," & Variance & " ,?,?,?,?,?,?,?,?," & TrendLineCount & "," & TrendLinesum & "," & TrendLineavg & "," & TrendLinemin & "," & TrendLinemax & "," & TrendLinemvf & ",?)"
+            Using cmd2 As New OleDbCommand(Sql_stmt)
+                Using da As New OleDbDataAdapter()
+                    cmd2.Connection = conmain
+                    ' Nothing is replaced by an empty string so every positional parameter carries a
+                    ' value.
+                    cmd2.Parameters.AddWithValue("?", If(PeriodType, ""))
+                    cmd2.Parameters.AddWithValue("?", If(SummaryField, ""))
+                    cmd2.Parameters.AddWithValue("?", If(ChartOption, ""))
+                    cmd2.Parameters.AddWithValue("?", If(ChartWorkSheetOption, ""))
+                    cmd2.Parameters.AddWithValue("?", If(ChartWorkSheetPosition, ""))
+                    cmd2.Parameters.AddWithValue("?", If(Prim_Orderby, ""))
+                    cmd2.Parameters.AddWithValue("?", If(Sec_OrderbY, ""))
+                    cmd2.Parameters.AddWithValue("?", If(BG_TrendLine_ResultTabNAme, ""))
+                    cmd2.Parameters.AddWithValue("?", If(TrendLineSparkLineOption, ""))
+                    cmd2.ExecuteNonQuery()
+                End Using
+            End Using
+            ' Cleared so the next run does not reuse this run's result tab name.
+            BG_TrendLine_ResultTabNAme = Nothing
+            For i As Integer = 0 To temp_Insert_Template_Datatable.Rows.Count - 1
+                Sql_stmt = Nothing
 
-        conmain.Close()
+                ' There are 34 placeholders after Temp_ID, one per staged column. The parameters below
+                ' follow this column list, not the column order of the staged table.
+                Sql_stmt = "INSERT INTO [Template_ReRunMst] ([Temp_ID],[TemplateName],[FilePath],[TblNo]  ,[ReviewNo]  ,[TaskNo],[chkFunc],[typofFunc],[FirstFld],[SecFld],[MinVal],[MaxVal],[IncrVal],[PeriodType],[CondtoDisp],[Actualcond],[RngFrom],[RngTo],[ResultType],[TblName],[ActualTblName],[ActualFuncName],[GroupBy],[TaskDate],[intFld],[gTopSummaryChk],[gRESelFld_ToDis],[gLowerBound],[gUpperBound],[Template_FuncName],[Template_Type],[Template_Heading],[T_ID],[AID],[Test_ID]) VALUES    (" & Temp_ID & "," &
+                           "?,?,?,?,?,?,?,?,?,?," &
+                           "?,?,?,?,?,?,?,?,?,?," &
+                           "?,?,?,?,?,?,?,?,?,?," &
+                           "?,?,?,?)"
+
+
+                Using cmd3 As New OleDbCommand(Sql_stmt)
+                    Using da As New OleDbDataAdapter()
+                        cmd3.Connection = conmain
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template Name").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("FilePath").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TblNo").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ReviewNo").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TaskNo").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("chkFunc").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("typofFunc").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("FirstFld").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("SecFld").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("MinVal").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("MaxVal").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("IncrVal").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("PeriodType").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("CondtoDisp").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Actualcond").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("RngFrom").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("RngTo").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ResultType").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("TblName").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ActualTblName").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("ActualFuncName").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("GroupBy").ToString())
+                        ' TaskDate is the only DateTime column. It is converted to text here like the
+                        ' other values.
+                        cmd3.Parameters.AddWithValue("?", CStr(temp_Insert_Template_Datatable.Rows(i).Item("TaskDate") & ""))
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("intFld").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gTopSummaryChk").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gRESelFld_ToDis").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gLowerBound").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("gUpperBound").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_FuncName").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_Type").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Template_Heading").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("T_ID").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("AID").ToString())
+                        cmd3.Parameters.AddWithValue("?", temp_Insert_Template_Datatable.Rows(i).Item("Test_ID").ToString())
+                        cmd3.ExecuteNonQuery()
+                    End Using
+                End Using
+            Next
+
+            conmain.Close()
         End Using
 
 

@@ -56,22 +56,22 @@ Partial Public Class GlobalVariable1
         Dim smal, large, med As Object
         xl = CreateObject("Excel.Application")
         Try
-        R = New ADODB.Recordset
-        ' The whole table named by the shared tabname is read, so tabname must be set first. A
-        ' keyset cursor is used because it reports a real RecordCount for sizing the array.
-        R.Open("Select * from " & tabname, strCon, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
-        ' With zero rows this gives an empty array, and Percentile then raises an error.
-        ReDim Val_Array(R.RecordCount - 1)
-        For i = 0 To R.RecordCount - 1
-            ' Each value is converted to Double, so an empty or text cell in this column makes the
-            ' conversion throw.
-            Val_Array(i) = R.Fields(StrFld).Value
-            R.MoveNext()
-        Next
-        ' k must lie between 0 and 1. Percentile interpolates between ranks: for 10, 20, 30, 40
-        ' and k = 0.5 the position is (4 - 1) * 0.5 = 1.5, which gives 20 + 0.5 * 10 = 25.
-        smal = xl.WorksheetFunction.Percentile(Val_Array, k)
-        R.MoveFirst()
+            R = New ADODB.Recordset
+            ' The whole table named by the shared tabname is read, so tabname must be set first. A
+            ' keyset cursor is used because it reports a real RecordCount for sizing the array.
+            R.Open("Select * from " & tabname, strCon, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            ' With zero rows this gives an empty array, and Percentile then raises an error.
+            ReDim Val_Array(R.RecordCount - 1)
+            For i = 0 To R.RecordCount - 1
+                ' Each value is converted to Double, so an empty or text cell in this column makes the
+                ' conversion throw.
+                Val_Array(i) = R.Fields(StrFld).Value
+                R.MoveNext()
+            Next
+            ' k must lie between 0 and 1. Percentile interpolates between ranks: for 10, 20, 30, 40
+            ' and k = 0.5 the position is (4 - 1) * 0.5 = 1.5, which gives 20 + 0.5 * 10 = 25.
+            smal = xl.WorksheetFunction.Percentile(Val_Array, k)
+            R.MoveFirst()
         Finally
             xl.Quit()
             xl = Nothing

@@ -196,27 +196,27 @@ Partial Public Class Ribbon1
                 ' Sheets.Add makes the new sheet active. Every ActiveSheet reference below means
                 ' this new sheet.
                 Try
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-                Try
-                    ' Renaming throws if the name is already taken. The retry appends the
-                    ' millisecond (0-999), e.g. "Mst_Inventory_Balances_517".
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Inventory_Balances"
-                Catch ex As Exception
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Inventory_Balances" & "_" & Now.Millisecond
-                End Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        ' Renaming throws if the name is already taken. The retry appends the
+                        ' millisecond (0-999), e.g. "Mst_Inventory_Balances_517".
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Inventory_Balances"
+                    Catch ex As Exception
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Inventory_Balances" & "_" & Now.Millisecond
+                    End Try
 
-                Try
-                    Delimiters()
-                Catch ex As Exception
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
 
-                End Try
+                    End Try
 
 
-                ' Worksheets(ActiveSheet.Index) is the new sheet itself. The query table reads the
-                ' recordset into it from A1 when refreshed.
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                cDs = New DataSet
-                qt.Refresh()
+                    ' Worksheets(ActiveSheet.Index) is the new sheet itself. The query table reads the
+                    ' recordset into it from A1 when refreshed.
+                    qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    cDs = New DataSet
+                    qt.Refresh()
                 Catch ex As Exception
                     ADO_Connection.Close()
                     Throw
@@ -387,26 +387,26 @@ Partial Public Class Ribbon1
                 ' Same active-sheet rule as the first sheet. Sheets.Add runs again, so this sheet
                 ' is created next to the balances sheet.
                 Try
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-                Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "InvBal_PricingConfig"
-                Catch ex As Exception
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "InvBal_PricingConfig"
+                    Catch ex As Exception
 
-                    ' Same collision fallback as the balances sheet, with the millisecond
-                    ' appended.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "InvBal_PricingConfig" & "_" & Now.Millisecond
-                End Try
+                        ' Same collision fallback as the balances sheet, with the millisecond
+                        ' appended.
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "InvBal_PricingConfig" & "_" & Now.Millisecond
+                    End Try
 
-                Try
-                    Delimiters()
-                Catch ex As Exception
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
 
-                End Try
+                    End Try
 
 
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                cDs = New DataSet
-                qt.Refresh()
+                    qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ADO_Recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    cDs = New DataSet
+                    qt.Refresh()
                 Catch ex As Exception
                     ADO_Connection.Close()
                     Throw

@@ -157,30 +157,30 @@ Partial Public Class Ribbon1
                     ' Sheets.Add activates the new sheet, so every ActiveSheet reference below
                     ' means the imported sheet.
                     Try
-                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-                    Try
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Godowns"
-                    Catch ex As Exception
-                        ' Sheet names must be unique in a workbook. A second import gets a suffix
-                        ' such as "Mst_Godowns_512".
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Godowns" & "_" & Now.Millisecond
-                    End Try
-                    Try
-                        Call Delimiters()
-                    Catch ex As Exception
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                        Try
+                            Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Godowns"
+                        Catch ex As Exception
+                            ' Sheet names must be unique in a workbook. A second import gets a suffix
+                            ' such as "Mst_Godowns_512".
+                            Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Godowns" & "_" & Now.Millisecond
+                        End Try
+                        Try
+                            Call Delimiters()
+                        Catch ex As Exception
 
-                    End Try
-                    QrtName = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                        End Try
+                        QrtName = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-                    GlobalVariable1.cDs = New System.Data.DataSet
+                        GlobalVariable1.cDs = New System.Data.DataSet
 
-                    QrtName.Refresh()
+                        QrtName.Refresh()
                     Finally
-                    ' The recordset and connection are closed once Refresh has run, whether
-                    ' or not it wrote the rows to the sheet.
-                    rs.Close
-                    con.Close
-                    con = Nothing
+                        ' The recordset and connection are closed once Refresh has run, whether
+                        ' or not it wrote the rows to the sheet.
+                        rs.Close
+                        con.Close
+                        con = Nothing
                     End Try
                     Try
 

@@ -195,32 +195,32 @@ Partial Public Class Ribbon1
                 End Try
 
                 Try
-                ' Sheets.Add activates the new sheet, and every later step works on ActiveSheet.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                    ' Sheets.Add activates the new sheet, and every later step works on ActiveSheet.
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
-                Try
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_CostCentreBreakup"
-                Catch ex As Exception
-                    ' The plain name fails if that sheet already exists. The millisecond suffix (0
-                    ' to 999) can still clash, and then the import ends in the outer handler.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_CostCentreBreakup_" & Now.Millisecond
-                End Try
-                Try
-                    Delimiters()
-                Catch ex As Exception
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_CostCentreBreakup"
+                    Catch ex As Exception
+                        ' The plain name fails if that sheet already exists. The millisecond suffix (0
+                        ' to 999) can still clash, and then the import ends in the outer handler.
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_CostCentreBreakup_" & Now.Millisecond
+                    End Try
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
 
-                End Try
+                    End Try
 
-                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
 
-                cDs = New DataSet
+                    cDs = New DataSet
 
-                ' Refresh writes the headers and rows starting at A1. The connection is closed
-                ' only after the rows are on the sheet.
-                qt.Refresh()
-                objConn.Close()
-                objConn = Nothing
+                    ' Refresh writes the headers and rows starting at A1. The connection is closed
+                    ' only after the rows are on the sheet.
+                    qt.Refresh()
+                    objConn.Close()
+                    objConn = Nothing
                 Finally
                     If objRs IsNot Nothing AndAlso objRs.State <> 0 Then objRs.Close()
                     If objConn IsNot Nothing AndAlso objConn.State <> 0 Then objConn.Close()

@@ -172,9 +172,9 @@ Partial Public Class Ribbon1
                 ' The QueryTable is bound to the open recordset and writes its header and rows
                 ' from A1. The connection is closed only after Refresh has copied the data.
                 Try
-                QT = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RsX, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), QueryTable)
-                cDs = New DataSet
-                QT.Refresh()
+                    QT = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RsX, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), QueryTable)
+                    cDs = New DataSet
+                    QT.Refresh()
                 Finally
                     RsX.Close()
                     CnX.Close()
