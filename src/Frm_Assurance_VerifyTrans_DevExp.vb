@@ -43,10 +43,13 @@ Partial Public Class Frm_Assurance_VerifyTrans
             End Try
             Dim ldgname As String = GlobalVariable1.REMOVEALPHA(Ledger)
             Dim Cls_String As String = "Select '" & Txt_StartingPeriod.Text & "' as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit From Ledger Where $Name = '" & ldgname & "'"
-            ODBC_Conn.Open()
-            Dim OBCB_DTADP As New OdbcDataAdapter(Cls_String, ODBC_Conn)
-            OBCB_DTADP.Fill(OBCB_DT)
-            ODBC_Conn.Close()
+            Try
+                ODBC_Conn.Open()
+                Dim OBCB_DTADP As New OdbcDataAdapter(Cls_String, ODBC_Conn)
+                OBCB_DTADP.Fill(OBCB_DT)
+            Finally
+                ODBC_Conn.Close()
+            End Try
 
             ' A ledger with no matching row counts as having an empty opening balance.
             If OBCB_DT.Rows.Count = 0 Then
@@ -56,7 +59,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 ' With several matching rows, the last row alone decides the status.
                 For Each row1 As DataRow In OBCB_DT.Rows
                     ' Index 4 is $OpeningBalance, so reordering the select list breaks this check.
-                    If row1.Item(4) = "" Then
+                    If IsDBNull(row1.Item(4)) OrElse row1.Item(4) = "" Then
                         OBCB_Status = "True"
                     Else
                         OBCB_Status = "False"
