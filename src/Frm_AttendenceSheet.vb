@@ -134,7 +134,7 @@ Public Class Frm_AttendenceSheet
 
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
 
-        ' Both are turned back on at the end of the success path and in the outer Catch.
+        ' Both are turned back on at every exit.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -145,6 +145,8 @@ Public Class Frm_AttendenceSheet
             ' .Date drops the time of day, so a start and end on the same calendar date pass.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Return
             End If
         Catch ex As Exception
@@ -205,6 +207,8 @@ Public Class Frm_AttendenceSheet
                 EndProgressBar()
 
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Return
             End Try
 
@@ -212,6 +216,8 @@ Public Class Frm_AttendenceSheet
             ' reply ends here too, with no message shown.
             If AllListOfData = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
 
                 Exit Sub
             End If
