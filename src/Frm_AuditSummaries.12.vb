@@ -33,14 +33,15 @@ Partial Public Class Frm_AuditSummaries
             End If
             If Ledger.Contains("""") Then
                 Try
-                    ' Double quotes are stripped from the name, not escaped, so the name that is
-                    ' requested differs from the one shown in the list.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are escaped in the name. The escape is undone before the name is
+                    ' written to the grid.
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             Else
                 Ledger = Ledger
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             Try
                 ' If neither option is checked, the request keeps whatever value it had before.
                 If Rb_TallyGateway.Checked = True Then
@@ -75,7 +76,7 @@ Partial Public Class Frm_AuditSummaries
             Dim cb As String = Nothing
             cb = RTxt_XML1.Text
             cb = GetData
-            Clipboard.SetText(cb)
+            Try : Clipboard.SetText(cb) : Catch ex As Exception : End Try
             Dim strWorkSheet11 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Try 'remove break
                 ' Line breaks become spaces before the tag sequences below are matched, because
@@ -147,10 +148,14 @@ Partial Public Class Frm_AuditSummaries
             Try
                 Dim XmlDoc As New XmlDocument
                 ' If the text will not parse, it is written to a file and loaded from there
-                ' instead. That file is deleted near the end of this method.
+                ' instead. That file is deleted once it has been loaded.
                 Try : XmlDoc.Load(New StringReader(GetData))
                 Catch ex As Exception
-                    GetNewXMLFile(GetData) : XmlDoc.Load(GlobalVariable1.pfFolderPath & "\" & "WINCER" & "\" & "T_CAAT" & "\" & "test_Db.XML")
+                    GetNewXMLFile(GetData)
+                    Try : XmlDoc.Load(GlobalVariable1.pfFolderPath & "\" & "WINCER" & "\" & "T_CAAT" & "\" & "test_Db.XML")
+                    Finally
+                        Try : IO.File.Delete(GlobalVariable1.pfFolderPath & "\" & "WINCER" & "\" & "T_CAAT" & "\" & "test_Db.XML") : Catch ex2 As Exception : End Try
+                    End Try
                 End Try
 
                 Try : GetData = GetData.Replace("&amp:", "&")
@@ -220,16 +225,17 @@ Partial Public Class Frm_AuditSummaries
                         Try
                             ' An empty number becomes "-" so the list keeps its position. A
                             ' non-empty value shorter than six characters throws in Remove, and
-                            ' the catch then adds nothing, which leaves this list one entry short.
+                            ' the catch then adds "-" so the list still keeps its position.
                             If Enode_3.InnerText <> "" Then
                                 DspVchNumber = Enode_3.InnerText
                                 ' Drops the first six characters, then cuts the last character
                                 ' from what remains.
                                 DspVchNumber = DspVchNumber.Remove(0, 6)
-                                DspVchNumber = DspVchNumber.Trim().Remove(DspVchNumber.Length - 1)
+                                DspVchNumber = DspVchNumber.Trim().Remove(DspVchNumber.Trim().Length - 1)
                             Else : DspVchNumber = "-" : End If
                             DspVchNumber_1.Add(DspVchNumber)
                         Catch ex As Exception
+                            DspVchNumber_1.Add("-")
                         End Try
                     Next
 
@@ -282,7 +288,7 @@ Partial Public Class Frm_AuditSummaries
                         Try : DGV_LedVch_Summary1.Rows(DGV_LedVch_Summary1.RowCount - 1).Cells(0).Value = DspVchDate(i)
                         Catch ex As Exception : End Try
                         Try
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
                             DGV_LedVch_Summary1.Rows(DGV_LedVch_Summary1.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception : End Try
                         Try : DGV_LedVch_Summary1.Rows(DGV_LedVch_Summary1.RowCount - 1).Cells(2).Value = DspVchLedAccount1(i)
@@ -308,7 +314,7 @@ Partial Public Class Frm_AuditSummaries
         Next
         GlobalVariable1.GFName = "Ledger_Voucher"
         ' No rows at all gives a sheet reading only "No Records Found". The Exit Sub below skips
-        ' all the later steps, including removal of the temporary XML file.
+        ' all the later steps.
         If DGV_LedVch_Summary1.RowCount = 0 Then
             NoRecord_All.Add(Ledger)
             Dim strWorkSheet11 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -455,10 +461,10 @@ Partial Public Class Frm_AuditSummaries
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
             ' Sorts by column B, then column A, keeping row 1 as the header. Any failure here
             ' shows "No records found" and closes the form.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
-            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Clear()
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
+            With Globals.ThisAddIn.Application.ActiveSheet.Sort
                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
                 .Header = Excel.XlYesNoGuess.xlYes
                 .MatchCase = False
