@@ -55,6 +55,8 @@ Partial Public Class Frm_AuditSummaries
                 End If
             End With
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 #End Region
