@@ -88,7 +88,7 @@ Partial Public Class Frm_AuditSummaries
                                  "<DESC>" &
                                  "<STATICVARIABLES>" &
                                  "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" &
-                                  "<LEDGERNAME>" & Ledger & "</LEDGERNAME>" &
+                                  "<LEDGERNAME>" & Ledger.Replace("<", "&lt;").Replace(">", "&gt;") & "</LEDGERNAME>" &
                                  "</STATICVARIABLES>" &
                                  "<TDL>" &
                                   "<TDLMESSAGE>" &
@@ -115,7 +115,7 @@ Partial Public Class Frm_AuditSummaries
                                  "<DESC>" &
                                  "<STATICVARIABLES>" &
                                  "<SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT>" &
-                                  "<LEDGERNAME>" & Ledger & "</LEDGERNAME>" &
+                                  "<LEDGERNAME>" & Ledger.Replace("<", "&lt;").Replace(">", "&gt;") & "</LEDGERNAME>" &
                                  "</STATICVARIABLES>" &
                                  "<TDL>" &
                                   "<TDLMESSAGE>" &
