@@ -602,8 +602,7 @@ Partial Public Class Frm_AuditSummaries
                     End If
 
                     ' A bare envelope means the range has no vouchers for this ledger. Validation
-                    ' is set to "Yes" and nothing in this method sets it back, so one empty ledger
-                    ' sends the whole sheet down the shorter branch at 966.
+                    ' is set to "Yes" and is cleared again once the voucher sheet is created.
                     If output.Contains("<ENVELOPE></ENVELOPE>") Then
                         Validation = "Yes"
                         Continue For
@@ -636,8 +635,8 @@ Partial Public Class Frm_AuditSummaries
 
                 RequestFileName = output
                 ' Clipboard.SetText throws on a null or empty string. That exception is not caught
-                ' inside the loop, so it leaves the outer Try. The run then resumes at the
-                ' Del_EmpCol call after it, skipping the remaining ledgers and the balance rows.
+                ' inside the loop, so it leaves the outer Try. The run then ends with the error
+                ' shown, skipping the remaining ledgers and the balance rows.
                 System.Windows.Forms.Clipboard.SetText(RequestFileName)
                 ' Worksheets.Add makes the new sheet active, and the Delete at 641 removes the
                 ' active sheet. Nothing may change the active sheet between these two steps.
@@ -746,7 +745,7 @@ Partial Public Class Frm_AuditSummaries
                     Dim xmlnode As XmlNodeList
                     ' If the string does not parse, the fallback loads the fixed test_Db.XML file
                     ' after GetNewXMLFile(output). That file is only deleted at 1059, in the
-                    ' branch where rows exist and no ledger came back empty.
+                    ' branch where rows exist.
                     Try
 
                         Dim strTempStr As New IO.StringReader(output)
@@ -850,7 +849,7 @@ Partial Public Class Frm_AuditSummaries
                                     ' throw, the Add is skipped, and the later numbers of this
                                     ' ledger move up a row.
                                     VoucherNumber = VoucherNumber.Remove(0, 6)
-                                    VoucherNumber = VoucherNumber.Trim.Remove(VoucherNumber.Length - 1)
+                                    VoucherNumber = VoucherNumber.Trim.Remove(VoucherNumber.Trim.Length - 1)
                                 Else
                                     VoucherNumber = "-"
                                 End If
@@ -922,7 +921,8 @@ Partial Public Class Frm_AuditSummaries
                             End Try
 
                             Try
-                                ' Only "&amp;" is turned back to "&" for the Ledger Name column.
+                                ' Numeric character entities and "&amp;" are turned back for the Ledger Name column.
+                                Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(mt As Match) ChrW(CInt(mt.Groups(1).Value)).ToString)
                                 Ledger = Ledger.Replace("&amp;", "&")
                                 DGV_LedVch_RevColumnar.Rows(DGV_LedVch_RevColumnar.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
@@ -978,12 +978,15 @@ Partial Public Class Frm_AuditSummaries
             Next
             '''----------------'
             GFName = "Ledger_VoucherRevCol"
-            ' With no rows at all, no voucher sheet is created, and the steps after this block
-            ' work on whatever sheet is active.
+            ' With no rows at all, no voucher sheet is created, and the method ends here.
             If DGV_LedVch_RevColumnar.RowCount = 0 Then
                 NoRecord_All.Add(Ledger)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                EndProgressBar()
+                MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             Else
+                Validation = Nothing
 
                 ' The new sheet is added after the active sheet and becomes active; everything up
                 ' to 966 formats it through ActiveSheet.
@@ -1073,7 +1076,7 @@ Partial Public Class Frm_AuditSummaries
 
             ' Both branches strip the CDate wrapper. Only the Else branch harmonises headers, sets
             ' alignment, deletes column H, applies the Comma style, drops blank-D rows and deletes
-            ' test_Db.XML. A single empty ledger skips all of that.
+            ' test_Db.XML. A created voucher sheet always takes the Else branch.
             If DGV_LedVch_RevColumnar.RowCount = 0 Or Validation = "Yes" Then
                 Try
                     ''- Remove CDate(' ')  -''
@@ -1206,13 +1209,13 @@ Partial Public Class Frm_AuditSummaries
                 eBPeriod = "'" & Txt_EndingPeriod.Text.Replace("'", "''") & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit" '''
 
 
+                Dim cn As Object = Nothing
+                Dim cm As Object = Nothing
                 Try
                     STartProgressBar()
 
                     ''-----Hook on to the Tally Application------
 
-                    Dim cn As Object = Nothing
-                    Dim cm As Object = Nothing
                     Try
                         ' ODBC DSNs are bitness-specific, so a 32-bit Office process must use the
                         ' 32-bit DSN and a 64-bit process the 64-bit DSN.
@@ -1261,7 +1264,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                        CloseAdo(cm)
+                        CloseAdo(cn)
                         Exit Sub
                     End Try
 
@@ -1325,6 +1329,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        CloseAdo(cm)
+                        CloseAdo(cn)
                         Exit Sub
                     End Try
 
@@ -1405,6 +1411,7 @@ Partial Public Class Frm_AuditSummaries
 
                         ''--Delete Column 5
                         Globals.ThisAddIn.Application.ActiveSheet.columns(5).EntireColumn.Delete
+                        Globals.ThisAddIn.Application.ActiveSheet.columns(3).EntireColumn.Insert()
 
 
                         Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
@@ -1461,8 +1468,9 @@ Partial Public Class Frm_AuditSummaries
 
 
 
-                        ' rowCount1 was taken once, before the ledger loop, as the voucher sheet's
-                        ' used rows plus one.
+                        ' rowCount1 is taken again for each ledger as the voucher sheet's used
+                        ' rows plus one.
+                        rowCount1 = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A" & rowCount1 & "").Select()
                         Globals.ThisAddIn.Application.ActiveSheet.Paste()
 
@@ -1584,6 +1592,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    CloseAdo(cm)
+                    CloseAdo(cn)
                 End Try
             Next
 
@@ -1617,7 +1627,9 @@ Partial Public Class Frm_AuditSummaries
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             EndProgressBar()
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         ''----------------'
@@ -1865,6 +1877,14 @@ Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
 
         EndProgressBar()
 
+    End Sub
+
+    Private Sub CloseAdo(ByVal o As Object)
+        Try
+            If o IsNot Nothing Then o.Close()
+        Catch ex As Exception
+
+        End Try
     End Sub
 
 End Class
