@@ -82,11 +82,14 @@ Partial Public Class Frm_AuditSummaries
         End Try
         ' This has its own Try, so the version is still read if the date setup throws.
         Try
-            ' OpenSubKey returns Nothing when the key is missing, so the chained call throws and
+            ' OpenSubKey returns Nothing when the key is missing, so the next call throws and
             ' msoffice stays Nothing.
-            Dim key As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application").OpenSubKey("CurVer")
-            msoffice = key.GetValue("").ToString()
-            key.Close()
+            Using parentKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application")
+                Using key As RegistryKey = parentKey.OpenSubKey("CurVer")
+                    msoffice = key.GetValue("").ToString()
+                    key.Close()
+                End Using
+            End Using
         Catch ex As Exception
         End Try
     End Sub
