@@ -92,7 +92,7 @@ Partial Public Class Frm_AuditSummaries
                         ' was; the other cells still run.
                         Try
                             ' Replacing the Polarity
-                            Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value() = -1 * Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value()
+                            If Not IsNothing(Value2.Value) Then Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value() = -1 * Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value()
                         Catch ex As Exception
                         End Try
                         Value2 = Nothing
@@ -105,7 +105,7 @@ Partial Public Class Frm_AuditSummaries
                         Dim Value3 = Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount)
                         Try
                             'Replacing the polarity
-                            Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).value() = -1 * Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value()
+                            If Not IsNothing(Value3.Value) Then Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).value() = -1 * Globals.ThisAddIn.Application.Selection.Cells(rowsCount, ColumnsCount).Value()
                         Catch ex As Exception
                         End Try
                         Value3 = Nothing
