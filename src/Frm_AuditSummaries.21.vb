@@ -887,7 +887,7 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("" & ActSheet & "").AutoFilter.Sort.SortFields.Clear()
                 Try
                     If Chk_PrimaryGroup.Checked = True Then
-                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("" & ActSheet & "").AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("" & "C2:C" & CInt(RowCnt) & "" & ""), _
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("" & ActSheet & "").AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("" & If(Chk_Parent.Checked, "C2:C", "B2:B") & CInt(RowCnt) & "" & ""), _
            SortOn:=excel.XlSortOn.xlSortOnValues, Order:=excel.XlSortOrder.xlAscending, DataOption:=excel.XlSortDataOption.xlSortNormal)
                     End If
                 Catch ex As Exception
