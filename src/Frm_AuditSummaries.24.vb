@@ -12,8 +12,8 @@ Partial Public Class Frm_AuditSummaries
             Dim ActiveSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(ActiveSheetName))
             Dim DB_CntrlTbl_Name As String = "DB_Extract"
-            Dim NewSheetName As String = GlobalVariable1.ListOfSheetNames(DB_CntrlTbl_Name)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & NewSheetName
+            Dim NewSheetName As String = "Vch_" & GlobalVariable1.ListOfSheetNames(DB_CntrlTbl_Name)
+            Globals.ThisAddIn.Application.ActiveSheet.name = NewSheetName
             Globals.ThisAddIn.Application.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "WorkSheetName"
             Dim rowl As Integer = 0
@@ -23,9 +23,10 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.Sheets(CurrentSheetName).Select()
                 Dim Address As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 ' Expects a multi-cell used range such as "$A$1:$F$20", which gives ary(1) =
-                ' "F20". A single-cell range has no colon, so ary(1) throws and the outer Catch
-                ' ends the merge.
+                ' "F20". A single-cell range has no colon, so its one address is used as both
+                ' ends.
                 Dim ary() As String = Address.Split(":"c)
+                If ary.Length = 1 Then ary = New String() {ary(0), ary(0)}
                 ary(1) = ary(1).Replace("$", "")
                 ' Only the first sheet brings its header row. Later sheets start at row 2 so the
                 ' header is not repeated.
@@ -197,6 +198,7 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For i = 0 To Ary_SelectedWorkSheetNames.Count - 1
                     Dim CurrentSheetName As String = Ary_SelectedWorkSheetNames(i).ToString
+                    CurrentSheetName = CurrentSheetName.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(CurrentSheetName).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(NewSheetName).Select()
