@@ -16,7 +16,7 @@ Partial Public Class Frm_AuditSummaries
         GlobalVariable1.RequestXML = Nothing
 
         Try
-            GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>EXPORT</TALLYREQUEST><TYPE>OBJECT</TYPE><SUBTYPE>Ledger</SUBTYPE><ID TYPE=""Name"">" & Selected_Item & "</ID></HEADER><BODY><DESC><STATICVARIABLES><SVCURRENTCOMPANY>YOUR COMPANY NAME</SVCURRENTCOMPANY><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><FETCHLIST><FETCH>OPENINGBALANCE</FETCH><FETCH>CLOSINGBALANCE</FETCH></FETCHLIST></DESC></BODY></ENVELOPE>"
+            GlobalVariable1.RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>EXPORT</TALLYREQUEST><TYPE>OBJECT</TYPE><SUBTYPE>Ledger</SUBTYPE><ID TYPE=""Name"">" & System.Security.SecurityElement.Escape(Selected_Item) & "</ID></HEADER><BODY><DESC><STATICVARIABLES><SVCURRENTCOMPANY>YOUR COMPANY NAME</SVCURRENTCOMPANY><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><FETCHLIST><FETCH>OPENINGBALANCE</FETCH><FETCH>CLOSINGBALANCE</FETCH></FETCHLIST></DESC></BODY></ENVELOPE>"
             '---------------------------------------------------------------------------------------
             Result = Nothing
             Result = Response_TallyRequest()
@@ -61,11 +61,12 @@ Partial Public Class Frm_AuditSummaries
 
             Try
 
+                OpBalance = ""
                 Dim xmlDoc As New XmlDocument()
                 Try
                     xmlDoc.Load(New System.IO.StringReader(Result))
                 Catch ex As Exception
-                    ' If the fallback file also fails to load, OpBalance keeps its earlier value.
+                    ' If the fallback file also fails to load, OpBalance is left empty.
                     GetNewXMLFile(Result)
                     xmlDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 End Try
