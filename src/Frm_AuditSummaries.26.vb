@@ -22,9 +22,12 @@ Partial Public Class Frm_AuditSummaries
             Dim Str_Stock = "Select $Name from StockItem"
             cnODBC.Open()
 
-            Dim Dlr_Stock_ As New OdbcDataAdapter(Str_Stock, cnODBC)
-            Dlr_Stock_.Fill(dtgrp)
-            cnODBC.Close()
+            Try
+                Dim Dlr_Stock_ As New OdbcDataAdapter(Str_Stock, cnODBC)
+                Dlr_Stock_.Fill(dtgrp)
+            Finally
+                cnODBC.Close()
+            End Try
 
             ' Cleared only after Fill succeeds, so any earlier failure keeps the old items.
             Chlb_EM_StockItem.Items.Clear()
