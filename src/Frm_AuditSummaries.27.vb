@@ -32,8 +32,8 @@ Partial Public Class Frm_AuditSummaries
             ParentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(ParentSheetName))
             Dim ReportName As String = "MthlySummaryInvtTransStkItems"
-            Dim SheetName As String = ListOfSheetNames(ReportName)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetName
+            Dim SheetName As String = "Vch_" & ListOfSheetNames(ReportName)
+            Globals.ThisAddIn.Application.ActiveSheet.name = SheetName
             Globals.ThisAddIn.Application.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "WorkSheetName"
             Dim TempRange As String
@@ -204,7 +204,7 @@ Partial Public Class Frm_AuditSummaries
                 ' deletion.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For i As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim SheetNameToDelete As String = Ary_SelectedWorkSheetNames(i).ToString()
+                    Dim SheetNameToDelete As String = Ary_SelectedWorkSheetNames(i).ToString().Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(SheetNameToDelete).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(SheetName).Select()
