@@ -51,12 +51,15 @@ Partial Public Class Frm_AuditSummaries
                         .LoadClassify()
                         .ExportToExcel()
                         ' Export leaves its new sheet active. If there are no results, NewWS
-                        ' stays empty, selecting it throws, and the formatting block below is
-                        ' skipped.
+                        ' stays empty and the summary stops before any formatting.
                         NewWS = Globals.ThisAddIn.Application.ActiveSheet.Name
                     End If
                 End If
             End With
+            If NewWS = "" Then
+                EndProgressBar()
+                Exit Sub
+            End If
 
             Try
                 Globals.ThisAddIn.Application.Sheets(NewWS).Select
@@ -81,7 +84,8 @@ Partial Public Class Frm_AuditSummaries
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
@@ -195,8 +199,11 @@ Partial Public Class Frm_AuditSummaries
             Dim sDa As New System.Data.Odbc.OdbcDataAdapter(Sqry, tCon)
             ' If the connection is not set up, Open or Fill throws. The catch then leaves the
             ' checklist unchanged.
-            sDa.Fill(dt)
-            tCon.Close()
+            Try
+                sDa.Fill(dt)
+            Finally
+                tCon.Close()
+            End Try
             ' Clearing happens after a successful fill, so a failed load keeps the earlier
             ' entries.
             Chk_Grpledger.Items.Clear()
