@@ -47,9 +47,9 @@ Partial Public Class Frm_AuditSummaries
                     SHtName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 End If
             End With
+            ' SHtName stays empty when no result was exported, and the run ends here.
+            If SHtName = "" Then Exit Sub
             Try
-                ' SHtName stays empty when no result was exported. This select then throws, and
-                ' the whole formatting block is skipped.
                 Globals.ThisAddIn.Application.Sheets(SHtName).Select()
 
                 Try
@@ -77,7 +77,7 @@ Partial Public Class Frm_AuditSummaries
             End Try
 
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
         Try
@@ -191,12 +191,14 @@ Partial Public Class Frm_AuditSummaries
             ' and every 'Bank Accounts' ledger is returned whatever its balance.
             SelLedger_Consolidated_Qry = "Select $Name as [Name],$_PrimaryGroup as [Primary_Group] from ListofAllLedgers where $_PrimaryGroup = 'Bank Accounts' Or $_PrimaryGroup = 'Bank OD A/c' And $_ThisYearBalance > 0"
 
-            SelLedger_Consolidated_AccConn.Open()
+            Try
+                SelLedger_Consolidated_AccConn.Open()
 
-            Dim SelLedger_Consolidated_DtBse As New OdbcDataAdapter(SelLedger_Consolidated_Qry, SelLedger_Consolidated_AccConn)
-            SelLedger_Consolidated_DtBse.Fill(SelLedger_Consolidated_Dt)
-
-            SelLedger_Consolidated_AccConn.Close()
+                Dim SelLedger_Consolidated_DtBse As New OdbcDataAdapter(SelLedger_Consolidated_Qry, SelLedger_Consolidated_AccConn)
+                SelLedger_Consolidated_DtBse.Fill(SelLedger_Consolidated_Dt)
+            Finally
+                SelLedger_Consolidated_AccConn.Close()
+            End Try
 
             ' The list is cleared only after Fill succeeds. If the query fails, the previous items
             ' are kept.
