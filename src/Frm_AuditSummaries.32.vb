@@ -41,12 +41,15 @@ Partial Public Class Frm_AuditSummaries
             For Each ledgerItem In Chk_Grpledger.CheckedItems
                 Ledger = ledgerItem.ToString
 
-                ' The ledger name goes between literal double quotes inside CHILDOF. A bare '&'
-                ' would make the request invalid XML, so it becomes '&amp;'. Quotes and
-                ' apostrophes are removed only for names that contain '&'.
-                If Ledger.Contains("&") Then
+                ' The ledger name goes between literal double quotes inside CHILDOF. A bare '&' or
+                ' '<' would make the request invalid XML, so '&', '<' and '>' become '&amp;',
+                ' '&lt;' and '&gt;'. Quotes and apostrophes are removed only for names that
+                ' contain '&', '<', '>' or a double quote.
+                If Ledger.Contains("&") Or Ledger.Contains("""") Or Ledger.Contains("<") Or Ledger.Contains(">") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
+                        Ledger = Ledger.Replace("<", "&lt;")
+                        Ledger = Ledger.Replace(">", "&gt;")
                         Ledger = Ledger.Replace("'", "")
                         Ledger = Ledger.Replace("""", "")
                     Catch ex As Exception
@@ -98,11 +101,10 @@ Partial Public Class Frm_AuditSummaries
                 GlobalVariable1.STartProgressBar()
 
                 ' In Visual Basic an empty string also equals Nothing here. An empty or missing
-                ' response for any ledger ends the method and discards the rows already gathered
+                ' response for a ledger skips that ledger and keeps the rows already gathered
                 ' for earlier ledgers.
                 If response = Nothing Then
-                    GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
 
@@ -451,11 +453,15 @@ Partial Public Class Frm_AuditSummaries
                                     Next
                                     DGV_CashBankTransactions.Rows(DGV_CashBankTransactions.RowCount - 1).Cells(1).Value = "Salary Payable"
 
-                                    ' The difference goes into the credit column. With debits of
-                                    ' 5000 and credits of 800, Salary Payable gets 4200. A
-                                    ' negative difference loses its minus sign in the cleanup that
-                                    ' runs after each ledger.
-                                    DGV_CashBankTransactions.Rows(DGV_CashBankTransactions.RowCount - 1).Cells(5).Value = DrSum - CrSum
+                                    ' A positive difference goes into the credit column. With debits
+                                    ' of 5000 and credits of 800, Salary Payable gets 4200. A
+                                    ' negative difference goes into the debit column as a positive
+                                    ' amount.
+                                    If (DrSum - CrSum) >= 0 Then
+                                        DGV_CashBankTransactions.Rows(DGV_CashBankTransactions.RowCount - 1).Cells(5).Value = DrSum - CrSum
+                                    Else
+                                        DGV_CashBankTransactions.Rows(DGV_CashBankTransactions.RowCount - 1).Cells(4).Value = CrSum - DrSum
+                                    End If
                                     ' A difference of zero means the voucher already balances, so
                                     ' the empty balancing row is removed.
                                     If (DrSum - CrSum) = 0 Then
@@ -991,9 +997,9 @@ Partial Public Class Frm_AuditSummaries
             End Try
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Try
-                ' Any ledger with an empty response has already ended the method, so response is
-                ' Nothing here only when no ledger was checked.
-                If response = Nothing Then
+                ' A ledger with an empty response is skipped, so this reports no records only
+                ' when the last response is empty and no rows were gathered.
+                If response = Nothing AndAlso DGV_CashBankTransactions.RowCount = 0 Then
 
                     GlobalVariable1.EndProgressBar()
 
@@ -1158,9 +1164,12 @@ Partial Public Class Frm_AuditSummaries
 
         End Try
 
-        ' This rename is outside any Try. If the name already exists, the error leaves the method
-        ' before the progress bar is ended.
-        Globals.ThisAddIn.Application.ActiveSheet.Name = "CashBankTransactions_Vch"
+        ' If the name already exists, the sheet keeps its current name.
+        Try
+            Globals.ThisAddIn.Application.ActiveSheet.Name = "CashBankTransactions_Vch"
+        Catch ex As Exception
+
+        End Try
         GlobalVariable1.EndProgressBar()
     End Sub
 
