@@ -37,11 +37,13 @@ Partial Public Class Frm_AuditSummaries
                     .LoadClassify()
                     .ExportToExcel()
                     ExportSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
-                ' If no export happened, the name is still empty, this select fails and the whole
-                ' formatting block is skipped.
+                ' Selects the sheet the export made before formatting it.
                 Globals.ThisAddIn.Application.Sheets(ExportSheetName).Select()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "CashBankTransVch_Summary"
@@ -62,6 +64,9 @@ Partial Public Class Frm_AuditSummaries
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
