@@ -42,12 +42,14 @@ Partial Public Class Frm_AuditSummaries
                     ' The export is expected to leave its output sheet active, so its name is
                     ' captured here.
                     Result_SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
 
             Try
-                ' When the query step returned False, the name is still empty and this lookup
-                ' throws, which skips the whole formatting block.
+                ' Selects the output sheet captured after the export before formatting it.
                 Globals.ThisAddIn.Application.Sheets(Result_SheetName).Select()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "SalesRegister_Summary"
@@ -69,6 +71,9 @@ Partial Public Class Frm_AuditSummaries
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Try
