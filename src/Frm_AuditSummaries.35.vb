@@ -638,8 +638,9 @@ Partial Public Class Frm_AuditSummaries
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
-            ' Failures that reach here only end the progress bar. No message is shown.
+            ' Failures that reach here end the progress bar and show their message.
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub
