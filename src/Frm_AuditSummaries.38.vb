@@ -47,6 +47,9 @@ Partial Public Class Frm_AuditSummaries
                     frm.LoadClassify()
                     frm.ExportToExcel()
                     sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
@@ -71,7 +74,9 @@ Partial Public Class Frm_AuditSummaries
 
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
