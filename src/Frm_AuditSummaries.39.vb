@@ -135,7 +135,7 @@ Partial Public Class Frm_AuditSummaries
                 End Try
 
                 Try
-                    If date1 IsNot Nothing Or date1 <> "" Then
+                    If date1 IsNot Nothing AndAlso date1 <> "" Then
                         Particulars = CDate(date1.Substring(6, 2) + "/" + date1.Substring(4, 2) + "/" + date1.Substring(0, 4))
                         Particulars = date1.Substring(6, 2) & " " & getMonthName(date1.Substring(4, 2)) & " " & date1.Substring(0, 4)
                     End If
