@@ -35,7 +35,10 @@ Partial Public Class Frm_AuditSummaries
             SheetName = ListOfSheetNames("JournalReg_Columnar")
             Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetName
         Catch ex As Exception
-
+            If Globals.ThisAddIn.Application.ActiveSheet.Name = CurrentSheet_Name Then
+                EndProgressBar()
+                Exit Sub
+            End If
         End Try
 
         'Identify last row with data
@@ -50,7 +53,7 @@ Partial Public Class Frm_AuditSummaries
         ' joined with LastRow to form range ends. A single-cell used range has no colon, so this
         ' index throws outside any Try.
         BeforeFinalSheet_AddressArr = BeforeFinalSheet_Address.Split(":")
-        BeforeFinalSheet_Address = BeforeFinalSheet_AddressArr(1).ToString
+        BeforeFinalSheet_Address = BeforeFinalSheet_AddressArr(BeforeFinalSheet_AddressArr.Length - 1).ToString
         BeforeFinalSheet_Address = REMOVEALPHA(BeforeFinalSheet_Address)
 
 
@@ -146,9 +149,9 @@ Partial Public Class Frm_AuditSummaries
         Dim PrevCostCenter As String = ""
         Dim CurrAmount As String = ""
 
-        ' Row 2 opens the first group. A group is a run of rows with the same column C and D
-        ' values, and the sort makes such rows contiguous only within one column A value. RW holds
-        ' the group's first row, which keeps its own amount in E.
+        ' Row 2 opens the first group. A group is a run of rows with the same column A, C and D
+        ' values, which the sort makes contiguous. RW holds the group's first row, which keeps its
+        ' own amount in E.
         For EachRow As Integer = 2 To LastRow
             Try
                 If EachRow = 2 Then
@@ -160,7 +163,7 @@ Partial Public Class Frm_AuditSummaries
                     PrevAccount = Globals.ThisAddIn.Application.ActiveSheet.Range("C" & EachRow).Value
                     PrevCostCenter = Globals.ThisAddIn.Application.ActiveSheet.Range("D" & EachRow).Value
 
-                    If CurrAccount = PrevAccount And CurrCostCenter = PrevCostCenter Then
+                    If CurrAccount = PrevAccount And CurrCostCenter = PrevCostCenter And CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & EachRow).Value) = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & RW).Value) Then
                         Dim LastColumn As Integer
                         ' This is read before the move, so a new column lands right after the
                         ' width the sheet had before this row.
@@ -178,7 +181,7 @@ Partial Public Class Frm_AuditSummaries
                             AcctItemColmnItr = REMOVEALPHA(AcctItemColmnItr)
 
                             'Qty under Item column
-                            Globals.ThisAddIn.Application.ActiveSheet.Range(AcctItemColmnItr & RW).Value = CurrAmount
+                            Globals.ThisAddIn.Application.ActiveSheet.Range(AcctItemColmnItr & RW).Value = Globals.ThisAddIn.Application.ActiveSheet.Range(AcctItemColmnItr & RW).Value + CDbl(CurrAmount)
                             Globals.ThisAddIn.Application.ActiveSheet.Range(AcctItemColmnItr & RW).Select()
                             Globals.ThisAddIn.Application.Selection.Style = "Comma"
                             ' A blank E marks this row as merged into RW; the blank filter on
