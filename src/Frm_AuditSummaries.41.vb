@@ -41,7 +41,7 @@ Partial Public Class Frm_AuditSummaries
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
