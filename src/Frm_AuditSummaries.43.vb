@@ -139,9 +139,12 @@ Partial Public Class Frm_AuditSummaries
             ' throws and the outer Catch ends the method with nothing added.
             OdbcConn.Open()
 
-            Dim DA_OBRel As New OdbcDataAdapter(Qry, OdbcConn)
-            DA_OBRel.Fill(TB_OBRel)
-            OdbcConn.Close()
+            Try
+                Dim DA_OBRel As New OdbcDataAdapter(Qry, OdbcConn)
+                DA_OBRel.Fill(TB_OBRel)
+            Finally
+                OdbcConn.Close()
+            End Try
             For Each dr As DataRow In TB_OBRel.Rows
                 ' The list must already exist before this runs. Names are appended without
                 ' clearing first, so repeated calls add duplicates. dr(0) is the Name column.
