@@ -9,7 +9,7 @@ Partial Public Class Frm_AuditSummaries
 
         ' Walks columns right to left so that deleting a column never shifts the columns still to
         ' be checked.
-        For z As Integer = p - 1 To 1 Step -1
+        For z As Integer = p To 1 Step -1
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, z).Value = "" Then
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, z).EntireColumn.Delete()
             End If
@@ -28,6 +28,7 @@ Partial Public Class Frm_AuditSummaries
                 f3.ShowDialog()
             Catch ex As Exception
                 TCAAT_AuditSummariesSalesReg_Ledgers = "False"
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             TCAAT_AuditSummariesSalesReg_Ledgers = "False"
         End If
