@@ -264,23 +264,23 @@ Partial Public Class Frm_AuditSummaries
                                                 If amount.Contains("=") Then
                                                     Dim Str() As String = amount.Split("=")
                                                     ' Later employees add into the existing pay head
-                                                    ' row; CInt rounds each operand to a whole number
-                                                    ' before adding, so a running total is kept in whole
-                                                    ' units.
-                                                    DGV_Display.Rows(DGI).Cells(1).Value = CInt(DGV_Display.Rows(DGI).Cells(1).Value) + CInt(Str(1).Replace("-₹ ", ""))
+                                                    ' row; CDec keeps each operand's fractional part
+                                                    ' before adding, so a running total keeps the
+                                                    ' fractional amounts.
+                                                    DGV_Display.Rows(DGI).Cells(1).Value = CDec(DGV_Display.Rows(DGI).Cells(1).Value) + CDec(Str(1).Replace("-₹ ", ""))
 
                                                 Else
-                                                    DGV_Display.Rows(DGI).Cells(1).Value = CInt(DGV_Display.Rows(DGI).Cells(1).Value) + CInt(amount.Replace("-", ""))
+                                                    DGV_Display.Rows(DGI).Cells(1).Value = CDec(DGV_Display.Rows(DGI).Cells(1).Value) + CDec(amount.Replace("-", ""))
 
                                                 End If
                                             Else
 
                                                 If amount.Contains("=") Then
                                                     Dim Str() As String = amount.Split("=")
-                                                    DGV_Display.Rows(DGI).Cells(2).Value = CInt(DGV_Display.Rows(DGI).Cells(2).Value) + CInt(Str(1).Replace(" ₹ ", ""))
+                                                    DGV_Display.Rows(DGI).Cells(2).Value = CDec(DGV_Display.Rows(DGI).Cells(2).Value) + CDec(Str(1).Replace(" ₹ ", ""))
 
                                                 Else
-                                                    DGV_Display.Rows(DGI).Cells(2).Value = CInt(DGV_Display.Rows(DGI).Cells(2).Value) + CInt(amount)
+                                                    DGV_Display.Rows(DGI).Cells(2).Value = CDec(DGV_Display.Rows(DGI).Cells(2).Value) + CDec(amount)
 
                                                 End If
 
@@ -341,10 +341,15 @@ Partial Public Class Frm_AuditSummaries
                                     Credit = Decimal.Add(Credit, DGV_Display.Rows(roww).Cells(2).Value)
                                 Next
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(0).Value = "Salary Payable"
-                                ' The balancing line always goes in the credit column as debit
-                                ' minus credit, e.g. pay head debits of 30000 and credits of 5000
+                                ' The balancing line goes in the credit column as debit minus
+                                ' credit, or in the debit column as credit minus debit when credits
+                                ' are larger, e.g. pay head debits of 30000 and credits of 5000
                                 ' give a Salary Payable of 25000.
-                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = Debit - Credit
+                                If Debit - Credit >= 0 Then
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = Debit - Credit
+                                Else
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = Credit - Debit
+                                End If
                                 ' A voucher whose pay heads already balance gets no Salary Payable
                                 ' row.
                                 If (Debit - Credit = 0) Then
@@ -661,6 +666,10 @@ Partial Public Class Frm_AuditSummaries
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                    EndProgressBar()
+                    If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML") = True Then
+                        System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML")
+                    End If
                     Exit Sub
                 Catch ex As Exception
                 End Try
@@ -833,6 +842,9 @@ Partial Public Class Frm_AuditSummaries
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = XlHAlign.xlHAlignCenter
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
             Globals.ThisAddIn.Application.ScreenUpdating = True
             With Globals.ThisAddIn.Application
                 .DisplayAlerts = True
