@@ -347,8 +347,8 @@ Partial Public Class Frm_AuditSummaries
                             Dim Salary_Found = False
 
                             ' If no row in this voucher is already named Salary Payable
-                            ' (case-insensitive), a balancing row is added. Its credit is total
-                            ' debits minus total credits over this voucher's rows.
+                            ' (case-insensitive), a balancing row is added. Its amount is the
+                            ' difference between total debits and total credits over this voucher's rows.
                             For l = NRows To (DGV_Display.RowCount - 1)
                                 If LCase(DGV_Display.Rows(l).Cells(1).Value) = LCase("Salary Payable") Then
                                     Salary_Found = True
@@ -378,10 +378,14 @@ Partial Public Class Frm_AuditSummaries
                                     Total_CR += CDec(DGV_Display.Rows(l).Cells(5).Value)
                                 Next
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = (Total_DR - Total_CR)
+                                If (Total_DR - Total_CR) < 0 Then
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = (Total_CR - Total_DR)
+                                Else
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = (Total_DR - Total_CR)
+                                End If
                                 ' A voucher that already balances gets no Salary Payable row. A
-                                ' negative difference stays in the credit column, and the digit
-                                ' filter after the voucher loop drops its minus sign.
+                                ' negative difference goes into the debit column as a positive
+                                ' amount.
                                 If (Total_DR - Total_CR) = 0 Then
                                     DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)
                                 End If
@@ -640,7 +644,8 @@ Partial Public Class Frm_AuditSummaries
                     End If
                 Next
             Catch ex As Exception
-
+                Call EndProgressBar()
+                MessageBox.Show("Error in reading Tally data: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Try
                 ' Cleanup keeps only digits and "." in both amount columns, so "₹ 1,500.00"
