@@ -120,9 +120,12 @@ Partial Public Class Frm_AuditSummarise_Report
             strSQL = "Select $Name as [Name] From  ListofAllLedgers"
 
             cn1.Open()
-            sda = New OdbcDataAdapter(strSQL, cn1)
-            sda.Fill(dt1)
-            cn1.Close()
+            Try
+                sda = New OdbcDataAdapter(strSQL, cn1)
+                sda.Fill(dt1)
+            Finally
+                cn1.Close()
+            End Try
             For Each row1 As DataRow In dt1.Rows
                 ' Blank names and any name containing "Profit & Loss A/c" are skipped.
                 If row1(0) = Nothing Then
@@ -151,13 +154,16 @@ Partial Public Class Frm_AuditSummarise_Report
             Catch ex As Exception
             End Try
             ' Only ledgers under the expenses group are read. Otherwise this matches
-            ' LoadValidLedger1.
+            ' LoadValidLedger1, except that a failed load is reported to the user.
             strSQL = "Select $Name As [Name] From LedgerUnderExpensesGroup"
 
             cn1.Open()
-            sda = New OdbcDataAdapter(strSQL, cn1)
-            sda.Fill(dt1)
-            cn1.Close()
+            Try
+                sda = New OdbcDataAdapter(strSQL, cn1)
+                sda.Fill(dt1)
+            Finally
+                cn1.Close()
+            End Try
             For Each row1 As DataRow In dt1.Rows
                 If row1(0) = Nothing Then
                 ElseIf row1(0).ToString.Contains("Profit & Loss A/c") Then
@@ -166,6 +172,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
