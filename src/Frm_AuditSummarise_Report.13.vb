@@ -109,7 +109,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Dim XMLresult As String = Nothing
             XMLresult = RTxt_XML1.Text
             XMLresult = stResponse1
-            Clipboard.SetText(XMLresult)
+            If Not String.IsNullOrEmpty(XMLresult) Then Clipboard.SetText(XMLresult)
             Dim s As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Try
                 Try
@@ -281,7 +281,7 @@ Partial Public Class Frm_AuditSummarise_Report
                                 ' trimmed text. For example, a 10-character value keeps characters
                                 ' 7 to 9. A value shorter than six characters throws, and the
                                 ' catch then adds nothing for that node.
-                                strAllColumnsValues_VoucherType = strAllColumnsValues_VoucherType.Remove(0, 6)
+                                strAllColumnsValues_VoucherType = strAllColumnsValues_VoucherType.Remove(0, 6).Trim()
                                 strAllColumnsValues_VoucherType = strAllColumnsValues_VoucherType.Trim.Remove(strAllColumnsValues_VoucherType.Length - 1)
 
                             Else
