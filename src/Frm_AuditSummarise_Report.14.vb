@@ -124,7 +124,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Dim strDestinationA1 As String = Nothing
             strDestinationA1 = RTxt_XML1.Text
             strDestinationA1 = strLedgerName
-            Clipboard.SetText(strDestinationA1)
+            If Not String.IsNullOrEmpty(strDestinationA1) Then Clipboard.SetText(strDestinationA1)
             Dim ws3 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Try
                 Try
@@ -250,9 +250,9 @@ Partial Public Class Frm_AuditSummarise_Report
                     For Each nodeMain2 As XmlNode In nodelist2
                         Try
                             dspVchDate = nodeMain2.InnerText
-                            ' The cell gets this text literally, for example X becomes CDate('X').
-                            ' The date column therefore holds and sorts as text.
-                            dspVchDate = "CDate('" & dspVchDate & "')"
+                            ' A recognised date is written as year-month-day so the date column
+                            ' sorts in date order. Other text is kept as received.
+                            dspVchDate = If(IsDate(dspVchDate), CDate(dspVchDate).ToString("yyyy-MM-dd"), dspVchDate)
                             dspVchdate1.Add(dspVchDate)
                         Catch
                         End Try
@@ -563,7 +563,7 @@ Partial Public Class Frm_AuditSummarise_Report
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
-            ' Sorts by ledger name (B), then by the date text (A). Row 1 is treated as a header.
+            ' Sorts by ledger name (B), then by the date (A). Row 1 is treated as a header.
             ' 1048576 is Excel's last row.
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
