@@ -49,6 +49,8 @@ Partial Public Class Frm_AuditSummarise_Report
 
             End With
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -84,13 +86,16 @@ Partial Public Class Frm_AuditSummarise_Report
 
             ' If neither DSN was set, Open fails and the outer Catch leaves the checklist empty.
             TY_Connection1.Open()
-            Dim TY_Adapter1 As New OdbcDataAdapter(TY_Query1, TY_Connection1)
-            TY_Adapter1.Fill(TY_DataTable1)
-            TY_Connection1.Close()
+            Try
+                Dim TY_Adapter1 As New OdbcDataAdapter(TY_Query1, TY_Connection1)
+                TY_Adapter1.Fill(TY_DataTable1)
+            Finally
+                TY_Connection1.Close()
+            End Try
             For Each ROW As DataRow In TY_DataTable1.Rows
                 ' Empty names and the "Profit & Loss A/c" ledger are skipped; GoTo A goes straight
                 ' to Next.
-                If ROW(0) = Nothing Then
+                If IsDBNull(ROW(0)) OrElse ROW(0) = Nothing Then
                     GoTo A
                 Else
                     If ROW(0).ToString.Contains("Profit & Loss A/c") Then
