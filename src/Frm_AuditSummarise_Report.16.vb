@@ -589,7 +589,10 @@ Partial Public Class Frm_AuditSummarise_Report
                 Dim RTxt_XML1Text As String = Nothing
                 RTxt_XML1Text = RTxt_XML1.Text
                 RTxt_XML1Text = Response
-                Clipboard.SetText(RTxt_XML1Text)
+                Try
+                    Clipboard.SetText(RTxt_XML1Text)
+                Catch ex As Exception
+                End Try
                 ' Adding a sheet makes it active. The later Delete of the active sheet removes
                 ' this same sheet, so nothing may activate another sheet in between.
                 Dim WsXML As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -780,7 +783,7 @@ Partial Public Class Frm_AuditSummarise_Report
                                     ' keeps positions 7 to 9. A value shorter than six characters
                                     ' throws, and the catch adds no entry for that node.
                                     vchNumstr = vchNumstr.Remove(0, 6)
-                                    vchNumstr = vchNumstr.Trim.Remove(vchNumstr.Length - 1)
+                                    vchNumstr = vchNumstr.Trim.Remove(vchNumstr.Trim.Length - 1)
                                 Else
                                     vchNumstr = "-"
                                 End If
@@ -993,7 +996,7 @@ Partial Public Class Frm_AuditSummarise_Report
             End If
             'DGV_LedVch_Summary added after the NoRecord_All message-----end
 
-            If DGV_LedVch_Summary.RowCount = 0 Or Validation = "Yes" Then
+            If DGV_LedVch_Summary.RowCount = 0 Then
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -1110,7 +1113,7 @@ Partial Public Class Frm_AuditSummarise_Report
             End If
 
             ' This is the first free row of the details sheet, where the balance rows are pasted.
-            ' It is computed once, before the balance loop. UsedRange.Rows.Count gives the last
+            ' It is computed again before each paste. UsedRange.Rows.Count gives the last
             ' row only when the used range starts at row 1.
             Dim DetailsRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
 
@@ -1161,8 +1164,8 @@ Partial Public Class Frm_AuditSummarise_Report
                     Dim oCount As Integer = 1
 
                     Try
-                        ' Dots and commas become spaces in the name used for the balance lookups
-                        ' below.
+                        ' Dots and commas become spaces in Ledger; the balance lookups below use
+                        ' the name as listed.
                         Ledger = Ledger.Replace(".", " ")
                         Ledger = Ledger.Replace(",", " ")
                     Catch ex As Exception
@@ -1177,7 +1180,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         rs.CursorLocation = 3
                         ' Single quotes are doubled to keep the name inside the SQL string
                         ' literal.
-                        rs.Open("Select " & sOB & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "'", conn, 1, 3)
+                        rs.Open("Select " & sOB & " from  Ledger Where $Name = '" & Item.ToString().Replace("'", "''") & "'", conn, 1, 3)
 
                         Try
                             GlobalVariable1.HttpReplace()
@@ -1188,6 +1191,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         GlobalVariable1.EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        If conn IsNot Nothing Then conn.Close()
                         Exit Sub
 
                     End Try
@@ -1206,8 +1210,8 @@ Partial Public Class Frm_AuditSummarise_Report
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
                         TblName = "TrailBalance"
                     Catch ex As Exception
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
                         TblName = "TrailBalance" & "_" & Now.Second
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = TblName
                     End Try
 
                     Try
@@ -1217,11 +1221,12 @@ Partial Public Class Frm_AuditSummarise_Report
 
                     qtObjTlyData = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet().index).Range("A1"))
                     qtObjTlyData.Refresh()
+                    rs.Close()
 
                     Try
                         rs = CreateObject("ADODB.Recordset")
                         rs.CursorLocation = 3
-                        rs.Open("Select " & sCB & " from  Ledger Where $Name ='" & Ledger.Replace("'", "''") & "'", conn, 1, 3)
+                        rs.Open("Select " & sCB & " from  Ledger Where $Name ='" & Item.ToString().Replace("'", "''") & "'", conn, 1, 3)
 
                         Try
                             GlobalVariable1.HttpReplace()
@@ -1232,6 +1237,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         GlobalVariable1.EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        If conn IsNot Nothing Then conn.Close()
                         Exit Sub
                     End Try
 
@@ -1246,6 +1252,7 @@ Partial Public Class Frm_AuditSummarise_Report
                     GlobalVariable1.cDs = New DataSet()
                     qtObjTlyData.Refresh()
 
+                    rs.Close()
                     conn.Close()
                     conn = Nothing
 
@@ -1348,6 +1355,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         End Try
                         ' Balance rows are pasted below the detail rows on the sheet named by
                         ' SheetFileName.
+                        DetailsRow = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A" & CStr(DetailsRow)).Select()
                         Globals.ThisAddIn.Application.ActiveSheet.Paste()
                         DataRangeAddr = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.address
@@ -1477,10 +1485,12 @@ Partial Public Class Frm_AuditSummarise_Report
             GlobalVariable1.EndProgressBar()
 
         Catch ex As Exception
-
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
-        ' Runs even when the steps above ended in the outer catch.
+        ' Runs once the steps above have completed.
         Del_EmpCol()
         Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
 
@@ -1640,10 +1650,13 @@ Partial Public Class Frm_AuditSummarise_Report
             Dim ExcelConn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & GlobalVariable1.s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             Dim ExcelCmd As OleDbCommand = Nothing
             ExcelConn.Open()
-            ExcelCmd = New OleDbCommand(TempTableQry, ExcelConn)
-            ExcelCmd.ExecuteNonQuery()
-            ExcelCmd.Cancel()
-            ExcelConn.Close()
+            Try
+                ExcelCmd = New OleDbCommand(TempTableQry, ExcelConn)
+                ExcelCmd.ExecuteNonQuery()
+                ExcelCmd.Cancel()
+            Finally
+                ExcelConn.Close()
+            End Try
             Dim DupCountDs As New DataSet()
             Try
                 Dim MdbConn As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\WINCER\T_CAAT\Wincer.mdb;Jet OLEDB:Database Password=;")
@@ -1814,7 +1827,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 ' When repeated vouchers were found, the rebuilt sheet replaces the ledger sheet
                 ' and takes its name. Later steps that look the sheet up by that name then reach
                 ' the rebuilt data.
-                If DupRowCount <> 0 Then
+                If DupRowCount <> 0 AndAlso DupSheetName IsNot Nothing Then
                     Globals.ThisAddIn.Application.Sheets(LedSheetName).Delete()
                     Globals.ThisAddIn.Application.Sheets(DupSheetName).Select()
                     Globals.ThisAddIn.Application.ActiveSheet.Name = LedSheetName
