@@ -1,4 +1,5 @@
 Imports System.Data.OleDb
+Imports System.Linq
 Imports Microsoft.Office.Interop.Excel
 Imports Microsoft.Office.Interop
 Imports T_CAAT.GlobalVariable1
@@ -85,9 +86,9 @@ Partial Public Class Frm_AuditSummarise_Report
         Dim Ary_Duplicates As New ArrayList
         For cells = 2 To LastProductCounts
             Dim dvcounts As String = Globals.ThisAddIn.Application.ActiveSheet.Cells(cells, 1).Value
-            ' ArrayList.Contains compares exact strings, so names that differ only in case count
-            ' as separate ledgers.
-            If Ary_DuplicatesLedgerName.Contains(dvcounts) Then
+            ' Names are compared ignoring case, so names that differ only in case count as one
+            ' ledger.
+            If Ary_DuplicatesLedgerName.Cast(Of String)().Contains(dvcounts, StringComparer.OrdinalIgnoreCase) Then
                 Ary_Duplicates.Add("A" & cells & "")
             Else
                 Ary_DuplicatesLedgerName.Add(dvcounts)
