@@ -60,7 +60,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 Next
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
@@ -85,7 +85,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         Try
                             ' Text cells cannot be multiplied, so each cell has its own Try and
                             ' the loop moves on past them.
-                            Globals.ThisAddIn.Application.Selection.Cells(row, column).Value = -1 * Globals.ThisAddIn.Application.Selection.Cells(row, column).Value
+                            If Globals.ThisAddIn.Application.Selection.Cells(row, column).Value IsNot Nothing Then Globals.ThisAddIn.Application.Selection.Cells(row, column).Value = -1 * Globals.ThisAddIn.Application.Selection.Cells(row, column).Value
                         Catch ex As Exception
 
                         End Try
@@ -99,7 +99,7 @@ Partial Public Class Frm_AuditSummarise_Report
                         Dim amount = Globals.ThisAddIn.Application.Selection.Cells(row, column)
 
                         Try
-                            Globals.ThisAddIn.Application.Selection.Cells(row, column).value = -1 * Globals.ThisAddIn.Application.Selection.Cells(row, column).Value
+                            If Globals.ThisAddIn.Application.Selection.Cells(row, column).Value IsNot Nothing Then Globals.ThisAddIn.Application.Selection.Cells(row, column).value = -1 * Globals.ThisAddIn.Application.Selection.Cells(row, column).Value
                         Catch ex As Exception
 
                         End Try
@@ -109,7 +109,7 @@ Partial Public Class Frm_AuditSummarise_Report
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
