@@ -127,10 +127,11 @@ Partial Public Class Frm_AuditSummarise_Report
             Catch ex As Exception
             End Try
 
-            ' A response of Nothing ends the method with no message. The earlier steps swallow
+            ' A response of Nothing ends the method with a message. The earlier steps swallow
             ' their own exceptions on it.
             If tResult = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -694,7 +695,7 @@ Partial Public Class Frm_AuditSummarise_Report
                     ' first, then parent, then ledger name. Each group key is added only when
                     ' its column was kept.
                     If Chk_PrimaryGroup.Checked = True Then
-                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sheetName).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:C" & rowsCount), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
+                        Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(sheetName).AutoFilter.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range(If(Chk_Parent.Checked = True, "C2:C", "B2:B") & rowsCount), SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
                     End If
                 Catch ex As Exception
                 End Try
