@@ -59,6 +59,7 @@ Partial Public Class Frm_AuditSummarise_Report
                     ' closes the form without running any report.
                     HttpReplace()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     System.Windows.Forms.MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
@@ -78,13 +79,23 @@ Partial Public Class Frm_AuditSummarise_Report
                     Try
                         HttpReplace()
                     Catch ex1 As Exception
+                    End Try
+                    Try
+                        adoRSTallyDB.Close()
+                        adoConStr64.Close()
+                    Catch ex1 As Exception
 
                     End Try
 
 
                 Catch ex As Exception
+                    Try
+                        adoConStr64.Close()
+                    Catch ex1 As Exception
+                    End Try
                     HttpReplace()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     System.Windows.Forms.MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
