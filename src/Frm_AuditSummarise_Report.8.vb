@@ -148,7 +148,7 @@ Partial Public Class Frm_AuditSummarise_Report
 
                     End Try
                     Try
-                        If strDate IsNot Nothing Or strDate <> "" Then
+                        If strDate IsNot Nothing AndAlso strDate <> "" Then
                             StrNew = CDate(strDate.Substring(6, 2) & "/" & strDate.Substring(4, 2) & "/" & strDate.Substring(0, 4))
                             StrNew = strDate.Substring(6, 2) & " " & getMonthName(strDate.Substring(4, 2)) & " " & strDate.Substring(0, 4)
                         End If
@@ -308,25 +308,25 @@ Partial Public Class Frm_AuditSummarise_Report
                                                 If strAmount1.Contains("=") Then
                                                     Dim Licheck As String() = strAmount1.Split("="c)
                                                     Dim lr As String = Licheck(1)
-                                                    ' CInt rounds both the stored value and the new
-                                                    ' amount to whole numbers before adding. An existing
-                                                    ' "1000" plus "1250.75" stores 2251, and an empty
-                                                    ' cell counts as 0. Text that CInt cannot read
+                                                    ' CDec adds the stored value and the new amount
+                                                    ' without rounding. An existing
+                                                    ' "1000" plus "1250.75" stores 2250.75, and an empty
+                                                    ' cell counts as 0. Text that CDec cannot read
                                                     ' throws to the Catch below, so the rest of this
                                                     ' voucher's pay heads and its Salary Payable row are
                                                     ' not written.
-                                                    DGV_Display.Rows(chk_indx).Cells(4).Value = CInt(DGV_Display.Rows(chk_indx).Cells(4).Value) + CInt(lr.Replace("-₹ ", ""))
+                                                    DGV_Display.Rows(chk_indx).Cells(4).Value = CDec(DGV_Display.Rows(chk_indx).Cells(4).Value) + CDec(lr.Replace("-₹ ", ""))
                                                 Else
-                                                    DGV_Display.Rows(chk_indx).Cells(4).Value = CInt(DGV_Display.Rows(chk_indx).Cells(4).Value) + CInt(strAmount1.Replace("-", ""))
+                                                    DGV_Display.Rows(chk_indx).Cells(4).Value = CDec(DGV_Display.Rows(chk_indx).Cells(4).Value) + CDec(strAmount1.Replace("-", ""))
 
                                                 End If
                                             Else
                                                 If strAmount1.Contains("=") Then
                                                     Dim Licheck As String() = strAmount1.Split("="c)
                                                     Dim lr As String = Licheck(1)
-                                                    DGV_Display.Rows(chk_indx).Cells(5).Value = CInt(DGV_Display.Rows(chk_indx).Cells(5).Value) + CInt(lr.Replace(" ₹ ", ""))
+                                                    DGV_Display.Rows(chk_indx).Cells(5).Value = CDec(DGV_Display.Rows(chk_indx).Cells(5).Value) + CDec(lr.Replace(" ₹ ", ""))
                                                 Else
-                                                    DGV_Display.Rows(chk_indx).Cells(5).Value = CInt(DGV_Display.Rows(chk_indx).Cells(5).Value) + CInt(strAmount1)
+                                                    DGV_Display.Rows(chk_indx).Cells(5).Value = CDec(DGV_Display.Rows(chk_indx).Cells(5).Value) + CDec(strAmount1)
 
                                                 End If
                                             End If
@@ -392,7 +392,8 @@ Partial Public Class Frm_AuditSummarise_Report
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = strVoucherType
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(3).Value = strVoucherNumber
                                 ' The balancing line is the debit total minus the credit total
-                                ' over this voucher's rows, written to the credit column. The new
+                                ' over this voucher's rows, written to the credit column, or as a
+                                ' positive debit when the credits are larger. The new
                                 ' row is still empty and adds 0. Debits of 50000 and credits of
                                 ' 8000 give a Salary Payable credit of 42000.
                                 Dim drSum As Decimal = 0
@@ -402,7 +403,11 @@ Partial Public Class Frm_AuditSummarise_Report
                                     crSum = crSum + DGV_Display.Rows(r).Cells(5).Value
                                 Next
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = drSum - crSum
+                                If drSum - crSum < 0 Then
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = crSum - drSum
+                                Else
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = drSum - crSum
+                                End If
                                 ' Nothing compared with a Decimal means 0, so a voucher whose pay
                                 ' heads already balance gets no Salary Payable row.
                                 If drSum - crSum = Nothing Then
@@ -690,7 +695,7 @@ Partial Public Class Frm_AuditSummarise_Report
 
             ' Final pass over both amount columns: every character other than 0-9 and "." is
             ' removed, so currency signs, spaces, commas and minus signs go. "1,25,000.00" becomes
-            ' "125000.00", and a negative Salary Payable balance shows without its sign. The cells
+            ' "125000.00", and a negative amount shows without its sign. The cells
             ' end up holding text.
             Try
                 For k As Integer = 0 To DGV_Display.Rows.Count - 1
@@ -759,6 +764,11 @@ Partial Public Class Frm_AuditSummarise_Report
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Deleted_ShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                    Try
+                        If File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                    Catch ex As Exception
+
+                    End Try
                     Exit Sub
                 Catch ex As Exception
 
