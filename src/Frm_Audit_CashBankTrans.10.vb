@@ -95,7 +95,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     Try
                         ' If the reply is Nothing, Replace throws and the Catch swallows it; the
-                        ' check further down then ends the run. Every "?" in the reply is removed,
+                        ' check further down then skips this ledger. Every "?" in the reply is removed,
                         ' including any inside names or narration.
                         ResponseData = ResponseData.Replace("?", "")
                     Catch ex As Exception
@@ -124,12 +124,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
 
                 STartProgressBar()
-                ' A VB string compared with Nothing is also equal to "", so an empty reply ends
-                ' here too. Exit Sub ends the whole run rather than this ledger, so rows gathered
-                ' for earlier ledgers are never written to a sheet.
+                ' A VB string compared with Nothing is also equal to "", so an empty reply is
+                ' skipped here too. Continue For skips only this ledger, so rows gathered for
+                ' other ledgers are still written to a sheet.
                 If ResponseData = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -176,19 +176,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Try
                             vcDate = Ledgerlist.SelectSingleNode("DATE").InnerText
                             vcType = Ledgerlist.SelectSingleNode("VOUCHERTYPENAME").InnerText
-
-                            Try
-                                ' Only a type of exactly "Journal" passes; the test is
-                                ' case-sensitive. If VOUCHERTYPENAME is missing, the lookup throws
-                                ' before this test, the Catch below swallows it, and the voucher
-                                ' is still listed with a blank type and number.
-                                If vcType <> "Journal" Then
-                                    Continue For
-                                End If
-                            Catch ex As Exception
-
-                            End Try
-
+                            ' Every voucher type is listed, as in PaymentsCashBankTransactions. If
+                            ' VOUCHERTYPENAME is missing, the lookup throws, the Catch below
+                            ' swallows it, and the voucher is still listed with a blank type and
+                            ' number.
                             vcNumber = Ledgerlist.SelectSingleNode("VOUCHERNUMBER").InnerText
                         Catch ex As Exception
 
@@ -337,22 +328,22 @@ Partial Public Class Frm_Audit_CashBankTrans
                                                 If Ledgramount.Contains("-") Then
                                                     If Ledgramount.Contains("=") Then
                                                         Dim LR_entries As String() = Ledgramount.Split({"="}, StringSplitOptions.None)
-                                                        ' CInt rounds to a whole number using banker's
-                                                        ' rounding, so "8000.50" adds 8000 and "8001.50"
-                                                        ' adds 8002. An empty cell counts as 0, but an empty
+                                                        ' CDec keeps the fractional part, so "8000.50"
+                                                        ' adds 8000.50.
+                                                        ' An empty cell counts as 0, but an empty
                                                         ' or non-numeric amount string throws, and the Catch
                                                         ' around the payroll block drops the rest of this
                                                         ' voucher.
-                                                        DGV_CashDetails.Rows(k).Cells(4).Value = CInt(DGV_CashDetails.Rows(k).Cells(4).Value) + CInt(LR_entries(1).Replace("-₹ ", ""))
+                                                        DGV_CashDetails.Rows(k).Cells(4).Value = CDec(DGV_CashDetails.Rows(k).Cells(4).Value) + CDec(LR_entries(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_CashDetails.Rows(k).Cells(4).Value = CInt(DGV_CashDetails.Rows(k).Cells(4).Value) + CInt(Ledgramount.Replace("-", ""))
+                                                        DGV_CashDetails.Rows(k).Cells(4).Value = CDec(DGV_CashDetails.Rows(k).Cells(4).Value) + CDec(Ledgramount.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If Ledgramount.Contains("=") Then
                                                         Dim LR_entries As String() = Ledgramount.Split({"="}, StringSplitOptions.None)
-                                                        DGV_CashDetails.Rows(k).Cells(5).Value = CInt(DGV_CashDetails.Rows(k).Cells(5).Value) + CInt(LR_entries(1).Replace(" ₹ ", ""))
+                                                        DGV_CashDetails.Rows(k).Cells(5).Value = CDec(DGV_CashDetails.Rows(k).Cells(5).Value) + CDec(LR_entries(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_CashDetails.Rows(k).Cells(5).Value = CInt(DGV_CashDetails.Rows(k).Cells(5).Value) + CInt(Ledgramount)
+                                                        DGV_CashDetails.Rows(k).Cells(5).Value = CDec(DGV_CashDetails.Rows(k).Cells(5).Value) + CDec(Ledgramount)
                                                     End If
                                                 End If
                                             Else
@@ -771,7 +762,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName & Now.Second
 
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_SheetName = SheetFileName & Now.Second
+                    Org_SheetName = SheetFileName
                 End Try
 
                 Try
