@@ -41,6 +41,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         ' back on.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim SheetAdded As Boolean = False
         Try
             GlobalVariable1.StartProgressBar1()
 
@@ -363,21 +364,21 @@ Partial Public Class Frm_Audit_CashBankTrans
                                                         Dim ArrAmt() As String = Ledger1Amt.Split("=")
 
                                                         ' Running totals are converted with CType to
-                                                        ' Integer. If a conversion fails, control jumps to
+                                                        ' Decimal. If a conversion fails, control jumps to
                                                         ' the Catch of the voucher-level Try, so the
                                                         ' remaining pay heads and the Salary Payable line of
                                                         ' this voucher are not written.
-                                                        DGV_CashDetails.Rows(sel_row).Cells(4).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(4).Value, Integer) + CType(ArrAmt(1).Replace("-₹ ", ""), Integer)
+                                                        DGV_CashDetails.Rows(sel_row).Cells(4).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(4).Value, Decimal) + CType(ArrAmt(1).Replace("-₹ ", ""), Decimal)
                                                     Else
-                                                        DGV_CashDetails.Rows(sel_row).Cells(4).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(4).Value, Integer) + CType(Ledger1Amt.Replace("-", ""), Integer)
+                                                        DGV_CashDetails.Rows(sel_row).Cells(4).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(4).Value, Decimal) + CType(Ledger1Amt.Replace("-", ""), Decimal)
                                                     End If
                                                 Else
                                                     If Ledger1Amt.Contains("=") = True Then
                                                         Dim ArrAmt() As String = Ledger1Amt.Split("=")
 
-                                                        DGV_CashDetails.Rows(sel_row).Cells(5).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(5).Value, Integer) + CType(ArrAmt(1).Replace(" ₹ ", ""), Integer)
+                                                        DGV_CashDetails.Rows(sel_row).Cells(5).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(5).Value, Decimal) + CType(ArrAmt(1).Replace(" ₹ ", ""), Decimal)
                                                     Else
-                                                        DGV_CashDetails.Rows(sel_row).Cells(5).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(5).Value, Integer) + CType(Ledger1Amt, Integer)
+                                                        DGV_CashDetails.Rows(sel_row).Cells(5).Value = CType(DGV_CashDetails.Rows(sel_row).Cells(5).Value, Decimal) + CType(Ledger1Amt, Decimal)
                                                     End If
                                                 End If
                                             Else
@@ -819,6 +820,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Exit Sub
             End If
             Dim newly = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
+            SheetAdded = True
             Dim BaseSheetName As String = GFName
             Try
                 SheetFileName = ListOfSheetNames(BaseSheetName)
@@ -831,7 +833,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' "Vch_Cash37". If this rename fails as well, the outer Catch ends the export.
                 Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName & Now.Second
                 SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                Org_SheetName = SheetFileName & Now.Second
+                Org_SheetName = SheetFileName
             End Try
             Try
                 GlobalVariable1.Delimiters()
@@ -926,9 +928,13 @@ Partial Public Class Frm_Audit_CashBankTrans
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then
+                GlobalVariable1.EndProgressBar()
+                Exit Sub
+            End If
         End Try
-        ' This runs even after the export above has failed, so it acts on whichever sheet is then
-        ' active.
+        ' This runs even after the export above has failed once the new sheet was added, so it
+        ' acts on whichever sheet is then active.
         Try
             GlobalVariable1.Add_Filter()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
