@@ -27,16 +27,19 @@ Partial Public Class Frm_Audit_CashBankTrans
             Qry = ""
             Qry = "Select $Name From Ledger Where $_PrimaryGroup Contains 'Capital Account'"
             Con1.Open()
-            da1 = New OdbcDataAdapter(Qry, Con1)
-            da1.Fill(dt1)
-            Con1.Close()
+            Try
+                da1 = New OdbcDataAdapter(Qry, Con1)
+                da1.Fill(dt1)
+            Finally
+                Con1.Close()
+            End Try
 
             For Each dt1Row As DataRow In dt1.Rows
                 ' Column 0 is $Name, the only selected field.
                 Ary_CrCapitalAcct4Ledegrs.Add(dt1Row(0))
             Next
         Catch ex As Exception
-
+            MessageBox.Show("Capital account ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
