@@ -28,9 +28,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim qry As String = ""
             qry = "Select $Name From Ledger Where $Parent Contains 'Unsecured Loan'"
             config.Open()
-            Dim dw As New Odbc.OdbcDataAdapter(qry, config)
-            dw.Fill(dt)
-            config.Close()
+            Try
+                Dim dw As New Odbc.OdbcDataAdapter(qry, config)
+                dw.Fill(dt)
+            Finally
+                config.Close()
+            End Try
 
             For Each dr As DataRow In dt.Rows
                 Ary_CashTransUnsecuredLoan4Ledgers.Add(dr(0))
