@@ -24,15 +24,19 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             Dim sSql As String = ""
             sSql = "Select $Name From Ledger Where $Parent Contains 'Investment'"
-            odbcCon.Open()
-            Dim CMD As New Odbc.OdbcDataAdapter(sSql, odbcCon)
-            CMD.Fill(dt)
-            odbcCon.Close()
+            Try
+                odbcCon.Open()
+                Dim CMD As New Odbc.OdbcDataAdapter(sSql, odbcCon)
+                CMD.Fill(dt)
+            Finally
+                odbcCon.Close()
+            End Try
             For Each dr As DataRow In dt.Rows
                 ' Column 0 is $Name, the only selected field.
                 Ary_CashTransInvestment4Ledgers.Add(dr(0))
             Next
         Catch ex As Exception
+            MessageBox.Show("Investment ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
