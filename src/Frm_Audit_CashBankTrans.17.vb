@@ -30,16 +30,19 @@ Partial Public Class Frm_Audit_CashBankTrans
             Str_HTTP = ""
             Str_HTTP = "Select $Name From Ledger Where $_PrimaryGroup = 'Fixed Assets'"
             Dbc.Open()
-            Da_HTTP = New OdbcDataAdapter(Str_HTTP, Dbc)
-            Da_HTTP.Fill(HTTP_Dt)
-            Dbc.Close()
+            Try
+                Da_HTTP = New OdbcDataAdapter(Str_HTTP, Dbc)
+                Da_HTTP.Fill(HTTP_Dt)
+            Finally
+                Dbc.Close()
+            End Try
             For Each XT_dr As DataRow In HTTP_Dt.Rows
                 ' Index 0 is $Name, the only selected column.
                 Ary_FixedAssetsSoldDuringYearLedgers.Add(XT_dr(0))
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show("Fixed asset ledgers could not be read: " & ex.Message, "eCAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Sub
 
