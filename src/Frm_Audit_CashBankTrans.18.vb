@@ -587,10 +587,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 GlobalVariable1.EndProgressBar()
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' For a String, = Nothing is also true for "". An empty reply for any one ledger
-                ' therefore ends the run the same way, before a sheet is written.
+                ' therefore skips that ledger, and the remaining ledgers are still fetched.
                 If requestContent = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim sValue As String = requestContent
