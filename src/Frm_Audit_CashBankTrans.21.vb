@@ -28,9 +28,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             sSQl = "Select $Name From Ledger Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Direct Expenditure' Or $_PrimaryGroup = 'Indirect Expenditure')"
 
             oCon.Open()
-            Dim oDadpt As New Odbc.OdbcDataAdapter(sSQl, oCon)
-            oDadpt.Fill(oDTab)
-            oCon.Close()
+            Try
+                Dim oDadpt As New Odbc.OdbcDataAdapter(sSQl, oCon)
+                oDadpt.Fill(oDTab)
+            Finally
+                oCon.Close()
+            End Try
 
             For Each oRow As DataRow In oDTab.Rows
                 ' Column 0 is $Name, the only selected field.
