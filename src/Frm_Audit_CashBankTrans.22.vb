@@ -46,6 +46,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ary_IncomeReceivedCash4Ledgers.Add(Row_CI(0))
             Next
         Catch ex As Exception
+        Finally
+            If Tally_Con IsNot Nothing Then Tally_Con.Close()
         End Try
     End Sub
 End Class
