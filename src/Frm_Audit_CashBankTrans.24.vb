@@ -36,19 +36,22 @@ Partial Public Class Frm_Audit_CashBankTrans
                     & " Or $_PrimaryGroup = ""Cash-In-Hand"""
 
 
-            TallyODBCConn.Open()
+            Try
+                TallyODBCConn.Open()
 
-            'Retrieve records from Master and populate the DataTable.
-            Dim da As New OdbcDataAdapter(sqlquery, TallyODBCConn)
-            da.Fill(DT_EmployeeMasterList)
-            TallyODBCConn.Close()
+                'Retrieve records from Master and populate the DataTable.
+                Dim da As New OdbcDataAdapter(sqlquery, TallyODBCConn)
+                da.Fill(DT_EmployeeMasterList)
+            Finally
+                TallyODBCConn.Close()
+            End Try
 
 
             For Each dr As DataRow In DT_EmployeeMasterList.Rows
                 ' A name already in the list is skipped, so each ledger name appears only once.
                 If Chk_SelectLedger.Items.Contains(dr(0)) Then
                 Else
-                    If dr(0) = Nothing Then
+                    If IsDBNull(dr(0)) OrElse dr(0) = Nothing Then
                     Else
                         Chk_SelectLedger.Items.Add(dr(0))
                     End If
@@ -59,7 +62,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
 
         Catch ex As Exception
-
+            MessageBox.Show("Cash ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' This sits outside the Try, so the progress bar ends even when loading fails.
         GlobalVariable1.EndProgressBar()
