@@ -734,7 +734,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' form a date in the current culture. Its result is overwritten on the
                             ' next line, and the catch builds the same text, so the displayed
                             ' value is the same either way.
-                            If (Not (Vch_Date_Chq Is Nothing) Or Not (Vch_Date_Chq = "")) Then
+                            If (Not (Vch_Date_Chq Is Nothing) AndAlso Not (Vch_Date_Chq = "")) Then
                                 VchDate = CDate((Vch_Date_Chq.Substring(6, 2) & "/" + Vch_Date_Chq.Substring(4, 2) & "/" + Vch_Date_Chq.Substring(0, 4)))
                                 VchDate = Vch_Date_Chq.Substring(6, 2) & " " & getMonthName(Vch_Date_Chq.Substring(4, 2)) & " " & Vch_Date_Chq.Substring(0, 4)
                             End If
@@ -1008,8 +1008,11 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     cnn_tally.Open()
                     Dim dataadapter As New OdbcDataAdapter(query, cnn_tally)
-                    dataadapter.Fill(dt_tally)
-                    cnn_tally.Close()
+                    Try
+                        dataadapter.Fill(dt_tally)
+                    Finally
+                        cnn_tally.Close()
+                    End Try
                     For Each vRow As DataRow In dt_tally.Rows
                         For i As Integer = 0 To DGV_DisplayExt.RowCount - 1 Step 1
                             ' Ledger names are matched without regard to case, and every grid row
@@ -1218,6 +1221,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.Selection.AutoFilter()
 
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' This runs after the outer catch as well, so the progress bar is closed even when a step
         ' above failed.
