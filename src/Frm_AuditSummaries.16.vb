@@ -68,8 +68,8 @@ Partial Public Class Frm_AuditSummaries
                 Ledger = lItem.ToString()
 
 
-                ' An "&" must be escaped or the name breaks the request XML. Each check below runs
-                ' in turn, so every listed character found in the name is replaced.
+                ' An "&" or "<" must be escaped or the name breaks the request XML. Each check below
+                ' runs in turn, so every listed character found in the name is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -77,6 +77,7 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("'") Then
                     Try
 
@@ -86,7 +87,7 @@ Partial Public Class Frm_AuditSummaries
                 End If
                 If Ledger.Contains("""") Then
                     Try
-                        Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
 
                     End Try
@@ -601,9 +602,8 @@ Partial Public Class Frm_AuditSummaries
                         outPutxml = outPutxml.Replace("?", "")
                     End If
                     ' An empty envelope means nothing came back for this ledger, so Validation is
-                    ' set to "Yes" and the ledger is skipped. Nothing in this method resets
-                    ' Validation, so one empty ledger sends the whole run down the short path at
-                    ' 942.
+                    ' set to "Yes" and the ledger is skipped. The short path at 942 depends only on
+                    ' the grid row count, so the other ledgers are still cleaned up.
                     If outPutxml.Contains("<ENVELOPE></ENVELOPE>") Then
                         Validation = "Yes"
                         Continue For
@@ -633,8 +633,8 @@ Partial Public Class Frm_AuditSummaries
                 str = outPutxml
 
                 ' If no response came back, outPutxml is Nothing here. Clipboard.SetText rejects
-                ' null or empty text, and that exception leaves the ledger loop for the outermost
-                ' Catch. The remaining ledgers and the balance section are then skipped.
+                ' null or empty text, so such a ledger is skipped and the loop goes on.
+                If String.IsNullOrEmpty(str) Then Continue For
                 Clipboard.SetText(str)
                 Dim NewXlObj As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Try
@@ -830,7 +830,7 @@ Partial Public Class Frm_AuditSummaries
                                     ' shorter than seven characters makes Remove throw, and the
                                     ' Catch then skips the Add for that voucher.
                                     LViewCnt_List = LViewCnt_List.Remove(0, 6)
-                                    LViewCnt_List = LViewCnt_List.Trim.Remove(LViewCnt_List.Length - 1)
+                                    LViewCnt_List = LViewCnt_List.Trim.Remove(LViewCnt_List.Trim.Length - 1)
                                 Else
                                     LViewCnt_List = "-"
                                 End If
@@ -902,8 +902,8 @@ Partial Public Class Frm_AuditSummaries
                             End Try
 
                             Try
-                                ' This undoes the "&" escaping so the name column shows "&" again.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' This undoes the escaping so the name column shows the characters again.
+                                Ledger = Ledger.Replace("&quot;", """").Replace("&lt;", "<").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
@@ -1037,10 +1037,10 @@ Partial Public Class Frm_AuditSummaries
 
             End If
 
-            ' An empty grid and any empty envelope both take this path, which only strips the date
+            ' An empty grid takes this path, which only strips the date
             ' wrapper. The alignment, column H removal, blank-row removal and temp-file delete
             ' below are skipped.
-            If DGV_LedVch_Summary.RowCount = 0 Or Validation = "Yes" Then
+            If DGV_LedVch_Summary.RowCount = 0 Then
 
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -1152,8 +1152,8 @@ Partial Public Class Frm_AuditSummaries
 
             End If
             Dim ExstDt As Integer
-            ' This is the next free row on the voucher sheet, taken once before the balance loop.
-            ' 1245 pastes the balance rows here.
+            ' This is the next free row on the voucher sheet. It is taken again before each
+            ' balance paste at 1245, so each ledger's rows go below the previous ones.
             ExstDt = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
 
 
@@ -1175,10 +1175,10 @@ Partial Public Class Frm_AuditSummaries
                 OB_Query = "'" & Txt_StartingPeriod.Text & "' as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
                 CB_Query = "'" & Txt_EndingPeriod.Text & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
 
+                Dim Tconnection As Object = Nothing
+                Dim Trecordset As Object = Nothing
                 Try
                     STartProgressBar()
-                    Dim Tconnection As Object = Nothing
-                    Dim Trecordset As Object = Nothing
                     Try
                         ' The DSN must match the process bitness, because ODBC drivers load
                         ' in-process. A 4-byte pointer means 32-bit Excel and an 8-byte pointer
@@ -1217,7 +1217,7 @@ Partial Public Class Frm_AuditSummaries
                         ' Doubling single quotes keeps the name one SQL string literal, so A'B is
                         ' sent as 'A''B'. CursorLocation 3 is a client-side cursor, and the
                         ' arguments 1 and 3 open a keyset cursor with optimistic locking.
-                        Trecordset.Open("Select " & OB_Query & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "'", Tconnection, 1, 3)
+                        Trecordset.Open("Select " & OB_Query & " from  Ledger Where $Name = '" & Item.ToString().Replace("'", "''") & "'", Tconnection, 1, 3)
                         Try
                             HttpReplace()
                         Catch ex As Exception
@@ -1227,6 +1227,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        CloseAdoObject(Trecordset)
+                        CloseAdoObject(Tconnection)
 
                         Exit Sub
 
@@ -1249,8 +1251,8 @@ Partial Public Class Frm_AuditSummaries
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
                         TblName = "TrailBalance"
                     Catch ex As Exception
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance_" & Now.Second
                         TblName = "TrailBalance_" & Now.Second
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = TblName
 
                     End Try
 
@@ -1267,7 +1269,7 @@ Partial Public Class Frm_AuditSummaries
                     Try
                         Trecordset = CreateObject("ADODB.Recordset")
                         Trecordset.CursorLocation = 3
-                        Trecordset.Open("Select " & CB_Query & " from  Ledger Where $Name ='" & Ledger.Replace("'", "''") & "'", Tconnection, 1, 3)
+                        Trecordset.Open("Select " & CB_Query & " from  Ledger Where $Name ='" & Item.ToString().Replace("'", "''") & "'", Tconnection, 1, 3)
                         Try
                             HttpReplace()
                         Catch ex As Exception
@@ -1278,6 +1280,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        CloseAdoObject(Trecordset)
+                        CloseAdoObject(Tconnection)
 
                         Exit Sub
 
@@ -1340,9 +1344,10 @@ Partial Public Class Frm_AuditSummaries
                             End Try
 
                         Next
-                        ' The signed balance column is removed once it has been split, which moves
-                        ' Debit and Credit to E and F.
+                        ' The signed balance column is removed once it has been split, and an empty
+                        ' column is inserted at C for the account, so Debit and Credit sit in F and G.
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(5).EntireColumn.Delete()
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns(3).EntireColumn.Insert()
 
                         Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                         Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
@@ -1388,6 +1393,7 @@ Partial Public Class Frm_AuditSummaries
 
                         End Try
 
+                        ExstDt = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A" & ExstDt & "").Select()
                         Globals.ThisAddIn.Application.ActiveSheet.Paste()
                         NewDate1 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.address
@@ -1489,6 +1495,8 @@ Partial Public Class Frm_AuditSummaries
 
                 Catch ex As System.Exception
                     EndProgressBar()
+                    CloseAdoObject(Trecordset)
+                    CloseAdoObject(Tconnection)
                 End Try
 
             Next
@@ -1769,6 +1777,14 @@ Partial Public Class Frm_AuditSummaries
 
         GlobalVariable1.EndProgressBar()
 
+    End Sub
+
+    Private Sub CloseAdoObject(ByVal adoObject As Object)
+        Try
+            If adoObject IsNot Nothing AndAlso adoObject.State <> 0 Then adoObject.Close()
+        Catch ex As Exception
+
+        End Try
     End Sub
 
 
