@@ -46,8 +46,9 @@ Partial Public Class Frm_AuditSummaries
                 Dim AddressList() As String
                 ' UsedRange.Address looks like "$A$1:$F$20", so index 1 holds the bottom-right
                 ' cell, "F20" once the "$" signs are removed. A used range of one cell has no ":",
-                ' so index 1 throws and the outer handler ends the merge.
+                ' so its one address is used as both ends.
                 AddressList = strRangeAddress.Split(CChar(":"))
+                If AddressList.Length = 1 Then AddressList = New String() {AddressList(0), AddressList(0)}
                 AddressList(1) = AddressList(1).Replace("$", "")
                 ' Only the first sheet keeps its header row. Later sheets start at row 2, so the
                 ' merged sheet has one header.
