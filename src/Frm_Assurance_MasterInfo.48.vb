@@ -26,8 +26,8 @@ Partial Public Class Frm_Assurance_MasterInfo
             Dim SheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(SheetName))
             Dim TabName = "TV_StockOBCBWithCrZeroBal"
-            Dim ActiveSheetName = ListOfSheetNames(TabName)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & ActiveSheetName
+            Dim ActiveSheetName = "Vch_" & ListOfSheetNames(TabName)
+            Globals.ThisAddIn.Application.ActiveSheet.name = ActiveSheetName
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Try
                 ' When every item is empty, the new sheet only shows a message, and no sheet is

@@ -16,8 +16,8 @@ Partial Public Class Frm_Audit_Compliances
             ' ActiveSheet calls refer to it.
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(ActiveSheetName))
             Dim Vch_No As String = "TV_NegativeStock"
-            Dim SheetName As String = ListOfSheetNames(Vch_No)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetName
+            Dim SheetName As String = "Vch_" & ListOfSheetNames(Vch_No)
+            Globals.ThisAddIn.Application.ActiveSheet.name = SheetName
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Try
                 ' When every stock item was found empty, a notice is written instead of merged

@@ -22,8 +22,8 @@ Partial Public Class Frm_Audit_Exceptions
             Dim SourceSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
             Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Missing.Value, After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(SourceSheetName))
             Dim RoundOff As String = "TV_StkItemsUsedOnlyCurrYr"
-            Dim SheetNameGivenToCombineSheet As String = GlobalVariable1.ListOfSheetNames(RoundOff)
-            Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetNameGivenToCombineSheet
+            Dim SheetNameGivenToCombineSheet As String = "Vch_" & GlobalVariable1.ListOfSheetNames(RoundOff)
+            Globals.ThisAddIn.Application.ActiveSheet.name = SheetNameGivenToCombineSheet
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Try
                 ' When every stock item is recorded as empty, the new sheet only gets a bold "No
