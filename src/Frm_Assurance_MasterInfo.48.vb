@@ -52,8 +52,9 @@ Partial Public Class Frm_Assurance_MasterInfo
                 Globals.ThisAddIn.Application.Sheets(ActiveSheet).Select()
                 ' The address reads like "$A$1:$F$20", so the part after the colon without "$"
                 ' gives "F20". The copy always starts at A1. A one-cell used range has no colon,
-                ' so index 1 fails and the outer Catch ends the merge.
+                ' so its address is doubled to give the same form.
                 Dim Addressone As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
+                If Not Addressone.Contains(":") Then Addressone &= ":" & Addressone
                 Dim connArrayspace() As String = Addressone.Split(":")
                 connArrayspace(1) = connArrayspace(1).Replace("$", "")
                 ' Only the first sheet brings its header row. Later sheets start at row 2, so the
@@ -220,7 +221,7 @@ Partial Public Class Frm_Assurance_MasterInfo
                 ' the loop, and the remaining sheets stay.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For j = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim WorkSheetName = Ary_SelectedWorkSheetNames(j).ToString()
+                    Dim WorkSheetName = Ary_SelectedWorkSheetNames(j).ToString().Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(WorkSheetName).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(ActiveSheetName).Select()

@@ -41,8 +41,9 @@ Partial Public Class Frm_Audit_Compliances
                 Globals.ThisAddIn.Application.Sheets(SelectedSheet).Select()
                 Dim RowAndColumn As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 ' UsedRange.Address reads like "$A$1:$F$20", so index 1 becomes "F20" once "$" is
-                ' removed. A single-cell used range has no colon, which throws and ends the merge
-                ' through the outer Catch.
+                ' removed. A single-cell used range has no colon, so its address is doubled to
+                ' give the same form.
+                If Not RowAndColumn.Contains(":") Then RowAndColumn &= ":" & RowAndColumn
                 Dim InnerIndex As String() = RowAndColumn.Split(":")
                 InnerIndex(1) = InnerIndex(1).Replace("$", "")
                 ' Only the first sheet brings its header row; later sheets start at A2 so headers
@@ -216,7 +217,7 @@ Partial Public Class Frm_Audit_Compliances
                 ' Suppresses Excel's confirmation prompt for each sheet deletion.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For I = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim SelectedSheet As String = Ary_SelectedWorkSheetNames(I).ToString
+                    Dim SelectedSheet As String = Ary_SelectedWorkSheetNames(I).ToString.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(SelectedSheet).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(SheetName).Select()

@@ -50,6 +50,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Dim UsedRange As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 ' An address such as "$A$1:$F$20" becomes "F20", so the copy always starts at A1,
                 ' wherever the used range begins.
+                If Not UsedRange.Contains(":") Then UsedRange &= ":" & UsedRange
                 Dim UsedRangeAfterSplit() As String = UsedRange.Split(":")
                 UsedRangeAfterSplit(1) = UsedRangeAfterSplit(1).Replace("$", "")
                 ' The first sheet is copied from row 1 to keep its header row. Later sheets start
@@ -214,7 +215,7 @@ Partial Public Class Frm_Audit_Exceptions
                 ' Turning alerts off stops Excel from asking to confirm each sheet deletion.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For Loop1 As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim WorksheetName As String = Ary_SelectedWorkSheetNames(Loop1).ToString
+                    Dim WorksheetName As String = Ary_SelectedWorkSheetNames(Loop1).ToString.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(WorksheetName).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(SheetNameGivenToCombineSheet).Select()

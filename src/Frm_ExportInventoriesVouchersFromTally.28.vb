@@ -47,7 +47,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Dim UsedRange As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
 
                 ' The address looks like "$A$1:$K$40", so ary(1) becomes "K40". A single-cell used
-                ' range has no colon, so ary(1) throws and the outer Catch ends the whole merge.
+                ' range has no colon, so its address is doubled to give the same form.
+                If Not UsedRange.Contains(":") Then UsedRange &= ":" & UsedRange
                 Dim ary As String() = UsedRange.Split(":")
                 ary(1) = ary(1).Replace("$", "")
 
@@ -222,7 +223,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' delete skips the remaining names.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For index As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim name As String = Ary_SelectedWorkSheetNames.Item(index).ToString
+                    Dim name As String = Ary_SelectedWorkSheetNames.Item(index).ToString.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(name).Delete
                 Next
                 Globals.ThisAddIn.Application.Sheets(FirstSheetName).Select()

@@ -47,6 +47,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' An address such as "$A$1:$H$40" splits into two parts, and part 1 gives the
                 ' bottom-right cell "H40". The copy below always starts at column A regardless of
                 ' where the used range begins.
+                If Not str_Address.Contains(":") Then str_Address &= ":" & str_Address
                 Ary_Address = str_Address.Split(":")
                 Ary_Address(1) = Ary_Address(1).Replace("$", "")
 
@@ -244,7 +245,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' This suppresses Excel's confirmation prompt on each sheet deletion.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For i As Integer = 0 To Ary_SelectedWorkSheetNames.Count - 1
-                    Dim WorkSheetName As String = Ary_SelectedWorkSheetNames(i).ToString
+                    Dim WorkSheetName As String = Ary_SelectedWorkSheetNames(i).ToString.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(WorkSheetName).Delete()
                 Next
                 Globals.ThisAddIn.Application.Sheets(SheetName).Select()
