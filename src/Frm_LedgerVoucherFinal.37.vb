@@ -150,8 +150,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                             Try
                                 ' A value that cannot be multiplied, such as non-numeric text,
                                 ' raises an error that is swallowed here, leaving the cell
-                                ' unchanged.
-                                Globals.ThisAddIn.Application.Selection.Cells(i, j).Value = -1 * Globals.ThisAddIn.Application.Selection.Cells(i, j).Value
+                                ' unchanged. An empty cell stays empty.
+                                If Globals.ThisAddIn.Application.Selection.Cells(i, j).Value IsNot Nothing Then Globals.ThisAddIn.Application.Selection.Cells(i, j).Value = -1 * Globals.ThisAddIn.Application.Selection.Cells(i, j).Value
                             Catch ex As Exception
 
                             End Try
