@@ -833,7 +833,7 @@ Partial Public Class Frm_Assurance_MasterInfo
 
                                 ' Trims, then drops the last character. Length is read before Trim
                                 ' runs.
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Trim.Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
 

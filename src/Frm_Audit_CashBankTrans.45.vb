@@ -766,11 +766,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 X_DspVch_No = item_X_DspVchNo_nde.InnerText
                                 ' Drops the first six characters, then trims and drops the last
                                 ' one. Example: "123456789)" becomes "789)" and then "789". The
-                                ' final Remove uses the length before Trim. So text with trailing
-                                ' spaces, or text shorter than six characters, throws here. Such a
+                                ' final Remove uses the trimmed length. Text shorter than six
+                                ' characters throws here. Such a
                                 ' voucher then adds nothing to X_DspVchNo_Val.
                                 X_DspVch_No = X_DspVch_No.Remove(0, 6)
-                                X_DspVch_No = X_DspVch_No.Trim.Remove(X_DspVch_No.Length - 1)
+                                X_DspVch_No = X_DspVch_No.Trim.Remove(X_DspVch_No.Trim.Length - 1)
                             Else
                                 X_DspVch_No = "-"
                             End If

@@ -896,7 +896,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 ' is added for this node, and later numbers shift against the
                                 ' other lists.
                                 Narration_ST = Narration_ST.Remove(0, 6)
-                                Narration_ST = Narration_ST.Trim.Remove(Narration_ST.Length - 1)
+                                Narration_ST = Narration_ST.Trim.Remove(Narration_ST.Trim.Length - 1)
                             Else
                                 Narration_ST = "-"
                             End If

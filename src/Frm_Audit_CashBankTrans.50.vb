@@ -686,7 +686,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 ' here, the catch swallows it, and nothing is added to the list
                                 ' for that node.
                                 PaymentsVchNo = PaymentsVchNo.Remove(0, 6)
-                                PaymentsVchNo = PaymentsVchNo.Trim.Remove(PaymentsVchNo.Length - 1)
+                                PaymentsVchNo = PaymentsVchNo.Trim.Remove(PaymentsVchNo.Trim.Length - 1)
                             Else
                                 PaymentsVchNo = "-"
                             End If

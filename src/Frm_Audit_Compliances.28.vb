@@ -740,7 +740,7 @@ Partial Public Class Frm_Audit_Compliances
                                 ' and moves every later voucher number up one row against its
                                 ' date.
                                 VchNumber = (VchNumber.Remove(0, 6))
-                                VchNumber = VchNumber.Trim.Remove(VchNumber.Length - 1)
+                                VchNumber = VchNumber.Trim.Remove(VchNumber.Trim.Length - 1)
 
 
                             Else

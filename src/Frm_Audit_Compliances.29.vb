@@ -707,7 +707,7 @@ Partial Public Class Frm_Audit_Compliances
                                 ' at the ends, characters 7 to 11 remain. A value shorter than six
                                 ' characters throws, and nothing is added for that voucher.
                                 ExplodeVchNo = ExplodeVchNo.Remove(0, 6)
-                                ExplodeVchNo = ExplodeVchNo.Trim.Remove(ExplodeVchNo.Length - 1)
+                                ExplodeVchNo = ExplodeVchNo.Trim.Remove(ExplodeVchNo.Trim.Length - 1)
                             Else
                                 ExplodeVchNo = "-"
                             End If

@@ -947,7 +947,7 @@ Partial Public Class Frm_Audit_Compliances
                                 ' "abcdefghij" become "ghij" and then "ghi". Text under seven
                                 ' characters throws here and adds nothing to List_Vch_Num.
                                 Str_Vch_Num = Str_Vch_Num.Remove(0, 6)
-                                Str_Vch_Num = Str_Vch_Num.Trim.Remove(Str_Vch_Num.Length - 1)
+                                Str_Vch_Num = Str_Vch_Num.Trim.Remove(Str_Vch_Num.Trim.Length - 1)
                             Else
                                 Str_Vch_Num = "-"
                             End If

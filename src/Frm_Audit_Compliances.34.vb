@@ -800,7 +800,7 @@ Partial Public Class Frm_Audit_Compliances
                                 ' catch skips the entry, so this list gets shorter than the
                                 ' others. Text under six characters also throws and is skipped.
                                 ExplVchnumber = ExplVchnumber.Remove(0, 6)
-                                ExplVchnumber = ExplVchnumber.Trim.Remove(ExplVchnumber.Length - 1)
+                                ExplVchnumber = ExplVchnumber.Trim.Remove(ExplVchnumber.Trim.Length - 1)
                             Else
                                 ExplVchnumber = "-"
                             End If

@@ -668,7 +668,7 @@ Partial Public Class Frm_Audit_Compliances
                                     ' last character. Text shorter than that throws, and the entry
                                     ' is left out of the list.
                                     DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
-                                    DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                    DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Trim.Length - 1)
                                 Else
                                     DSPEXPLVCHNUMBER = "-"
                                 End If

@@ -763,7 +763,7 @@ Partial Public Class Frm_Audit_Exceptions
                                 ' Length is taken before Trim. If Trim shortens the text, the
                                 ' index passes the end, the exception is swallowed, and this
                                 ' number is left out of the list.
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Trim.Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
                             End If

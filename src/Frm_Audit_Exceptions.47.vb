@@ -739,7 +739,7 @@ Partial Public Class Frm_Audit_Exceptions
                                     ' this list ends up one entry short of the others. Example:
                                     ' "abcdef123)" loses six leading characters and the last one,
                                     ' giving "123".
-                                    str_VchTypeNo = str_VchTypeNo.Trim.Remove(str_VchTypeNo.Length - 1)
+                                    str_VchTypeNo = str_VchTypeNo.Trim.Remove(str_VchTypeNo.Trim.Length - 1)
                                 Else
                                     str_VchTypeNo = "-"
                                 End If

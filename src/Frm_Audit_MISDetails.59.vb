@@ -650,7 +650,7 @@ Partial Public Class Frm_Audit_MISDetails
                                 ' seven characters throws here, and the catch adds nothing to this
                                 ' list for that node.
                                 dspexplvchnumber = dspexplvchnumber.Remove(0, 6)
-                                dspexplvchnumber = dspexplvchnumber.Trim.Remove(dspexplvchnumber.Length - 1)
+                                dspexplvchnumber = dspexplvchnumber.Trim.Remove(dspexplvchnumber.Trim.Length - 1)
                             Else
                                 dspexplvchnumber = "-"
                             End If

@@ -816,7 +816,7 @@ Partial Public Class Frm_Audit_MISDetails
                                 ' skips the Add, so this list ends up one entry short of the
                                 ' others.
                                 DSPEXPLVCHNUMBER_InnerText = DSPEXPLVCHNUMBER_InnerText.Remove(0, 6)
-                                DSPEXPLVCHNUMBER_InnerText = DSPEXPLVCHNUMBER_InnerText.Trim.Remove(DSPEXPLVCHNUMBER_InnerText.Length - 1)
+                                DSPEXPLVCHNUMBER_InnerText = DSPEXPLVCHNUMBER_InnerText.Trim.Remove(DSPEXPLVCHNUMBER_InnerText.Trim.Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER_InnerText = "-"
                             End If

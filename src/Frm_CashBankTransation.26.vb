@@ -774,7 +774,7 @@ Partial Public Class Frm_CashBankTransation
                                     ' Drops the first six characters and the last one. For
                                     ' example, a 10-character "xxxxxx123)" gives "123".
                                     Vch_ExpNum_Text = Vch_ExpNum_Text.Remove(0, 6)
-                                    Vch_ExpNum_Text = Vch_ExpNum_Text.Trim.Remove(Vch_ExpNum_Text.Length - 1)
+                                    Vch_ExpNum_Text = Vch_ExpNum_Text.Trim.Remove(Vch_ExpNum_Text.Trim.Length - 1)
                                 Else
                                     Vch_ExpNum_Text = "-"
                                 End If

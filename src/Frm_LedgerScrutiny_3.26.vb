@@ -771,7 +771,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' remain. Text shorter than seven characters throws, and nothing
                                 ' is added for that node.
                                 node_data_vnum = node_data_vnum.Remove(0, 6)
-                                node_data_vnum = node_data_vnum.Trim.Remove(node_data_vnum.Length - 1)
+                                node_data_vnum = node_data_vnum.Trim.Remove(node_data_vnum.Trim.Length - 1)
                             Else
                                 node_data_vnum = "-"
                             End If

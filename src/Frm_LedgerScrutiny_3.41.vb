@@ -792,10 +792,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' The first six characters are cut, then the value is trimmed and
                                 ' its last character dropped. For example, "ABCDEF42)" becomes
                                 ' "42)" and then "42". The index for the second cut comes from the
-                                ' untrimmed value. A value of six characters or fewer throws, so
+                                ' trimmed value. A value of six characters or fewer throws, so
                                 ' no entry is added and this list falls one behind the others.
                                 DspExplVchNumberVal = DspExplVchNumberVal.Remove(0, 6)
-                                DspExplVchNumberVal = DspExplVchNumberVal.Trim.Remove(DspExplVchNumberVal.Length - 1)
+                                DspExplVchNumberVal = DspExplVchNumberVal.Trim.Remove(DspExplVchNumberVal.Trim.Length - 1)
                             Else
                                 DspExplVchNumberVal = "-"
                             End If

@@ -694,7 +694,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' nothing is added, and every later number shifts one row against
                                 ' the dates.
                                 VchNo = VchNo.Remove(0, 6)
-                                VchNo = VchNo.Trim.Remove(VchNo.Length - 1)
+                                VchNo = VchNo.Trim.Remove(VchNo.Trim.Length - 1)
                             Else
                                 VchNo = "-"
                             End If

@@ -835,7 +835,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' is given an index past the end and throws, and this number is
                                 ' not added. Text shorter than 6 characters also throws.
                                 sz = sz.Remove(0, 6)
-                                sz = sz.Trim.Remove(sz.Length - 1)
+                                sz = sz.Trim.Remove(sz.Trim.Length - 1)
                             Else
                                 sz = "-"
                             End If

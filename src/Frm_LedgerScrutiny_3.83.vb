@@ -1041,7 +1041,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' shorter than seven characters throws, so the Add is skipped and
                                 ' this list ends up shorter than the others.
                                 VoucherNoDetails = VoucherNoDetails.Remove(0, 6)
-                                VoucherNoDetails = VoucherNoDetails.Trim.Remove(VoucherNoDetails.Length - 1)
+                                VoucherNoDetails = VoucherNoDetails.Trim.Remove(VoucherNoDetails.Trim.Length - 1)
 
 
                             Else

@@ -833,7 +833,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' characters. A value of 6 characters or fewer makes Remove throw,
                                 ' and the catch skips the Add for that node.
                                 DSPREFNuMBER = DSPREFNuMBER.Remove(0, 6)
-                                DSPREFNuMBER = DSPREFNuMBER.Trim.Remove(DSPREFNuMBER.Length - 1)
+                                DSPREFNuMBER = DSPREFNuMBER.Trim.Remove(DSPREFNuMBER.Trim.Length - 1)
                             Else
                                 DSPREFNuMBER = "-"
                             End If

@@ -762,7 +762,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
 
                                 ' The length is taken before Trim is applied.
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Trim.Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
 
