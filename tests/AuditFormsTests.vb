@@ -330,4 +330,20 @@ Public Class AuditFormsTests
         Assert.NotEmpty(vouchers)
         Assert.DoesNotContain("NetAmount", vouchers(0).Keys)
     End Sub
+
+    <Fact>
+    Public Sub SummariesExpenseColumnarLeavesEmptyTheLedgerCellsALineHasNoAmountFor()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_ExpLedgerVoucherColumnar.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' One column per other ledger after Gross Total; the sign reversal of that block writes no 0 into its empty cells.
+        Dim lines = made.Single(Function(s) s.Key.StartsWith("Det_Vch_Ledger_Voucher")).Value
+        Dim ledgers = lines(0).Keys.SkipWhile(Function(k) k <> "Gross Total").Skip(1).ToList()
+        Assert.NotEmpty(ledgers)
+        Assert.All(lines, Sub(l) Assert.All(ledgers, Sub(k) Assert.True(CStr(l(k)) <> "0", k)))
+    End Sub
 End Class
