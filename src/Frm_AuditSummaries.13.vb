@@ -34,9 +34,9 @@ Partial Public Class Frm_AuditSummaries
 
             Ledger = Item.ToString()
 
-            ' Each check below runs in turn: a name containing both & and a double quote gets &
-            ' escaped and the quote dropped. The & must become &amp; because the name is
-            ' concatenated into the request XML.
+            ' Each check below runs in turn: a name containing &, a double quote or an angle
+            ' bracket gets all of these escaped, because the name is concatenated into the
+            ' request XML.
             If (Ledger.Contains("&")) Then
                 Try
                     Ledger = Ledger.Replace("&", "&amp;")
@@ -50,13 +50,14 @@ Partial Public Class Frm_AuditSummaries
             End If
             If (Ledger.Contains("""")) Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             Else
                 Ledger = Ledger
 
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
             Try
                 If Rb_TallyGateway.Checked = True Then
@@ -97,7 +98,7 @@ Partial Public Class Frm_AuditSummaries
             str = RTxt_XML1.Text
 
             str = Text
-            Clipboard.SetText(str)
+            If Not String.IsNullOrEmpty(str) Then Clipboard.SetText(str)
 
 
             'MOVE XML DATA TO NEW SHEET
@@ -268,14 +269,16 @@ Partial Public Class Frm_AuditSummaries
                     For Each childnoode As XmlNode In nodes4
                         Try
                             If (childnoode.InnerText <> "") Then
-                                Dspexplvchnumber = childnoode.InnerText
-                                ' This drops the first six characters and then the last one.
-                                ' Length is read before Trim, so the cut is exact only when there
-                                ' are no surrounding spaces: a 10-character value keeps its middle
-                                ' three. A value shorter than six characters throws, the exception
-                                ' is swallowed, and no entry is added for that node.
-                                Dspexplvchnumber = Dspexplvchnumber.Remove(0, 6)
-                                Dspexplvchnumber = Dspexplvchnumber.Trim().Remove(Dspexplvchnumber.Length - 1)
+                                Dspexplvchnumber = childnoode.InnerText.Trim()
+                                ' Surrounding spaces are trimmed first. When more than six
+                                ' characters remain, this drops the first six and then, after
+                                ' trimming again, the last one: a 10-character value keeps its
+                                ' middle three. A shorter value is kept as it is, so every node
+                                ' adds one entry.
+                                If Dspexplvchnumber.Length > 6 Then
+                                    Dspexplvchnumber = Dspexplvchnumber.Remove(0, 6).Trim()
+                                    If Dspexplvchnumber.Length > 0 Then Dspexplvchnumber = Dspexplvchnumber.Remove(Dspexplvchnumber.Length - 1)
+                                End If
                             Else
                                 Dspexplvchnumber = "-"
 
@@ -340,7 +343,7 @@ Partial Public Class Frm_AuditSummaries
                             ' This reverses the escaping done for the request so the grid shows
                             ' the name as selected. Ledger itself is overwritten with the
                             ' unescaped value.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Ledger.Replace("&quot;", """").Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                             DGV_LedVch_Summary_2.Rows(DGV_LedVch_Summary_2.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
@@ -384,9 +387,11 @@ Partial Public Class Frm_AuditSummaries
         GFName = "Ledger_Voucher"
 
         If DGV_LedVch_Summary_2.RowCount = 0 Then
-            ' After the loop, Ledger holds only the last checked item, so only that name is
-            ' recorded here.
-            NoRecord_All.Add(Ledger)
+            ' None of the checked ledgers returned vouchers, so every checked item is recorded
+            ' here.
+            For Each NoRecItem In Chk_SelectLedger.CheckedItems
+                NoRecord_All.Add(NoRecItem.ToString())
+            Next
             Dim newSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Dim ShtNm As String = "ExpensesLedgerVouchers"
             Try
@@ -417,7 +422,7 @@ Partial Public Class Frm_AuditSummaries
             Dim ShtNm As String = "ExpensesLedgerVouchers"
 
             Try
-                ' SheetFileName is kept because the sort below looks the sheet up by it.
+                ' SheetFileName holds the listed name; the sheet itself is given a Vch_ prefix.
                 SheetFileName = ListOfSheetNames(ShtNm)
                 Globals.ThisAddIn.Application.ActiveSheet.name = "Vch_" & SheetFileName
             Catch ex As Exception
@@ -559,12 +564,12 @@ Partial Public Class Frm_AuditSummaries
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Clear
             ' Sort fields apply in the order they are added: column B first, then column A.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
 
-            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+            With Globals.ThisAddIn.Application.ActiveSheet.Sort
                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
                 ' Row 1 is treated as headers and stays on top.
                 .Header = XlYesNoGuess.xlYes
@@ -574,8 +579,7 @@ Partial Public Class Frm_AuditSummaries
                 .Apply()
             End With
         Catch ex As Exception
-            ' Any failure while sorting, including SheetFileName not naming a sheet, shows "No
-            ' records found" and closes the form.
+            ' Any failure while sorting shows "No records found" and closes the form.
             EndProgressBar()
             MessageBox.Show("No records found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Close()
@@ -698,10 +702,13 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.CutCopyMode = False
                 Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
