@@ -195,11 +195,14 @@ Partial Public Class Frm_AuditSummaries
                 Try
                     ' Parsing straight from the string is tried first. If it fails, GetNewXMLFile
                     ' is called and the document is read from the fixed file path instead; that
-                    ' file is deleted after the sort below.
+                    ' file is deleted once it has been loaded.
                     xmlDoc.Load(New StringReader(Text))
                 Catch ex As Exception
                     GetNewXMLFile(Text)
-                    xmlDoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                    Try : xmlDoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                    Finally
+                        Try : File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") : Catch ex2 As Exception : End Try
+                    End Try
 
                 End Try
                 Try
