@@ -65,9 +65,9 @@ Partial Public Class Frm_AuditSummaries
             End If
             If Ledger.Contains(Chr(34)) Then
                 Try
-                    ' Double quotes are dropped, not escaped. The grid and NoRecord_All then show
-                    ' the name without them.
-                    Ledger = Ledger.Replace(Chr(34), "")
+                    ' Double quotes are escaped in the name. The escape is undone before the name is
+                    ' written to the grid.
+                    Ledger = Ledger.Replace(Chr(34), "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -162,7 +162,7 @@ Partial Public Class Frm_AuditSummaries
             Dim xMLData As String = Nothing
             xMLData = RTxt_XML1.Text
             xMLData = vXMlData
-            Clipboard.SetText(xMLData)
+            If Not String.IsNullOrEmpty(xMLData) Then Clipboard.SetText(xMLData)
             ' Adds a sheet after the active one, and the new sheet becomes active. The
             ' ActiveSheet.Delete further down removes this same sheet, so each ledger leaves the
             ' sheet count unchanged.
@@ -261,11 +261,14 @@ Partial Public Class Frm_AuditSummaries
                     doc.Load(New StringReader(vXMlData)) 'This is string mode.
                 Catch ex As Exception
                     ' On a parse failure GetNewXMLFile is called with the same text and
-                    ' test_Db.XML is loaded instead. That file is removed only once, after every
-                    ' ledger is done. If this load fails too, the outer Catch records the ledger
-                    ' in NoRecord_All.
+                    ' test_Db.XML is loaded instead. That file is deleted once it has been
+                    ' loaded. If this load fails too, the outer Catch records the ledger in
+                    ' NoRecord_All.
                     GetNewXMLFile(vXMlData)
-                    doc.Load($"{pfFolderPath}\WINCER\T_CAAT\test_Db.XML")
+                    Try : doc.Load($"{pfFolderPath}\WINCER\T_CAAT\test_Db.XML")
+                    Finally
+                        Try : System.IO.File.Delete($"{pfFolderPath}\WINCER\T_CAAT\test_Db.XML") : Catch ex2 As Exception : End Try
+                    End Try
                 End Try
                 Try
                     vXMlData = vXMlData.Replace(Chr(38) & "amp" & Chr(58), Chr(38))
@@ -339,15 +342,15 @@ Partial Public Class Frm_AuditSummaries
                                 dspvchNumber = node2.InnerText
                                 ' Drops the first six characters, then cuts the last character of
                                 ' the trimmed text. For example, "abcdef1234" gives "1234" and
-                                ' then "123". The cut index uses the length before Trim. One
-                                ' trailing space therefore leaves the text uncut, and more than
-                                ' one throws, so that number is skipped.
+                                ' then "123". A value too short to cut adds "-", so the list keeps
+                                ' its position.
                                 dspvchNumber = dspvchNumber.Remove(0, 6)
-                                dspvchNumber = dspvchNumber.Trim.Remove(dspvchNumber.Length - 1)
+                                dspvchNumber = dspvchNumber.Trim.Remove(dspvchNumber.Trim.Length - 1)
                             Else dspvchNumber = "-"
                             End If
                             vchNumber.Add(dspvchNumber)
                         Catch ex As Exception
+                            vchNumber.Add("-")
 
                         End Try
                     Next
@@ -406,7 +409,7 @@ Partial Public Class Frm_AuditSummaries
                         Try
                             ' Undoes the "&amp;" escaping so that the grid, and NoRecord_All
                             ' later, show the name as listed.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Ledger.Replace("&quot;", Chr(34)).Replace("&amp;", "&")
                             DGV_LedVch_Revenue.Rows(DGV_LedVch_Revenue.RowCount - 1).Cells(1).Value = Ledger
 
                         Catch ex As Exception
@@ -466,9 +469,11 @@ Partial Public Class Frm_AuditSummaries
 
         GFName = "Ledger_Voucher_Revenue"
 
-        ' Reached only when no ledger produced a row. Ledger then holds the last ledger processed.
+        ' Reached only when no ledger produced a row, so every checked ledger is recorded.
         If DGV_LedVch_Revenue.RowCount = 0 Then
-            NoRecord_All.Add(Ledger)
+            For Each NoRecItem In Chk_RevSelectLedgers.CheckedItems
+                NoRecord_All.Add(NoRecItem.ToString())
+            Next
             sheetName = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Dim FName1 As String = "RevenueLedgerVouchers"
             Try
@@ -481,8 +486,8 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 EndProgressBar()
                 LedgerVchSummary_Del = (Globals.ThisAddIn.Application.ActiveSheet.Name)
-                ' Leaving here skips everything below, including the deletion of test_Db.XML and
-                ' the final rename of the summary sheet.
+                ' Leaving here skips everything below, including the final rename of the summary
+                ' sheet.
                 Exit Sub
             Catch ex As Exception
 
@@ -616,12 +621,13 @@ Partial Public Class Frm_AuditSummaries
 
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
-            ' Any failure in this block shows "No records found" and closes the form.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
+            ' Any failure in this block shows "No records found" and closes the form. The sort
+            ' works on the active sheet, the Vch_ sheet made above.
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Clear()
             ' Sorts by column B and then by column A. Header = xlYes keeps row 1 in place.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
-            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("B2:B1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            Globals.ThisAddIn.Application.ActiveSheet.Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
+            With Globals.ThisAddIn.Application.ActiveSheet.Sort
                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
                 .Header = XlYesNoGuess.xlYes
                 .MatchCase = False
@@ -638,7 +644,7 @@ Partial Public Class Frm_AuditSummaries
         EndProgressBar()
 
         Try
-            ' The fallback file is shared by all ledgers, so it is deleted only here, once.
+            ' Removes the fallback file, should one still be there.
             If System.IO.File.Exists($"{pfFolderPath}\WINCER\T_CAAT\test_Db.XML") Then
                 System.IO.File.Delete($"{pfFolderPath}\WINCER\T_CAAT\test_Db.XML")
             End If
@@ -775,13 +781,14 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.CutCopyMode = False
                 Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select()
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' Saves the workbook only when every step above succeeds. An error anywhere in the
-            ' block skips the save.
+            ' block skips the save and is shown.
             Globals.ThisAddIn.Application.ActiveWorkbook.Save
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         ' Screen updating and alerts are left off when the method ends.
