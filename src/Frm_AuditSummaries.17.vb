@@ -70,13 +70,14 @@ Partial Public Class Frm_AuditSummaries
                 End If
                 If Ledger.Contains("""") Then
                     Try
-                        ' Double quotes are dropped from the name rather than escaped, so the
-                        ' request asks for the name without them.
-                        Ledger = Ledger.Replace("""", "")
+                        ' Double quotes and angle brackets are escaped in the name. The escapes
+                        ' are undone before the name is written to the grid.
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("Â") Then'#194;
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
@@ -634,10 +635,9 @@ Partial Public Class Frm_AuditSummaries
                 RequestFileName = RTxt_XML1.Text
 
                 RequestFileName = output
-                ' Clipboard.SetText throws on a null or empty string. That exception is not caught
-                ' inside the loop, so it leaves the outer Try. The run then ends with the error
-                ' shown, skipping the remaining ledgers and the balance rows.
-                System.Windows.Forms.Clipboard.SetText(RequestFileName)
+                ' Clipboard.SetText throws on a null or empty string, so it is skipped for an
+                ' empty reply.
+                If Not String.IsNullOrEmpty(RequestFileName) Then System.Windows.Forms.Clipboard.SetText(RequestFileName)
                 ' Worksheets.Add makes the new sheet active, and the Delete at 641 removes the
                 ' active sheet. Nothing may change the active sheet between these two steps.
                 Dim Atemp = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -923,7 +923,7 @@ Partial Public Class Frm_AuditSummaries
                             Try
                                 ' Numeric character entities and "&amp;" are turned back for the Ledger Name column.
                                 Ledger = Regex.Replace(Ledger, "&#(\d+);", Function(mt As Match) ChrW(CInt(mt.Groups(1).Value)).ToString)
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
                                 DGV_LedVch_RevColumnar.Rows(DGV_LedVch_RevColumnar.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
@@ -1461,7 +1461,7 @@ Partial Public Class Frm_AuditSummaries
                         Globals.ThisAddIn.Application.Selection.Copy() ''Copy to paste - 11 Nov 2021''
                         '' Paste below the required sheet
                         Try
-                            Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+                            Globals.ThisAddIn.Application.Sheets("Vch_" & SheetFileName).Select()
                         Catch ex As Exception
 
                         End Try
@@ -1500,20 +1500,20 @@ Partial Public Class Frm_AuditSummaries
 
 
                         Try
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Clear()
 
                             ' Application.Range resolves against the active sheet, so these keys
-                            ' belong to the sheet named SheetFileName only while it is active.
+                            ' belong to the Vch_ sheet only while it is active.
                             ' 1048576 is the last row and XFD the last column of an xlsx sheet.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"),
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"),
              SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=
             Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
 
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("D2:D1048576"),
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("D2:D1048576"),
              SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=
             Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
 
-                            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+                            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort
                                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
                                 .Header = Microsoft.Office.Interop.Excel.XlYesNoGuess.xlYes
                                 .MatchCase = False
@@ -1549,7 +1549,7 @@ Partial Public Class Frm_AuditSummaries
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TblName).delete()
 
                         ''--------------------'
-                        Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+                        Globals.ThisAddIn.Application.Sheets("Vch_" & SheetFileName).Select()
                         Globals.ThisAddIn.Application.cells(1, 1).select
                         Try
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
