@@ -316,7 +316,9 @@ Partial Public Class Frm_AuditSummaries
         ' No rows at all gives a sheet reading only "No Records Found". The Exit Sub below skips
         ' all the later steps.
         If DGV_LedVch_Summary1.RowCount = 0 Then
-            NoRecord_All.Add(Ledger)
+            For Each NoRecItem In Chk_SelectLedger1.CheckedItems
+                NoRecord_All.Add(NoRecItem.ToString())
+            Next
             Dim strWorkSheet11 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Dim Tbl As String = "All_LedgerVouchers"
             Try
@@ -611,13 +613,14 @@ Partial Public Class Frm_AuditSummaries
                 Globals.ThisAddIn.Application.CutCopyMode = False
                 Globals.ThisAddIn.Application.ActiveSheet.Range("E2").Select
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
-
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
