@@ -980,7 +980,9 @@ Partial Public Class Frm_AuditSummaries
             GFName = "Ledger_VoucherRevCol"
             ' With no rows at all, no voucher sheet is created, and the method ends here.
             If DGV_LedVch_RevColumnar.RowCount = 0 Then
-                NoRecord_All.Add(Ledger)
+                For Each NoRecItem In Chlb_ColumnarRev.CheckedItems
+                    NoRecord_All.Add(NoRecItem.ToString())
+                Next
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 EndProgressBar()
                 MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
