@@ -346,4 +346,37 @@ Public Class AuditFormsTests
         Assert.NotEmpty(ledgers)
         Assert.All(lines, Sub(l) Assert.All(ledgers, Sub(k) Assert.True(CStr(l(k)) <> "0", k)))
     End Sub
+
+    <Fact>
+    Public Sub SummariesLedgerVoucherReportsSortTheirVouchersWithoutNoRecordsMessage()
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_LedgerVoucherSummary.Checked = True
+                f.Chk_ExpenseLedgerVoucherSummary.Checked = True
+                f.Chk_LedgerVch_Revenue.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' Each report finds its Vch_ sheet to sort, so none ends with "No records found" and closes the form.
+        Assert.DoesNotContain(texts, Function(t) t.Contains("No records found"))
+        Assert.Contains(texts, Function(t) t.Contains("Successfully Imported the Audit Summarise Records."))
+    End Sub
+
+    <Fact>
+    Public Sub SummariesRevenueColumnarCarriesEachLedgersBalanceRows()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_LedgerVch_RevenueColumnar.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' Every ledger gets its opening and closing rows, in the columns of the voucher rows.
+        Dim lines = made.Single(Function(s) s.Key.StartsWith("Det_Vch_Ledger_VoucherRevCol")).Value
+        Dim cb = Accounting.Query("Select $_ClosingBalance from Ledger Where $Name = 'Sales - Local'").Rows(0)
+        Assert.Contains(lines, Function(l) CStr(l("LedgerName")) = "Rent" AndAlso CStr(l("VchType")) = "OB")
+        Assert.Contains(lines, Function(l) CStr(l("LedgerName")) = "Sales - Local" AndAlso CStr(l("VchType")) = "CB" AndAlso
+            Sheets.Amount(l, "Debit") + Sheets.Amount(l, "Credit") = Math.Abs(CDec(cb(0))))
+    End Sub
 End Class
