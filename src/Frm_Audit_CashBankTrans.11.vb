@@ -153,11 +153,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Catch ex As Exception
                 End Try
                 GlobalVariable1.STartProgressBar()
-                ' By the same VB rule, an empty response equals Nothing here. Either case ends the
-                ' whole method: later ledgers are not fetched and nothing is written to a sheet.
+                ' By the same VB rule, an empty response equals Nothing here. Either case skips
+                ' this ledger; later ledgers are still fetched and the rows written to a sheet.
                 If Response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim inputString As String = Response
