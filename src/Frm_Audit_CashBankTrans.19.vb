@@ -636,10 +636,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 GlobalVariable1.EndProgressBar()
                 Call WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB a string compared "= Nothing" is also true for "". An empty response
-                ' therefore ends the run too, before any sheet is made for ledgers already listed.
+                ' therefore skips this ledger, and the run goes on with the next one.
                 If xmlstr1 = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
