@@ -24,7 +24,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         ' Rows.Clear throws on a data-bound grid, so the DataSource is detached first.
         DGV_CashDetails.DataSource = Nothing
         Call DGV_CashDetails.Rows.Clear()
-
+        Dim SheetAdded As Boolean = False
         Try
             Dim voucherNodeList As XmlNodeList
             Dim pnodevar1 As String
@@ -614,11 +614,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' B".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In Visual Basic, comparing a String to Nothing with "=" is also true for "". An
-                ' empty response therefore ends the whole method, and any remaining checked
-                ' ledgers and the sheet output are skipped.
+                ' empty response therefore skips this ledger, and the remaining checked ledgers
+                ' are still processed.
                 If ReResponse = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     ' Remove XML line break and quote entities
@@ -1077,6 +1077,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             End If
 
             Dim pastedObjSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Type.Missing, Type.Missing)
+            SheetAdded = True
             Dim FileNamefrom As String = GFName
             Try
                 SheetFileName = ListOfSheetNames(FileNamefrom)
@@ -1179,10 +1180,14 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
 
         Catch ex As Exception
-            ' After an error here, execution still continues into EmpRow and the filter steps
-            ' below, acting on whichever sheet is active.
+            ' After an error once the new sheet was added, execution still continues into EmpRow
+            ' and the filter steps below, acting on whichever sheet is active.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            If Not SheetAdded Then
+                Call EndProgressBar()
+                Exit Sub
+            End If
         End Try
 
         Try
