@@ -34,13 +34,14 @@ Partial Public Class Frm_Audit_CashBankTrans
             For Each item As Object In Ary_IncomeReceivedCash4Ledgers
                 Ledger = item.ToString
                 ' Each check below runs in turn, so every listed character found is rewritten. The
-                ' name is spliced into the request XML, so a bare "&" would make it malformed.
+                ' name is spliced into the request XML, so a bare "&" or "<" would make it malformed.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' Quotes are stripped because the request wraps the name in double quotes
@@ -488,11 +489,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Call processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' Comparing a String to Nothing in VB is also true for "". An empty or missing
-                ' reply ends the whole method, not just this ledger. Rows already in the grid stay
-                ' there, and no sheet is written.
+                ' reply skips this ledger and moves on to the next one.
                 If Result_Receipt = Nothing Then
                     Call GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -1039,7 +1039,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
         Try
             ' EmpRow runs after a finished run or a caught failure, but not after the
-            ' connection-error, empty-reply or no-records exits, since those leave the method
+            ' connection-error or no-records exits, since those leave the method
             ' directly.
             Call EmpRow()
         Catch ex As Exception
