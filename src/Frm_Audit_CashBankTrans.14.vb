@@ -75,6 +75,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains(Chr(34)) Then
                     ' The name is wrapped in double quotes inside CHILDOF, so any quote inside the
                     ' name is dropped rather than escaped.
