@@ -528,10 +528,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB, a string compared with = Nothing is also true when the string is empty.
-                ' So an empty response ends the method here as well, before any sheet output.
+                ' So an empty response skips this ledger as well, and the next one is fetched.
                 If Response = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
