@@ -121,9 +121,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' Only ledgers with a positive balance for this year are collected.
             sqlStr = "Select $Name From Ledger Where $_ThisYearBalance > 0"
             conn.Open()
-            Dim ad As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sqlStr, conn)
-            ad.Fill(dt)
-            conn.Close()
+            Try
+                Dim ad As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sqlStr, conn)
+                ad.Fill(dt)
+            Finally
+                conn.Close()
+            End Try
             For Each dr As DataRow In dt.Rows
                 Ary_ContraTransLedgers.Add(dr(0))
             Next
@@ -147,9 +150,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim sqlStr As String = ""
             sqlStr = "Select $Name From Ledger Where $_PrimaryGroup = 'Cash-In-hand' Or $_PrimaryGroup = 'CashInHand' And $_ThisYearBalance > 0"
             conn.Open()
-            Dim ad As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sqlStr, conn)
-            ad.Fill(dt)
-            conn.Close()
+            Try
+                Dim ad As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sqlStr, conn)
+                ad.Fill(dt)
+            Finally
+                conn.Close()
+            End Try
             For Each dr As DataRow In dt.Rows
                 Ary_RcptPymtsCashBankLedgers.Add(dr(0))
             Next
