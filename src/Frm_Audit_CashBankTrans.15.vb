@@ -6,7 +6,7 @@ Partial Public Class Frm_Audit_CashBankTrans
     Inherits Form
 
     ''' <summary>
-    ''' Any error leaves the list empty or partly filled, unreported.
+    ''' Any error leaves the list empty or partly filled, and is reported.
     ''' </summary>
     Private Sub CashTransUnsecuredLoan4Ledgers()
         Try
@@ -40,6 +40,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Unsecured loan ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 

@@ -5,7 +5,7 @@ Partial Public Class Frm_Audit_CashBankTrans
     Private Sub ExpensesThroughCash4Ledgers()
         Try
             ' Cleared first, so any failure below leaves the list empty rather than holding
-            ' earlier names, and no error is reported.
+            ' earlier names, and the error is reported.
             Ary_ExpensesThroughCash4Ledgers.Clear()
             Dim ConnectionPath As String
             Dim oCon As New OdbcConnection
@@ -41,7 +41,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show("Expense ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class

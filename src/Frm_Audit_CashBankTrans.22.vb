@@ -19,7 +19,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Dim StrSql As String
         Dim Tally_Dt_Adpt As OdbcDataAdapter
         Try
-            ' Cleared first, so any failure below, which is caught silently, leaves an empty list.
+            ' Cleared first, so any failure below, which is reported, leaves an empty list.
             Ary_IncomeReceivedCash4Ledgers.Clear()
             Tally_Con = New OdbcConnection
             dtbl_Tally_Tables = New System.Data.DataTable
@@ -46,6 +46,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ary_IncomeReceivedCash4Ledgers.Add(Row_CI(0))
             Next
         Catch ex As Exception
+            MessageBox.Show("Income ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             If Tally_Con IsNot Nothing Then Tally_Con.Close()
         End Try

@@ -131,6 +131,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ary_ContraTransLedgers.Add(dr(0))
             Next
         Catch ex As Exception
+            MessageBox.Show("Ledgers with a balance could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub RcptPymtsCashBank4Ledgers()
@@ -160,6 +161,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ary_RcptPymtsCashBankLedgers.Add(dr(0))
             Next
         Catch ex As Exception
+            MessageBox.Show("Cash ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
