@@ -72,6 +72,22 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub CashTransCashReceiptsListTheReceiptAndContraVouchersOfTheCashLedger()
+        ' Every voucher type of the cash ledger is read, not the journals alone.
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_CashBankTrans)(AddressOf host.Ribbon.Mnu_TCAAT_CashTransactions.PerformClick,
+            Sub(f)
+                f.Chk_CashReceipts.Checked = True
+                f.Chk_CashReceiptsVch.Checked = False
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim receipts = made.Single(Function(s) s.Key.StartsWith("Vch_CashReceipts")).Value
+        Assert.Contains(receipts, Function(r) r("VchType") & " " & r("VchNumber") = "Receipt 6" AndAlso CStr(r("Name")) = "Job Work Income" AndAlso Sheets.Amount(r, "Amount") = 12000D)
+        Assert.Contains(receipts, Function(r) r("VchType") & " " & r("VchNumber") = "Contra 1" AndAlso CStr(r("Name")) = "HDFC Bank" AndAlso Sheets.Amount(r, "Amount") = 20000D)
+    End Sub
+
+    <Fact>
     Public Sub LedgerScrutinyTwoMonthlyIncomeOfACustomPeriodHasOneRowAMonth()
         ' April to December 2023: the opening balance row and nine months, each with its percentage, and no row more.
         Dim texts As List(Of String) = Nothing
