@@ -47,6 +47,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
 
                 Try
                     ' The two request forms differ only in the order of the STATICVARIABLES

@@ -68,6 +68,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 Try
                     If Rb_TallyGateway.Checked Then
                         ' The two request variants differ only in the order of the static

@@ -41,6 +41,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' The name is wrapped in double quotes inside CHILDOF, so any quotes

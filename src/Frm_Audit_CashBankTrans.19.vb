@@ -45,6 +45,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains(Chr(34)) = True Then
                     Try
                         ' The name sits inside double quotes in CHILDOF, so an embedded quote

@@ -46,6 +46,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("""") Then
                     ' Double quotes are dropped rather than escaped because the name sits inside
                     ' Chr(34) quotes in CHILDOF. A quote left in would end the quoted name early.
