@@ -59,6 +59,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     '-----------------------------
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains(Chr(34)) Then
                     ' The name is wrapped in double quotes inside CHILDOF, so embedded quotes are
                     ' dropped. The request then names the ledger without them.
@@ -582,10 +583,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 WINCER_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
 
                 ' In Visual Basic a Nothing string compares equal to "", so an empty reply also
-                ' ends the whole method. The rows already gathered are then never written.
+                ' skips this ledger, and the rows gathered for the others are still written.
                 If ResponseFromTally = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 '------------------------------------------------------------
 
