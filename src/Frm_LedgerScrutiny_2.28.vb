@@ -30,17 +30,20 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Direct Expenses"" Or $_PrimaryGroup = ""Indirect Expenses"""
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
             ' The connection is closed right after the fill, and the rows are then read from the
             ' table in memory.
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 ' This skips a name already listed, and a name equal to Nothing, which in Visual
                 ' Basic also matches an empty string, so the checklist holds each non-empty ledger
                 ' name once.
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
@@ -74,18 +77,22 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Direct Incomes"" Or $_PrimaryGroup = ""Indirect Incomes"""
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -110,12 +117,15 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name as [Name], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Debtors' And $_ClosingBalance > 0"
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     ' Besides the query's positive-balance filter, a name is only listed when its
                     ' closing balance, read as text, has no minus sign.
@@ -128,6 +138,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -152,12 +163,15 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name as [Name], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Creditors' And $_ClosingBalance < 0"
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     ' This is the opposite of the customer rule: a creditor is only listed when
                     ' its closing balance text contains a minus sign, so a row without one is
@@ -169,6 +183,7 @@ Partial Public Class Frm_LedgerScrutiny_2
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -195,18 +210,22 @@ Partial Public Class Frm_LedgerScrutiny_2
             ' above zero; no group is checked here.
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where ($Name Contains 'staff' And $Name Contains 'advance') And $_ClosingBalance > 0"
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -231,18 +250,22 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Sales Accounts"""
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -267,18 +290,22 @@ Partial Public Class Frm_LedgerScrutiny_2
             sql_remote = ""
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Purchase Accounts"""
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
@@ -304,18 +331,22 @@ Partial Public Class Frm_LedgerScrutiny_2
             ' Both spellings of the cash group name are accepted.
             sql_remote = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""CashInHand"" Or $_PrimaryGroup = ""Cash-In-Hand"""
             TallyConnection.Open()
-            Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
-            Command0.Fill(table0)
-            TallyConnection.Close()
+            Try
+                Dim Command0 As New OdbcDataAdapter(sql_remote, TallyConnection)
+                Command0.Fill(table0)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In table0.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
-                ElseIf row(0) = Nothing Then
+                ElseIf IsDBNull(row(0)) OrElse row(0) = Nothing Then
                 Else
                     Chk_SelectLedger.Items.Add(row(0))
                 End If
             Next
 
         Catch ex As Exception
+            MessageBox.Show("Could not load the ledger names: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
