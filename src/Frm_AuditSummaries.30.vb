@@ -192,7 +192,7 @@ Partial Public Class Frm_AuditSummaries
                         ' MonthName yyyy" from getMonthName, built again in the Catch when CDate
                         ' rejects the day/month order under the current culture.
                         Try
-                            If d1 IsNot Nothing Or d1 <> "" Then
+                            If d1 IsNot Nothing AndAlso d1 <> "" Then
                                 Dat = CDate(d1.Substring(6, 2) & "/" & d1.Substring(4, 2) & "/" & d1.Substring(0, 4))
                                 Dat = d1.Substring(6, 2) & " " & getMonthName(d1.Substring(4, 2)) & " " & d1.Substring(0, 4)
                             End If

@@ -192,10 +192,9 @@ Partial Public Class Frm_AuditSummaries
                         End Try
                         Try
 
-                            ' MtDt starts as "" and InnerText never returns Nothing, so this test
-                            ' always passes. DATE is read as YYYYMMDD: characters 0-3 are the
-                            ' year, 4-5 the month and 6-7 the day.
-                            If Not MtDt Is Nothing Or MtDt <> "" Then
+                            ' A voucher without a date keeps DtStr empty. DATE is read as
+                            ' YYYYMMDD: characters 0-3 are the year, 4-5 the month and 6-7 the day.
+                            If Not MtDt Is Nothing AndAlso MtDt <> "" Then
                                 ' CDate only checks that the parts form a valid date. Either way
                                 ' DtStr ends up as day, month name and year.
                                 DtStr = CStr(CDate(MtDt.Substring(6, 2) & "/" & MtDt.Substring(4, 2) & "/" & MtDt.Substring(0, 4)))

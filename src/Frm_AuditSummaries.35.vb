@@ -134,7 +134,7 @@ Partial Public Class Frm_AuditSummaries
 
                     End Try
                     Try
-                        If dateValue IsNot Nothing Or dateValue <> "" Then
+                        If dateValue IsNot Nothing AndAlso dateValue <> "" Then
 
                             ' DATE is read as yyyyMMdd: characters 0 to 3 are the year, 4 to 5 the
                             ' month and 6 to 7 the day. The CDate result is overwritten at once,

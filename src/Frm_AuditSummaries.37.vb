@@ -129,7 +129,7 @@ Partial Public Class Frm_AuditSummaries
                     End Try
 
                     Try
-                        If StrVDate IsNot Nothing Or StrVDate <> "" Then
+                        If StrVDate IsNot Nothing AndAlso StrVDate <> "" Then
                             ' The date text is read as yyyymmdd: characters 0-3 are the year, 4-5
                             ' the month and 6-7 the day. The stored value ends up as the day, the
                             ' month name and the year, separated by spaces.
