@@ -43,6 +43,7 @@ Partial Public Class Frm_AuditSummaries
                 f3.ShowDialog()
             Catch ex As Exception
                 TCAAT_AuditSummariesPurcReg_Ledgers = "False"
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             TCAAT_AuditSummariesPurcReg_Ledgers = "False"
         End If
