@@ -37,11 +37,13 @@ Partial Public Class Frm_AuditSummaries
                     .LoadClassify()
                     .ExportToExcel()
                     sheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                Else
+                    EndProgressBar()
+                    Exit Sub
                 End If
             End With
             Try
-                ' If no export ran, sheetName stays empty, this select throws, and the catch skips
-                ' all the renaming and formatting below.
+                ' Selects the sheet the export made before renaming and formatting it.
                 Globals.ThisAddIn.Application.Sheets(sheetName).Select()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "PurchaseReg_Summary"
@@ -61,6 +63,9 @@ Partial Public Class Frm_AuditSummaries
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
