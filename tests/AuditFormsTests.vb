@@ -395,4 +395,19 @@ Public Class AuditFormsTests
         Assert.Contains(lines, Function(l) CStr(l("LedgerName")) = "Sales - Local" AndAlso CStr(l("VchType")) = "CB" AndAlso
             Sheets.Amount(l, "Debit") + Sheets.Amount(l, "Credit") = Math.Abs(CDec(cb(0))))
     End Sub
+
+    <Fact>
+    Public Sub SummariesBankTransactionLedgersLeaveTheVouchersTheyReadAsTheyWere()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_BankTrans_Ledgers.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' When no summary is exported, its column moves and NetAmount column never land on the bank vouchers it reads.
+        Dim vouchers = made.Single(Function(s) s.Key.StartsWith("BankTransactions_Vch")).Value
+        Assert.NotEmpty(vouchers)
+        Assert.DoesNotContain("NetAmount", vouchers(0).Keys)
+    End Sub
 End Class
