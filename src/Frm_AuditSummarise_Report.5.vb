@@ -16,7 +16,7 @@ Partial Public Class Frm_AuditSummarise_Report
     ''' </summary>
     Private Sub GettingActiveFinYearStart()
         ' Alerts stay off through the sheet rename and delete. Screen updating is off while the
-        ' temporary sheet is built.
+        ' temporary sheet is built. Both are turned back on when the routine ends.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -71,6 +71,7 @@ Partial Public Class Frm_AuditSummarise_Report
 
             Catch ex As Exception
                 HttpReplace()
+                cnt.Close()
                 EndProgressBar()
                 Exit Sub
 
@@ -105,11 +106,14 @@ Partial Public Class Frm_AuditSummarise_Report
 
             GlobalVariable1.cDs = New DataSet()
 
-            pQT.Refresh()
-
-            ' The connection is closed only after Refresh has copied the rows onto the sheet.
-            cnt.Close()
-            cnt = Nothing
+            Try
+                pQT.Refresh()
+            Finally
+                ' The recordset and connection are closed once Refresh has finished.
+                rststr.Close()
+                cnt.Close()
+                cnt = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -309,6 +313,9 @@ Partial Public Class Frm_AuditSummarise_Report
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
