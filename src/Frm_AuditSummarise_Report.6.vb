@@ -9,8 +9,8 @@ Partial Public Class Frm_AuditSummarise_Report
     ''' afterwards.
     ''' </summary>
     Private Sub GettingActiveFinYearEnd()
-        ' Alerts and screen updating stay off for the whole run. Below, screen updating is turned
-        ' back on only in the connection-failure branch.
+        ' Alerts and screen updating stay off for the whole run. Both are turned back on when
+        ' the routine ends.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
@@ -66,6 +66,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Catch l_err
                 ' Any failure to open the recordset is reported as the package not being open, and
                 ' the form is closed.
+                l_comm.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -99,11 +100,14 @@ Partial Public Class Frm_AuditSummarise_Report
             l_queryTable = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(l_rs, Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
             ' Refresh writes the recordset at A1, with field names in row 1 and one record per row
-            ' below. The connection is closed only after this, so the data is already on the
-            ' sheet.
-            l_queryTable.Refresh()
-            l_comm.Close()
-            l_comm = Nothing
+            ' below. The recordset and connection are closed once Refresh has finished.
+            Try
+                l_queryTable.Refresh()
+            Finally
+                l_rs.Close()
+                l_comm.Close()
+                l_comm = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -306,6 +310,9 @@ Partial Public Class Frm_AuditSummarise_Report
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
