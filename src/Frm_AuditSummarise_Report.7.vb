@@ -145,6 +145,8 @@ Partial Public Class Frm_AuditSummarise_Report
 
                 RST.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", CONN, 1, 3)
             Catch ex As Exception
+                CONN.Close()
+                CONN = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -180,16 +182,21 @@ Partial Public Class Frm_AuditSummarise_Report
 
             End Try
 
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RST, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RST, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            cDs = New DataSet
+                cDs = New DataSet
 
 
-            ' Refresh pulls the rows through the recordset, so the connection must stay open until
-            ' it returns.
-            qt.Refresh()
-            CONN.Close()
-            CONN = Nothing
+                ' Refresh pulls the rows through the recordset, so the connection must stay open until
+                ' it returns.
+                qt.Refresh()
+            Finally
+                RST.Close()
+                RST = Nothing
+                CONN.Close()
+                CONN = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
