@@ -328,21 +328,21 @@ Partial Public Class Frm_AIAgent4TallyReports
                                                 If Vch_Amount.Contains("=") Then
                                                     Dim str1 = Vch_Amount.Split("=")
                                                     ' Both the stored and the incoming amount go through
-                                                    ' CInt, so merged totals are whole numbers: 1500.50
-                                                    ' plus 200 becomes 1700. Text CInt cannot convert
+                                                    ' CDec, so merged totals keep their paise: 1500.50
+                                                    ' plus 200 becomes 1700.50. Text CDec cannot convert
                                                     ' throws to the payroll Catch below. That Catch
                                                     ' drops the rest of this voucher's entries and its
                                                     ' Salary Payable step.
-                                                    DGV_Display.Rows(Payhead_Row).Cells(4).Value = CInt(DGV_Display.Rows(Payhead_Row).Cells(4).Value) + CInt(str1(1).Replace("-₹ ", ""))
+                                                    DGV_Display.Rows(Payhead_Row).Cells(4).Value = CDec(DGV_Display.Rows(Payhead_Row).Cells(4).Value) + CDec(str1(1).Replace("-₹ ", ""))
                                                 Else
-                                                    DGV_Display.Rows(Payhead_Row).Cells(4).Value = CInt(DGV_Display.Rows(Payhead_Row).Cells(4).Value) + CInt(Vch_Amount.Replace("-", ""))
+                                                    DGV_Display.Rows(Payhead_Row).Cells(4).Value = CDec(DGV_Display.Rows(Payhead_Row).Cells(4).Value) + CDec(Vch_Amount.Replace("-", ""))
                                                 End If
                                             Else
                                                 If Vch_Amount.Contains("=") Then
                                                     Dim str1 = Vch_Amount.Split("=")
-                                                    DGV_Display.Rows(Payhead_Row).Cells(5).Value = CInt(DGV_Display.Rows(Payhead_Row).Cells(5).Value) + CInt(str1(1).Replace(" ₹ ", ""))
+                                                    DGV_Display.Rows(Payhead_Row).Cells(5).Value = CDec(DGV_Display.Rows(Payhead_Row).Cells(5).Value) + CDec(str1(1).Replace(" ₹ ", ""))
                                                 Else
-                                                    DGV_Display.Rows(Payhead_Row).Cells(5).Value = CInt(DGV_Display.Rows(Payhead_Row).Cells(5).Value) + CInt(Vch_Amount)
+                                                    DGV_Display.Rows(Payhead_Row).Cells(5).Value = CDec(DGV_Display.Rows(Payhead_Row).Cells(5).Value) + CDec(Vch_Amount)
                                                 End If
                                             End If
                                         Else

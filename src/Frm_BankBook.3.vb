@@ -349,23 +349,22 @@ Partial Public Class Frm_BankBook
                                                             Dim qry As String() = MLedAmo.Split(New Char() {"="c})
                                                             Dim maincap As String = qry(1)
                                                             maincap = maincap.Replace("-₹ ", "")
-                                                            ' CInt rounds each value to a whole number (half to
-                                                            ' even) before adding. For example, 1500.50 plus
-                                                            ' 1200.00 stores 2700, and the cell then holds a
-                                                            ' number instead of text.
-                                                            DGV_Display.Rows(Rowindex).Cells(4).Value = CInt(DGV_Display.Rows(Rowindex).Cells(4).Value) + CInt(maincap)
+                                                            ' CDec adds the values without rounding. For example,
+                                                            ' 1500.50 plus 1200.00 stores 2700.50, and the cell
+                                                            ' then holds a number instead of text.
+                                                            DGV_Display.Rows(Rowindex).Cells(4).Value = CDec(DGV_Display.Rows(Rowindex).Cells(4).Value) + CDec(maincap)
                                                         Else
                                                             MLedAmo = MLedAmo.Replace("-", "")
-                                                            DGV_Display.Rows(Rowindex).Cells(4).Value = CInt(DGV_Display.Rows(Rowindex).Cells(4).Value) + CInt(MLedAmo)
+                                                            DGV_Display.Rows(Rowindex).Cells(4).Value = CDec(DGV_Display.Rows(Rowindex).Cells(4).Value) + CDec(MLedAmo)
                                                         End If
                                                     Else
                                                         If MLedAmo.Contains("=") Then
                                                             Dim qry As String() = MLedAmo.Split(New Char() {"="c})
                                                             Dim maincap As String = qry(1)
                                                             maincap = maincap.Replace(" ₹ ", "")
-                                                            DGV_Display.Rows(Rowindex).Cells(5).Value = CInt(DGV_Display.Rows(Rowindex).Cells(5).Value) + CInt(maincap)
+                                                            DGV_Display.Rows(Rowindex).Cells(5).Value = CDec(DGV_Display.Rows(Rowindex).Cells(5).Value) + CDec(maincap)
                                                         Else
-                                                            DGV_Display.Rows(Rowindex).Cells(5).Value = CInt(DGV_Display.Rows(Rowindex).Cells(5).Value) + CInt(MLedAmo)
+                                                            DGV_Display.Rows(Rowindex).Cells(5).Value = CDec(DGV_Display.Rows(Rowindex).Cells(5).Value) + CDec(MLedAmo)
                                                         End If
                                                     End If
                                                 Else

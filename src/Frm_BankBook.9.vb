@@ -325,17 +325,17 @@ Partial Public Class Frm_BankBook
                                                     If LedAmount.Contains("=") Then
                                                         Dim TotalAmount() As String
                                                         TotalAmount = LedAmount.Split("=")
-                                                        DGV_Display.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display.Rows(LedIndex).Cells(4).Value) + CInt(TotalAmount(1).Replace("-₹ ", ""))
+                                                        DGV_Display.Rows(LedIndex).Cells(4).Value = CDec(DGV_Display.Rows(LedIndex).Cells(4).Value) + CDec(TotalAmount(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_Display.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display.Rows(LedIndex).Cells(4).Value) + CInt(LedAmount.Replace("-", ""))
+                                                        DGV_Display.Rows(LedIndex).Cells(4).Value = CDec(DGV_Display.Rows(LedIndex).Cells(4).Value) + CDec(LedAmount.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If LedAmount.Contains("=") Then
                                                         Dim TotalAmount() As String
                                                         TotalAmount = LedAmount.Split("=")
-                                                        DGV_Display.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display.Rows(LedIndex).Cells(5).Value) + CInt(TotalAmount(1).Replace(" ₹ ", ""))
+                                                        DGV_Display.Rows(LedIndex).Cells(5).Value = CDec(DGV_Display.Rows(LedIndex).Cells(5).Value) + CDec(TotalAmount(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_Display.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display.Rows(LedIndex).Cells(5).Value) + CInt(LedAmount)
+                                                        DGV_Display.Rows(LedIndex).Cells(5).Value = CDec(DGV_Display.Rows(LedIndex).Cells(5).Value) + CDec(LedAmount)
                                                     End If
                                                 End If
                                             Else

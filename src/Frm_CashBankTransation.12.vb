@@ -369,25 +369,24 @@ Partial Public Class Frm_CashBankTransation
                                                     If amts.Contains("=") Then
                                                         Dim arrsplit() As String
                                                         arrsplit = amts.Split("=")
-                                                        ' Amounts are summed through CInt, so they are
-                                                        ' treated as whole numbers and any fraction is
-                                                        ' rounded. Example: an existing 1500 plus 250 gives
-                                                        ' 1750. The sign rule is the same as for new rows:
+                                                        ' Amounts are summed through CDec, so any fraction
+                                                        ' is kept. Example: an existing 1500 plus 250.50
+                                                        ' gives 1750.50. The sign rule is the same as for new rows:
                                                         ' an amount with a minus sign goes to column 4, any
                                                         ' other to column 5.
-                                                        DGV_Display.Rows(Pays).Cells(4).Value = CInt(DGV_Display.Rows(Pays).Cells(4).Value) + CInt(arrsplit(1).Replace("-₹ ", ""))
+                                                        DGV_Display.Rows(Pays).Cells(4).Value = CDec(DGV_Display.Rows(Pays).Cells(4).Value) + CDec(arrsplit(1).Replace("-₹ ", ""))
 
                                                     Else
-                                                        DGV_Display.Rows(Pays).Cells(4).Value = CInt(DGV_Display.Rows(Pays).Cells(4).Value) + CInt(amts.Replace("-", ""))
+                                                        DGV_Display.Rows(Pays).Cells(4).Value = CDec(DGV_Display.Rows(Pays).Cells(4).Value) + CDec(amts.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If amts.Contains("=") Then
                                                         Dim arrsplit() As String
                                                         arrsplit = amts.Split("=")
-                                                        DGV_Display.Rows(Pays).Cells(5).Value = CInt(DGV_Display.Rows(Pays).Cells(5).Value) + CInt(arrsplit(1).Replace(" ₹ ", ""))
+                                                        DGV_Display.Rows(Pays).Cells(5).Value = CDec(DGV_Display.Rows(Pays).Cells(5).Value) + CDec(arrsplit(1).Replace(" ₹ ", ""))
 
                                                     Else
-                                                        DGV_Display.Rows(Pays).Cells(5).Value = CInt(DGV_Display.Rows(Pays).Cells(5).Value) + CInt(amts)
+                                                        DGV_Display.Rows(Pays).Cells(5).Value = CDec(DGV_Display.Rows(Pays).Cells(5).Value) + CDec(amts)
 
 
                                                     End If
