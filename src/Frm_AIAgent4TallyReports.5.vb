@@ -418,10 +418,13 @@ Partial Public Class Frm_AIAgent4TallyReports
 
                                 DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
 
-                                ' The difference is written even when it is negative. The cleanup
-                                ' pass further down strips "-" from column 5, so a negative
-                                ' balance ends up shown as a positive credit.
-                                DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = Deduction - Payment
+                                ' A negative difference is written as a positive debit in column
+                                ' 4, as the cleanup pass further down strips "-" from the amounts.
+                                If Deduction - Payment < 0 Then
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = Payment - Deduction
+                                Else
+                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = Deduction - Payment
+                                End If
 
 
                                 ' A zero balance removes the row again, so vouchers that already

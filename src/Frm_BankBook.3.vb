@@ -437,7 +437,11 @@ Partial Public Class Frm_BankBook
                                         Next
 
                                         DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                        DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = Dramt - Cramt
+                                        If Dramt - Cramt < 0 Then
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = Cramt - Dramt
+                                        Else
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = Dramt - Cramt
+                                        End If
                                         If Dramt - Cramt = 0 Then
                                             ''If Salary Payale amount is Zero then do not add in DGV
                                             DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)

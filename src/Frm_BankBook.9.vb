@@ -408,7 +408,11 @@ Partial Public Class Frm_BankBook
                                         CR = CR + CDec(DGV_Display.Rows(i).Cells(5).Value)
                                     Next
                                     DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = DrTot - CR
+                                    If DrTot - CR < 0 Then
+                                        DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = CR - DrTot
+                                    Else
+                                        DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = DrTot - CR
+                                    End If
                                     If DrTot - CR = 0 Then
                                         DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)
                                     End If

@@ -469,7 +469,11 @@ Partial Public Class Frm_CashBankTransation
                                             CreditCalculate += CDec(DGV_Display.Rows(r).Cells(5).Value)
                                         Next
                                         DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                        DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = DebitCalculate - CreditCalculate
+                                        If DebitCalculate - CreditCalculate < 0 Then
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = CreditCalculate - DebitCalculate
+                                        Else
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = DebitCalculate - CreditCalculate
+                                        End If
                                         If DebitCalculate - CreditCalculate = 0 Then
                                             DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)
                                         End If
