@@ -691,7 +691,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                             ' name and year text. If DATE is shorter than eight characters, the
                             ' Substring in the Catch throws, and the outer Catch silently abandons
                             ' the rest of this ledger's vouchers.
-                            If (strdate IsNot Nothing Or strdate <> "") Then
+                            If (strdate IsNot Nothing AndAlso strdate <> "") Then
                                 trnsdate = CDate(strdate.Substring(6, 2) & "/" & strdate.Substring(4, 2) & "/" & strdate.Substring(0, 4))
                                 trnsdate = strdate.Substring(6, 2) & " " & getMonthName(strdate.Substring(4, 2)) & " " & strdate.Substring(0, 4)
                             End If
