@@ -42,6 +42,22 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
+    Public Sub AuditSummariesFormLeavesExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
+        Dim loaded, custom As Boolean
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_AuditSummarise_Report()
+                form.Show()
+                loaded = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                form.Rb_Custom.Checked = True
+                custom = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                form.Close()
+            End Sub)
+        Assert.True(loaded)
+        Assert.True(custom)
+    End Sub
+
+    <Fact>
     Public Sub Gstr1SumsTheSalesAndCreditNotesOfTheYear()
         Dim rows = GstReturnsTests.RunReturn(Of T_CAAT.Frm_GSTR1)(host, Sub() T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR1.Execute(), "GSTR1", Sub(f) f.cmdOK.PerformClick())
         ' Columns: table, particulars, count, taxable value, IGST, CGST, SGST, cess, tax, invoice value (unsigned).
