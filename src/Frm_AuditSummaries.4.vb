@@ -56,6 +56,8 @@ Partial Class Frm_AuditSummaries
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                my_CmpCnctn.Close()
+                my_CmpCnctn = Nothing
                 GlobalVariable1.HttpReplace()
                 Call GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -88,10 +90,14 @@ Partial Class Frm_AuditSummaries
 
             ' Refresh copies the recordset into the sheet starting at A1. Once the cells hold the
             ' data, the connection can be closed.
-            Call my_CmpdQryTbl.Refresh()
-
-            my_CmpCnctn.Close()
-            my_CmpCnctn = Nothing
+            Try
+                Call my_CmpdQryTbl.Refresh()
+            Finally
+                my_CmpRecSet.Close()
+                my_CmpRecSet = Nothing
+                my_CmpCnctn.Close()
+                my_CmpCnctn = Nothing
+            End Try
 
             Try
                 Dim lastvariable As Integer
@@ -312,6 +318,10 @@ Partial Class Frm_AuditSummaries
 
                 Call GlobalVariable1.EndProgressBar()
 
+                Try
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -321,6 +331,9 @@ Partial Class Frm_AuditSummaries
 
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
 
