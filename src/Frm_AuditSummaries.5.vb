@@ -117,6 +117,8 @@ Partial Public Class Frm_AuditSummaries
 
                 EndProgressBar()
 
+                Cnxn.Close()
+                Cnxn = Nothing
 
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -406,6 +408,9 @@ Partial Public Class Frm_AuditSummaries
 
             EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
