@@ -174,13 +174,18 @@ Partial Public Class Frm_AuditSummaries
                 Delimiters()
             Catch ex As Exception
             End Try
-            qry = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            qry.Refresh()
-            ' The connection is closed only after Refresh, because the query table reads its rows
-            ' through Rs.
-            Conn.Close()
-            Conn = Nothing
+            Try
+                qry = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                qry.Refresh()
+            Finally
+                ' The connection is closed only after Refresh, because the query table reads its rows
+                ' through Rs.
+                Rs.Close()
+                Rs = Nothing
+                Conn.Close()
+                Conn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -243,7 +248,8 @@ Partial Public Class Frm_AuditSummaries
 
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
