@@ -60,6 +60,11 @@ Partial Public Class Frm_AuditSummaries
                     Exit Sub
                 End If
             End With
+            ' An export that made no sheet leaves the source sheet active; it is left as it was.
+            If qrySheet = AC_ActiveSheetName Then
+                EndProgressBar()
+                Exit Sub
+            End If
             Try
                 qryWiseActiveSheetName = qrySheet
 
