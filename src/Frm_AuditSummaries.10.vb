@@ -60,6 +60,11 @@ Partial Public Class Frm_AuditSummaries
                 End If
             End With
             myFsl = Nothing
+            ' An export that made no sheet leaves the source sheet active; it is left as it was.
+            If strSheetName = strActiveSheetName Then
+                EndProgressBar()
+                Exit Sub
+            End If
 
             Try
                 Globals.ThisAddIn.Application.Sheets(strSheetName).Select()
