@@ -364,11 +364,15 @@ Public Class Frm_AttendenceSheet
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Return
             End Try
             If Dgv_Display.RowCount = 0 Then
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             ''SHIFT FROM GRID TO EXCEL
