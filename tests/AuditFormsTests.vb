@@ -410,4 +410,18 @@ Public Class AuditFormsTests
         Assert.NotEmpty(vouchers)
         Assert.DoesNotContain("NetAmount", vouchers(0).Keys)
     End Sub
+
+    <Fact>
+    Public Sub SummariesFormLeavesExcelRedrawingAndAlertsOnWhileOpen()
+        ' Its load reads the year's start and end through sheets of its own.
+        Dim updating, alerts As Boolean
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub, texts)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
 End Class
