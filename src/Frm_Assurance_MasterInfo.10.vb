@@ -67,6 +67,11 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Exit Sub
                 End If
             End With
+            ' An export that made no sheet leaves the source sheet active; it is left as it was.
+            If FFg = Br_Org_SN Then
+                EndProgressBar()
+                Exit Sub
+            End If
 
             Try
                 ' If this select fails, the inner Catch stops before the renaming and

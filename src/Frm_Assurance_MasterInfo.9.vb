@@ -139,6 +139,11 @@ Partial Public Class Frm_Assurance_MasterInfo
                     Exit Sub
                 End If
             End With
+            ' An export that made no sheet leaves the source sheet active; it is left as it was.
+            If nSheetName = SheetName Then
+                GlobalVariable1.EndProgressBar()
+                Exit Sub
+            End If
             Try
                 Globals.ThisAddIn.Application.Sheets(nSheetName).Select()
                 Try
