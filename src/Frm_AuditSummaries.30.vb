@@ -346,14 +346,14 @@ Partial Public Class Frm_AuditSummaries
                                                         ' An amount cell never written converts to 0 here,
                                                         ' so a pay head first seen with only a credit can
                                                         ' still build up a debit total.
-                                                        DGV_BankTransactions.Rows(newrowindex).Cells(4).Value = CInt(DGV_BankTransactions.Rows(newrowindex).Cells(4).Value) + CInt(split_PayheadAmt(1).Replace("-₹ ", ""))
-                                                    Else : DGV_BankTransactions.Rows(newrowindex).Cells(4).Value = CInt(DGV_BankTransactions.Rows(newrowindex).Cells(4).Value) + CInt(PayheadAmt.Replace("-", ""))
+                                                        DGV_BankTransactions.Rows(newrowindex).Cells(4).Value = CDec(DGV_BankTransactions.Rows(newrowindex).Cells(4).Value) + CDec(split_PayheadAmt(1).Replace("-₹ ", ""))
+                                                    Else : DGV_BankTransactions.Rows(newrowindex).Cells(4).Value = CDec(DGV_BankTransactions.Rows(newrowindex).Cells(4).Value) + CDec(PayheadAmt.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If PayheadAmt.Contains("=") Then
                                                         Dim split_PayheadAmt() As String = PayheadAmt.Split("=")
-                                                        DGV_BankTransactions.Rows(newrowindex).Cells(5).Value = CInt(DGV_BankTransactions.Rows(newrowindex).Cells(5).Value) + CInt(split_PayheadAmt(1).Replace(" ₹ ", ""))
-                                                    Else : DGV_BankTransactions.Rows(newrowindex).Cells(5).Value = CInt(DGV_BankTransactions.Rows(newrowindex).Cells(5).Value) + CInt(PayheadAmt)
+                                                        DGV_BankTransactions.Rows(newrowindex).Cells(5).Value = CDec(DGV_BankTransactions.Rows(newrowindex).Cells(5).Value) + CDec(split_PayheadAmt(1).Replace(" ₹ ", ""))
+                                                    Else : DGV_BankTransactions.Rows(newrowindex).Cells(5).Value = CDec(DGV_BankTransactions.Rows(newrowindex).Cells(5).Value) + CDec(PayheadAmt)
                                                     End If
                                                 End If
 
@@ -429,7 +429,11 @@ Partial Public Class Frm_AuditSummaries
                                     Next
 
                                     DGV_BankTransactions.Rows(DGV_BankTransactions.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    DGV_BankTransactions.Rows(DGV_BankTransactions.RowCount - 1).Cells(5).Value = totalResultamount - totalDeductamount
+                                    If totalResultamount - totalDeductamount < 0 Then
+                                        DGV_BankTransactions.Rows(DGV_BankTransactions.RowCount - 1).Cells(4).Value = totalDeductamount - totalResultamount
+                                    Else
+                                        DGV_BankTransactions.Rows(DGV_BankTransactions.RowCount - 1).Cells(5).Value = totalResultamount - totalDeductamount
+                                    End If
                                     ' A zero balance removes the row again, so balanced vouchers
                                     ' get no Salary Payable line.
                                     If (totalResultamount - totalDeductamount) = 0 Then
