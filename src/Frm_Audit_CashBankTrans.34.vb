@@ -39,6 +39,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             Response_Trans = Nothing
             GlobalVariable1.RequestXML = Nothing
+            Dim Unread As String = ""
 
             For Each itemChecked As Object In Me.Chk_ListOfLedgers.CheckedItems
                 ' Tr_Led keeps the name as shown in the list. Ledger becomes the form placed
@@ -568,11 +569,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 GlobalVariable1.EndProgressBar()
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' A VB string compared with Nothing is also equal to "". An empty response
-                ' therefore exits the whole method as well, and rows gathered for earlier ledgers
-                ' never reach a sheet.
+                ' therefore skips this ledger as well, and the remaining ledgers are still read.
                 If Response_Trans = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 ' Steps: Remove all the unwanted characters, strings, symbols from string
@@ -598,7 +598,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Try
                         ' If the string does not parse, GetNewXMLFile is given the response and
                         ' the document is read from test_Db.XML instead. If that load also fails,
-                        ' the outer Catch skips every voucher of this ledger without notice.
+                        ' the outer Catch skips every voucher of this ledger, and one message after
+                        ' the loop names it.
                         GroupTB.Load(New StringReader(Response_Trans))
                     Catch ex As Exception
                         GetNewXMLFile(Response_Trans)
@@ -905,10 +906,14 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Next
 
                 Catch ex As Exception
+                    Unread = Unread & vbCrLf & Tr_Led
                 End Try
                 ' End of Transactions
 
             Next
+            If Unread <> "" Then
+                MessageBox.Show("Error in reading the Transactions of:" & Unread, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             ' =============================================================================================================================
             ' # Import Parent only at last after looping all Voucher
             If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
@@ -933,9 +938,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Req_Parent = ""
                     Req_Parent = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     Objconnection.Open()
-                    Dim Ledg_Parent As OdbcDataAdapter = New OdbcDataAdapter(Req_Parent, Objconnection)
-                    Ledg_Parent.Fill(Dt_GetData)
-                    Objconnection.Close()
+                    Try
+                        Dim Ledg_Parent As OdbcDataAdapter = New OdbcDataAdapter(Req_Parent, Objconnection)
+                        Ledg_Parent.Fill(Dt_GetData)
+                    Finally
+                        Objconnection.Close()
+                    End Try
 
                     For Each Ledg As DataRow In Dt_GetData.Rows
                         ' Every returned ledger is checked against every grid row, so the work
@@ -1188,6 +1196,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.Selection.AutoFilter()
 
         Catch ex As Exception
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' This runs after every path that reaches the end, including errors caught by the outer
         ' Catch, so the progress bar is always closed there.
