@@ -48,6 +48,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
@@ -541,11 +542,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 EndProgressBar()
                 Call WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB a String compared with "= Nothing" is also true for "", so an empty reply
-                ' counts too. It ends the whole run: later ledgers are not fetched and no sheet is
-                ' written.
+                ' counts too. That ledger is skipped and the run goes on with the next one.
                 If Reply = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim Emptylines As String = Reply
@@ -603,7 +603,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' getMonthName("04") & " 2023". The CDate line only checks that the
                             ' parts form a date, and its result is overwritten. When CDate fails
                             ' under a different regional format, the catch builds the same text.
-                            If logdate IsNot Nothing Or logdate <> "" Then
+                            If logdate IsNot Nothing AndAlso logdate <> "" Then
                                 DT = CStr(CDate(logdate.Substring(6, 2) & "/" & logdate.Substring(4, 2) & "/" & logdate.Substring(0, 4)))
                                 DT = CStr(logdate.Substring(6, 2) & " " & getMonthName(logdate.Substring(4, 2)) & " " & logdate.Substring(0, 4))
                             End If
@@ -1115,9 +1115,11 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' the steps above.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
-
+            EndProgressBar()
+            MessageBox.Show("Error in extraction: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
-        ' These last steps run after both a normal finish and a caught failure, but not after any
+        ' These last steps run after a normal finish, but not after a caught failure or any
         ' Exit Sub above.
         Try
             EmpRow()
