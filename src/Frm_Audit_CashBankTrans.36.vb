@@ -32,6 +32,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' RequestXML is cleared once before the loop, not for each ledger; the option check
             ' inside the loop depends on this.
             RequestXML = Nothing
+            Dim Unread As String = ""
 
             For Each itemChecked In Chk_ListOfLedgers.CheckedItems
                 Ledger = itemChecked.ToString
@@ -46,6 +47,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         ' Ledger is wrapped in double quotes inside CHILDOF, so inner quotes are
@@ -629,7 +631,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                         ' The fallback parses test_Db.XML under pfFolderPath, so
                         ' GetNewXMLFile(str4) has to leave its output at that path. The file is
-                        ' deleted only near the end of a run that gets that far.
+                        ' deleted only near the end of a run that gets that far. If this load
+                        ' fails too, the ledger is named in one message after the loop.
                         Call GetNewXMLFile(str4)
                         doc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                     End Try
@@ -934,8 +937,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                         End Try
                     Next
                 Catch ex As Exception
+                    Unread = Unread & vbCrLf & itemChecked.ToString
                 End Try
             Next
+            If Unread <> "" Then
+                MessageBox.Show("Error in reading the Transactions of:" & Unread, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             Try
                 Dim i As Integer
                 ' Both amount columns are reduced to digits and ".", e.g. " 1,234.50 Dr" becomes
@@ -1118,6 +1125,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             End Try
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
