@@ -344,7 +344,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' Ledger still holds the escaped form here, so the test looks for the
                         ' numeric reference, not the character. When it matches, every "?" and
                         ' every U+FFFD in the whole response becomes that one accented
-                        ' character, not only those inside this ledger's name.
+                        ' character, not only those inside this ledger's name. A name without
+                        ' one leaves the response as it came.
                         If Ledger.Contains("&#194;") Then
 
                             Try
@@ -632,12 +633,6 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 response = response.Replace("�", "ẑ")
                             Catch ex As Exception
                             End Try
-                        Else
-
-                            ' When the name held no accented character, every "?" in the
-                            ' response is removed, including any in narrations or in other
-                            ' ledger names.
-                            response = response.Replace("?", "")
                         End If
 
                     Catch ex As Exception
@@ -665,12 +660,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                 GlobalVariable1.EndProgressBar()
                 ' Ledger is shown in its escaped form here, e.g. "&amp;" for "&".
                 processThread.Show("Extracting " & Ledger & " Transactions" & "...Please wait...")
-                ' For a String, "= Nothing" is also true for "", so an empty response ends the
-                ' whole method. No later ledger is requested and no sheet is written for the
-                ' rows gathered so far.
+                ' For a String, "= Nothing" is also true for "", so an empty response skips
+                ' this ledger and the run goes on with the next one.
                 If response = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = response
@@ -744,7 +738,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Catch
                         End Try
                         Try
-                            If VNum IsNot Nothing Or VNum <> "" Then
+                            If VNum IsNot Nothing AndAlso VNum.Length >= 8 Then
                                 Vchdt = CDate(VNum.Substring(6, 2) & "/" & VNum.Substring(4, 2) & "/" & VNum.Substring(0, 4))
                                 ' Example: DATE "20230415" gives "15 ", then
                                 ' getMonthName("04"), then " 2023".
@@ -753,10 +747,8 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         Catch ex As Exception
                             ' The label is rebuilt here so it does not depend on CDate
-                            ' accepting the date under the current culture. A DATE shorter
-                            ' than eight characters throws again from this line. Only the
-                            ' handler around the whole voucher loop catches that, so the rest
-                            ' of this ledger's vouchers are skipped.
+                            ' accepting the date under the current culture. The test above
+                            ' ensures VNum holds at least eight characters here.
                             FormatDate = VNum.Substring(6, 2) & " " & getMonthName(VNum.Substring(4, 2)) & " " & VNum.Substring(0, 4)
                         End Try
                         Try
@@ -1035,9 +1027,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                     ' enrichment is skipped without a message. The sheet is still written,
                     ' with empty parent and primary group cells.
                     conAR.Open()
-                    Dim odbcDApAR As New OdbcDataAdapter(selectfrmAR, conAR)
-                    odbcDApAR.Fill(DTAR)
-                    conAR.Close()
+                    Try
+                        Dim odbcDApAR As New OdbcDataAdapter(selectfrmAR, conAR)
+                        odbcDApAR.Fill(DTAR)
+                    Finally
+                        conAR.Close()
+                    End Try
                     For Each row As DataRow In DTAR.Rows
                         For ctrrow = 0 To DGV_DisplayExt.RowCount - 1
 
