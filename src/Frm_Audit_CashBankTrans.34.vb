@@ -645,7 +645,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                             ' DATE is read as yyyyMMdd: characters 0-3 are the year, 4-5 the
                             ' month, 6-7 the day. The result is "dd <month name> yyyy".
-                            If VchDate IsNot Nothing Or VchDate <> "" Then
+                            If VchDate IsNot Nothing AndAlso VchDate <> "" Then
                                 ' CDate only serves as a check here, because its result is
                                 ' overwritten on the next line. When it throws, the Catch builds
                                 ' the same text. A DATE shorter than 8 characters throws again

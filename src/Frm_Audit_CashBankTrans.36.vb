@@ -659,12 +659,11 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         End Try
                         Try
-                            ' Vchdate starts as "", and "IsNot Nothing" is true for "", so this
-                            ' test passes even for an empty date. A DATE shorter than eight
+                            ' An empty date (no DATE element) is skipped. A DATE shorter than eight
                             ' characters makes Substring throw here and again in the Catch. That
                             ' second exception leaves the voucher loop, skipping the rest of this
                             ' ledger's vouchers.
-                            If Vchdate IsNot Nothing Or Vchdate <> "" Then
+                            If Vchdate IsNot Nothing AndAlso Vchdate <> "" Then
                                 ' DATE is read as yyyymmdd. CDate only checks that the parts form
                                 ' a date, and its result is overwritten on the next line. If CDate
                                 ' rejects the text under the current culture, the Catch builds the
