@@ -599,11 +599,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' in this message.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' For a String, VB's "= Nothing" is also true for "". An empty response therefore
-                ' ends the whole method here: ledgers not yet processed are skipped and no
-                ' worksheet is written.
+                ' skips this ledger, and the run goes on with the next one.
                 If str4 = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim TestString As String = str4

@@ -649,11 +649,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB, comparing a String to Nothing with = is also true for an empty string.
-                ' Either case ends the whole run: later ledgers are not requested, and no
-                ' worksheet is written for the rows already collected.
+                ' Either case skips this ledger, and the run goes on with the next one.
                 If XMLData = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     ' Encoded line breaks and &quot; are stripped before parsing. Multi-line
