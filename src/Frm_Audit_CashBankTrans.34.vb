@@ -536,12 +536,6 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 Response_Trans = Response_Trans.Replace("�", "ẑ")
                             Catch ex As Exception
                             End Try
-                        Else
-                            ' For names without a listed accent, including those that only had "&"
-                            ' escaped, every "?" in the response is removed. If the response is
-                            ' Nothing, Replace throws, and the Catch below leaves it Nothing for
-                            ' the empty check further down.
-                            Response_Trans = Response_Trans.Replace("?", "")
                         End If
                     Catch ex As Exception
                     End Try

@@ -517,8 +517,6 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 Reply = Reply.Replace("�", "ẑ")
                             Catch ex As Exception
                             End Try
-                        Else
-                            Reply = Reply.Replace("?", "")
                         End If
                     Catch ex As Exception
                     End Try

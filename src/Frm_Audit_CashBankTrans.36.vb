@@ -566,12 +566,6 @@ Partial Public Class Frm_Audit_CashBankTrans
                             Catch ex As Exception
 
                             End Try
-                        Else
-                            ' In the fallback every "?" in the response is removed, including any
-                            ' in narrations and references. If str4 is Nothing, Replace throws and
-                            ' the enclosing Try swallows it. The empty-response check below then
-                            ' ends the method.
-                            str4 = str4.Replace("?", "")
                         End If
                     Catch ex As Exception
                     End Try

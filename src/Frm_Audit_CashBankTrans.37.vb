@@ -615,11 +615,6 @@ Partial Public Class Frm_Audit_CashBankTrans
                             Catch ex As Exception
 
                             End Try
-                        Else
-                            ' When the name had no accented letter, every "?" in the response is
-                            ' removed, including any inside narrations or references. This also
-                            ' covers names that only contained "&" or a double quote.
-                            XMLData = XMLData.Replace("?", "")
                         End If
                     Catch ex As Exception
 
