@@ -55,6 +55,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' The name is wrapped in double quotes inside CHILDOF, so embedded quotes

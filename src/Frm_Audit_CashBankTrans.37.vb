@@ -57,6 +57,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If (Ledger.Contains(Chr(34))) Then
                     Try
                         ' Double quotes are dropped rather than escaped, so the name sent differs

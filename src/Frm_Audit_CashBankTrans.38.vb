@@ -73,6 +73,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         ' The CHILDOF value is itself wrapped in double quotes, so quotes in
