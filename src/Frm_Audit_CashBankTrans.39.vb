@@ -577,11 +577,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 ' The name shown is the rewritten one, e.g. "&amp;" rather than "&".
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' For a String, = Nothing is also true for "". An empty response for any one
-                ' ledger ends the run with no worksheet, even if earlier ledgers returned
-                ' vouchers.
+                ' ledger skips that ledger, and the run goes on with the next one.
                 If jsonString = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 Else
                     Try
                         Dim s As String

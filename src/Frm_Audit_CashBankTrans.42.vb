@@ -624,10 +624,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
                 EndProgressBar()
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' In VB an empty string also equals Nothing, so an empty reply ends the whole run
-                ' as well, with no sheet written.
+                ' In VB an empty string also equals Nothing, so an empty reply skips this ledger
+                ' as well, and the run goes on with the next one.
                 If t_Result = Nothing Then
-                    EndProgressBar() : Exit Sub
+                    EndProgressBar() : Continue For
                 End If
                 Try
                     Dim mystring As String = t_Result
