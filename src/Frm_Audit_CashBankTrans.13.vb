@@ -654,12 +654,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                         End Try
 
                         Try
-                            If vDATE IsNot Nothing Or vDATE <> "" Then
+                            If vDATE IsNot Nothing AndAlso vDATE <> "" Then
                                 ' DATE is read as yyyyMMdd. For example, "20230415" becomes "15 "
                                 ' & getMonthName("04") & " 2023". A DATE shorter than eight
-                                ' characters, including one left "", makes the Catch throw as
-                                ' well. That ends the processing of this ledger's remaining
-                                ' vouchers.
+                                ' characters makes the Catch throw as well. That ends the
+                                ' processing of this ledger's remaining vouchers.
                                 FormattedDate = (CDate(vDATE.Substring(6, 2) + "/" + vDATE.Substring(4, 2) + "/" + vDATE.Substring(0, 4)))
                                 FormattedDate = (vDATE.Substring(6, 2) + " " + getMonthName(vDATE.Substring(4, 2)) + " " + vDATE.Substring(0, 4))
                             End If

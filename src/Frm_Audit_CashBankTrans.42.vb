@@ -691,7 +691,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         End Try
                         Try
-                            If t_Date IsNot Nothing Or t_Date <> "" Then
+                            If t_Date IsNot Nothing AndAlso t_Date <> "" Then
                                 d_Date = CStr(CDate(t_Date.Substring(6, 2) & "/" & t_Date.Substring(4, 2) & "/" & t_Date.Substring(0, 4)))
                                 ' DATE is read as YYYYMMDD. For example, "20230415" gives "15 ",
                                 ' then getMonthName("04"), then " 2023".
