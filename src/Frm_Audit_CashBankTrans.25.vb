@@ -48,6 +48,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "&quot;")

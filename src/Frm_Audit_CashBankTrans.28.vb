@@ -30,6 +30,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         Ledger = Ledger.Replace("""", "&quot;")

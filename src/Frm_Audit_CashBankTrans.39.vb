@@ -50,6 +50,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' Double quotes are removed, not escaped, because the name is already

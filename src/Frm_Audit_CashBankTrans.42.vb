@@ -44,6 +44,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Replace(Ledger, Chr(34), "")

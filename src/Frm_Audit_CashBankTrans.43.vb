@@ -49,6 +49,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")

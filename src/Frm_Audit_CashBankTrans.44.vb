@@ -40,6 +40,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             If Ledger.Contains("&") Then
                 Try : Ledger = Ledger.Replace("&", "&amp;") : Catch ex As Exception : End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 ' Double quotes are dropped, not escaped, so the name sent differs from the listed
                 ' name by those characters.

@@ -59,6 +59,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
 
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     ' Double quotes are removed, not escaped, so the name sent has no quote marks.

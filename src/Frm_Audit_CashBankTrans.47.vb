@@ -46,6 +46,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Catch ex As Exception
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains(Chr(34)) Then
                 Try
                     ' Double quotes are dropped, not escaped, so the name sent differs from the

@@ -31,6 +31,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Catch ex As Exception
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     ' Double quotes are dropped, not escaped, so the name sent carries no quotes
