@@ -936,9 +936,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Dim strsql As String = ""
                     strsql = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     strCon.Open()
-                    Dim DA As New Odbc.OdbcDataAdapter(strsql, strCon)
-                    DA.Fill(DT)
-                    strCon.Close()
+                    Try
+                        Dim DA As New Odbc.OdbcDataAdapter(strsql, strCon)
+                        DA.Fill(DT)
+                    Finally
+                        strCon.Close()
+                    End Try
                     ' Every ledger is compared with every grid row, e.g. 2,000 ledgers by 5,000
                     ' rows is 10 million comparisons. Names match case-insensitively on column 1.
                     ' If two ledgers share a name, the later one's parent and group win.

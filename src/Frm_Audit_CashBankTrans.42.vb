@@ -981,9 +981,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Dim strSQL As String = ""
                     strSQL = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     cn1.Open()
-                    Dim cmd As New OdbcDataAdapter(strSQL, cn1)
-                    cmd.Fill(tblg)
-                    cn1.Close()
+                    Try
+                        Dim cmd As New OdbcDataAdapter(strSQL, cn1)
+                        cmd.Fill(tblg)
+                    Finally
+                        cn1.Close()
+                    End Try
                     ' Names are matched without regard to case against grid index 1. The cost is
                     ' the number of ledgers times the number of rows. When several grid rows name
                     ' the same ledger, all of them are filled.
