@@ -36,6 +36,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             StartProgressBar1()
             Dim Reply As String = Nothing
+            Dim Unread As String = ""
             RequestXML = Nothing
             For Each Selecteditem In Chk_ListOfLedgers.CheckedItems
                 Ledger = Selecteditem.ToString
@@ -570,7 +571,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Try
                         ' If the reply text will not parse, it is given to GetNewXMLFile and the
                         ' file at this path is loaded instead. If that load also fails, the outer
-                        ' catch skips every voucher of this ledger and moves to the next ledger.
+                        ' catch skips every voucher of this ledger, and one message after the loop
+                        ' names it.
                         doc.Load(New System.IO.StringReader(Reply))
                     Catch ex As Exception
                         Call GetNewXMLFile(Reply)
@@ -897,8 +899,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                         '===================================== to delete all other LOB after extraction based on INDEX location/position -ENDS
                     Next
                 Catch ex As Exception
+                    Unread = Unread & vbCrLf & Selecteditem.ToString
                 End Try
             Next
+            If Unread <> "" Then
+                MessageBox.Show("Error in reading the Transactions of:" & Unread, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             '========CODING FOR REMOVING "-" FROM GRID- MultiCurrency related starts
             Try
                 ' Every character other than a digit or "." is stripped from both amount columns.

@@ -42,6 +42,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             StartProgressBar1()
             Dim XMLData As String = Nothing
+            Dim Unread As String = ""
             RequestXML = Nothing
             ' Rows from every checked ledger collect in one grid, which ends up on a single
             ' worksheet.
@@ -678,8 +679,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Dim XMLDoc As New XmlDocument
                     ' If the string cannot be parsed, GetNewXMLFile is given the same text, and
                     ' test_Db.XML under pfFolderPath is loaded instead. If that load also fails,
-                    ' the outer Try skips this ledger's vouchers. The file is deleted near the end
-                    ' of a normal run.
+                    ' the outer Try skips this ledger's vouchers, and one message after the loop
+                    ' names it. The file is deleted near the end of a normal run.
                     Try
                         XMLDoc.Load(New StringReader(XMLData))
                     Catch ex As Exception
@@ -967,9 +968,12 @@ Partial Public Class Frm_Audit_CashBankTrans
                         End Try
                     Next
                 Catch ex As Exception
-
+                    Unread = Unread & vbCrLf & Tr_Led
                 End Try
             Next
+            If Unread <> "" Then
+                MessageBox.Show("Error in reading the Transactions of:" & Unread, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             ' The parent and group lookup runs once after all ledgers are read, not once per
             ' ledger. If the connection or query fails, the catch leaves columns 6 and 7 empty
             ' without a message.

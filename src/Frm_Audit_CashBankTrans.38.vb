@@ -52,6 +52,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Try
             GlobalVariable1.StartProgressBar1()
             Dim response As String = Nothing
+            Dim Unread As String = ""
 
             GlobalVariable1.RequestXML = Nothing
             ' One request per checked ledger, with all results appended to the same grid. A
@@ -693,7 +694,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' If the string cannot be parsed, the response goes to GetNewXMLFile
                         ' and the document is loaded from test_Db.XML under pfFolderPath
                         ' instead. A failure in this second load reaches the handler around
-                        ' the voucher loop, so every voucher of this ledger is skipped.
+                        ' the voucher loop, so every voucher of this ledger is skipped, and one
+                        ' message after the loop names it.
                         xmlfile.Load(New StringReader(response))
                     Catch ex As Exception
                         GetNewXMLFile(response)
@@ -999,8 +1001,12 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                     Next
                 Catch ex As Exception
+                    Unread = Unread & vbCrLf & Tr_Led
                 End Try
             Next
+            If Unread <> "" Then
+                MessageBox.Show("Error in reading the Transactions of:" & Unread, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             ' Columns 6 and 7 are both filled whenever either box is checked. The unchecked
             ' one is deleted from the sheet afterwards.
             If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
