@@ -1388,7 +1388,7 @@ Partial Public Class Frm_AuditSummaries
                         Globals.ThisAddIn.Application.ActiveSheet.range(NewDate1).select()
                         Globals.ThisAddIn.Application.Selection.Copy()
                         Try
-                            Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+                            Globals.ThisAddIn.Application.Sheets("Vch_" & SheetFileName).Select()
                         Catch ex As Exception
 
                         End Try
@@ -1418,15 +1418,15 @@ Partial Public Class Frm_AuditSummaries
                         Dim Cell_Col() As String = UsedRange1.Split(":"c)
 
                         Try
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Clear()
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Clear()
                             ' The whole sheet is sorted by date and then by column D. This runs
                             ' after the balance rows are pasted, so those rows fall among the
                             ' vouchers by date.
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues,
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("A2:A1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues,
                                             Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
-                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("D2:D1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues,
+                            Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.Range("D2:D1048576"), SortOn:=Excel.XlSortOn.xlSortOnValues,
                                             Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
-                            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetFileName).Sort
+                            With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets("Vch_" & SheetFileName).Sort
                                 .SetRange(Globals.ThisAddIn.Application.Range("A1:XFD1048576"))
                                 .Header = Excel.XlYesNoGuess.xlYes
                                 .MatchCase = False
@@ -1453,7 +1453,7 @@ Partial Public Class Frm_AuditSummaries
                         ' The helper sheet is removed only after its rows have been copied and
                         ' pasted.
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TblName).delete()
-                        Globals.ThisAddIn.Application.Sheets(SheetFileName).Select()
+                        Globals.ThisAddIn.Application.Sheets("Vch_" & SheetFileName).Select()
                         Globals.ThisAddIn.Application.Cells(1, 1).select()
                         Try
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
