@@ -1266,8 +1266,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        CloseAdo(cm)
-                        CloseAdo(cn)
+                        CloseAdoObject(cm)
+                        CloseAdoObject(cn)
                         Exit Sub
                     End Try
 
@@ -1331,8 +1331,8 @@ Partial Public Class Frm_AuditSummaries
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        CloseAdo(cm)
-                        CloseAdo(cn)
+                        CloseAdoObject(cm)
+                        CloseAdoObject(cn)
                         Exit Sub
                     End Try
 
@@ -1594,8 +1594,8 @@ Partial Public Class Frm_AuditSummaries
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
-                    CloseAdo(cm)
-                    CloseAdo(cn)
+                    CloseAdoObject(cm)
+                    CloseAdoObject(cn)
                 End Try
             Next
 
@@ -1879,14 +1879,6 @@ Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
 
         EndProgressBar()
 
-    End Sub
-
-    Private Sub CloseAdo(ByVal o As Object)
-        Try
-            If o IsNot Nothing Then o.Close()
-        Catch ex As Exception
-
-        End Try
     End Sub
 
 End Class
