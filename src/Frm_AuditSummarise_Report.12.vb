@@ -128,7 +128,7 @@ Partial Public Class Frm_AuditSummarise_Report
             End Try
             For Each row1 As DataRow In dt1.Rows
                 ' Blank names and any name containing "Profit & Loss A/c" are skipped.
-                If row1(0) = Nothing Then
+                If IsDBNull(row1(0)) OrElse row1(0) = Nothing Then
                 ElseIf row1(0).ToString.Contains("Profit & Loss A/c") Then
                 Else
                     Chk_SelectLedger1.Items.Add(row1(0))
@@ -165,7 +165,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 cn1.Close()
             End Try
             For Each row1 As DataRow In dt1.Rows
-                If row1(0) = Nothing Then
+                If IsDBNull(row1(0)) OrElse row1(0) = Nothing Then
                 ElseIf row1(0).ToString.Contains("Profit & Loss A/c") Then
                 Else
                     Chk_SelectLedger.Items.Add(row1(0))
