@@ -135,6 +135,7 @@ Partial Public Class Frm_AuditSummarise_Report
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -154,7 +155,7 @@ Partial Public Class Frm_AuditSummarise_Report
             Catch ex As Exception
             End Try
             ' Only ledgers under the expenses group are read. Otherwise this matches
-            ' LoadValidLedger1, except that a failed load is reported to the user.
+            ' LoadValidLedger1.
             strSQL = "Select $Name As [Name] From LedgerUnderExpensesGroup"
 
             cn1.Open()
