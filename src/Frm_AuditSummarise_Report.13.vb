@@ -232,9 +232,9 @@ Partial Public Class Frm_AuditSummarise_Report
                     For Each xn1 As XmlNode In XmlDSColList_GroupName1
                         Try
                             StringAllColumnValues = xn1.InnerText
-                            ' The date is stored as the text CDate('...') around the value. For
-                            ' example, an inner text X becomes CDate('X').
-                            StringAllColumnValues = "CDate('" & StringAllColumnValues & "')"
+                            ' A recognised date is written as year-month-day so the date column
+                            ' sorts in date order. Other text is kept as received.
+                            StringAllColumnValues = If(IsDate(StringAllColumnValues), CDate(StringAllColumnValues).ToString("yyyy-MM-dd"), StringAllColumnValues)
                             tblCol_GroupName.Add(StringAllColumnValues)
 
                         Catch ex As Exception
