@@ -58,6 +58,42 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
+    Public Sub AuditSummariesExpenseColumnarKeepsEachLedgersOpeningAndClosingRows()
+        Dim before As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    ' The report queries the saved workbook, so it runs on one saved to disk.
+                    host.Excel.Workbooks.Add().SaveAs(IO.Path.Combine(IO.Path.GetTempPath(), "Columnar_" & Guid.NewGuid().ToString("N") & ".xlsx"))
+                    before = host.SheetNames()
+                    Dim driver As New Timer With {.Interval = 200}
+                    AddHandler driver.Tick,
+                        Sub()
+                            Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_AuditSummarise_Report)().FirstOrDefault(Function(x) x.Visible)
+                            If f Is Nothing Then Exit Sub
+                            driver.Stop()
+                            f.Chk_IndexSheet.Checked = False
+                            f.Chk_ExpLedgerVoucherColumnar.Checked = True
+                            f.Btn_OK.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub
+                    driver.Start()
+                    T_CAAT.Globals.ThisAddIn.Analyse_Audit_Summaries.Execute()
+                    driver.Dispose()
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.Contains("Successfully Imported the Audit Summarise Records."))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Single(Function(n) n.StartsWith("LedVchExp_Columnar") AndAlso Not before.Contains(n))))
+        ' Balance rows carry no voucher type: each expense ledger has its opening and its closing one.
+        Dim balances = lines.Where(Function(l) CStr(l("VchType")).Trim() = "").GroupBy(Function(l) CStr(l("LedgerName"))).ToList()
+        Assert.True(balances.Count > 1)
+        For Each ledger In balances
+            Assert.True(ledger.Count() = 2, ledger.Key)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Gstr1SumsTheSalesAndCreditNotesOfTheYear()
         Dim rows = GstReturnsTests.RunReturn(Of T_CAAT.Frm_GSTR1)(host, Sub() T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR1.Execute(), "GSTR1", Sub(f) f.cmdOK.PerformClick())
         ' Columns: table, particulars, count, taxable value, IGST, CGST, SGST, cess, tax, invoice value (unsigned).
