@@ -1308,8 +1308,10 @@ Partial Public Class Frm_AuditSummarise_Report
                             End Try
 
                         Next
-                        ' Column 5 is removed only after the split, since the loop above reads it.
+                        ' Column 5 is removed only after the split, since the loop above reads it, and an
+                        ' empty column is inserted at C for the account, so Debit and Credit sit in F and G.
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(5).EntireColumn.Delete()
+                        Globals.ThisAddIn.Application.ActiveSheet.Columns(3).EntireColumn.Insert()
 
                         Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                         Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()

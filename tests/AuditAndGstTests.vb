@@ -85,8 +85,8 @@ Public Class AuditAndGstTests
         End Using
         Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
         host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Single(Function(n) n.StartsWith("LedVchExp_Columnar") AndAlso Not before.Contains(n))))
-        ' Balance rows carry no voucher type: each expense ledger has its opening and its closing one.
-        Dim balances = lines.Where(Function(l) CStr(l("VchType")).Trim() = "").GroupBy(Function(l) CStr(l("LedgerName"))).ToList()
+        ' Each expense ledger has its opening and its closing row, typed OB and CB in the voucher type column.
+        Dim balances = lines.Where(Function(l) CStr(l("VchType")) = "OB" OrElse CStr(l("VchType")) = "CB").GroupBy(Function(l) CStr(l("LedgerName"))).ToList()
         Assert.True(balances.Count > 1)
         For Each ledger In balances
             Assert.True(ledger.Count() = 2, ledger.Key)
