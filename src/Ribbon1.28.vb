@@ -31,10 +31,10 @@ Partial Public Class Ribbon1
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                ' InStr returns 0 when there is no backslash. A workbook that has never been saved
+                ' InStr returns 0 when there is no backslash or forward slash. A workbook that has never been saved
                 ' has a FullName with no folder, such as "Book1", so only that case reaches the
                 ' save below. A saved workbook jumps to skip and keeps its own file.
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 ' The name is built from the workbook name, the current minute and the
                 ' millisecond. For example, "Book1" at 10:42:05.317 gives "Book1_42_317", saved as
