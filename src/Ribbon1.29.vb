@@ -100,6 +100,7 @@ Partial Public Class Ribbon1
         Dim res = MessageBox.Show("This function will take time depending on No. of transactions, Do you want continue." + vbNewLine + " Click ""Yes"" to continue." + vbNewLine + " Click ""No"" to exit.", "eCAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If res = DialogResult.Yes Then
         ElseIf res = DialogResult.No Then
+            TCAAT_Audit_SelectState = False
             Exit Sub
         End If
 
@@ -146,6 +147,7 @@ Partial Public Class Ribbon1
         Dim res = MessageBox.Show("This function will take time depending on No. of transactions, Do you want continue." + vbNewLine + " Click ""Yes"" to continue." + vbNewLine + " Click ""No"" to exit.", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If res = DialogResult.Yes Then
         ElseIf res = DialogResult.No Then
+            TCAAT_Audit_SelectState = False
             Exit Sub
         End If
 
