@@ -259,11 +259,15 @@ Partial Public Class Ribbon1
             While objRdr.Read
                 ReFirstFld = objRdr.Item(0)
             End While
+            objRdr.Close()
+            objCmd.Dispose()
             ' The shared value is written only after the whole query has run. If the connection or
             ' query fails, it keeps whatever it held before. If no rows came back, it is reset to
             ' Nothing.
             gReFirstFld = ReFirstFld
         Catch ex As Exception
+        Finally
+            objConn.Dispose()
         End Try
 
         ' In Visual Basic, comparing a String with "= Nothing" is also true for an empty string.
