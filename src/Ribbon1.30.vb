@@ -25,12 +25,13 @@ Partial Public Class Ribbon1
         End If
 
         Dim REP2 As Object
-        ' Choosing No returns at once. The flag set above stays set, because the resets at the end
-        ' of this method are skipped.
+        ' Choosing No clears the flag set above and returns at once.
         REP2 = MessageBox.Show("This function will take time depending on No. of transactions, Do you want continue." & vbNewLine & " Click ""Yes"" to continue." & vbNewLine & " Click ""No"" to exit.", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
         If REP2 = DialogResult.Yes Then
             GoTo start
         ElseIf REP2 = DialogResult.No Then
+            TCAAT_SelectState = False
+            TCAAT_Audit_SelectState = False
             Exit Sub
         End If
 start:
@@ -162,6 +163,7 @@ start:
         If REP2 = DialogResult.Yes Then
             GoTo start
         ElseIf REP2 = DialogResult.No Then
+            TCAAT_Audit_SelectState = False
             Exit Sub
         End If
 start:
@@ -292,9 +294,8 @@ start:
             'Checks condition
             If gCFNum.Count = 0 Then
                 MessageBox.Show("No Numeric Field available.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' Exit Sub skips the flag resets and the usage log below. Exit Try would have kept
-                ' them.
-                Exit Sub
+                ' Exit Try keeps the flag resets and the usage log below.
+                Exit Try
             End If
 
             Dim frm As New Frm_TransposeSpecial
@@ -340,8 +341,8 @@ start:
             'Checks condition
             If gCFNum.Count = 0 Then
                 MessageBox.Show("No Numeric Field available.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' Like cross-tab, this exit leaves the mode flag set and sends no usage log.
-                Exit Sub
+                ' Like cross-tab, this exit still clears the mode flags and sends the usage log.
+                Exit Try
             End If
 
             Dim frm As New Frm_Sparklines
