@@ -39,10 +39,10 @@ Partial Public Class Ribbon1
                 ' A workbook that has never been saved has a FullName with no folder part. Only
                 ' such workbooks are copied into the per-user temporary folder.
                 If CrushFileName.Contains("\") = False Then
-                    ' The file name adds the current minute and millisecond to the workbook name.
-                    ' For example, Book1 at minute 42 and millisecond 317 becomes
-                    ' "Book1_42_317.xlsx".
-                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The file name adds the current date and time, down to the millisecond, to the
+                    ' workbook name. For example, Book1 on 5 Jan 2024 at 15:42:31.317 becomes
+                    ' "Book1_20240105154231317.xlsx".
+                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles" & "\" & TString & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False, AccessMode:=XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -177,9 +177,9 @@ Partial Public Class Ribbon1
             ' Pattern checks need at least one character field.
             If gCFStr.Count = 0 Then
                 System.Windows.Forms.MessageBox.Show("No Character Field Available.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' Exit Sub returns before the flag reset and the usage log at the end of this
-                ' handler.
-                Exit Sub
+                ' Exit Try skips the form; the flag reset and the usage log at the end of this
+                ' handler still run.
+                Exit Try
             End If
             Dim frmValPan As New Frm_PANValidation
             frmValPan.ShowDialog()
@@ -223,9 +223,9 @@ Partial Public Class Ribbon1
             CheckVal = 0
             If gCFStr.Count = 0 Then
                 System.Windows.Forms.MessageBox.Show("No Character Field Available.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' Exit Sub returns before the flag reset and the usage log at the end of this
-                ' handler.
-                Exit Sub
+                ' Exit Try skips the form; the flag reset and the usage log at the end of this
+                ' handler still run.
+                Exit Try
             End If
 
             Dim frmGSTIN As New Frm_ValidateGSTIN
@@ -265,9 +265,13 @@ Partial Public Class Ribbon1
         Try
 
             Verify_WhetherFileSavedInOneDrive()
-            ' Both conditions end the handler before any fields are loaded, and without the flag
-            ' reset or the usage log.
+            ' Both conditions end the handler before any fields are loaded, and without the usage
+            ' log. The mode flags are cleared first.
             If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+                eCAAT_Pro_SelectState = False
+                TCAAT_SelectState = False
+                AutoTCAAT_SelectState = False
+                TCAAT_Audit_SelectState = False
                 Exit Sub
             End If
 
@@ -279,7 +283,7 @@ Partial Public Class Ribbon1
             GFName = "FilterAndExtract"
             LoadGlobalVariables()
             RemovingSpecialCharctersFromColumnName()
-            If CloseForm = "True" Then Exit Sub
+            If CloseForm = "True" Then Exit Try
             If CheckVal = 1 Then
                 EndProgressBar()
                 Exit Try
@@ -291,7 +295,7 @@ Partial Public Class Ribbon1
             ' Unlike the validators, this tool accepts any field, not just character fields.
             If gCFAllFields.Count = 0 Then
                 System.Windows.Forms.MessageBox.Show("No Field Available.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Exit Sub
+                Exit Try
             End If
             Dim FrmTCA As New Frm_FilterAndExtractVch
             FrmTCA.ShowDialog()
@@ -300,6 +304,7 @@ Partial Public Class Ribbon1
 
         End Try
 
+        eCAAT_Pro_SelectState = False
         TCAAT_SelectState = False
         AutoTCAAT_SelectState = False
         TCAAT_Audit_SelectState = False
