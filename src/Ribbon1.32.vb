@@ -112,10 +112,12 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
                 Catch ex As Exception
                     processThread.Close()
+                    Throw
                 End Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         processThread.Close()
         Globals.ThisAddIn.Application.ScreenUpdating = True
