@@ -52,7 +52,8 @@ Partial Public Class Ribbon1
                         ' Set the new worksheet name
                         Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet.Name = modifiedWorksheetName
                     Catch ex As Exception
-
+                        MessageBox.Show("Unable to rename the worksheet. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
                     End Try
                     changeCell = "Yes"
                     ' Skips every column and header check, so those checks run only the next time
