@@ -41,6 +41,7 @@ Partial Public Class Ribbon1
 					Dim ScheduleI As New Frm_ScheduleIIIReports
 					ScheduleI.ShowDialog()
 				Catch ex As Exception
+					MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 				End Try
 			End If
 		Catch ex As Exception
@@ -239,6 +240,8 @@ Partial Public Class Ribbon1
 			' The checks run in this order: cloud or multiple instances, then read-only, then
 			' empty workbook. Each one exits before any import form is created.
 			If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+				e2TallySoftPro_Status = False
+				e2TPro_Click = "No"
 				Exit Sub
 			End If
 		Catch ex As Exception
@@ -247,6 +250,8 @@ Partial Public Class Ribbon1
 		VerifyWhetherExcelReadOnly()
 		Try
 			If File_ReadOnlyStatus = "Yes" Then
+				e2TallySoftPro_Status = False
+				e2TPro_Click = "No"
 				Exit Sub
 			End If
 		Catch ex As Exception
@@ -281,6 +286,8 @@ Partial Public Class Ribbon1
 						End Try
 						Globals.ThisAddIn.Application.DisplayAlerts = True
 						Globals.ThisAddIn.Application.ScreenUpdating = True
+						e2TallySoftPro_Status = False
+						e2TPro_Click = "No"
 						Exit Sub
 					End If
 					Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Select
@@ -294,7 +301,7 @@ Partial Public Class Ribbon1
 					Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Select
 				End If
 			Catch ex As Exception
-
+				MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			End Try
 			e2TSoft_UpdateMostUsedFunctions("Masters", "", "Import2Tally")
 			e2TallySoftPro_Status = False
@@ -319,6 +326,8 @@ Partial Public Class Ribbon1
 		Try
 			Verify_WhetherFileSavedInOneDrive()
 			If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+				e2TallySoftPro_Status = False
+				e2TPro_Click = "No"
 				Exit Sub
 			End If
 		Catch ex As Exception
@@ -327,6 +336,8 @@ Partial Public Class Ribbon1
 		VerifyWhetherExcelReadOnly()
 		Try
 			If File_ReadOnlyStatus = "Yes" Then
+				e2TallySoftPro_Status = False
+				e2TPro_Click = "No"
 				Exit Sub
 			End If
 		Catch ex As Exception
@@ -370,6 +381,8 @@ Partial Public Class Ribbon1
 						Catch ex As Exception
 
 						End Try
+						e2TallySoftPro_Status = False
+						e2TPro_Click = "No"
 						Exit Sub
 					End If
 				End If
