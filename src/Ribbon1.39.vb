@@ -7,14 +7,14 @@ Partial Public Class Ribbon1
 #Region "Sales Returns"
     Private Sub Btn_ConvertsalesData_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_SalesReturns.Click
         Dim ribctrl As RibbonButton = TryCast(sender, RibbonButton)
-        ' Pro mode is chosen by the button Id. It is cleared again only after the dialog closes.
+        ' Pro mode is chosen by the button Id. It is cleared again when the command ends.
         If ribctrl.Id = "btn_ConvertsalesData_Pro" Then
             syviTorPro_Status = True
         End If
         ' Reset before any check, so a "Yes" left by an earlier run cannot send this run into the
         ' duplicate report.
         Duplicate_ColumnAvailable = "No"
-        Dim frm_SalesData As Frm_SalesData
+        Dim frm_SalesData As Frm_SalesData = Nothing
         Try
 
             'Check whether the file is stored in OneDrive
@@ -112,9 +112,9 @@ Partial Public Class Ribbon1
                         Globals.ThisAddIn.Application.ActiveSheet.Range("B" & (a + 2) & "").Select()
                         Try
 
-                            ' Turns the 1-based column number into its letter for A to AZ only.
+                            ' Turns the 1-based column number into its letter, listing A to AZ directly.
                             ' For example, 27 gives "AA" and 52 gives "AZ". A number above 52
-                            ' leaves column B blank, while column C still gets the number.
+                            ' takes its letters from the cell address, and column C gets the number.
                             If Ary_ListOfDuplicateColumnsNo(a).ToString = "1" Then
                                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "A"
                             ElseIf Ary_ListOfDuplicateColumnsNo(a).ToString = "2" Then
@@ -219,6 +219,8 @@ Partial Public Class Ribbon1
                                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AY"
                             ElseIf Ary_ListOfDuplicateColumnsNo(a).ToString = "52" Then
                                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AZ"
+                            Else
+                                Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, CInt(Ary_ListOfDuplicateColumnsNo(a).ToString)).Address(False, False)).Replace("1", "")
                             End If
                         Catch ex As Exception
                         End Try
@@ -261,6 +263,10 @@ TryagainSales:
             Task.Run(Function() Add_MixPanel(Mnu_TCAAT_SalesReturns.Label, Group_TCAAT_DataConversionTool.Label, ""))
 
         Catch ex As Exception
+        Finally
+            ' Clears Pro mode and releases the dialog on every exit path.
+            syviTorPro_Status = False
+            If frm_SalesData IsNot Nothing Then frm_SalesData.Dispose()
         End Try
 
     End Sub
