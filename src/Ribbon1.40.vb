@@ -40,6 +40,7 @@ Partial Public Class Ribbon1
             ' command here.
             Verify_WhetherFileSavedInOneDrive()
             If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+                syviTorPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -50,6 +51,7 @@ Partial Public Class Ribbon1
         VerifyWhetherExcelReadOnly()
         Try
             If File_ReadOnlyStatus = "Yes" Then
+                syviTorPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -246,6 +248,7 @@ Partial Public Class Ribbon1
                 ' set back to True here.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                syviTorPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
