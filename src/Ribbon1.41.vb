@@ -23,7 +23,7 @@ Partial Public Class Ribbon1
     Private Sub Mnu_convertServicesData_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_ServicesJVs.Click
         Dim rbntPro As RibbonButton = TryCast(sender, RibbonButton)
         ' The Pro flag is set only when the Id matches exactly. It is reset to False after the
-        ' dialog closes.
+        ' dialog closes and before each early exit.
         If rbntPro.Id = "Mnu_convertServicesData_Pro" Then
             e2TallySoftPro_Status = True
         End If
@@ -39,6 +39,7 @@ Partial Public Class Ribbon1
             ' the run. If the check throws, the exception is
             ' swallowed and the run continues.
             If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+                e2TallySoftPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -50,6 +51,7 @@ Partial Public Class Ribbon1
         Try
             ' As above, the global flag decides. Only "Yes" exits.
             If File_ReadOnlyStatus = "Yes" Then
+                e2TallySoftPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -75,8 +77,8 @@ Partial Public Class Ribbon1
         ' The dialog opens with the active sheet chosen by default.
         Frm_ServicesConvertData.rb_Activesheet.Checked = True
 
-        ' Any exception while building the report is swallowed. The report is then cut short and
-        ' the code falls through to open the dialog below, instead of exiting.
+        ' If an exception occurs while building the report, the report is cut short and the
+        ' code still exits without opening the dialog below.
         Try
             If Duplicate_ColumnAvailable_JVs = "Yes" Then
 
@@ -267,15 +269,24 @@ Partial Public Class Ribbon1
                 ' turned on here for the user.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Frm_ServicesConvertData.Dispose()
+                e2TallySoftPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
-
+            EndProgressBar()
+            System.Windows.Forms.MessageBox.Show("Selected worksheet having some duplicate column(s). Please delete the duplicate columns & perform this function. ", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Frm_ServicesConvertData.Dispose()
+            e2TallySoftPro_Status = False
+            Exit Sub
         End Try
 
 
         ' Modal, so the steps below run only after the dialog closes.
         Frm_ServicesConvertData.ShowDialog()
+        Frm_ServicesConvertData.Dispose()
 
         Try
             ' Brings the Excel window back to the front after the dialog. A failure here is
