@@ -22,11 +22,13 @@ Partial Public Class Ribbon1
     ''' </summary>
     Private Sub Mnu_ConvertBankDataNew_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Mnu_TCAAT_BankCash.Click
         Dim rb As Microsoft.Office.Tools.Ribbon.RibbonButton = TryCast(sender, Microsoft.Office.Tools.Ribbon.RibbonButton)
-        ' The flag is set only when the sender's Id matches. It is set back to False after the
-        ' dialog closes. The sender must be a RibbonButton: otherwise TryCast gives Nothing and
-        ' reading Id throws outside any Try.
+        ' The flag is set to True only when the sender's Id matches, and to False otherwise. It is
+        ' set back to False after the dialog closes. The sender must be a RibbonButton: otherwise
+        ' TryCast gives Nothing and reading Id throws outside any Try.
         If CType(rb, Microsoft.Office.Tools.Ribbon.RibbonControl).Id = "Mnu_ConvertBankDataNew_Pro" Then
             syviTorPro_Status = True
+        Else
+            syviTorPro_Status = False
         End If
 
         ' Both flags are reset on every click so values from an earlier run do not carry over.
@@ -265,14 +267,20 @@ LOAD_DUPLICATECOLUMNS_FORM:
                 ' dialog path below is skipped.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                frm.Dispose()
                 Exit Sub
             End If
         Catch ex As Exception
-
+            MessageBox.Show("Selected worksheet having some duplicate column(s). Please delete the duplicate columns & perform this function. ", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            frm.Dispose()
+            Exit Sub
         End Try
 
         ' The dialog is modal. Nothing below runs until it closes.
         frm.ShowDialog()
+        frm.Dispose()
 
         Try
             ' Brings the Excel window back to the front, using its caption. A failure here is
