@@ -26,6 +26,7 @@ Partial Public Class Ribbon1
             ' local and open once.
             Verify_WhetherFileSavedInOneDrive()
             If File_StoredInOneDrive = "Yes" Or Multiple_InstanceStatus = "Yes" Then
+                e2TallySoftPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -34,6 +35,7 @@ Partial Public Class Ribbon1
         VerifyWhetherExcelReadOnly()
         Try
             If File_ReadOnlyStatus = "Yes" Then
+                e2TallySoftPro_Status = False
                 Exit Sub
             End If
         Catch ex As Exception
@@ -224,14 +226,22 @@ Partial Public Class Ribbon1
                     .ScreenUpdating = True
                 End With
                 ' On this path the dialog is never shown, and usage is not recorded.
+                e2TallySoftPro_Status = False
+                Frm_OutStanding.Dispose()
                 Exit Sub
             End If
         Catch ex As Exception
-
+            MessageBox.Show("Selected worksheet having some duplicate column(s). Please delete the duplicate columns & perform this function. ", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            e2TallySoftPro_Status = False
+            Frm_OutStanding.Dispose()
+            Exit Sub
         End Try
 
         ' The dialog is modal, so the lines below run only after it closes.
         Frm_OutStanding.ShowDialog()
+        Frm_OutStanding.Dispose()
         Try
             ' This brings the Excel window back to the front by its caption after the dialog
             ' closes. A failure here is ignored.
