@@ -492,10 +492,14 @@ Partial Public Class Ribbon1
             sQSum = "Select $Name As [LedgerName] From Ledger"
 
             oCon.Open()
-            Dim objAdaptSum As New OdbcDataAdapter(sQSum, oCon)
-            objAdaptSum.Fill(dtSum)
-            'Note: Always close ODBC connection
-            oCon.Close()
+            Using objAdaptSum As New OdbcDataAdapter(sQSum, oCon)
+                Try
+                    objAdaptSum.Fill(dtSum)
+                Finally
+                    'Note: Always close ODBC connection
+                    oCon.Close()
+                End Try
+            End Using
 
             ' Reached only after Open and Fill both succeed; any failure in them goes to the
             ' Catch, which sets "Yes".
