@@ -69,6 +69,7 @@ Partial Public Class Ribbon1
                                     End Try
 
                                 End If
+                                key1.Close()
                             End If
                             ''Launch DeskAud setup 
                             Try
@@ -76,7 +77,7 @@ Partial Public Class Ribbon1
 
                                 Globals.ThisAddIn.Application.Quit()
                             Catch ex As Exception
-
+                                MessageBox.Show("The installer could not be started:" & vbNewLine & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
                         End If
 
@@ -87,6 +88,7 @@ Partial Public Class Ribbon1
                         If Not key1 Is Nothing Then
 
                             key1.SetValue("Upds", EncryptJustMeBoth_Global(gWinPwd, 1))
+                            key1.Close()
                             Globals.Ribbons.Ribbon1.T_CAAT.Visible = True
                             Globals.Ribbons.Ribbon1.Group_TCAAT_DataConversionTool.Visible = False
                             Globals.Ribbons.Ribbon1.Group_TCAAT_ImportToTally.Visible = False
@@ -121,6 +123,7 @@ Partial Public Class Ribbon1
 
 
                                 End If
+                                key1.Close()
                             End If
                             ''Launch DeskAud setup 
                             Try
@@ -128,7 +131,7 @@ Partial Public Class Ribbon1
 
                                 Globals.ThisAddIn.Application.Quit()
                             Catch ex As Exception
-
+                                MessageBox.Show("The installer could not be started:" & vbNewLine & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
 
                         End If
@@ -137,6 +140,9 @@ Partial Public Class Ribbon1
 
                     WINCER_PF.processThread.Close()
                     MessageBox.Show(updateResponse.message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                Else
+                    WINCER_PF.processThread.Close()
+                    MessageBox.Show("Issue in connectivity with server,Please check updates again", "DalleVex", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
 
             Else
