@@ -28,6 +28,7 @@ Partial Public Class Ribbon1
         ' Any answer but Yes returns before the Tally check and the save, so no analytics event is
         ' recorded for a declined import.
         If result <> DialogResult.Yes Then
+            TCAAT_Pro_SelectState = False
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
@@ -36,9 +37,10 @@ Partial Public Class Ribbon1
         Try
             'Tally Status
             TallyCrush()
-            ' Leaving here also skips the flag and Excel resets at the end of the method and the
+            ' Leaving here also skips the Excel resets at the end of the method and the
             ' analytics event.
             If CrushTally = "Yes" Then
+                TCAAT_Pro_SelectState = False
                 Exit Sub
             End If
 
@@ -58,11 +60,10 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    ' The name gets the current minute and millisecond appended. For example,
-                    ' "Book1" at minute 42 and millisecond 317 gives "Book1_42_317", saved as
-                    ' "Book1_42_317.xlsx". Minute runs 0 to 59 and millisecond 0 to 999, so the
-                    ' same suffix can recur.
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The name gets the current date and time, down to the millisecond, appended.
+                    ' For example, "Book1" on 5 March 2024 at 10:42:07.317 gives
+                    ' "Book1_20240305_104207_317", saved as "Book1_20240305_104207_317.xlsx".
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
@@ -87,6 +88,7 @@ Partial Public Class Ribbon1
 
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' Both flags and the Excel settings are reset here after a normal run or a caught
         ' exception. The early exit above does not reach these lines.
@@ -123,6 +125,8 @@ Partial Public Class Ribbon1
             TallyCrush()
             Dim obj_String_To_Date As New String_To_Anything
             If CrushTally = "Yes" Then
+                TCAAT_Pro_SelectState = False
+                TCAAT_Audit_SelectState = False
                 Exit Sub
             End If
             Try
@@ -133,7 +137,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
@@ -177,6 +181,8 @@ Partial Public Class Ribbon1
 
             Dim obj_String_To_Date As New String_To_Anything
             If CrushTally = "Yes" Then
+                TCAAT_Pro_SelectState = False
+                TCAAT_Audit_SelectState = False
                 Exit Sub
             End If
 
@@ -188,7 +194,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
@@ -230,6 +236,8 @@ Partial Public Class Ribbon1
             TallyCrush()
             Dim obj_String_To_Date As New String_To_Anything
             If CrushTally = "Yes" Then
+                TCAAT_Pro_SelectState = False
+                TCAAT_Audit_SelectState = False
                 Exit Sub
             End If
             Try
@@ -240,7 +248,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
 
                 End If
@@ -283,6 +291,7 @@ Partial Public Class Ribbon1
             TallyCrush()
             Dim obj_String_To_Date As New String_To_Anything
             If CrushTally = "Yes" Then
+                TCAAT_Audit_SelectState = False
                 Exit Sub
             End If
             Try
@@ -293,7 +302,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
@@ -338,7 +347,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
@@ -379,7 +388,7 @@ Partial Public Class Ribbon1
                 ElseIf get_FullPath.Contains("\") Then
                     Exit Try
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx")
                 End If
             Catch ex As Exception
