@@ -24,10 +24,9 @@ Partial Public Class Ribbon1
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    ' The suffix uses only the minute and the millisecond. For example, Book1 at
-                    ' minute 7 and millisecond 345 becomes "Book1_7_345.xlsx". The same name can
-                    ' come back in a later hour.
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The suffix uses the date and the time down to the millisecond. For example,
+                    ' Book1 on 5 Jan 2024 at 10:07:02.345 becomes "Book1_20240105_100702_345.xlsx".
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     ' The file is saved as .xlsx (xlOpenXMLWorkbook), so any macros in the unsaved
                     ' workbook are not kept. Any failure here, including having no active
                     ' workbook, is swallowed and the dialog still opens.
@@ -37,10 +36,11 @@ Partial Public Class Ribbon1
 
             End Try
 
-            Dim Root = New Frm_RevenueLedgers
-            ' ShowDialog blocks until the form closes, so the settings below are restored only
-            ' after the fetch has finished.
-            Root.ShowDialog()
+            Using Root As New Frm_RevenueLedgers
+                ' ShowDialog blocks until the form closes, so the settings below are restored only
+                ' after the fetch has finished.
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -71,15 +71,16 @@ Partial Public Class Ribbon1
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
                 End If
             Catch ex As Exception
 
             End Try
 
-            Dim Root = New Frm_SpecificRevenueLedgers
-            Root.ShowDialog()
+            Using Root As New Frm_SpecificRevenueLedgers
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -102,21 +103,22 @@ Partial Public Class Ribbon1
         If btn.Id = "Mnu_TA_ExpenseLedgers" Then TCAAT_Audit_SelectState = True
         Try
             TallyCrush()
-            If CrushTally = "Yes" Then Exit Sub
+            If CrushTally = "Yes" Then TCAAT_Audit_SelectState = False : Exit Sub
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
                 End If
             Catch ex As Exception
 
             End Try
-            Dim Root = New Frm_ExpenseLedgers
-            Root.ShowDialog()
+            Using Root As New Frm_ExpenseLedgers
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -143,14 +145,15 @@ Partial Public Class Ribbon1
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
                 End If
             Catch ex As Exception
 
             End Try
-            Dim Root = New Frm_Specific_Expense_Ledgers
-            Root.ShowDialog()
+            Using Root As New Frm_Specific_Expense_Ledgers
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -176,15 +179,16 @@ Partial Public Class Ribbon1
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
                 End If
             Catch ex As Exception
 
             End Try
 
-            Dim Root = New Frm_SpecificLedgers
-            Root.ShowDialog()
+            Using Root As New Frm_SpecificLedgers
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -211,7 +215,7 @@ Partial Public Class Ribbon1
         Try
 
             TallyCrush()
-            If CrushTally = "Yes" Then Exit Sub
+            If CrushTally = "Yes" Then TCAAT_SelectState = False : TCAAT_Audit_SelectState = False : Exit Sub
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -219,14 +223,15 @@ Partial Public Class Ribbon1
                 If WorkbookName.Contains("\") = True Then
 
                 Else
-                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
                 End If
             Catch ex As Exception
 
             End Try
-            Dim Root = New Frm_GSTRelatedLedgers
-            Root.ShowDialog()
+            Using Root As New Frm_GSTRelatedLedgers
+                Root.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -248,7 +253,7 @@ Partial Public Class Ribbon1
     Private Sub Mnu_tCAAT_VoucherTypes_Click(sender As Object, e As RibbonControlEventArgs) Handles Mnu_TCAAT_VoucherTypes.Click
 
         ' This handler has no outer Try. An exception from creating or showing the form leaves
-        ' this method before ScreenUpdating, DisplayAlerts and analytics are handled.
+        ' this method before analytics are handled; ScreenUpdating and DisplayAlerts are still restored.
         TallyCrush()
         If CrushTally = "Yes" Then Exit Sub
 
@@ -258,17 +263,20 @@ Partial Public Class Ribbon1
             If WorkbookName.Contains("\") = True Then
 
             Else
-                Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 CType(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel._Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & WorkbookName1 & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, False, Excel.XlSaveAsAccessMode.xlNoChange, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
             End If
         Catch ex As Exception
 
         End Try
-        Dim Root = New Frm_VoucherType
-        Root.ShowDialog()
-
-        Globals.ThisAddIn.Application.ScreenUpdating = True
-        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Try
+            Using Root As New Frm_VoucherType
+                Root.ShowDialog()
+            End Using
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+        End Try
         Try
             Task.Run(Function() Add_MixPanel(Me.Mnu_TCAAT_VoucherTypes.Label, Me.Grp_TCAAT_ExportFromTally.Label, Me.Mnu_TCAAT_QueryMasters.Label))
         Catch ex As Exception
