@@ -49,7 +49,7 @@ Partial Public Class Ribbon1
                 Frm.ShowDialog()
             End If
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
         ' Every exception above is caught, so the flags are always cleared here, even if the
@@ -92,7 +92,7 @@ Partial Public Class Ribbon1
                 Frm.ShowDialog()
             End If
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
 
         ' Only the Pro flag is set by this button, so only it is cleared.
