@@ -25,15 +25,14 @@ Partial Public Class ThisAddIn
                 Me.Application.DisplayAlerts = False
 
                 Try
+                    Dim cn As Object = Nothing
+                    Dim rs As Object = Nothing
                     Try
 
                         Dim ColmunName As String = Nothing
                         Dim TableName As String = Nothing
                         ColmunName = "$Name,$Parent,$_BaseUnits,$_OpeningBalance,$_OpeningValue,$_InwardQuantity,$_InwardValue,$_OutwardQuantity,$_OutwardValue,$_ClosingBalance,$_ClosingValue,$_Consumption,$_ThisYearBalance,$_HSNDescription,$_HSNCode,$_IntegratedTax,$_CentralTax,$_StateTax,$_Cess"
                         TableName = "StockGroup"
-
-                        Dim cn As Object = Nothing
-                        Dim rs As Object = Nothing
 
                         Try
                             ' The DSN must match the bitness of the Excel process, because a
@@ -166,8 +165,10 @@ Partial Public Class ThisAddIn
                         ' Refresh writes the field names in row 1 and the data from row 2.
                         objQueryTable.Refresh(Type.Missing)
 
-                        ' The connection is closed only after Refresh, because Refresh is where
+                        ' The recordset and connection are closed only after Refresh, because Refresh is where
                         ' the QueryTable reads the recordset onto the sheet.
+                        rs.Close()
+                        rs = Nothing
                         cn.Close()
                         cn = Nothing
 
@@ -308,6 +309,10 @@ Partial Public Class ThisAddIn
                         '1.Tally is not opened
                         '2.Data is not available
                         GlobalVariable1.EndProgressBar()
+                        If rs IsNot Nothing Then rs.Close()
+                        If cn IsNot Nothing Then cn.Close()
+                        Me.Application.ScreenUpdating = True
+                        MessageBox.Show("Stock Group Details report could not be imported from Tally. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
                     End Try
                 Catch ex As Exception
