@@ -19,9 +19,9 @@ Partial Public NotInheritable Class ThisAddIn
             End If
 
         Catch ex As Exception
-            ' Silent fail
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        ' Reached even after an error, because the Catch swallows every exception.
+        ' Reached even after an error, because the Catch reports every exception.
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
