@@ -32,8 +32,9 @@ Partial Public NotInheritable Class ThisAddIn
                     End If
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
-            ' The Catch above absorbs every exception, so these run even when the import fails and
+            ' The Catch above reports every exception, so these run even when the import fails and
             ' Excel is not left with screen updating or alerts off.
             Application.ScreenUpdating = True
             Application.DisplayAlerts = True
