@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ThisAddIn
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
