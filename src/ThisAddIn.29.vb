@@ -32,6 +32,7 @@ Partial Public NotInheritable Class ThisAddIn
                 GSTTransSales.ShowDialog()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' This sits after the Try block, so it runs whether the form closed normally or threw. The
         ' Catch lets execution carry on to this point.
@@ -67,6 +68,7 @@ Partial Public NotInheritable Class ThisAddIn
                     GSTTransDutiesTaxes.DutiesTaxes()
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -128,6 +130,7 @@ Partial Public NotInheritable Class ThisAddIn
                     GSTRegn.Regn_Config_Info()
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -159,6 +162,7 @@ Partial Public NotInheritable Class ThisAddIn
                     PartyGSTIN.PartyGSTIN()
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -245,6 +249,7 @@ Partial Public NotInheritable Class ThisAddIn
             Dim jtoe As New Frm_JSON_Format
             jtoe.ShowDialog()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' This restores the Excel settings after the converter form closes, or after an exception
         ' from it has been caught.
@@ -280,6 +285,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Balance_Sheet.ShowDialog()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -294,6 +300,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Profit_Loss.ShowDialog()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
