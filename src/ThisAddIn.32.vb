@@ -33,7 +33,7 @@ Partial Public Class ThisAddIn
 
     ''' <summary>
     ''' TallyCrush must run first because it sets CrushTally. When CrushTally is "Yes", no form
-    ''' opens. Any exception from the check or the form is swallowed, and the two Application
+    ''' opens. Any exception from the check or the form is shown in a message, and the two Application
     ''' settings below are restored either way.
     ''' </summary>
     Private Sub Analyse_Statistics_All_Click(Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles Analyse_Statistics_All.Click
@@ -45,6 +45,7 @@ Partial Public Class ThisAddIn
                 statsAll.ShowDialog()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' ShowDialog is modal, so these lines run only after the form closes.
         Globals.ThisAddIn.Application.ScreenUpdating = True
