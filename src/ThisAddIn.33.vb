@@ -140,14 +140,17 @@ Partial Public NotInheritable Class ThisAddIn
                     Application.ActiveSheet.Columns("C:C").Delete()
 
                     Application.ActiveSheet.Range("A2").Select()
+                    PRISAREX_PF.processThread.Close()
 
                 Catch ex As Exception
                     PRISAREX_PF.processThread.Close()
+                    Throw
                 End Try
 
                 Application.ActiveWorkbook.Save()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Application.DisplayAlerts = True
         Application.ScreenUpdating = True
