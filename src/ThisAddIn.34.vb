@@ -46,7 +46,7 @@ Partial Public NotInheritable Class ThisAddIn
             Sparklineform.ShowDialog()
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -59,19 +59,20 @@ Partial Public NotInheritable Class ThisAddIn
             Dim mfolder As String
             mfolder = "C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\UndoFiles"
             UndoFileName = Application.ActiveWorkbook.Name
-            Dim filename() As String = Application.ActiveWorkbook.Name.ToString.Split(".")
+            Dim filename() As String = {Path.GetFileNameWithoutExtension(Application.ActiveWorkbook.Name), Path.GetExtension(Application.ActiveWorkbook.Name)}
 
             ' Hour, minute and second are not zero-padded, so 9:05:03 adds "_9_5_3".
             filename(0) = filename(0) & "_undo" & Format(Now.Date, "yyyy-MM-dd") & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second
-            File.Delete(mfolder & "\" & filename(0) & "." & filename(1))
-            UndoFileLocation = If(mfolder & "\" & filename(0) & "." & filename(1), "")
+            File.Delete(mfolder & "\" & filename(0) & filename(1))
+            UndoFileLocation = If(mfolder & "\" & filename(0) & filename(1), "")
 
             ' SaveCopyAs writes a copy and leaves the open workbook's path and saved state
             ' unchanged.
             CType(Application.ActiveWorkbook, Excel._Workbook).SaveCopyAs(UndoFileLocation)
 
         Catch ex As Exception
-
+            UndoFileLocation = Nothing
+            UndoFileName = Nothing
         End Try
 
         Try
@@ -149,7 +150,7 @@ Partial Public NotInheritable Class ThisAddIn
                         iRange += 1
                     Next
 
-                    Selectedcolumn = Application.ActiveCell.Column
+                    Selectedcolumn = Application.ActiveCell.Column - Application.ActiveSheet.Range(mysheet).Column + 1
 
                     ' With xlFilterValues and a string array, rows stay visible when their cell
                     ' text matches any selected value. Cell .Text is used, so matching follows the
@@ -158,7 +159,7 @@ Partial Public NotInheritable Class ThisAddIn
                     ' Moves the selection to A1 once the filter is applied.
                     Application.Cells(1, 1).Select()
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
         Catch ex As Exception
