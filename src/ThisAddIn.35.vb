@@ -50,6 +50,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                conn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -75,11 +76,15 @@ Partial Public NotInheritable Class ThisAddIn
             Catch ex As Exception
             End Try
 
-            newQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            ' The rows are pulled in here, so the connection is closed only after this call.
-            newQueryTable.Refresh()
-            conn.Close()
+            Try
+                newQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                ' The rows are pulled in here, so the connection is closed only after this call.
+                newQueryTable.Refresh()
+            Finally
+                rs.Close()
+                conn.Close()
+            End Try
             conn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
