@@ -175,6 +175,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' so a missing control is ignored and the other deletes still run.
             On Error Resume Next
             Application.CommandBars("Cell").Controls("T-CAAT - Search And Run").Delete()
+            Application.CommandBars("Cell").Controls("T-CAAT").Delete()
             Application.CommandBars("Cell").Controls("AUTO T-CAAT").Delete()
             Application.CommandBars("Cell").Controls("T-CAATPro").Delete()
             Application.CommandBars("Cell").Controls("AUTO T-CAATPro").Delete()
