@@ -90,6 +90,8 @@ Partial Public NotInheritable Class ThisAddIn
             gReFirstFld = firstfld
 
         Catch ex As Exception
+        Finally
+            conn.Dispose()
         End Try
         ' A failed connection, a query error, no rows and an empty name all leave this test
         ' true, so each is treated as no company open.
@@ -118,7 +120,9 @@ Partial Public NotInheritable Class ThisAddIn
             ' so company creation is offered instead.
             If frm_OrgDetails.dgv_OrganizationDetails.Rows.Count > 0 Then
                 frm_OrgDetails.ShowDialog()
+                frm_OrgDetails.Dispose()
             Else
+                frm_OrgDetails.Dispose()
                 If MessageBox.Show("Company Details is not Available. " & Chr(13) & Chr(10) & " Create Company First. Do you want to create now?", ApplicationName, MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
                     Dim ofrm As Frm_OrganizationCreation = New Frm_OrganizationCreation()
                     ofrm.ShowDialog()
