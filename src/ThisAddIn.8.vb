@@ -40,8 +40,9 @@ Partial Public NotInheritable Class ThisAddIn
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        ' These reset lines run after both a normal return and a swallowed exception, but not
+        ' These reset lines run after both a normal return and a caught exception, but not
         ' after the early Exit Sub above.
         Application.ScreenUpdating = True
         Application.DisplayAlerts = True
@@ -86,6 +87,7 @@ Partial Public NotInheritable Class ThisAddIn
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub Doc_Checklist_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Doc_Checklist.Click
@@ -219,9 +221,9 @@ Partial Public NotInheritable Class ThisAddIn
                     If OpenBkname.Contains("\") = True Then
                     Else
                         Dim ActivityName As String
-                        ' The suffix is the current second, 0 to 59. For example, a run at
-                        ' 10:15:07 gives LedgerVoucher7, so only 60 distinct file names can occur.
-                        ActivityName = "LedgerVoucher" & Now.Second
+                        ' The suffix is the current date and time down to the millisecond, so
+                        ' each run gets its own file name.
+                        ActivityName = "LedgerVoucher" & Now.ToString("yyyyMMddHHmmssfff")
                         ' The target folder includes the Windows user name. If SaveAs fails, for
                         ' example because the folder does not exist, the catch swallows the error
                         ' and the form still opens on the unsaved workbook.
@@ -320,8 +322,7 @@ Partial Public NotInheritable Class ThisAddIn
                     If OpenBkname.Contains("\") = True Then
                     Else
                         Dim ActivityName As String
-                        ' The same rule applies as for the bill-wise command: the name is
-                        ' ConsolidateLedger plus the current second, 0 to 59.
+                        ' The name is ConsolidateLedger plus the current second, 0 to 59.
                         ActivityName = "ConsolidateLedger" & Now.Second
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + ActivityName + ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
 
