@@ -30,14 +30,15 @@ Partial Public NotInheritable Class ThisAddIn
                 Dim TBSGroupWise As New Frm_MultipleCompanyTB
                 ' ShowDialog is modal, so the lines after it run only once the form has closed.
                 TBSGroupWise.ShowDialog()
+                TBSGroupWise.Dispose()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         ' These run after the Try block, so screen updating and alerts are switched back on even
-        ' when the check or the dialog throws. The empty Catch drops any exception without a
-        ' message.
+        ' when the check or the dialog throws. The Catch shows the exception's message to the
+        ' user.
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
@@ -50,6 +51,7 @@ Partial Public NotInheritable Class ThisAddIn
             Dim ListOfLedger As New Frm_Ledgers
             ListOfLedger.ShowDialog()
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
         ' Alerts are set back on here even though this handler never turns them off. Every handler
@@ -190,7 +192,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Transaction.ShowDialog()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
