@@ -113,7 +113,14 @@ Partial Public Class Frm_JournalType1
 
             ' Refresh runs the query and writes the header and data rows from A1. The connection
             ' is closed only afterward because the refresh reads through it.
-            qt.Refresh()
+            Try
+                qt.Refresh()
+            Catch ex As Exception
+                ocn1.Close()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(startYearSheetName).delete
+                EndProgressBar()
+                Exit Sub
+            End Try
             ocn1.Close()
             ocn1 = Nothing
             Try
