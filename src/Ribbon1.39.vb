@@ -65,8 +65,8 @@ Partial Public Class Ribbon1
                         ' sheet of that name already exists. The suffix is the current
                         ' millisecond, 0 to 999. For example, "DuplicateColumns_InSales_437" is 28
                         ' characters, within Excel's 31-character limit. If this name also
-                        ' clashes, the exception is swallowed by the catch around the whole block,
-                        ' and flow goes on to open the dialog.
+                        ' clashes, the catch around the whole block ends the command without
+                        ' opening the dialog.
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "DuplicateColumns_InSales_" & Now.Millisecond
                     End Try
 
@@ -241,6 +241,10 @@ Partial Public Class Ribbon1
                     Exit Sub
                 End If
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show("Selected worksheet having some duplicate column(s). Please delete the duplicate columns & perform this function. ", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
 TryagainSales:
             ' vbCrLf splits the caption over two lines.
