@@ -143,7 +143,7 @@ Partial Public Class Ribbon1
 
                     Try
                         ' Maps column numbers 1 to 52 to letters. 1 to 26 give A to Z, and 28
-                        ' gives AB (26 + 2). Any other number or text leaves column B empty.
+                        ' gives AB (26 + 2). A higher number takes its letters from the cell address.
                         ' Column C still gets the raw value.
                         If Ary_ListOfDuplicateColumnsNo_JVs(i).ToString() = "1" Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "A"
@@ -249,6 +249,8 @@ Partial Public Class Ribbon1
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AY"
                         ElseIf Ary_ListOfDuplicateColumnsNo_JVs(i).ToString() = "52" Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AZ"
+                        Else
+                            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, CInt(Ary_ListOfDuplicateColumnsNo_JVs(i).ToString())).Address(False, False)).Replace("1", "")
                         End If
                     Catch ex As Exception
 
