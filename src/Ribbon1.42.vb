@@ -144,8 +144,8 @@ LOAD_DUPLICATECOLUMNS_FORM:
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B" & i + 2 & "").Select()
                     Try
                         ' Turns the one-based position into a column letter, for example 1 to A,
-                        ' 27 to AA and 52 to AZ. Positions above 52 match no branch, so column B
-                        ' stays blank for that row, while column C still shows the number.
+                        ' 27 to AA and 52 to AZ. Positions above 52 take their letters from the
+                        ' cell address, and column C still shows the number.
                         If Ary_ListOfDuplicateColumnsNo_Bank(i).ToString = "1" Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "A"
                         ElseIf Ary_ListOfDuplicateColumnsNo_Bank(i).ToString = "2" Then
@@ -250,6 +250,8 @@ LOAD_DUPLICATECOLUMNS_FORM:
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AY"
                         ElseIf Ary_ListOfDuplicateColumnsNo_Bank(i).ToString = "52" Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AZ"
+                        Else
+                            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, CInt(Ary_ListOfDuplicateColumnsNo_Bank(i).ToString)).Address(False, False)).Replace("1", "")
                         End If
 
                     Catch ex As Exception
