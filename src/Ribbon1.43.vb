@@ -101,8 +101,8 @@ Partial Public Class Ribbon1
                         .ActiveCell.FormulaR1C1 = Ary_ListOfDuplicateColumns_Rct(i).ToString
                         .ActiveSheet.Range("B" & (i + 2) & "").Select()
                         ' This turns a 1-based column number into its letter, e.g. "28" becomes
-                        ' "AB". Only 1 to 52 (A to AZ) are mapped; any other value leaves column B
-                        ' empty, while column C still shows the raw number.
+                        ' "AB". 1 to 52 (A to AZ) are listed; a higher number takes its letters
+                        ' from the cell address, while column C still shows the raw number.
                         Try
                             If Ary_ListOfDuplicateColumnsNo_Rct(i).ToString = "1" Then
                                 .ActiveCell.FormulaR1C1 = "A"
@@ -208,6 +208,8 @@ Partial Public Class Ribbon1
                                 .ActiveCell.FormulaR1C1 = "AY"
                             ElseIf Ary_ListOfDuplicateColumnsNo_Rct(i).ToString = "52" Then
                                 .ActiveCell.FormulaR1C1 = "AZ"
+                            Else
+                                .ActiveCell.FormulaR1C1 = CStr(.ActiveSheet.Cells(1, CInt(Ary_ListOfDuplicateColumnsNo_Rct(i).ToString)).Address(False, False)).Replace("1", "")
                             End If
                         Catch ex As Exception
                         End Try
