@@ -261,6 +261,7 @@ Partial Public Class Ribbon1
 
         ' The dialog is modal, so the steps below run only after the form is closed.
         Frm.ShowDialog()
+        Frm.Dispose()
 
         Try
             ' Brings the Excel window back to the front by its caption after the dialog closes.
