@@ -113,8 +113,8 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.ActiveSheet.Range("B" & CStr(aje + 2) & "").Select()
                     Try
                         ' The match is on exact text, so only "1" to "52" map to a letter (1 gives
-                        ' A, 27 gives AA, 52 gives AZ). Any other value, such as 53 or "07",
-                        ' leaves column B empty, while column C still gets the raw number.
+                        ' A, 27 gives AA, 52 gives AZ). A higher number takes its letters from the
+                        ' cell address, while column C still gets the raw number.
                         If GlobalVariable1.Ary_ListOfDuplicateColumnsNo_Salaries.Item(aje).ToString() = CType("1", String) Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "A"
                         ElseIf GlobalVariable1.Ary_ListOfDuplicateColumnsNo_Salaries.Item(aje).ToString() = CType("2", String) Then
@@ -219,6 +219,8 @@ Partial Public Class Ribbon1
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AY"
                         ElseIf GlobalVariable1.Ary_ListOfDuplicateColumnsNo_Salaries.Item(aje).ToString() = CType("52", String) Then
                             Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "AZ"
+                        Else
+                            Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = CStr(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, CInt(GlobalVariable1.Ary_ListOfDuplicateColumnsNo_Salaries.Item(aje).ToString())).Address(False, False)).Replace("1", "")
                         End If
                     Catch ex As Exception
                     End Try
@@ -246,6 +248,7 @@ Partial Public Class Ribbon1
 
         ' Modal: the lines below run only after the form is closed.
         frmWorkBook_PathName.ShowDialog()
+        frmWorkBook_PathName.Dispose()
 
         Try
             ' Brings the Excel window back to the front by its caption after the modal dialog. A
