@@ -61,7 +61,7 @@ Partial Public Class Ribbon1
                 ' The new sheet is added after the current active sheet and becomes the active
                 ' sheet, so every later ActiveSheet, ActiveCell and Selection call in this branch
                 ' writes to it, not to the data sheet. Any exception in this branch is caught
-                ' below, and execution then falls through to open the dialog.
+                ' below, which ends the command like this branch does.
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Reflection.Missing.Value, Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name), Reflection.Missing.Value, Reflection.Missing.Value)
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "DuplicateColumns_InSalaries"
@@ -240,9 +240,15 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 ' Leaving here means the dialog is never shown and no usage is recorded for this
                 ' click.
+                frmWorkBook_PathName.Dispose()
                 Exit Sub
             End If
         Catch ex As Exception
+            MessageBox.Show("Selected worksheet having some duplicate column(s). Please delete the duplicate columns & perform this function. ", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            frmWorkBook_PathName.Dispose()
+            Exit Sub
         End Try
 
 
