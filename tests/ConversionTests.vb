@@ -859,4 +859,20 @@ Public Class ConversionTests
         End Using
         Assert.True(opened)
     End Sub
+
+    <Fact>
+    Public Sub SalesDuplicateColumnPastAZIsListedByItsColumnLetters()
+        Dim header = Enumerable.Range(1, 53).Select(Function(c) CObj("Col" & c)).ToArray()
+        header(52) = "Col1"
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, header, Enumerable.Range(1, 53).Select(Function(c) CObj(c)).ToArray())
+                    host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                End Sub)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, "DuplicateColumns_InSales"))
+        Assert.Equal("BA", CStr(lines.Single()("ColumnRange")))
+    End Sub
 End Class
