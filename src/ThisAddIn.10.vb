@@ -15,6 +15,7 @@ Partial Public NotInheritable Class ThisAddIn
             If result = DialogResult.Yes = True Then
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
+                Dim Db As Object = Nothing
                 Try
 
                     Dim strName As String = Nothing
@@ -27,7 +28,6 @@ Partial Public NotInheritable Class ThisAddIn
                     strSQL = "ListofGodowns"
                     STartProgressBar()
                     Dim QT As Excel.QueryTable
-                    Dim Db As Object = Nothing
                     Dim Rs As Object = Nothing
 
                     Try
@@ -243,6 +243,8 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    If Db IsNot Nothing Then Db.Close()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 ' ScreenUpdating and DisplayAlerts are restored after both success and failure
                 ' inside the import block.
