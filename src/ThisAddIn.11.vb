@@ -29,7 +29,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                 Application.ScreenUpdating = False
                 Application.DisplayAlerts = False
-
+                Dim OdbcConnection As Object = Nothing
                 Try
 
 
@@ -50,7 +50,6 @@ Partial Public NotInheritable Class ThisAddIn
                     STartProgressBar()
 
                     Dim TallyQTblItemList As Excel.QueryTable
-                    Dim OdbcConnection As Object = Nothing
                     Dim rs As Object = Nothing
                     Dim Increment As Integer = 1
                     Try
@@ -294,6 +293,7 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    If OdbcConnection IsNot Nothing Then OdbcConnection.Close()
 
                 End Try
 
