@@ -24,6 +24,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' turns it back on before returning.
             Application.ScreenUpdating = False
             Application.DisplayAlerts = False
+            Dim cn As Object = Nothing
             Try
                 Dim MQueryStr As String = ""
                 Dim MQueryTrailBal As String = ""
@@ -36,7 +37,6 @@ Partial Public NotInheritable Class ThisAddIn
                 STartProgressBar()
 
                 Dim rs As Object = Nothing
-                Dim cn As Object = Nothing
                 Dim addRowAt As Integer
                 Dim qt As Excel.QueryTable
 
@@ -206,7 +206,7 @@ Partial Public NotInheritable Class ThisAddIn
                     ' the steps after it.
                     Try
                         Try
-                            ' Columns G to P hold the figures from Closing Balance to Previous
+                            ' Columns G onward hold the figures from Opening Value to Previous
                             ' Quarter Balance.
                             Application.ActiveSheet.Columns("G:P").EntireColumn.Select()
                             Application.Selection.Style = "Comma"
@@ -366,6 +366,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                 EndProgressBar()
             Catch ex As Exception
+                If cn IsNot Nothing Then cn.Close()
                 EndProgressBar()
             End Try
             ' This restores Excel's state after a normal finish and after failures handled
