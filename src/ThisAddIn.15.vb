@@ -35,6 +35,8 @@ Partial Public NotInheritable Class ThisAddIn
             End If
             Application.ScreenUpdating = False
             Application.DisplayAlerts = False
+            Dim conODBC As Object = Nothing
+            Dim rs As Object = Nothing
             Try
                 Dim strQuerry As String = Nothing
                 Dim RoleName As String = Nothing
@@ -45,8 +47,6 @@ Partial Public NotInheritable Class ThisAddIn
                 RoleName = "StockItem"
                 STartProgressBar()
                 Dim qt As QueryTable
-                Dim conODBC As Object = Nothing
-                Dim rs As Object = Nothing
                 Dim i As Integer
                 Try
                     ' IntPtr.Size reports the bitness of the Excel process, not the machine. The
@@ -162,8 +162,10 @@ Partial Public NotInheritable Class ThisAddIn
                 cDs = New DataSet()
                 qt.Refresh()
 
-                ' The connection is closed only after Refresh, because Refresh is what pulls the
-                ' rows out of the recordset.
+                ' The recordset and connection are closed only after Refresh, because Refresh is
+                ' what pulls the rows out of the recordset.
+                rs.Close()
+                rs = Nothing
                 conODBC.Close()
                 conODBC = Nothing
                 Try
@@ -307,6 +309,9 @@ Partial Public NotInheritable Class ThisAddIn
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If rs IsNot Nothing Then rs.Close()
+                If conODBC IsNot Nothing Then conODBC.Close()
+                MessageBox.Show("Stock Item Details report could not be imported. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ' Reached whether the import succeeded or failed inside, so Excel display and alerts
