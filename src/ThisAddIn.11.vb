@@ -294,6 +294,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Catch ex As Exception
                     EndProgressBar()
                     If OdbcConnection IsNot Nothing Then OdbcConnection.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 End Try
 

@@ -368,6 +368,7 @@ Partial Public NotInheritable Class ThisAddIn
             Catch ex As Exception
                 If cn IsNot Nothing Then cn.Close()
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' This restores Excel's state after a normal finish and after failures handled
             ' inside the inner Try. Errors caught by the outermost handler skip this.
