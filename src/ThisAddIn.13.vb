@@ -28,6 +28,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
+                Dim CN As Object = Nothing
                 Try
                     Dim tList As String = Nothing
                     Dim tAs As String = Nothing
@@ -38,7 +39,6 @@ Partial Public NotInheritable Class ThisAddIn
                     tAs = "CategoryAnalysis"
                     STartProgressBar()
                     Dim QT As Excel.QueryTable
-                    Dim CN As Object = Nothing
                     Dim recSet As Object = Nothing
                     Dim ij As Integer
                     Try
@@ -79,6 +79,7 @@ Partial Public NotInheritable Class ThisAddIn
                         Globals.ThisAddIn.Application.ScreenUpdating = True
                         Globals.ThisAddIn.Application.DisplayAlerts = True
 
+                        If CN IsNot Nothing Then CN.Close()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End Try
@@ -232,6 +233,8 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    If CN IsNot Nothing Then CN.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 ' Both settings are restored here on every path that reaches the end of the Yes
                 ' branch.
