@@ -24,6 +24,7 @@ Partial Public NotInheritable Class ThisAddIn
         Try
 
             If MessageBox.Show("Do you want to import ""Employee details"" from Tally? ", "T-CAAT", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Yes Then
+                Dim connn                                               ' create new connection object.
                 Try
                     Dim Columns As String = Nothing
                     Dim formName As String = Nothing
@@ -36,7 +37,6 @@ Partial Public NotInheritable Class ThisAddIn
 
 
                     Dim QT As Microsoft.Office.Interop.Excel.QueryTable
-                    Dim connn                                               ' create new connection object.
 
                     ' Create new recordset object.
                     Dim rs
@@ -281,7 +281,8 @@ Partial Public NotInheritable Class ThisAddIn
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
-
+                    If connn IsNot Nothing Then connn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 Me.Application.ScreenUpdating = True
                 Me.Application.DisplayAlerts = True
