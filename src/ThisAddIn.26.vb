@@ -33,8 +33,8 @@ Partial Public NotInheritable Class ThisAddIn
 
     ''' <summary>
     ''' Handles the Prof. Tax menu button. Nothing changes unless the user answers Yes. Every exit
-    ''' path turns screen updating back on, and the normal path also restores alerts. The outer
-    ''' empty Catch means any unexpected error ends the command silently.
+    ''' path turns screen updating back on, and the normal path also restores alerts. An error
+    ''' while importing closes the connection and is shown to the user.
     ''' </summary>
     Private Sub Compliances_Prof_Tax_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Compliances_Prof_Tax.Click
 
@@ -55,6 +55,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Globals.ThisAddIn.Application.ScreenUpdating = False
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
+                Dim conn = Nothing
                 Try
 
                     Dim FieldsTitle As String = Nothing
@@ -68,7 +69,6 @@ Partial Public NotInheritable Class ThisAddIn
 
                     Dim qt As QueryTable
 
-                    Dim conn = Nothing
                     Dim rs = Nothing
 
                     Try
@@ -239,14 +239,17 @@ Partial Public NotInheritable Class ThisAddIn
                         Try
 
                             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
-                            ' Copies the block from A1 down and across and pastes it transposed at
-                            ' A3. Fields become rows and each record becomes a column, with the
-                            ' field labels in column A.
+                            ' Copies the block from A1 down and across and pastes it transposed
+                            ' below it, clear of the source, then deletes the rows between so that
+                            ' it starts at A3. Fields become rows and each record becomes a column,
+                            ' with the field labels in column A.
                             Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select
                             Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlToRight)).Select
+                            Dim srcRows As Integer = Globals.ThisAddIn.Application.Selection.Rows.Count
                             Globals.ThisAddIn.Application.Selection.Copy
-                            Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Select
+                            Globals.ThisAddIn.Application.ActiveSheet.Range("A" & (srcRows + 3)).Select
                             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteAll, Operation:=Excel.XlPasteSpecialOperation.xlPasteSpecialOperationNone, SkipBlanks:=False, Transpose:=True)
+                            Globals.ThisAddIn.Application.ActiveSheet.Range("A3:A" & (srcRows + 2)).EntireRow.Delete
 
                         Catch ex As Exception
 
@@ -343,6 +346,8 @@ Partial Public NotInheritable Class ThisAddIn
 
                 Catch ex As Exception
                     EndProgressBar()
+                    If conn IsNot Nothing Then conn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
 
