@@ -16,6 +16,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Application.ScreenUpdating = False
                 Application.DisplayAlerts = False
 
+                Dim Conn As Object = Nothing
                 Try
                     ' Tally fields carry a "$" prefix. The aliases set the header text, and the
                     ' header row is overwritten below by position, so this column order must match
@@ -24,7 +25,6 @@ Partial Public NotInheritable Class ThisAddIn
                     Dim ListName = "IncomeTaxClassificationList"
                     STartProgressBar()
                     Dim wksht As Excel.QueryTable
-                    Dim Conn As Object = Nothing
                     Dim rs As Object = Nothing
                     Dim count As Integer
 
@@ -207,7 +207,8 @@ Partial Public NotInheritable Class ThisAddIn
 
                 Catch ex As Exception
                     EndProgressBar()
-
+                    If Conn IsNot Nothing Then Conn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
 
