@@ -23,6 +23,7 @@ Partial Public NotInheritable Class ThisAddIn
                 ' the command, including the failure exits, turns screen updating back on.
                 Application.ScreenUpdating = False
                 Application.DisplayAlerts = False
+                Dim xmlPTVAL As Object = Nothing
                 Try
                     Dim QryField As String = Nothing
                     Dim QryTable As String = Nothing
@@ -33,7 +34,6 @@ Partial Public NotInheritable Class ThisAddIn
                     Call STartProgressBar()
                     Dim QueryTableObj As Excel.QueryTable
 
-                    Dim xmlPTVAL As Object = Nothing
                     Dim xmlobj As Object = Nothing
                     Try
                         ' detect bitness of current Excel process and choose ODBC
@@ -182,13 +182,13 @@ Partial Public NotInheritable Class ThisAddIn
                         dataRange = dataRange.Replace("$A$1", "$A$2")
 
 
-                        With Application.ActiveSheet.Range(dataRange)
+                        With Application.Intersect(Application.ActiveSheet.Range(dataRange), Application.ActiveSheet.Range("A:H"))
                             .select
                         End With
                         With Application.Selection
                             ' Matches whole cells only, so "10" or "-1" are untouched by this
-                            ' pass. It applies to every data column, so any cell holding exactly
-                            ' 1, -1 or 0 (Alter Id and Single Bill Limit included) is rewritten.
+                            ' pass. It applies to columns A to H only, so Alter Id and Single
+                            ' Bill Limit keep their numbers.
                             .Replace(What:="1", Replacement:="Yes", LookAt:=XlLookAt.xlWhole, SearchOrder:=XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                         End With
 
@@ -251,7 +251,7 @@ Partial Public NotInheritable Class ThisAddIn
                         End Try
 
                         Try
-                            Application("A1").Select()
+                            Application.Range("A1").Select()
                             Application.Selection.AutoFilter()
 
                         Catch ex As Exception
@@ -295,6 +295,8 @@ Partial Public NotInheritable Class ThisAddIn
                     Call EndProgressBar()
                 Catch ex As Exception
                     Call EndProgressBar()
+                    If xmlPTVAL IsNot Nothing Then xmlPTVAL.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 Application.ScreenUpdating = True
                 Application.DisplayAlerts = True
