@@ -179,16 +179,19 @@ Partial Public Class Frm_MasterInfo
                 ThisAddIn.Application.ActiveSheet.columns.autofit()
 
 
-                ' The block from A1 to the last filled row and column is pasted transposed at A3.
+                ' The block from A1 to the last filled row and column is pasted transposed below it,
+                ' clear of the source, and the rows between are deleted so that it starts at A3.
                 ' Records then run across the columns and fields run down column A. If this fails,
                 ' the exception is swallowed and the sheet stays untransposed.
                 Try
                     ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     ThisAddIn.Application.ActiveSheet.Range(ThisAddIn.Application.Selection, ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select()
                     ThisAddIn.Application.ActiveSheet.Range(ThisAddIn.Application.Selection, ThisAddIn.Application.Selection.End(Excel.XlDirection.xlToRight)).Select()
+                    Dim srcRows As Integer = ThisAddIn.Application.Selection.Rows.Count
                     ThisAddIn.Application.Selection.Copy()
-                    ThisAddIn.Application.ActiveSheet.Range("A3").Select()
+                    ThisAddIn.Application.ActiveSheet.Range("A" & (srcRows + 3)).Select()
                     ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteAll, Operation:=Excel.XlPasteSpecialOperation.xlPasteSpecialOperationNone, SkipBlanks:=False, Transpose:=True)
+                    ThisAddIn.Application.ActiveSheet.Range("A3:A" & (srcRows + 2)).EntireRow.Delete()
 
                 Catch ex As Exception
 
