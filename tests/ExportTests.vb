@@ -256,6 +256,26 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub CellMenuTdsRatesKeepsTheAlterIds()
+        Dim books = Accounting.Query("Select $TdsRateChallanCode, $Alterid from TDSRate").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    T_CAAT.Globals.ThisAddIn.Compliances_TDSRates.Execute()
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("TDSRate")))
+                End Sub)
+        End Using
+        Assert.Equal(books.Keys.OrderBy(Function(n) n), lines.Select(Function(l) CStr(l("TDSRateChallanCode"))).OrderBy(Function(n) n))
+        ' An Alter Id of 1 is a number, not the Yes of a flag.
+        For Each l In lines
+            Assert.Equal(books(CStr(l("TDSRateChallanCode"))), Amount(l, "AlterId"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MasterInfoLedgerGroupsListsEveryGroupUnderItsParent()
         Dim books = Accounting.Query("Select $Name, $Parent from Groups").Rows.Cast(Of DataRow)().
             ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), "", CStr(r(1))))
