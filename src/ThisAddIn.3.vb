@@ -194,7 +194,7 @@ Partial Public NotInheritable Class ThisAddIn
             End Try
 
             Try
-                Dim cmd As OleDbCommand = New OleDbCommand("Create table eCAATActLog(FunctionName Memo,WorksheetName Memo,Workbook Name Memo,Filepath Memo,PerformedAt Datetime);", connection)
+                Dim cmd As OleDbCommand = New OleDbCommand("Create table eCAATActLog(FunctionName Memo,WorksheetName Memo,WorkbookName Memo,Filepath Memo,PerformedAt Datetime);", connection)
                 cmd.ExecuteNonQuery()
                 cmd.Cancel()
             Catch ex As Exception
