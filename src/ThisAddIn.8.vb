@@ -322,8 +322,7 @@ Partial Public NotInheritable Class ThisAddIn
                     If OpenBkname.Contains("\") = True Then
                     Else
                         Dim ActivityName As String
-                        ' The name is ConsolidateLedger plus the current second, 0 to 59.
-                        ActivityName = "ConsolidateLedger" & Now.Second
+                        ActivityName = "ConsolidateLedger" & Now.ToString("yyyyMMddHHmmssfff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + ActivityName + ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
 
                     End If
