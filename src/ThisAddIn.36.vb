@@ -164,6 +164,7 @@ Partial Public NotInheritable Class ThisAddIn
 
                                     Catch ex As Exception
                                         Dim errdeleteval As Exception = ex
+                                        MessageBox.Show("Unable to start the T-CAAT update installer: " & ex.Message, "T-CAAT - Installation Notice", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     End Try
                                 End If
                             Else
