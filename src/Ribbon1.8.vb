@@ -34,9 +34,9 @@ Partial Public Class Ribbon1
                     ' A FullName without a backslash means the workbook was never saved to disk,
                     ' so it is saved first before the dialog opens.
                     If Not fname.Contains("\") Then
-                        ' Example: "Book1" at minute 7, millisecond 482 becomes Book1_7_482.xlsx
-                        ' in the user's TemporaryFiles folder.
-                        Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                        ' Example: "Book1" on 5 Jan 2024 at 10:07:02.482 becomes
+                        ' Book1_20240105_100702_482.xlsx in the user's TemporaryFiles folder.
+                        Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                         ' If the folder is missing or the save fails, the error is swallowed and
                         ' the dialog still opens.
                         CType(Globals.ThisAddIn.Application.ActiveWorkbook, Excel.Workbook).SaveAs("C:\ProgramData\Fabrikam\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tmpname & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
@@ -82,7 +82,7 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     If Not fname.Contains("\") Then
-                        Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                        Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                         CType(Globals.ThisAddIn.Application.ActiveWorkbook, Excel.Workbook).SaveAs("C:\ProgramData\Fabrikam\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tmpname & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
                     End If
                 Catch ex As Exception
