@@ -177,6 +177,7 @@ Partial Public Class Ribbon1
 
                 ' The added sheet becomes active, and every ActiveSheet, Cells and Selection
                 ' reference below targets it.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Mst_Item_Configuration"
@@ -193,12 +194,15 @@ Partial Public Class Ribbon1
 
                 End Try
 
-                ' The recordset is written from A1 with its field names as row 1. The connection
-                ' is closed only after Refresh has pulled the data.
+                ' The recordset is written from A1 with its field names as row 1. The recordset and
+                ' the connection are closed after Refresh has pulled the data, or when a step fails.
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 qt.Refresh()
-                objConnection.Close
-                objConnection = Nothing
+                Finally
+                    objRecordSet.Close()
+                    objConnection.Close()
+                    objConnection = Nothing
+                End Try
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -327,6 +331,7 @@ Partial Public Class Ribbon1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ' Screen updating and alerts are restored here whenever the import or one of the
