@@ -30,9 +30,9 @@ Partial Public Class Ribbon1
                 Else
                     Dim tst5 As String
 
-                    ' The minute and millisecond keep repeated saves apart, e.g. Book1 at minute
-                    ' 42 and millisecond 315 becomes "Book1_42_315".
-                    tst5 = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The date and time down to the millisecond keep repeated saves apart, e.g.
+                    ' Book1 on 5 Jan 2024 at 10:42:07.315 becomes "Book1_20240105_104207_315".
+                    tst5 = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
 
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & tst5 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
 
