@@ -103,6 +103,8 @@ Partial Public Class GlobalVariable1
 
                 CrushTally = "Yes"
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Tally/Company is not opened. Please Open Tally and Select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
