@@ -745,7 +745,7 @@ NextLedger:
                                 DBExplVchNumber = oNodeExplVchNumber.InnerText
                                 ' Drops the first six characters, trims, then drops the last one.
                                 ' For example, "abcdef 12)" becomes "12". Text of six characters
-                                ' or fewer throws, and the catch then adds nothing for that node.
+                                ' or fewer throws, and the catch then adds "-" for that node.
                                 DBExplVchNumber = DBExplVchNumber.Remove(0, 6)
                                 DBExplVchNumber = DBExplVchNumber.Trim()
                                 DBExplVchNumber = DBExplVchNumber.Remove(DBExplVchNumber.Length - 1)
@@ -755,6 +755,7 @@ NextLedger:
                             AryExplVchNumber.Add(DBExplVchNumber)
 
                         Catch expExplVchType As Exception
+                            AryExplVchNumber.Add("-")
                         End Try
                     Next
 
@@ -795,9 +796,8 @@ NextLedger:
                             End Try
 
                             Try
-                                ' Only "&amp;" is undone for display. Numeric references such as
-                                ' "&#194;" stay in the ledger column.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' References such as "&amp;" and "&#194;" are undone for display.
+                                Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch exp As Exception
                             End Try
