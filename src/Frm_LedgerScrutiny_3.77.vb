@@ -1653,6 +1653,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End If
                             DSPEXPLVCHNUMBER1.Add(DSPEXPLVCHNUMBER)
                         Catch ex As Exception
+                            DSPEXPLVCHNUMBER1.Add("-")
                         End Try
                     Next
                     Dim nodeop5s As XmlNodeList = nodeop.SelectNodes("DSPVCHDRAMT")
@@ -1679,7 +1680,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
