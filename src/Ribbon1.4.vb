@@ -104,10 +104,9 @@ Partial Public Class Ribbon1
                     ' on a workbook that has a file path.
                     If path.Contains("\") Then
                     Else
-                        ' Example: "Book1" at 14:07:23.342 becomes "Book1_7_342.xlsx". Only the
-                        ' minute and millisecond are used, and Now is read twice, so the two parts
-                        ' come from separate clock reads.
-                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.Minute.ToString + "_" + Now.Millisecond.ToString
+                        ' Example: "Book1" on 5 Jan 2024 at 14:07:23.342 becomes
+                        ' "Book1_20240105_140723_342.xlsx".
+                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         ' DisplayAlerts was switched off just before this, so Excel does not
                         ' prompt if a file with this name already exists in the temporary folder.
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -156,7 +155,7 @@ Partial Public Class Ribbon1
 
                     If path.Contains("\") Then
                     Else
-                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.Minute.ToString + "_" + Now.Millisecond.ToString
+                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                     End If
 
@@ -194,7 +193,7 @@ Partial Public Class Ribbon1
 
                     If path.Contains("\") Then
                     Else
-                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.Minute.ToString + "_" + Now.Millisecond.ToString
+                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                     End If
                 Catch ex As Exception
@@ -240,8 +239,8 @@ Partial Public Class Ribbon1
                     If path.Contains("\") Then
                     Else
                         ' This handler uses a fixed "DayBook_" prefix instead of the workbook's
-                        ' own name, so the temporary file is named like "DayBook_7_342.xlsx".
-                        Dim wbName As String = "DayBook_" + Now.Minute.ToString + "_" + Now.Millisecond.ToString
+                        ' own name, so the temporary file is named like "DayBook_20240105_140723_342.xlsx".
+                        Dim wbName As String = "DayBook_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                     End If
 
@@ -291,7 +290,7 @@ Partial Public Class Ribbon1
 
                     If path.Contains("\") Then
                     Else
-                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.Minute.ToString + "_" + Now.Millisecond.ToString
+                        Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                     End If
 
