@@ -31,9 +31,9 @@ Partial Public Class Ribbon1
                 ' always works on a workbook with a file path.
                 If Workversion.Contains("\") Then
                 Else
-                    ' The name uses the current minute and millisecond, so minute 7 and
-                    ' millisecond 45 give "LedgerVoucher_7_45.xlsx".
-                    Dim Wk_Versionname As String = "LedgerVoucher_" & Now.Minute & "_" & Now.Millisecond
+                    ' The name uses the current date and time down to the millisecond, so 5 Jan
+                    ' 2024 at 10:07:02.045 gives "LedgerVoucher_20240105_100702_045.xlsx".
+                    Dim Wk_Versionname As String = "LedgerVoucher_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     ' The xlOpenXMLWorkbook format matches the .xlsx extension. If SaveAs fails,
                     ' the empty Catch swallows the error and the form still opens on the unsaved
                     ' workbook.
@@ -83,9 +83,9 @@ Partial Public Class Ribbon1
 
                 If Workversion.Contains("\") Then
                 Else
-                    ' The name is based on the workbook's own name, so "Book1" at minute 7 and
-                    ' millisecond 45 becomes "Book1_7_45.xlsx".
-                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The name is based on the workbook's own name, so "Book1" on 5 Jan 2024 at
+                    ' 10:07:02.045 becomes "Book1_20240105_100702_045.xlsx".
+                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception
@@ -138,7 +138,7 @@ Partial Public Class Ribbon1
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Workversion.Contains("\") Then
                 Else
-                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception
@@ -171,7 +171,7 @@ Partial Public Class Ribbon1
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Workversion.Contains("\") Then
                 Else
-                    Dim Wk_Versionname As String = "ConsolidateLedger_" & Now.Minute & "_" & Now.Millisecond
+                    Dim Wk_Versionname As String = "ConsolidateLedger_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
 
@@ -211,7 +211,7 @@ Partial Public Class Ribbon1
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Workversion.Contains("\") Then
                 Else
-                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
 
@@ -247,7 +247,7 @@ Partial Public Class Ribbon1
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Workversion.Contains("\") Then
                 Else
-                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
 
