@@ -39,9 +39,9 @@ Partial Public Class Ribbon1
                 If Wb_Path.Contains("\") = True Then
 
                 Else
-                    ' The minute and millisecond keep repeat runs apart, e.g. "Book1" at minute
-                    ' 42, millisecond 517 gives "Book1_42_517.xlsx".
-                    Dim fileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' The date and time down to the millisecond keep repeat runs apart, e.g.
+                    ' "Book1" on 5 Jan 2024 at 10:42:07.517 gives "Book1_20240105_104207_517.xlsx".
+                    Dim fileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fileName & ".xlsx", FileFormat:=XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception
