@@ -44,9 +44,9 @@ Partial Public Class Ribbon1
             If fullName.Contains("\") Then
 
             Else
-                ' For example, "Book1" at minute 37, millisecond 512 becomes "Book1_37_512". The
-                ' suffix lowers the chance of overwriting an earlier temporary file.
-                Dim GFilename As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                ' For example, "Book1" on 5 Jan 2024 at 10:37:02.512 becomes
+                ' "Book1_20240105_103702_512", so an earlier temporary file is not overwritten.
+                Dim GFilename As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & GFilename & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
             End If
         Catch ex As Exception
