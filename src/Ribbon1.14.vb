@@ -26,9 +26,9 @@ Partial Public Class Ribbon1
                     ' such a workbook is saved to the per-user temporary folder.
                     If wbkname.Contains("\") = True Then
                     Else
-                        ' Minute and millisecond are appended so repeated saves of the same
-                        ' workbook name are less likely to collide.
-                        [structure] = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                        ' Date and time down to the millisecond are appended so repeated saves of
+                        ' the same workbook name do not collide.
+                        [structure] = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & [structure] & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
                     End If
                 Catch ex As Exception
