@@ -31,12 +31,12 @@ Partial Public Class Ribbon1
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim Str1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             ' An unsaved workbook has no backslash in FullName. It is saved under the per-user
-            ' TemporaryFiles folder so the activity log below gets a real path. Minute and
-            ' millisecond are added to the name to lower the chance of reusing a file name.
+            ' TemporaryFiles folder so the activity log below gets a real path. Date and time
+            ' down to the millisecond are added to the name so no file name is reused.
             If Str1.Contains("\") Then
 
             Else
-                Dim CommonDTNew = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim CommonDTNew = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & CommonDTNew & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
             End If
 
