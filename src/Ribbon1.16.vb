@@ -38,9 +38,9 @@ Partial Public Class Ribbon1
             ' per-user temp folder gives it a real path before the import.
             If Fullpath.Contains("\") Then
             Else
-                ' A name like "Book1_42_317" comes from the minute and millisecond. A failed save
+                ' A name like "Book1_20240105_104207_317" comes from the date and time. A failed save
                 ' is ignored and the import carries on.
-                Dim StrModDate As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim StrModDate As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & StrModDate & ".xlsx", XlFileFormat.xlOpenXMLWorkbook)
             End If
         Catch ex As Exception
