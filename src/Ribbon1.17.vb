@@ -35,9 +35,9 @@ Partial Public Class Ribbon1
                     'do nothing
                 Else
 
-                    ' Minute and millisecond make repeat saves unlikely to collide, e.g. Book1 at
-                    ' minute 7, millisecond 342 gives "Book1_7_342.xlsx".
-                    Dim CurrentFileName_t As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' Date and time down to the millisecond keep repeat saves apart, e.g. Book1 on
+                    ' 5 Jan 2024 at 10:07:02.342 gives "Book1_20240105_100702_342.xlsx".
+                    Dim CurrentFileName_t As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\Contoso\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & CurrentFileName_t & ".xlsx", XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception
