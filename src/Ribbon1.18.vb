@@ -39,9 +39,9 @@ Partial Public Class Ribbon1
             If path.Contains("\") Then
             Else
                 Dim strDate As String
-                ' The suffix is minute and millisecond, e.g. Book1 at 12 minutes 345 ms becomes
-                ' "Book1_12_345".
-                strDate = Now.Minute & "_" & Now.Millisecond
+                ' The suffix is the date and time down to the millisecond, e.g. Book1 on 5 Jan
+                ' 2024 at 10:12:07.345 becomes "Book1_20240105_101207_345".
+                strDate = Now.ToString("yyyyMMdd_HHmmss_fff")
                 Dim WbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & strDate
                 Dim xlWb As Excel.Workbook
                 xlWb = Globals.ThisAddIn.Application.ActiveWorkbook
