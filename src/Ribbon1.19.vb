@@ -44,8 +44,8 @@ Partial Public Class Ribbon1
                 Else
 
                     Dim fileName As String
-                    ' Minute and millisecond vary the name, e.g. "Book1_7_345.xlsx".
-                    fileName = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    ' Date and time vary the name, e.g. "Book1_20240105_100702_345.xlsx".
+                    fileName = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fileName & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception
