@@ -20,13 +20,13 @@ Partial Public Class Ribbon1
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim WC As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             ' A workbook that has never been saved has no folder in its FullName, so it is first
-            ' saved as .xlsx into a per-user temporary folder. For example, Book1 at minute 42 and
-            ' millisecond 317 becomes Book1_42_317.xlsx. Any failure here is ignored and the
+            ' saved as .xlsx into a per-user temporary folder. For example, Book1 on 5 Jan 2024 at
+            ' 10:42:07.317 becomes Book1_20240105_104207_317.xlsx. Any failure here is ignored and the
             ' import continues.
             If WC.Contains("\") = True Then
 
             Else
-                Dim TT1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TT1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Dim TT2 As String = "C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & TT1 & ".xlsx"
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(TT2, Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
             End If
