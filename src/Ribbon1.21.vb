@@ -22,9 +22,9 @@ Partial Public Class Ribbon1
                     ' backslash means it is already on disk and is left alone.
                     If FullName.Contains("\") = True Then
                     Else
-                        ' Minute and millisecond are appended to reduce name clashes between
-                        ' repeated saves in the same temporary folder.
-                        Dim ActiveWBName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                        ' Date and time down to the millisecond are appended so repeated saves in
+                        ' the same temporary folder do not clash.
+                        Dim ActiveWBName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & ActiveWBName & ".xlsx", FileFormat:=XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
 
