@@ -30,14 +30,14 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim ActwbkPathss As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' A FullName without a backslash means the workbook has never been saved. It is
-                ' then saved as .xlsx under the user's TemporaryFiles folder. The minute and
-                ' millisecond suffix keeps repeated saves from reusing a name, and any save error
+                ' then saved as .xlsx under the user's TemporaryFiles folder. The date-and-time
+                ' suffix keeps repeated saves from reusing a name, and any save error
                 ' is ignored.
                 Dim values As Boolean = ActwbkPathss.Contains("\")
                 If values = True Then
 
                 Else
-                    Dim FNamessss As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim FNamessss As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & FNamessss & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False)
                 End If
             Catch ex As Exception
