@@ -43,10 +43,10 @@ Partial Public Class Ribbon1
                 ' saved one is left where it is.
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    ' Minute and millisecond are appended to reduce name clashes in the temporary
-                    ' folder. For example, "Book1" at 14:42:05.317 becomes "Book1_42_317", saved
-                    ' as "Book1_42_317.xlsx".
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    ' Date and time down to the millisecond are appended so names do not clash in
+                    ' the temporary folder. For example, "Book1" on 5 Jan 2024 at 14:42:05.317
+                    ' becomes "Book1_20240105_144205_317", saved as "Book1_20240105_144205_317.xlsx".
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     ' The file format matches the ".xlsx" extension. Each Windows user gets a
                     ' separate TemporaryFiles folder.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
@@ -103,7 +103,7 @@ Partial Public Class Ribbon1
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -149,7 +149,7 @@ Partial Public Class Ribbon1
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -194,7 +194,7 @@ Partial Public Class Ribbon1
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -241,7 +241,7 @@ Partial Public Class Ribbon1
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -282,7 +282,7 @@ Partial Public Class Ribbon1
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If Not workbookPath.Contains("\") Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                    Dim xlname_1 As String = xlname & "_" & Now.Minute() & "_" & Now.Millisecond()
+                    Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     ' This builds the same per-user temporary path as in the other handlers.
                     ' Moving the folder means changing all six copies.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
