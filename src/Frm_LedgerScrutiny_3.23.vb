@@ -813,9 +813,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' Only "&lt;" and "&amp;" are turned back. Names that had accented
-                            ' characters still show the numeric references in this column.
-                            Ledger = Ledger.Replace("&lt;", "<").Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
