@@ -818,9 +818,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            Ledger = Ledger.Replace("&amp;", "&")
-                            ' Column B shows the selected ledger name, with &amp; turned back into
-                            ' &. Every row from one response gets the same name.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
+                            ' Column B shows the selected ledger name, with its character references (&amp;,
+                            ' &#194; ...) turned back. Every row from one response gets the same name.
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
