@@ -764,10 +764,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                         'Ledger
                         Try
-                            ' Only "&amp;" is turned back. A name that was sent with a numeric
-                            ' reference such as "&#194;" shows that reference in the Ledger
-                            ' column.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
