@@ -769,9 +769,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' The &amp; escape is reversed so column B shows the ledger name with
-                            ' a plain &.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
