@@ -708,9 +708,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            ' Only "&amp;" is turned back into "&" for display; numeric references
-                            ' for accented letters stay in the shown ledger name.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
