@@ -745,10 +745,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only "&amp;" is turned back into "&". Other numeric references stay
-                            ' in the Ledger column as escaped text. Repeating this on every row
-                            ' has no further effect.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
