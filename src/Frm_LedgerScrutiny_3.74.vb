@@ -882,9 +882,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         Try
 
-                            ' Only "&amp;" is turned back for display. Numeric references stay in
-                            ' the name shown in column B.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
 
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger '2nd Column
                         Catch ex As Exception
