@@ -900,9 +900,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                             Try
-                                ' Only &amp; is turned back to '&'. A name sent with a numeric
-                                ' reference such as &#194; is written to the grid in that form.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                                Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
