@@ -789,10 +789,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
 
                         Try
-                            ' Only "&amp;" is turned back into "&" for the Ledger column. The
-                            ' first row of each ledger already makes the change, so later rows are
-                            ' unaffected.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
