@@ -719,10 +719,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only the escaped ampersand, angle brackets and double quotes are turned
-                            ' back for display. Any other numeric references added above stay as
-                            ' they are in column B.
-                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
