@@ -844,9 +844,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
                         Try
 
-                            ' Only "&quot;" and "&amp;" are turned back for display. Numeric references
-                            ' such as "&#194;" stay in the ledger name shown in the grid.
-                            Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             Me.DGV_LedVch_Summary.Rows(Me.DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 
