@@ -743,10 +743,8 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             End Try
                             Try
-                                ' "&lt;", "&gt;", "&quot;" and "&amp;" are turned back into their
-                                ' characters. The numeric references from the first chain stay in
-                                ' the grid text.
-                                Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&amp;", "&")
+                                ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                                Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
