@@ -751,9 +751,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                ' Only "&quot;" and "&amp;" are turned back. Other numeric entities
-                                ' stay as "&#nnn;" text in column B.
-                                Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
+                                ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                                Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
 
                             Catch ex As Exception
