@@ -742,9 +742,8 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
 
                         Try
-                            ' The "&quot;" and "&amp;" escapes used for the request are undone so the
-                            ' sheet shows the ledger name as entered.
-                            Ledger = Ledger.Replace("&quot;", """").Replace("&amp;", "&")
+                            ' Character references such as "&amp;" and "&#194;" are turned back for display.
+                            Ledger = System.Net.WebUtility.HtmlDecode(Ledger)
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                             'COMPLIANT FOR Ticket-ID:11110
