@@ -58,4 +58,24 @@ Public Class StandInStoppedTests
         End Try
         Assert.True(alerts)
     End Sub
+
+    <Fact>
+    Public Sub StockItemsConfigurationLeavesExcelAlertsOnWhenTheAccountingProgramIsNotOpen()
+        Dim alerts As Boolean
+        Accounting.StandIn("stop")
+        Try
+            Using answers = host.Answering()
+                host.Run(
+                    Sub()
+                        host.Excel.DisplayAlerts = True
+                        host.Ribbon.Mnu_TCAAT_ItemConfiguration.PerformClick()
+                        alerts = host.Excel.DisplayAlerts
+                    End Sub)
+                Assert.Contains(answers.Texts, Function(t) t.Contains("Tally/Company is not opened"))
+            End Using
+        Finally
+            Accounting.StandIn("start")
+        End Try
+        Assert.True(alerts)
+    End Sub
 End Class
