@@ -165,13 +165,14 @@ AddtoTable1:
 
                 ' The new sheet becomes the active sheet, and every later step addresses
                 ' ActiveSheet, so nothing may activate another sheet before formatting ends.
+                Try
                 Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "CashFlowStatement"
                 Catch ex As Exception
                     ' A duplicate sheet name throws, so the name gets a millisecond suffix, for
-                    ' example "CashFlowStatement_347". A failure here falls to the outermost
-                    ' handler, which skips the whole import and formatting.
+                    ' example "CashFlowStatement_347". A failure here closes the connection and
+                    ' falls to the outermost handler, which skips the import and reports it.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "CashFlowStatement" & "_" & Now.Millisecond
                 End Try
                 Try
@@ -189,6 +190,10 @@ AddtoTable1:
                 ' Refresh copies the recordset rows into the sheet from A1, with the field names
                 ' such as "$Name" in row 1.
                 my_QryTable.Refresh()
+                Catch ex As Exception
+                    ConObj.Close()
+                    Throw
+                End Try
 
                 ' The connection is closed only after Refresh, which still reads through RSet1.
                 ConObj.Close()
@@ -288,9 +293,10 @@ AddtoTable1:
                 GlobalVariable1.EndProgressBar()
 
             Catch ex As Exception
-
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
-            ' Runs after both success and a swallowed failure, so Excel does not stay with screen
+            ' Runs after both success and a failure, so Excel does not stay with screen
             ' updating off.
             Globals.ThisAddIn.Application.ScreenUpdating = True
 
