@@ -59,9 +59,8 @@ start:
                     Exit Try
                 End If
 
-                ' Example: "Book1" at minute 7, millisecond 42 gives "Book1_7_42". The name has no
-                ' seconds or hour.
-                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                ' Example: "Book1" on 5 Jan 2024 at 15:07:31.042 gives "Book1_20240105150731042".
+                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
 
                 ' The save goes under the current Windows user's TemporaryFiles folder as .xlsx.
                 ' Any failure is swallowed and the form still opens on the active workbook.
@@ -123,7 +122,7 @@ start:
                     Exit Try
                 End If
 
-                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tempFileName & ".xlsx",
                         FileFormat:=XlFileFormat.xlOpenXMLWorkbook,
@@ -185,7 +184,7 @@ start:
                     Exit Try
                 End If
 
-                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tempFileName & ".xlsx",
                         FileFormat:=XlFileFormat.xlOpenXMLWorkbook,
@@ -240,7 +239,7 @@ start:
                     Exit Try
                 End If
 
-                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tempFileName & ".xlsx",
                         FileFormat:=XlFileFormat.xlOpenXMLWorkbook,
@@ -387,7 +386,7 @@ start:
                     Exit Try
                 End If
 
-                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
 
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tempFileName & ".xlsx",
                         FileFormat:=XlFileFormat.xlOpenXMLWorkbook,

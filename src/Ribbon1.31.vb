@@ -88,7 +88,7 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim CrushFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If CrushFileName.Contains("\") = False Then
-                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles" & "\" & TString & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False, AccessMode:=XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception
@@ -125,7 +125,7 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim CrushFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If CrushFileName.Contains("\") = False Then
-                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles" & "\" & TString & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False, AccessMode:=XlSaveAsAccessMode.xlNoChange)
                 End If
             Catch ex As Exception

@@ -27,9 +27,9 @@ Partial Public Class Ribbon1
                     ' giving the final Save a target.
                     If DCheck.Contains("\") Then
                     Else
-                        ' The minute and millisecond make the name unique, e.g. Book1 at minute
-                        ' 42, millisecond 317 becomes "Book1_42_317.xlsx".
-                        Dim validFileName = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                        ' The date and time to the millisecond make the name unique, e.g. Book1
+                        ' on 5 Jan 2024 at 15:42:31.317 becomes "Book1_20240105154231317.xlsx".
+                        Dim validFileName = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" _
                                                                                & System.Environment.UserName & "\TemporaryFiles\" _
                                                                                & validFileName & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook)
