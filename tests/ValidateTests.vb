@@ -51,4 +51,27 @@ Public Class ValidateTests
         Assert.Equal("Invalid", status("Gamma Stores"))
         Assert.Equal("Valid", status("Delta Mills"))
     End Sub
+
+    <Fact>
+    Public Sub GstinOnASheetWithoutTextColumnsLeavesExcelRedrawingAndAlertsOn()
+        Dim saved = Path.Combine(Path.GetTempPath(), "GstinNumbers_" & Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim updating, alerts As Boolean
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Add()
+                    Dim ws = wb.ActiveSheet
+                    ws.Name = "Amounts"
+                    ws.Cells(1, 1).Value = "Debit" : ws.Cells(1, 2).Value = "Credit"
+                    ws.Cells(2, 1).Value = 1000 : ws.Cells(2, 2).Value = 2500
+                    wb.SaveAs(saved)
+                    host.Ribbon.Mnu_TCAAT_ValidateGSTIN.PerformClick()
+                    updating = host.Excel.ScreenUpdating
+                    alerts = host.Excel.DisplayAlerts
+                End Sub)
+            Assert.Contains("eCAAT: No Character Field Available.", answers.Texts)
+        End Using
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
 End Class
