@@ -45,7 +45,7 @@ Partial Public Class Ribbon1
                 ' A workbook that was never saved has no folder in FullName. It is saved under the
                 ' per-user TemporaryFiles folder, with minute and millisecond added to the name to
                 ' avoid clashes. Any save failure is ignored and the import goes on.
-                If F_Path.Contains("\") Then
+                If F_Path.Contains("\") Or F_Path.Contains("/") Then
                 Else
                     Dim strDocname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & strDocname & ".xlsx", FileFormat:=XlFileFormat.xlOpenXMLWorkbook)

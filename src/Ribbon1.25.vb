@@ -36,7 +36,7 @@ Partial Public Class Ribbon1
                 ' Only a workbook that has never been saved has no path separator. It is saved
                 ' under the user's temp folder so FullName is a real path later, for example when
                 ' the activity log reads it.
-                If FPath.Contains("\") = True Then
+                If FPath.Contains("\") Or FPath.Contains("/") Then
 
                 Else
 

@@ -18,7 +18,7 @@ Partial Public Class Ribbon1
                 ' An unsaved workbook has no folder in its FullName. It is saved under a per-user
                 ' temporary folder with the minute and millisecond added, e.g.
                 ' "Book1_42_317.xlsx". A failure here is ignored and the import goes on.
-                If checkFilePath.Contains("\") Then
+                If checkFilePath.Contains("\") Or checkFilePath.Contains("/") Then
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook)

@@ -107,7 +107,7 @@ skip:
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
@@ -166,7 +166,7 @@ skip:
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
@@ -225,7 +225,7 @@ skip:
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
@@ -282,7 +282,7 @@ skip:
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
@@ -340,7 +340,7 @@ skip:
                 End With
                 Dim FullFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim count As Integer
-                count = InStr(FullFileName, "\")
+                count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
                 Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),

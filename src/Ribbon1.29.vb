@@ -47,7 +47,7 @@ Partial Public Class Ribbon1
                 ' An unsaved workbook's FullName is only its name, for example "Book1", with no
                 ' backslash. A saved one carries its full path, so only unsaved workbooks are
                 ' saved below.
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     ' The minute and millisecond are appended. For example, "Book1" saved at
                     ' minute 7, millisecond 42 becomes "Book1_7_42.xlsx".
@@ -110,7 +110,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -157,7 +157,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -195,7 +195,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -233,7 +233,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -279,7 +279,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If validate_path.Contains("\") Then 'Checking if the file is saved already (or)does it have any path of its own
+                If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
