@@ -36,6 +36,8 @@ Partial Public Class Ribbon1
 
             ' A "Yes" flag stops the handler before the user is asked anything.
             If CrushTally = "Yes" Then
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -65,11 +67,11 @@ Partial Public Class Ribbon1
             ' later steps must not raise Excel prompts.
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim objConnection As Object = Nothing
 
             Try
                 Dim strQuery As String = Nothing
                 Dim strObjectName As String = Nothing
-                Dim objConnection As Object = Nothing
                 Dim objRecordset As Object = Nothing
                 Dim qtRecords As QueryTable
 
@@ -256,6 +258,7 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
 
+                    Dim extraRows As Integer = 0
                     Try
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                         ' The block is found by jumping down column A, then right along the header
@@ -265,21 +268,24 @@ Partial Public Class Ribbon1
                         Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
                         Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlToRight)).Select()
                         Globals.ThisAddIn.Application.Selection.Copy()
-                        ' Pasting transposed at A3 turns the 26 header cells into column A, with
+                        Dim srcRows As Integer = Globals.ThisAddIn.Application.Selection.Rows.Count
+                        ' Pasting transposed just below the block turns the 26 header cells into column A, with
                         ' each record in its own column to the right.
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Select()
+                        Globals.ThisAddIn.Application.ActiveSheet.Cells(srcRows + 1, 1).Select()
                         Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=XlPasteType.xlPasteAll, Operation:=XlPasteSpecialOperation.xlPasteSpecialOperationNone, SkipBlanks:=False, Transpose:=True)
+                        extraRows = srcRows - 2
                     Catch ex As Exception
 
                     End Try
 
 
                     ' Row 2 is deleted before row 1 so both indexes still point at the original
-                    ' header and first-record rows. This leaves the transposed block starting on
-                    ' row 1.
+                    ' header and first-record rows. Any further source rows are then removed,
+                    ' leaving the transposed block starting on row 1.
                     Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Entirerow.delete()
 
                     Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.delete()
+                    If extraRows > 0 Then Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Resize(extraRows).EntireRow.Delete()
                     Try
 
                         ' After the transpose and the two row deletions, field k sits on row k. So
@@ -330,9 +336,9 @@ Partial Public Class Ribbon1
                         ' After a good transpose, A2 holds a field label, so all five cells are
                         ' empty only when the block did not land.
                         If (Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing) Then
-                            ' A1:XFD1048576 is the full grid of an .xlsx sheet, so nothing from
+                            ' Cells is the full grid of the sheet in any file format, so nothing from
                             ' the query table is left behind.
-                            Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
+                            Globals.ThisAddIn.Application.ActiveSheet.Cells.Select()
                             Globals.ThisAddIn.Application.Selection.ClearContents
                             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
                             Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit
@@ -360,6 +366,7 @@ Partial Public Class Ribbon1
             Catch ex As Exception
 
                 EndProgressBar()
+                If objConnection IsNot Nothing Then objConnection.Close()
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
