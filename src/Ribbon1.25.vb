@@ -60,6 +60,7 @@ Partial Public Class Ribbon1
                 Exit Sub
             End If
 
+            Dim obCN, obRs As Object
             Try
                 Dim sysFld As String = Nothing
                 Dim Venwzs As String = Nothing
@@ -69,7 +70,6 @@ Partial Public Class Ribbon1
                 STartProgressBar()
                 Dim qtBom1 As QueryTable
 
-                Dim obCN, obRs As Object
                 ' Create OBJ Connection
                 obCN = Nothing
                 obRs = Nothing
@@ -284,6 +284,7 @@ Partial Public Class Ribbon1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If obCN IsNot Nothing Then obCN.Close()
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
