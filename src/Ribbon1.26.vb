@@ -35,6 +35,7 @@ Partial Public Class Ribbon1
 
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim ODBCCnn As Object = Nothing
 
             Try
                 Dim cNames As String = Nothing
@@ -47,7 +48,6 @@ Partial Public Class Ribbon1
                 STartProgressBar()
                 Dim cQueryTable As Excel.QueryTable
 
-                Dim ODBCCnn As Object = Nothing
                 Dim I As Integer
                 Dim RS As Object = Nothing
 
@@ -162,9 +162,10 @@ Partial Public Class Ribbon1
                     ' This moves the range start off the header row, e.g. "$A$1:$J$25" becomes
                     ' "$A$2:$J$25", so the value replacements below touch only data rows.
                     nLastCellAddress = nLastCellAddress.Replace("$A$1", "$A$2")
-                    Globals.ThisAddIn.Application.ActiveSheet.Range(nLastCellAddress).Select()
-                    ' Whole-cell matching leaves values such as "10" or "0.5" unchanged. Both 1
-                    ' and -1 become Yes, and 0 becomes No.
+                    Globals.ThisAddIn.Application.Intersect(Globals.ThisAddIn.Application.ActiveSheet.Range(nLastCellAddress), Globals.ThisAddIn.Application.ActiveSheet.Range("E:H")).Select()
+                    ' Only the flag columns E:H (As Original to Is For TCS) are rewritten. Whole-cell
+                    ' matching leaves values such as "10" or "0.5" unchanged. Both 1 and -1 become
+                    ' Yes, and 0 becomes No.
                     Globals.ThisAddIn.Application.Selection.Replace(What:="1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.Selection.Replace(What:="-1", Replacement:="Yes", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
                     Globals.ThisAddIn.Application.Selection.Replace(What:="0", Replacement:="No", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
@@ -240,6 +241,7 @@ Partial Public Class Ribbon1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If ODBCCnn IsNot Nothing Then ODBCCnn.Close()
             End Try
             ' Alerts and screen updating are restored here on every path that does not exit early.
             ' Any error is swallowed by the outer handler.
