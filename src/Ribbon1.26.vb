@@ -224,7 +224,7 @@ Partial Public Class Ribbon1
                         ' query returned no rows. The whole sheet is then cleared and left with
                         ' one message.
                         If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
-                            Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
+                            Globals.ThisAddIn.Application.ActiveSheet.Cells.Select()
                             Globals.ThisAddIn.Application.Selection.ClearContents()
                             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Value = "No Records Found"
                             Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit
