@@ -256,22 +256,24 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub CellMenuTdsRatesKeepsTheAlterIds()
+    Public Sub TdsRatesFromTheRibbonAndTheCellMenuKeepTheAlterIds()
         Dim books = Accounting.Query("Select $TdsRateChallanCode, $Alterid from TDSRate").Rows.Cast(Of DataRow)().
             ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
-        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
-        Using answers = host.Answering(DialogResult.Yes)
-            host.Run(
-                Sub()
-                    Dim before = host.SheetNames()
-                    T_CAAT.Globals.ThisAddIn.Compliances_TDSRates.Execute()
-                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("TDSRate")))
-                End Sub)
-        End Using
-        Assert.Equal(books.Keys.OrderBy(Function(n) n), lines.Select(Function(l) CStr(l("TDSRateChallanCode"))).OrderBy(Function(n) n))
-        ' An Alter Id of 1 is a number, not the Yes of a flag.
-        For Each l In lines
-            Assert.Equal(books(CStr(l("TDSRateChallanCode"))), Amount(l, "AlterId"))
+        For Each job In {"Mst_TDSRate", "TDSRate"}
+            Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Dim before = host.SheetNames()
+                        If job = "TDSRate" Then T_CAAT.Globals.ThisAddIn.Compliances_TDSRates.Execute() Else host.Ribbon.Mnu_TCAAT_TDSRates.PerformClick()
+                        lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith(job)))
+                    End Sub)
+            End Using
+            Assert.Equal(books.Keys.OrderBy(Function(n) n), lines.Select(Function(l) CStr(l("TDSRateChallanCode"))).OrderBy(Function(n) n))
+            ' An Alter Id of 1 is a number, not the Yes of a flag.
+            For Each l In lines
+                Assert.Equal(books(CStr(l("TDSRateChallanCode"))), Amount(l, "AlterId"))
+            Next
         Next
     End Sub
 
