@@ -37,6 +37,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' screen updating themselves.
             Application.ScreenUpdating = False
             Application.DisplayAlerts = False
+            Dim conn As Object = Nothing
             Try
                 Dim sql1 As String = Nothing
                 Dim sql As String = Nothing
@@ -44,7 +45,6 @@ Partial Public NotInheritable Class ThisAddIn
                 sql = "CostCentreBreakup"
                 STartProgressBar()
                 Dim qt As QueryTable
-                Dim conn As Object = Nothing
                 Dim Rs As Object = Nothing
                 Dim x As Integer
                 Try
@@ -228,6 +228,8 @@ Partial Public NotInheritable Class ThisAddIn
                 EndProgressBar()
             Catch
                 EndProgressBar()
+                If conn IsNot Nothing Then conn.Close()
+                MessageBox.Show("Cost Centre Breakup could not be imported.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Application.ScreenUpdating = True
             Application.DisplayAlerts = True
