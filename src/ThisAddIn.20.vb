@@ -23,6 +23,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' handler.
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Globals.ThisAddIn.Application.DisplayAlerts = False
+            Dim oCn As Object = Nothing
 
             Try
                 Dim TDLField As String = Nothing
@@ -36,7 +37,6 @@ Partial Public NotInheritable Class ThisAddIn
 
                 STartProgressBar()
                 Dim oQt As Microsoft.Office.Interop.Excel.QueryTable
-                Dim oCn As Object = Nothing
                 Dim oRes As Object = Nothing
                 Dim vState As Integer
 
@@ -78,6 +78,7 @@ Partial Public NotInheritable Class ThisAddIn
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    If oCn IsNot Nothing Then oCn.Close()
 
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -240,7 +241,7 @@ Partial Public NotInheritable Class ThisAddIn
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
-                        Globals.ThisAddIn.Application.ActiveSheet.Range("O2:Q2").Select
+                        Globals.ThisAddIn.Application.ActiveSheet.Range("O2:R2").Select
                         Globals.ThisAddIn.Application.Selection.entirecolumn.select
                         Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
@@ -287,6 +288,8 @@ Partial Public NotInheritable Class ThisAddIn
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If oCn IsNot Nothing Then oCn.Close()
+                MessageBox.Show("Ledger-wise Cost Breakup could not be imported.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' Every path that reaches this point restores screen updating and alerts.
             Globals.ThisAddIn.Application.ScreenUpdating = True
