@@ -58,6 +58,7 @@ Partial Public NotInheritable Class ThisAddIn
             ' ScreenUpdating back on.
             Application.ScreenUpdating = False
             Application.DisplayAlerts = False
+            Dim ConnectionCCat As Object = Nothing, CMDCCat As Object = Nothing
 
             Try
 
@@ -72,7 +73,6 @@ Partial Public NotInheritable Class ThisAddIn
                 GlobalVariable1.STartProgressBar()
 
                 Dim QtbCostCenter As Microsoft.Office.Interop.Excel.QueryTable
-                Dim ConnectionCCat As Object = Nothing, CMDCCat As Object = Nothing
                 Dim RecCount As Integer
 
                 Try
@@ -190,7 +190,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Catch ex As Exception
                     ' Renaming fails when a sheet named "CostCategory" already exists. The
                     ' millisecond suffix gives a name such as "CostCategory_347". A second clash
-                    ' throws, and the outer handler only ends the progress bar.
+                    ' throws, and the outer handler ends the progress bar and reports the failure.
                     Application.ActiveSheet.Name = "CostCategory" & "_" & Now.Millisecond
                 End Try
 
@@ -328,6 +328,8 @@ Partial Public NotInheritable Class ThisAddIn
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If ConnectionCCat IsNot Nothing Then ConnectionCCat.Close()
+                MessageBox.Show("Cost Category details could not be imported from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
             '0701
