@@ -40,6 +40,7 @@ Partial Public NotInheritable Class ThisAddIn
             If (Result = DialogResult.Yes) Then
                 Application.ScreenUpdating = False
                 Application.DisplayAlerts = False
+                Dim cNtObject As Object = Nothing
                 Try
                     Dim fields As String = Nothing
                     Dim TB As String = Nothing
@@ -56,7 +57,6 @@ Partial Public NotInheritable Class ThisAddIn
                     STartProgressBar()
 
                     Dim i As Integer
-                    Dim cNtObject As Object = Nothing
                     Dim rSObject As Object = Nothing
                     Dim Qtable As Excel.QueryTable
 
@@ -373,9 +373,10 @@ Partial Public NotInheritable Class ThisAddIn
 
                 Catch ex As Exception
                     ' This outer handler catches errors from the rename fallback, the query table,
-                    ' or the Refresh. It closes the progress bar and restores the settings so
-                    ' Excel is not left without redraw.
+                    ' or the Refresh. It closes the progress bar and the connection and restores
+                    ' the settings so Excel is not left without redraw.
                     EndProgressBar()
+                    If cNtObject IsNot Nothing Then cNtObject.Close()
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
 
