@@ -336,4 +336,20 @@ Public Class ExportTests
                 Assert.Equal(closing, CDec(ws.Cells(row, col).Value))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub CellMenuLedgerCostBreakupRightAlignsTheCashOutFlowLikeTheOtherAmounts()
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub() before = host.SheetNames())
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() T_CAAT.Globals.ThisAddIn.Cost_Centre_Breakup_Ledger_Cost.Execute())
+        End Using
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single(Function(n) n.StartsWith("LedgerCostBreakup")))
+                Dim col = Function(h As String) Enumerable.Range(1, ws.UsedRange.Columns.Count).Single(Function(c) CStr(ws.Cells(1, c).Value).Replace(" ", "") = h)
+                Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("CashInFlow")).HorizontalAlignment))
+                Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("CashOutFlow")).HorizontalAlignment))
+            End Sub)
+    End Sub
 End Class
