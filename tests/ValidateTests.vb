@@ -74,4 +74,17 @@ Public Class ValidateTests
         Assert.True(updating)
         Assert.True(alerts)
     End Sub
+
+    <Fact>
+    Public Sub CellMenuTrimMastersClosesItsWaitWindow()
+        Dim waiting = Function() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "WaitForm" AndAlso f.Visible).ToList()
+        Dim before As List(Of Form) = Nothing, after As List(Of Form) = Nothing
+        host.Run(Sub() before = waiting())
+        Using answers = host.Answering()
+            host.Run(Sub() T_CAAT.Globals.ThisAddIn.Analyse_Validate_IdentifyMasters2Trim.Execute())
+        End Using
+        host.Run(Sub() after = waiting())
+        ' Only the window this job opened: an earlier job's may still be up.
+        Assert.Empty(after.Except(before))
+    End Sub
 End Class
