@@ -35,8 +35,8 @@ Partial Public Class Ribbon1
                 ' import goes on with the workbook unsaved.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim Wb_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' A workbook that was never saved has a FullName with no backslash.
-                If Wb_Path.Contains("\") = True Then
+                ' A workbook that was never saved has a FullName with no backslash or forward slash.
+                If (Wb_Path.Contains("\") Or Wb_Path.Contains("/")) = True Then
 
                 Else
                     ' The date and time down to the millisecond keep repeat runs apart, e.g.

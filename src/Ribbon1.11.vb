@@ -23,7 +23,7 @@ Partial Public Class Ribbon1
             ' An unsaved workbook has no folder in FullName. It is saved as .xlsx under the user's
             ' temporary folder. For example, Book1 on 5 Jan 2024 at 10:07:02.352 becomes
             ' Book1_20240105_100702_352.xlsx. Any failure here is ignored and the import continues.
-            If ss.Contains("\") = True Then
+            If (ss.Contains("\") Or ss.Contains("/")) = True Then
             Else
                 Dim bk As String
                 bk = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")

@@ -30,11 +30,11 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim WBFileName As String
                     WBFileName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    ' A FullName without a backslash means the workbook has never been saved. It
+                    ' A FullName without a backslash or forward slash means the workbook has never been saved. It
                     ' is then saved as .xlsx in the user's TemporaryFiles folder, named with the
                     ' date and time, e.g. "Book1_20240105_100702_342.xlsx". A failed save is ignored
                     ' and the import still runs.
-                    If Not WBFileName.Contains("\") Then
+                    If Not (WBFileName.Contains("\") Or WBFileName.Contains("/")) Then
                         Dim workbook = Globals.ThisAddIn.Application.ActiveWorkbook
                         Dim filename As String = workbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & filename & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)

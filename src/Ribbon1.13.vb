@@ -41,7 +41,7 @@ Partial Public Class Ribbon1
             ' Only a workbook saved to disk has a path in FullName. A new, unsaved workbook is
             ' saved into the per-user TemporaryFiles folder before the import. Any failure here is
             ' ignored and the command carries on.
-            If fullName.Contains("\") Then
+            If fullName.Contains("\") Or fullName.Contains("/") Then
 
             Else
                 ' For example, "Book1" on 5 Jan 2024 at 10:37:02.512 becomes

@@ -22,9 +22,9 @@ Partial Public Class Ribbon1
                     Dim wbkname As String
                     Dim [structure] As String
                     wbkname = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    ' A FullName without a backslash means the workbook has never been saved. Only
+                    ' A FullName without a backslash or forward slash means the workbook has never been saved. Only
                     ' such a workbook is saved to the per-user temporary folder.
-                    If wbkname.Contains("\") = True Then
+                    If (wbkname.Contains("\") Or wbkname.Contains("/")) = True Then
                     Else
                         ' Date and time down to the millisecond are appended so repeated saves of
                         ' the same workbook name do not collide.

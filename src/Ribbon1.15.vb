@@ -30,10 +30,10 @@ Partial Public Class Ribbon1
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim Str1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-            ' An unsaved workbook has no backslash in FullName. It is saved under the per-user
+            ' An unsaved workbook has no backslash or forward slash in FullName. It is saved under the per-user
             ' TemporaryFiles folder so the activity log below gets a real path. Date and time
             ' down to the millisecond are added to the name so no file name is reused.
-            If Str1.Contains("\") Then
+            If Str1.Contains("\") Or Str1.Contains("/") Then
 
             Else
                 Dim CommonDTNew = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")

@@ -36,7 +36,7 @@ Partial Public Class Ribbon1
             Dim Fullpath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName()
             ' An unsaved workbook's FullName has no folder, e.g. "Book1". Saving it to the
             ' per-user temp folder gives it a real path before the import.
-            If Fullpath.Contains("\") Then
+            If Fullpath.Contains("\") Or Fullpath.Contains("/") Then
             Else
                 ' A name like "Book1_20240105_104207_317" comes from the date and time. A failed save
                 ' is ignored and the import carries on.

@@ -29,9 +29,9 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim filePath As String
                 filePath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' An unsaved workbook's FullName has no folder, so a missing backslash marks it as
+                ' An unsaved workbook's FullName has no folder, so a missing backslash and forward slash marks it as
                 ' never saved.
-                If filePath.Contains("\") Then
+                If filePath.Contains("\") Or filePath.Contains("/") Then
                     'do nothing
                 Else
 

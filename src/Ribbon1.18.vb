@@ -34,9 +34,9 @@ Partial Public Class Ribbon1
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim path As String
             path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-            ' A workbook that has never been saved has no "\" in its FullName. Only then is it
+            ' A workbook that has never been saved has no "\" or "/" in its FullName. Only then is it
             ' saved as .xlsx under the per-user TemporaryFiles folder.
-            If path.Contains("\") Then
+            If path.Contains("\") Or path.Contains("/") Then
             Else
                 Dim strDate As String
                 ' The suffix is the date and time down to the millisecond, e.g. Book1 on 5 Jan

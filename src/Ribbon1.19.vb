@@ -39,7 +39,7 @@ Partial Public Class Ribbon1
                 Dim filepath = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' An unsaved workbook's FullName has no folder, e.g. "Book1", so only those are
                 ' saved first.
-                If filepath.Contains("\") Then
+                If filepath.Contains("\") Or filepath.Contains("/") Then
 
                 Else
 

@@ -23,7 +23,7 @@ Partial Public Class Ribbon1
             ' saved as .xlsx into a per-user temporary folder. For example, Book1 on 5 Jan 2024 at
             ' 10:42:07.317 becomes Book1_20240105_104207_317.xlsx. Any failure here is ignored and the
             ' import continues.
-            If WC.Contains("\") = True Then
+            If (WC.Contains("\") Or WC.Contains("/")) = True Then
 
             Else
                 Dim TT1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")

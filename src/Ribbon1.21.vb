@@ -19,8 +19,8 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim FullName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     ' An unsaved workbook's FullName is only its name, with no folder, so a
-                    ' backslash means it is already on disk and is left alone.
-                    If FullName.Contains("\") = True Then
+                    ' backslash or forward slash means it is already on disk and is left alone.
+                    If (FullName.Contains("\") Or FullName.Contains("/")) = True Then
                     Else
                         ' Date and time down to the millisecond are appended so repeated saves in
                         ' the same temporary folder do not clash.

@@ -29,11 +29,11 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim ActwbkPathss As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' A FullName without a backslash means the workbook has never been saved. It is
+                ' A FullName without a backslash or forward slash means the workbook has never been saved. It is
                 ' then saved as .xlsx under the user's TemporaryFiles folder. The date-and-time
                 ' suffix keeps repeated saves from reusing a name, and any save error
                 ' is ignored.
-                Dim values As Boolean = ActwbkPathss.Contains("\")
+                Dim values As Boolean = ActwbkPathss.Contains("\") Or ActwbkPathss.Contains("/")
                 If values = True Then
 
                 Else

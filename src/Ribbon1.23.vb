@@ -26,11 +26,11 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim FileFullName As String
                 FileFullName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' A workbook that has never been saved has a FullName with no backslash. It is
+                ' A workbook that has never been saved has a FullName with no backslash or forward slash. It is
                 ' saved to the per-user TemporaryFiles folder, with the date and time appended to
                 ' the name, for example "Book1_20240105_104207_317.xlsx". Any failure here is
                 ' ignored and the import continues.
-                If FileFullName.Contains("\") Then
+                If FileFullName.Contains("\") Or FileFullName.Contains("/") Then
                 Else
                     Dim FilNam As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & FilNam & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook)

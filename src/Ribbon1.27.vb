@@ -39,9 +39,9 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' An unsaved workbook's FullName is just its name, such as "Book1", with no
-                ' backslash. So only a workbook that has never been saved is written to disk; a
+                ' backslash or forward slash. So only a workbook that has never been saved is written to disk; a
                 ' saved one is left where it is.
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     ' Date and time down to the millisecond are appended so names do not clash in
                     ' the temporary folder. For example, "Book1" on 5 Jan 2024 at 14:42:05.317
@@ -101,7 +101,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
@@ -147,7 +147,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
@@ -192,7 +192,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
@@ -239,7 +239,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & xlname_1 & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, , , , False, XlSaveAsAccessMode.xlNoChange)
@@ -280,7 +280,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim workbookPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Not workbookPath.Contains("\") Then
+                If Not (workbookPath.Contains("\") Or workbookPath.Contains("/")) Then
                     Dim xlname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
                     Dim xlname_1 As String = xlname & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     ' This builds the same per-user temporary path as in the other handlers.

@@ -53,7 +53,7 @@ start:
                 Dim fullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                 'Checks condition
-                If fullPath.Contains("\") Then
+                If fullPath.Contains("\") Or fullPath.Contains("/") Then
                     ' This leaves only the inner Try, so the form is still shown for an already
                     ' saved workbook.
                     Exit Try
@@ -118,7 +118,7 @@ start:
                 Dim fullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                 'Checks condition
-                If fullPath.Contains("\") Then
+                If fullPath.Contains("\") Or fullPath.Contains("/") Then
                     Exit Try
                 End If
 
@@ -180,7 +180,7 @@ start:
                 Dim fullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                 'Checks condition
-                If fullPath.Contains("\") Then
+                If fullPath.Contains("\") Or fullPath.Contains("/") Then
                     Exit Try
                 End If
 
@@ -235,7 +235,7 @@ start:
                 Dim fullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                 'Checks condition
-                If fullPath.Contains("\") Then
+                If fullPath.Contains("\") Or fullPath.Contains("/") Then
                     Exit Try
                 End If
 
@@ -382,7 +382,7 @@ start:
                 Dim fullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                 'Checks condition
-                If fullPath.Contains("\") Then
+                If fullPath.Contains("\") Or fullPath.Contains("/") Then
                     Exit Try
                 End If
 

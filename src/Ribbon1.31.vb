@@ -38,7 +38,7 @@ Partial Public Class Ribbon1
                 Dim CrushFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' A workbook that has never been saved has a FullName with no folder part. Only
                 ' such workbooks are copied into the per-user temporary folder.
-                If CrushFileName.Contains("\") = False Then
+                If (CrushFileName.Contains("\") Or CrushFileName.Contains("/")) = False Then
                     ' The file name adds the current date and time, down to the millisecond, to the
                     ' workbook name. For example, Book1 on 5 Jan 2024 at 15:42:31.317 becomes
                     ' "Book1_20240105154231317.xlsx".
@@ -87,7 +87,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim CrushFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If CrushFileName.Contains("\") = False Then
+                If (CrushFileName.Contains("\") Or CrushFileName.Contains("/")) = False Then
                     Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles" & "\" & TString & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False, AccessMode:=XlSaveAsAccessMode.xlNoChange)
                 End If
@@ -124,7 +124,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim CrushFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If CrushFileName.Contains("\") = False Then
+                If (CrushFileName.Contains("\") Or CrushFileName.Contains("/")) = False Then
                     Dim TString As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMddHHmmssfff")
                     CType(Globals.ThisAddIn.Application.ActiveWorkbook, Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles" & "\" & TString & ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False, AccessMode:=XlSaveAsAccessMode.xlNoChange)
                 End If

@@ -25,7 +25,7 @@ Partial Public Class Ribbon1
                     ' A saved workbook's FullName holds a folder path. An unsaved one holds only
                     ' its name, so it is saved under the user's TemporaryFiles folder first,
                     ' giving the final Save a target.
-                    If DCheck.Contains("\") Then
+                    If DCheck.Contains("\") Or DCheck.Contains("/") Then
                     Else
                         ' The date and time to the millisecond make the name unique, e.g. Book1
                         ' on 5 Jan 2024 at 15:42:31.317 becomes "Book1_20240105154231317.xlsx".

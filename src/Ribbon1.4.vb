@@ -100,9 +100,9 @@ Partial Public Class Ribbon1
                     Dim path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
                     ' An unsaved workbook's FullName is a bare name such as "Book1" with no
-                    ' backslash. Only such workbooks are saved first, so the dialog always works
+                    ' backslash or forward slash. Only such workbooks are saved first, so the dialog always works
                     ' on a workbook that has a file path.
-                    If path.Contains("\") Then
+                    If path.Contains("\") Or path.Contains("/") Then
                     Else
                         ' Example: "Book1" on 5 Jan 2024 at 14:07:23.342 becomes
                         ' "Book1_20240105_140723_342.xlsx".
@@ -153,7 +153,7 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
-                    If path.Contains("\") Then
+                    If path.Contains("\") Or path.Contains("/") Then
                     Else
                         Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -191,7 +191,7 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
-                    If path.Contains("\") Then
+                    If path.Contains("\") Or path.Contains("/") Then
                     Else
                         Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -236,7 +236,7 @@ Partial Public Class Ribbon1
                 Try
                     Dim path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
-                    If path.Contains("\") Then
+                    If path.Contains("\") Or path.Contains("/") Then
                     Else
                         ' This handler uses a fixed "DayBook_" prefix instead of the workbook's
                         ' own name, so the temporary file is named like "DayBook_20240105_140723_342.xlsx".
@@ -288,7 +288,7 @@ Partial Public Class Ribbon1
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
-                    If path.Contains("\") Then
+                    If path.Contains("\") Or path.Contains("/") Then
                     Else
                         Dim wbName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name + "_" + Now.ToString("yyyyMMdd_HHmmss_fff")
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" + Environment.UserName + "\TemporaryFiles\" + wbName + ".xlsx", FileFormat:=Excel.XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)

@@ -218,11 +218,11 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    ' A workbook that has never been saved has a FullName with no backslash, such
+                    ' A workbook that has never been saved has a FullName with no backslash or forward slash, such
                     ' as "Book1". Only such workbooks are saved as .xlsx in the per-user temporary
                     ' folder. At minute 7 and millisecond 345 this gives "Book1_7_345.xlsx". If
                     ' SaveAs fails, the error is swallowed and the form still opens.
-                    If Wbook_Path.Contains("\") = True Then
+                    If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
@@ -268,7 +268,7 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    If Wbook_Path.Contains("\") = True Then
+                    If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
@@ -316,7 +316,7 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    If Wbook_Path.Contains("\") = True Then
+                    If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
@@ -363,7 +363,7 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    If Wbook_Path.Contains("\") = True Then
+                    If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
@@ -410,7 +410,7 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    If Wbook_Path.Contains("\") = True Then
+                    If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &

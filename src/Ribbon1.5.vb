@@ -26,10 +26,10 @@ Partial Public Class Ribbon1
 
             Try
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' A FullName without a backslash means the workbook has never been saved. Only
+                ' A FullName without a backslash or forward slash means the workbook has never been saved. Only
                 ' such workbooks are saved into the per-user TemporaryFiles folder, so the form
                 ' always works on a workbook with a file path.
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     ' The name uses the current date and time down to the millisecond, so 5 Jan
                     ' 2024 at 10:07:02.045 gives "LedgerVoucher_20240105_100702_045.xlsx".
@@ -81,7 +81,7 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
 
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     ' The name is based on the workbook's own name, so "Book1" on 5 Jan 2024 at
                     ' 10:07:02.045 becomes "Book1_20240105_100702_045.xlsx".
@@ -100,7 +100,7 @@ Partial Public Class Ribbon1
 
             ' FullName is read again after the save attempt. A workbook that is still unsaved here
             ' is refused, and the user is asked to save it.
-            If ActWkbfull.Contains("\") Then
+            If ActWkbfull.Contains("\") Or ActWkbfull.Contains("/") Then
             Else
                 MessageBox.Show("Please save the workbook, before performing this function", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -136,7 +136,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
@@ -169,7 +169,7 @@ Partial Public Class Ribbon1
             If CrushTally = "Yes" Then Exit Try
             Try
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     Dim Wk_Versionname As String = "ConsolidateLedger_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
@@ -209,7 +209,7 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
@@ -245,7 +245,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim Workversion As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If Workversion.Contains("\") Then
+                If Workversion.Contains("\") Or Workversion.Contains("/") Then
                 Else
                     Dim Wk_Versionname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & Wk_Versionname & ".xlsx", FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)

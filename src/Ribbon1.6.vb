@@ -57,7 +57,7 @@ Partial Public Class Ribbon1
                 ' blank name is skipped here too.
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     ' The name gets the current date and time, down to the millisecond, appended.
@@ -134,7 +134,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -191,7 +191,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -245,7 +245,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -299,7 +299,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -344,7 +344,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -385,7 +385,7 @@ Partial Public Class Ribbon1
                 Dim get_FullPath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If get_FullPath = Nothing Then
                     Exit Try
-                ElseIf get_FullPath.Contains("\") Then
+                ElseIf get_FullPath.Contains("\") Or get_FullPath.Contains("/") Then
                     Exit Try
                 Else
                     Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")

@@ -21,7 +21,7 @@ Partial Public Class Ribbon1
                 ' A workbook that has never been saved has a FullName with no folder part, such as
                 ' "Book1". Only such a workbook is saved here, so the dialog always works on a
                 ' workbook that has a file path.
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     ' The suffix uses the date and the time down to the millisecond. For example,
@@ -68,7 +68,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -107,7 +107,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -142,7 +142,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -176,7 +176,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -220,7 +220,7 @@ Partial Public Class Ribbon1
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                If WorkbookName.Contains("\") = True Then
+                If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
                 Else
                     Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -260,7 +260,7 @@ Partial Public Class Ribbon1
         Try
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Dim WorkbookName = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-            If WorkbookName.Contains("\") = True Then
+            If (WorkbookName.Contains("\") Or WorkbookName.Contains("/")) = True Then
 
             Else
                 Dim WorkbookName1 As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")

@@ -31,9 +31,9 @@ Partial Public Class Ribbon1
                     ' after the dialog closes.
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    ' A FullName without a backslash means the workbook was never saved to disk,
+                    ' A FullName without a backslash or forward slash means the workbook was never saved to disk,
                     ' so it is saved first before the dialog opens.
-                    If Not fname.Contains("\") Then
+                    If Not (fname.Contains("\") Or fname.Contains("/")) Then
                         ' Example: "Book1" on 5 Jan 2024 at 10:07:02.482 becomes
                         ' Book1_20240105_100702_482.xlsx in the user's TemporaryFiles folder.
                         Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
@@ -81,7 +81,7 @@ Partial Public Class Ribbon1
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
                     Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                    If Not fname.Contains("\") Then
+                    If Not (fname.Contains("\") Or fname.Contains("/")) Then
                         Dim tmpname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                         CType(Globals.ThisAddIn.Application.ActiveWorkbook, Excel.Workbook).SaveAs("C:\ProgramData\Fabrikam\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tmpname & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook, , , , False)
                     End If

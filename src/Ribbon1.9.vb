@@ -22,10 +22,10 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim path As String
                 path = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                ' An unsaved workbook's FullName has no backslash. Such a workbook is saved as
+                ' An unsaved workbook's FullName has no backslash or forward slash. Such a workbook is saved as
                 ' .xlsx into the user's TemporaryFiles folder, so the activity log later records a
                 ' real file path.
-                If path.Contains("\") Then
+                If path.Contains("\") Or path.Contains("/") Then
 
                 Else
                     Dim tst5 As String
