@@ -47,10 +47,10 @@ Partial Public NotInheritable Class ThisAddIn
                         ' prompting the user.
                         Globals.ThisAddIn.Application.DisplayAlerts = False
                         Dim FilePath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
-                        ' A saved workbook's FullName includes its folder, so a backslash means it
+                        ' A saved workbook's FullName includes its folder, so a backslash or forward slash means it
                         ' is already on disk; an unsaved one reports only its name, such as
                         ' "Book1".
-                        If FilePath.Contains("\") Then
+                        If FilePath.Contains("\") Or FilePath.Contains("/") Then
                         Else
                             ' The name is built from the workbook name, the current minute and the
                             ' current millisecond, e.g. "Book1" at minute 7 and millisecond 342

@@ -215,10 +215,10 @@ Partial Public NotInheritable Class ThisAddIn
                     Dim OpenBkname As String = Nothing
                     OpenBkname = Application.ActiveWorkbook.FullName
 
-                    ' A saved workbook's FullName includes a directory, so it contains "\". An
+                    ' A saved workbook's FullName includes a directory, so it contains "\" or "/". An
                     ' unsaved workbook has only its window name, such as "Book1". Only that case
                     ' is saved to the temporary folder first.
-                    If OpenBkname.Contains("\") = True Then
+                    If (OpenBkname.Contains("\") Or OpenBkname.Contains("/")) = True Then
                     Else
                         Dim ActivityName As String
                         ' The suffix is the current date and time down to the millisecond, so
@@ -319,7 +319,7 @@ Partial Public NotInheritable Class ThisAddIn
                 Try
                     Dim OpenBkname As String = Nothing
                     OpenBkname = Application.ActiveWorkbook.FullName
-                    If OpenBkname.Contains("\") = True Then
+                    If (OpenBkname.Contains("\") Or OpenBkname.Contains("/")) = True Then
                     Else
                         Dim ActivityName As String
                         ActivityName = "ConsolidateLedger" & Now.ToString("yyyyMMddHHmmssfff")
