@@ -206,7 +206,7 @@ Partial Public Class Frm_AccSquared
             Try
                 ' A workbook that has been saved has a path in FullName, so a new workbook is
                 ' opened for the report. An unsaved workbook is reused.
-                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                     Globals.ThisAddIn.Application.Workbooks.Add()
                 Else
 

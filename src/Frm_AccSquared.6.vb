@@ -182,7 +182,7 @@ Partial Public Class Frm_AccSquared
                 Try
                     ' A workbook saved to disk has a path in its full name. In that case output
                     ' goes to a new workbook, and an unsaved one is reused.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
                     End If
