@@ -187,10 +187,10 @@ Partial Public Class Frm_OnlyBalNoTrans
             End If
 
             Try
-                ' A FullName with a backslash means the active workbook is saved on disk, and the
+                ' A FullName with a backslash or forward slash means the active workbook is saved on disk, and the
                 ' result then goes to a new workbook. An unsaved workbook receives the sheet
                 ' itself.
-                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                     Globals.ThisAddIn.Application.Workbooks.Add()
                 Else
 

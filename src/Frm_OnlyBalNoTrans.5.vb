@@ -178,7 +178,7 @@ Partial Public Class Frm_OnlyBalNoTrans
             Try
                 ' A saved workbook has a path in FullName, so output goes to a new workbook
                 ' instead. An unsaved workbook is reused.
-                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                     Globals.ThisAddIn.Application.Workbooks.Add()
                 Else
                 End If
