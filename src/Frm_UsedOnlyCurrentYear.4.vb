@@ -215,7 +215,7 @@ Partial Public Class Frm_UsedOnlyCurrentYear
                 Try
                     ' A path separator means the active workbook is saved on disk. A new workbook
                     ' is opened so that saved file is not changed. An unsaved workbook is reused.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") = True Then
+                    If (Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/")) = True Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
                     End If

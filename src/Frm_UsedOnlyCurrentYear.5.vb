@@ -216,9 +216,9 @@ Partial Public Class Frm_UsedOnlyCurrentYear
 
                 Try
                     ' A workbook saved with a path gets a new workbook for the report. An
-                    ' unsaved one, whose FullName has no backslash, receives the sheet
+                    ' unsaved one, whose FullName has no backslash or forward slash, receives the sheet
                     ' directly.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
                     End If
