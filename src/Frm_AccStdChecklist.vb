@@ -153,9 +153,9 @@ Public Class Frm_AccStdChecklist
                 Me.Close()
             Else
                 Try
-                    ' Only a saved workbook has a backslash in FullName. An unsaved one is written
+                    ' Only a saved workbook has a backslash or forward slash in FullName. An unsaved one is written
                     ' into directly.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
