@@ -142,7 +142,7 @@ Public Class Frm_AnnexureAudit
                 Try
                     ' Only a saved workbook has a path separator in FullName, so a fresh workbook
                     ' opens only then. An unsaved book is written into directly.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") = True Then
+                    If (Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/")) = True Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
