@@ -165,9 +165,9 @@ Public Class Frm_AuditorReport
             Else
 
                 Try
-                    ' A saved workbook has a path containing a backslash, so it gets a new
+                    ' A saved workbook has a path containing a backslash or forward slash, so it gets a new
                     ' workbook. An unsaved one is written into directly.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") = True Then
+                    If (Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/")) = True Then
                         'if workbook already saved then only new file will open.  Workbooks.Add.name will get new file name and set as fname.. overwritten fname value of old file
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
