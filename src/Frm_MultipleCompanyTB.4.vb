@@ -335,7 +335,7 @@ Partial Public Class Frm_MultipleCompanyTB
                     ' path) causes a new workbook to be added. An unsaved workbook is written into
                     ' directly.
                     If Rb_ActiveWorkbook.Checked = True Then
-                        If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") = True Then
+                        If (Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/")) = True Then
                             Globals.ThisAddIn.Application.Workbooks.Add()
                         Else
                         End If
