@@ -986,7 +986,7 @@ Public Class Frm_NotUsed
                     ' while a saved one has a full path. The result therefore goes into a new
                     ' workbook whenever the active one has been saved, and into the active one
                     ' only when it has never been saved.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
@@ -1277,7 +1277,7 @@ Public Class Frm_NotUsed
                 Try
                     ' Same rule as in Rerun_NotUsed: a saved active workbook gets a new workbook
                     ' for the result.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
