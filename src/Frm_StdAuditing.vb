@@ -161,9 +161,9 @@ Public Class Frm_StdAuditing
         End If
 
         Try
-            ' Only a workbook saved to disk has a backslash in FullName, so a saved workbook is
+            ' Only a workbook saved to disk has a backslash or forward slash in FullName, so a saved workbook is
             ' never changed and an unsaved one is reused.
-            If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+            If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                 Globals.ThisAddIn.Application.Workbooks.Add()
             Else
 
