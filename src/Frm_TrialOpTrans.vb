@@ -317,7 +317,7 @@ Public Class Frm_TrialOpTrans
                     ' A workbook whose FullName has a path has been saved to disk. In that case
                     ' the output goes into a fresh workbook, while an unsaved workbook is written
                     ' into directly.
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
@@ -604,7 +604,7 @@ Public Class Frm_TrialOpTrans
                     Dim xlWorkSheet As Object
                     Dim misValue As Object
 
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Then
+                    If Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("\") Or Globals.ThisAddIn.Application.ActiveWorkbook.FullName.Contains("/") Then
                         Globals.ThisAddIn.Application.Workbooks.Add()
                     Else
 
