@@ -847,9 +847,9 @@ Public Class Frm_UserType
                 Dim workbookName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim activeWorkBook As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
 
-                ' A FullName with a backslash means the workbook has a file path. A new,
+                ' A FullName with a backslash or forward slash means the workbook has a file path. A new,
                 ' never-saved workbook has no path and is closed without Save being called.
-                If workbookName.Contains("\") Then
+                If workbookName.Contains("\") Or workbookName.Contains("/") Then
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 End If
 
@@ -882,7 +882,7 @@ Public Class Frm_UserType
 
                 Dim workbookName As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 Dim workbooksname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name
-                If Not workbookName.Contains("\") Then
+                If Not (workbookName.Contains("\") Or workbookName.Contains("/")) Then
                 Else
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 End If
