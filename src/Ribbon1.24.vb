@@ -45,11 +45,11 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim F_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' A workbook that was never saved has no folder in FullName. It is saved under the
-                ' per-user TemporaryFiles folder, with minute and millisecond added to the name to
+                ' per-user TemporaryFiles folder, with the date and time to the millisecond added to the name to
                 ' avoid clashes. Any save failure is ignored and the import goes on.
                 If F_Path.Contains("\") Or F_Path.Contains("/") Then
                 Else
-                    Dim strDocname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim strDocname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\" & strDocname & ".xlsx", FileFormat:=XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception

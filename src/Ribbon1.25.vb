@@ -40,9 +40,9 @@ Partial Public Class Ribbon1
 
                 Else
 
-                    ' Minute and millisecond are appended to reduce name clashes in the temp
+                    ' The date and time to the millisecond are appended to avoid name clashes in the temp
                     ' folder.
-                    Dim T_FNac As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim T_FNac As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\WINCER\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & T_FNac & ".xlsx", XlFileFormat.xlOpenXMLWorkbook)
 
                 End If

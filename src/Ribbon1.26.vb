@@ -16,11 +16,11 @@ Partial Public Class Ribbon1
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Dim checkFilePath As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 ' An unsaved workbook has no folder in its FullName. It is saved under a per-user
-                ' temporary folder with the minute and millisecond added, e.g.
-                ' "Book1_42_317.xlsx". A failure here is ignored and the import goes on.
+                ' temporary folder with the date and time added, e.g.
+                ' "Book1_20240105_104205_317.xlsx". A failure here is ignored and the import goes on.
                 If checkFilePath.Contains("\") Or checkFilePath.Contains("/") Then
                 Else
-                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                    Dim newFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & newFileName & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook)
                 End If
             Catch ex As Exception

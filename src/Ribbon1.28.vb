@@ -36,10 +36,10 @@ Partial Public Class Ribbon1
                 ' save below. A saved workbook jumps to skip and keeps its own file.
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                ' The name is built from the workbook name, the current minute and the
-                ' millisecond. For example, "Book1" at 10:42:05.317 gives "Book1_42_317", saved as
-                ' "Book1_42_317.xlsx".
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                ' The name is built from the workbook name, the current date and
+                ' time to the millisecond. For example, "Book1" on 5 Jan 2024 at 10:42:05.317 gives
+                ' "Book1_20240105_104205_317", saved as "Book1_20240105_104205_317.xlsx".
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 ' This saves as .xlsx in the TemporaryFiles folder for the current Windows user.
                 ' Alerts are off, so Excel shows no prompt during the save. Any failure here is
                 ' swallowed by the inner Catch, and the register window still opens.
@@ -109,7 +109,7 @@ skip:
                 Dim count As Integer
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
                          Excel.XlFileFormat.xlOpenXMLWorkbook)
 skip:
@@ -168,7 +168,7 @@ skip:
                 Dim count As Integer
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
                          Excel.XlFileFormat.xlOpenXMLWorkbook)
 skip:
@@ -227,7 +227,7 @@ skip:
                 Dim count As Integer
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
                          Excel.XlFileFormat.xlOpenXMLWorkbook)
 skip:
@@ -284,7 +284,7 @@ skip:
                 Dim count As Integer
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
                          Excel.XlFileFormat.xlOpenXMLWorkbook)
 skip:
@@ -342,7 +342,7 @@ skip:
                 Dim count As Integer
                 count = InStr(FullFileName, "\") + InStr(FullFileName, "/")
                 If count <> 0 Then GoTo skip
-                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                Dim TempName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                 Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs(("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName.ToString & "\TemporaryFiles\" & TempName & ".xlsx"),
                          Excel.XlFileFormat.xlOpenXMLWorkbook)
 skip:

@@ -49,9 +49,9 @@ Partial Public Class Ribbon1
                 ' saved below.
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    ' The minute and millisecond are appended. For example, "Book1" saved at
-                    ' minute 7, millisecond 42 becomes "Book1_7_42.xlsx".
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    ' The date and time are appended. For example, "Book1" saved on 5 Jan 2024 at
+                    ' 10:07:05.042 becomes "Book1_20240105_100705_042.xlsx".
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     ' The file goes to a per-user TemporaryFiles folder. If SaveAs throws, the
                     ' inner Catch swallows it and the form still opens on the unsaved workbook.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
@@ -112,7 +112,7 @@ Partial Public Class Ribbon1
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception
@@ -159,7 +159,7 @@ Partial Public Class Ribbon1
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception
@@ -197,7 +197,7 @@ Partial Public Class Ribbon1
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception
@@ -235,7 +235,7 @@ Partial Public Class Ribbon1
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception
@@ -281,7 +281,7 @@ Partial Public Class Ribbon1
                 Dim validate_path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                 If validate_path.Contains("\") Or validate_path.Contains("/") Then 'Checking if the file is saved already (or)does it have any path of its own
                 Else
-                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond 'If it is not then saving it with date & time to show it is unsaved.
+                    Dim fname As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") 'If it is not then saving it with date & time to show it is unsaved.
                     Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & fname + ".xlsx", XlFileFormat.xlOpenXMLWorkbook, CreateBackup:=False)
                 End If
             Catch ex As Exception

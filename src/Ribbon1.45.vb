@@ -220,13 +220,13 @@ Partial Public Class Ribbon1
                     Dim Wbook_Path As String = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     ' A workbook that has never been saved has a FullName with no backslash or forward slash, such
                     ' as "Book1". Only such workbooks are saved as .xlsx in the per-user temporary
-                    ' folder. At minute 7 and millisecond 345 this gives "Book1_7_345.xlsx". If
+                    ' folder. On 5 Jan 2024 at 10:07:05.345 this gives "Book1_20240105_100705_345.xlsx". If
                     ' SaveAs fails, the error is swallowed and the form still opens.
                     If (Wbook_Path.Contains("\") Or Wbook_Path.Contains("/")) = True Then
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
-                            Now.Minute & "_" & Now.Millisecond
+                            Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" &
                                                                 Environment.UserName &
@@ -272,7 +272,7 @@ Partial Public Class Ribbon1
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
-                            Now.Minute & "_" & Now.Millisecond
+                            Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" &
                                                                 Environment.UserName &
@@ -320,7 +320,7 @@ Partial Public Class Ribbon1
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
-                            Now.Minute & "_" & Now.Millisecond
+                            Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" &
                                                                 Environment.UserName &
@@ -367,7 +367,7 @@ Partial Public Class Ribbon1
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
-                            Now.Minute & "_" & Now.Millisecond
+                            Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" &
                                                                 Environment.UserName &
@@ -414,7 +414,7 @@ Partial Public Class Ribbon1
                     Else
                         Dim WkBook_Name As String
                         WkBook_Name = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" &
-                            Now.Minute & "_" & Now.Millisecond
+                            Now.ToString("yyyyMMdd_HHmmss_fff")
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" &
                                                                 Environment.UserName &

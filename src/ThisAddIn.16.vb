@@ -52,10 +52,10 @@ Partial Public NotInheritable Class ThisAddIn
                         ' "Book1".
                         If FilePath.Contains("\") Or FilePath.Contains("/") Then
                         Else
-                            ' The name is built from the workbook name, the current minute and the
-                            ' current millisecond, e.g. "Book1" at minute 7 and millisecond 342
-                            ' gives "Book1_7_342".
-                            Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.Minute & "_" & Now.Millisecond
+                            ' The name is built from the workbook name, the current date and
+                            ' time to the millisecond, e.g. "Book1" on 5 Jan 2024 at 10:07:05.342
+                            ' gives "Book1_20240105_100705_342".
+                            Dim tempFileName As String = Globals.ThisAddIn.Application.ActiveWorkbook.Name & "_" & Now.ToString("yyyyMMdd_HHmmss_fff")
                             CType(Globals.ThisAddIn.Application.ActiveWorkbook, Excel.Workbook).SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & tempFileName & ".xlsx", Excel.XlFileFormat.xlOpenXMLWorkbook)
                         End If
                     Catch ex As Exception

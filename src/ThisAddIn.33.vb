@@ -56,9 +56,9 @@ Partial Public NotInheritable Class ThisAddIn
                     If nFullWbName.Contains("\") = True Then
                     Else
                         nWbName = Application.ActiveWorkbook.Name
-                        ' Minute and millisecond are added to cut name clashes, e.g. Book1 saved
-                        ' at minute 42, millisecond 317 becomes "Book1_42_317.xlsx".
-                        Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & nWbName & "_" & Now.Minute & "_" & Now.Millisecond & ".xlsx", Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
+                        ' The date and time are added to cut name clashes, e.g. Book1 saved on 5 Jan 2024
+                        ' at 10:42:05.317 becomes "Book1_20240105_104205_317.xlsx".
+                        Application.ActiveWorkbook.SaveAs("C:\ProgramData\PRISAREX\T_CAAT\" & Environment.UserName & "\TemporaryFiles\" & nWbName & "_" & Now.ToString("yyyyMMdd_HHmmss_fff") & ".xlsx", Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
 
                     End If
                 Catch ex As Exception
