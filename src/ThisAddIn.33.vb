@@ -53,7 +53,7 @@ Partial Public NotInheritable Class ThisAddIn
                     ' A workbook that was never saved has no folder in FullName, so it is first
                     ' saved under the user's TemporaryFiles folder; the later Save then has a file
                     ' to write to.
-                    If nFullWbName.Contains("\") = True Then
+                    If (nFullWbName.Contains("\") Or nFullWbName.Contains("/")) = True Then
                     Else
                         nWbName = Application.ActiveWorkbook.Name
                         ' The date and time are added to cut name clashes, e.g. Book1 saved on 5 Jan 2024
