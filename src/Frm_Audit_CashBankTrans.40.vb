@@ -40,6 +40,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If cn IsNot Nothing Then cn.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -67,7 +68,13 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             ' Refresh pulls the rows through the recordset, so it must run before the connection
             ' is closed.
-            QryTable.Refresh()
+            Try
+                QryTable.Refresh()
+            Catch
+                If rs.State <> 0 Then rs.Close()
+                cn.Close()
+                Throw
+            End Try
             cn.Close()
             cn = Nothing
             Try
@@ -150,6 +157,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
