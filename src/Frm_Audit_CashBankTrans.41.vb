@@ -21,9 +21,9 @@ Partial Public Class Frm_Audit_CashBankTrans
     ''' </summary>
     Private Sub CashRcptAcInPymt4Ledgers()
         ' This will pull ledgers list whose primary group is "Cash-In-hand" or "CashInHand".
+        Dim connection As Object = Nothing
+        Dim recordset As Object = Nothing
         Try
-            Dim connection As Object = Nothing
-            Dim recordset As Object = Nothing
             Dim sqlquery As String
             Dim My_qt As Excel.QueryTable
 
@@ -75,6 +75,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If connection IsNot Nothing Then connection.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -110,6 +111,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' The connection is closed only after Refresh, because the query table reads its rows
             ' through this recordset.
             My_qt.Refresh()
+            recordset.Close()
             connection.Close()
             connection = Nothing
 
@@ -215,6 +217,9 @@ Partial Public Class Frm_Audit_CashBankTrans
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If recordset IsNot Nothing AndAlso recordset.State <> 0 Then recordset.Close()
+            If connection IsNot Nothing AndAlso connection.State <> 0 Then connection.Close()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
