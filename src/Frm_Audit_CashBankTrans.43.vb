@@ -666,7 +666,11 @@ Partial Public Class Frm_Audit_CashBankTrans
             xmlTxt_Review = RTxt_XML.Text
             xmlTxt_Review = xmltxt
 
-            Clipboard.SetText(xmlTxt_Review)
+            Try
+                Clipboard.SetText(xmlTxt_Review)
+            Catch ex As Exception
+
+            End Try
 
             ' Worksheets.Add with After set to the active sheet makes the new sheet active. The
             ' Delete below removes that same sheet, so the pair leaves the workbook's sheet count
@@ -1045,6 +1049,14 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.Selection.Font.Bold = True
 
             Globals.ThisAddIn.Application.ActiveSheet.Columns.AutoFit()
+
+            Try
+                If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") = True Then
+                    System.IO.File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                End If
+            Catch ex As Exception
+
+            End Try
 
             Exit Sub
         End If
