@@ -250,7 +250,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Dim Response As String = Nothing
             Response = RTxt_XML.Text
             Response = ReceivedXMLFrmTally
-            Clipboard.SetText(Response)
+            Try : Clipboard.SetText(Response) : Catch ex As Exception : End Try
             ' The new sheet goes after the active one and becomes active. The ActiveSheet.Delete
             ' further down therefore removes this same sheet, and alerts are off so Excel does not
             ' ask to confirm.
@@ -381,15 +381,16 @@ Partial Public Class Frm_Audit_CashBankTrans
                                     L4 = xNode5.InnerText 'Finding
                                     ' This drops the first six characters, then the last one after
                                     ' trimming. A value of six characters or fewer throws, and the
-                                    ' catch adds nothing to this list for that voucher.
+                                    ' catch adds "-" to this list for that voucher.
                                     L4 = L4.Remove(0, 6) ' ( If any Alphabets are there and that needs not to be displayed in Excel, rather than numbers)
-                                    L4 = L4.Trim().Remove(L4.Length - 1)
+                                    L4 = L4.Trim().Remove(L4.Trim().Length - 1)
                                 Else
                                     L4 = "-"
                                 End If
                                 AL_DSPEXPLVCHNUMBER.Add(L4)
 
                             Catch ex As Exception
+                                AL_DSPEXPLVCHNUMBER.Add("-")
                             End Try
                         Next
 
