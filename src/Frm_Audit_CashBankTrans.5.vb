@@ -17,6 +17,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         ' stays off while the sheet is built and removed.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim startYearSheet As Object = Nothing
         Try
 
             Dim ExpC As String = Nothing
@@ -71,6 +72,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
 
             Catch ex As Exception
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                adoCon.Close()
+                adoCon = Nothing
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -83,14 +88,14 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             ' The added sheet becomes the active sheet. Every later ActiveSheet and Selection call
             ' relies on it staying active.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            startYearSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' The final name is kept so the delete at the end removes this sheet and no other.
             Dim startYearSheetName As String = "StartYear"
             Try
                 ' Renaming fails when a sheet called StartYear already exists, so the fallback
                 ' appends the current millisecond (0 to 999). A clash on that name as well is not
-                ' caught here. It leaves through the outer handler with the new sheet still in the
-                ' workbook.
+                ' caught here. It leaves through the outer handler, which removes the new sheet
+                ' from the workbook.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "StartYear"
             Catch ex As Exception
                 startYearSheetName = "StartYear" & "_" & Now().Millisecond
@@ -291,14 +296,30 @@ Partial Public Class Frm_Audit_CashBankTrans
                 End Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    startYearSheet.Delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            If startYearSheet IsNot Nothing Then
+                Try
+                    startYearSheet.Delete()
+                Catch ex2 As Exception
+                End Try
+            End If
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
