@@ -313,7 +313,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Catch ex As Exception
                 ' Renaming fails for a duplicate or invalid name. The current second (0 to 59) is
                 ' then appended, for example "Cash_42".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = ws7 & "_" & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Microsoft.VisualBasic.Left(ws7, 25) & "_" & Now.Second
             End Try
 
             GFolder = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -490,6 +490,7 @@ Partial Public Class Frm_Audit_CashBankTrans
         Catch ex As Exception
 
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
 
