@@ -67,6 +67,7 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                conn.Close()
                 Exit Sub
             End Try
             Try
@@ -96,12 +97,16 @@ Partial Public Class Frm_Audit_Compliances
 
 
             'Q1 Query Table
-            xlQueryTable1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            ' The rows are copied into the sheet here, so the connection can only be closed after
-            ' this call.
-            xlQueryTable1.Refresh()
-            conn.Close()
+            Try
+                xlQueryTable1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                ' The rows are copied into the sheet here, so the connection can only be closed after
+                ' this call.
+                xlQueryTable1.Refresh()
+            Finally
+                rs.Close()
+                conn.Close()
+            End Try
             conn = Nothing
 
             Try
@@ -205,11 +210,13 @@ Partial Public Class Frm_Audit_Compliances
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
