@@ -69,6 +69,12 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    If gCompObj IsNot Nothing Then
+                        Try
+                            gCompObj.Close()
+                        Catch
+                        End Try
+                    End If
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -130,15 +136,18 @@ Partial Public Class Frm_Audit_Compliances
                 Catch ex As Exception
                 End Try
 
-                With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables
-                    [Object] = .Add(Connection:=gCDs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-                End With
+                Try
+                    With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables
+                        [Object] = .Add(Connection:=gCDs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    End With
 
-                cDs = New DataSet
-                ' Refresh writes the recordset onto the new sheet from A1. The connection is
-                ' closed only after this, because the QueryTable reads through it.
-                [Object].Refresh()
-                gCompObj.Close()
+                    cDs = New DataSet
+                    ' Refresh writes the recordset onto the new sheet from A1. The connection is
+                    ' closed only after this, because the QueryTable reads through it.
+                    [Object].Refresh()
+                Finally
+                    gCompObj.Close()
+                End Try
                 gCompObj = Nothing
                 '*****************************
 
