@@ -5,9 +5,9 @@ Partial Public Class Frm_Audit_Compliances
 
 #Region "*************** Risk Register ***************"
     Private Sub TDSLiabilityDuringTheYear()
+        Dim caatcon As Object = Nothing
         Try
             Dim QT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim caatcon As Object = Nothing
             Dim cmd As Object = Nothing
             Dim TBJFailed As Integer
             ' If the connection fails, screen updating is restored and the method exits before any
@@ -49,6 +49,7 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                caatcon.Close()
                 Exit Sub
             End Try
             Try
@@ -163,6 +164,8 @@ Partial Public Class Frm_Audit_Compliances
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If caatcon IsNot Nothing AndAlso caatcon.State <> 0 Then caatcon.Close()
         End Try
     End Sub
 #End Region
