@@ -105,6 +105,7 @@ Partial Public Class Frm_Audit_Compliances
             ' an empty reply ends here too.
             If Response = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("No data received from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try
@@ -246,7 +247,7 @@ Partial Public Class Frm_Audit_Compliances
                 Next
             Catch ex As Exception
                 EndProgressBar()
-
+                MessageBox.Show("Error in reading Tally data: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             ' RowCount compared with Nothing is a test for zero rows.
             If (DGV_PrepaidExpBillWise.RowCount = Nothing) Then
