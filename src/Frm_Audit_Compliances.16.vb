@@ -74,8 +74,8 @@ Partial Public Class Frm_Audit_Compliances
                 Catch ex As Exception
                     ' If the text does not parse as given, it goes to GetNewXMLFile and the
                     ' document is reloaded from test_Db.XML under pfFolderPath. A failure there is
-                    ' caught by the outer handler, and the sheet is still built from whatever rows
-                    ' exist.
+                    ' caught by the outer handler, which reports it, and the sheet is still built
+                    ' from whatever rows exist.
                     GetNewXMLFile(ResponseXML)
                     xdoc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
@@ -199,6 +199,7 @@ NextStatement1:
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Negative Stock: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             GFName = "LL_NegativeStock"
             ' With no rows, the sheet gets a single bold notice and the method returns here,
