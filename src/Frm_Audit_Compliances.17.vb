@@ -7,17 +7,17 @@ Partial Public Class Frm_Audit_Compliances
 
     ''' <summary>
     ''' Builds a review sheet of ledgers whose primary group is cash-in-hand. Errors after the
-    ''' connection checks are swallowed, so a partial sheet can remain. The empty-result check at
-    ''' the end still runs.
+    ''' connection checks end the run with a message, so a partial sheet can remain. Formatting
+    ''' errors are swallowed and the empty-result check at the end still runs.
     ''' </summary>
     Private Sub NegativeBalanceInCashAcs()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
         Try
+            Dim oResultSet As Object = Nothing
             Try
                 Call processThread.Show("Extracting Negative Balance In Cash A/CS...Please Wait")
-                Dim oResultSet As Object = Nothing
                 Dim oRecordSet As Object = Nothing
                 Dim iConfig As Integer
                 Dim oQuery As QueryTable
@@ -67,6 +67,7 @@ Partial Public Class Frm_Audit_Compliances
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    If oResultSet IsNot Nothing Then oResultSet.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -194,7 +195,13 @@ Partial Public Class Frm_Audit_Compliances
 
                 Call EndProgressBar()
             Catch ex As Exception
+                Try
+                    If oResultSet IsNot Nothing Then oResultSet.Close()
+                Catch
+                End Try
                 Call EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
         End Try
