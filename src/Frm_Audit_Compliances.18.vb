@@ -8,12 +8,12 @@ Partial Public Class Frm_Audit_Compliances
 
     ''' <summary>
     ''' Lists ledgers flagged as related parties on a new sheet. Connection and query failures show
-    ''' a message and return before any sheet is added. Any later error is swallowed.
+    ''' a message and return before any sheet is added. Any later error shows a message.
     ''' </summary>
     Private Sub RelationTypeWithTransactions()
+        Dim objADO As Object = Nothing
         Try
             GlobalVariable1.STartProgressBar()
-            Dim objADO As Object = Nothing
             Dim objRS As Object = Nothing
             Dim objResults As Excel.QueryTable
             Dim i As Integer
@@ -212,7 +212,16 @@ Partial Public Class Frm_Audit_Compliances
 
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
+            If objADO IsNot Nothing Then
+                Try
+                    objADO.Close()
+                Catch
+                End Try
+                objADO = Nothing
+            End If
+            GlobalVariable1.EndProgressBar()
 
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
