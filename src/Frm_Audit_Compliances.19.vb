@@ -5,8 +5,8 @@ Partial Public Class Frm_Audit_Compliances
     Inherits System.Windows.Forms.Form
 
     Private Sub TransactionsInSuspenseAccount()
+        Dim oCon As Object = Nothing
         Try
-            Dim oCon As Object = Nothing
             Dim oRS As Object = Nothing
             Dim sCompany As Integer
             Try
@@ -54,6 +54,7 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If oCon IsNot Nothing Then oCon.Close()
                 Exit Sub
             End Try
 
@@ -192,6 +193,12 @@ Partial Public Class Frm_Audit_Compliances
 
         Catch ex As Exception
             EndProgressBar()
+            Try
+                If oCon IsNot Nothing Then oCon.Close()
+            Catch
+            End Try
+            oCon = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
