@@ -16,7 +16,7 @@ Partial Public Class Frm_Audit_Compliances
                 ' CountA = 1 means the column holds exactly one non-blank cell, normally just its
                 ' header. Only such columns are candidates for deletion.
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(i)) = 1 Then
-                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is DBNull.Value = False Then
+                    If Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value IsNot Nothing AndAlso Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value Is DBNull.Value = False Then
                         Dim VN As String = Nothing
                         VN = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value
                         ' "Category" and "CostCentre" match anywhere in the header. The Debit and
@@ -49,7 +49,7 @@ Partial Public Class Frm_Audit_Compliances
         LCol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
         ' Columns are walked right to left so that each deletion leaves the remaining indices
         ' valid.
-        For jj = LCol - 1 To 1 Step -1
+        For jj = LCol To 1 Step -1
             ' An empty cell reads as Nothing, and Visual Basic treats Nothing = "" as True, so
             ' blank headers match here.
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, jj).Value = "" Then
@@ -78,18 +78,21 @@ Partial Public Class Frm_Audit_Compliances
             Dim DT As New DataTable()
             ' HDR=YES makes the first row the column names, so [Name] below is the column whose
             ' row-1 header is "Name".
-            Dim CmHoDBC As New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
-            CmHoDBC.Open()
-            Dim orid As String = Nothing
-            ' The sheet is queried as [SheetName$], the whole sheet. Group By returns each
-            ' distinct ledger name once, however many rows it has.
-            orid = "Select [Name] From [" & SheetName & "$] Group By [Name]"
-            Ocmd = New OleDb.OleDbCommand(orid, CmHoDBC)
-            OApt = New OleDb.OleDbDataAdapter(Ocmd)
-            OApt.Fill(DtSt)
-            DT = DtSt.Tables(0)
-            Ocmd.Cancel()
-            CmHoDBC.Close()
+            Using CmHoDBC As New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                CmHoDBC.Open()
+                Dim orid As String = Nothing
+                ' The sheet is queried as [SheetName$], the whole sheet. Group By returns each
+                ' distinct ledger name once, however many rows it has.
+                orid = "Select [Name] From [" & SheetName & "$] Group By [Name]"
+                Ocmd = New OleDb.OleDbCommand(orid, CmHoDBC)
+                OApt = New OleDb.OleDbDataAdapter(Ocmd)
+                Using OApt
+                    OApt.Fill(DtSt)
+                End Using
+                DT = DtSt.Tables(0)
+                Ocmd.Cancel()
+                CmHoDBC.Close()
+            End Using
             ' Each distinct name becomes one unchecked entry, in the order the query returns.
             For Each Dr1 As DataRow In DT.Rows
                 Chk_ListOfLedgers.Items.Add(Dr1(0))
