@@ -167,6 +167,7 @@ Partial Public Class Frm_Audit_Compliances
             .ReadingOrder = Microsoft.Office.Interop.Excel.Constants.xlContext
             .MergeCells = False
         End With
+        Dim PrevAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             ' Keeps Excel prompts from interrupting the replace.
             Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -180,6 +181,8 @@ Partial Public Class Frm_Audit_Compliances
                             ReplaceFormat:=False)
             Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
         Catch ex As Exception
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = PrevAlerts
         End Try
         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select
     End Sub
