@@ -959,9 +959,12 @@ Partial Public Class Frm_Audit_Compliances
                     Dim Query As String = ""
                     Query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     connection1.Open()
-                    adapter1 = New Data.Odbc.OdbcDataAdapter(Query, connection1)
-                    adapter1.Fill(ledgerTable)
-                    connection1.Close()
+                    Try
+                        adapter1 = New Data.Odbc.OdbcDataAdapter(Query, connection1)
+                        adapter1.Fill(ledgerTable)
+                    Finally
+                        connection1.Close()
+                    End Try
                     For Each cusRow As DataRow In ledgerTable.Rows
                         For j As Integer = 0 To DGV_DisplayExt.RowCount - 1
 
