@@ -106,6 +106,7 @@ Partial Public Class Frm_Audit_Compliances
                     ' later step, including the restore lines at the end.
                     HttpReplace()
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
 
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -132,9 +133,19 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
 
                     End Try
+                    Try
+                        rs.Close()
+                        Cn.Close()
+                    Catch ex As Exception
+                    End Try
                 Catch ex As Exception
                     HttpReplace()
+                    Try
+                        Cn.Close()
+                    Catch ex2 As Exception
+                    End Try
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Globals.ThisAddIn.Application.ScreenUpdating = True
 
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
