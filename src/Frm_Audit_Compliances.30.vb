@@ -488,6 +488,7 @@ Partial Public Class Frm_Audit_Compliances
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
 
@@ -693,7 +694,8 @@ Partial Public Class Frm_Audit_Compliances
                                 ' throws, so nothing is added for that line. Later entries of this
                                 ' list then move up one place against the other lists.
                                 ExpLedVchNumber = ExpLedVchNumber.Remove(0, 6)
-                                ExpLedVchNumber = ExpLedVchNumber.Trim().Remove(ExpLedVchNumber.Length - 1)
+                                ExpLedVchNumber = ExpLedVchNumber.Trim()
+                                ExpLedVchNumber = ExpLedVchNumber.Remove(ExpLedVchNumber.Length - 1)
                             Else
                                 ExpLedVchNumber = "-"
                             End If
