@@ -56,7 +56,7 @@ Partial Public Class Frm_Audit_Compliances
                            & "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" _
                            & "<SVFROMDATE TYPE=""Date"">""01/04/" & gReMinVal & """</SVFROMDATE>" _
                            & "<SVTODATE TYPE=""Date"">""31/03/" & gReMaxVal & """</SVTODATE>" _
-                           & "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" _
+                           & "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" _
                            & "</STATICVARIABLES>" _
                            & "<REPORTNAME>Ledger Daily</REPORTNAME>" _
                            & "</REQUESTDESC>" _
@@ -82,7 +82,7 @@ Partial Public Class Frm_Audit_Compliances
                            & "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" _
                            & "<SVFROMDATE TYPE=""Date"">""01/04/" & gReMinVal & """</SVFROMDATE>" _
                            & "<SVTODATE TYPE=""Date"">""31/03/" & gReMaxVal & """</SVTODATE>" _
-                           & "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" _
+                           & "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" _
                            & "</STATICVARIABLES>" _
                            & "<REPORTNAME>Ledger Daily</REPORTNAME>" _
                            & "</REQUESTDESC>" _
@@ -301,7 +301,10 @@ Partial Public Class Frm_Audit_Compliances
             Catch ex As Exception
                 ' If the name is rejected, for example because it duplicates an existing sheet,
                 ' the current second is appended, as in "Cash_42".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = stitle & "_" & Now.Second
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = stitle.Substring(0, Math.Min(stitle.Length, 28)) & "_" & Now.Second
+                Catch
+                End Try
             End Try
 
             sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
@@ -485,6 +488,7 @@ Partial Public Class Frm_Audit_Compliances
 
         Catch ex As Exception
             Call EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
         Call EndProgressBar()
