@@ -32,12 +32,12 @@ Partial Public Class Frm_Audit_Compliances
                     ' The request covers one financial year, from 1 April to 31 March. For
                     ' example, gReMinVal "2023" and gReMaxVal "2024" give 01/04/2023 to
                     ' 31/03/2024.
-                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" + gReMinVal + Chr(34) & "</SVFROMDATE><SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" + gReMaxVal + Chr(34) & "</SVTODATE><LEDGERNAME>" & Selected_Item & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" + gReMinVal + Chr(34) & "</SVFROMDATE><SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" + gReMaxVal + Chr(34) & "</SVTODATE><LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
 
                 ElseIf Rb_Custom.Checked = True Then
 
                     ' This builds the same request as the gateway option.
-                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" + gReMinVal + Chr(34) & "</SVFROMDATE><SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" + gReMaxVal + Chr(34) & "</SVTODATE><LEDGERNAME>" & Selected_Item & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
+                    RequestXML = "<ENVELOPE><HEADER><TALLYREQUEST>Export Data</TALLYREQUEST></HEADER><BODY><EXPORTDATA><REQUESTDESC><STATICVARIABLES><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT><DSPSHOWOPENING>No</DSPSHOWOPENING><DSPSHOWNETT>Yes</DSPSHOWNETT><DSPSHOWTRANS>Yes</DSPSHOWTRANS><DSPSHOWPERC>No</DSPSHOWPERC><SVPERIODICITY>Daily</SVPERIODICITY><DSPSHOWDAILY>Yes</DSPSHOWDAILY><DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS><SVFROMDATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "01/04/" + gReMinVal + Chr(34) & "</SVFROMDATE><SVTODATE TYPE=" & Chr(34) & "Date" & Chr(34) & ">" & Chr(34) & "31/03/" + gReMaxVal + Chr(34) & "</SVTODATE><LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME></STATICVARIABLES><REPORTNAME>Ledger Daily</REPORTNAME></REQUESTDESC></EXPORTDATA></BODY></ENVELOPE>"
 
                 End If
 
@@ -128,8 +128,8 @@ Partial Public Class Frm_Audit_Compliances
 
                         Try
 
-                            ' name keeps the last DSPPERIOD text of this envelope, and every
-                            ' amount added below is recorded under it.
+                            ' name keeps the last DSPPERIOD text of this envelope; each
+                            ' amount below is recorded under the period that precedes it.
                             name = node.InnerText
 
                         Catch ex As Exception
@@ -143,6 +143,8 @@ Partial Public Class Frm_Audit_Compliances
                     For Each node As XmlNode In dc2
                         Try
 
+                            Dim periodNode As XmlNode = node.SelectSingleNode("../../preceding-sibling::DSPPERIOD[1]")
+                            If periodNode IsNot Nothing Then name = periodNode.InnerText
                             Amt = node.InnerText
                             ' Empty amounts and amounts with a minus sign are skipped; only
                             ' amounts without "-" add the period's date to Ary_NegativeBal4Cash.
@@ -204,15 +206,18 @@ Partial Public Class Frm_Audit_Compliances
 
             'Open Database Connection
             odbc_conn.Open()
+            Try
 
-            Dim da_excelsheet As OdbcDataAdapter
+                Dim da_excelsheet As OdbcDataAdapter
 
-            da_excelsheet = New OdbcDataAdapter(Odbc_Query_StockItem, odbc_conn)
+                da_excelsheet = New OdbcDataAdapter(Odbc_Query_StockItem, odbc_conn)
 
-            da_excelsheet.Fill(dt_tableData)
+                da_excelsheet.Fill(dt_tableData)
 
-            'Close Database Connection
-            odbc_conn.Close()
+            Finally
+                'Close Database Connection
+                odbc_conn.Close()
+            End Try
             ' If several rows come back, the last one wins. With no rows, or on any error, OB_Qty,
             ' OB_Rate and OB_Value keep their earlier values.
             For Each row As DataRow In dt_tableData.Rows
@@ -266,7 +271,13 @@ Partial Public Class Frm_Audit_Compliances
                     Else
                         ' DATEVALUE turns the text into a date serial. The copy and paste-values
                         ' steps then replace the formula with its result.
+                        Dim vOrig As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Value
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).FormulaR1C1 = "=DATEVALUE(" & Chr(34) & Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Value & Chr(34) & ")"
+                        ' Excel hands out an error value such as #VALUE! as its Integer code.
+                        If TypeOf Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Value Is Integer Then
+                            Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Value = vOrig
+                            Continue For
+                        End If
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Select()
                         Globals.ThisAddIn.Application.Selection.Copy()
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(i, iColIndex).Select()
