@@ -12,6 +12,7 @@ Partial Public Class Frm_Audit_Compliances
         ' prompt.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim TallyConnection As Object = Nothing
 
         Try
 
@@ -41,7 +42,6 @@ Partial Public Class Frm_Audit_Compliances
             FromTable = "StatCompanyOperations"
 
             Dim qt As Excel.QueryTable
-            Dim TallyConnection As Object = Nothing
             Dim RecordSet As Object = Nothing
 
             Try
@@ -339,7 +339,12 @@ Partial Public Class Frm_Audit_Compliances
             Catch ex As Exception
 
                 Call EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete
+                Catch Exce As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Call EndProgressBar()
 
@@ -347,6 +352,10 @@ Partial Public Class Frm_Audit_Compliances
 
             Call EndProgressBar()
 
+        Finally
+            If TallyConnection IsNot Nothing AndAlso TallyConnection.State <> 0 Then TallyConnection.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
