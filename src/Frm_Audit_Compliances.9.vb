@@ -63,6 +63,8 @@ Partial Public Class Frm_Audit_Compliances
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT",
                                 MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                conn.Close()
+                conn = Nothing
                 Exit Sub
             End Try
             Try
@@ -86,16 +88,20 @@ Partial Public Class Frm_Audit_Compliances
             Catch ex As Exception
 
             End Try
-            ' The query table writes the recordset at A1 of the new sheet. The connection is
-            ' closed only after Refresh, once the data is on the sheet.
+            ' The query table writes the recordset at A1 of the new sheet. The recordset and
+            ' connection are closed after Refresh, whether or not it succeeds.
             pmyquerytable = Globals.ThisAddIn.Application.Worksheets(
                 Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.
                                 Add(Connection:=rst,
                                     Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New System.Data.DataSet
-            pmyquerytable.Refresh()
-            conn.Close()
-            conn = Nothing
+            Try
+                pmyquerytable.Refresh()
+            Finally
+                rst.Close()
+                conn.Close()
+                conn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
