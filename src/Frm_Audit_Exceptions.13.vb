@@ -5,6 +5,7 @@ Partial Public Class Frm_Audit_Exceptions
     Private Sub CustomerWithBillWiseNo()
         Dim qt As Excel.QueryTable
         Dim cnTally As Object
+        Dim newSheet As Object = Nothing
 
         Try
             WINCER_PF.processThread.Show("Loading Customer Where Bill Wise No Results...Please Wait")
@@ -52,6 +53,8 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If cnTally IsNot Nothing Then cnTally.Close()
+                cnTally = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Return
@@ -63,7 +66,7 @@ Partial Public Class Frm_Audit_Exceptions
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            newSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_CustomerWithBillWiseNo"
@@ -167,6 +170,20 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
         Catch ex As Exception
             EndProgressBar()
+            Try
+                If cnTally IsNot Nothing Then cnTally.Close()
+            Catch
+            End Try
+            cnTally = Nothing
+            If newSheet IsNot Nothing Then
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    newSheet.Delete()
+                Catch
+                End Try
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+            End If
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' Early exits end the progress display through EndProgressBar and return before reaching
         ' this line.
