@@ -59,6 +59,8 @@ Partial Public Class Frm_Audit_Exceptions
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MsAccCon.Close()
+                MsAccCon = Nothing
                 Exit Sub
             End Try
             Try
