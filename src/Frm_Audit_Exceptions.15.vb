@@ -171,6 +171,13 @@ Partial Public Class Frm_Audit_Exceptions
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
+            If Cn IsNot Nothing Then
+                Try
+                    Cn.Close()
+                Catch
+                End Try
+                Cn = Nothing
+            End If
             EndProgressBar()
         End Try
         ' This runs on both the success and the error paths, so the progress window is always
