@@ -68,6 +68,8 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                CompanyDB.Close()
+                CompanyDB = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True 'For Show Worksheet Data's
                 Exit Sub
@@ -168,6 +170,9 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If CompanyDB IsNot Nothing AndAlso CompanyDB.State = 1 Then CompanyDB.Close()
+            CompanyDB = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         processThread.Close()
     End Sub
