@@ -21,9 +21,9 @@ Partial Public Class Frm_Audit_Exceptions
     ''' </summary>
     Private Sub BalanceInCWIP()
         Dim QueryTable As Excel.QueryTable
+        Dim oDB
         Try
             processThread.Show("Loading Balance In Capital Work In Progress Results...Please Wait")
-            Dim oDB
             Try
                 ' Picks the DSN by process bitness: 4-byte pointers use the 32-bit DSN, 8-byte
                 ' pointers the 64-bit one. Any other size leaves oDB unset, so the recordset open
@@ -69,6 +69,7 @@ Partial Public Class Frm_Audit_Exceptions
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If oDB IsNot Nothing Then oDB.Close()
                 Exit Sub
             End Try
             Try
@@ -205,6 +206,8 @@ Partial Public Class Frm_Audit_Exceptions
 
         Catch ex As Exception
             EndProgressBar()
+            If oDB IsNot Nothing Then oDB.Close()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' Runs after success and after caught failures, but not after the early exits above.
         processThread.Close()
