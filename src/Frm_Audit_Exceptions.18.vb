@@ -83,6 +83,11 @@ Partial Public Class Frm_Audit_Exceptions
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Try
+                    tummyTallycon.Close()
+                Catch
+                End Try
+                tummyTallycon = Nothing
                 Exit Sub
             End Try
             Try
@@ -206,6 +211,12 @@ Partial Public Class Frm_Audit_Exceptions
 
         Catch ex As Exception
             EndProgressBar()
+            Try
+                If tummyTallycon IsNot Nothing Then tummyTallycon.Close()
+            Catch
+            End Try
+            tummyTallycon = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The outer Catch does not exit, so the progress display is closed on both success and
         ' failure.
