@@ -56,6 +56,8 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
             Catch ex As Exception
                 ' The same message is shown when the query itself fails.
+                If cn IsNot Nothing Then cn.Close()
+                cn = Nothing
                 Call GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -177,6 +179,14 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
+            If cn IsNot Nothing Then
+                Try
+                    cn.Close()
+                Catch
+                End Try
+                cn = Nothing
+            End If
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Call processThread.Close()
     End Sub
