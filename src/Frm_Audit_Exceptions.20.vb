@@ -73,6 +73,7 @@ Partial Public Class Frm_Audit_Exceptions
             Catch ex As Exception
 
                 EndProgressBar()
+                cnn.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -101,6 +102,7 @@ Partial Public Class Frm_Audit_Exceptions
             Qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rows, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet()
             Qt.Refresh()
+            rows.Close()
             ' The connection is closed only after Refresh, because the recordset reads through it.
             cnn.Close
             cnn = Nothing
@@ -177,7 +179,7 @@ Partial Public Class Frm_Audit_Exceptions
 
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
 
-                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -186,7 +188,8 @@ Partial Public Class Frm_Audit_Exceptions
 
         Catch ex As Exception
             EndProgressBar()
-
+            If cnn IsNot Nothing Then cnn.Close()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The early exits above call EndProgressBar and leave before reaching this line.
         processThread.Close()
