@@ -33,9 +33,12 @@ Partial Public Class Frm_Audit_Exceptions
             query = "Select $Name From Ledger Where $_PrimaryGroup = 'Fixed Assets'"
             ' If Open or Fill fails, the outer Catch leaves the list empty.
             Tally_Connection.Open()
-            adp_Group = New OdbcDataAdapter(query, Tally_Connection)
-            adp_Group.Fill(Ds_Group)
-            Tally_Connection.Close()
+            Try
+                adp_Group = New OdbcDataAdapter(query, Tally_Connection)
+                adp_Group.Fill(Ds_Group)
+            Finally
+                Tally_Connection.Close()
+            End Try
             For Each Row As DataRow In Ds_Group.Rows
                 Ary_FixedAssetsPurchasedDuringYearLedgers.Add(Row.Item(0))
             Next
