@@ -129,7 +129,7 @@ Partial Public Class Frm_Audit_Exceptions
                     ' When the text will not parse, GetNewXMLFile is given the response and the
                     ' document is read from test_Db.XML under pfFolderPath instead. That file is
                     ' deleted once the sheet is written. If this load fails too, the outer handler
-                    ' skips every voucher and the grid keeps whatever it already held.
+                    ' shows the error and ends the run without adding a sheet.
                     responsexml.Load(New StringReader(Response))
                 Catch ex As Exception
                     GetNewXMLFile(Response)
@@ -442,9 +442,10 @@ Partial Public Class Frm_Audit_Exceptions
                                 DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(3).Value = VchReference
                                 ' The balancing line adds column 4 into Credit and column 5 into
                                 ' Debit over this voucher's rows, with the new empty row counting
-                                ' as 0, and writes Credit - Debit to column 5. Example: column 4
-                                ' holds 1800 and column 5 holds 30000 and 2000, so the line gets
-                                ' -30200. Only an exact zero result removes the row.
+                                ' as 0, and writes Credit - Debit to column 5, or Debit - Credit
+                                ' to column 4 when Debit is larger. Example: column 4 holds 1800
+                                ' and column 5 holds 30000 and 2000, so the line gets 30200 in
+                                ' column 4. Only an exact zero result removes the row.
                                 Dim Credit As Decimal = 0.0
                                 Dim Debit As Decimal = 0.0
                                 For i As Integer = CI1 To DGV_Voucher.RowCount - 1
@@ -454,7 +455,11 @@ Partial Public Class Frm_Audit_Exceptions
                                     Debit += CDec(DGV_Voucher.Rows(i).Cells(5).Value)
                                 Next
                                 DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(5).Value = Credit - Debit
+                                If Credit - Debit < 0 Then
+                                    DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(4).Value = Debit - Credit
+                                Else
+                                    DGV_Voucher.Rows(DGV_Voucher.RowCount - 1).Cells(5).Value = Credit - Debit
+                                End If
                                 If Credit - Debit = 0 Then
                                     DGV_Voucher.Rows.RemoveAt(DGV_Voucher.RowCount - 1)
                                 End If
@@ -722,7 +727,9 @@ Partial Public Class Frm_Audit_Exceptions
                 Next
 
             Catch ex As Exception
-
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Error in reading vouchers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             Try
@@ -761,8 +768,7 @@ Partial Public Class Frm_Audit_Exceptions
                     End If
 
 
-                    ' Column 5 has no separate minus step, but the filter drops "-" too, so a
-                    ' negative Salary Payable amount ends up without its sign.
+                    ' Column 5 has no separate minus step, but the filter drops "-" too.
                     If DGV_Voucher.Rows(Row).Cells(5).Value IsNot Nothing Then
 
                         ' Decimals stored by the merge and balancing steps turn into text here,
@@ -1010,6 +1016,8 @@ Partial Public Class Frm_Audit_Exceptions
 
         Catch ex As Exception
             ' Any other failure also restores screen updating and alerts.
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
