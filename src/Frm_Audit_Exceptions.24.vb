@@ -97,7 +97,11 @@ Partial Public Class Frm_Audit_Exceptions
             Dim strNewXML As String = Nothing
             strNewXML = RTxt_XML1.Text
             strNewXML = strResponse
-            Clipboard.SetText(strNewXML)
+            Try
+                Clipboard.SetText(strNewXML)
+            Catch ex As Exception
+
+            End Try
             ' Add activates the new sheet, so the ActiveSheet.Delete below removes this same sheet
             ' again.
             Dim o3 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
@@ -278,8 +282,8 @@ Partial Public Class Frm_Audit_Exceptions
                                 strVchNumber = ovnode.InnerText
                                 ' Drops the first six characters, trims, then drops the last one,
                                 ' so "xxxxxx 42)" becomes "42". A value that ends up too short
-                                ' throws, and its entry is skipped. Every later voucher number
-                                ' then moves up one index.
+                                ' throws, and its raw text is kept instead, so every later voucher
+                                ' number keeps its index.
                                 strVchNumber = strVchNumber.Remove(0, 6)
                                 strVchNumber = strVchNumber.Trim
                                 strVchNumber = strVchNumber.Remove(strVchNumber.Length - 1)
@@ -289,7 +293,7 @@ Partial Public Class Frm_Audit_Exceptions
 
                             aryVchNumber.Add(strVchNumber)
                         Catch ex As Exception
-
+                            aryVchNumber.Add(ovnode.InnerText)
                         End Try
                     Next
 
