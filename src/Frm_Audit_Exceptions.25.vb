@@ -34,10 +34,13 @@ Partial Public Class Frm_Audit_Exceptions
 
             Qry = ""
             Qry = "Select $Name From Ledger Where $_PrimaryGroup = 'Sundry Debtors'"
-            OdbcCon.Open()
-            DaSG = New OdbcDataAdapter(Qry, OdbcCon)
-            DaSG.Fill(DtSG)
-            OdbcCon.Close()
+            Try
+                OdbcCon.Open()
+                DaSG = New OdbcDataAdapter(Qry, OdbcCon)
+                DaSG.Fill(DtSG)
+            Finally
+                OdbcCon.Close()
+            End Try
             For Each Dr As DataRow In DtSG.Rows
                 ' Column 0 is $Name, the only column selected.
                 Ary_SundryDebtorsLedgers.Add(Dr(0))
