@@ -23,10 +23,13 @@ Partial Public Class Frm_Audit_Exceptions
             Dim sql As String = ""
             sql = "Select $Name From Ledger Where $_PrimaryGroup = 'Sundry Creditors'"
 
-            cn.Open()
-            Dim da As New Odbc.OdbcDataAdapter(sql, cn)
-            da.Fill(rsTAX)
-            cn.Close()
+            Try
+                cn.Open()
+                Dim da As New Odbc.OdbcDataAdapter(sql, cn)
+                da.Fill(rsTAX)
+            Finally
+                cn.Close()
+            End Try
             For Each ro As DataRow In rsTAX.Rows
                 ' Column 0 is $Name, the only selected column.
                 Ary_SundryCreditorsLedgers.Add(ro(0))
