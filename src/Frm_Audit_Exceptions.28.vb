@@ -35,10 +35,13 @@ Partial Public Class Frm_Audit_Exceptions
             DBCT_str = "Select $Name From Ledger Where $_PrimaryGroup = 'Sales Accounts'"
             ' If the service is unreachable, Open throws and the outer Catch returns with the list
             ' still empty.
-            Tally_OBDC_Connection.Open()
-            DBCT_da = New OdbcDataAdapter(DBCT_str, Tally_OBDC_Connection)
-            DBCT_da.Fill(DBCT_dt)
-            Tally_OBDC_Connection.Close()
+            Try
+                Tally_OBDC_Connection.Open()
+                DBCT_da = New OdbcDataAdapter(DBCT_str, Tally_OBDC_Connection)
+                DBCT_da.Fill(DBCT_dt)
+            Finally
+                Tally_OBDC_Connection.Close()
+            End Try
             For Each row As DataRow In DBCT_dt.Rows
                 Ary_SalesAccountLedgers.Add(row.Item(0))
             Next
