@@ -121,6 +121,7 @@ Partial Public Class Frm_Audit_Exceptions
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
@@ -142,10 +143,20 @@ Partial Public Class Frm_Audit_Exceptions
                         HttpReplace()
                     Catch ad As Exception
                     End Try
+                    Try
+                        RecordSellector.Close()
+                        ConnectTally.Close()
+                    Catch cl As Exception
+                    End Try
                 Catch ed As Exception
+                    Try
+                        ConnectTally.Close()
+                    Catch cl As Exception
+                    End Try
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
@@ -1088,7 +1099,6 @@ Partial Public Class Frm_Audit_Exceptions
                     Catch ex As Exception
                     End Try
                 Next
-                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
 
                 ' The first entry is placed last because moving it before Sheets(1) earlier would
                 ' shift the positions the loop counts on. When ShtArrangement is empty, Items(0)
@@ -1132,6 +1142,11 @@ Partial Public Class Frm_Audit_Exceptions
                     End If
                 End If
             Catch ae As Exception
+            End Try
+
+            Try
+                Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+            Catch ea As Exception
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
