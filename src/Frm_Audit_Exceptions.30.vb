@@ -236,6 +236,8 @@ Partial Public Class Frm_Audit_Exceptions
                 Next
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Error in reading Tally data: " + ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             If DGV_OverDue.RowCount = 0 Then
