@@ -283,6 +283,8 @@ Partial Public Class Frm_Audit_Exceptions
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Error in reading Tally data: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             If DGV_OverDue.RowCount = 0 Then
                 ' The new sheet goes right after the active sheet. Its name is "Vch_" plus the
