@@ -161,10 +161,10 @@ Partial Public Class Frm_Audit_Exceptions
 
                                     DGV_NotUsed.Rows.Add()
                                     DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(0).Value = strAccName
-                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(1).Value = OpBal.Replace("-", "")
-                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(2).Value = Debits.Replace("-", "")
+                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(1).Value = If(OpBal, "").Replace("-", "")
+                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(2).Value = If(Debits, "").Replace("-", "")
                                     DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(3).Value = Credits
-                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(4).Value = ClBal.Replace("-", "")
+                                    DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(4).Value = If(ClBal, "").Replace("-", "")
                                     ' A ledger counts as unused only when all four amounts are
                                     ' empty strings; an explicit "0" or any figure keeps it out.
                                     If DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(1).Value = "" And DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(2).Value = "" And DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(3).Value = "" And DGV_NotUsed.Rows(DGV_NotUsed.RowCount - 1).Cells(4).Value = "" Then
