@@ -202,7 +202,8 @@ Partial Public Class Frm_Audit_Exceptions
                                 ' runs after the blanking above, so blanked rows still carry a
                                 ' closing amount. For example, "-1500.00" goes to cell 5 as
                                 ' "1500.00", while "1500.00" goes to cell 6 and cell 5 is cleared.
-                                If ClBal.Contains("-") Then
+                                If ClBal Is Nothing Then
+                                ElseIf ClBal.Contains("-") Then
                                     Me.DGV_NoTrans.Rows(DGV_NoTrans.RowCount - 1).Cells(5).Value = ClBal.Replace("-", "")
                                 Else
                                     Me.DGV_NoTrans.Rows(DGV_NoTrans.RowCount - 1).Cells(6).Value = ClBal.Replace("-", "")
