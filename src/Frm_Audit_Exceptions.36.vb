@@ -61,9 +61,10 @@ Partial Public Class Frm_Audit_Exceptions
             Catch ex As Exception
             End Try
             ' For a String, comparing with Nothing is also true for "", so an empty response also
-            ' exits quietly.
+            ' exits with a message.
             If RespXML = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Transactions on Holidays: No data received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -234,6 +235,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
 
             ' GFName is the key passed to ListOfSheetNames for the sheet name suffix.
