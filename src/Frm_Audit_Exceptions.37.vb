@@ -104,10 +104,10 @@ Partial Public Class Frm_Audit_Exceptions
                                 ' pairing.
                                 If (colno <> IN_Col) Then
                                 Else
-                                    Dim Closure_Open As String = Nothing
-                                    Dim CloseCl As String = Nothing
-                                    Dim DRamount As String = Nothing
-                                    Dim CRAmount As String = Nothing
+                                    Dim Closure_Open As String = ""
+                                    Dim CloseCl As String = ""
+                                    Dim DRamount As String = ""
+                                    Dim CRAmount As String = ""
                                     Try
                                         Closure_Open = BillList.SelectSingleNode("DSPOPAMT/DSPOPAMTA").InnerText
                                     Catch ex As Exception
