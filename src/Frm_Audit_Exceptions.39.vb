@@ -21,9 +21,9 @@ Partial Public Class Frm_Audit_Exceptions
     Private Sub StockItemNotUsedDuringYear()
         Dim qt As Microsoft.Office.Interop.Excel.QueryTable
         Dim oCmd As Object = Nothing
+        Dim oRs As Object = Nothing
         Try
             PRISAREX_PF.processThread.Show("Loading Stock Items Not During Year Transactions...Please Wait")
-            Dim oRs As Object
             Dim x As Integer
 
             Try
@@ -68,6 +68,8 @@ Partial Public Class Frm_Audit_Exceptions
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                oCmd.Close()
+                oCmd = Nothing
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -100,6 +102,8 @@ Partial Public Class Frm_Audit_Exceptions
             GlobalVariable1.cDs = New System.Data.DataSet
             qt.Refresh()
             ' The connection is closed only after Refresh, because the recordset reads through it.
+            oRs.Close()
+            oRs = Nothing
             oCmd.Close()
             oCmd = Nothing
 
@@ -306,6 +310,7 @@ Partial Public Class Frm_Audit_Exceptions
                         Globals.ThisAddIn.Application.ActiveSheet.Columns("K:K").Delete()
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     Catch ex As Exception
+                        MessageBox.Show("The stock items could not be filtered. The sheet may still include items with movement.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
 
                     GlobalVariable1.FreezeHeaderRow()
@@ -322,6 +327,11 @@ Partial Public Class Frm_Audit_Exceptions
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Try
+                If oRs IsNot Nothing AndAlso oRs.State <> 0 Then oRs.Close()
+                If oCmd IsNot Nothing AndAlso oCmd.State <> 0 Then oCmd.Close()
+            Catch
+            End Try
         End Try
 
         ' This is reached on success and after caught errors, but not after the early Returns
