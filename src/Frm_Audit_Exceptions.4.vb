@@ -113,6 +113,7 @@ Partial Public Class Frm_Audit_Exceptions
     Private Sub Txt_YearBegin_Leave(sender As Object, e As System.EventArgs) Handles Txt_YearBegin.Leave
         ' Accepted years run from 1901 to 2099, both limits excluded. For example 2100 and 1900
         ' are both rejected, while 1901 and 2099 pass.
+        If Txt_YearBegin.Text = "" Then Exit Sub
         If CDbl(Txt_YearBegin.Text) >= 2100 Then
             ErrorProvider1.SetError(Txt_YearBegin, "Please enter a value less then 2100")
             ' The bad value is cleared but the error icon stays set, so the user still sees why it
