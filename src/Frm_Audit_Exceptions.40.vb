@@ -69,6 +69,7 @@ Partial Public Class Frm_Audit_Exceptions
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                olecon.Close()
                 Exit Sub
             End Try
             Try
@@ -304,6 +305,12 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Try
+                If olecon IsNot Nothing Then olecon.Close()
+            Catch
+            End Try
+            olecon = Nothing
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The early exits after a connection or query failure call EndProgressBar and return
         ' before reaching this line.
