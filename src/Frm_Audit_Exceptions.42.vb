@@ -69,15 +69,16 @@ Partial Public Class Frm_Audit_Exceptions
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D2").Select
 
             Try
-                ' With ActCnt of 2 or less, AutoFill has no rows to fill and raises. The empty
-                ' Catch lets the value paste still run.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt))
+                ' With ActCnt of 2 or less, AutoFill has no rows to fill and raises (a header-only
+                ' sheet must not be filled upward over its header). The empty Catch lets the
+                ' value paste still run.
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2)))
             Catch ex As Exception
 
             End Try
 
 
-            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & "").Select
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & "").Select
             Globals.ThisAddIn.Application.Selection.Copy
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select
             ' Overwrites the formulas in place so the columns no longer depend on the lookup
@@ -90,11 +91,11 @@ Partial Public Class Frm_Audit_Exceptions
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select
 
             Try
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2)))
             Catch ex As Exception
             End Try
 
-            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & "").Select
+            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & "").Select
             Globals.ThisAddIn.Application.Selection.Copy
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone,
