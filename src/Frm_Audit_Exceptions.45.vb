@@ -117,7 +117,7 @@ Partial Public Class Frm_Audit_Exceptions
 
                 Next
             Catch Ex As Exception
-
+                MessageBox.Show("Error in reading Ledgers: " & Ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
 
@@ -242,10 +242,10 @@ Partial Public Class Frm_Audit_Exceptions
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
 
             Catch ex As Exception
-
+                MessageBox.Show("Error in filling Ledger details: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch ex As Exception
-
+            Call EndProgressBar()
         End Try
 
     End Sub
