@@ -14,9 +14,10 @@ Partial Public Class Frm_Audit_Exceptions
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim con As Object = Nothing
+        Dim tempSheet As Object = Nothing
         Try
             Dim strSQL, Selection As String
-            Dim con As Object
             Dim qt As Excel.QueryTable
 
             Dim rs As Object
@@ -121,6 +122,9 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
             Catch ex As Exception
                 ' If the query fails, return before any sheet is added.
+                If con IsNot Nothing Then con.Close()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 HttpReplace()
                 EndProgressBar()
                 Return
@@ -134,7 +138,7 @@ Partial Public Class Frm_Audit_Exceptions
 
             ' The new sheet becomes the active sheet. Everything below works on ActiveSheet and
             ' Application.Cells, so nothing may activate another sheet until the delete at 314.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            tempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Dim sheetName As String = "StartYear"
             Try
                 ' Renaming fails if a sheet with this name already exists. The name actually used
@@ -340,12 +344,12 @@ Partial Public Class Frm_Audit_Exceptions
                     StartDate1 = PastedText
 
                     Try
-                        ' If the text does not parse as a date, PastedText keeps the raw clipboard
-                        ' text and StartingDate is not assigned.
+                        ' If the text does not parse as a date, PastedText keeps the clipboard
+                        ' text with surrounding whitespace removed and StartingDate is not assigned.
                         PastedText = Format(CDate(PastedText), "dd-MM-yyyy")
                         StartingDate = PastedText
                     Catch ex As Exception
-
+                        PastedText = PastedText.Trim()
                     End Try
 
                     ' The last four characters of a dd-MM-yyyy string, for example characters 7 to
@@ -372,6 +376,7 @@ Partial Public Class Frm_Audit_Exceptions
                 ' Alerts are turned back on only after the delete, so the delete never prompts.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
+                DeleteTempSheet(tempSheet)
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
@@ -379,7 +384,26 @@ Partial Public Class Frm_Audit_Exceptions
             EndProgressBar()
 
         Catch ex As Exception
+            If con IsNot Nothing Then
+                Try
+                    con.Close()
+                Catch
+                End Try
+                con = Nothing
+            End If
+            DeleteTempSheet(tempSheet)
             EndProgressBar()
         End Try
+    End Sub
+
+    Private Sub DeleteTempSheet(ByVal tempSheet As Object)
+        If tempSheet Is Nothing Then Return
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Try
+            tempSheet.Delete()
+        Catch ex As Exception
+
+        End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 End Class
