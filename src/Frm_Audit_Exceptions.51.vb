@@ -77,9 +77,13 @@ Partial Public Class Frm_Audit_Exceptions
             ' literal as 'Men''s Wear' and does not end the string early.
             Qry_Str = "Select $Name,$OpeningBalance,$OpeningRate,$OpeningValue From StockItem Where $Name = '" & Replace(Selected_StockItem, "'", "''") & "'"
             MDF_Tally.Open()
-            Dim OB_da As New OdbcDataAdapter(Qry_Str, MDF_Tally)
-            OB_da.Fill(OB_dt)
-            MDF_Tally.Close()
+            Try
+                Dim OB_da As New OdbcDataAdapter(Qry_Str, MDF_Tally)
+                OB_da.Fill(OB_dt)
+            Finally
+                MDF_Tally.Close()
+                MDF_Tally.Dispose()
+            End Try
 
             ' Only the last returned row is kept. If no row matches, OB_Qty, OB_Rate and OB_Value
             ' keep whatever they held before. A value that cannot convert to String ends the loop
@@ -90,6 +94,9 @@ Partial Public Class Frm_Audit_Exceptions
                 OB_Value = dr(3) 'Value
             Next
         Catch ex As Exception
+            OB_Qty = ""
+            OB_Rate = ""
+            OB_Value = ""
         End Try
 
     End Sub
