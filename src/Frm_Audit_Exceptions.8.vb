@@ -74,7 +74,7 @@ Partial Public Class Frm_Audit_Exceptions
         Dim x As Integer
         i = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
 
-        For x = i - 1 To 1 Step -1
+        For x = i To 1 Step -1
 
             ' Deletes columns whose row-1 header is blank, working right to left.
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, x).Value = "" Then
@@ -104,7 +104,7 @@ Partial Public Class Frm_Audit_Exceptions
 
             ' With HDR=YES, row 1 is read as column names, so [Name] refers to the column headed
             ' "Name".
-            Dim cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            Using cn As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             cn.Open()
             ' The "$" suffix names a worksheet, and Group By returns each distinct ledger name
             ' once.
@@ -115,11 +115,12 @@ Partial Public Class Frm_Audit_Exceptions
             dt = ds.Tables(0)
             cmd.Cancel()
             cn.Close()
+            End Using
             For Each row As DataRow In dt.Rows
                 Chk_ListOfLedgers.Items.Add(row(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
