@@ -74,7 +74,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Try
                     ' If the response string fails to parse, GetNewXMLFile is called and the
                     ' document is loaded from test_Db.XML under pfFolderPath instead. If that load
-                    ' fails too, the outer catch ends parsing with an empty grid.
+                    ' fails too, the outer catch reports the error and ends the run.
                     doc.Load(New StringReader(Response_stream))
                 Catch ex As Exception
                     GetNewXMLFile(Response_stream)
@@ -183,6 +183,8 @@ Partial Public Class Frm_Audit_Exceptions
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Error in reading Tally data: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             Dim i_Loop As Integer
 

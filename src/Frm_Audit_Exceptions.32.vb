@@ -207,6 +207,8 @@ Partial Public Class Frm_Audit_Exceptions
 
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Error in reading Tally data: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
             If DGV_OverDue.RowCount = 0 Then
                 ' Adding after the active sheet makes the new sheet active. Every later
