@@ -67,6 +67,7 @@ Partial Public Class Frm_Audit_Exceptions
             If Response_Data = Nothing Then
                 GlobalVariable1.EndProgressBar()
 
+                MessageBox.Show("Creditors - Bill Wise OS > 45 Days: No data received from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 

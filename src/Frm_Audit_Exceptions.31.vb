@@ -62,6 +62,7 @@ Partial Public Class Frm_Audit_Exceptions
             ' In this comparison an empty string also equals Nothing, so an empty response exits
             ' as well.
             If Response_stream = Nothing Then
+                MessageBox.Show("Creditors - Bill Wise OS > 180 Days: No data received from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
                 Exit Sub
             End If

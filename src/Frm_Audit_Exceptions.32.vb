@@ -77,6 +77,7 @@ Partial Public Class Frm_Audit_Exceptions
             ' missing and an empty response leave without creating a sheet.
             If tSelectedVAls = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Debtors - Bill Wise OS > 45 Days: No data received from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Try

@@ -125,6 +125,7 @@ Partial Public Class Frm_Audit_Exceptions
             If sFmt = Nothing Then
                 ' Leaves without creating a sheet when no response text was returned.
                 EndProgressBar()
+                MessageBox.Show("Debtors - Bill Wise OS > 180 Days: No data received from Tally.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             Dim newmainNode As XmlNodeList

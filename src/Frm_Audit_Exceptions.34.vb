@@ -106,6 +106,7 @@ Partial Public Class Frm_Audit_Exceptions
         If ResponseXML = Nothing Or ResponseXML = Nothing Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs Not Used: No data received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try

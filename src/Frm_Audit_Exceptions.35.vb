@@ -119,6 +119,7 @@ Partial Public Class Frm_Audit_Exceptions
         If Data = Nothing Or Data = Nothing Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs with no transactions: No data received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 

@@ -69,6 +69,7 @@ Partial Public Class Frm_Audit_Exceptions
             Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
+            MessageBox.Show("A/cs Squard off during year: No data received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             Try

@@ -64,10 +64,11 @@ Partial Public Class Frm_Audit_Exceptions
         End Try
 
         ' Under VB string comparison, an empty response also equals Nothing, so both end the run
-        ' without a message.
+        ' with a message.
         If (Response = Nothing) Or (Response = Nothing) Then
             EndProgressBar()
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("A/cs used only in Current Year: No data received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         Else
             'Creating XmlDocument object
