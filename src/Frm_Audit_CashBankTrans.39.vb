@@ -53,9 +53,9 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
-                        ' Double quotes are removed, not escaped, because the name is already
-                        ' wrapped in literal quotes inside CHILDOF.
-                        Ledger = Ledger.Replace("""", "")
+                        ' Double quotes are escaped, not removed, so the name inside CHILDOF's
+                        ' literal quotes still matches its ledger.
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
 
                     End Try
