@@ -35,8 +35,8 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Tr_Led = Ledger
                 ' Each check below runs in turn, so every listed character found in the name is
                 ' rewritten. '&' must become "&amp;" because the name is placed inside an XML
-                ' element. Double quotes are dropped because the name is wrapped in quotes inside
-                ' CHILDOF.
+                ' element. Double quotes become "&quot;", so the name inside CHILDOF's quotes
+                ' still matches its ledger.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Replace(Ledger, "&", "&amp;")
@@ -47,7 +47,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
-                        Ledger = Replace(Ledger, Chr(34), "")
+                        Ledger = Replace(Ledger, Chr(34), "&quot;")
                     Catch ex As Exception
 
                     End Try
@@ -1235,7 +1235,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' sheet already has a filter and adds them otherwise.
             Globals.ThisAddIn.Application.Selection.AutoFilter()
         Catch ex As Exception
-
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' The progress bar is also closed on this path, which is reached after any error that the
         ' outer Try catches.
