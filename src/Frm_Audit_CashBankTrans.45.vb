@@ -604,8 +604,11 @@ Partial Public Class Frm_Audit_CashBankTrans
             End Try
             Dim Request_XmlFormat As String = Nothing
             ' The RichTextBox text is overwritten on the next line. Only the response reaches the
-            ' clipboard. Clipboard.SetText rejects null or empty text and has no Try here, so
-            ' str_Output must be non-empty at this point.
+            ' clipboard. Clipboard.SetText rejects null or empty text and has no Try here, so a
+            ' ledger without a response is skipped.
+            If String.IsNullOrEmpty(str_Output) Then
+                Continue For
+            End If
             Request_XmlFormat = RTxt_XML.Text
             Request_XmlFormat = str_Output
             Clipboard.SetText(Request_XmlFormat)
@@ -765,18 +768,19 @@ Partial Public Class Frm_Audit_CashBankTrans
                         Try
                             If Not item_X_DspVchNo_nde.InnerText = Nothing Then
                                 X_DspVch_No = item_X_DspVchNo_nde.InnerText
-                                ' Drops the first six characters, then trims and drops the last
-                                ' one. Example: "123456789)" becomes "789)" and then "789". The
-                                ' final Remove uses the trimmed length. Text shorter than six
-                                ' characters throws here. Such a
-                                ' voucher then adds nothing to X_DspVchNo_Val.
-                                X_DspVch_No = X_DspVch_No.Remove(0, 6)
+                                ' Trims, drops the first six characters, then trims and drops the
+                                ' last one. Example: "123456789)" becomes "789)" and then "789".
+                                ' The final Remove uses the trimmed length. Text shorter than six
+                                ' characters throws here. Such a voucher then adds "-" to
+                                ' X_DspVchNo_Val, so later numbers keep their rows.
+                                X_DspVch_No = X_DspVch_No.Trim.Remove(0, 6)
                                 X_DspVch_No = X_DspVch_No.Trim.Remove(X_DspVch_No.Trim.Length - 1)
                             Else
                                 X_DspVch_No = "-"
                             End If
                             X_DspVchNo_Val.Add(X_DspVch_No)
                         Catch ex As Exception
+                            X_DspVchNo_Val.Add("-")
                         End Try
                     Next item_X_DspVchNo_nde
 
