@@ -36,6 +36,9 @@ Partial Public Class Frm_Audit_CashBankTrans
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim rs As Object = Nothing
+        Dim conn As Object = Nothing
+
         Try
 
             Dim The_Query1 As Microsoft.Office.Interop.Excel._QueryTable
@@ -47,10 +50,6 @@ Partial Public Class Frm_Audit_CashBankTrans
             'Table Name
             Dim S_Table_Name As String
             S_Table_Name = "StatCompanyOperations"
-
-
-            Dim rs As Object = Nothing
-            Dim conn As Object = Nothing
 
             Try
                 ' The DSN must match the bitness of the host process, where IntPtr.Size is 4 in
@@ -136,6 +135,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             The_Query1.Refresh()
 
             rs.Close()
+            conn.Close()
             conn = Nothing
 
             'Removing $ prefix 
@@ -315,10 +315,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                     EndDate = Clipboard.GetText
                     ' EndDate1 keeps the clipboard text as copied, before any reformatting.
                     EndDate1 = EndDate
+                    EndDate = EndDate.Trim()
                     Try
                         ' CDate parses the text under the current culture. If it fails, EndDate
-                        ' keeps the raw clipboard text and the year below is cut from that
-                        ' instead.
+                        ' keeps the clipboard text, trimmed of its line break, and the year below
+                        ' is cut from that instead.
                         EndDate = Format(CDate(EndDate), "dd-MM-yyyy")
                     Catch ex As Exception
 
@@ -357,6 +358,11 @@ Partial Public Class Frm_Audit_CashBankTrans
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            If conn IsNot Nothing AndAlso conn.State <> 0 Then conn.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
