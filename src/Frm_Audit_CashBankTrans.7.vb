@@ -151,6 +151,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 rs.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group], $_ClosingBalance as [ClosingBalance] From  ListofAllLedgers", DBCon, 1, 3)
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                DBCon.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Return
@@ -182,8 +183,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             DBReesult = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New System.Data.DataSet
 
-            DBReesult.Refresh()
-            DBCon.Close()
+            Try
+                DBReesult.Refresh()
+            Finally
+                rs.Close()
+                DBCon.Close()
+            End Try
             DBCon = Nothing
 
             Try
