@@ -273,9 +273,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                     Dim sText As String = Clipboard.GetText
                     ' StartDate1 keeps the text as copied, before it is reformatted.
                     StartDate1 = sText
+                    sText = sText.Trim()
                     Try
                         ' CDate parses with the current culture. If it fails, sText stays as
-                        ' copied and the year is still taken from its last four characters.
+                        ' copied, trimmed of its line break, and the year is still taken from its
+                        ' last four characters.
                         sText = Format(CDate(sText), "dd-MM-yyyy")
                     Catch ex As Exception
                     End Try
