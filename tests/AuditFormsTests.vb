@@ -88,6 +88,20 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub CashTransFormLeavesExcelRedrawingAndAlertsOnWhileOpen()
+        ' Its load reads the year's start and end through sheets of its own.
+        Dim updating, alerts As Boolean
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_Audit_CashBankTrans)(AddressOf host.Ribbon.Mnu_TCAAT_CashTransactions.PerformClick,
+            Sub(f)
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub, texts)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
+
+    <Fact>
     Public Sub LedgerScrutinyTwoMonthlyIncomeOfACustomPeriodHasOneRowAMonth()
         ' April to December 2023: the opening balance row and nine months, each with its percentage, and no row more.
         Dim texts As List(Of String) = Nothing
