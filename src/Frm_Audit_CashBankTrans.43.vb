@@ -39,8 +39,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' The ledger name is spliced into RequestXML as raw text, so a bare & would leave the
             ' request without well-formed XML; it is sent as &amp;. Each listed accented letter is
             ' sent as its numeric character reference, which is its Unicode code point, e.g. Â
-            ' (U+00C2) becomes &#194;. Double quotes are dropped rather than escaped. Each check
-            ' below runs in turn, so every listed character found is rewritten.
+            ' (U+00C2) becomes &#194;. Double quotes are sent as &quot;. Each check below runs
+            ' in turn, so every listed character found is rewritten.
             If Ledger.Contains("&") Then
 
                 Try
@@ -52,7 +52,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
-                    Ledger = Ledger.Replace("""", "")
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -963,9 +963,9 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         Try
 
-                            ' Only the &amp; escape is undone for display. Numeric references such
-                            ' as &#194; stay in column B as written.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Only the &amp; and &quot; escapes are undone for display. Numeric
+                            ' references such as &#194; stay in column B as written.
+                            Ledger = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
 

@@ -42,9 +42,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             End If
             Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
-                ' Double quotes are dropped, not escaped, so the name sent differs from the listed
-                ' name by those characters.
-                Try : Ledger = Ledger.Replace("""", "") : Catch ex As Exception : End Try
+                ' Double quotes are sent as &quot;, so the name still matches its ledger.
+                Try : Ledger = Ledger.Replace("""", "&quot;") : Catch ex As Exception : End Try
             End If
             If Ledger.Contains("Â") Then
                 ' Accented letters go out as numeric references, e.g. "Â" as "&#194;". The
@@ -429,9 +428,9 @@ Partial Public Class Frm_Audit_CashBankTrans
                             If LCase(Ledger).Contains("cash") Or LCase(AL_DSPVCHLEDACCOUNT(Index_WB).ToString).Contains("cash") Then
                                 DGV_LedVch_Summary.Rows.Add()
                                 Try : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(0).Value = AL_DSPVCHDATE.Item(Index_WB) : Catch ex As Exception : End Try
-                                ' Only "&amp;" is turned back for display. Numeric references
-                                ' stay, so "Â" shows as "&#194;".
-                                Try : Ledger = Ledger.Replace("&amp;", "&") : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger : Catch ex As Exception : End Try
+                                ' Only "&amp;" and "&quot;" are turned back for display. Numeric
+                                ' references stay, so "Â" shows as "&#194;".
+                                Try : Ledger = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34)) : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger : Catch ex As Exception : End Try
                                 Try : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(2).Value = AL_DSPVCHLEDACCOUNT.Item(Index_WB) : Catch ex As Exception : End Try
                                 Try : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(3).Value = AL_DSPVCHTYPE.Item(Index_WB) : Catch ex As Exception : End Try
                                 Try : DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(4).Value = AL_DSPEXPLVCHNUMBER.Item(Index_WB) : Catch ex As Exception : End Try

@@ -37,8 +37,8 @@ Partial Public Class Frm_Audit_CashBankTrans
         For Each item As Object In Chk_ListOfLedgers.CheckedItems
             Ledger = item.ToString
             ' Each check below runs in turn, so every listed character found is replaced. Example:
-            ' "R & D" becomes "R &amp; D". Double quotes are removed rather than escaped, so the
-            ' name sent to Tally differs from the one shown.
+            ' "R & D" becomes "R &amp; D". Double quotes are sent as &quot;, so the name still
+            ' matches its ledger.
             If Ledger.Contains("&") Then
                 Try
                     Dim str_Replace As String = Ledger
@@ -50,7 +50,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             If Ledger.Contains("""") Then
                 Try
                     Dim str_Replace As String = Ledger
-                    Ledger = str_Replace.Replace("""", Nothing)
+                    Ledger = str_Replace.Replace("""", "&quot;")
                 Catch ex As Exception
                 End Try
             End If
@@ -830,7 +830,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' Ledger itself is changed, so NoRecord_All and the next progress
                             ' message see the unescaped name. Numeric entities such as &#194;
                             ' remain in the shown name.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            Ledger = Ledger.Replace("&amp;", "&").Replace("&quot;", Chr(34))
                             DGV_LedVch_Summary.Rows.Item(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try
