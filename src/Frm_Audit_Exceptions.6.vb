@@ -19,6 +19,7 @@ Partial Public Class Frm_Audit_Exceptions
         Dim DCon As Object = Nothing
         Dim StartCount As Integer
         Dim StartCell As String
+        Dim ERST As Object = Nothing
 
         Try
             TQuery = Nothing
@@ -40,6 +41,7 @@ Partial Public Class Frm_Audit_Exceptions
             Catch exCon As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
             Try
@@ -48,7 +50,6 @@ Partial Public Class Frm_Audit_Exceptions
 
             End Try
             StartCount = 1
-            Dim ERST As Object
 
             Try
                 ERST = CreateObject("ADODB.Recordset")
@@ -62,6 +63,8 @@ Partial Public Class Frm_Audit_Exceptions
 
                 End Try
             Catch ex As Exception
+                DCon.Close()
+                DCon = Nothing
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -102,7 +105,8 @@ Partial Public Class Frm_Audit_Exceptions
             cDs = New DataSet
             qt.Refresh()
 
-            ' The data now sits on the sheet, so the connection is no longer needed.
+            ' The data now sits on the sheet, so the recordset and connection are no longer needed.
+            ERST.Close()
             DCon.Close()
             DCon = Nothing
 
@@ -334,7 +338,10 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
             EndProgressBar()
         Catch exAll As Exception
+            If ERST IsNot Nothing AndAlso ERST.State <> 0 Then ERST.Close()
+            If DCon IsNot Nothing AndAlso DCon.State <> 0 Then DCon.Close()
             EndProgressBar()
+            MessageBox.Show(exAll.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
