@@ -20,6 +20,7 @@ Partial Public Class Frm_Audit_Exceptions
         Dim StartCount As Integer
         Dim StartCell As String
         Dim ERST As Object = Nothing
+        Dim objTempSheet As Object = Nothing
 
         Try
             TQuery = Nothing
@@ -65,6 +66,8 @@ Partial Public Class Frm_Audit_Exceptions
             Catch ex As Exception
                 DCon.Close()
                 DCon = Nothing
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -90,7 +93,7 @@ Partial Public Class Frm_Audit_Exceptions
             Catch ex2 As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear_" & Now.Millisecond
             End Try
-            Dim objTempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
+            objTempSheet = Globals.ThisAddIn.Application.ActiveSheet
 
             Try
                 Delimiters()
@@ -333,6 +336,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
+                DeleteTempSheet(objTempSheet)
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
@@ -340,6 +344,7 @@ Partial Public Class Frm_Audit_Exceptions
         Catch exAll As Exception
             If ERST IsNot Nothing AndAlso ERST.State <> 0 Then ERST.Close()
             If DCon IsNot Nothing AndAlso DCon.State <> 0 Then DCon.Close()
+            DeleteTempSheet(objTempSheet)
             EndProgressBar()
             MessageBox.Show(exAll.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
