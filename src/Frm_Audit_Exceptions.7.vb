@@ -110,8 +110,8 @@ Partial Public Class Frm_Audit_Exceptions
         End Try
     End Sub
     Private Sub ListOfLedgers()
+        Dim objConnection8 As Object = Nothing, RS As Object = Nothing
         Try
-            Dim objConnection8, RS As Object
             Try
                 ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one, and the ODBC DSN has
                 ' to match the bitness of the Excel process.
@@ -145,6 +145,8 @@ Partial Public Class Frm_Audit_Exceptions
                 RS.CursorLocation = 3
                 RS.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", objConnection8, 1, 3)
             Catch ex As Exception
+                objConnection8.Close()
+                objConnection8 = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -178,7 +180,9 @@ Partial Public Class Frm_Audit_Exceptions
             Dim Query1 As QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New System.Data.DataSet
             Query1.Refresh()
-            ' The connection is closed only after Refresh, once the rows are on the sheet.
+            ' The recordset and connection are closed only after Refresh, once the rows are on the
+            ' sheet.
+            RS.Close()
             objConnection8.Close()
             objConnection8 = Nothing
             Try
@@ -230,7 +234,8 @@ Partial Public Class Frm_Audit_Exceptions
 
             End Try
         Catch ex As Exception
-
+            If RS IsNot Nothing AndAlso RS.State <> 0 Then RS.Close()
+            If objConnection8 IsNot Nothing AndAlso objConnection8.State <> 0 Then objConnection8.Close()
 
         End Try
 
