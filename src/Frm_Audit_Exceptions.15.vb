@@ -55,6 +55,8 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                Cn.Close()
+                Cn = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
