@@ -101,6 +101,7 @@ Partial Public Class Frm_Audit_MISDetails
     ''' are rejected and the box is emptied.
     ''' </summary>
     Private Sub Txt_YearBegin_Leave(sender As Object, e As System.EventArgs) Handles Txt_YearBegin.Leave
+        If Txt_YearBegin.Text = "" Then Exit Sub
         If CDbl(Txt_YearBegin.Text) >= 2100 Then
             ErrorProvider1.SetError(Txt_YearBegin, "Please enter a value less then 2100")
             ' The box is emptied so a rejected year does not stay as the entered value.
