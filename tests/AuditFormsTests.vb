@@ -325,6 +325,36 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsSaveTheWorkbookWithItsSheetsInTheirFinalOrder()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
+            Sub(f)
+                f.Chk_AcsWithNoTransactions.Checked = True
+                f.Chk_TransactionsonHolidays.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim shown As List(Of String) = Nothing, saved As List(Of String) = Nothing
+        host.Run(Sub()
+                     shown = host.SheetNames()
+                     Dim book = host.Excel.ActiveWorkbook
+                     Dim copy = IO.Path.Combine(IO.Path.GetTempPath(), "Saved_" & Guid.NewGuid().ToString("N") & ".xlsx")
+                     IO.File.Copy(book.FullName, copy)
+                     host.Excel.Workbooks.Open(copy)
+                     saved = host.SheetNames()
+                     host.Excel.ActiveWorkbook.Close(False)
+                     book.Activate()
+                     ' The report sheets go, so later runs get their names.
+                     host.Excel.DisplayAlerts = False
+                     For Each name In made.Keys
+                         book.Worksheets(name).Delete()
+                     Next
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+        Assert.Equal(shown, saved)
+    End Sub
+
+    <Fact>
     Public Sub SummariesListTheCashAndSalesVouchersOfTheYear()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
