@@ -355,6 +355,28 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsYearBoxCanBeLeftEmpty()
+        ' Clearing the custom year and moving on to another control leaves the box empty.
+        Dim year As String = Nothing
+        Using answers = host.Answering()
+            host.Run(Sub()
+                         Dim form As New T_CAAT.Frm_Audit_Exceptions()
+                         form.Show()
+                         Try
+                             form.Rb_Custom.Checked = True
+                             form.Txt_YearBegin.Focus()
+                             form.Txt_YearBegin.Text = ""
+                             form.Btn_Cancel.Focus()
+                             year = form.Txt_YearBegin.Text
+                         Finally
+                             form.Btn_Cancel.PerformClick()
+                         End Try
+                     End Sub)
+        End Using
+        Assert.Equal("", year)
+    End Sub
+
+    <Fact>
     Public Sub SummariesListTheCashAndSalesVouchersOfTheYear()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
