@@ -40,11 +40,11 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") Then
                 Try
-                    ' Double quotes are dropped rather than escaped, so the name sent differs from
-                    ' the stored ledger name.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are escaped, so the name sent is the stored ledger name.
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -617,6 +617,7 @@ Partial Public Class Frm_Audit_Compliances
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             ' HttpReplace also runs at 565 for non-empty responses, so it runs twice for those.
             Try
@@ -849,11 +850,10 @@ Partial Public Class Frm_Audit_Compliances
 
                         End Try
                         Try
-                            ' Only &amp; is undone. Numeric references such as "&#194;" stay in
-                            ' the displayed ledger name. Because Ledger itself changes here,
-                            ' NoRecord_All at 807 may get either form.
+                            ' Column B takes the name as listed, before escaping. Only &amp; is
+                            ' undone in Ledger itself, so NoRecord_All at 807 may get either form.
                             Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = TargetLedgerName
                         Catch ex As Exception
 
                         End Try
