@@ -46,6 +46,7 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") = True Then
                 Try
                     ' Quotes are dropped, not escaped, so the name sent differs from the stored
@@ -571,10 +572,9 @@ Partial Public Class Frm_Audit_Compliances
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
-                ' This runs even after the catch at 521. A failed or empty request therefore still
-                ' reaches the parsing below, which ends in the catch at 797.
                 HttpReplace()
             Catch ex As Exception
 
@@ -765,7 +765,7 @@ Partial Public Class Frm_Audit_Compliances
                                 ' input "(No. : 123)": removing 6 gives " 123)", trimming gives
                                 ' "123)", and removing the last character gives "123". Text
                                 ' shorter than six characters, or empty after trimming, throws
-                                ' here, and then no entry is added for this node.
+                                ' here, and then the text reached so far is added for this node.
                                 VchNo = VchNo.Remove(0, 6)
                                 VchNo = VchNo.Trim()
                                 VchNo = VchNo.Remove(VchNo.Length - 1)
@@ -774,7 +774,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             VchNo1.Add(VchNo)
                         Catch ex As Exception
-
+                            VchNo1.Add(VchNo)
                         End Try
                     Next
 
@@ -831,11 +831,11 @@ Partial Public Class Frm_Audit_Compliances
 
                         'Ledger Name
                         Try
-                            ' Only &amp; is turned back. A name escaped with a numeric reference
-                            ' is written into column B in that escaped form. Ledger itself changes
-                            ' here, so NoRecord_All at 797 may receive either form.
+                            ' Column B takes the name as listed, before escaping. Only &amp; is
+                            ' turned back in Ledger itself, so NoRecord_All at 797 may receive
+                            ' either form.
                             Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger1.ToString
                         Catch ex As Exception
 
                         End Try
