@@ -27,6 +27,7 @@ Partial Public Class Frm_Audit_Compliances
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                    EndProgressBar()
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -226,7 +227,7 @@ Partial Public Class Frm_Audit_Compliances
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         EndProgressBar()
     End Sub
