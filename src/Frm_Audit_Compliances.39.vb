@@ -47,6 +47,7 @@ Partial Public Class Frm_Audit_Compliances
             For Each itemChecked As Object In Chk_ListOfLedgers.CheckedItems
 
                 Ledger = itemChecked.ToString
+                Dgv_ResultsWithLedgers.Rows.Clear()
                 ' Each check below runs in turn, so every listed character found is replaced.
                 If Ledger.Contains("&") = True Then
                     Try
@@ -490,7 +491,7 @@ Partial Public Class Frm_Audit_Compliances
                     ' An empty envelope means no vouchers. Validation becomes "Yes" and control
                     ' jumps to Le, which skips the sheet building and the balance queries for this
                     ' ledger.
-                    If Result.Contains("<ENVELOPE></ENVELOPE>") = True Then
+                    If Result = "" OrElse Result.Contains("<ENVELOPE></ENVELOPE>") = True Then
                         Validation = "Yes"
                         GoTo Le
                     Else
@@ -505,6 +506,7 @@ Partial Public Class Frm_Audit_Compliances
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    GoTo Le
                 End Try
                 Try
                     HttpReplace()
@@ -783,7 +785,7 @@ Partial Public Class Frm_Audit_Compliances
                 If Dgv_ResultsWithLedgers.RowCount = 0 Then
                     NoRecord_All.Add(Ledger)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
-                    GoTo Scrn
+                    GoTo Le
                 Else
                     Globals.ThisAddIn.Application.ActiveWorkbook.Activate()
                     ' The added sheet becomes active. The renames below use ActiveSheet.
@@ -797,14 +799,14 @@ Partial Public Class Frm_Audit_Compliances
 
                         Try
                             LedgerName1 = Ledger.Replace("&amp;", "&")
-                            LedgerName1 = REMOVEALPHANUMERIC(Ledger)
+                            LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
 
 
 
 
-                            LedgerName1 = Ledger.Replace(" ", "_")
+                            LedgerName1 = LedgerName1.Replace(" ", "_")
 
-                            LedgerName1 = Ledger.Replace("/", "")
+                            LedgerName1 = LedgerName1.Replace("/", "")
 
                             Try
                                 ' Substring throws on names shorter than the limit, and the Catch
@@ -822,11 +824,11 @@ Partial Public Class Frm_Audit_Compliances
                             ' the workbook. It uses a shorter cut and appends the current
                             ' millisecond.
                             LedgerName1 = Ledger.Replace("&amp;", "&")
-                            LedgerName1 = REMOVEALPHANUMERIC(Ledger)
+                            LedgerName1 = REMOVEALPHANUMERIC(LedgerName1)
 
-                            LedgerName1 = Ledger.Replace(" ", "_")
+                            LedgerName1 = LedgerName1.Replace(" ", "_")
 
-                            LedgerName1 = Ledger.Replace("/", "")
+                            LedgerName1 = LedgerName1.Replace("/", "")
                             Try
                                 LedgerName1 = LedgerName1.Substring(0, 20)
                             Catch ex1 As Exception
@@ -1048,10 +1050,10 @@ Scrn:
                     TrlBal1 = "'" & Txt_EndingPeriod1.Text.Replace("'", "''") & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
 
 
+                    Dim oCon1 As Object = Nothing
                     Try
                         StartProgressBar()
                         '2023 JAN 30
-                        Dim oCon1 As Object = Nothing
 
                         Dim oRs1 As Object = Nothing
                         Try
@@ -1437,6 +1439,11 @@ Scrn:
                         EndProgressBar()
                     Catch ex As Exception
                         EndProgressBar()
+                    Finally
+                        Try
+                            If oCon1 IsNot Nothing Then oCon1.Close()
+                        Catch ex As Exception
+                        End Try
                     End Try
 
                 Catch ex As Exception
@@ -1655,11 +1662,11 @@ Scrn:
                 End Try
 
                 ShtArrangement.Add(Globals.ThisAddIn.Application.ActiveSheet.Name)
-' The empty-export jump from 446 lands here, so the ledger still ends the progress bar and records
-' the active sheet name.
+' The jumps for an empty export, a failed request and a ledger without rows land here, so the
+' ledger still ends the progress bar; the active sheet name is recorded once.
 Le:
                 EndProgressBar()
-                ShtArrangement.Add(Globals.ThisAddIn.Application.ActiveSheet.Name)
+                If Not ShtArrangement.Contains(Globals.ThisAddIn.Application.ActiveSheet.Name) Then ShtArrangement.Add(Globals.ThisAddIn.Application.ActiveSheet.Name)
 
 
             Next
