@@ -794,8 +794,8 @@ Partial Public Class Frm_Audit_Compliances
                                 DSPEXPLVCHNUMBER = Expl.InnerText
                                 ' Drops the first 6 characters, trims, then drops the last one,
                                 ' e.g. a 12-character value keeps at most the 5 in between. Values
-                                ' under 7 characters make Remove throw, the Add below is skipped,
-                                ' and this list becomes shorter than aryDSPVCHDATE.
+                                ' under 7 characters make Remove throw, and the text reached so far
+                                ' is added instead, so this list stays as long as aryDSPVCHDATE.
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim()
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(DSPEXPLVCHNUMBER.Length - 1)
@@ -804,7 +804,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             aryExplvchnumber.Add(DSPEXPLVCHNUMBER)
                         Catch ex As Exception
-
+                            aryExplvchnumber.Add(DSPEXPLVCHNUMBER)
                         End Try
                     Next
 

@@ -49,9 +49,8 @@ Partial Public Class Frm_Audit_Compliances
             Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") = True Then
                 Try
-                    ' Quotes are dropped, not escaped, so the name sent differs from the stored
-                    ' name when it contains one.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Quotes are escaped, so the name sent is the stored name.
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try

@@ -57,11 +57,12 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("'") = True Then
                 End If
                 If Ledger.Contains("""") = True Then
                     Try
-                        Ledger = Ledger.Replace("""", "")
+                        Ledger = Ledger.Replace("""", "&quot;")
                     Catch ex As Exception
                     End Try
 
@@ -667,8 +668,8 @@ Partial Public Class Frm_Audit_Compliances
                                 If node.InnerText <> "" Then
                                     DSPEXPLVCHNUMBER = node.InnerText
                                     ' Drops the first six characters, then trims and drops the
-                                    ' last character. Text shorter than that throws, and the entry
-                                    ' is left out of the list.
+                                    ' last character. Text shorter than that throws, and the text
+                                    ' reached so far is added instead.
                                     DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
                                     DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim.Remove(DSPEXPLVCHNUMBER.Trim.Length - 1)
                                 Else
@@ -677,6 +678,7 @@ Partial Public Class Frm_Audit_Compliances
 
                                 List_DSPEXPLVCHNUMBER.Add(DSPEXPLVCHNUMBER)
                             Catch ex As Exception
+                                List_DSPEXPLVCHNUMBER.Add(DSPEXPLVCHNUMBER)
                             End Try
                         Next
 
@@ -1078,13 +1080,13 @@ Scrn:
                             oRs1 = CreateObject("ADODB.Recordset")
                             oRs1.CursorLocation = 3
                             Try
-                                ' Periods are removed, commas become spaces, and &amp; goes back
-                                ' to "&" for the query. Ledger is reassigned from the checked item
-                                ' at the start of each pass, so these edits last only for this
-                                ' ledger.
+                                ' Periods are removed, commas become spaces, and &lt;, &quot; and
+                                ' &amp; go back to "<", a quote and "&" for the query. Ledger is
+                                ' reassigned from the checked item at the start of each pass, so
+                                ' these edits last only for this ledger.
                                 Ledger = Ledger.Replace(".", "")
                                 Ledger = Ledger.Replace(",", " ")
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&quot;", """").Replace("&amp;", "&")
                             Catch ex As Exception
                             End Try
                             Try
@@ -1169,7 +1171,7 @@ Scrn:
                             Try
                                 Ledger = Ledger.Replace(".", "")
                                 Ledger = Ledger.Replace(",", " ")
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&quot;", """").Replace("&amp;", "&")
                             Catch ex As Exception
                             End Try
                             Try
