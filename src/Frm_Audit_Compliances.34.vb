@@ -34,11 +34,11 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") Then
                 Try
-                    ' Double quotes are removed, not escaped, so the name sent to Tally has no
-                    ' quotes in it.
-                    Ledger = Ledger.Replace("""", "")
+                    ' Double quotes are escaped, so the name sent to Tally is the stored name.
+                    Ledger = Ledger.Replace("""", "&quot;")
                 Catch ex As Exception
 
                 End Try
@@ -795,10 +795,9 @@ Partial Public Class Frm_Audit_Compliances
                                 ExplVchnumber = node41.InnerText
                                 ' Worked example: "ABCDEF17)" loses its first six characters to
                                 ' give "17)", and then its last character to give "17". The length
-                                ' in Remove is read before Trim. If Trim drops one character,
-                                ' nothing is removed. If it drops more, Remove throws and the
-                                ' catch skips the entry, so this list gets shorter than the
-                                ' others. Text under six characters also throws and is skipped.
+                                ' in Remove is read after Trim. Text under six characters, or
+                                ' empty after trimming, throws, and the text reached so far is
+                                ' added instead, so this list stays as long as the others.
                                 ExplVchnumber = ExplVchnumber.Remove(0, 6)
                                 ExplVchnumber = ExplVchnumber.Trim.Remove(ExplVchnumber.Trim.Length - 1)
                             Else
@@ -806,6 +805,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             ArrExplVchnumber.Add(ExplVchnumber)
                         Catch ex As Exception
+                            ArrExplVchnumber.Add(ExplVchnumber)
                         End Try
                     Next
                     nodes05 = Envloptpath11.SelectNodes("DSPVCHDRAMT")
@@ -850,10 +850,9 @@ Partial Public Class Frm_Audit_Compliances
 
                             End Try
                             Try
-                                ' Only "&amp;" is turned back. Numeric references stay in the
-                                ' ledger column as sent.
+                                ' The ledger column takes the name as listed, before escaping.
                                 Ledger = Ledger.Replace("&amp;", "&")
-                                DGV_LedVch_Summary.Rows((DGV_LedVch_Summary.RowCount - 1)).Cells(1).Value = Ledger
+                                DGV_LedVch_Summary.Rows((DGV_LedVch_Summary.RowCount - 1)).Cells(1).Value = LdgrNm
                             Catch ex As Exception
 
                             End Try

@@ -36,6 +36,7 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains("""") Then
                     Try
                         Ledger = Ledger.Replace("""", "")
