@@ -212,6 +212,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     If Rb_TallyGateway.Checked = True Then
                         ' Both options build the same request. If neither option is checked,
@@ -566,8 +567,8 @@ Partial Public Class Frm_Audit_Exceptions
                     Try
                         ' If parsing the text fails, GetNewXMLFile is given the same text and
                         ' test_Db.XML is loaded instead. If that load also throws, the Catch at
-                        ' the end of this ledger's block skips all of its vouchers without any
-                        ' message.
+                        ' the end of this ledger's block names the ledger in a message and skips
+                        ' all of its vouchers.
                         xmlDoc.Load(New StringReader(xVLevelVouchers))
                     Catch ex As Exception
                         GetNewXMLFile(xVLevelVouchers)
@@ -848,6 +849,7 @@ Partial Public Class Frm_Audit_Exceptions
                         End Try
                     Next
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & pLedger.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Next
@@ -1064,6 +1066,8 @@ Partial Public Class Frm_Audit_Exceptions
         Catch ex As Exception
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
         ' Only the non-empty path reaches this clean-up. The no-records path exits at 837 or 841,
