@@ -228,6 +228,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
 
                 Try
                     '------Request Body to Tally 
@@ -557,11 +558,10 @@ Partial Public Class Frm_Audit_Exceptions
                 GlobalVariable1.EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
                 ' In VB an empty string equals Nothing, so an empty response also lands here.
-                ' Returning ends the whole run: the remaining ledgers, the sheet output and the
-                ' EmpRow and AutoFilter calls at the end are all skipped.
+                ' This ledger is skipped and the run goes on with the next one.
                 If str = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Return
+                    Continue For
                 Else
                     ' The alternation tries "&#13;&#10;" first, so a CR/LF pair is removed as one
                     ' match. For example "A&#13;&#10;B" becomes "AB". Removing "&quot;" drops
@@ -585,8 +585,8 @@ Partial Public Class Frm_Audit_Exceptions
                         Dim xnode As Xml.XmlNodeList
                         Try
                             ' When the text does not parse, the fallback file at this fixed path
-                            ' is loaded instead. If that load also fails, the outer catch swallows
-                            ' it and this ledger contributes no rows.
+                            ' is loaded instead. If that load also fails, the outer catch names this
+                            ' ledger in a message and it contributes no rows.
                             xdoc.Load(New IO.StringReader(str))
                         Catch ex As Exception
 
@@ -876,7 +876,7 @@ Partial Public Class Frm_Audit_Exceptions
                             End Try
                         Next
                     Catch ex As Exception
-
+                        MessageBox.Show("Error in reading " & itm.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                 End If
             Next
