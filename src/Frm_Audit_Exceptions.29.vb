@@ -218,6 +218,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 Try
                     If (Rb_TallyGateway.Checked = True) Then
                         ' The period runs from 1 April of gReMinVal to 31 March of gReMaxVal. For
@@ -563,15 +564,15 @@ Partial Public Class Frm_Audit_Exceptions
                         Dim VchNo As String = ""
                         Dim DtStr As String = Nothing
                         Try
+                            VchTyp = FADataList.SelectSingleNode("VOUCHERTYPENAME").InnerText
                             ' DATE is expected as yyyyMMdd, the layout the Substring calls below
                             ' assume.
                             dtDt = FADataList.SelectSingleNode("DATE").InnerText
-                            VchTyp = FADataList.SelectSingleNode("VOUCHERTYPENAME").InnerText
                             Try
                                 ' Only vouchers whose type is exactly "Journal" are kept, and the
                                 ' comparison is case-sensitive. If DATE or VOUCHERTYPENAME is
-                                ' missing, the error is swallowed before this test, VchTyp stays
-                                ' empty, and the voucher is still listed.
+                                ' missing, the error is swallowed before this test, and the same
+                                ' test after this block still drops any voucher not of that type.
                                 If (VchTyp <> "Journal") Then
                                     Continue For
                                 End If
@@ -580,10 +581,13 @@ Partial Public Class Frm_Audit_Exceptions
                             VchNo = FADataList.SelectSingleNode("VOUCHERNUMBER").InnerText
                         Catch ex As Exception
                         End Try
+                        If (VchTyp <> "Journal") Then
+                            Continue For
+                        End If
 
                         'Convert date formate as dd/mm/yyyy
                         Try
-                            If (Not dtDt Is Nothing Or dtDt <> "") Then
+                            If (Not dtDt Is Nothing AndAlso dtDt <> "") Then
                                 DtStr = CStr(CDate(dtDt.Substring(6, 2) & "/" & dtDt.Substring(4, 2) & "/" & dtDt.Substring(0, 4)))
                                 ' For "20230415" this joins "15", getMonthName("04") and "2023"
                                 ' with spaces.
@@ -1026,10 +1030,12 @@ Partial Public Class Frm_Audit_Exceptions
             End Try
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
         Catch ex As Exception
-            ' Any unhandled error in the run ends here with no message shown, after screen
+            ' Any unhandled error in the run ends here with a message shown, after screen
             ' updating and alerts are switched back on.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Try
             EmpRow()
