@@ -540,11 +540,11 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
                 EndProgressBar()
                 processThread.Show("Extracting " & Ledger & " Transactions" & "..." & "Please wait...")
-                ' For a String, "= Nothing" is also true for an empty response. Either case ends
-                ' the whole run with no sheet, even if earlier ledgers produced rows.
+                ' For a String, "= Nothing" is also true for an empty response. Either case skips
+                ' this ledger, and rows of earlier ledgers are kept.
                 If xVLevelVouchers = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     xVLevelVouchers = xVLevelVouchers

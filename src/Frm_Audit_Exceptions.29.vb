@@ -237,7 +237,7 @@ Partial Public Class Frm_Audit_Exceptions
                         ' This test uses the escaped name, so it only fires when the matching
                         ' branch above rewrote that letter. If the response is Nothing, Replace
                         ' throws, the error is swallowed here, and the Nothing check further down
-                        ' ends the run.
+                        ' skips this ledger.
                         If (Ledger.Contains("&#194;")) Then
                             Try
                                 ' Both replacements act on the whole response. Every question mark
@@ -519,7 +519,7 @@ Partial Public Class Frm_Audit_Exceptions
                 'End of the Below code---------------------
                 If CashResponseXML = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 'Here we are removing end line value form Response XML------------------
                 Try
