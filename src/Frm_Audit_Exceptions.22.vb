@@ -590,11 +590,10 @@ Partial Public Class Frm_Audit_Exceptions
                         Catch ex As Exception
                         End Try
                         Try
-                            ' xVoucherDate starts as "", so the first half of this test is always
-                            ' true. An empty or short DATE makes Substring throw here and again at
-                            ' 548 inside the Catch. That second throw leaves the voucher loop and
-                            ' drops the rest of this ledger's vouchers.
-                            If xVoucherDate IsNot Nothing Or xVoucherDate <> "" Then
+                            ' An empty DATE skips this and leaves the date empty. A short DATE makes
+                            ' Substring throw here and again inside the Catch. That second throw
+                            ' leaves the voucher loop and drops the rest of this ledger's vouchers.
+                            If xVoucherDate IsNot Nothing AndAlso xVoucherDate <> "" Then
                                 ' DATE is read as yyyymmdd. For "20230415", CDate("15/04/2023")
                                 ' only checks the date, because its result is overwritten on the
                                 ' next line. The stored text is "15", then getMonthName("04"),

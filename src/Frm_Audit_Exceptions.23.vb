@@ -180,7 +180,7 @@ Partial Public Class Frm_Audit_Exceptions
                     End Try
 
                     Try
-                        If VchDate IsNot Nothing Or VchDate <> "" Then
+                        If VchDate IsNot Nothing AndAlso VchDate <> "" Then
 
                             ' DATE is read as yyyymmdd. Example: "20230415" gives day "15", month
                             ' "04" and year "2023". The CDate result is overwritten on the next
