@@ -546,7 +546,7 @@ Partial Public Class Frm_Audit_Exceptions
                     Try
                         ' If the string does not parse, GetNewXMLFile is given the response and
                         ' the document is read from test_Db.XML instead. If that load also fails,
-                        ' the handler for this ledger swallows the error and the ledger
+                        ' the handler for this ledger names it in a message and the ledger
                         ' contributes no rows.
                         Dataordering.Load(New StringReader(CashResponseXML))
                     Catch ex As Exception
@@ -839,6 +839,7 @@ Partial Public Class Frm_Audit_Exceptions
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show("Error in reading " & item_.ToString & " transactions: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Next
             Try
