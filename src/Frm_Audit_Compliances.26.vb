@@ -23,19 +23,21 @@ Partial Public Class Frm_Audit_Compliances
             GlobalVariable1.StartProgressBar1()
             Dim ResponseData As String = Nothing
             GlobalVariable1.RequestXML = Nothing
+            Dim Failed_Ledgers As New List(Of String)
             For Each item In Ary_LedgersUnderIncomeVouchers
                 Ledger = item.ToString
                 ' Tr_Led keeps the name as listed, before any escaping is applied to Ledger.
                 Tr_Led = Ledger
                 ' Each check below runs in turn, so every listed character found is rewritten. The
-                ' "&" escape is needed because the name is pasted straight into the XML request
-                ' body.
+                ' "&", "<" and ">" escapes are needed because the name is pasted straight into the
+                ' XML request body.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' Double quotes are dropped, not escaped, because CHILDOF wraps the name
@@ -485,11 +487,11 @@ Partial Public Class Frm_Audit_Compliances
                 End Try
                 GlobalVariable1.EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
-                ' An empty response, whether Nothing or "", ends the whole method. Ledgers later
-                ' in the list are not fetched and no sheet is written.
+                ' An empty response, whether Nothing or "", skips this ledger. Ledgers later in
+                ' the list are still fetched.
                 If ResponseData = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim str As String = ResponseData
@@ -830,8 +832,10 @@ Partial Public Class Frm_Audit_Compliances
                         End Try
                     Next
                 Catch ex As Exception
+                    Failed_Ledgers.Add(Tr_Led)
                 End Try
             Next
+            If Failed_Ledgers.Count > 0 Then MessageBox.Show("Error in extracting the transactions of:" & vbCrLf & String.Join(vbCrLf, Failed_Ledgers), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
                 Try
                     Dim Obdc_Con As New Odbc.OdbcConnection
@@ -856,10 +860,12 @@ Partial Public Class Frm_Audit_Compliances
 
                     Obdc_Con.Open()
 
-                    Dim da As OdbcDataAdapter = New OdbcDataAdapter(query, Obdc_Con)
-                    da.Fill(dt)
-
-                    Obdc_Con.Close()
+                    Try
+                        Dim da As OdbcDataAdapter = New OdbcDataAdapter(query, Obdc_Con)
+                        da.Fill(dt)
+                    Finally
+                        Obdc_Con.Close()
+                    End Try
 
                     For Each row As DataRow In dt.Rows
                         For rowi As Integer = 0 To DGV_DisplayExt.RowCount - 1
@@ -1074,6 +1080,7 @@ Partial Public Class Frm_Audit_Compliances
             ' new, so this turns the filter on.
             Globals.ThisAddIn.Application.Selection.AutoFilter()
         Catch ex As Exception
+            MessageBox.Show("Error: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         GlobalVariable1.EndProgressBar()
     End Sub
