@@ -35,6 +35,7 @@ Partial Public Class Frm_Audit_Compliances
             GlobalVariable1.StartProgressBar1()
             prevReqXML = Nothing
             GlobalVariable1.RequestXML = Nothing
+            Dim Failed_Ledgers As New List(Of String)
             For Each itm In Ary_LedgersUnderExpenseVouchers
                 Ledger = itm.ToString
                 ' Tr_Led keeps the name as listed, before any escaping below.
@@ -50,6 +51,7 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' The name is placed inside double quotes in CHILDOF, so any quote in it
@@ -550,6 +552,7 @@ Partial Public Class Frm_Audit_Compliances
                         ' i counts the grid rows added for this voucher, so they can be removed if
                         ' it does not qualify.
                         Dim i As Integer = 0
+                        Try
                         ' This collects lowercase ledger names from LEDGERENTRIES.LIST and
                         ' ALLLEDGERENTRIES.LIST only; it drives the tds test below.
                         Dim Cre_Led_AryLst As New ArrayList
@@ -863,10 +866,20 @@ Partial Public Class Frm_Audit_Compliances
 
                         Catch ex As Exception
                         End Try
+                        Catch ex As Exception
+                            ' A voucher that fails part way loses the rows it added, and the
+                            ' ledger's later vouchers are still read.
+                            For r As Integer = 1 To i
+                                DGV_DisplayExt.Rows.RemoveAt(DGV_DisplayExt.Rows.Count - 1)
+                            Next
+                            If Not Failed_Ledgers.Contains(Tr_Led) Then Failed_Ledgers.Add(Tr_Led)
+                        End Try
                     Next
                 Catch ex As Exception
+                    If Not Failed_Ledgers.Contains(Tr_Led) Then Failed_Ledgers.Add(Tr_Led)
                 End Try
             Next
+            If Failed_Ledgers.Count > 0 Then MessageBox.Show("Error in extracting the transactions of:" & vbCrLf & String.Join(vbCrLf, Failed_Ledgers), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ' Parent and primary group are looked up once for all rows, after every ledger has
             ' been fetched.
             If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
@@ -887,9 +900,12 @@ Partial Public Class Frm_Audit_Compliances
                     Dim Qry As String = ""
                     Qry = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     dataCon.Open()
-                    Dim itm_da As New OdbcDataAdapter(Qry, dataCon)
-                    itm_da.Fill(dt)
-                    dataCon.Close()
+                    Try
+                        Dim itm_da As New OdbcDataAdapter(Qry, dataCon)
+                        itm_da.Fill(dt)
+                    Finally
+                        dataCon.Close()
+                    End Try
 
                     ' Matching is on the ledger name in grid column 1, ignoring case. Every ledger
                     ' returned is compared against every grid row.
