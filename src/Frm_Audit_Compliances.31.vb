@@ -37,7 +37,7 @@ Partial Public Class Frm_Audit_Compliances
             Ledger = LedName.ToString
 
             ' Each check below runs in turn, so every listed character found is replaced. The name
-            ' is spliced into the request XML as raw text.
+            ' is spliced into the request XML as text, with "&", "<" and ">" escaped.
             If Ledger.Contains("&") Then
                 Try
 
@@ -46,6 +46,7 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
 
@@ -726,13 +727,14 @@ Partial Public Class Frm_Audit_Compliances
 
             Catch ex As Exception
                 ' The message is shown for each ledger whose request step throws, and the loop
-                ' still goes on to the next ledger with whatever Str_XMLResponse holds.
+                ' skips that ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
 
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -945,7 +947,8 @@ Partial Public Class Frm_Audit_Compliances
                                 ' The first six characters are dropped, then the trimmed text
                                 ' loses its last character. For example, 10 characters
                                 ' "abcdefghij" become "ghij" and then "ghi". Text under seven
-                                ' characters throws here and adds nothing to List_Vch_Num.
+                                ' characters throws here and adds "-" to List_Vch_Num, so later
+                                ' numbers keep their rows.
                                 Str_Vch_Num = Str_Vch_Num.Remove(0, 6)
                                 Str_Vch_Num = Str_Vch_Num.Trim.Remove(Str_Vch_Num.Trim.Length - 1)
                             Else
@@ -954,7 +957,7 @@ Partial Public Class Frm_Audit_Compliances
                             List_Vch_Num.Add(Str_Vch_Num)
 
                         Catch ex As Exception
-
+                            List_Vch_Num.Add("-")
                         End Try
 
                     Next
@@ -1002,10 +1005,10 @@ Partial Public Class Frm_Audit_Compliances
 
                         End Try
                         Try
-                            ' Only "&amp;" is turned back into "&". Numeric references such as
-                            ' "&#194;" stay as sent.
+                            ' The cell takes the ledger's own name, not the escaped form sent in
+                            ' the request.
                             Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger ' LedgerName
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = LedName.ToString ' LedgerName
                         Catch ex As Exception
 
                         End Try
