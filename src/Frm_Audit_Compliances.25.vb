@@ -67,6 +67,7 @@ Partial Public Class Frm_Audit_Compliances
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains(Chr(34)) Then
                     ' Double quotes are removed rather than escaped, because the name is wrapped
                     ' in double quotes inside CHILODF.

@@ -70,6 +70,7 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If (Ledger.Contains(""""c)) Then
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -795,10 +796,10 @@ Partial Public Class Frm_Audit_Compliances
 
                         End Try
                         Try ''Ledger
-                            ' Only "&amp;" is undone for display. Numeric entities added for
-                            ' accented letters stay in the cell as written.
+                            ' The cell takes the ledger's own name, not the escaped form sent in
+                            ' the request.
                             Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = checkeditem.ToString()
 
                         Catch ex As Exception
 

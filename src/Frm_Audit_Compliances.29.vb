@@ -47,6 +47,7 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -749,10 +750,10 @@ Partial Public Class Frm_Audit_Compliances
                         DGV_LedVch_Summary.Rows.Add()
                         Try : DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(0).Value = (VchDate.Item(j)) : Catch ex As Exception : End Try 'Date
                         Try
-                            ' Turns &amp; back into & for display. The numeric references added
-                            ' above stay as written in the grid.
+                            ' The cell takes the ledger's own name, not the escaped form sent in
+                            ' the request.
                             Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger 'Ledger Name - Added on 08th June 2023 
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = eachLedger.ToString 'Ledger Name - Added on 08th June 2023 
                         Catch ex As Exception : End Try
                         Try : DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(2).Value = (VchParty.Item(j)) : Catch ex As Exception : End Try 'Party Name 
                         Try : DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(3).Value = (Voucherby_Type.Item(j)) : Catch ex As Exception : End Try 'Vch Type

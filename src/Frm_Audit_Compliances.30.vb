@@ -45,6 +45,7 @@ Partial Public Class Frm_Audit_Compliances
                 Catch ex As Exception
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -749,10 +750,10 @@ Partial Public Class Frm_Audit_Compliances
                             Catch ex As Exception
                             End Try
                             Try
-                                ' Only the &amp; escape is undone for column B. A name sent with a
-                                ' numeric character reference is shown with that reference.
+                                ' Column B takes the ledger's own name, not the escaped form sent
+                                ' in the request.
                                 Ledger = Ledger.Replace("&amp;", "&")
-                                DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                                DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = XX.ToString
                             Catch ex As Exception
                             End Try
                             Try

@@ -34,7 +34,7 @@ Partial Public Class Frm_Audit_Compliances
 
                 End Try
             End If
-            Ledger = Ledger.Replace("<", "&lt;")
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     ' Double quotes are escaped, so the name sent to Tally is the stored name.
