@@ -525,12 +525,12 @@ Partial Public Class Frm_Audit_Compliances
                 End If
 
             Catch ex As Exception
-                ' After this message the loop still goes on with the current ledger and parses
-                ' whatever Response_Data2 holds.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
 
             End Try
 
