@@ -736,10 +736,9 @@ Partial Public Class Frm_Audit_Compliances
                             If node.InnerText <> "" Then
                                 VchNumber = node.InnerText
                                 ' The first six characters are cut, then the last one. For
-                                ' example, "abcdef12)" gives "12". The last cut uses the length
-                                ' before Trim. A value under seven characters throws, is skipped,
-                                ' and moves every later voucher number up one row against its
-                                ' date.
+                                ' example, "abcdef12)" gives "12". A value under seven
+                                ' characters throws and adds "-", so later voucher numbers keep
+                                ' their rows.
                                 VchNumber = (VchNumber.Remove(0, 6))
                                 VchNumber = VchNumber.Trim.Remove(VchNumber.Trim.Length - 1)
 
@@ -750,6 +749,7 @@ Partial Public Class Frm_Audit_Compliances
                             TempArrayList_VchNumber.Add(VchNumber)
 
                         Catch ex As Exception
+                            TempArrayList_VchNumber.Add("-")
                         End Try
 
                     Next

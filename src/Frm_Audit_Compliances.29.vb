@@ -705,8 +705,8 @@ Partial Public Class Frm_Audit_Compliances
                                 ExplodeVchNo = Leveldetail.InnerText
                                 ' The first six characters are dropped, then surrounding spaces
                                 ' and the last character. For a 12-character value with no spaces
-                                ' at the ends, characters 7 to 11 remain. A value shorter than six
-                                ' characters throws, and nothing is added for that voucher.
+                                ' at the ends, characters 7 to 11 remain. A value too short for
+                                ' this throws, and "-" is added for that voucher.
                                 ExplodeVchNo = ExplodeVchNo.Remove(0, 6)
                                 ExplodeVchNo = ExplodeVchNo.Trim.Remove(ExplodeVchNo.Trim.Length - 1)
                             Else
@@ -714,6 +714,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             VchNo_Explode.Add(ExplodeVchNo)
                         Catch ex As Exception
+                            VchNo_Explode.Add("-")
                         End Try
                     Next
                     Dim vchDispDRAmtList As XmlNodeList = elem.SelectNodes("DSPVCHDRAMT")

@@ -692,8 +692,8 @@ Partial Public Class Frm_Audit_Compliances
                                 ExpLedVchNumber = xn.InnerText
                                 ' Drops the first six characters and then the last one, e.g.
                                 ' "ABCDEF1234X" gives "1234". A value of six characters or fewer
-                                ' throws, so nothing is added for that line. Later entries of this
-                                ' list then move up one place against the other lists.
+                                ' throws, and "-" is added for that line, so later entries keep
+                                ' their place against the other lists.
                                 ExpLedVchNumber = ExpLedVchNumber.Remove(0, 6)
                                 ExpLedVchNumber = ExpLedVchNumber.Trim()
                                 ExpLedVchNumber = ExpLedVchNumber.Remove(ExpLedVchNumber.Length - 1)
@@ -702,6 +702,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             ary_ExpLedVchNumber.Add(ExpLedVchNumber)
                         Catch ex As Exception
+                            ary_ExpLedVchNumber.Add("-")
                         End Try
                     Next
 

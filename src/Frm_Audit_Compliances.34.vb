@@ -794,10 +794,9 @@ Partial Public Class Frm_Audit_Compliances
                             If node41.InnerText <> "" Then
                                 ExplVchnumber = node41.InnerText
                                 ' Worked example: "ABCDEF17)" loses its first six characters to
-                                ' give "17)", and then its last character to give "17". The length
-                                ' in Remove is read after Trim. Text under six characters, or
-                                ' empty after trimming, throws, and the text reached so far is
-                                ' added instead, so this list stays as long as the others.
+                                ' give "17)", and then its last character to give "17". Text too
+                                ' short for this throws, and the catch adds "-", so this list keeps
+                                ' step with the others.
                                 ExplVchnumber = ExplVchnumber.Remove(0, 6)
                                 ExplVchnumber = ExplVchnumber.Trim.Remove(ExplVchnumber.Trim.Length - 1)
                             Else
@@ -805,7 +804,7 @@ Partial Public Class Frm_Audit_Compliances
                             End If
                             ArrExplVchnumber.Add(ExplVchnumber)
                         Catch ex As Exception
-                            ArrExplVchnumber.Add(ExplVchnumber)
+                            ArrExplVchnumber.Add("-")
                         End Try
                     Next
                     nodes05 = Envloptpath11.SelectNodes("DSPVCHDRAMT")
