@@ -573,10 +573,10 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions" & "...Please wait...")
                 ' For a String, "= Nothing" is also true when the response is empty. An empty or
-                ' missing response for any ledger ends the whole run before any sheet is written.
+                ' missing response skips that ledger, and later ledgers are still fetched.
                 If strRes = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try

@@ -512,11 +512,10 @@ Partial Public Class Frm_Audit_Compliances
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In Visual Basic, comparing a String with Nothing is also True for "". So an
-                ' empty or missing reply for any one ledger ends the whole method. Ledgers not yet
-                ' fetched are skipped, and no worksheet is written.
+                ' empty or missing reply skips that ledger, and later ledgers are still fetched.
                 If prevReqXML = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
