@@ -1163,6 +1163,7 @@ Partial Public Class Frm_Audit_Compliances
             ' The filter is applied from the header row in row 1.
             Globals.ThisAddIn.Application.Selection.AutoFilter()
         Catch ex As Exception
+            MessageBox.Show("Error: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
     End Sub

@@ -19,7 +19,8 @@ Partial Public Class Frm_Audit_Compliances
     ''' For each expense ledger, this fetches a year's vouchers from Tally and flattens every ledger
     ''' entry into a row of DGV_DisplayExt. It keeps only vouchers that post to a ledger whose name
     ''' contains "tds". It can fill in parent and primary group, then pastes the grid onto a new
-    ''' formatted worksheet. Most failures are swallowed silently.
+    ''' formatted worksheet. Small failures are swallowed; a ledger whose vouchers fail and a
+    ''' failed sheet build show a message.
     ''' </summary>
     Private Sub ListOfLedgersDetails4VouchersWithTDS()
         Dim prevReqXML As String
@@ -1130,9 +1131,10 @@ Partial Public Class Frm_Audit_Compliances
             ' pasted data.
             Globals.ThisAddIn.Application.Selection.AutoFilter()
         Catch ex As Exception
+            MessageBox.Show("Error: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' This also runs after any swallowed exception, so the progress bar is always ended when
-        ' the method finishes here.
+        ' This also runs after any exception, so the progress bar is always ended when the
+        ' method finishes here.
         GlobalVariable1.EndProgressBar()
     End Sub
 
