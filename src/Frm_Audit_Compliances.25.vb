@@ -53,6 +53,7 @@ Partial Public Class Frm_Audit_Compliances
 
             ' Each listed ledger gets its own request, and its vouchers are added to the same
             ' grid.
+            Dim Failed_Ledgers As New List(Of String)
             For Each item In Ary_LedgersUnderIncomeVouchers
                 Ledger = item.ToString
                 ' Tr_Led keeps the name as listed. Ledger holds the escaped form sent in the
@@ -933,9 +934,11 @@ Partial Public Class Frm_Audit_Compliances
                     Next
 
                 Catch ex As Exception
+                    Failed_Ledgers.Add(Tr_Led)
                 End Try
 
             Next
+            If Failed_Ledgers.Count > 0 Then MessageBox.Show("Error in extracting the transactions of:" & vbCrLf & String.Join(vbCrLf, Failed_Ledgers), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             ' Parent and group names come from a separate ODBC query, because the voucher response
             ' does not carry them. If this step fails, columns 6 and 7 simply stay empty.
