@@ -11,19 +11,19 @@ Partial Public Class Frm_Assurance_VerifyTrans
         GlobalVariable1.s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
         Dim Sh As String = Globals.ThisAddIn.Application.ActiveSheet.Name
         Try
-            Dim oledbcon As OleDb.OleDbCommand = Nothing
-            Dim oledbAdapt As OleDb.OleDbDataAdapter = Nothing
+            Dim oledbcon As OleDbCommand = Nothing
+            Dim oledbAdapt As OleDbDataAdapter = Nothing
             Dim ds As DataSet = New DataSet
             Dim dt As DataTable = New DataTable
 
             ' HDR=YES treats the first sheet row as column headers, which lets the query select
             ' the [Name] column.
-            Using oledbConn As OleDb.OleDbConnection = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & GlobalVariable1.s & ";Extended Properties=" & ControlChars.Quote & "Excel 12.0;HDR=YES;" & ControlChars.Quote)
+            Using oledbConn As OleDbConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & GlobalVariable1.s & ";Extended Properties=" & ControlChars.Quote & "Excel 12.0;HDR=YES;" & ControlChars.Quote)
             oledbConn.Open()
             ' Appending "$" addresses the whole worksheet as a table.
             Dim sql As String = ("Select [Name] From [" & Sh & "$]")
-            oledbcon = New OleDb.OleDbCommand(sql, oledbConn)
-            oledbAdapt = New OleDb.OleDbDataAdapter(oledbcon)
+            oledbcon = New OleDbCommand(sql, oledbConn)
+            oledbAdapt = New OleDbDataAdapter(oledbcon)
             oledbAdapt.Fill(ds)
             dt = ds.Tables(0)
             oledbcon.Cancel()

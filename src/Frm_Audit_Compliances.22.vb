@@ -73,19 +73,19 @@ Partial Public Class Frm_Audit_Compliances
         s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
         Dim SheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
         Try
-            Dim Ocmd As OleDb.OleDbCommand = Nothing, OApt As OleDb.OleDbDataAdapter = Nothing
+            Dim Ocmd As OleDbCommand = Nothing, OApt As OleDbDataAdapter = Nothing
             Dim DtSt As New DataSet()
             Dim DT As New DataTable()
             ' HDR=YES makes the first row the column names, so [Name] below is the column whose
             ' row-1 header is "Name".
-            Using CmHoDBC As New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            Using CmHoDBC As New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                 CmHoDBC.Open()
                 Dim orid As String = Nothing
                 ' The sheet is queried as [SheetName$], the whole sheet. Group By returns each
                 ' distinct ledger name once, however many rows it has.
                 orid = "Select [Name] From [" & SheetName & "$] Group By [Name]"
-                Ocmd = New OleDb.OleDbCommand(orid, CmHoDBC)
-                OApt = New OleDb.OleDbDataAdapter(Ocmd)
+                Ocmd = New OleDbCommand(orid, CmHoDBC)
+                OApt = New OleDbDataAdapter(Ocmd)
                 Using OApt
                     OApt.Fill(DtSt)
                 End Using

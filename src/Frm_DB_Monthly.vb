@@ -646,14 +646,14 @@ Public Class Frm_DB_Monthly
             End Try
             PriLst.Clear()
             Seclst.Clear()
-            Dim connect As New OleDb.OleDbConnection
+            Dim connect As New OleDbConnection
             Dim dt As New DataTable
             Dim dt1 As New DataTable
             Dim dt2 As New DataTable
             Dim i As Integer
             ' ACE reads the workbook file at FullName, so it sees the sheets as last saved, not
             ' unsaved edits in Excel. HDR=YES makes row 1 the column names.
-            connect = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+            connect = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             connect.Open()
             GlobalVariable1.tabname = GlobalVariable1.PriName
             ' OLE DB addresses a sheet as Name$. Names with a space, a leading digit 1 to 9, or a
@@ -684,8 +684,8 @@ Public Class Frm_DB_Monthly
             Else
                 GlobalVariable1.tabname = GlobalVariable1.tabname & "$"
             End If
-            dt = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
-            dt1 = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.tabname, Nothing})
+            dt = connect.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+            dt1 = connect.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.tabname, Nothing})
             Dim PriTblColumnCount As Integer = dt1.Rows.Count
             For j = 0 To dt.Rows.Count - 1
                 If dt.Rows(j)("TABLE_NAME").ToString = GlobalVariable1.tabname Then i = j
@@ -768,14 +768,14 @@ Public Class Frm_DB_Monthly
                     lstSelFlds.Items.Clear()
                     PriLst.Clear()
                     Seclst.Clear()
-                    Dim connect As New OleDb.OleDbConnection
+                    Dim connect As New OleDbConnection
                     Dim dt As New DataTable
                     Dim dt1 As New DataTable
                     Dim dt3 As New DataTable
-                    connect = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                    connect = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     connect.Open()
 
-                    dt = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
+                    dt = connect.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing})
 
                     GlobalVariable1.setabname = cboAppendSecondaryFile.Items(i).ToString
                     ' These are the same quoting rules as for the primary sheet in ActiveSheet.
@@ -804,11 +804,11 @@ Public Class Frm_DB_Monthly
                     Else
                         GlobalVariable1.setabname = GlobalVariable1.setabname & "$"
                     End If
-                    dt1 = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.setabname, Nothing})
+                    dt1 = connect.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.setabname, Nothing})
 
                     Dim SecTblColumnCount As Integer = dt1.Rows.Count
 
-                    dt3 = connect.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.tabname, Nothing})
+                    dt3 = connect.GetOleDbSchemaTable(OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, GlobalVariable1.tabname, Nothing})
                     Dim PriTblColumnCount As Integer = dt3.Rows.Count
                     ' A sheet is a candidate only when its OLE DB column count equals the primary
                     ' sheet's. dt3 re-reads the primary schema for every sheet using tabname from

@@ -128,15 +128,15 @@ Partial Public Class Frm_PayRoll_Transactions
                     s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     tabname = Globals.ThisAddIn.Application.ActiveSheet.Name
 
-                    Dim cn As New System.Data.OleDb.OleDbConnection
+                    Dim cn As New OleDbConnection
                     Dim dt As New DataTable
                     ' HDR=YES makes row 1 the column names used in the SELECT below.
-                    cn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                    cn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     cn.Open()
                     Try
                         ' Only the primary and transposed columns are read, and the sheet is addressed
                         ' as [name$].
-                        Dim da As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]", cn)
+                        Dim da As OleDbDataAdapter = New OleDbDataAdapter("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]", cn)
 
                         da.Fill(dt)
                     Finally

@@ -160,16 +160,16 @@ Partial Public Class Frm_PurchaseRegisters
                 Try
                     s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     tabname = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Dim connecteCAAT As New OleDb.OleDbConnection
+                    Dim connecteCAAT As New OleDbConnection
                     Dim ds As New DataTable
                     ' HDR=YES makes row 1 supply the field names used in the bracketed SELECT. The
                     ' sheet is addressed as [name$], and Data Source is the workbook's saved full
                     ' path.
-                    connecteCAAT = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                    connecteCAAT = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     connecteCAAT.Open()
                     Try
                         Dim str1 As String = ("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]")
-                        Dim da1 As New OleDb.OleDbDataAdapter(str1, connecteCAAT)
+                        Dim da1 As New OleDbDataAdapter(str1, connecteCAAT)
                         da1.Fill(ds)
                     Finally
                         connecteCAAT.Close()

@@ -118,14 +118,14 @@ Partial Public Class Frm_SalesReg_Basic
                 Try
                     s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     tabname = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Dim con As New OleDb.OleDbConnection
+                    Dim con As New OleDbConnection
                     Dim dt As New System.Data.DataTable
                     ' HDR=YES makes row 1 the field names. The two chosen columns are joined into
                     ' the select in brackets, and the sheet is addressed as [name$].
-                    con = New OleDb.OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
+                    con = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
                     con.Open()
                     Dim myquery As String = "Select [" + DB_Trendline5 + "],[" + DB_Trendline7 + "] from [" + tabname + "$]"
-                    Dim da As New OleDb.OleDbDataAdapter(myquery, con)
+                    Dim da As New OleDbDataAdapter(myquery, con)
                     Try
                         da.Fill(dt)
                     Finally
