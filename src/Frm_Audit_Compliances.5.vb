@@ -82,6 +82,7 @@ Partial Public Class Frm_Audit_Compliances
                 End Try
             Catch ex As Exception
                 ' If the query fails, the sub also leaves before a sheet is added.
+                Call cn.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -412,6 +413,9 @@ Partial Public Class Frm_Audit_Compliances
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
