@@ -107,9 +107,9 @@ Partial Public Class Frm_Audit_Compliances
 
 #End Region
     Private Sub ListOfLedgers()
+        Dim Tally_Conn As Object = Nothing
         Try
             Dim ReqQT As Excel.QueryTable
-            Dim Tally_Conn As Object = Nothing
             Dim Tally_data As Object = Nothing
             Try
                 ' Chooses the ODBC DSN that matches the bitness of the running process.
@@ -140,6 +140,7 @@ Partial Public Class Frm_Audit_Compliances
                 Tally_data.CursorLocation = 3
                 Tally_data.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group], $_ClosingBalance as [ClosingBalance] From  ListofAllLedgers", Tally_Conn, 1, 3)
             Catch ex As Exception
+                Tally_Conn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -173,7 +174,9 @@ Partial Public Class Frm_Audit_Compliances
 
             cDs = New DataSet
             ReqQT.Refresh()
-            ' The connection is closed only after Refresh has copied the rows into the sheet.
+            ' The recordset and connection are closed only after Refresh has copied the rows into
+            ' the sheet.
+            Tally_data.Close()
             Tally_Conn.Close()
             Tally_Conn = Nothing
             Try
@@ -226,7 +229,9 @@ Partial Public Class Frm_Audit_Compliances
 
             End Try
         Catch ex As Exception
-
+            If Tally_Conn IsNot Nothing AndAlso Tally_Conn.State <> 0 Then Tally_Conn.Close()
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
