@@ -490,4 +490,23 @@ Public Class AuditFormsTests
         Assert.True(updating)
         Assert.True(alerts)
     End Sub
+
+    <Fact>
+    Public Sub CompliancesFormLeavesExcelRedrawingAndAlertsOnWhileOpen()
+        ' Its load reads the year's start and end through sheets of its own; choosing a custom period reads the start again.
+        Dim onLoad, onCustom As Boolean
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    Jobs.Click(Of T_CAAT.Frm_Audit_Compliances)(host.Ribbon.Mnu_TCAAT_Compliances,
+                        Sub(f)
+                            onLoad = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                            f.Rb_Custom.Checked = True
+                            onCustom = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                        End Sub)
+                End Sub)
+        End Using
+        Assert.True(onLoad)
+        Assert.True(onCustom)
+    End Sub
 End Class
