@@ -52,6 +52,7 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                testconn.Close()
                 Exit Sub
 
             End Try
@@ -81,10 +82,14 @@ Partial Public Class Frm_Audit_Compliances
             myAdaptor = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
 
-            myAdaptor.Refresh()
             ' The connection is closed only after Refresh, because the recordset still reads
             ' through it until then.
-            testconn.Close()
+            Try
+                myAdaptor.Refresh()
+            Finally
+                rs.Close()
+                testconn.Close()
+            End Try
             testconn = Nothing
 
             Try
@@ -222,6 +227,7 @@ Partial Public Class Frm_Audit_Compliances
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                testconn.Close()
                 Exit Sub
             End Try
             Try
@@ -242,8 +248,12 @@ Partial Public Class Frm_Audit_Compliances
             End Try
             myAdaptor = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            myAdaptor.Refresh()
-            testconn.Close()
+            Try
+                myAdaptor.Refresh()
+            Finally
+                rs.Close()
+                testconn.Close()
+            End Try
             testconn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False

@@ -1108,6 +1108,7 @@ Partial Public Class Frm_Audit_Compliances
                             Call EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            conn.Close()
                             Exit Sub
                         End Try
                         Try
@@ -1145,6 +1146,7 @@ Partial Public Class Frm_Audit_Compliances
                             Call EndProgressBar()
                             Globals.ThisAddIn.Application.ScreenUpdating = True
                             MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            conn.Close()
                             Exit Sub
                         End Try
                         Try
