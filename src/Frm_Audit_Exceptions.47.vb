@@ -64,16 +64,17 @@ Partial Public Class Frm_Audit_Exceptions
 
                 Ledger = item.ToString()
 
-                ' Each check below runs in turn, so every listed character found is replaced. "&"
-                ' is escaped because the name is pasted into XML text. Double quotes are dropped.
-                ' Each listed accented letter becomes a numeric character reference, for example
-                ' "Â" becomes "&#194;", and all its occurrences are replaced.
+                ' Each check below runs in turn, so every listed character found is replaced. "&",
+                ' "<" and ">" are escaped because the name is pasted into XML text. Double quotes
+                ' are dropped. Each listed accented letter becomes a numeric character reference,
+                ' for example "Â" becomes "&#194;", and all its occurrences are replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
                     Catch ex As Exception
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         Ledger = Ledger.Replace("""", "")
@@ -731,15 +732,15 @@ Partial Public Class Frm_Audit_Exceptions
                         For Each Xnode02 As XmlNode In VchVchType
                             Try
                                 If Not Xnode02.InnerText = "" Then
-                                    str_VchTypeNo = Xnode02.InnerText
-                                    str_VchTypeNo = str_VchTypeNo.Remove(0, 6)
-                                    ' The cut index comes from the untrimmed length. If Trim
-                                    ' shortened the text, or the text is shorter than seven
-                                    ' characters, Remove throws. The Catch then skips the Add, and
-                                    ' this list ends up one entry short of the others. Example:
-                                    ' "abcdef123)" loses six leading characters and the last one,
-                                    ' giving "123".
-                                    str_VchTypeNo = str_VchTypeNo.Trim.Remove(str_VchTypeNo.Trim.Length - 1)
+                                    str_VchTypeNo = Xnode02.InnerText.Trim
+                                    ' The text is trimmed first. Text of seven characters or more
+                                    ' loses six leading characters and the last one; shorter text
+                                    ' is kept as it is, so this list stays in step with the others.
+                                    ' Example: "abcdef123)" gives "123".
+                                    If str_VchTypeNo.Length > 6 Then
+                                        str_VchTypeNo = str_VchTypeNo.Remove(0, 6).Trim
+                                        str_VchTypeNo = str_VchTypeNo.Remove(str_VchTypeNo.Length - 1)
+                                    End If
                                 Else
                                     str_VchTypeNo = "-"
                                 End If
@@ -784,9 +785,9 @@ Partial Public Class Frm_Audit_Exceptions
 
                             End Try
                             Try
-                                ' Only "&amp;" is turned back into "&" for display. Accent
-                                ' references such as "&#194;" remain in the Ledger column.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Only "&lt;", "&gt;" and "&amp;" are turned back for display.
+                                ' Accent references such as "&#194;" remain in the Ledger column.
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
@@ -896,8 +897,8 @@ Partial Public Class Frm_Audit_Exceptions
 
             data.Paste()
             Clipboard.Clear()
-            data = Nothing
             releaseObject1(data)
+            data = Nothing
 
             ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
             ThisAddIn.Application.ActiveSheet.columns.autofit()
