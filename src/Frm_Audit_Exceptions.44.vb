@@ -54,10 +54,10 @@ Partial Public Class Frm_Audit_Exceptions
                 Ledger = itm.ToString()
                 Tr_Led = Ledger
 
-                ' Ledger is spliced into the XML request, so & must become &amp; and non-ASCII
-                ' letters are sent as decimal character references. For example, Â is U+00C2,
-                ' hence &#194;. Each check below runs in turn, so every listed character found is
-                ' replaced.
+                ' Ledger is spliced into the XML request, so &, < and > must become &amp;, &lt; and
+                ' &gt;, and non-ASCII letters are sent as decimal character references. For
+                ' example, Â is U+00C2, hence &#194;. Each check below runs in turn, so every listed
+                ' character found is replaced.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -65,6 +65,7 @@ Partial Public Class Frm_Audit_Exceptions
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
                 If Ledger.Contains("""") Then
                     Try
                         ' The name sits between literal double quotes in CHILDOF, so a quote
@@ -987,9 +988,13 @@ Partial Public Class Frm_Audit_Exceptions
                     Query1 = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     con.Open()
-                    Dim da As New Odbc.OdbcDataAdapter(Query1, con)
-                    da.Fill(dt)
-                    con.Close()
+                    Try
+                        Dim da As New Odbc.OdbcDataAdapter(Query1, con)
+                        da.Fill(dt)
+                    Finally
+                        con.Close()
+                        con.Dispose()
+                    End Try
 
                     ' Names are matched case-insensitively against column 1. Every grid row with
                     ' that ledger is filled. If a name comes back twice, the later data row wins.
