@@ -33,6 +33,7 @@ Partial Public Class Frm_Audit_Exceptions
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+                    GlobalVariable1.EndProgressBar()
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -223,7 +224,7 @@ Partial Public Class Frm_Audit_Exceptions
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         GlobalVariable1.EndProgressBar()
