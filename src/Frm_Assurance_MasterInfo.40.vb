@@ -151,12 +151,12 @@ Partial Public Class Frm_Assurance_MasterInfo
             Try
                 ' If Excel rejects the fill, the error is ignored and the paste-values step below
                 ' still runs over C2:D and ActCnt.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2)))
             Catch ex As Exception
             End Try
 
 
-            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2)).Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
             ' Pasting values replaces the formulas with their results. Later changes to the lookup
@@ -168,10 +168,10 @@ Partial Public Class Frm_Assurance_MasterInfo
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select()
             Try
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2)))
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt).Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2)).Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)

@@ -56,12 +56,12 @@ Partial Public Class Frm_Audit_CashBankTrans
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D2").Select
             Try
                 ' A failed fill is ignored so the value-pasting below still runs.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & "").Select
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & "").Select
             Globals.ThisAddIn.Application.Selection.Copy
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select
             ' Replaces the formulas with their results, so the columns no longer depend on the
@@ -73,12 +73,12 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select
             Try
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
 
             End Try
 
-            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & "").Select
+            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & "").Select
             Globals.ThisAddIn.Application.Selection.Copy
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, _

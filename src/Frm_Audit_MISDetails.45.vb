@@ -48,10 +48,10 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D2").Select()
             Try
                 ' An AutoFill error is swallowed so that row 2 is still pasted as values.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & "").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & "").Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
             ' Overwrites the formulas with their results, so the values no longer depend on the
@@ -61,10 +61,10 @@ Partial Public Class Frm_Audit_MISDetails
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select()
             Try
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
             End Try
-            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & "").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & "").Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)

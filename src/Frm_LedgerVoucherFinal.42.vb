@@ -60,11 +60,11 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             Try
                 ' If AutoFill fails, the inner Try still lets the values be pasted below.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & ActCnt & "").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("C2:D" & Math.Max(ActCnt, 2) & "").Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("C2").Select()
             ' Values replace the formulas, so these columns no longer depend on the lookup sheet.
@@ -74,11 +74,11 @@ Partial Public Class Frm_LedgerVoucherFinal
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select()
             Try
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & ""))
+                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & ""))
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & ActCnt & "").Select()
+            Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & Math.Max(ActCnt, 2) & "").Select()
             Globals.ThisAddIn.Application.Selection.Copy()
             Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)
