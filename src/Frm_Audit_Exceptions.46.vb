@@ -39,6 +39,7 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
 
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains(Chr(34)) Then
                 Try
                     ' Double quotes are dropped rather than escaped, so a name that contains them
@@ -806,9 +807,9 @@ Partial Public Class Frm_Audit_Exceptions
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only "&amp;" is turned back. Accented letters stay as references,
-                            ' for example "&#194;", in column B.
-                            Ledger = Ledger.Replace("&amp;", "&")
+                            ' Only "&lt;", "&gt;" and "&amp;" are turned back. Accented letters
+                            ' stay as references, for example "&#194;", in column B.
+                            Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                             DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                         Catch ex As Exception
                         End Try

@@ -39,6 +39,7 @@ Partial Public Class Frm_Audit_Exceptions
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;").Replace(">", "&gt;")
             If Ledger.Contains("""") Then
                 Try
                     ' Double quotes are dropped rather than escaped, so the name sent to Tally
@@ -954,9 +955,9 @@ Partial Public Class Frm_Audit_Exceptions
 
                             '2
                             Try
-                                ' Only the &amp; escape is undone for display. Character
-                                ' references for accented letters stay as sent.
-                                Ledger = Ledger.Replace("&amp;", "&")
+                                ' Only the &lt;, &gt; and &amp; escapes are undone for display.
+                                ' Character references for accented letters stay as sent.
+                                Ledger = Ledger.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
                                 DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
                             Catch ex As Exception
 
