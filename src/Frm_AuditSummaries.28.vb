@@ -34,9 +34,13 @@ Partial Public Class Frm_AuditSummaries
 
             sqlq7 = "Select $Name,$OpeningBalance,$OpeningRate,$OpeningValue From StockItem Where $Name = " & Selected_Item & ""
             conn.Open()
-            Dim stockcmd As New System.Data.Odbc.OdbcDataAdapter(sqlq7, conn)
-            stockcmd.Fill(datasetq7)
-            conn.Close()
+            Try
+                Dim stockcmd As New System.Data.Odbc.OdbcDataAdapter(sqlq7, conn)
+                stockcmd.Fill(datasetq7)
+            Finally
+                conn.Close()
+                conn.Dispose()
+            End Try
 
             For Each rows As DataRow In datasetq7.Rows
                 OB_Qty = rows.Item(1)

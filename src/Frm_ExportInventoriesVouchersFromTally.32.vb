@@ -27,9 +27,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 mystr = "Select $Name,$OpeningBalance,$OpeningRate,$OpeningValue From StockItem Where $Name = '" + Replace(Selected_Item, "'", "''") + "'"
             End If
             conn.Open()
-            Dim da As New OdbcDataAdapter(mystr, conn)
-            da.Fill(dt)
-            conn.Close()
+            Try
+                Dim da As New OdbcDataAdapter(mystr, conn)
+                da.Fill(dt)
+            Finally
+                conn.Close()
+                conn.Dispose()
+            End Try
             Dim drr As DataRow
             ' If no row matches, the three opening fields keep their earlier values. If several
             ' rows match, the last one wins.
@@ -39,6 +43,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 OB_Value = CStr(drr(3))
             Next
         Catch ex As Exception
+            OB_Qty = ""
+            OB_Rate = ""
+            OB_Value = ""
         End Try
     End Sub
 End Class

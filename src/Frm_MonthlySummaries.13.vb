@@ -45,7 +45,9 @@ Partial Public Class Frm_MonthlySummaries
             Next
 
         Catch ex As Exception
-
+            OB_Qty = ""
+            OB_Rate = ""
+            OB_Value = ""
         End Try
 
     End Sub
