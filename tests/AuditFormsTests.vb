@@ -377,6 +377,31 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub ExceptionsLedgerViewWithNoVouchersKeepsItsParentHeadings()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_Exceptions)(AddressOf host.Ribbon.Mnu_TCAAT_Exceptions.PerformClick,
+            Sub(f)
+                f.Chk_FixedAssetsPurchasedLT5000.Checked = True
+                f.Chk_FixedAssetsPurchasedLT5000_Vch.Checked = True
+                f.Rb_Ledgers.Checked = True
+                f.Chk_Parent.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        ' No fixed asset was bought for less than 5,000, so the ledger view holds its headings alone, the parent columns' among them.
+        Dim name = made.Keys.Single(Function(k) k.StartsWith("Vch_LV_FxdAssetsPurcDurYrLT5000"))
+        Dim headings As New List(Of String)
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets(name)
+                     For c As Integer = 1 To ws.UsedRange.Columns.Count
+                         headings.Add(CStr(ws.Cells(1, c).Value))
+                     Next
+                 End Sub)
+        Assert.Contains("LN_Parent", headings)
+        Assert.Contains("CorrLN_Parent", headings)
+    End Sub
+
+    <Fact>
     Public Sub SummariesListTheCashAndSalesVouchersOfTheYear()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
