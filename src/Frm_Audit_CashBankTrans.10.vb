@@ -412,11 +412,15 @@ Partial Public Class Frm_Audit_CashBankTrans
                                         sumCredit = sumCredit + CDec(DGV_CashDetails.Rows(i).Cells(5).Value)
                                     Next
                                     DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    ' The balance always goes to column 5. With column 4 totalling
+                                    ' The balance goes to column 5. With column 4 totalling
                                     ' 50000 and column 5 totalling 42000 it is 8000; equal totals
-                                    ' give 0 and the row is removed. A negative balance loses its
-                                    ' sign in the cleanup loop below, so -8000 is shown as 8000.
-                                    DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(5).Value = sumComma - sumCredit
+                                    ' give 0 and the row is removed. A negative balance goes to
+                                    ' column 4 as a positive amount, so -8000 becomes a debit of 8000.
+                                    If sumComma - sumCredit < 0 Then
+                                        DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(4).Value = sumCredit - sumComma
+                                    Else
+                                        DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(5).Value = sumComma - sumCredit
+                                    End If
                                     If sumComma - sumCredit = 0 Then
                                         DGV_CashDetails.Rows.RemoveAt(DGV_CashDetails.RowCount - 1)
                                     End If

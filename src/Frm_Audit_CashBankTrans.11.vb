@@ -454,7 +454,11 @@ Partial Public Class Frm_Audit_CashBankTrans
                                     Next
 
                                     DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(5).Value = Dr_Amt - Cr_Amt
+                                    If Dr_Amt - Cr_Amt < 0 Then
+                                        DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(4).Value = Cr_Amt - Dr_Amt
+                                    Else
+                                        DGV_CashDetails.Rows(DGV_CashDetails.RowCount - 1).Cells(5).Value = Dr_Amt - Cr_Amt
+                                    End If
                                     If Dr_Amt - Cr_Amt = 0 Then
                                         DGV_CashDetails.Rows.RemoveAt(DGV_CashDetails.RowCount - 1)
                                     End If
@@ -949,7 +953,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             ' Field 5 is column E, which holds the grid's column 4, where negative amounts (the
             ' debit side) were written. The criteria "=" shows only rows whose E cell is blank.
             ' Deleting the rows selected just before, while the filter is on, removes only those
-            ' visible rows. So credit-only lines, Salary Payable among them, are dropped; then
+            ' visible rows. So credit-only lines, a Salary Payable credit among them, are dropped; then
             ' column F is deleted and E is renamed "Amount".
             Globals.ThisAddIn.Application.ActiveSheet.Range("$A$1:$F$" & UsedRowCount & "").AutoFilter(Field:=5, Criteria1:="=")
             Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)

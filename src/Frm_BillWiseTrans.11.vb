@@ -3139,8 +3139,12 @@ Partial Public Class Frm_BillWiseTrans
                                     DGV_DisplayMonthWise.Rows.Item(DGV_DisplayMonthWise.RowCount - 1).Cells(1).Value = "Salary Payable"
                                     ' The balancing line puts column 4's total minus column 5's
                                     ' total into column 5: totals of 50000 and 42000 give 8000.
-                                    ' When column 5's total is larger, the value is negative.
-                                    DGV_DisplayMonthWise.Rows.Item(DGV_DisplayMonthWise.RowCount - 1).Cells(5).Value = TotalDebit24 - TotalCredit24
+                                    ' When column 5's total is larger, the difference goes to column 4.
+                                    If TotalDebit24 - TotalCredit24 < 0 Then
+                                        DGV_DisplayMonthWise.Rows.Item(DGV_DisplayMonthWise.RowCount - 1).Cells(4).Value = TotalCredit24 - TotalDebit24
+                                    Else
+                                        DGV_DisplayMonthWise.Rows.Item(DGV_DisplayMonthWise.RowCount - 1).Cells(5).Value = TotalDebit24 - TotalCredit24
+                                    End If
                                     ' A zero difference means the rows already balance, so the row
                                     ' just added is taken out again.
                                     If TotalDebit24 - TotalCredit24 = 0 Then

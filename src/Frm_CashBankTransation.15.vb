@@ -547,7 +547,11 @@ Partial Public Class Frm_CashBankTransation
 
                                         DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = "Salary Payable"
 
-                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = GrossTot - GrossTot1
+                                        If GrossTot - GrossTot1 < 0 Then
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = GrossTot1 - GrossTot
+                                        Else
+                                            DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = GrossTot - GrossTot1
+                                        End If
 
                                         If GrossTot - GrossTot1 = 0 Then
                                             DGV_Display_BT.Rows.RemoveAt(DGV_Display_BT.RowCount - 1)
@@ -2254,7 +2258,11 @@ Partial Public Class Frm_CashBankTransation
                                         CR = CR + CDec(DGV_Display_BT.Rows(i).Cells(5).Value)
                                     Next
                                     DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = DrTot - CR
+                                    If DrTot - CR < 0 Then
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(4).Value = CR - DrTot
+                                    Else
+                                        DGV_Display_BT.Rows(DGV_Display_BT.RowCount - 1).Cells(5).Value = DrTot - CR
+                                    End If
                                     If DrTot - CR = 0 Then
                                         DGV_Display_BT.Rows.RemoveAt(DGV_Display_BT.RowCount - 1)
                                     End If

@@ -574,10 +574,13 @@ Partial Public Class Frm_CashBankTransation
                                     DGV_CashAndBank.Rows.Item(DGV_CashAndBank.RowCount - 1).Cells(1).Value = "Salary Payable"
                                     ' The balancing row is credited with this voucher's total
                                     ' debits minus total credits, so debits of 50000 and credits
-                                    ' of 8000 give 42000. A negative difference loses its sign in
-                                    ' the cleanup pass, which keeps only digits and '.', so -3000
-                                    ' ends up as a credit of 3000.
-                                    DGV_CashAndBank.Rows.Item(DGV_CashAndBank.RowCount - 1).Cells(5).Value = sum_Bank - sum_party
+                                    ' of 8000 give 42000. A negative difference is debited as a
+                                    ' positive amount instead, so -3000 ends up as a debit of 3000.
+                                    If sum_Bank - sum_party < 0 Then
+                                        DGV_CashAndBank.Rows.Item(DGV_CashAndBank.RowCount - 1).Cells(4).Value = sum_party - sum_Bank
+                                    Else
+                                        DGV_CashAndBank.Rows.Item(DGV_CashAndBank.RowCount - 1).Cells(5).Value = sum_Bank - sum_party
+                                    End If
 
                                     If sum_Bank - sum_party = 0 Then
                                         DGV_CashAndBank.Rows.RemoveAt(DGV_CashAndBank.RowCount - 1)

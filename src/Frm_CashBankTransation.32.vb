@@ -436,8 +436,7 @@ Partial Public Class Frm_CashBankTransation
                                     ' and credits 45000 it adds Salary Payable with credit 5000.
                                     ' The sum also covers the new row, whose empty cells convert
                                     ' to 0. A zero difference removes the row again. A negative
-                                    ' one is written as is, and the cleanup loop at 664 later
-                                    ' drops its minus sign.
+                                    ' one is written as a positive debit instead.
                                     DGV_CashAndBank.Rows.Add()
                                     DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(0).Value = formattedDate
                                     DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(2).Value = VouType
@@ -450,7 +449,11 @@ Partial Public Class Frm_CashBankTransation
                                         Credit_Salary += CDec(DGV_CashAndBank.Rows(LoopC).Cells(5).Value)
                                     Next
                                     DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(5).Value = (Debit_Salary - Credit_Salary)
+                                    If Debit_Salary - Credit_Salary < 0 Then
+                                        DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(4).Value = Credit_Salary - Debit_Salary
+                                    Else
+                                        DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(5).Value = Debit_Salary - Credit_Salary
+                                    End If
                                     If (Debit_Salary - Credit_Salary) = 0 Then
                                         DGV_CashAndBank.Rows.RemoveAt(DGV_CashAndBank.RowCount - 1)
                                     End If

@@ -415,10 +415,13 @@ Partial Public Class Frm_CashBankTransation
                                     Next
 
                                     DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    ' A negative difference is written with its sign. The cleanup
-                                    ' pass later keeps only digits and "." in Credit, so -2000
-                                    ' ends up as 2000.
-                                    DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(5).Value = DtotalDAmt - DtotalCAmt
+                                    ' A negative difference is written to Debit as a positive
+                                    ' amount, so -2000 ends up as a debit of 2000.
+                                    If DtotalDAmt - DtotalCAmt < 0 Then
+                                        DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(4).Value = DtotalCAmt - DtotalDAmt
+                                    Else
+                                        DGV_CashAndBank.Rows(DGV_CashAndBank.RowCount - 1).Cells(5).Value = DtotalDAmt - DtotalCAmt
+                                    End If
 
                                     If DtotalDAmt - DtotalCAmt = 0 Then
                                         DGV_CashAndBank.Rows.RemoveAt(DGV_CashAndBank.RowCount - 1)

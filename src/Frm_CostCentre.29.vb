@@ -2687,7 +2687,7 @@ Partial Public Class Frm_CostCentre
                                 ' voucher's debits minus its credits, written to the credit cell
                                 ' so the two columns then agree. For example, 30000 of debit pay
                                 ' heads and 5000 of credit ones put 25000 in cell 5. A negative
-                                ' difference is written as a negative number in cell 5.
+                                ' difference is written as a positive number in cell 4.
                                 Dim exist_SalPayable = False
                                 For i As Integer = ch_tel_row_count To M_DGV_DisplayExt.RowCount - 1
                                     ' Any row of this voucher already named Salary Payable, in any
@@ -2718,7 +2718,11 @@ Partial Public Class Frm_CostCentre
                                         Salpayable_credt_amt = Salpayable_credt_amt + CDec(M_DGV_DisplayExt.Rows(i).Cells(5).Value)
                                     Next
                                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(5).Value = Salpayable_debt_amt - Salpayable_credt_amt
+                                    If Salpayable_debt_amt - Salpayable_credt_amt < 0 Then
+                                        M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(4).Value = Salpayable_credt_amt - Salpayable_debt_amt
+                                    Else
+                                        M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(5).Value = Salpayable_debt_amt - Salpayable_credt_amt
+                                    End If
                                     If (Salpayable_debt_amt - Salpayable_credt_amt) = 0 Then
                                         ' A zero difference removes the line again. This includes
                                         ' a voucher with no pay heads, where only the voucher's

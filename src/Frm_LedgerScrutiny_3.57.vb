@@ -428,10 +428,12 @@ mkjv:
                                         DGB_Amt1 = DGB_Amt1 + CDec(DGV_DisplayExt.Rows(currentRow).Cells(5).Value)
                                     Next
                                     DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    ' A negative difference keeps its sign here, but the cleanup
-                                    ' loop below keeps only digits and '.', so the value reaches
-                                    ' the sheet without its minus.
-                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = DGB_Amt - DGB_Amt1
+                                    ' A negative difference goes to column 4 as a positive amount.
+                                    If DGB_Amt - DGB_Amt1 < 0 Then
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = DGB_Amt1 - DGB_Amt
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = DGB_Amt - DGB_Amt1
+                                    End If
                                     If (DGB_Amt - DGB_Amt1) = 0 Then
                                         DGV_DisplayExt.Rows.RemoveAt(DGV_DisplayExt.RowCount - 1)
                                     End If

@@ -394,12 +394,16 @@ Partial Public Class Frm_LedgerScrutiny_3
                                     Next
 
                                     DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                    ' The difference always goes to column 5, and a zero
-                                    ' difference removes the row again. A negative value loses
-                                    ' its minus in the digit filter. Because the final sheet
-                                    ' keeps only rows with a column 4 amount, this row is
-                                    ' removed by the last filter step.
-                                    DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Debit - Credit
+                                    ' The difference goes to column 5, or to column 4 as a
+                                    ' positive amount when it is negative, and a zero difference
+                                    ' removes the row again. Because the final sheet keeps only
+                                    ' rows with a column 4 amount, a column 5 line is removed by
+                                    ' the last filter step.
+                                    If Debit - Credit < 0 Then
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(4).Value = Credit - Debit
+                                    Else
+                                        DGV_DisplayExt.Rows(DGV_DisplayExt.RowCount - 1).Cells(5).Value = Debit - Credit
+                                    End If
                                     If Debit - Credit = 0 Then
                                         DGV_DisplayExt.Rows.RemoveAt(DGV_DisplayExt.RowCount - 1)
                                     End If
@@ -885,7 +889,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' Rows 2 to LastRow are selected before the filter so the Delete below acts on
             ' them. With the filter on, Excel removes only the visible rows, which are those
             ' whose column E is blank. Column E holds grid column 4, the amounts that carried
-            ' a minus. Credit-only rows, including any Salary Payable balancing row, and
+            ' a minus. Credit-only rows, including a Salary Payable balancing credit, and
             ' voucher rows with no amount are dropped. Column F is then deleted and E is
             ' retitled Amount. LastRow from UsedRange.Rows.Count is the real last row only
             ' because the used range starts at the header in row 1.

@@ -363,7 +363,8 @@ Partial Public Class Frm_PayRoll_Transactions
                                     ' If this voucher has no "Salary Payable" row
                                     ' (case-insensitive), a balancing row is added. Its credit
                                     ' cell holds debit total minus credit total. For example,
-                                    ' debits 50000 and credits 5000 give 45000. A zero result
+                                    ' debits 50000 and credits 5000 give 45000. A negative result
+                                    ' goes to the debit cell as a positive amount; a zero result
                                     ' removes the row.
                                     Dim BillPayableAvailable As Boolean = False
 
@@ -391,7 +392,11 @@ Partial Public Class Frm_PayRoll_Transactions
 
                                         Dim SumOfAmount As Decimal
                                         SumOfAmount = SumOfDebit - SumOfCredit
-                                        DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = SumOfAmount
+                                        If SumOfAmount < 0 Then
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(4).Value = -SumOfAmount
+                                        Else
+                                            DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(5).Value = SumOfAmount
+                                        End If
 
                                         If SumOfAmount = 0 Then
                                             DGV_Display.Rows.RemoveAt(DGV_Display.RowCount - 1)

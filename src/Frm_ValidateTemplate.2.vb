@@ -390,10 +390,13 @@ Partial Public Class Frm_ValidateTemplate
                                     actual_total_amt_CR = actual_total_amt_CR + CDec(DGV_Display_old.Rows(j3).Cells(5).Value)
                                 Next
                                 DGV_Display_old.Rows(DGV_Display_old.RowCount - 1).Cells(1).Value = "Salary Payable"
-                                ' A negative difference is stored here with its sign. The
-                                ' character filter near the end strips the minus, so the sheet
-                                ' shows only the magnitude.
-                                DGV_Display_old.Rows(DGV_Display_old.RowCount - 1).Cells(5).Value = actual_total_amt_DR - actual_total_amt_CR
+                                ' A negative difference is stored in column 4 as a positive
+                                ' amount.
+                                If actual_total_amt_DR - actual_total_amt_CR < 0 Then
+                                    DGV_Display_old.Rows(DGV_Display_old.RowCount - 1).Cells(4).Value = actual_total_amt_CR - actual_total_amt_DR
+                                Else
+                                    DGV_Display_old.Rows(DGV_Display_old.RowCount - 1).Cells(5).Value = actual_total_amt_DR - actual_total_amt_CR
+                                End If
                                 ' A balanced voucher gets no Salary Payable row.
                                 If actual_total_amt_DR - actual_total_amt_CR = 0 Then
                                     DGV_Display_old.Rows.RemoveAt(DGV_Display_old.RowCount - 1)
