@@ -200,7 +200,7 @@ Partial Public Class Frm_Audit_Compliances
                 Catch
                 End Try
                 Call EndProgressBar()
-                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
         Catch ex As Exception

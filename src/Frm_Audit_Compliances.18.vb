@@ -221,7 +221,7 @@ Partial Public Class Frm_Audit_Compliances
             End If
             GlobalVariable1.EndProgressBar()
 
-            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 

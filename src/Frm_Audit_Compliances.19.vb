@@ -198,7 +198,7 @@ Partial Public Class Frm_Audit_Compliances
             Catch
             End Try
             oCon = Nothing
-            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
