@@ -384,13 +384,7 @@ Partial Public Class Frm_Audit_Exceptions
             EndProgressBar()
 
         Catch ex As Exception
-            If con IsNot Nothing Then
-                Try
-                    con.Close()
-                Catch
-                End Try
-                con = Nothing
-            End If
+            If con IsNot Nothing AndAlso con.State <> 0 Then con.Close()
             DeleteTempSheet(tempSheet)
             EndProgressBar()
         End Try
