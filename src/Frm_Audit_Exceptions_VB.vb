@@ -474,12 +474,11 @@ Partial Public Class Frm_Audit_Exceptions
                 End Try
                 GlobalVariable1.EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
-                ' The comparison with Nothing is also true for an empty string. It ends the whole
-                ' method, not just this ledger, so no sheet is written, even for ledgers already
-                ' read.
+                ' The comparison with Nothing is also true for an empty string. It skips only this
+                ' ledger; the other ledgers are still requested and written.
                 If ADLedger = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim ADrputStr As String = ADLedger
@@ -819,9 +818,12 @@ Partial Public Class Frm_Audit_Exceptions
                     strLIst4ParentandPG = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     objAdminCon.Open()
-                    Dim CmdLIst4ParAndPG As New OdbcDataAdapter(strLIst4ParentandPG, objAdminCon)
-                    CmdLIst4ParAndPG.Fill(dt_LIstOfLedgers)
-                    objAdminCon.Close()
+                    Try
+                        Dim CmdLIst4ParAndPG As New OdbcDataAdapter(strLIst4ParentandPG, objAdminCon)
+                        CmdLIst4ParAndPG.Fill(dt_LIstOfLedgers)
+                    Finally
+                        objAdminCon.Close()
+                    End Try
 
                     ' Every ledger from the query is compared with every grid row, so the cost
                     ' grows with ledgers times rows. Names match without regard to case, and a
@@ -1024,6 +1026,8 @@ Partial Public Class Frm_Audit_Exceptions
             ' on this new sheet is the pasted table.
             Globals.ThisAddIn.Application.Selection.AutoFilter
         Catch ex As Exception
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show("Error: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         GlobalVariable1.EndProgressBar()
     End Sub
