@@ -148,10 +148,13 @@ Partial Public Class Frm_Audit_MISDetails
             Ledger_strSQL = ""
             Ledger_strSQL = "Select $Name From Ledger Where $_PrimaryGroup = 'Fixed Assets'"
 
-            Ledger_ODBC_Conn.Open()
-            Ledger_Odbc_dataAdapter = New OdbcDataAdapter(Ledger_strSQL, Ledger_ODBC_Conn)
-            Ledger_Odbc_dataAdapter.Fill(Ledger_ODBC_DataTable)
-            Ledger_ODBC_Conn.Close()
+            Try
+                Ledger_ODBC_Conn.Open()
+                Ledger_Odbc_dataAdapter = New OdbcDataAdapter(Ledger_strSQL, Ledger_ODBC_Conn)
+                Ledger_Odbc_dataAdapter.Fill(Ledger_ODBC_DataTable)
+            Finally
+                Ledger_ODBC_Conn.Close()
+            End Try
 
             For Each dr As DataRow In Ledger_ODBC_DataTable.Rows
                 Ary_FixedAssetsLedgers.Add(dr(0))
