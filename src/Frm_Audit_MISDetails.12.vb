@@ -35,14 +35,15 @@ Partial Public Class Frm_Audit_MISDetails
             ' RequestXML is reset once, not per ledger. If neither radio button is checked, each
             ' ledger after the first reuses the previous ledger's request.
             RequestXML = Nothing
+            Dim Failed_Ledgers As New List(Of String)
             For Each p As Object In Ary_FixedAssetsLedgers
 
                 Ledger = p.ToString
                 ' The ledger name is spliced into the XML request inside CHILDOF, so "&" must
-                ' become "&amp;" or the request is malformed. Double quotes are removed because
-                ' the name is already wrapped in quotes there. Accented letters are sent as XML
-                ' numeric character references. Each check below runs in turn, so every listed
-                ' character found is converted.
+                ' become "&amp;", and "<" "&lt;" after the checks below, or the request is
+                ' malformed. Double quotes are removed because the name is already wrapped in
+                ' quotes there. Accented letters are sent as XML numeric character references.
+                ' Each check below runs in turn, so every listed character found is converted.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -243,6 +244,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
 
                 Try
                     If Rb_TallyGateway.Checked = True Then
@@ -635,12 +637,13 @@ Partial Public Class Frm_Audit_MISDetails
                 EndProgressBar()
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB an empty string compares equal to Nothing, so an empty response also lands
-                ' here. This exits the whole Sub, not just this ledger. Rows gathered for earlier
-                ' ledgers are never written, and screen updating and alerts stay off.
+                ' here. The ledger is skipped and named in one message after the loop; rows
+                ' gathered for other ledgers are kept.
                 If str = Nothing Then
 
                     EndProgressBar()
-                    Exit Sub
+                    Failed_Ledgers.Add(p.ToString)
+                    Continue For
                 End If
 
                 Try
@@ -668,7 +671,8 @@ Partial Public Class Frm_Audit_MISDetails
                     ' If the text still fails to parse, GetNewXMLFile(str) is called and the file
                     ' pfFolderPath\WINCER\T_CAAT\test_Db.XML is loaded instead. That file is
                     ' deleted once the sheet is built. If that load also fails, the Catch around
-                    ' this block skips all vouchers of this ledger without a message.
+                    ' this block skips all vouchers of this ledger and names it in the message
+                    ' after the loop.
                     Try
                         doc.Load(New IO.StringReader(str))
                     Catch ex As Exception
@@ -697,7 +701,7 @@ Partial Public Class Frm_Audit_MISDetails
                         Catch ex As Exception
                         End Try
                         Try
-                            If vhDate IsNot Nothing Or Not vhDate = "" Then
+                            If vhDate IsNot Nothing AndAlso Not vhDate = "" Then
                                 Date_ = CDate(vhDate.Substring(6, 2) & "/" & vhDate.Substring(4, 2) & "/" & vhDate.Substring(0, 4))
                                 ' DATE arrives as yyyyMMdd. For example, "20230415" yields "15",
                                 ' month text from getMonthName("04"), and "2023". Both this path
@@ -973,9 +977,10 @@ Partial Public Class Frm_Audit_MISDetails
                         End Try
                     Next
                 Catch ex As Exception
-
+                    Failed_Ledgers.Add(p.ToString)
                 End Try
             Next
+            If Failed_Ledgers.Count > 0 Then MessageBox.Show("Error in extracting the transactions of:" & vbCrLf & String.Join(vbCrLf, Failed_Ledgers), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             ' Clean-up makes cells 4 and 5 pure number text. Cell 4 first loses every "-", then
             ' both cells keep only digits and ".". For example, "-₹ 1,25,000.00" becomes
