@@ -33,20 +33,23 @@ Partial Public Class Frm_Audit_MISDetails
             Query = ""
             Query = "Select $Name From Ledger Where $_PrimaryGroup = 'Fixed Assets'"
 
-            'Connection Open
-            odbcConnectionObject.Open()
+            Try
+                'Connection Open
+                odbcConnectionObject.Open()
 
-            'Data set Fill
-            odbcDataAdapter = New Odbc.OdbcDataAdapter(Query, odbcConnectionObject)
-            odbcDataAdapter.Fill(ds_table)
-            'Connection Close
-            odbcConnectionObject.Close()
+                'Data set Fill
+                odbcDataAdapter = New Odbc.OdbcDataAdapter(Query, odbcConnectionObject)
+                odbcDataAdapter.Fill(ds_table)
+            Finally
+                'Connection Close
+                odbcConnectionObject.Close()
+            End Try
             For Each row As DataRow In ds_table.Rows
                 ' Column 0 is the only selected column, $Name.
                 Ary_FixedAssetsSoldDuringYearLedgers.Add(row(0))
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
