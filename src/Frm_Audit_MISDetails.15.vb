@@ -35,10 +35,13 @@ Partial Public Class Frm_Audit_MISDetails
             TempString = ""
             ' Only ledgers whose $Parent equals this exact name are returned.
             TempString = "Select $Name From Ledger Where $Parent = 'Loans (Liability)'"
-            tallyOdbc_Connection.Open()
-            AdpTemp = New OdbcDataAdapter(TempString, tallyOdbc_Connection)
-            AdpTemp.Fill(DtTemp)
-            tallyOdbc_Connection.Close()
+            Try
+                tallyOdbc_Connection.Open()
+                AdpTemp = New OdbcDataAdapter(TempString, tallyOdbc_Connection)
+                AdpTemp.Fill(DtTemp)
+            Finally
+                tallyOdbc_Connection.Close()
+            End Try
             For Each dr As DataRow In DtTemp.Rows
                 Ary_LoansRepaymentsLedgers.Add(dr(0))
             Next
