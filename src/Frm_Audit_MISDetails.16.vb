@@ -25,17 +25,21 @@ Partial Public Class Frm_Audit_MISDetails
             qry_Salary_Payable_Ledgers = ""
             qry_Salary_Payable_Ledgers = "Select $Name From Ledger " &
                      "Where $Parent Contains 'Salary Payable'"
-            ' If the open or query fails, the outer Catch swallows the error and the list stays
+            ' If the open or query fails, the outer Catch reports the error and the list stays
             ' empty.
-            tally_Salary_Payable_Ledgers.Open()
-            Dim da_Salary_Payable_Ledgers As New OdbcDataAdapter(qry_Salary_Payable_Ledgers, tally_Salary_Payable_Ledgers)
-            da_Salary_Payable_Ledgers.Fill(dt_tally_Salary_Payable_Ledgers)
-            tally_Salary_Payable_Ledgers.Close()
+            Try
+                tally_Salary_Payable_Ledgers.Open()
+                Dim da_Salary_Payable_Ledgers As New OdbcDataAdapter(qry_Salary_Payable_Ledgers, tally_Salary_Payable_Ledgers)
+                da_Salary_Payable_Ledgers.Fill(dt_tally_Salary_Payable_Ledgers)
+            Finally
+                tally_Salary_Payable_Ledgers.Close()
+            End Try
             For Each row_ledgers As DataRow In dt_tally_Salary_Payable_Ledgers.Rows
                 ' Column 0 is $Name, the only selected column.
                 Ary_SalaryPayableLedgers.Add(row_ledgers(0))
             Next
         Catch ex As Exception
+            MessageBox.Show("Salary payable ledgers could not be read: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
