@@ -26,18 +26,22 @@ Partial Public Class Frm_Audit_MISDetails
             Dim Qry As String = ""
             Qry = "Select $Name From Ledger Where $_PrimaryGroup = 'Bad Debts'"
 
-            ' Any failure from here is swallowed by the outer Catch, leaving the list empty.
-            Conn.Open()
-            Dim Adp = New Data.Odbc.OdbcDataAdapter(Qry, Conn)
-            Adp.Fill(DT)
-            Conn.Close()
+            ' Any failure from here is passed on to the caller by the outer Catch.
+            Try
+                Conn.Open()
+                Dim Adp = New Data.Odbc.OdbcDataAdapter(Qry, Conn)
+                Adp.Fill(DT)
+            Finally
+                Conn.Close()
+                Conn.Dispose()
+            End Try
 
             For Each Row As DataRow In DT.Rows
                 Ary_BadDebtorsLedgers.Add(Row(0))
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class
