@@ -27,17 +27,20 @@ Partial Public Class Frm_Audit_MISDetails
             Query = "Select $Name From Ledger Where $Name Contains 'Interest' Or $Name Contains 'Fee'"
 
             TallyConnection.Open()
-            Dim TallyDataAdapter As New OdbcDataAdapter(Query, TallyConnection)
-            ' The connection is already open, so Fill leaves it open and the Close below is still
-            ' needed.
-            TallyDataAdapter.Fill(TallyDatatable)
-            TallyConnection.Close()
+            Try
+                Dim TallyDataAdapter As New OdbcDataAdapter(Query, TallyConnection)
+                ' The connection is already open, so Fill leaves it open and the Close below is still
+                ' needed.
+                TallyDataAdapter.Fill(TallyDatatable)
+            Finally
+                TallyConnection.Close()
+            End Try
             For Each row As DataRow In TallyDatatable.Rows
                 ' Column 0 is $Name, the only selected field, added as returned.
                 Ary_InterestLateFeeLedgers.Add(row(0))
             Next
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class
