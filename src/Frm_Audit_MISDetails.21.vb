@@ -31,12 +31,15 @@ Partial Public Class Frm_Audit_MISDetails
             QueryString = "Select $Name as [Name], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $_PrimaryGroup = 'Sundry Debtors' And $_ClosingBalance > 0"
 
             TCP.Open()
+            Try
 
-            Dim LedgerDA As New OdbcDataAdapter(QueryString, TCP)
+                Dim LedgerDA As New OdbcDataAdapter(QueryString, TCP)
 
-            LedgerDA.Fill(LedgersDT)
+                LedgerDA.Fill(LedgersDT)
 
-            TCP.Close()
+            Finally
+                TCP.Close()
+            End Try
 
             For Each ROW As DataRow In LedgersDT.Rows
                 ' Each ledger name is listed only once, so later duplicate rows are skipped.
@@ -54,9 +57,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Chk_SelectLedger.Items.Add(ROW(0))
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' Errors above are swallowed, so the progress bar is stopped even when loading fails.
+        ' Errors above are caught, so the progress bar is stopped even when loading fails.
         GlobalVariable1.EndProgressBar()
 
 
