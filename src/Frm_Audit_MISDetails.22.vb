@@ -45,7 +45,9 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            If MyODBCConnection IsNot Nothing Then MyODBCConnection.Close()
         End Try
         ' Placed after the outer Try, so the progress bar stops even when loading fails.
         GlobalVariable1.EndProgressBar()
