@@ -31,9 +31,12 @@ Partial Public Class Frm_Audit_MISDetails
             sSQL_Query = "Select $Name As [Name] From ListofAllLedgers Where ($Name Contains 'staff' And $Name Contains 'advance') And $_ClosingBalance > 0"
 
             ODBCCNN.Open()
-            Dim AdapRR As OdbcDataAdapter = New Odbc.OdbcDataAdapter(sSQL_Query, ODBCCNN)
-            AdapRR.Fill(TLYDT)
-            ODBCCNN.Close()
+            Try
+                Dim AdapRR As OdbcDataAdapter = New Odbc.OdbcDataAdapter(sSQL_Query, ODBCCNN)
+                AdapRR.Fill(TLYDT)
+            Finally
+                ODBCCNN.Close()
+            End Try
 
             For Each DRTLY As DataRow In TLYDT.Rows
                 ' Skips names already listed, so each ledger shows once.
@@ -48,7 +51,7 @@ Partial Public Class Frm_Audit_MISDetails
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show("Could not load ledgers: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
 
