@@ -27,9 +27,12 @@ Partial Public Class Frm_Audit_MISDetails
             Dim SSQL As String = ""
             SSQL = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Sales Accounts"""
             Con1Tally.Open()
-            Dim DA As New OdbcDataAdapter(SSQL, Con1Tally)
-            DA.Fill(Dt0)
-            Con1Tally.Close()
+            Try
+                Dim DA As New OdbcDataAdapter(SSQL, Con1Tally)
+                DA.Fill(Dt0)
+            Finally
+                Con1Tally.Close()
+            End Try
 
             For Each drow As DataRow In Dt0.Rows
 
@@ -46,9 +49,9 @@ Partial Public Class Frm_Audit_MISDetails
 
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' ERRORS ABOVE ARE SWALLOWED, SO THIS ALWAYS RUNS AND THE PROGRESS BAR STOPS.
+        ' ERRORS ABOVE ARE CAUGHT AND SHOWN, SO THIS ALWAYS RUNS AND THE PROGRESS BAR STOPS.
         Call EndProgressBar()
     End Sub
 
