@@ -36,8 +36,13 @@ Partial Public Class Frm_Audit_MISDetails
 
             mycon.Open()
             Dim adapter As OdbcDataAdapter = New OdbcDataAdapter(query, mycon)
-            adapter.Fill(dt)
-            mycon.Close()
+            Try
+                adapter.Fill(dt)
+            Finally
+                mycon.Close()
+                adapter.Dispose()
+                mycon.Dispose()
+            End Try
             For Each row As DataRow In dt.Rows
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
                 Else
@@ -50,10 +55,10 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
-        ' Reached even after a connection or query failure, because the outer Catch swallows it.
+        ' Reached even after a connection or query failure, because the outer Catch handles it.
         EndProgressBar()
     End Sub
 
