@@ -26,9 +26,13 @@ Partial Public Class Frm_Audit_MISDetails
             QryTallyDatabase = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Direct Expenses"" Or $_PrimaryGroup = ""Indirect Expenses"""
 
             TallyODBCConnection.Open()
-            Dim da1 As New OdbcDataAdapter(QryTallyDatabase, TallyODBCConnection)
-            da1.Fill(TallyLedgerDataTable)
-            TallyODBCConnection.Close()
+            Try
+                Dim da1 As New OdbcDataAdapter(QryTallyDatabase, TallyODBCConnection)
+                da1.Fill(TallyLedgerDataTable)
+            Finally
+                TallyODBCConnection.Close()
+                TallyODBCConnection.Dispose()
+            End Try
 
             For Each dataRow As DataRow In TallyLedgerDataTable.Rows
                 ' Names already listed are skipped, so each ledger appears once.
@@ -36,13 +40,14 @@ Partial Public Class Frm_Audit_MISDetails
                     Continue For
                 End If
                 ' Empty names are skipped.
-                If dataRow(0) = Nothing Then
+                If IsDBNull(dataRow(0)) OrElse dataRow(0) = Nothing Then
                     Continue For
                 End If
                 Chk_SelectLedger.Items.Add(dataRow(0))
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         ' Runs even after a failed query, because errors above are caught.
