@@ -102,10 +102,10 @@ Partial Public Class Frm_Audit_MISDetails
 
             End Try
             ' For a String, = Nothing is also true for an empty string. Both a missing and an
-            ' empty response end here, without a message and before any sheet is created.
+            ' empty response end here, with a message and before any sheet is created.
             If Responsedata = Nothing Then
                 GlobalVariable1.EndProgressBar()
-
+                MessageBox.Show("Fixed Asset Analysis: No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If
 
@@ -117,7 +117,8 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                     ' If the text does not parse, it is passed to GetNewXMLFile and the document
                     ' is loaded from test_Db.XML under pfFolderPath. A failure there goes to the
-                    ' outer catch, and the grid stays empty while the sheet output continues.
+                    ' catch below, which passes it on to the message at the end, so no sheet is
+                    ' made.
                     GetNewXMLFile(Responsedata)
                     doc.Load(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\" + "test_Db" + ".XML")
                 End Try
@@ -314,7 +315,7 @@ Partial Public Class Frm_Audit_MISDetails
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
-
+                Throw
             End Try
 
 
@@ -494,10 +495,11 @@ Partial Public Class Frm_Audit_MISDetails
                 ' text such as a header, the late-bound numeric comparison throws and the catch
                 ' skips the delete.
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                    Globals.ThisAddIn.Application.Worksheets(GlobalVariable1.GFName).Delete
+                    Globals.ThisAddIn.Application.ActiveSheet.Delete
                     GlobalVariable1.EndProgressBar()
                     MessageBox.Show("Fixed Asset Analysis: No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Return
                 End If
             Catch ex As Exception
 
