@@ -170,6 +170,7 @@ Partial Public Class Frm_Audit_MISDetails
 
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
             ' Set again here so the log entry carries this name even when no row was parsed.
             GFName = "Verification_Balance"
@@ -227,8 +228,15 @@ Partial Public Class Frm_Audit_MISDetails
                     Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
-                    ' Leaving here skips EndProgressBar at the end and the deletion of
-                    ' test_Db.XML.
+                    ' Leaving here skips the deletion of test_Db.XML at the end, so it is deleted
+                    ' here; the caller ends the progress bar.
+                    Try
+                        If File.Exists(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then
+                            File.Delete(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
+                        End If
+                    Catch ex2 As Exception
+
+                    End Try
                     Exit Sub
                 Catch ex As Exception
 
