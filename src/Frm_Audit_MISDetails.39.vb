@@ -63,9 +63,10 @@ Partial Public Class Frm_Audit_MISDetails
 
             End Try
             ' In Visual Basic, comparing a String to Nothing is also true for an empty string. So
-            ' a missing or empty response ends the run here, with no message and no sheet.
+            ' a missing or empty response ends the run here, with a message and no sheet.
             If tally_response = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Overdue Payables: No response received", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -75,7 +76,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Try
                     ' If the text does not parse, the response is passed to GetNewXMLFile and the
                     ' document is reloaded from test_Db.XML under pfFolderPath. If that load also
-                    ' fails, the outer Catch ends the progress bar and the grid stays empty.
+                    ' fails, the outer Catch ends the progress bar, shows the error and ends the run.
                     xmlDoc.Load(New StringReader(tally_response))
                 Catch ex As Exception
                     GetNewXMLFile(tally_response)
@@ -219,7 +220,8 @@ Partial Public Class Frm_Audit_MISDetails
 
             Catch ex As Exception
                 EndProgressBar()
-
+                MessageBox.Show("Overdue Payables: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             End Try
 
             GFName = "LL_Overdue_Payables"
