@@ -99,6 +99,7 @@ Partial Public Class Frm_Audit_MISDetails
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
@@ -119,10 +120,22 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                     HttpReplace()
                     EndProgressBar()
+                    Try
+                        gTallyObjApp.Close()
+                    Catch ex2 As Exception
+
+                    End Try
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Cannot Connect to Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.Close()
                     Exit Sub
+                End Try
+                Try
+                    rset.Close()
+                    gTallyObjApp.Close()
+                Catch ex As Exception
+
                 End Try
             Catch ex As Exception
 
@@ -357,6 +370,7 @@ Partial Public Class Frm_Audit_MISDetails
                                     Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
                     With Globals.ThisAddIn.Application.ActiveWorkbook _
                             .Worksheets(Act_ShtName).Sort
+                        .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A1:G" & RowsCount & ""))
 
                         .Header = XlYesNoGuess.xlYes
                         .MatchCase = False
@@ -402,6 +416,7 @@ Partial Public Class Frm_Audit_MISDetails
                                 Order:=XlSortOrder.xlDescending, DataOption:=XlSortDataOption.xlSortNormal)
                     With Globals.ThisAddIn.Application.ActiveWorkbook _
                         .Worksheets(Act_ShtName).Sort
+                        .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A1:G" & RowsCount & ""))
 
                         .Header = XlYesNoGuess.xlYes
                         .MatchCase = False
