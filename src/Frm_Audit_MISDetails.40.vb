@@ -78,10 +78,11 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
 
             ' In VB a string compared with Nothing also matches "", so an empty reply ends here as
-            ' well, with no message.
+            ' well.
             If Response = Nothing Then
 
                 EndProgressBar()
+                MessageBox.Show("Overdue Receivables: No response received", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
 
             End If
@@ -91,8 +92,8 @@ Partial Public Class Frm_Audit_MISDetails
                 Try
                     ' If the reply does not parse from memory, it is reloaded from test_Db.XML
                     ' under pfFolderPath. That path must hold loadable XML after GetNewXMLFile;
-                    ' otherwise the outer Catch ends the progress bar and the sheet is built from
-                    ' whatever rows exist.
+                    ' otherwise the outer Catch ends the progress bar and passes the error on to
+                    ' be reported.
                     doc.Load(New IO.StringReader(Response))
                 Catch ex As Exception
                     GetNewXMLFile(Response)
@@ -239,9 +240,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Next
             Catch ex As Exception
                 EndProgressBar()
+                Throw
             End Try
-            ' GFName is the function name for the log, the key given to ListOfSheetNames, and the
-            ' sheet name used for deletion further down.
+            ' GFName is the function name for the log and the key given to ListOfSheetNames.
             GFName = "LL_Overdue_Receivables"
 
             Try
@@ -439,10 +440,11 @@ Partial Public Class Frm_Audit_MISDetails
 
             Try
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                    Globals.ThisAddIn.Application.Worksheets(GFName).Delete
+                    Globals.ThisAddIn.Application.ActiveSheet.Delete
                     EndProgressBar()
                     MessageBox.Show("Overdue Receivables: No Records Found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
                 End If
             Catch ex As Exception
             End Try
