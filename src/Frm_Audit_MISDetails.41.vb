@@ -79,8 +79,8 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                     ' If the in-memory parse fails, the response is loaded again from this
                     ' fixed path. The file there is deleted near the end of the method. A
-                    ' failure on this second load lands in the catch below, which leaves the
-                    ' grid empty.
+                    ' failure on this second load lands in the catch below, which passes the
+                    ' error on to the outer handler.
                     GetNewXMLFile(_Str_TallyResponce)
                     Doc.Load(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
@@ -178,7 +178,7 @@ Partial Public Class Frm_Audit_MISDetails
                                         Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(0).Value = DispName
                                         ' The current-year debit is stored without its minus
                                         ' sign; the other amounts keep theirs.
-                                        Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(1).Value = CurrYrDr.Replace("-", "")
+                                        Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(1).Value = If(CurrYrDr, "").Replace("-", "")
                                         Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(2).Value = CurrYrCr
                                         Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(3).Value = PrevYrDr
                                         Me.DGV_PeriodicPaymentReceipt.Rows(Me.DGV_PeriodicPaymentReceipt.RowCount - 1).Cells(4).Value = PrevYrCr
@@ -196,9 +196,10 @@ Partial Public Class Frm_Audit_MISDetails
                     Next
                 Next
             Catch ex As Exception
-                ' Parse errors end here without a message, so the method goes on and builds
-                ' the "No Records Found" sheet.
+                ' Parse errors end the progress bar here and go on to the outer handler,
+                ' which shows the message.
                 EndProgressBar()
+                Throw
             End Try
 
             GFName = "LL_PeriodicPymtRcpt"
