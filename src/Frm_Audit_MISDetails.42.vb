@@ -13,6 +13,7 @@ Partial Public Class Frm_Audit_MISDetails
         Globals.ThisAddIn.Application.Sheets(Act_ShtName).Select()
         ' This is a row count, so it matches the last row number only when data starts in row 1.
         Dim lRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+        If lRow < 2 Then lRow = 2
         Globals.ThisAddIn.Application.ActiveSheet.Range("F1").Select()
         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Parent"
         Globals.ThisAddIn.Application.ActiveSheet.Range("G1").Select()
@@ -25,7 +26,7 @@ Partial Public Class Frm_Audit_MISDetails
         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-6]," & Deleted_ShtName1 & "!R2C1:R" & LedgersCnt & "C3,3,0)"
         Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G2").Select()
         ' The destination must include F2:G2, so lRow needs to be at least 2.
-        Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & lRow))
+        If lRow > 2 Then Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & lRow))
         Globals.ThisAddIn.Application.ActiveSheet.Range("F2:G" & lRow & "").Select()
         Globals.ThisAddIn.Application.Selection.Copy()
         Globals.ThisAddIn.Application.ActiveSheet.Range("F2").Select()
