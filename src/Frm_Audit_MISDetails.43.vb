@@ -170,8 +170,12 @@ Partial Public Class Frm_Audit_MISDetails
                     Dim roe As Integer = 0
                     Dim xNode1 As XmlNodeList = chartNode.SelectNodes("TNETSAACCNAME")
                     For Each chartNode1 As XmlNode In xNode1
-                        ' These variables are not reset for each account, so a missing element
-                        ' keeps the value read for the previous account in that row.
+                        ' These variables are reset for each account, so a missing element
+                        ' leaves that cell of the row empty.
+                        mName = ""
+                        PrimName = ""
+                        PrevoiusTB = ""
+                        CurrentTB = ""
                         Try
                             mName = chartNode1.SelectSingleNode("TNETSADISPNAME").InnerText
                         Catch ex As Exception
@@ -263,8 +267,8 @@ Partial Public Class Frm_Audit_MISDetails
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2" & ":" & ConvertToLetter(DGV_RepeatedTrans.ColumnCount) & (DGV_RepeatedTrans.RowCount + 1)).Select()
                 Globals.ThisAddIn.Application.ActiveSheet.Paste()
                 Clipboard.Clear()
-                ws5 = Nothing
                 releaseObject1(ws5)
+                ws5 = Nothing
 
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
 
