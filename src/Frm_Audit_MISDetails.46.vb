@@ -57,8 +57,8 @@ Partial Public Class Frm_Audit_MISDetails
 
                 ' The aliases fix the column order A–D, which the header writes and column
                 ' deletions below rely on. Only ledgers whose name holds both words and whose
-                ' closing balance is strictly positive are returned.
-                table.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where ($Name Contains 'staff' And $Name Contains 'advance') And $_ClosingBalance > 0", TallyConn, 1, 3)
+                ' closing balance is a debit (negative) balance are returned.
+                table.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where ($Name Contains 'staff' And $Name Contains 'advance') And $_ClosingBalance < 0", TallyConn, 1, 3)
 
                 Try
                     HttpReplace()
@@ -67,6 +67,7 @@ Partial Public Class Frm_Audit_MISDetails
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If TallyConn IsNot Nothing Then TallyConn.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -85,8 +86,8 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
 
                 ' A sheet with the base name already exists. The suffix is 0–999, so a second
-                ' clash makes this rename throw into the outer handler, which only ends the
-                ' progress bar.
+                ' clash makes this rename throw into the outer handler, which ends the progress
+                ' bar and shows the error.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_AdvanceToStaff_" & Now.Millisecond
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
@@ -101,13 +102,14 @@ Partial Public Class Frm_Audit_MISDetails
             ' and data rows starting at A1 of the new sheet.
             Tallyadp = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=table, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            Tallyadp.Refresh()
-
-
-            ' The data is already on the sheet after Refresh, so the connection is no longer
-            ' needed.
-            TallyConn.Close()
-            TallyConn = Nothing
+            Try
+                Tallyadp.Refresh()
+            Finally
+                ' The data is already on the sheet after Refresh, so the connection is no longer
+                ' needed.
+                TallyConn.Close()
+                TallyConn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -204,6 +206,7 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
