@@ -48,6 +48,8 @@ Partial Public Class Frm_Audit_MISDetails
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                lco_ConnectTally.Close()
+                lco_ConnectTally = Nothing
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -76,12 +78,14 @@ Partial Public Class Frm_Audit_MISDetails
             QT_Tally = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=lco_recordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             GlobalVariable1.cDs = New DataSet
-            QT_Tally.Refresh()
-
-            ' The rows are already in the sheet after Refresh, so the connection is no longer
-            ' needed.
-            lco_ConnectTally.Close()
-            lco_ConnectTally = Nothing
+            Try
+                QT_Tally.Refresh()
+            Finally
+                ' The rows are already in the sheet after Refresh, so the connection is no longer
+                ' needed.
+                lco_ConnectTally.Close()
+                lco_ConnectTally = Nothing
+            End Try
             Try
                 ' Alerts are off so that the row and column deletions do not prompt the user.
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -186,6 +190,7 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
