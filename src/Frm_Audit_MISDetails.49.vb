@@ -65,6 +65,8 @@ Partial Public Class Frm_Audit_MISDetails
 
                 End Try
             Catch ex As Exception
+                cADOCon.Close()
+                cADOCon = Nothing
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -86,8 +88,9 @@ Partial Public Class Frm_Audit_MISDetails
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Catch ex As Exception
                 ' The fixed name fails if that sheet already exists; appending the current
-                ' millisecond (0 to 999) gives a second run a different name.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_TransInSalaryPayable_" & Now.Millisecond
+                ' millisecond (0 to 999), moved on past any name already taken, gives a second
+                ' run a different name.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = FreeSheetName("LL_TransInSalaryPayable_")
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
 
@@ -99,10 +102,18 @@ Partial Public Class Frm_Audit_MISDetails
 
             Dim qt As Excel.QueryTable
             ' The query table writes the recordset's field names in row 1 and its rows from row 2.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cADORs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            qt.Refresh()
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cADORs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                qt.Refresh()
+            Catch ex As Exception
+                cADORs.Close()
+                cADOCon.Close()
+                Throw
+            End Try
             'Clear Var
+            cADORs.Close()
+            cADORs = Nothing
             cADOCon.Close()
             cADOCon = Nothing
             Try
@@ -204,4 +215,24 @@ Partial Public Class Frm_Audit_MISDetails
             EndProgressBar()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The prefix and the current millisecond (0 to 999), counted on (after 999 comes 0) past any
+    ''' sheet name already taken in the active workbook, so the suffix keeps at most three digits.
+    ''' </summary>
+    Private Function FreeSheetName(ByVal sPrefix As String) As String
+        Dim iSuffix As Integer = Now.Millisecond
+        For iTry As Integer = 1 To 999
+            If Not SheetNameExists(sPrefix & iSuffix) Then Exit For
+            iSuffix = (iSuffix + 1) Mod 1000
+        Next
+        Return sPrefix & iSuffix
+    End Function
+
+    Private Function SheetNameExists(ByVal sName As String) As Boolean
+        For Each ws As Object In Globals.ThisAddIn.Application.ActiveWorkbook.Sheets
+            If String.Equals(CStr(ws.Name), sName, StringComparison.OrdinalIgnoreCase) Then Return True
+        Next
+        Return False
+    End Function
 End Class
