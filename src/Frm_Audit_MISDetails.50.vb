@@ -11,10 +11,11 @@ Partial Public Class Frm_Audit_MISDetails
     ''' </summary>
     Private Sub LoansRepayments4Ledgers()
 
+        Dim cn = Nothing
         Try
             Dim Qt As QueryTable
 
-            Dim cn = Nothing, rs = Nothing
+            Dim rs = Nothing
             Dim i As Integer
             Dim drr
             Try
@@ -59,6 +60,13 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If cn IsNot Nothing Then
+                    Try
+                        cn.Close()
+                    Catch
+                    End Try
+                    cn = Nothing
+                End If
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -207,6 +215,13 @@ Partial Public Class Frm_Audit_MISDetails
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch ex As Exception
+            If cn IsNot Nothing Then
+                Try
+                    cn.Close()
+                Catch
+                End Try
+                cn = Nothing
+            End If
 
             GlobalVariable1.EndProgressBar()
         End Try
