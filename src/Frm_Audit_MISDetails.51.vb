@@ -26,9 +26,9 @@ Partial Public Class Frm_Audit_MISDetails
     ''' Debts primary group, on a new sheet.
     ''' </summary>
     Private Sub TransactionsInBadDebts()
+        Dim Con As Object = Nothing
         Try
             Dim _qt As Excel.QueryTable
-            Dim Con As Object = Nothing
             Dim rsPrimaryGroup As Object = Nothing
 
             'For 32 bit
@@ -69,6 +69,7 @@ Partial Public Class Frm_Audit_MISDetails
 
                 End Try
             Catch ex As Exception
+                Con.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -188,7 +189,14 @@ Partial Public Class Frm_Audit_MISDetails
             End With
 
         Catch ex As Exception
+            If Con IsNot Nothing Then
+                Try
+                    Con.Close()
+                Catch
+                End Try
+            End If
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
     End Sub
