@@ -4,8 +4,8 @@ Partial Public Class Frm_Audit_MISDetails
     Inherits System.Windows.Forms.Form
 
     Private Sub TransInterestAndLateFees()
+        Dim connection As Object, cursor1 As Object, querytable As QueryTable
         Try
-            Dim connection As Object, cursor1 As Object, querytable As QueryTable
             connection = Nothing
             cursor1 = Nothing
             Try
@@ -39,7 +39,7 @@ Partial Public Class Frm_Audit_MISDetails
                 ' Client-side cursor (3), opened keyset (1) with optimistic locking (3), so the
                 ' whole result set is held locally for the QueryTable to read.
                 cursor1.CursorLocation = 3
-                cursor1.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where $Name Contains 'Interest' Or $Name Contains 'Fee' And $_ClosingBalance <> 0", connection, 1, 3)
+                cursor1.Open("Select $Name as [Name], $Parent as [Parent], $_PrimaryGroup as [Primary Group], $_ClosingBalance as [Closing Balance] From ListofAllLedgers Where ($Name Contains 'Interest' Or $Name Contains 'Fee') And $_ClosingBalance <> 0", connection, 1, 3)
                 Try
                     HttpReplace()
                 Catch ex As Exception
@@ -47,6 +47,7 @@ Partial Public Class Frm_Audit_MISDetails
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If connection IsNot Nothing AndAlso connection.State <> 0 Then connection.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -174,6 +175,8 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
         Catch ex As Exception
             EndProgressBar()
+            If connection IsNot Nothing AndAlso connection.State <> 0 Then connection.Close()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
