@@ -17,9 +17,9 @@ Partial Public Class Frm_Audit_MISDetails
 
 #Region "FixedAssets_AdditionsDuringYear4"
     Private Sub FixedAssets_AdditionsDuringYear4Query()
+        Dim objADO As Object = Nothing
         Try
 
-            Dim objADO As Object = Nothing
             Dim RS As Object = Nothing
             Dim intcntr As Integer
             Dim oQuery_Table As Excel.QueryTable
@@ -62,6 +62,7 @@ Partial Public Class Frm_Audit_MISDetails
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                If objADO IsNot Nothing Then objADO.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
@@ -181,7 +182,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Exit Sub
             End Try
         Catch ex As Exception
+            If objADO IsNot Nothing Then objADO.Close()
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
