@@ -207,8 +207,8 @@ Partial Public Class Frm_Audit_MISDetails
 
                         ' An empty additions value means the asset had no additions in the year,
                         ' so no row is written for it.
-                        Dim pqrs As String = arrBlank5(i).ToString
-                        If pqrs = "" Then
+                        Dim pqrs As String = If(i < arrBlank5.Count, arrBlank5(i).ToString, Nothing)
+                        If i < arrBlank5.Count AndAlso pqrs = "" Then
                             Continue For
                         End If
 
