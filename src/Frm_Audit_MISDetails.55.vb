@@ -11,10 +11,10 @@ Partial Public Class Frm_Audit_MISDetails
     Inherits System.Windows.Forms.Form
 
     Private Sub FixedAssets_SoldDuringYear4Query()
+        Dim Cn As Object = Nothing
+        Dim Rs As Object = Nothing
         Try
             Dim MyList As Excel.QueryTable
-            Dim Cn As Object = Nothing
-            Dim Rs As Object = Nothing
             Try
                 ' The 32-bit and 64-bit processes use separate ODBC DSNs, so the check picks the
                 ' one that matches this process. If neither size matches, Cn stays Nothing and the
@@ -47,6 +47,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                If Cn IsNot Nothing AndAlso Cn.State <> 0 Then Cn.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -78,6 +79,8 @@ Partial Public Class Frm_Audit_MISDetails
             MyList = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             MyList.Refresh()
+            Rs.Close()
+            Rs = Nothing
             Cn.Close()
             Cn = Nothing
             Try
@@ -165,7 +168,10 @@ Partial Public Class Frm_Audit_MISDetails
                 Exit Sub
             End Try
         Catch ex As Exception
+            If Rs IsNot Nothing AndAlso Rs.State <> 0 Then Rs.Close()
+            If Cn IsNot Nothing AndAlso Cn.State <> 0 Then Cn.Close()
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End Try
     End Sub
