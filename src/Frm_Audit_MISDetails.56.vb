@@ -69,6 +69,7 @@ Partial Public Class Frm_Audit_MISDetails
             ' here without creating a sheet.
             If TallyResponse = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Assets Sold During Year: No Records Found", "T-CAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.None)
                 Exit Sub
             End If
 
