@@ -44,6 +44,8 @@ Public Class Frm_BalSheetSchedule
             ' Comparing .Date ignores the time of day held by the pickers.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
         Catch ex As Exception
@@ -321,11 +323,14 @@ Public Class Frm_BalSheetSchedule
 
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Call GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
