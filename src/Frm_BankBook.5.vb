@@ -47,6 +47,8 @@ Partial Public Class Frm_BankBook
         ' empty response ends here silently too.
         If Shri = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
@@ -93,6 +95,8 @@ Partial Public Class Frm_BankBook
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
 
