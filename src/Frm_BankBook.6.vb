@@ -27,6 +27,7 @@ Partial Public Class Frm_BankBook
     Private Sub GettingActiveFinYearStart()
         ThisAddIn.Application.DisplayAlerts = False
         ThisAddIn.Application.ScreenUpdating = False
+        Dim cCn As Object = Nothing
         Try
             Dim TQry As String = Nothing
             Dim CQry As String = Nothing
@@ -37,7 +38,6 @@ Partial Public Class Frm_BankBook
             CQry = "StatCompanyOperations"
             GlobalVariable1.STartProgressBar()
             Dim cQt As Excel.QueryTable
-            Dim cCn As Object = Nothing
             Dim cRs As Object = Nothing
             Dim i As Integer
             Try
@@ -56,6 +56,7 @@ Partial Public Class Frm_BankBook
                 ' is not filled.
                 GlobalVariable1.EndProgressBar()
                 ThisAddIn.Application.ScreenUpdating = True
+                ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -74,6 +75,11 @@ Partial Public Class Frm_BankBook
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                Try
+                    If cCn IsNot Nothing Then cCn.Close()
+                Catch ex2 As Exception
+                End Try
+                ThisAddIn.Application.DisplayAlerts = True
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 ThisAddIn.Application.ScreenUpdating = True
@@ -101,7 +107,7 @@ Partial Public Class Frm_BankBook
                 GlobalVariable1.Delimiters()
             Catch ex As Exception
             End Try
-            cQt = ThisAddIn.Application.Worksheets(ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=cRs, Destination:=ThisAddIn.Application.Worksheets(ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            cQt = ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=cRs, Destination:=ThisAddIn.Application.ActiveSheet.Range("A1"))
             GlobalVariable1.cDs = New DataSet
             ' Refresh must run before the connection is closed, since the query table reads from
             ' cRs, which is open on cCn.
@@ -281,8 +287,15 @@ Partial Public Class Frm_BankBook
                 GlobalVariable1.EndProgressBar()
                 ThisAddIn.Application.DisplayAlerts = True
             End Try
+            ThisAddIn.Application.ScreenUpdating = True
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
+            Try
+                If cCn IsNot Nothing Then cCn.Close()
+            Catch ex2 As Exception
+            End Try
+            ThisAddIn.Application.DisplayAlerts = True
+            ThisAddIn.Application.ScreenUpdating = True
             GlobalVariable1.EndProgressBar()
             Exit Sub
         End Try
