@@ -40,6 +40,7 @@ Partial Public Class Frm_BankBook
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -72,6 +73,8 @@ Partial Public Class Frm_BankBook
                 ' form closes.
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                If cnConn IsNot Nothing Then cnConn.Close()
+                cnConn = Nothing
                 Me.Close()
                 Exit Sub
             End Try
@@ -87,11 +90,13 @@ Partial Public Class Frm_BankBook
             Dim tempSheet As Object = Globals.ThisAddIn.Application.ActiveSheet
             Try
                 ' Naming fails if the workbook already has an EndYear sheet. The fallback suffix
-                ' is only 0-999, and a second clash throws to the outermost Catch, which just ends
-                ' the progress bar and leaves the new sheet in place.
+                ' is only 0-999, and on a second clash the sheet keeps its default name.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear"
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "EndYear" & "_" & Now.Millisecond
+                Catch ex2 As Exception
+                End Try
             End Try
             'Delimiter..
             Try
@@ -287,12 +292,25 @@ Partial Public Class Frm_BankBook
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    tempSheet.Delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
+            Try
+                rsData.Close()
+            Catch ex As Exception
+            End Try
+            rsData = Nothing
 
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 #End Region
