@@ -50,7 +50,7 @@ Partial Public Class Frm_BankBook
         Try
             Globals.ThisAddIn.Application.Range("A2").Select()
             ' The search starts after A2 and goes by rows. If a heading is missing, Find returns
-            ' Nothing, the Select throws and that column string stays Nothing.
+            ' Nothing, the Select throws, and the error is shown once before the routine ends.
             Globals.ThisAddIn.Application.ActiveSheet.Cells.Find(What:="Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select()
             A1_Char = Globals.ThisAddIn.Application.Selection.Address
             ' The result is used below as the column part of a cell address.
@@ -62,6 +62,8 @@ Partial Public Class Frm_BankBook
             B1_Char = GlobalVariable1.REMOVEALPHA(B1_Char)
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         Globals.ThisAddIn.Application.ActiveSheet.Range("B2").Select()
@@ -115,18 +117,21 @@ Partial Public Class Frm_BankBook
 
             Dim TSql As String = Nothing
             TSql = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-            ObjODBCConn.Open()
+            Try
+                ObjODBCConn.Open()
 
-            Dim ObjODBCDataAdapter As New OdbcDataAdapter(TSql, ObjODBCConn)
-            ObjODBCDataAdapter.Fill(ObjODBCDataTable)
-            ObjODBCConn.Close()
+                Dim ObjODBCDataAdapter As New OdbcDataAdapter(TSql, ObjODBCConn)
+                ObjODBCDataAdapter.Fill(ObjODBCDataTable)
+            Finally
+                ObjODBCConn.Close()
+                ObjODBCConn.Dispose()
+            End Try
 
             For Each DataRow As DataRow In ObjODBCDataTable.Rows
                 For I As Integer = 0 To AryLedgerName.Count - 1
-                    ' Only the ledger name from the database is lowercased, so a sheet name
-                    ' matches only if it is written in lower case. Every matching sheet row is
-                    ' filled.
-                    If LCase(DataRow(0)) = AryLedgerName.Item(I).ToString Then
+                    ' Both ledger names are lowercased, so the match ignores case. Every
+                    ' matching sheet row is filled.
+                    If LCase(DataRow(0)) = LCase(AryLedgerName.Item(I).ToString) Then
 
                         Dim A3 As String = Nothing
                         Dim B3 As String = Nothing
@@ -148,7 +153,7 @@ Partial Public Class Frm_BankBook
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
 
