@@ -70,17 +70,16 @@ Partial Public Class Frm_BankStatementPreview
                     Dat = Nothing
                     Strin = ""
                     colCount = colCount + 1
-                    ' The first column's text picks the format for the whole row. If that cell is
-                    ' DBNull, the late-bound Contains throws and the outer catch ends the export
-                    ' silently.
-                    If dataRow(0).Contains("Date") Then
+                    ' The first column's text picks the format for the whole row. A DBNull cell
+                    ' reads as empty text.
+                    If dataRow(0).ToString().Contains("Date") Then
                         ' The leading apostrophe makes Excel keep the value as text instead of
                         ' converting it to a date serial.
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(rowCount + 1, colCount) = "'" & dataRow(column.ColumnName).ToString
                         If colCount <> 1 Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(rowCount + 1, colCount).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                         End If
-                    ElseIf (dataRow(0).Contains("Debits") Or dataRow(0).Contains("Credits")) And Not dataRow(0).ToString().Contains("No.") Then
+                    ElseIf (dataRow(0).ToString().Contains("Debits") Or dataRow(0).ToString().Contains("Credits")) And Not dataRow(0).ToString().Contains("No.") Then
                         If colCount = 1 Then
 
                             Try
@@ -122,7 +121,7 @@ Partial Public Class Frm_BankStatementPreview
 
 
         Catch exp As Exception
-
+            MessageBox.Show(exp.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
 
@@ -130,11 +129,11 @@ Partial Public Class Frm_BankStatementPreview
 #End Region
 
     Private Sub btn_BrowseForFolder_Click(sender As Object, e As EventArgs) Handles btn_BrowseForFolder.Click
-        ' The dialog result is not checked, so Cancel still copies whatever SelectedPath already
-        ' held into savePAth.
-        FolderBrowserDialog1.ShowDialog()
-        txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath
-        savePAth = txt_FolderPath.Text
+        ' The path is only taken when the user confirms the dialog.
+        If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
+            txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath
+            savePAth = txt_FolderPath.Text
+        End If
     End Sub
 
     Private Sub Btn_EditData_Click(sender As Object, e As EventArgs) Handles Btn_EditData.Click
@@ -247,7 +246,7 @@ Partial Public Class Frm_BankStatementPreview
 
             Try
                 X = (From row As DataGridViewRow In dgv_PreviewData.Rows
-                     Select row.Cells("VchType").Value).ToList
+                     Select row.Cells("Led_Name").Value).ToList
             Catch ex As Exception
 
             End Try
