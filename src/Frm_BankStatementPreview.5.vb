@@ -300,7 +300,7 @@ Partial Public Class Frm_BankStatementPreview
             col = dgv_PreviewData.CurrentCell.ColumnIndex
             ' Column index 2 is fixed here. A cell in it that holds the bank's own name becomes
             ' read-only, and nothing in this form makes it editable again.
-            If col = 2 Then
+            If col = 2 AndAlso e.RowIndex >= 0 Then
                 If dgv_PreviewData.Rows(e.RowIndex).Cells(col).Value = BankName Then
                     dgv_PreviewData.Rows(e.RowIndex).Cells(col).ReadOnly = True
                 End If
@@ -366,13 +366,17 @@ Partial Public Class Frm_BankStatementPreview
     Private Sub PasteRowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PasteRowToolStripMenuItem.Click
         Try
             PasteRowIndex = dgv_PreviewData.CurrentRow.Index
+            Dim SourceRowIndex As Integer = CopyRowIndex
+            If SourceRowIndex >= PasteRowIndex Then
+                SourceRowIndex += 1
+            End If
             dgv_PreviewData.Rows.Insert(PasteRowIndex)
             Dim count As Integer
             count = dgv_PreviewData.ColumnCount
             ' Every column is copied, SlNo included, so the pasted row joins the copied row's
             ' entry for numbering and balancing until its SlNo is changed.
             For i = 0 To count - 1
-                dgv_PreviewData.Rows(PasteRowIndex).Cells(i).Value = dgv_PreviewData.Rows(CopyRowIndex).Cells(i).Value
+                dgv_PreviewData.Rows(PasteRowIndex).Cells(i).Value = dgv_PreviewData.Rows(SourceRowIndex).Cells(i).Value
             Next
         Catch ex As Exception
 
@@ -519,7 +523,7 @@ Partial Public Class Frm_BankStatementPreview
             Dim RowIdxList As List(Of Integer) = New List(Of Integer)()
             For i As Integer = 0 To dgv_PreviewData.Rows.Count - 1
                 Try
-                    If dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
+                    If i + 1 < dgv_PreviewData.Rows.Count AndAlso dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
                         RowIdxList.Add(i)
                         Try
                             ' A blank cell converts to 0. A value that cannot be converted is
