@@ -8,6 +8,8 @@ Partial Public Class Frm_BankStatementPreview
             Label1.Visible = True
             btn_BrowseForFolder.Visible = True
             txt_FileName.Visible = True
+            rb_CurrentWB.Visible = True
+            rb_NewWorkbook.Visible = True
         Catch ex As Exception
 
         End Try
