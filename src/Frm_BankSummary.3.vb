@@ -30,6 +30,8 @@ Partial Public Class Frm_BankSummary
             ' ScreenUpdating) run only when control falls through to them.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Try
@@ -149,6 +151,7 @@ Partial Public Class Frm_BankSummary
                     HttpReplace()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                     Exit Sub
@@ -162,6 +165,8 @@ Partial Public Class Frm_BankSummary
                 ' missing response and an empty one both end the run here without a message.
                 If TallyResponse = Nothing Then
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
                 Try
@@ -199,12 +204,12 @@ Partial Public Class Frm_BankSummary
                         doc.Load(pfFolderPath + "\WINCER\T_CAAT\test_Db.XML")
                     End Try
 
-                    ' These values are declared once, outside the loops, and are never reset. When
-                    ' an expected node is missing, SelectSingleNode returns Nothing, the InnerText
-                    ' access throws, and the empty Catch swallows it. The variable then keeps the
-                    ' previous ledger's value. On the first ledger a missing node leaves Nothing,
-                    ' so the later Contains or Replace throws inside its own Try and that cell
-                    ' stays blank.
+                    ' These values are declared once, outside the loops, and the amounts are reset
+                    ' for each ledger name. When an expected node is missing, SelectSingleNode
+                    ' returns Nothing, the InnerText access throws, and the empty Catch swallows
+                    ' it. A missing name keeps the previous ledger's name; a missing amount leaves
+                    ' Nothing, so the later Contains or Replace throws inside its own Try and that
+                    ' cell stays blank.
                     Dim strLedName As String = Nothing, strOpBal As String = Nothing, strTrans1 As String = Nothing, strTrans2 As String = Nothing, strClBal As String = Nothing, strgOpBal As String = Nothing, strgClBal As String = Nothing
                     ' The path is absolute, so this yields a node only when the root element is
                     ' named ENVELOPE. Any other root gives an empty list, no rows, and the "No
@@ -216,6 +221,7 @@ Partial Public Class Frm_BankSummary
                         ' each one.
                         Dim acRcount As XmlNodeList = feedNod.SelectNodes("DSPACCNAME")
                         For Each acNod As XmlNode In acRcount
+                            strOpBal = Nothing : strTrans1 = Nothing : strTrans2 = Nothing : strClBal = Nothing : strgOpBal = Nothing : strgClBal = Nothing
                             Try
                                 strLedName = acNod.SelectSingleNode("DSPDISPNAME").InnerText
                             Catch ex As Exception
@@ -786,6 +792,7 @@ Partial Public Class Frm_BankSummary
                     EndProgressBar()
                     MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -822,6 +829,7 @@ Partial Public Class Frm_BankSummary
                     EndProgressBar()
                     MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
                 ' The first argument (Before) is omitted and the second (After) is the active
