@@ -95,7 +95,7 @@ Partial Public Class Frm_BankSummary
     End Function
 
     ''' <summary>
-    ''' Every error is swallowed, so on failure the file may be missing and the caller is not told.
+    ''' A failure to write the file is passed on to the caller.
     ''' </summary>
     Private Sub GetNewXMLFile(ByVal XmlStr As String)
         Try
@@ -122,6 +122,7 @@ Partial Public Class Frm_BankSummary
 
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
