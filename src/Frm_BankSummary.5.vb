@@ -60,6 +60,8 @@ Partial Public Class Frm_BankSummary
             ' empty, so an empty response ends here as well.
             If TallyXML = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -94,8 +96,8 @@ Partial Public Class Frm_BankSummary
                     DOC.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 End Try
                 ' These values are declared outside the loops and each read swallows its own
-                ' error. If a node is missing for one account, the value from the previous account
-                ' stays and is written again.
+                ' error. The amounts are cleared for each account before they are read, so a
+                ' missing node leaves its cell empty.
                 Dim BankName As String = Nothing
 
                 Dim OpBalA As String = Nothing
@@ -145,6 +147,7 @@ Partial Public Class Frm_BankSummary
                             ' Show Trans only: opening, debit, credit and closing. Otherwise:
                             ' opening debit/credit and closing debit/credit. Net Trans alone falls
                             ' into that last case.
+                            OpBalA = Nothing : NetTransA = Nothing : ClBalA = Nothing : DrAMT = Nothing : CrAMT = Nothing : ClDrAMT = Nothing : ClCrAMT = Nothing
                             If Chk_ShowTrans.Checked = True And Chk_ShowNetTrans.Checked = True Then
                                 Try
                                     OpBalA = Add.SelectSingleNode("DSPOPAMT/DSPOPAMTA").InnerText
@@ -537,6 +540,7 @@ Skip1:                          i += 1
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             ' An exception in the parsing loop has already left through the Catch above. This only
@@ -545,6 +549,7 @@ Skip1:                          i += 1
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
