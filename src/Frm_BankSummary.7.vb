@@ -42,6 +42,7 @@ Partial Public Class Frm_BankSummary
                 End If
             Catch exConnect As Exception
                 EndProgressBar()
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -69,6 +70,7 @@ Partial Public Class Frm_BankSummary
 
                 End Try
             Catch exOpen As Exception
+                cn.Close()
                 Call HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -110,10 +112,12 @@ Partial Public Class Frm_BankSummary
             QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             cDs = New DataSet
-            QT.Refresh()
-
-            ' The data now sits on the sheet, so the connection is no longer needed.
-            cn.Close()
+            Try
+                QT.Refresh()
+            Finally
+                ' Once the refresh ends, the connection is no longer needed.
+                cn.Close()
+            End Try
 
             cn = Nothing
             Try
@@ -305,12 +309,21 @@ Partial Public Class Frm_BankSummary
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch exLastTaskbar As Exception
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(EndYearSheetName).delete()
+                Catch exc22 As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show("The financial year end date could not be read from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End Try
 
             Call EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
