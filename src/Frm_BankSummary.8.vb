@@ -23,7 +23,7 @@ Partial Public Class Frm_BankSummary
         Try
 
             Dim UsedColumn4 As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
-            Dim UsedColumn4count As Long = UsedColumn4
+            Dim UsedColumn4count As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + UsedColumn4 - 1
             ' Walk right to left so each deletion shifts only columns already checked; going
             ' forward would skip the column that slides into a deleted one's place.
             For i = UsedColumn4count To 1 Step -1
@@ -47,6 +47,7 @@ Partial Public Class Frm_BankSummary
 
         Dim frm As New Frm_TCAAT_TipOftheDay
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
 
