@@ -156,6 +156,9 @@ Partial Public Class Frm_BillWiseTrans
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=XlPasteType.xlPasteFormats, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
@@ -204,7 +207,8 @@ Partial Public Class Frm_BillWiseTrans
                 ' row must hold LedgerName, Debit and Credit. IsNull always returns True or False,
                 ' never null, so the count includes rows with no ledger name.
                 gREQryStr = "Select [" & CriteriaFldName & "] As ClassifyOn_" & CriteriaFldName & ",Count(IsNull([" & CriteriaFldName & "])) As CountOfLedgerName,Round(Sum([Debit]),2) As [SumOfDebit],Round(Sum([Credit]),2) As [SumOfCredit] From [" & ShtName & "$] Group By [" & CriteriaFldName & "] Order By [" & CriteriaFldName & "] Asc"
-                With New FrmNavigate
+                Using Nav As New FrmNavigate
+                With Nav
                     If FrmResultsEarlyBinding() = True Then
                         ' An empty result ends the method before the appended sheet is selected
                         ' again.
@@ -234,9 +238,11 @@ Partial Public Class Frm_BillWiseTrans
                         Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                     End If
                 End With
+                End Using
             End If
             Globals.ThisAddIn.Application.Sheets("" & ShtName & "").Select()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
