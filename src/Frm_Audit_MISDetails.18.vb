@@ -494,10 +494,10 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The progress bar is closed before this message is shown for each ledger.
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' VB compares a Nothing string equal to "", so an empty response also counts.
-                ' Exiting here ends the whole run, so ledgers later in the list are not requested.
+                ' Such a ledger is skipped and the run moves on to the next ledger in the list.
                 If Result = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = Result
@@ -547,7 +547,7 @@ Partial Public Class Frm_Audit_MISDetails
                     Catch ex As Exception
                     End Try
                         Try
-                        If Vch_Date IsNot Nothing Or Vch_Date <> "" Then
+                        If Vch_Date IsNot Nothing AndAlso Vch_Date <> "" Then
                             ' DATE is read as yyyyMMdd: characters 6–7 are the day, 4–5 the month
                             ' and 0–3 the year. The CDate result is overwritten on the next line,
                             ' so it only checks that the text is a valid date. The catch builds
