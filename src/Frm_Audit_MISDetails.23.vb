@@ -63,6 +63,13 @@ Partial Public Class Frm_Audit_MISDetails
 
                     End Try
                 End If
+                If Ledger.Contains("<") Then
+                    Try
+                        Ledger = Ledger.Replace("<", "&lt;")
+                    Catch ex As Exception
+
+                    End Try
+                End If
                 If Ledger.Contains("Â") Then
                     Try
                         Ledger = Ledger.Replace("Â", "&#194;")
@@ -320,7 +327,7 @@ Partial Public Class Frm_Audit_MISDetails
                     Try
                         If Ledger.Contains("&#194;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Â")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Â", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -332,7 +339,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#264;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ĉ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ĉ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -344,7 +351,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#202;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ê")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ê", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -356,7 +363,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#284;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ĝ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ĝ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -368,7 +375,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#292;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ĥ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ĥ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -380,7 +387,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#206;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Î")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Î", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -392,7 +399,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#308;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ĵ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ĵ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -404,7 +411,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#212;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ô")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ô", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -416,7 +423,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#348;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ŝ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ŝ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -428,7 +435,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#219;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Û")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Û", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -440,7 +447,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#372;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ŵ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ŵ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -452,7 +459,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#374;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ŷ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ŷ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -464,7 +471,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#7824;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "Ẑ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("Ẑ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -476,7 +483,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#226;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "â")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("â", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -488,7 +495,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#265;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ĉ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ĉ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -500,7 +507,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#234;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ê")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ê", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -512,7 +519,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#285;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ĝ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ĝ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -524,7 +531,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#293;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ĥ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ĥ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -536,7 +543,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#238;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "î")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("î", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -548,7 +555,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#309;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ĵ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ĵ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -560,7 +567,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#244;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ô")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ô", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -572,7 +579,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#349;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ŝ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ŝ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -584,7 +591,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#251;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "û")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("û", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -596,7 +603,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#373;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ŵ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ŵ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -608,7 +615,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#375;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ŷ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ŷ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -620,7 +627,7 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                         ElseIf Ledger.Contains("&#7825;") Then
                             Try
-                                ResponseString = ResponseString.Replace("?", "ẑ")
+                                ResponseString = ResponseString.Replace(item.ToString.Replace("ẑ", "?"), item.ToString)
                             Catch ex As Exception
 
                             End Try
@@ -631,7 +638,7 @@ Partial Public Class Frm_Audit_MISDetails
 
                             End Try
                         Else
-                            ResponseString = ResponseString.Replace("?", "")
+                            ResponseString = ResponseString.TrimStart("?"c)
                         End If
                     Catch ex As Exception
 
@@ -1371,9 +1378,12 @@ Partial Public Class Frm_Audit_MISDetails
 
         Catch ex As Exception
             ' This is the only place both settings are turned back on. A failure above skips the
-            ' remaining sheet steps, but the calls below still run on whatever sheet is active.
+            ' remaining sheet steps; it is reported and the method ends here.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            EndProgressBar()
+            MessageBox.Show("Error in extracting the results: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             EmpRow()
