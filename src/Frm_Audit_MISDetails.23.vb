@@ -17,8 +17,8 @@ Partial Public Class Frm_Audit_MISDetails
     ''' <summary>
     ''' For each checked ledger, asks the accounting software for that ledger's vouchers over the
     ''' financial year and adds one grid row per ledger entry. It then copies the grid into a new
-    ''' "Vch_" sheet after the active one and formats it. A connection error or an empty response
-    ''' stops it before any sheet is added.
+    ''' "Vch_" sheet after the active one and formats it. A connection error stops it before any
+    ''' sheet is added; a ledger with an empty response is skipped.
     ''' </summary>
     Private Sub VouchersInLedgers_Advances4Suppliers()
         processThread.Show("Extracting the Results...Please wait...")
@@ -667,12 +667,11 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The message shows the escaped name, so "A & B" appears as "A &amp; B".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In VB a String compared with Nothing is also equal when it is "". An empty or
-                ' missing response therefore ends the whole method here, not just this ledger:
-                ' later ledgers are not requested and no worksheet is written.
+                ' In VB a String compared with Nothing is also equal when it is "". A ledger with
+                ' an empty or missing response is skipped and the next ledger is requested.
                 If ResponseString = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -772,7 +771,7 @@ Partial Public Class Frm_Audit_MISDetails
                             ' DATE shorter than eight characters makes the handler's own Substring
                             ' throw too. That leaves this ledger's voucher loop, so this voucher
                             ' and the rest of the ledger's vouchers add no rows.
-                            If dt IsNot Nothing Or dt <> "" Then
+                            If dt IsNot Nothing AndAlso dt <> "" Then
                                 vdate = CType(CDate(dt.Substring(6, 2) & "/" & dt.Substring(4, 2) & "/" & dt.Substring(0, 4)), String)
                                 vdate = dt.Substring(6, 2) & " " & getMonthName(dt.Substring(4, 2)) & " " & dt.Substring(0, 4)
                             End If

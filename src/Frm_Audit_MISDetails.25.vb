@@ -576,12 +576,11 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The message shows the escaped name, e.g. "&amp;" in place of "&".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In Visual Basic this test is true for an empty string as well as Nothing. An
-                ' empty response for any one ledger therefore ends the run, and no sheet is
-                ' written for ledgers already read.
+                ' In Visual Basic this test is true for an empty string as well as Nothing. A
+                ' ledger with an empty response is skipped and the next ledger is requested.
                 If vouchers = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim originalString As String = vouchers
@@ -675,7 +674,7 @@ Partial Public Class Frm_Audit_MISDetails
                             ' DATE is taken as eight digits: year, month, day. "20230415" gives
                             ' "15 ", then getMonthName("04"), then " 2023". If CDate rejects the
                             ' text, the catch builds the same string.
-                            If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                            If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                 NewSheetDate = CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4))
                                 NewSheetDate = VoucherDate.Substring(6, 2) & " " & getMonthName((VoucherDate.Substring(4, 2))) & " " & VoucherDate.Substring(0, 4)
                             End If
