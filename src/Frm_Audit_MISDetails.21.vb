@@ -46,7 +46,7 @@ Partial Public Class Frm_Audit_MISDetails
                 If Chk_SelectLedger.Items.Contains(ROW(0)) Then
                     Continue For
                 End If
-                If ROW(0) = Nothing Then
+                If IsDBNull(ROW(0)) OrElse ROW(0) = Nothing Then
                     Continue For
                 End If
                 ' A negative balance comes back as text with a minus sign and is skipped here as

@@ -38,7 +38,7 @@ Partial Public Class Frm_Audit_MISDetails
                 If Chk_SelectLedger.Items.Contains(Dtrow(0)) Then
                     Continue For
                 End If
-                If Dtrow(0) = Nothing Then Continue For
+                If IsDBNull(Dtrow(0)) OrElse Dtrow(0) = Nothing Then Continue For
                 ' Only balances whose text carries a minus sign are listed.
                 If Dtrow(1).ToString.Contains("-") Then
                     Chk_SelectLedger.Items.Add(Dtrow(0))

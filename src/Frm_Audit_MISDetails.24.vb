@@ -43,7 +43,7 @@ Partial Public Class Frm_Audit_MISDetails
                 If Chk_SelectLedger.Items.Contains(DRTLY(0)) Then
                     Continue For
                 End If
-                If DRTLY(0) = Nothing Then
+                If IsDBNull(DRTLY(0)) OrElse DRTLY(0) = Nothing Then
                     Continue For
                 Else
                     Chk_SelectLedger.Items.Add(DRTLY(0))

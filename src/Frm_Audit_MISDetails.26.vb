@@ -41,7 +41,7 @@ Partial Public Class Frm_Audit_MISDetails
                 If Chk_SelectLedger.Items.Contains(drow(0)) Then
                     Continue For
                 End If
-                If drow(0) = Nothing Then
+                If IsDBNull(drow(0)) OrElse drow(0) = Nothing Then
                     Continue For
                 End If
                 Chk_SelectLedger.Items.Add(drow(0))
