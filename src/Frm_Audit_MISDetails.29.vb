@@ -25,18 +25,22 @@ Partial Public Class Frm_Audit_MISDetails
             Dim commandstring As String = ""
             commandstring = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = ""Purchase Accounts"""
             Con.Open()
-            Dim DA As New OdbcDataAdapter(commandstring, Con)
-            DA.Fill(DT)
-            Con.Close()
+            Try
+                Dim DA As New OdbcDataAdapter(commandstring, Con)
+                DA.Fill(DT)
+            Finally
+                Con.Close()
+            End Try
             For Each ROW As DataRow In DT.Rows
                 ' Skips names already listed so each ledger appears once.
                 If (Me.Chk_SelectLedger.Items.Contains(ROW(0))) Then Continue For
-                If ROW(0) = Nothing Then Continue For
+                If IsDBNull(ROW(0)) OrElse ROW(0) = Nothing Then Continue For
                 Me.Chk_SelectLedger.Items.Add(ROW(0))
             Next
         Catch EX As Exception
+            MessageBox.Show(EX.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' Runs whether or not loading succeeded, because the outer Catch absorbs every error.
+        ' Runs whether or not loading succeeded, because the outer Catch handles every error.
         GlobalVariable1.EndProgressBar()
     End Sub
 
