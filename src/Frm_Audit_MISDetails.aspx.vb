@@ -143,8 +143,9 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The cursor type is 1 (adOpenKeyset) and the lock type is 3 (adLockOptimistic).
                 objRecordSet.Open("Select $Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group] From  ListofAllLedgers", objConnection, 1, 3)
             Catch ex As Exception
-                ' Query failures are reported with the same message and cleanup as connection
-                ' failures.
+                ' Query failures close the open connection, then are reported with the same
+                ' message and cleanup as connection failures.
+                objConnection.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -179,6 +180,7 @@ Partial Public Class Frm_Audit_MISDetails
             ' Refresh pulls the recordset rows into the sheet, so the connection may only be
             ' closed after it.
             q.Refresh()
+            objRecordSet.Close()
             objConnection.Close()
 
             objConnection = Nothing
@@ -231,7 +233,8 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
             End Try
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
