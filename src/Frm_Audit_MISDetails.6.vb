@@ -62,6 +62,7 @@ Partial Public Class Frm_Audit_MISDetails
 
 
             Catch ex As Exception
+                myconn.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -96,6 +97,7 @@ Partial Public Class Frm_Audit_MISDetails
             ' Refresh copies the recordset rows into the sheet. Only after that is the connection
             ' closed.
             qt.Refresh()
+            myRS.Close()
             myconn.Close()
             myconn = Nothing
             Try
@@ -282,6 +284,9 @@ Partial Public Class Frm_Audit_MISDetails
         Catch ex As Exception
             EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
