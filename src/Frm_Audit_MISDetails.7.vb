@@ -56,6 +56,8 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Me.Close()
                 Exit Sub
             End Try
             Try
@@ -75,6 +77,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                cn.Close()
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -324,6 +327,9 @@ Partial Public Class Frm_Audit_MISDetails
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
