@@ -49,7 +49,7 @@ Partial Public Class Frm_Audit_MISDetails
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Dim IncNO As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.count
-        Dim IncI As Integer = IncNO - 1
+        Dim IncI As Integer = IncNO
         ' Runs right to left so deletions don't shift columns still to be checked.
         For I As Integer = IncI To 1 Step -1
             If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, I).Value = "" Then
@@ -67,11 +67,11 @@ Partial Public Class Frm_Audit_MISDetails
         s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
         Dim NewLedgerSheetName As String = Globals.ThisAddIn.Application.ActiveSheet.Name
         ' The list was cleared above, so any failure here leaves it empty.
+        Dim Conn As OleDbConnection = Nothing
         Try
             Dim Dadapter As OleDbDataAdapter = Nothing
             Dim Ds As New DataSet
             Dim Dt1 As New DataTable
-            Dim Conn As OleDbConnection
             ' HDR=YES treats row 1 as headers, so [Name] means the column headed Name.
             Conn = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" + s + ";Extended Properties=""Excel 12.0;HDR=YES;""")
             Dim cmd As OleDbCommand = Nothing
@@ -89,7 +89,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Chk_ListOfLedgers.Items.Add(Dr(0))
             Next
         Catch ex As Exception
-
+            If Conn IsNot Nothing Then Conn.Close()
         End Try
     End Sub
 
