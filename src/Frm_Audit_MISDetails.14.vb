@@ -483,11 +483,10 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The message shows Ledger after escaping, so "&" appears as "&amp;".
                 WINCER_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
                 ' Comparing a String with Nothing is also true for an empty string. An empty
-                ' response therefore ends the whole method: later ledgers are not fetched and no
-                ' sheet is written.
+                ' response therefore skips this ledger; later ledgers are still fetched.
                 If XMLResponse = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim input As String = XMLResponse
@@ -535,9 +534,9 @@ Partial Public Class Frm_Audit_MISDetails
                         End Try
 
                         Try
-                            ' DATE is read as yyyyMMdd. The test also passes for an empty string,
-                            ' since "" is not Nothing, and the Substring calls then throw.
-                            If Not EvoucherDate Is Nothing Or EvoucherDate <> "" Then
+                            ' DATE is read as yyyyMMdd. An empty or missing DATE skips the
+                            ' conversion and leaves the date blank.
+                            If Not EvoucherDate Is Nothing AndAlso EvoucherDate <> "" Then
                                 ' This CDate result is overwritten on the next line, and a failing
                                 ' CDate reaches the same text through the Catch. For example,
                                 ' "20230415" becomes "15 " & getMonthName("04") & " 2023".
@@ -939,9 +938,11 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
             ' Screen updating and alerts are turned back on only when an exception reaches this
-            ' Catch.
+            ' Catch. The clean-up below is then skipped, as the active sheet may not be the
+            ' report's.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            Exit Sub
         End Try
 
         Try
