@@ -32,7 +32,8 @@ Partial Public Class Frm_Audit_Exceptions
                 Tr_Led = Ledger
                 ' The name goes inside a quoted CHILDOF element, so "&" must become an entity and
                 ' double quotes are dropped to keep the request well formed. Each check below runs
-                ' in turn, so every listed character found is replaced.
+                ' in turn, so every listed character found is replaced. After them "<" becomes
+                ' "&lt;".
                 If (Ledger.Contains("&")) Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -203,6 +204,7 @@ Partial Public Class Frm_Audit_Exceptions
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 Try
                     If Rb_TallyGateway.Checked = True Then
                         ' Both branches send the same request. The range runs from 1 April of

@@ -34,6 +34,7 @@ Partial Public Class Frm_Audit_MISDetails
             For Each sCol0 In Ary_FixedAssetsSoldDuringYearLedgers
                 Ledger = sCol0.ToString
                 ' Each check below runs in turn, so every listed character found is replaced.
+                ' After them "<" becomes "&lt;".
                 If Ledger.Contains("&") Then
                     Try
                         ' Ledger is spliced as raw text into the CHILDOF element, so a bare "&"
@@ -210,6 +211,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 Try
                     ' Both options build the same envelope. SVFROMDATE and SVTODATE give an
                     ' April-to-March year: gReMinVal 2023 and gReMaxVal 2024 give "01/04/2023" to
