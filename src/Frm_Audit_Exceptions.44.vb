@@ -597,11 +597,10 @@ Partial Public Class Frm_Audit_Exceptions
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB a String compared with Nothing also matches "", so an empty response
-                ' counts too. This exits the whole method: later ledgers are not queried and no
-                ' sheet is written.
+                ' counts too. This skips only this ledger; later ledgers are still queried.
                 If strResponseAllInenventoryDetails = Nothing Then
                     Call EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try

@@ -613,11 +613,10 @@ Partial Public Class Frm_Audit_MISDetails
                 ' The message shows Ledger as escaped, e.g. "A &amp; B".
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In VB a String compared with "= Nothing" is also true for "", so an empty reply
-                ' ends the whole method here. The remaining ledgers are skipped and no sheet is
-                ' written.
+                ' skips only this ledger; the remaining ledgers are still read.
                 If Response = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim aaaa As String = Response
