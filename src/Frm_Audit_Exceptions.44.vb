@@ -671,10 +671,10 @@ Partial Public Class Frm_Audit_Exceptions
                             ' DATE is read as yyyymmdd: characters 0–3 are the year, 4–5 the month
                             ' and 6–7 the day, shown as "dd <month name> yyyy". The CDate result
                             ' is overwritten on the next line and the Catch builds the same text,
-                            ' so a date CDate rejects still appears. A DATE shorter than 8
-                            ' characters, including "", throws in the Catch as well. That ends
+                            ' so a date CDate rejects still appears. An empty DATE is skipped; one
+                            ' shorter than 8 characters throws in the Catch as well. That ends
                             ' processing of the remaining vouchers of this ledger.
-                            If VoucherDate IsNot Nothing Or Not VoucherDate = "" Then
+                            If VoucherDate IsNot Nothing AndAlso Not VoucherDate = "" Then
                                 strDate = CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4))
                                 strDate = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
                             End If
