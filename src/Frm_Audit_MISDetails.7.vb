@@ -117,6 +117,7 @@ Partial Public Class Frm_Audit_MISDetails
             ' Refresh is what actually pulls the rows into the sheet. The connection is closed
             ' only afterwards, once the data is on the sheet.
             Qt.Refresh()
+            rs.Close()
             cn.Close()
             cn = Nothing
 
