@@ -155,6 +155,20 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub MisDetailsFormLeavesExcelRedrawingAndAlertsOnWhileOpen()
+        ' Its load reads the year's start and end through sheets of its own.
+        Dim updating, alerts As Boolean
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_Audit_MISDetails)(AddressOf host.Ribbon.Mnu_TCAAT_MISDetails.PerformClick,
+            Sub(f)
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub, texts)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsRunTheStagedVerificationsOfTheTickedBoxes()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
