@@ -262,8 +262,9 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Catch ex As Exception
                 ' Reached when the name is rejected, for example because it duplicates an existing
-                ' sheet. The current second is appended to make it differ.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = Tsheet & "_" & Now.Second
+                ' sheet. The current second is appended to make it differ, after the name is cut
+                ' to 28 characters so that the result stays within Excel's 31.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(Tsheet, 1, 28) & "_" & Now.Second
             End Try
 
             temppath = Globals.ThisAddIn.Application.ActiveSheet.Name
