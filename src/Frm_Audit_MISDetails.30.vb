@@ -294,8 +294,9 @@ Partial Public Class Frm_Audit_MISDetails
                     End If
                 Catch ex As Exception
                     ' If renaming fails, for example because the name is already taken, the
-                    ' current second is appended to make another attempt.
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = invalid & "_" & Now.Second
+                    ' current second is appended to make another attempt. The name is cut to 28
+                    ' characters first, so the result stays within Excel's 31.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(invalid, 1, 28) & "_" & Now.Second
                 End Try
                 Worksheetcheck = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Try
