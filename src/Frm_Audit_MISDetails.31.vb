@@ -219,8 +219,9 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
 
             Catch ex As Exception
-                ' The rename failed, so the current second is appended to get a different name.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = shtNm & "_" & Now.Second
+                ' The rename failed, so the current second is appended to get a different name,
+                ' after the name is cut to 28 characters so that it stays within Excel's 31.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(shtNm, 1, 28) & "_" & Now.Second
             End Try
             Name = Globals.ThisAddIn.Application.ActiveSheet.Name
             'Columns
