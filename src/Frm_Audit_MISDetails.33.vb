@@ -256,8 +256,9 @@ Partial Public Class Frm_Audit_MISDetails
 
             Catch ex As Exception
                 ' A rejected name, such as a duplicate or an illegal character, gets "_" and the
-                ' current second appended, e.g. "Sales_42".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetName1 & "_" & Now.Second
+                ' current second appended, e.g. "Sales_42". The name is cut to 28 characters
+                ' first, so the result stays within Excel's 31.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(SheetName1, 1, 28) & "_" & Now.Second
             End Try
 
             sortType = Globals.ThisAddIn.Application.ActiveSheet.Name

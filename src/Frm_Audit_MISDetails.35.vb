@@ -238,9 +238,9 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Catch ex As Exception
                 ' A rename that fails, for example on a duplicate name, retries with the current
-                ' second appended, as in "Rent_42". If that also fails, the outer handler ends the
-                ' method.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sName & "_" & Now.Second
+                ' second appended, as in "Rent_42", after the name is cut to 28 characters so that
+                ' it stays within Excel's 31. If that also fails, the outer handler ends the method.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(sName, 1, 28) & "_" & Now.Second
             End Try
 
             SheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
