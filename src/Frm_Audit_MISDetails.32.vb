@@ -47,7 +47,7 @@ Partial Public Class Frm_Audit_MISDetails
                 If Chk_SelectLedger.Items.Contains(row(0)) Then
                 Else
                     ' In VB an empty string equals Nothing, so blank names are skipped too.
-                    If row(0) = Nothing Then
+                    If IsDBNull(row(0)) OrElse row(0) = Nothing Then
                     Else
                         Chk_SelectLedger.Items.Add(row(0))
                     End If
