@@ -169,6 +169,36 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub MisDetailsBothPurchaseReportsOfALedgerWithAThirtyLetterNameKeepTheirSheets()
+        ' The second report finds the ledger's sheet name taken and falls back to the name and the second.
+        Dim ledger = "Purchase Interstate Machine Parts"
+        Dim request = <ENVELOPE><HEADER><TALLYREQUEST>Import Data</TALLYREQUEST></HEADER><BODY><IMPORTDATA><REQUESTDATA><TALLYMESSAGE>
+                          <LEDGER NAME=<%= ledger %> ACTION="Create"><PARENT>Purchase Accounts</PARENT></LEDGER>
+                          <VOUCHER ACTION="Create"><DATE>20230601</DATE><VOUCHERTYPENAME>Journal</VOUCHERTYPENAME>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME><%= ledger %></LEDGERNAME><AMOUNT>-500</AMOUNT></ALLLEDGERENTRIES.LIST>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME>Cash</LEDGERNAME><AMOUNT>500</AMOUNT></ALLLEDGERENTRIES.LIST></VOUCHER>
+                      </TALLYMESSAGE></REQUESTDATA></IMPORTDATA></BODY></ENVELOPE>
+        Try
+            Using web As New Net.WebClient()
+                web.UploadString("http://localhost:9000", request.ToString())
+            End Using
+            Dim texts As List(Of String) = Nothing
+            Dim made = RunForm(Of T_CAAT.Frm_Audit_MISDetails)(AddressOf host.Ribbon.Mnu_TCAAT_MISDetails.PerformClick,
+                Sub(f)
+                    f.Chk_MonthwisePurchasesAsPerProductType.Checked = True
+                    f.Chk_MonthwisePurchasesAsPerPurchaseType.Checked = True
+                    f.Chk_IndexSheet.Checked = False
+                    f.Btn_OK.PerformClick()
+                End Sub, texts)
+            Dim first = made("PurchaseInterstateMachineParts")
+            Dim second = made.Single(Function(s) s.Key.StartsWith("PurchaseInterstateMachinePar_")).Value
+            Assert.Equal(first.Count, second.Count)
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsRunTheStagedVerificationsOfTheTickedBoxes()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
