@@ -296,8 +296,9 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Catch ex As Exception
                 ' A rejected or duplicate name falls back to the name plus "_" and the current
-                ' second (0 to 59), e.g. "Sales_37".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sheetnaming & "_" & Now.Second
+                ' second (0 to 59), e.g. "Sales_37", after the name is cut to 28 characters so that
+                ' it stays within Excel's 31.
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Mid(sheetnaming, 1, 28) & "_" & Now.Second
             End Try
             ShName = Globals.ThisAddIn.Application.ActiveSheet.Name
 
