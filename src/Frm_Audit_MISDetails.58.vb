@@ -49,9 +49,9 @@ Partial Public Class Frm_Audit_MISDetails
                 Tr_Led = Ledger
 
                 ' Each check below runs in turn, so every listed character found is escaped:
-                ' "R&D Ô" becomes "R&amp;D &#212;". Double quotes are dropped because the name
-                ' sits inside quotes in CHILDOF. Accented letters become decimal references of
-                ' their code points, such as "&#202;" for "Ê".
+                ' "R&D Ô" becomes "R&amp;D &#212;", and "<" becomes "&lt;". Double quotes are
+                ' dropped because the name sits inside quotes in CHILDOF. Accented letters become
+                ' decimal references of their code points, such as "&#202;" for "Ê".
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
@@ -59,6 +59,7 @@ Partial Public Class Frm_Audit_MISDetails
 
                     End Try
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
                 If Ledger.Contains(Chr(34)) Then
                     Try
                         Ledger = Ledger.Replace(Chr(34), "")
@@ -589,10 +590,10 @@ Partial Public Class Frm_Audit_MISDetails
                 processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
 
                 ' A VB string compares equal to Nothing when it is empty. So an empty response
-                ' also ends the whole method, skipping remaining ledgers and the sheet.
+                ' skips this ledger and moves on to the next one.
                 If TmpVal = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
@@ -1096,8 +1097,8 @@ Partial Public Class Frm_Audit_MISDetails
                     Dim PrivilegeTable As DataTable = New DataTable()
                     Try
                         ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one, so the DSN
-                        ' follows the host's bitness. If construction fails, Open throws and the
-                        ' parent and group columns stay empty.
+                        ' follows the host's bitness. If construction fails, Open throws, the
+                        ' parent and group columns stay empty and a message says so.
                         If IntPtr.Size = 4 Then
                             Dbcon = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
                         ElseIf IntPtr.Size = 8 Then
@@ -1128,7 +1129,8 @@ Partial Public Class Frm_Audit_MISDetails
 
 
                 Catch ex As Exception
-
+                    EndProgressBar()
+                    MessageBox.Show("Error in Tally ODBC Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             End If
@@ -1428,7 +1430,8 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.Selection.AutoFilter()
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show("Error: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         EndProgressBar()
