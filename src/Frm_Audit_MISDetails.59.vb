@@ -492,7 +492,10 @@ Partial Public Class Frm_Audit_MISDetails
             Dim g_text As String = Nothing
             g_text = RTxt_XML.Text
             g_text = xmlResponse
-            Clipboard.SetText(g_text)
+            Try
+                Clipboard.SetText(g_text)
+            Catch ex As Exception
+            End Try
             ' This new sheet becomes the active sheet and is deleted again below, before the
             ' ledger's rows are parsed.
             Dim wksheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(after:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
