@@ -43,8 +43,8 @@ Partial Public Class Frm_Audit_MISDetails
         For Each indValue In Chk_ListOfLedgers.CheckedItems
             Ledger = indValue.ToString()
             ' The ledger name goes into the request XML as it stands, so markup characters are
-            ' handled first. "&" becomes "&amp;" so the request stays well-formed, and double
-            ' quotes are dropped. The accented letters become decimal numeric character
+            ' handled first. "&" becomes "&amp;" and "<" "&lt;" so the request stays well-formed,
+            ' and double quotes are dropped. The accented letters become decimal numeric character
             ' references, e.g. "Â" is U+00C2 = 194, giving "&#194;". Each check below runs in
             ' turn, so every listed character found is replaced.
             If Ledger.Contains("&") = True Then
@@ -54,6 +54,7 @@ Partial Public Class Frm_Audit_MISDetails
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") = True Then
                 Try
                     Ledger = Ledger.Replace("""", "")
@@ -779,7 +780,7 @@ Partial Public Class Frm_Audit_MISDetails
                                 ' leaves "42". A value of six characters or fewer throws, and
                                 ' nothing is added for it.
                                 feildval4 = feildval4.Remove(0, 6)
-                                feildval4 = feildval4.Trim.Remove(feildval4.Length - 1)
+                                feildval4 = feildval4.Trim.Remove(feildval4.Trim.Length - 1)
 
                             Else
                                 feildval4 = "-"
@@ -835,10 +836,8 @@ Partial Public Class Frm_Audit_MISDetails
                         End Try
 
                         Try
-                            ' The "&amp;" added for the request is turned back into "&" for
-                            ' display.
-                            Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                            ' Column B shows the name as listed, not the escaped one.
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = indValue.ToString()
                         Catch ex As Exception
 
                         End Try
