@@ -873,9 +873,8 @@ Partial Public Class Frm_Audit_MISDetails
                             End Try
                             '#2
                             Try
-                                ' "&amp;" is turned back into "&" for display in column B.
-                                Ledger = Ledger.Replace("&amp;", "&")
-                                DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                                ' Column B shows the name as listed, not the escaped one.
+                                DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = itmChecked.ToString
                             Catch ex As Exception
 
                             End Try
