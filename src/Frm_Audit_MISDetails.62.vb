@@ -224,8 +224,13 @@ Partial Public Class Frm_Audit_MISDetails
                 End If
             Catch ex As Exception
                 ' If the rename is rejected, for example because of a duplicate name, the current
-                ' second is appended, giving e.g. "Cash_42".
-                Globals.ThisAddIn.Application.ActiveSheet.Name = sheet.Substring(0, Math.Min(sheet.Length, 28)) & "_" & Now.Second
+                ' second is appended, giving e.g. "Cash_42". If that name is taken too, the sheet
+                ' keeps Excel's default name.
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = sheet.Substring(0, Math.Min(sheet.Length, 28)) & "_" & Now.Second
+                Catch ex1 As Exception
+
+                End Try
 
             End Try
             sheetname = Globals.ThisAddIn.Application.ActiveSheet.Name
