@@ -551,11 +551,10 @@ Partial Public Class Frm_Audit_MISDetails
             EndProgressBar()
             WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
             ' In Visual Basic a String compared with Nothing is also equal when it is empty, so an
-            ' empty response ends the whole method here, not only this ledger, and rows already
-            ' gathered in the grid are never written to a sheet.
+            ' empty response skips this ledger and moves on to the next one.
             If xmlResponse = Nothing Then
                 EndProgressBar()
-                Exit Sub
+                Continue For
             Else
                 Try
                     Dim input As String = xmlResponse
