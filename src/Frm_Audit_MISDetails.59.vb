@@ -694,11 +694,8 @@ Partial Public Class Frm_Audit_MISDetails
                         Catch ex As Exception
                         End Try
                         Try
-                            ' Only "&amp;" is turned back into "&" for display. Any other
-                            ' character reference added above stays in the name written to column
-                            ' B.
-                            Ledger = Ledger.Replace("&amp;", "&")
-                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = Ledger
+                            ' Column B shows the name as listed, not the escaped one.
+                            DGV_LedVch_Summary.Rows(DGV_LedVch_Summary.RowCount - 1).Cells(1).Value = k_Ledgers.ToString()
                         Catch ex As Exception
                         End Try
                         Try
@@ -726,8 +723,8 @@ Partial Public Class Frm_Audit_MISDetails
             Catch ex As Exception
 
                 ' Any failure while parsing or filling the grid records this ledger in
-                ' NoRecord_All and moves on to the next ledger. Ledger still holds its escaped
-                ' form here unless a row was added.
+                ' NoRecord_All and moves on to the next ledger. Ledger holds its escaped form
+                ' here.
                 NoRecord_All.Add(Ledger)
                 EndProgressBar()
             End Try
