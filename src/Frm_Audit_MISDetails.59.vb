@@ -35,7 +35,8 @@ Partial Public Class Frm_Audit_MISDetails
         For Each k_Ledgers In Chk_ListOfLedgers.CheckedItems
             Ledger = k_Ledgers.ToString()
             ' Each check below runs in turn, so every listed character found is substituted. "&"
-            ' must become "&amp;" because the name is pasted raw into the request XML below.
+            ' must become "&amp;" and "<" "&lt;" because the name is pasted raw into the request
+            ' XML below.
             ' Double quotes are dropped rather than escaped, so the name sent differs from the
             ' name as listed.
             If Ledger.Contains("&") Then 'Replace Proper character for Encoding of Proper Name 
@@ -44,6 +45,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If Ledger.Contains("""") Then
                 Try
                     Ledger = Ledger.Replace("""", "")

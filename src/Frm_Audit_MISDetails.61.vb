@@ -41,12 +41,13 @@ Partial Public Class Frm_Audit_MISDetails
             If (Ledger.Contains("&")) Then
                 Try
                     ' The name is concatenated raw into the LEDGERNAME element of the request, and
-                    ' an unescaped "&" would make that XML not well-formed.
+                    ' an unescaped "&" would make that XML not well-formed; so would a "<".
                     Ledger = Ledger.Replace("&", "&amp;")
                 Catch ex As Exception
 
                 End Try
             End If
+            Ledger = Ledger.Replace("<", "&lt;")
             If (Ledger.Contains("""")) Then
                 Try
                     ' Double quotes are dropped rather than escaped, so the name sent differs from
