@@ -609,7 +609,11 @@ Partial Public Class Frm_Audit_MISDetails
             Dim xmlraw As String = Nothing
             xmlraw = RTxt_XML.Text
             xmlraw = FinalXML_data1
-            Clipboard.SetText(xmlraw)
+            Try
+                Clipboard.SetText(xmlraw)
+            Catch ex As Exception
+
+            End Try
             Dim objWorksheet As Object
             ' Add with only the After argument puts the new sheet after the active one and makes
             ' it active. The Delete at 597 removes whatever sheet is active then, so nothing in

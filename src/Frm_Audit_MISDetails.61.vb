@@ -636,7 +636,11 @@ Partial Public Class Frm_Audit_MISDetails
             MyResponseData = RTxt_XML.Text
             MyResponseData = XMLResponse
             ' The response is placed on the clipboard, which replaces whatever the user had there.
-            Clipboard.SetText(MyResponseData)
+            Try
+                Clipboard.SetText(MyResponseData)
+            Catch ex As Exception
+
+            End Try
             ' Worksheets.Add activates the new sheet, so the ActiveSheet.Delete below removes this
             ' same sheet again. DisplayAlerts is off so that delete raises no confirmation prompt.
             Dim WSht1 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
