@@ -683,12 +683,11 @@ Partial Public Class Frm_Audit_MISDetails
 
                         Try
 
-                            ' Date_ starts as "" and is never Nothing, so with Or this test always
-                            ' passes. A DATE shorter than eight characters makes Substring throw
-                            ' here and again in the Catch. That second exception leaves the
-                            ' voucher loop, and the rest of this ledger's vouchers are skipped
-                            ' without a message.
-                            If Date_ IsNot Nothing Or Date_ <> "" Then
+                            ' Date_ starts as "", and an empty DATE is skipped. A DATE shorter than
+                            ' eight characters makes Substring throw here and again in the Catch.
+                            ' That second exception leaves the voucher loop, and the rest of this
+                            ' ledger's vouchers are skipped without a message.
+                            If Date_ IsNot Nothing AndAlso Date_ <> "" Then
 
                                 ' CDate only checks the digits under the current culture, and its
                                 ' result is overwritten on the next line. Pass or fail, FinalDate
