@@ -402,13 +402,13 @@ Partial Public Class Frm_Audit_MISDetails
 
             Try
                 ' VariantType.Empty has the value 0, so this compares A1 with 0. An empty A1 also
-                ' compares equal. The sheet deleted is the one named by GFName, not necessarily
-                ' the new "Vch_" sheet.
+                ' compares equal. The sheet deleted is the new "Vch_" sheet, the active one.
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                    Globals.ThisAddIn.Application.Worksheets(GFName).Delete()
+                    Globals.ThisAddIn.Application.ActiveSheet.Delete()
                     EndProgressBar()
                     MessageBox.Show("Overdue Payables: No Records Found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
                 End If
 
             Catch ex As Exception
