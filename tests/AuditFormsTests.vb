@@ -199,6 +199,19 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub MisDetailsAdvancesToStaffAreTheStaffAdvancesWithADebitBalance()
+        Dim texts As List(Of String) = Nothing
+        Dim made = RunForm(Of T_CAAT.Frm_Audit_MISDetails)(AddressOf host.Ribbon.Mnu_TCAAT_MISDetails.PerformClick,
+            Sub(f)
+                f.Chk_AdvancesToStaff.Checked = True
+                f.Chk_IndexSheet.Checked = False
+                f.Btn_OK.PerformClick()
+            End Sub, texts)
+        Dim advances = made.Single(Function(s) s.Key.StartsWith("LL_AdvanceToStaff")).Value
+        Assert.Equal({"Staff Advance - Anil"}, advances.Select(Function(r) CStr(r("Name"))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ExceptionsRunTheStagedVerificationsOfTheTickedBoxes()
         Dim texts As List(Of String) = Nothing
         Dim made = RunForm(Of T_CAAT.Frm_Assurance_VerifyTrans)(AddressOf host.Ribbon.Mnu_tCAAT_Document_Assurance_Verify_Trans.PerformClick,
