@@ -12,9 +12,9 @@ Partial Public Class Frm_Audit_MISDetails
     Inherits System.Windows.Forms.Form
 
     Private Sub AdvanceToSuppliers()
+        Dim oConvAdvancesToSuppliers As Object = Nothing
         Try
             Dim CTableadvanceSupplier As Microsoft.Office.Interop.Excel.QueryTable
-            Dim oConvAdvancesToSuppliers As Object = Nothing
             Dim oRecsetAdvancesToSuppliers As Object = Nothing
             Dim Colcount As Integer
             Try
@@ -49,6 +49,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                oConvAdvancesToSuppliers.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -181,7 +182,9 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
 
         Catch ex As Exception
+            If oConvAdvancesToSuppliers IsNot Nothing Then oConvAdvancesToSuppliers.Close()
             EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
