@@ -36,6 +36,7 @@ Partial Public Class Frm_Audit_MISDetails
         Try
             StartProgressBar1()
             Dim TallyDetails As String = Nothing
+            Dim Failed_Ledgers As New List(Of String)
             ' RequestXML is reset only once, before the loop, not for each ledger.
             RequestXML = Nothing
             For Each item In Chk_ListOfLedgers.CheckedItems
@@ -644,11 +645,10 @@ Partial Public Class Frm_Audit_MISDetails
                 ' This shows the escaped name, so "A & B" is displayed as "A &amp; B".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' A VB string compared to Nothing is True for both Nothing and "". So an empty
-                ' response for any ledger ends the whole run at this point, and no sheet is
-                ' written for the ledgers already fetched.
+                ' response for a ledger skips that ledger, and the loop moves on to the next one.
                 If TallyDetails = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim pText1 As String = TallyDetails
@@ -677,7 +677,7 @@ Partial Public Class Frm_Audit_MISDetails
                         ' If the in-memory parse fails, the response is parsed again from
                         ' test_Db.XML in the program folder. That file is deleted once the sheet
                         ' is written. If this second load also throws, the outer catch skips the
-                        ' rest of this ledger without a message.
+                        ' rest of this ledger and names it in one message after the loop.
                         xmlDo1.Load(New IO.StringReader(TallyDetails))
                     Catch ex As Exception
                         GetNewXMLFile(TallyDetails)
@@ -972,13 +972,14 @@ Partial Public Class Frm_Audit_MISDetails
                         End Try
                     Next
                 Catch ex As Exception
-
+                    Failed_Ledgers.Add(Tr_Led)
                 End Try
 
             Next
+            If Failed_Ledgers.Count > 0 Then MessageBox.Show("Error in extracting the transactions of:" & vbCrLf & String.Join(vbCrLf, Failed_Ledgers), "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             If Chk_Parent.Checked = True Or Chk_PrimaryGroup.Checked = True Then
+                Dim odbconnection As OdbcConnection = New OdbcConnection()
                 Try
-                    Dim odbconnection As OdbcConnection = New OdbcConnection()
                     Dim dTable1 As DataTable = New DataTable()
                     Try
                         ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one. An ODBC DSN
@@ -999,8 +1000,8 @@ Partial Public Class Frm_Audit_MISDetails
                     SQLQuery = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     ' Open and Fill are outside the inner Try. If the DSN is missing or the server
-                    ' is closed, control goes to the outer catch. Columns 6 and 7 then stay empty,
-                    ' but the sheet is still written.
+                    ' is closed, control goes to the outer catch, which closes the connection.
+                    ' Columns 6 and 7 then stay empty, but the sheet is still written.
                     odbconnection.Open()
                     Dim adapter3 As OdbcDataAdapter = New OdbcDataAdapter(SQLQuery, odbconnection)
                     adapter3.Fill(dTable1)
@@ -1019,7 +1020,7 @@ Partial Public Class Frm_Audit_MISDetails
                         Next
                     Next
                 Catch ex As Exception
-
+                    odbconnection.Close()
                 End Try
             End If
 
@@ -1214,10 +1215,10 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.Selection.AutoFilter
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
-        ' This runs after any error swallowed above, so the progress bar is closed in that case
+        ' This runs after any error caught above, so the progress bar is closed in that case
         ' too.
         EndProgressBar()
 
