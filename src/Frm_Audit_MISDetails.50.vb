@@ -81,12 +81,11 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Excel rejects a duplicate sheet name, so a second run falls back to a name with
-                ' a millisecond suffix from 0 to 999. If that name is also taken, the outer
-                ' handler ends the progress bar and the method stops.
+                ' a millisecond suffix from 0 to 999, moved on past any name already taken.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_LoansRepayments"
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_LoansRepayments_" & Now.Millisecond
+                Globals.ThisAddIn.Application.ActiveSheet.Name = FreeSheetName("LL_LoansRepayments_")
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
 

@@ -86,9 +86,9 @@ Partial Public Class Frm_Audit_MISDetails
                     .ActiveSheet.Name = "LL_TransInBadDebts"
                     CurrentSheetName = .ActiveSheet.Name
                 Catch exp As Exception
-                    ' If the name is taken, the millisecond (0 to 999) is appended. If that name
-                    ' also clashes, the error reaches the outer handler.
-                    .ActiveSheet.Name = "LL_TransInBadDebts" & "_" & Now.Millisecond
+                    ' If the name is taken, the millisecond (0 to 999) is appended, moved on past
+                    ' any name already taken.
+                    .ActiveSheet.Name = FreeSheetName("LL_TransInBadDebts_")
                     CurrentSheetName = .ActiveSheet.Name
                 End Try
                 Try

@@ -78,7 +78,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_FixedAssetsAddtDuringYr"
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_FixedAssetsAddtDuringYr" & "_" & CStr(Now.Millisecond)
+                Globals.ThisAddIn.Application.ActiveSheet.Name = FreeSheetName("LL_FixedAssetsAddtDuringYr_")
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
             Try

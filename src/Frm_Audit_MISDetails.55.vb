@@ -67,7 +67,7 @@ Partial Public Class Frm_Audit_MISDetails
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_FixedAssetsSoldDuringYr"
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "LL_FixedAssetsSoldDuringYr_" & Now.Millisecond
+                Globals.ThisAddIn.Application.ActiveSheet.Name = FreeSheetName("LL_FixedAssetsSoldDuringYr_")
                 CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
             End Try
             Try
