@@ -213,6 +213,7 @@ Partial Public Class Frm_Audit_MISDetails
 
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 

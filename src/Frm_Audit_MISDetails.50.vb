@@ -223,6 +223,7 @@ Partial Public Class Frm_Audit_MISDetails
             End If
 
             GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
