@@ -68,9 +68,10 @@ Partial Public Class Frm_Audit_MISDetails
             End Try
 
             ' In VB, comparing a string to Nothing is also true for an empty string. Either case
-            ' ends the run with no sheet and no message.
+            ' ends the run with no sheet, and the user is told no records were found.
             If R_sData = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Assets Additions During Year: No Records Found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
 
                 Exit Sub
             End If
