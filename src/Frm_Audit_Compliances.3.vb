@@ -2056,7 +2056,7 @@ Partial Public Class Frm_Audit_Compliances
                 PRISAREX_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 If Response_Trans = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
