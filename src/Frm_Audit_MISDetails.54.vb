@@ -440,13 +440,14 @@ Partial Public Class Frm_Audit_MISDetails
 
 
             Try
-                ' An empty A1 leads to deleting the sheet named GFName and reporting that no
-                ' records were found.
+                ' An empty A1 leads to deleting the new "Vch_" sheet, the active one, and reporting
+                ' that no records were found.
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
-                    Globals.ThisAddIn.Application.Worksheets(GFName).Delete()
+                    Globals.ThisAddIn.Application.ActiveSheet.Delete()
                     EndProgressBar()
                     MessageBox.Show("Fixed Assets Additions During Year: No Records Found", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.None)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
                 End If
 
             Catch ex As Exception

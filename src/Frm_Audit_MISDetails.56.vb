@@ -351,12 +351,12 @@ Partial Public Class Frm_Audit_MISDetails
             Globals.ThisAddIn.Application.ScreenUpdating = False
             Try
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = vbEmpty Then
-                    ' This deletes the sheet named by GFName, not the Vch_ sheet created above. If
-                    ' no sheet has that name, the call throws and the message is skipped.
-                    Globals.ThisAddIn.Application.Worksheets(GlobalVariable1.GFName).Delete()
+                    ' This deletes the Vch_ sheet created above, the active one.
+                    Globals.ThisAddIn.Application.ActiveSheet.Delete()
                     GlobalVariable1.EndProgressBar()
                     MessageBox.Show("Fixed Assets Sold During Year: No Records Found", "T-CAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.None)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
                 End If
             Catch ex As Exception
             End Try
