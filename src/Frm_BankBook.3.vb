@@ -40,6 +40,8 @@ Partial Public Class Frm_BankBook
         Globals.ThisAddIn.Application.ScreenUpdating = False
         If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
         'New Changes On 9th Oct 2023
@@ -69,7 +71,7 @@ Partial Public Class Frm_BankBook
                     ' "&amp;" or the envelope is not well-formed. Apostrophes and double quotes
                     ' are stripped only when the name also contains "&"; other names keep them.
                     ' The escaped form stays in Ledger and is turned back into "&" when the sheet
-                    ' is named.
+                    ' is named and when the balance rows are queried.
                     If Ledger.Contains("&") Then
                         Try
                             Ledger = Ledger.Replace("&", "&amp;")
@@ -113,9 +115,11 @@ Partial Public Class Frm_BankBook
                     ' In VB, comparing a String with Nothing is also true for "". An empty reply
                     ' therefore ends the whole run here, so later ledgers, the filter and the
                     ' final activity-log entry are skipped. Sheets already written for earlier
-                    ' ledgers stay in the workbook.
+                    ' ledgers stay in the workbook, and screen updating and alerts are restored.
                     If (Response = Nothing) Then
                         EndProgressBar()
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Exit Sub
                     End If
                     '''---------------------------------------------------------------------------------------
@@ -425,8 +429,9 @@ Partial Public Class Frm_BankBook
                                         DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(2).Value = VoucherTypeName
                                         DGV_Display.Rows(DGV_Display.RowCount - 1).Cells(3).Value = VoucherNumber
                                         ' When Salary Payable is missing, a balancing row is
-                                        ' added. Its credit is total debits minus total credits of
-                                        ' this voucher's rows, e.g. 30000 − 5000 = 25000 credit.
+                                        ' added. Its amount is total debits minus total credits of
+                                        ' this voucher's rows, e.g. 30000 − 5000 = 25000 credit; a
+                                        ' negative difference goes to debit as a positive amount.
                                         ' Empty cells count as 0 through CDec. A zero difference
                                         ' removes the row again.
                                         Dim Dramt As Decimal = 0
@@ -758,9 +763,12 @@ Partial Public Class Frm_BankBook
                             ComboBoxBalTotalName = ""
                             ComboBoxBalTotalName = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                             Tally_Conn.Open()
-                            Dim da As New OdbcDataAdapter(ComboBoxBalTotalName, Tally_Conn)
-                            da.Fill(Get_Balance_Table)
-                            Tally_Conn.Close()
+                            Try
+                                Dim da As New OdbcDataAdapter(ComboBoxBalTotalName, Tally_Conn)
+                                da.Fill(Get_Balance_Table)
+                            Finally
+                                Tally_Conn.Close()
+                            End Try
                             ' Every ledger in the company is compared with every grid row by
                             ' case-insensitive name. Rows whose name matches no ledger, such as
                             ' pay heads, keep empty parent and group cells.
@@ -1073,8 +1081,8 @@ Partial Public Class Frm_BankBook
                         ' blank voucher number, the balance, and blank Debit and Credit. The
                         ' balance is later split into Debit or Credit and its own column deleted.
                         FindCriteriaCurr = "'" & Txt_EndingPeriod.Text & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
+                        Dim cn As Object = Nothing
                         Try
-                            Dim cn As Object = Nothing
                             Dim rs As Object = Nothing
                             Dim StartRowPos As Integer = 1
                             Dim LastRowArg As Integer
@@ -1112,9 +1120,9 @@ Partial Public Class Frm_BankBook
                                         ' "Greater" returns it only when it is above zero. The
                                         ' closing-balance query below has no such filter, so a CB
                                         ' row is always added.
-                                        rs.Open("Select " & FindCriteriaStart & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "'", cn, 1, 3)
+                                        rs.Open("Select " & FindCriteriaStart & " from  Ledger Where $Name = '" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "'", cn, 1, 3)
                                     ElseIf Rb_Greater.Checked = True Then
-                                        rs.Open("Select " & FindCriteriaStart & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "' And $OpeningBalance > 0", cn, 1, 3)
+                                        rs.Open("Select " & FindCriteriaStart & " from  Ledger Where $Name = '" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "' And $OpeningBalance > 0", cn, 1, 3)
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -1142,8 +1150,8 @@ Partial Public Class Frm_BankBook
                                 Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
                                 TblName = "TrailBalance"
                             Catch ex As Exception
-                                Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance_" & Now.Second
                                 TblName = "TrailBalance_" & Now.Second
+                                Globals.ThisAddIn.Application.ActiveSheet.Name = TblName
                             End Try
                             Try
                                 Delimiters()
@@ -1155,7 +1163,7 @@ Partial Public Class Frm_BankBook
                             Try
                                 rs = CreateObject("ADODB.Recordset")
                                 rs.CursorLocation = 3
-                                rs.Open("Select " & FindCriteriaCurr & " from  Ledger Where $Name ='" & Ledger.Replace("'", "''") & "'", cn, 1, 3)
+                                rs.Open("Select " & FindCriteriaCurr & " from  Ledger Where $Name ='" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "'", cn, 1, 3)
                                 Try
                                     HttpReplace()
                                 Catch ex As Exception
@@ -1354,6 +1362,11 @@ Partial Public Class Frm_BankBook
                             End Try
                         Catch ex As Exception
                             EndProgressBar()
+                        Finally
+                            Try
+                                If cn IsNot Nothing Then cn.Close()
+                            Catch
+                            End Try
                         End Try
                     End If
 
@@ -1450,7 +1463,7 @@ Partial Public Class Frm_BankBook
             If Chk_BBOBCB.Checked = True Then
             End If
 
-            Cri = Cri.TrimEnd(",")
+            If Cri IsNot Nothing Then Cri = Cri.TrimEnd(",")
             'Getting Tally Company Name
             GetCompanyName()
             GFName = "BankTrans"
