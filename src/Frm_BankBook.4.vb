@@ -171,6 +171,7 @@ Partial Public Class Frm_BankBook
             Catch ex2 As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                oconn.Close()
                 Exit Sub
             End Try
 
