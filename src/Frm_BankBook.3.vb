@@ -1157,7 +1157,7 @@ Partial Public Class Frm_BankBook
                                 Delimiters()
                             Catch ex As Exception
                             End Try
-                            With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                            With Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                                 .Refresh()
                             End With
                             Try
@@ -1181,7 +1181,7 @@ Partial Public Class Frm_BankBook
                             ' The closing-balance query table is placed directly under the
                             ' opening-balance rows. Its own header row lands at LastRowArg and is
                             ' deleted below.
-                            With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A" & LastRowArg & ""))
+                            With Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A" & LastRowArg & ""))
                                 cDs = New DataSet
                                 .Refresh()
                             End With

@@ -188,10 +188,8 @@ Partial Public Class Frm_BankBook
             End Try
 
 
-            oQT = Globals.ThisAddIn.Application.Worksheets _
-            (Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables _
-            .Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets _
-            (Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))  'Set the Destination as you xl sheet
+            oQT = Globals.ThisAddIn.Application.ActiveSheet.QueryTables _
+            .Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))  'Set the Destination as you xl sheet
             cDs = New DataSet
             ' BackgroundQuery False makes the refresh synchronous, so the sheet is filled before
             ' the connection is closed and the cells are read.

@@ -104,7 +104,7 @@ Partial Public Class Frm_BankBook
             Catch ex As Exception
             End Try
             With Globals.ThisAddIn.Application
-                objWb = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                objWb = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=rsData, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
             End With
             cDs = New DataSet
             ' The refresh runs in the foreground so that the sheet is filled before the following

@@ -993,7 +993,7 @@ Partial Public Class Frm_BankBook
                     Catch ex As Exception
                     End Try
                     ' The query table writes a header row at A1, followed by the opening rows.
-                    qrt = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    qrt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
                     qrt.Refresh()
                     Try
                         RecSet = CreateObject("ADODB.Recordset")
@@ -1012,7 +1012,7 @@ Partial Public Class Frm_BankBook
                     ' The closing query also writes a header row, at rcout1. That row is deleted
                     ' below so the closing rows start at rcout1.
                     Dim rcout1 As Integer = Globals.ThisAddIn.Application.ActiveSheet.usedrange.rows.count + 1
-                    qrt = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A" & rcout1))
+                    qrt = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(Connection:=RecSet, Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("A" & rcout1))
                     cDs = New DataSet()
                     qrt.Refresh()
                     ObjCon.Close()
