@@ -700,9 +700,12 @@ Partial Public Class Frm_BankBook
                         Query = ""
                         Query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                         connection.Open()
-                        Dim dataadapter As New System.Data.Odbc.OdbcDataAdapter(Query, connection)
-                        dataadapter.Fill(dt_BalanceSheet)
-                        connection.Close()
+                        Try
+                            Dim dataadapter As New System.Data.Odbc.OdbcDataAdapter(Query, connection)
+                            dataadapter.Fill(dt_BalanceSheet)
+                        Finally
+                            connection.Close()
+                        End Try
                         Try
                             For Each row As DataRow In dt_BalanceSheet.Rows
                                 For intC As Integer = 0 To DGV_Display.RowCount - 1
@@ -923,9 +926,9 @@ Partial Public Class Frm_BankBook
                 ' sits inside a quoted literal.
                 OpBal = "'" & EscapeSqlLiteral(Txt_StartingPeriod.Text) & "'" & " as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
                 ClsBal = "'" & EscapeSqlLiteral(Txt_EndingPeriod.Text) & "'" & " as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
+                Dim ObjCon As Object = Nothing
                 Try
                     Dim qrt As Excel.QueryTable
-                    Dim ObjCon As Object = Nothing
                     Dim RecSet As Object = Nothing
                     Try
                         If IntPtr.Size = 4 Then '32-bit
@@ -952,14 +955,14 @@ Partial Public Class Frm_BankBook
                         ' adLockOptimistic.
                         RecSet.CursorLocation = 3
                         Try
-                            ' Ledger is the value left by the last pass of the ledger loop above,
-                            ' in its entity-escaped form when the name held "&". Rb_Greater keeps
+                            ' Ledger is the value left by the last pass of the ledger loop above;
+                            ' its "&amp;" is turned back into "&" for the query. Rb_Greater keeps
                             ' the opening row only when the opening balance is above zero. The
                             ' closing query below has no such filter.
                             If Rb_All.Checked = True Then
-                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger) & "'", ObjCon, 1, 3)
+                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger.Replace("&amp;", "&")) & "'", ObjCon, 1, 3)
                             ElseIf Rb_Greater.Checked = True Then
-                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger) & "' And $OpeningBalance > 0", ObjCon, 1, 3)
+                                RecSet.Open("Select " & OpBal & " from  Ledger Where $Name = '" & EscapeSqlLiteral(Ledger.Replace("&amp;", "&")) & "' And $OpeningBalance > 0", ObjCon, 1, 3)
                             End If
                         Catch ex As Exception
                         End Try
@@ -984,8 +987,8 @@ Partial Public Class Frm_BankBook
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance"
                         TblName = "TrailBalance"
                     Catch ex As Exception
-                        Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
                         TblName = "TrailBalance" & "_" & Now.Second
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = TblName
                     End Try
 
                     Try
@@ -998,7 +1001,7 @@ Partial Public Class Frm_BankBook
                     Try
                         RecSet = CreateObject("ADODB.Recordset")
                         RecSet.CursorLocation = 3
-                        RecSet.Open("Select " & ClsBal & " from  Ledger Where $Name ='" & EscapeSqlLiteral(Ledger) & "'", ObjCon, 1, 3)
+                        RecSet.Open("Select " & ClsBal & " from  Ledger Where $Name ='" & EscapeSqlLiteral(Ledger.Replace("&amp;", "&")) & "'", ObjCon, 1, 3)
                         Try
                             HttpReplace()
                         Catch ex As Exception
@@ -1184,6 +1187,11 @@ Partial Public Class Frm_BankBook
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                Finally
+                    Try
+                        If ObjCon IsNot Nothing Then ObjCon.Close()
+                    Catch
+                    End Try
                 End Try
 
             End If
