@@ -71,4 +71,35 @@ Public Class DayBookTests
             Assert.True(movement = lines.Where(Function(l) CStr(l("Ledger Name")) = CStr(ledger(0))).Sum(net), CStr(ledger(0)))
         Next
     End Sub
+
+    ''' <summary>Cell menu › Accounting › Daybok Bank Trans with Parent, Primary Group and balances ticked.</summary>
+    <Fact>
+    Public Sub BankBookGivesTheBalanceRowsTheirLedgersParentAndPrimaryGroup()
+        Dim before As List(Of String) = Nothing
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Jobs.Run(Of T_CAAT.Frm_BankBook)(
+                        Sub() T_CAAT.Globals.ThisAddIn.Acc_Daybok_Bank_Trans.Execute(),
+                        Sub(f)
+                            f.Chk_Trans_Parent.Checked = True
+                            f.Chk_Trans_PriGrp.Checked = True
+                            f.Chk_BBOBCB.Checked = True
+                            f.cmdOK.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single())
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        ' Ledger names carry capitals, as usual; the balance rows still get their groups.
+        Dim balances = lines.Where(Function(l) CStr(l("VchType")) = "OB" OrElse CStr(l("VchType")) = "CB").ToList()
+        Assert.NotEmpty(balances)
+        For Each line In balances
+            Dim ledger = Accounting.Query("Select $Parent from Ledger Where $Name = '" & CStr(line("Particulars")) & "'").Rows(0)
+            Assert.Equal(CStr(ledger(0)), CStr(line("Parent")))
+            Assert.False(String.IsNullOrEmpty(CStr(line("PrimaryGroup"))), CStr(line("Particulars")))
+        Next
+    End Sub
 End Class
