@@ -106,10 +106,9 @@ Partial Public Class Frm_CashBankTransation
             For Each row As System.Data.DataRow In DT.Rows
                 For AryCount As Integer = 0 To AryLedgerName.Count - 1 Step 1
                     ' Each ledger read over ODBC is checked against every sheet entry, so a name
-                    ' repeated on the sheet is filled in on every row where it appears. Only the
-                    ' ODBC name is lowercased before the comparison; the sheet entry is compared
-                    ' as read.
-                    If LCase(row(0)) = AryLedgerName(AryCount).ToString Then
+                    ' repeated on the sheet is filled in on every row where it appears. Both names
+                    ' are lowercased before the comparison, so it ignores case.
+                    If LCase(row(0)) = LCase(AryLedgerName(AryCount).ToString) Then
                         Dim CELLREF As String = Nothing
                         Dim CELLREF_PriGrp As String = Nothing
                         ' The list index maps to the sheet row as index plus 2, because the names

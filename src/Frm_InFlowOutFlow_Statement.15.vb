@@ -213,7 +213,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     ' Each sheet row is compared with every ledger row, so a ledger name listed
                     ' twice on the sheet gets both rows filled. Index i maps to sheet row i + 2
                     ' because the list was read starting at B2.
-                    If LCase(Drow(0)) = AryLedgerName(i).ToString() Then
+                    If LCase(Drow(0)) = LCase(AryLedgerName(i).ToString()) Then
 
                         Dim RangeHeadParent As String = Nothing
                         Dim RangeHeadPriGrp As String = Nothing

@@ -216,9 +216,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Connection.Close()
             For Each dr As DataRow In DtLedgerList.Rows
                 For I = 0 To AryLedgerName.Count - 1
-                    ' The ledger name from ODBC is lowercased before the comparison, but the sheet
-                    ' entry is compared as it stands.
-                    If LCase(dr(0)) = AryLedgerName(I).ToString Then '' Compare LedgerList from Tally and Selected Items
+                    ' Both the ledger name from ODBC and the sheet entry are lowercased, so the
+                    ' comparison ignores case.
+                    If LCase(dr(0)) = LCase(AryLedgerName(I).ToString) Then '' Compare LedgerList from Tally and Selected Items
                         Dim ActCell_ParentName As String = Nothing
                         Dim ActCell_PriGrpName As String = Nothing
                         ActCell_ParentName = Col_ParentNo & (I + 2)

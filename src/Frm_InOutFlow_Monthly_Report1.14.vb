@@ -250,10 +250,10 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
             For Each myrow100 As DataRow In dt_100.Rows
                 For i As Integer = 0 To AryLedgerName.Count - 1
-                    ' The ledger name from the list is lowercased before comparing, so a sheet
-                    ' entry matches only when it equals that lowercased text exactly. Every sheet
-                    ' row with that name is filled, so duplicate names all get the same values.
-                    If LCase(myrow100(0)) = AryLedgerName(i).ToString Then
+                    ' Both the ledger name from the list and the sheet entry are lowercased before
+                    ' comparing, so the match ignores case. Every sheet row with that name is
+                    ' filled, so duplicate names all get the same values.
+                    If LCase(myrow100(0)) = LCase(AryLedgerName(i).ToString) Then
 
                         Dim parCell As String = Nothing
                         Dim priCell As String = Nothing

@@ -199,10 +199,9 @@ Partial Public Class Frm_IncomeExpenditure
 
             For Each rowJV As DataRow In dtGroups.Rows
                 For iE As Integer = 0 To AryLedgerName.Count - 1
-                    ' Only the name from the query is lowercased, so a match needs the sheet text
-                    ' to already equal that lowercase form. Every matching row is filled,
-                    ' including repeated names.
-                    If LCase(rowJV(0)) = AryLedgerName(iE).ToString Then
+                    ' Both the name from the query and the sheet text are lowercased, so the match
+                    ' ignores case. Every matching row is filled, including repeated names.
+                    If LCase(rowJV(0)) = LCase(AryLedgerName(iE).ToString) Then
                         Dim strColumnOneSelector As String = Nothing
                         Dim strColumnTwoSelector As String = Nothing
                         ' Ledger names were read from B2 downward, so index iE sits on sheet row

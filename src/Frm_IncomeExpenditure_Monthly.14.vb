@@ -206,7 +206,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' Every sheet row whose name matches is filled, so duplicate ledger names all
                 ' receive the same parent and group.
                 For i As Int32 = 0 To AryLedgerName.Count - 1
-                    If LCase(data_temp(0)) = AryLedgerName(i).ToString() Then
+                    If LCase(data_temp(0)) = LCase(AryLedgerName(i).ToString()) Then
                         Dim strAdd As String = Nothing
                         Dim grpAdd As String = Nothing
                         ' The column part is joined with the sheet row number. For example, i = 0
