@@ -1086,9 +1086,9 @@ Partial Public Class Frm_CashBankTransation
                             ' are fetched for that ledger only. Rb_Greater keeps only a positive
                             ' opening balance; the closing balance query has no such filter.
                             If Rb_All.Checked Then
-                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("'", "''") + "'", tallyconn, 1, 3)
+                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "'", tallyconn, 1, 3)
                             ElseIf Rb_Greater.Checked Then
-                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("'", "''") + "' And $OpeningBalance > 0", tallyconn, 1, 3)
+                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "' And $OpeningBalance > 0", tallyconn, 1, 3)
                             End If
                         Catch ex As Exception
 
@@ -1133,7 +1133,7 @@ Partial Public Class Frm_CashBankTransation
                     Try
                         objADOCmd = CreateObject("ADODB.Recordset")
                         objADOCmd.CursorLocation = 3
-                        objADOCmd.Open("Select " + CBType + " from  Ledger Where $Name ='" + Ledger.Replace("'", "''") + "'", tallyconn, 1, 3)
+                        objADOCmd.Open("Select " + CBType + " from  Ledger Where $Name ='" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "'", tallyconn, 1, 3)
 
 
                         Try

@@ -44,8 +44,8 @@ Partial Public Class Frm_CashBankTransation
                     ' The ledger name is placed inside an XML request, so '&' must become "&amp;".
                     ' Quotes and apostrophes are stripped only when the name also contains '&'.
                     ' For example "Cash & Bank" becomes "Cash &amp; Bank". The escaped form stays
-                    ' in the shared Ledger field, which the sheet name and the ODBC queries below
-                    ' also use.
+                    ' in the shared Ledger field; the sheet name and the ODBC queries below turn
+                    ' "&amp;" back into '&'.
                     If Ledger.Contains("&") Then
                         Try
                             Ledger = Ledger.Replace("&", "&amp;")
@@ -1349,9 +1349,9 @@ Partial Public Class Frm_CashBankTransation
                                             ' SQL string literal. The second option returns the
                                             ' opening row only when the opening balance is above
                                             ' zero.
-                                            adoRS.Open("Select " & xstartDate & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "'", adoCon, 1, 3)
+                                            adoRS.Open("Select " & xstartDate & " from  Ledger Where $Name = '" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "'", adoCon, 1, 3)
                                         ElseIf Rb_OBCBGrZero_BT.Checked = True Then
-                                            adoRS.Open("Select " & xstartDate & " from  Ledger Where $Name = '" & Ledger.Replace("'", "''") & "' And $OpeningBalance > 0", adoCon, 1, 3)
+                                            adoRS.Open("Select " & xstartDate & " from  Ledger Where $Name = '" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "' And $OpeningBalance > 0", adoCon, 1, 3)
 
                                         End If
 
@@ -1414,7 +1414,7 @@ Partial Public Class Frm_CashBankTransation
 
                                     adoRS = CreateObject("ADODB.Recordset")
                                     adoRS.CursorLocation = 3
-                                    adoRS.Open("Select " & xEndDate & " from  Ledger Where $Name ='" & Ledger.Replace("'", "''") & "'", adoCon, 1, 3)
+                                    adoRS.Open("Select " & xEndDate & " from  Ledger Where $Name ='" & Ledger.Replace("&amp;", "&").Replace("'", "''") & "'", adoCon, 1, 3)
                                     Try
                                         HttpReplace()
                                     Catch ex As Exception
