@@ -184,7 +184,8 @@ Partial Public Class Frm_BankStatementPreview
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             EndPrb()
         Catch ex As Exception
-
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
