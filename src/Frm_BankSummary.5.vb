@@ -47,6 +47,7 @@ Partial Public Class Frm_BankSummary
                 HttpReplace()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
