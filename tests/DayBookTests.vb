@@ -102,4 +102,21 @@ Public Class DayBookTests
             Assert.False(String.IsNullOrEmpty(CStr(line("PrimaryGroup"))), CStr(line("Particulars")))
         Next
     End Sub
+
+    <Fact>
+    Public Sub BankGroupSummaryForACustomPeriodLeavesExcelScreenUpdatingOn()
+        Dim alerts, updating As Boolean
+        Using answers = host.Answering()
+            host.Run(
+                Sub() Jobs.Click(Of T_CAAT.Frm_BankSummary)(host.Ribbon.Mnu_TCAAT_BankGroupSummary,
+                    Sub(f)
+                        f.Rb_Custom.Checked = True
+                        alerts = host.Excel.DisplayAlerts
+                        updating = host.Excel.ScreenUpdating
+                    End Sub))
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Assert.True(alerts)
+        Assert.True(updating)
+    End Sub
 End Class
