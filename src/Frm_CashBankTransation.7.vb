@@ -175,6 +175,9 @@ Partial Public Class Frm_CashBankTransation
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.Selection.PasteSpecial(Microsoft.Office.Interop.Excel.XlPasteType.xlPasteFormats, Microsoft.Office.Interop.Excel.Constants.xlNone, False, False)
         Catch ex As Exception
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Columns("A:A").Select()
@@ -225,7 +228,7 @@ Partial Public Class Frm_CashBankTransation
                 ' headers. IsNull returns True or False, so Count includes every row in the group,
                 ' even rows with no Particulars. Totals are rounded to two decimals.
                 gREQryStr = "Select [Particulars] As ClassifyOn_Particulars,Count(IsNull([Particulars])) As CountOfParticulars,Round(Sum([Debit]),2) As [SumOfDebit],Round(Sum([Credit]),2) As [SumOfCredit] From [" & FlgShtName & "$] Group By [Particulars] Order By [Particulars] Asc"
-                Dim NewForm As FrmNavigate = New FrmNavigate()
+                Using NewForm As FrmNavigate = New FrmNavigate()
                 With NewForm
                     If FrmResultsEarlyBinding() = True Then
                         ' An empty result ends the method here, and the append sheet is kept.
@@ -263,10 +266,12 @@ Partial Public Class Frm_CashBankTransation
                         End If
                     End If
                 End With
+                End Using
             End If
 
             Globals.ThisAddIn.Application.Sheets("" & FlgShtName & "").Select()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
