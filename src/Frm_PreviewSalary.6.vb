@@ -109,7 +109,7 @@ Partial Public Class Frm_PreviewSalary
                 Try
                     ' Each row is compared with the next one. The voucher's totals are only tested
                     ' on its last row, when the SlNo changes.
-                    If dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
+                    If i + 1 < dgv_PreviewData.Rows.Count AndAlso dgv_PreviewData.Rows(i).Cells("SlNo").Value = dgv_PreviewData.Rows(i + 1).Cells("SlNo").Value Then
                         'Continue to next cells
 
                         RowIndexes.Add(i)
