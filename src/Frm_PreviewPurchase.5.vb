@@ -11,7 +11,7 @@ Partial Public Class Frm_PreviewPurchase
 
     ''' <summary>
     ''' Copies every grid row into a new worksheet added after the last sheet; any error ends the
-    ''' export silently.
+    ''' export with a message.
     ''' </summary>
     Public Sub AddDataToExcel_Statistics()
         Try
@@ -66,7 +66,7 @@ Partial Public Class Frm_PreviewPurchase
 
                     iCol = iCol + 1
                     ' Rows are classified by the label in their first column.
-                    If dataRow.Item(0).Contains("Date") Then
+                    If dataRow.Item(0).ToString.Contains("Date") Then
                         ' The leading apostrophe stores the value as text, so Excel does not turn
                         ' it into a date serial.
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(iRow + 1, iCol) = "'" & dataRow(dc.ColumnName).ToString
@@ -75,7 +75,7 @@ Partial Public Class Frm_PreviewPurchase
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(iRow + 1, iCol).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                         End If
 
-                    ElseIf (dataRow.Item(0).Contains("Debits") Or dataRow.Item(0).Contains("Credits") Or dataRow.Item(0).Contains("IGST") Or dataRow.Item(0).Contains("SGST") Or dataRow.Item(0).Contains("CGST") Or dataRow.Item(0).Contains("Cess") Or dataRow.Item(0).Contains("Credits") Or dataRow.Item(0).Contains("Purchases")) And (dataRow.Item(0).ToString.Contains("No.") = False) Then
+                    ElseIf (dataRow.Item(0).ToString.Contains("Debits") Or dataRow.Item(0).ToString.Contains("Credits") Or dataRow.Item(0).ToString.Contains("IGST") Or dataRow.Item(0).ToString.Contains("SGST") Or dataRow.Item(0).ToString.Contains("CGST") Or dataRow.Item(0).ToString.Contains("Cess") Or dataRow.Item(0).ToString.Contains("Credits") Or dataRow.Item(0).ToString.Contains("Purchases")) And (dataRow.Item(0).ToString.Contains("No.") = False) Then
 
                         If iCol = 1 Then
 
@@ -120,7 +120,7 @@ Partial Public Class Frm_PreviewPurchase
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class

@@ -573,12 +573,12 @@ Public Class Frm_ServiceJvSinglerow_Preview
                     ' them as text. Debit and credit amount rows, but not rows whose label
                     ' contains "No.", have commas stripped and become numbers. For example,
                     ' "1,234.50" becomes 1234.5.
-                    If CBool(row.Item(0).Contains("Date")) Then
+                    If CBool(row.Item(0).ToString().Contains("Date")) Then
                         Globals.ThisAddIn.Application.ActiveSheet.Cells(rowno + 1, i) = "'" + row.Item(column.ColumnName).ToString()
                         If Not i = 1 Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(rowno + 1, i).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                         End If
-                    ElseIf CBool((row.Item(0).Contains("Debits") Or row.Item(0).Contains("Credits")) And Not row.Item(0).ToString().Contains("No.")) Then
+                    ElseIf CBool((row.Item(0).ToString().Contains("Debits") Or row.Item(0).ToString().Contains("Credits")) And Not row.Item(0).ToString().Contains("No.")) Then
                         If i = 1 Then
                             Try
                                 Globals.ThisAddIn.Application.ActiveSheet.Cells(rowno + 1, i).Value = row.Item(column.ColumnName)
@@ -612,6 +612,7 @@ Public Class Frm_ServiceJvSinglerow_Preview
 
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     ''' <summary>
