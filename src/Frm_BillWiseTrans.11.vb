@@ -140,9 +140,9 @@ Partial Public Class Frm_BillWiseTrans
 
                     Try
                         ' DATE is read as eight characters: year in positions 0 to 3, month in 4
-                        ' and 5, day in 6 and 7. Or evaluates both sides; for Nothing both are
-                        ' False, so ReqDate6 stays Nothing.
-                        If GetDate6 IsNot Nothing Or GetDate6 <> "" Then
+                        ' and 5, day in 6 and 7. For Nothing or empty text the block is skipped,
+                        ' so ReqDate6 stays Nothing.
+                        If GetDate6 IsNot Nothing AndAlso GetDate6 <> "" Then
                             ReqDate6 = CDate(GetDate6.Substring(6, 2) & "/" & GetDate6.Substring(4, 2) & "/" & GetDate6.Substring(0, 4))
                             ' ReqDate6 always ends as the day, getMonthName's text for the month,
                             ' and the year, separated by spaces. The due-date code parses this
@@ -1256,6 +1256,11 @@ Partial Public Class Frm_BillWiseTrans
                                         Dim BillWiseNameNodeItr2 As XmlNodeList = allLed.SelectNodes("BILLALLOCATIONS.LIST")
                                         Dim BillWiseNameNodeItrCnt As Integer = 0
                                         For Each BillWiseNameNode As XmlNode In BillWiseNameNodeItr2
+                                            BillWiseName6 = ""
+                                            BillWiseType6 = ""
+                                            BillWiseAmount6 = ""
+                                            BillWiseCredDays6 = ""
+                                            Billdate22 = ""
                                             '=> Fetch Name & Amount
                                             '===================================================
                                             Try
@@ -1486,6 +1491,11 @@ Partial Public Class Frm_BillWiseTrans
                                         Dim BillWiseNameNodeItr2 As XmlNodeList = allLed.SelectNodes("BILLALLOCATIONS.LIST")
                                         Dim BillWiseNameNodeItrCnt As Integer = 0
                                         For Each BillWiseNameNode As XmlNode In BillWiseNameNodeItr2
+                                            BillWiseName6 = ""
+                                            BillWiseType6 = ""
+                                            BillWiseAmount6 = ""
+                                            BillWiseCredDays6 = ""
+                                            Billdate22 = ""
                                             '=> Fetch Name & Amount
                                             '===================================================
                                             Try
@@ -1832,7 +1842,7 @@ Partial Public Class Frm_BillWiseTrans
 
                     Try
                         ' DATE is expected as eight characters: year, month, day.
-                        If GetDate24 IsNot Nothing Or GetDate24 <> "" Then
+                        If GetDate24 IsNot Nothing AndAlso GetDate24 <> "" Then
                             ReqDate24 = CDate(GetDate24.Substring(6, 2) & "/" & GetDate24.Substring(4, 2) & "/" & GetDate24.Substring(0, 4))
                             ' The day, month-name and year text is parsed again for due dates.
                             ReqDate24 = GetDate24.Substring(6, 2) & " " & getMonthName(GetDate24.Substring(4, 2)) & " " & GetDate24.Substring(0, 4)
@@ -2883,7 +2893,7 @@ Partial Public Class Frm_BillWiseTrans
                             ' The scans below start from this index, which lies past every row of
                             ' earlier vouchers, so their pay heads are never merged into or
                             ' counted here.
-                            Dim StartRow24 As Integer = DGV_DisplayMonthWise.RowCount + 1
+                            Dim StartRow24 As Integer = DGV_DisplayMonthWise.RowCount
                             Try
                                 '=> Update DataGridView
                                 '======================================================
@@ -3032,27 +3042,26 @@ Partial Public Class Frm_BillWiseTrans
                                                     If GetPayAmount2.Contains("=") Then
                                                         Dim amtarr As String() = GetPayAmount2.Split("=")
                                                         ' Merging converts both the cell and the new amount
-                                                        ' with CInt, so merged values are whole numbers with
-                                                        ' halves rounded to even: 1200.50 becomes 1200 and
-                                                        ' 1201.50 becomes 1202. An unset cell counts as 0. A
+                                                        ' with CDec, so fractional parts are kept. An unset
+                                                        ' cell counts as 0. A
                                                         ' minus-signed amount therefore lands in column 4 of
                                                         ' the found row even when that row's first value was
                                                         ' in column 5, and the row then shows amounts in
                                                         ' both columns.
-                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value = CInt(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value) + CInt(amtarr(1).Replace("-₹ ", ""))
+                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value = CDec(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value) + CDec(amtarr(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value = CInt(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value) + CInt(GetPayAmount2.Replace("-", ""))
+                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value = CDec(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(4).Value) + CDec(GetPayAmount2.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If GetPayAmount2.Contains("=") Then
                                                         Dim amtarr As String() = GetPayAmount2.Split("=")
                                                         ' The positive side adds into column 5 after
                                                         ' stripping " ₹ ".
-                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value = CInt(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value) + CInt(amtarr(1).Replace(" ₹ ", ""))
+                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value = CDec(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value) + CDec(amtarr(1).Replace(" ₹ ", ""))
                                                     Else
                                                         ' A positive amount without "=" is converted as
                                                         ' read.
-                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value = CInt(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value) + CInt(GetPayAmount2)
+                                                        DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value = CDec(DGV_DisplayMonthWise.Rows(PayHeadRow).Cells(5).Value) + CDec(GetPayAmount2)
                                                     End If
                                                 End If
                                             Else
@@ -3149,10 +3158,12 @@ Partial Public Class Frm_BillWiseTrans
                                     ' just added is taken out again.
                                     If TotalDebit24 - TotalCredit24 = 0 Then
                                         DGV_DisplayMonthWise.Rows.RemoveAt(DGV_DisplayMonthWise.RowCount - 1)
+                                        AddedRowCnt = AddedRowCnt - 1
                                     End If
                                 End If
                             Catch ex As Exception
                             End Try
+                            Exit For
                         End If
 
                     Next
