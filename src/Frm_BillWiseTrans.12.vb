@@ -32,9 +32,12 @@ Partial Public Class Frm_BillWiseTrans
                 TScripts = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                 Con.Open()
-                Dim Tadaptr As OdbcDataAdapter = New OdbcDataAdapter(TScripts, Con)
-                Tadaptr.Fill(tbl_Company)
-                Con.Close()
+                Try
+                    Dim Tadaptr As OdbcDataAdapter = New OdbcDataAdapter(TScripts, Con)
+                    Tadaptr.Fill(tbl_Company)
+                Finally
+                    Con.Close()
+                End Try
 
                 For Each rows As DataRow In tbl_Company.Rows
                     For i As Integer = 0 To DGV_DisplayMonthWise.RowCount - 1
