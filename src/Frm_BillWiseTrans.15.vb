@@ -35,9 +35,10 @@ Partial Class Frm_BillWiseTrans
         SortOn:=Microsoft.Office.Interop.Excel.XlSortOn.xlSortOnValues, Order:=Microsoft.Office.Interop.Excel.XlSortOrder.xlAscending, DataOption:=Microsoft.Office.Interop.Excel.XlSortDataOption.xlSortNormal)
 
 
-        ' This needs an AutoFilter on the sheet, because the sort fields above are applied through
-        ' it.
-        With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(WS).AutoFilter.Sort
+        ' The sort fields above are applied through the worksheet's own sort object, over the
+        ' selected range.
+        With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(WS).Sort
+            .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A1:" & splits(1) & ""))
             .Header = Microsoft.Office.Interop.Excel.XlYesNoGuess.xlYes
             .MatchCase = False
             .Orientation = Microsoft.Office.Interop.Excel.Constants.xlBoth
