@@ -39,9 +39,12 @@ Partial Public Class Frm_BillWiseTrans
             ' voucher is not listed.
             Dim var_sql_qry As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             Conn.Open()
-            Dim odbc_da As New Odbc.OdbcDataAdapter(var_sql_qry, Conn)
-            odbc_da.Fill(dt)
-            Conn.Close()
+            Try
+                Dim odbc_da As New Odbc.OdbcDataAdapter(var_sql_qry, Conn)
+                odbc_da.Fill(dt)
+            Finally
+                Conn.Close()
+            End Try
             For Each row As DataRow In dt.Rows
                 If row(0) = Nothing Then
                     Continue For
@@ -54,6 +57,7 @@ Partial Public Class Frm_BillWiseTrans
                 Me.Chk_VoucherType.Items.Add(row(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Sub
     ''' <summary>
@@ -76,9 +80,12 @@ Partial Public Class Frm_BillWiseTrans
             End Try
             Dim var_sql_qry As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             Conn.Open()
-            Dim odbc_da As New Odbc.OdbcDataAdapter(var_sql_qry, Conn)
-            odbc_da.Fill(dt)
-            Conn.Close()
+            Try
+                Dim odbc_da As New Odbc.OdbcDataAdapter(var_sql_qry, Conn)
+                odbc_da.Fill(dt)
+            Finally
+                Conn.Close()
+            End Try
             For Each row As DataRow In dt.Rows
                 If row(0) = Nothing Then
                     Continue For
@@ -89,6 +96,7 @@ Partial Public Class Frm_BillWiseTrans
                 Me.Chk_Ext_VchType1.Items.Add(row(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, "eCAAT", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub Input_StrDate_ValueChanged(sender As Object, e As EventArgs) Handles Input_StrDate.ValueChanged
