@@ -40,8 +40,8 @@ Partial Public Class Frm_BillWiseTrans
 
         End If
 
-        ' Screen updating and alerts stay off while the dialog is open. They are restored only at
-        ' the end of cmdOK_Click.
+        ' Screen updating and alerts stay off while the dialog is open. They are restored by
+        ' cmdOK_Click.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         DB_PriGrp_Status = "False"
@@ -87,7 +87,8 @@ Partial Public Class Frm_BillWiseTrans
                 End If
 
             Catch ex As Exception
-
+                ShowOkError(ex)
+                Exit Sub
             End Try
 
         ElseIf TabControl1.SelectedTab.Name = "MonthWise" Then 'MonthWise tab
@@ -156,7 +157,8 @@ Partial Public Class Frm_BillWiseTrans
                 End If
 
             Catch ex As Exception
-
+                ShowOkError(ex)
+                Exit Sub
             End Try
 
             Try
@@ -182,6 +184,13 @@ Partial Public Class Frm_BillWiseTrans
         ' These are restored after the form closes and the progress bar ends.
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+    End Sub
+
+    Private Sub ShowOkError(ex As Exception)
+        EndProgressBar()
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
 End Class
