@@ -112,7 +112,7 @@ Partial Public Class Frm_BillWiseTrans
         Else
             ' Unchecking re-enables the options but leaves the loaded ledger list as it is.
             Rb_SelectedVch.Enabled = True
-            GroupBox3.Enabled = True
+            GroupBox3.Enabled = Not Rb_BillWiseVouchers.Checked
             Chk_Ledgerwise.Enabled = False
         End If
     End Sub
