@@ -55,9 +55,12 @@ Partial Public Class Frm_BillWiseTrans
             ' flow.
             Str = "Select $Name as [Name] From  ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
             MyConn.Open()
-            Dim da As New OdbcDataAdapter(Str, MyConn)
-            da.Fill(dTable)
-            MyConn.Close()
+            Try
+                Dim da As New OdbcDataAdapter(Str, MyConn)
+                da.Fill(dTable)
+            Finally
+                MyConn.Close()
+            End Try
             For Each row As DataRow In dTable.Rows
                 ' Unnamed rows and the Profit & Loss ledger are left out.
                 If row.Item(0) = Nothing Then
@@ -67,8 +70,9 @@ Partial Public Class Frm_BillWiseTrans
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
-        ' Runs on success and on failure alike, because the Catch swallows every error.
+        ' Runs on success and on failure alike, because the Catch handles every error.
         EndProgressBar()
     End Sub
 
@@ -101,6 +105,7 @@ Partial Public Class Frm_BillWiseTrans
             Globals.ThisAddIn.Application.Selection.ClearContents()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A" & 1).Select()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try
     End Sub
