@@ -33,6 +33,7 @@ Partial Public Class Frm_BillWiseTrans
             ' while showing it is ignored and the run goes on.
             Dim D As New Frm_DB_Monthly
             D.ShowDialog()
+            D.Dispose()
         Catch ex As Exception
 
         End Try
@@ -413,7 +414,7 @@ Partial Public Class Frm_BillWiseTrans
 
                 StartFebProgress()
                 StartingYear = "01-Feb-" & Txt_FinYear.Text + 1 & ""
-                EndingYear = "28-Feb-" & Txt_FinYear.Text + 1 & ""
+                EndingYear = DateTime.DaysInMonth(CInt(Txt_FinYear.Text) + 1, 2) & "-Feb-" & Txt_FinYear.Text + 1 & ""
                 Monthly_ShtName = "Mon_Feb"
                 Monthly_AllTransaction()
                 Del_EmpCol()
@@ -548,19 +549,21 @@ Partial Public Class Frm_BillWiseTrans
                     With Globals.ThisAddIn.Application.Selection
                         ' Find searches column A for the month tag as part of the cell text,
                         ' ignoring case, starting after the active cell and wrapping. Only the
-                        ' first match is coloured. If a tag is not found, Find returns Nothing and
-                        ' Select throws, which skips the outer Catch and leaves the remaining
-                        ' months unhighlighted.
-                        .Find(What:="" & Str_Text & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt _
+                        ' first match is coloured. If a tag is not found, that month is skipped
+                        ' and the remaining months are still highlighted.
+                        Dim Found As Object = .Find(What:="" & Str_Text & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt _
                         :=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, _
-                        MatchCase:=False, SearchFormat:=False).Select()
-                        With Globals.ThisAddIn.Application.Selection.Interior
-                            .Pattern = Excel.XlPattern.xlPatternSolid
-                            .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
-                            .Color = 16751001
-                            .TintAndShade = 0
-                            .PatternTintAndShade = 0
-                        End With
+                        MatchCase:=False, SearchFormat:=False)
+                        If Found IsNot Nothing Then
+                            Found.Select()
+                            With Globals.ThisAddIn.Application.Selection.Interior
+                                .Pattern = Excel.XlPattern.xlPatternSolid
+                                .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
+                                .Color = 16751001
+                                .TintAndShade = 0
+                                .PatternTintAndShade = 0
+                            End With
+                        End If
 
                     End With
                     Globals.ThisAddIn.Application.Range("A2", Missing.Value).Select()
