@@ -108,6 +108,8 @@ Partial Public Class Frm_BillWiseTrans
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -121,6 +123,8 @@ Partial Public Class Frm_BillWiseTrans
             ' here as well.
             If ResponseXML = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -198,6 +202,8 @@ Partial Public Class Frm_BillWiseTrans
                     If Chk_VoucherType.Items.Count = 0 Then
                         EndProgressBar()
                         MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
 
@@ -205,7 +211,7 @@ Partial Public Class Frm_BillWiseTrans
                 EndProgressBar()
 
             Catch ex As Exception
-
+                Throw
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -248,6 +254,7 @@ Partial Public Class Frm_BillWiseTrans
         Dim iColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
         For iLoop = 0 To asColumnTitle.Count - 1
             sTitle = asColumnTitle.Item(iLoop).ToString()
+            ictref = 0
 
             ' Only letters, digits and underscores are compared, so a header "Ledger Name" matches
             ' "LedgerName".
@@ -259,6 +266,7 @@ Partial Public Class Frm_BillWiseTrans
                 Dim CellValue As String = Nothing
                 For LpLoop = 1 To iColCounts
                     CellValue = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, LpLoop).Value
+                    If CellValue Is Nothing Then CellValue = ""
                     CellValue = Regex.Replace(CellValue, "[^A-Za-z0-9_]", "")
                     If (CellValue = sTitleName) Then
                         ictref = LpLoop
@@ -269,10 +277,11 @@ Partial Public Class Frm_BillWiseTrans
             Catch
 
             End Try
+            If ictref = 0 Then Continue For
             With Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).select
                 ' Row 1 holds the headers and data starts at row 3; the range runs to the last
-                ' used row and column.
-                rg = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, ictref), Globals.ThisAddIn.Application.Cells(getsiHSCODE, iColCount))
+                ' used row of the key column.
+                rg = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, ictref), Globals.ThisAddIn.Application.Cells(getsiHSCODE, ictref))
             End With
 
             rg.Select()
@@ -312,7 +321,7 @@ Partial Public Class Frm_BillWiseTrans
             End Try
             Dim rg1 As Microsoft.Office.Interop.Excel.Range
             With Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).select
-                rg1 = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(ColNum, ictref), Globals.ThisAddIn.Application.Cells(getsiHSCODE, iColCount))
+                rg1 = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(ColNum, ictref), Globals.ThisAddIn.Application.Cells(getsiHSCODE, ictref))
             End With
 
             rg1.Select()
