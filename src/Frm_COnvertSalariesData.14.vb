@@ -33,7 +33,7 @@ Partial Public Class Frm_ConvertSalariesData
             ' never deleted.
             startRow = startRow + 1
             Dim lastcol As Integer = 0
-            lastcol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
+            lastcol = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Row + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count - 1
             Dim Clnt_Value As String
             Try
 
@@ -82,10 +82,12 @@ Partial Public Class Frm_ConvertSalariesData
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
-            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            MsgBox(ex.Message)
         End Try
-        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
     Public Sub removetranswithoutDebitCreditDate_Mulitple(ByVal StartRowNo As Integer)
         Try
@@ -122,7 +124,7 @@ Partial Public Class Frm_ConvertSalariesData
                     TransDate_Value = Trim(Globals.ThisAddIn.Application.ActiveSheet.Cells(iRow, T_D_Column).Value)
 
                     If TransDate_Value <> Nothing Or TransDate_Value <> "" Then
-                        Dim TransactionDate As Date
+                        Dim TransactionDate As Date = Nothing
                         Try
                             ' If the conversion fails, TransactionDate keeps the default Date
                             ' value, which is midnight.
