@@ -157,15 +157,21 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
 
             End Try
-            With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Excel.QueryTable)
-                GlobalVariable1.cDs = New Data.DataSet
-                ' Refresh writes the recordset onto the sheet from A1, with a header row above one
-                ' row per record.
-                .Refresh()
-            End With
-            ' The data now sits in cells, so the connection is no longer needed after the refresh.
-            TallyConn.Close()
-            TallyConn = Nothing
+            Try
+                With CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Excel.QueryTable)
+                    GlobalVariable1.cDs = New Data.DataSet
+                    ' Refresh writes the recordset onto the sheet from A1, with a header row above one
+                    ' row per record.
+                    .Refresh()
+                End With
+            Finally
+                ' The recordset and connection are released once the refresh ends, whether or not
+                ' it succeeded.
+                If rs.State <> 0 Then rs.Close()
+                rs = Nothing
+                If TallyConn.State <> 0 Then TallyConn.Close()
+                TallyConn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -381,7 +387,13 @@ Partial Public Class Frm_CashBankTransation
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(strTempSheet).delete
+                Catch ex2 As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             GlobalVariable1.EndProgressBar()
