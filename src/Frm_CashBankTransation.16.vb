@@ -71,20 +71,25 @@ Partial Public Class Frm_CashBankTransation
             End If
             Str = ""
             Str = "Select $Name As [Name] From ListofAllLedgers Where $_PrimaryGroup = 'Cash-in-hand'"
-            Cn.Open()
-            Da = New OdbcDataAdapter(Str, Cn)
-            Da.Fill(Dt)
-            Cn.Close()
+            Try
+                Cn.Open()
+                Da = New OdbcDataAdapter(Str, Cn)
+                Da.Fill(Dt)
+            Finally
+                Cn.Close()
+                Cn.Dispose()
+            End Try
 
             ' The list is cleared only after Fill succeeds; if the connection or query throws, the
-            ' empty Catch leaves the earlier ledger names in place.
+            ' Catch clears the earlier ledger names and reports the error.
             Ary_PrimaryGroupLedgers.Clear()
 
             For Each dr As DataRow In Dt.Rows
                 Ary_PrimaryGroupLedgers.Add(dr.Item(0))
             Next
         Catch ex As Exception
-
+            Ary_PrimaryGroupLedgers.Clear()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
