@@ -31,6 +31,8 @@ Partial Public Class Frm_CashBankTransation
                 ' acts on the copy.
                 j_WorkSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Globals.ThisAddIn.Application.Sheets(j_WorkSheetName).Select()
+                ''Copy Sheet
+                Globals.ThisAddIn.Application.Sheets(j_WorkSheetName).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
 
                 Try
 
@@ -64,20 +66,21 @@ Partial Public Class Frm_CashBankTransation
                 End Try
 
                 ''SORTING ACCORDING To party name
-                ''Copy Sheet
-                Globals.ThisAddIn.Application.Sheets(j_WorkSheetName).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
                 Try
                     ''Rename Current Sheet
                     Globals.ThisAddIn.Application.ActiveSheet.Name = j_WorkSheetName & "_Colnr"
 
                 Catch ex As Exception
                     ' Excel sheet names are limited to 31 characters, so when the rename fails the
-                    ' name is cut to its first 28. A name shorter than 28 makes Substring throw,
-                    ' which skips the rest of the outer Try.
+                    ' name is cut to its first 28. If that name cannot be set either, the copy
+                    ' keeps the name Excel gave it.
                     Dim nameval = j_WorkSheetName & "_Colnr"
-                    nameval = nameval.Substring(0, 28)
+                    If nameval.Length > 28 Then nameval = nameval.Substring(0, 28)
 
-                    Globals.ThisAddIn.Application.ActiveSheet.Name = nameval
+                    Try
+                        Globals.ThisAddIn.Application.ActiveSheet.Name = nameval
+                    Catch ex2 As Exception
+                    End Try
 
                 End Try
 
@@ -130,7 +133,8 @@ Partial Public Class Frm_CashBankTransation
 
                 Dim skipFilter As Boolean = False
                 ' Find only checks that an OB entry exists in column C. With no match it returns
-                ' Nothing, Select on it throws, and the OB/CB filter is skipped.
+                ' Nothing, Select on it throws, and the OB/CB filter is skipped unless column C
+                ' holds a CB entry.
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Columns("C:C").Select()
                     ''SORTING ACCORDING TO PARTICULAR
@@ -139,7 +143,7 @@ Partial Public Class Frm_CashBankTransation
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
 
                 Catch ex As Exception
-                    skipFilter = True
+                    skipFilter = Globals.ThisAddIn.Application.ActiveSheet.Columns("C:C").Find(What:="CB", LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlWhole, MatchCase:=False) Is Nothing
                 End Try
 
                 If Not skipFilter Then
@@ -277,9 +281,9 @@ Partial Public Class Frm_CashBankTransation
                 Else
                     Applyfirstcolname = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("C" & CStr(i_CountCol)).Value)
                     Applysrcolbledname = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("D" & CStr(i_CountCol)).Value)
-                    ' A row that differs in C or D starts a new group. The first row of a group
+                    ' A row that differs in A, C or D starts a new group. The first row of a group
                     ' keeps its own amount in E.
-                    If srcolbledname = Applyfirstcolname And bstcell = Applysrcolbledname Then
+                    If srcolbledname = Applyfirstcolname And bstcell = Applysrcolbledname And CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & CStr(i_CountCol)).Value) = CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A" & firstcolname).Value) Then
                         ' This is read before any cut. It equals the last used column only while
                         ' the used range starts at column A.
                         Dim lastcol As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
@@ -299,9 +303,9 @@ Partial Public Class Frm_CashBankTransation
                             Dim x As String = ""
                             x = Globals.ThisAddIn.Application.Selection.Address
                             x = REMOVEALPHA(x)
-                            ' Setting Value replaces the cell, so two rows of one group with the
-                            ' same heading keep only the later amount.
-                            Globals.ThisAddIn.Application.ActiveSheet.Range(x & firstcolname & "").Value = NetAmount
+                            ' The amount is added to what the cell holds, so two rows of one group
+                            ' with the same heading are summed.
+                            Globals.ThisAddIn.Application.ActiveSheet.Range(x & firstcolname & "").Value = CDbl(Globals.ThisAddIn.Application.ActiveSheet.Range(x & firstcolname & "").Value) + CDbl(NetAmount)
 
                             Globals.ThisAddIn.Application.ActiveSheet.Range(x & firstcolname & "").Select()
                             Globals.ThisAddIn.Application.Selection.Style = "Comma"
