@@ -7,10 +7,10 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Public Class Frm_CashBankTransation
     Inherits Form
     Private Sub LedgersList()
+        Dim ADOcn As Object = Nothing
+        Dim RecordSet As Object = Nothing
         Try
             Dim querytable As Excel.QueryTable
-            Dim ADOcn As Object = Nothing
-            Dim RecordSet As Object = Nothing
             Dim tbl As String, j As Integer
             Dim tbColl As String
             tbl = "ListofAllLedgers"
@@ -18,8 +18,8 @@ Partial Public Class Frm_CashBankTransation
             tbColl = "$Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group]"
             Try
                 ' Pick the DSN by process bitness, since a 32-bit process can only use a 32-bit
-                ' ODBC driver. If neither branch runs or Open fails, ADOcn stays Nothing and the
-                ' later Close throws into the outer Catch.
+                ' ODBC driver. If Open fails, the error goes to the outer Catch. If neither branch
+                ' runs, ADOcn stays Nothing and the later Close throws into the outer Catch.
                 If IntPtr.Size = 4 Then
                     ADOcn = CreateObject("ADODB.Connection")
                     ADOcn.Open("DSN=TallyODBC_9000;")
@@ -28,6 +28,7 @@ Partial Public Class Frm_CashBankTransation
                     ADOcn.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -45,6 +46,7 @@ Partial Public Class Frm_CashBankTransation
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -134,6 +136,16 @@ Partial Public Class Frm_CashBankTransation
             ' Only errors not swallowed by the inner Try blocks reach this point and close the
             ' progress bar.
             EndProgressBar()
+            MessageBox.Show(ex.Message)
+        Finally
+            Try
+                If RecordSet IsNot Nothing AndAlso RecordSet.State <> 0 Then RecordSet.Close()
+            Catch ex As Exception
+            End Try
+            Try
+                If ADOcn IsNot Nothing AndAlso ADOcn.State <> 0 Then ADOcn.Close()
+            Catch ex As Exception
+            End Try
         End Try
     End Sub
 End Class
