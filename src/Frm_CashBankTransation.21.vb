@@ -60,8 +60,14 @@ Partial Public Class Frm_CashBankTransation
         Catch ex As Exception
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
-            Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
-            Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+            Try
+                Globals.ThisAddIn.Application.Sheets(LedgersListName).Delete()
+            Catch
+            End Try
+            Try
+                Globals.ThisAddIn.Application.Sheets(TrendLine_SheetName).Select()
+            Catch
+            End Try
         End Try
 
         Try
@@ -142,7 +148,7 @@ Partial Public Class Frm_CashBankTransation
                 ' Headers are compared case-insensitively and the first match wins.
                 For i = 1 To column
 
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString()) = LCase(debitCol) Then
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(debitCol) Then
                         d_n = i
 
                         Exit For
@@ -153,7 +159,7 @@ Partial Public Class Frm_CashBankTransation
 
                 For c = 1 To column
 
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value.ToString()) = LCase(creditCol) Then
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).value)) = LCase(creditCol) Then
                         c_n = c
                         Exit For
                     Else
@@ -165,15 +171,15 @@ Partial Public Class Frm_CashBankTransation
                 ' Row 1 holds headers, so data starts at row 2.
                 For k = 2 To row
                     ' An empty cell converts to 0, so a blank side counts as zero below.
-                    Dim baldr As Integer = Globals.ThisAddIn.Application.Cells(k, d_n).value
-                    Dim balcr As Integer = Globals.ThisAddIn.Application.Cells(k, c_n).value
+                    Dim baldr As Double = Globals.ThisAddIn.Application.Cells(k, d_n).value
+                    Dim balcr As Double = Globals.ThisAddIn.Application.Cells(k, c_n).value
                     ' A failure on one row is ignored and the loop moves to the next row.
                     Try
                         If DB_Trendline4 = "Debit" Then
-                            ' Both sides nonzero: for example, debit 500 and credit 200 gives 300.
+                            ' Both sides nonzero: for example, debit 500 and credit 200 gives -300.
                             If (baldr <> 0 And balcr <> 0) Then
-                                Dim tBal As Integer
-                                tBal = baldr - balcr
+                                Dim tBal As Double
+                                tBal = balcr - baldr
                                 Globals.ThisAddIn.Application.Cells(k, totalCol).value = tBal
                             ElseIf (baldr = 0) Then
                                 Globals.ThisAddIn.Application.Cells(k, totalCol).value = balcr
@@ -189,8 +195,8 @@ Partial Public Class Frm_CashBankTransation
 
                         ElseIf DB_Trendline4 = "Credit" Then
                             If (balcr <> 0 And baldr <> 0) Then
-                                Dim tBal As Integer
-                                tBal = balcr - baldr
+                                Dim tBal As Double
+                                tBal = baldr - balcr
                                 Globals.ThisAddIn.Application.Cells(k, totalCol).value = tBal
                             ElseIf (balcr = 0) Then
                                 Globals.ThisAddIn.Application.Cells(k, totalCol).value = baldr
