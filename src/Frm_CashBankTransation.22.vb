@@ -13,8 +13,8 @@ Partial Public Class Frm_CashBankTransation
 
     ''' <summary>
     ''' Groups on the chosen field, optionally keeps groups above a count threshold, exports them
-    ''' and adds a trendline. In template mode the run is only logged. Exceptions are swallowed
-    ''' throughout.
+    ''' and adds a trendline. In template mode the run is only logged. Exceptions in the inner
+    ''' steps are swallowed; any other failure is reported.
     ''' </summary>
     Protected Sub PerformGroupBy()
         Try
@@ -88,6 +88,7 @@ Partial Public Class Frm_CashBankTransation
                         temp_Trendline2 = temp_Trendline1
                     End If
                 Catch ex As Exception
+                    EndPrb()
                     MessageBox.Show("Please select a valid condition for trendline.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -132,6 +133,8 @@ Partial Public Class Frm_CashBankTransation
                 frmObj = Nothing
             End If
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
