@@ -48,6 +48,7 @@ Partial Public Class Frm_CashBankTransation
             For i = 1 To lastCol
                 If DB_Trendline5 = Globals.ThisAddIn.Application.Worksheets(curshtName).Cells(1, i).Value Then
                     ActiveFieldRow = i
+                    Grpbyfieldrow = i
                     ' Address returns "$AB$1"; splitting on "$" gives "", "AB", "1", so item 1 is
                     ' the column letter. If a header appears more than once, the last match wins.
                     actfld = Split(Globals.ThisAddIn.Application.Worksheets(curshtName).Cells(1, i).Address, "$")(1)
@@ -470,6 +471,7 @@ Partial Public Class Frm_CashBankTransation
             Call EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+            MsgBox(ex.Message)
             Me.Close()
         End Try
     End Sub
