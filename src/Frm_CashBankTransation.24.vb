@@ -21,6 +21,7 @@ Partial Public Class Frm_CashBankTransation
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
+        Try
             Globals.ThisAddIn.Application.Columns("B:B").ColumnWidth = 20.0
         Catch ex As Exception
         End Try
@@ -276,6 +277,7 @@ Partial Public Class Frm_CashBankTransation
                 End If
             End If
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("The occurrence filter could not be completed: " & ex.Message)
         End Try
         ' Columns are deleted from the rightmost statistic to the leftmost, so each deletion never
         ' shifts a column still to be checked. Changing this order would delete the wrong
@@ -361,7 +363,9 @@ Partial Public Class Frm_CashBankTransation
         ' Alerts and screen updating were turned off at the start and are restored only here.
         Globals.ThisAddIn.Application.ActiveSheet.Columns.Autofit()
         Globals.ThisAddIn.Application.Range("A1").Select()
+        Finally
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
 End Class
