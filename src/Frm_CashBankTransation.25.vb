@@ -49,8 +49,7 @@ Partial Public Class Frm_CashBankTransation
                 Dim firstValue As Object = DataGridView1.Rows(y).Cells(0).Value
                 Dim strQuery As String = Nothing
                 AddGroupByClauseForDrillDown(y, DataGridView1)
-                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), "where", " and ")
-                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), ",", " and ")
+                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), "where ", " and ", 1, 1)
                 Try
                     GlobalVariable1.CelValue = GlobalVariable1.CelValue.trim()
                 Catch ex As Exception
@@ -69,6 +68,7 @@ Partial Public Class Frm_CashBankTransation
                     End If
                     GlobalVariable1.Ds1 = GlobalVariable1.FillDataset(strQuery, CommandType.Text, Nothing)
                 Catch ex As Exception
+                    Continue For
                 End Try
                 Try
                     Dim strCount As String = Nothing
@@ -137,6 +137,7 @@ Partial Public Class Frm_CashBankTransation
             Next
             ds.Tables.Add(GlobalVariable1.SamplingDataAdapter)
         Catch ex As Exception
+            Throw
         End Try
         Return ds
     End Function
@@ -168,7 +169,7 @@ Partial Public Class Frm_CashBankTransation
                     If IsDBNull(CntValue) Then
                         strCond = strCond & aryGroupFields.GetValue(k).ToString() & " IS NULL"
                     Else
-                        strCond = strCond & aryGroupFields.GetValue(k).ToString() & " = format('" & EscapeSqlLiteral(CntValue) & "'.'mm/dd/yyyy'),"
+                        strCond = strCond & aryGroupFields.GetValue(k).ToString() & " = format('" & EscapeSqlLiteral(CntValue) & "','mm/dd/yyyy'),"
                     End If
                 ElseIf GlobalVariable1.isNumericField(aryGroupFields.GetValue(k).ToString()) Then
                     If IsDBNull(CntValue) Then
