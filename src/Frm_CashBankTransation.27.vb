@@ -20,7 +20,7 @@ Partial Public Class Frm_CashBankTransation
             LastCol = .ActiveSheet.UsedRange.Columns.count
             ' Runs from right to left, so deleting a column never shifts a column that is still to
             ' be checked.
-            For KK = LastCol - 1 To 1 Step -1
+            For KK = LastCol To 1 Step -1
                 ' An empty cell gives Nothing, which compares equal to "" in VB, so blank headers
                 ' match.
                 If .ActiveSheet.Cells(1, KK).Value = "" Then
@@ -175,6 +175,7 @@ Partial Public Class Frm_CashBankTransation
                 Chk_TransType.Enabled = True
                 Chk_Details_Summary.Enabled = True
                 Chk_BBOBCB.Checked = False
+                Grp_OBCB.Enabled = True
                 Chk_Trans_Parent.Checked = False
                 Chk_Trans_PriGrp.Checked = False
             ElseIf Rb_BankTransactions.Checked = True Then
@@ -185,6 +186,7 @@ Partial Public Class Frm_CashBankTransation
                 Chk_Bank_TL.Enabled = True
                 Chk_SeperateWorkSheet.Checked = False
                 Chk_OBCB_BT.Enabled = True
+                Grp_OBCB_BT.Enabled = True
                 Chk_Parent_BT.Checked = False
                 Chk_PrimaryGrp_BT.Checked = False
                 Chk_Columnar1.Checked = False
@@ -197,6 +199,7 @@ Partial Public Class Frm_CashBankTransation
                 Chk_Cash_TL.Enabled = True
                 Chk_SeparateWorksheet.Checked = False
                 Chk_CBOBCB.Enabled = True
+                Grp_OBCB_CT.Enabled = True
                 Chk_Parent_CT.Checked = False
                 Chk_PrimaryGrp_CT.Checked = False
                 Chk_Columnar2.Checked = False
