@@ -84,6 +84,7 @@ Partial Public Class Frm_CashBankTransation
                 Chk_TransType.Enabled = True
                 Chk_Details_Summary.Enabled = True
                 Chk_BBOBCB.Checked = False
+                Grp_OBCB.Enabled = True
                 Chk_Trans_Parent.Checked = False
                 Chk_Trans_PriGrp.Checked = False
                 Chk_CashBank_Summary.Enabled = True
@@ -95,6 +96,7 @@ Partial Public Class Frm_CashBankTransation
                 Chk_Bank_TL.Enabled = True
                 Chk_SeperateWorkSheet.Checked = False
                 Chk_OBCB_BT.Enabled = True
+                Grp_OBCB_BT.Enabled = True
                 Chk_Parent_BT.Checked = False
                 Chk_PrimaryGrp_BT.Checked = False
                 Chk_Columnar1.Checked = False
@@ -165,9 +167,11 @@ Partial Public Class Frm_CashBankTransation
             ' AutoFilter with no arguments toggles the filter on row 1 of the active sheet.
             Globals.ThisAddIn.Application.Selection.AutoFilter()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            WINCER_PF.processThread.Close()
+            Exit Sub
         End Try
-        ' Separate Try, so this step runs even when the export above failed. It works on whichever
+        ' Separate Try, reached only when the export above did not fail. It works on whichever
         ' sheet is active at this point.
         Try
 
@@ -223,8 +227,8 @@ Partial Public Class Frm_CashBankTransation
 
         End Try
 
-        ' Outside both Try blocks, whose exceptions are swallowed, so the progress window is
-        ' closed after either block fails.
+        ' Outside the second Try, whose exceptions are swallowed, so the progress window is
+        ' closed after that block fails; the first block closes it itself.
         WINCER_PF.processThread.Close()
 
     End Sub
