@@ -8,11 +8,11 @@ Partial Public Class Frm_CashBankTransation
 
     Private Sub Master_LedgerNames()
         'Get Ledgers Data
+        Dim CONN = Nothing
         Try
 
             Dim QryTbl As Excel.QueryTable
             ' Declared without a type, so CONN and rs are late-bound ADODB COM objects.
-            Dim CONN = Nothing
             Dim rs = Nothing
 
             Try
@@ -53,6 +53,7 @@ Partial Public Class Frm_CashBankTransation
 
 
             Catch ex As Exception
+                If CONN IsNot Nothing Then CONN.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -152,6 +153,10 @@ Partial Public Class Frm_CashBankTransation
             End Try
 
         Catch ex As Exception
+            If CONN IsNot Nothing AndAlso CONN.State = 1 Then CONN.Close()
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
@@ -202,7 +207,7 @@ Partial Public Class Frm_CashBankTransation
 
     ''' <summary>
     ''' Fills the Cash and Bank list with ledgers whose primary group is Bank Accounts or Bank OD
-    ''' A/c, then appends Cash. Any error is swallowed. A failure before the last step leaves the
+    ''' A/c, then appends Cash. Any error is shown in a message. A failure before the last step leaves the
     ''' list partly filled and without Cash.
     ''' </summary>
     Private Sub Load_LedgersForCashAndBank()
@@ -229,11 +234,14 @@ Partial Public Class Frm_CashBankTransation
             SStr = "Select $Name as [Name] From ListofAllLedgers Where $_PrimaryGroup = 'Bank Accounts' Or $_PrimaryGroup = 'Bank OD A/c'"
 
             Conn.Open()
-            ODA = New Odbc.OdbcDataAdapter(SStr, Conn)
+            Try
+                ODA = New Odbc.OdbcDataAdapter(SStr, Conn)
 
-            ODA.Fill(DT)
+                ODA.Fill(DT)
 
-            Conn.Close()
+            Finally
+                Conn.Close()
+            End Try
 
             For Each DR As DataRow In DT.Rows
                 ' Names already in the list are skipped, and so are blank names and any name
@@ -250,6 +258,7 @@ Partial Public Class Frm_CashBankTransation
             ' sits last.
             Chk_Grpledger_MW_CashBank.Items.Add("Cash")
         Catch ex As Exception
+            MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
