@@ -83,6 +83,7 @@ Partial Public Class Frm_CashBankTransation
         ' after the form has closed.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Try
         ' Tabs are matched by Name. If neither name matches, no report is built but the form still
         ' closes.
         If TabControl1.SelectedTab.Name = "Input" Then  ''if input tab select
@@ -107,8 +108,12 @@ Partial Public Class Frm_CashBankTransation
 
         End If
         Me.Close()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        Finally
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
     Private Sub CashAndBankTransactions_InputTab()
         STartProgressBar()
@@ -142,13 +147,14 @@ Partial Public Class Frm_CashBankTransation
                     End Try
                     ListOfLedgersDetails4Ledgers()
                 End If
-                ' Summary errors are swallowed so that the temporary sheet is still deleted
+                ' Summary errors are reported here, so the temporary sheet is still deleted
                 ' afterwards.
                 Try
                     If Chk_CashBank_Summary.Checked = True Then
                         CashBank_TransactionSummary()
                     End If
                 Catch ex As Exception
+                    MsgBox("Summary could not be generated: " & ex.Message)
                 End Try
 
             ElseIf Rb_BankTransactions.Checked = True Then
@@ -177,6 +183,7 @@ Partial Public Class Frm_CashBankTransation
                         CashBank_TransactionSummary()
                     End If
                 Catch ex As Exception
+                    MsgBox("Summary could not be generated: " & ex.Message)
                 End Try
 
             ElseIf Rb_CashTransactions.Checked = True Then
@@ -194,6 +201,7 @@ Partial Public Class Frm_CashBankTransation
                         CashBank_TransactionSummary()
                     End If
                 Catch ex As Exception
+                    MsgBox("Summary could not be generated: " & ex.Message)
                 End Try
 
             End If
@@ -207,11 +215,14 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
             End Try
         Catch ex As Exception
-            ' The temporary sheet is also removed when the report fails. This delete is not
-            ' wrapped in a Try, so an error here propagates to the caller.
+            ' The temporary sheet is also removed when the report fails. This delete has its own
+            ' Try, so a missing sheet is ignored.
             Globals.ThisAddIn.Application.DisplayAlerts = False
             wsSTName = Trans_Deleted_ShtName1
-            Globals.ThisAddIn.Application.Sheets(wsSTName).Delete
+            Try
+                Globals.ThisAddIn.Application.Sheets(wsSTName).Delete
+            Catch exDel As Exception
+            End Try
         End Try
         ' Reached on both the success and failure paths, so the progress bar started at the top is
         ' always ended.
