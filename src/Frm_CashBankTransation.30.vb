@@ -70,10 +70,14 @@ Partial Public Class Frm_CashBankTransation
 
             Dim Qy1 As String
             Qy1 = "Select $Name as [Name] From ListofAllLedgers Where $_PrimaryGroup = 'Bank Accounts' Or $_PrimaryGroup = 'Bank OD A/c'"
-            Con1.Open()
-            Dim da As New OdbcDataAdapter(Qy1, Con1)
-            da.Fill(tb1)
-            Con1.Close()
+            Try
+                Con1.Open()
+                Dim da As New OdbcDataAdapter(Qy1, Con1)
+                da.Fill(tb1)
+                Con1.Close()
+            Finally
+                Con1.Dispose()
+            End Try
 
             For Each dr As DataRow In tb1.Rows
                 ' The Contains check drops names repeated within one query result.
@@ -93,7 +97,7 @@ Partial Public Class Frm_CashBankTransation
             Next
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
