@@ -22,6 +22,8 @@ Partial Public Class Frm_CashBankTransation
 
         If Trim(Txt_FinYear_MW_CashBank.Text) = "" Then
             MessageBox.Show("Please enter Fin. Year Beginning", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
