@@ -400,22 +400,25 @@ Partial Public Class Frm_CashBankTransation
 
                     Globals.ThisAddIn.Application.Columns("A:A").Select()
                     ' The match is partial and case-insensitive, in column A, starting after the
-                    ' active cell. If a tag is not found, Find returns Nothing and Select throws.
-                    ' The outer Try then ends the loop, and the remaining tags go unhighlighted.
-                    Globals.ThisAddIn.Application.Selection.Find(What:=strXRange,
+                    ' active cell. If a tag is not found, Find returns Nothing and that tag is
+                    ' skipped, so the remaining tags are still highlighted.
+                    Dim foundCell As Object = Globals.ThisAddIn.Application.Selection.Find(What:=strXRange,
                         After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas,
                     LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows,
                         SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False,
-                        SearchFormat:=False).Select()
+                        SearchFormat:=False)
 
-                    With Globals.ThisAddIn.Application.Selection.Interior
-                        .Pattern = Excel.XlPattern.xlPatternSolid
-                        .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
-                        .Color = 16751001
-                        .TintAndShade = 0
+                    If foundCell IsNot Nothing Then
+                        foundCell.Select()
+                        With Globals.ThisAddIn.Application.Selection.Interior
+                            .Pattern = Excel.XlPattern.xlPatternSolid
+                            .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
+                            .Color = 16751001
+                            .TintAndShade = 0
 
-                        .PatternTintAndShade = 0
-                    End With
+                            .PatternTintAndShade = 0
+                        End With
+                    End If
                     ' Returns to A2 so each tag's search starts from the same place rather than
                     ' from the last match.
                     Globals.ThisAddIn.Application.Range("A2").Select()
