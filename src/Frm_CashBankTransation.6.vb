@@ -22,6 +22,7 @@ Partial Public Class Frm_CashBankTransation
             Dim frmMonth As New Frm_DB_Monthly
             ' The Mon_* month flags are read only after this modal dialog has closed.
             frmMonth.ShowDialog()
+            frmMonth.Dispose()
         Catch ex As Exception
 
         End Try
@@ -389,7 +390,7 @@ SkipJan:
                 StartFebProgress()
 
                 StartingYear = "01-Feb-" & FinYearEnding & ""
-                EndingYear = "28-Feb-" & FinYearEnding & ""
+                EndingYear = Date.DaysInMonth(CInt(FinYearEnding), 2) & "-Feb-" & FinYearEnding & ""
                 Monthly_ShtName = "Mon_Feb_Bank"
 
                 'Add the Sheet 
@@ -535,16 +536,18 @@ SkipMar:
                     ' Searches column A for the month label stored in TotalSht, starting after A2
                     ' and wrapping round, so A2 is checked last. xlPart with MatchCase off also
                     ' matches longer text that contains the label. If the label is not found, Find
-                    ' returns Nothing and Select throws. The Catch then stops colouring for all
-                    ' later months.
-                    Globals.ThisAddIn.Application.Selection.Find(What:=col_letter & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select
-                    With Globals.ThisAddIn.Application.Selection.Interior
-                        .Pattern = Excel.XlPattern.xlPatternSolid
-                        .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
-                        .Color = 16751001
-                        .TintAndShade = 0
-                        .PatternTintAndShade = 0
-                    End With
+                    ' returns Nothing and that month is skipped.
+                    Dim foundCell As Object = Globals.ThisAddIn.Application.Selection.Find(What:=col_letter & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False)
+                    If foundCell IsNot Nothing Then
+                        foundCell.Select()
+                        With Globals.ThisAddIn.Application.Selection.Interior
+                            .Pattern = Excel.XlPattern.xlPatternSolid
+                            .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
+                            .Color = 16751001
+                            .TintAndShade = 0
+                            .PatternTintAndShade = 0
+                        End With
+                    End If
 
                     ' Goes back to A2 so the next Find again starts its search just after A2.
                     Globals.ThisAddIn.Application.Range("A2").Select()
