@@ -15,7 +15,7 @@ Partial Public Class Frm_CashBankTransation
 
     Private Sub LoadValidLedgerGroup()
         STartProgressBar()
-        ' These settings are restored at the end of a successful load.
+        ' These settings are restored whenever the load ends.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Dim TdlResponse As String = Nothing
@@ -34,6 +34,8 @@ Partial Public Class Frm_CashBankTransation
 
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -43,6 +45,8 @@ Partial Public Class Frm_CashBankTransation
         ' A response of Nothing or an empty string ends the load with no message.
         If TdlResponse = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
         Try
@@ -94,6 +98,8 @@ Partial Public Class Frm_CashBankTransation
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Globals.ThisAddIn.Application.DisplayAlerts = True
