@@ -136,8 +136,6 @@ Partial Public Class Frm_CashBankTransation
     ''' Alerts and screen updating are turned off for the whole run and turned back on at the end.
     ''' </summary>
     Sub DB_TrendLines()
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-        Globals.ThisAddIn.Application.ScreenUpdating = False
         ' The primary column and the column to transpose are both required, because they make up
         ' the SELECT list below.
         If DB_Trendline5 = "" Then
@@ -147,6 +145,8 @@ Partial Public Class Frm_CashBankTransation
             MessageBox.Show("Please select Column to Transpose.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
         Try
             If DB_Trendline1 = "CombineDebitAndCredit" Then
                 Combine_Columns()
@@ -208,13 +208,16 @@ Partial Public Class Frm_CashBankTransation
                     ' row 1 as column names, so the two selected names must match the headers in
                     ' that row.
                     ScanConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
-                    ScanConnection.Open()
-                    ' A sheet named Data is queried as [Data$]. The column names are inserted as
-                    ' they stand.
-                    Dim strsql = "Select " & DB_Trendline5 & "," & DB_Trendline7 & " from [" & tabname & "$]"
-                    Dim downloadRecords As New OleDbDataAdapter(strsql, ScanConnection)
-                    downloadRecords.Fill(dtScanContent)
-                    ScanConnection.Close()
+                    Try
+                        ScanConnection.Open()
+                        ' A sheet named Data is queried as [Data$]. The column names are inserted in
+                        ' square brackets.
+                        Dim strsql = "Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]"
+                        Dim downloadRecords As New OleDbDataAdapter(strsql, ScanConnection)
+                        downloadRecords.Fill(dtScanContent)
+                    Finally
+                        ScanConnection.Close()
+                    End Try
                     Try
                         ' Only the DisplayForm path receives the loaded table. AddTrendLine is
                         ' called without it.
