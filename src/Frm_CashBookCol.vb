@@ -271,6 +271,7 @@ Public Class Frm_CashBookCol
                 ' ENVELOPE. The loop below runs at most once.
                 MyXmlNodeSelect = MyXmlDoc.DocumentElement.SelectNodes("/ENVELOPE")
 
+                DGV_Display.Rows.Clear()
                 For Each MyXmlNode In MyXmlNodeSelect
                     ' DbCDataFixed
                     Dim Colhead As XmlNodeList = MyXmlNode.SelectNodes("DBCFIXED/DBCDATE")
@@ -773,8 +774,8 @@ Public Class Frm_CashBookCol
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             GlobalVariable1.EndProgressBar()
         End Try
