@@ -19,6 +19,8 @@ Partial Public Class Frm_Cashwithdraw
                 ' A start date after the end date stops the run before any request is sent.
                 If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                     MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -51,6 +53,7 @@ Partial Public Class Frm_Cashwithdraw
                     EndProgressBar()
                     MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -61,6 +64,8 @@ Partial Public Class Frm_Cashwithdraw
                 ' the run quietly, with no sheet and no message.
                 If ResponseXML = Nothing Then
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End If
 
@@ -155,6 +160,7 @@ Partial Public Class Frm_Cashwithdraw
                     ' GFName held before the run.
                     MessageBox.Show(GFName & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -162,6 +168,7 @@ Partial Public Class Frm_Cashwithdraw
                 EndProgressBar()
                 MessageBox.Show(GFName & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -203,7 +210,11 @@ Partial Public Class Frm_Cashwithdraw
 
             End Try
             If Dgv_Display.RowCount = 0 Then
-
+                EndProgressBar()
+                MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Exit Sub
             Else
                 ' The new sheet is inserted after the active one and becomes active. Every
                 ' ActiveSheet call below relies on that.
