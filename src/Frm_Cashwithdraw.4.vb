@@ -213,6 +213,9 @@ Partial Public Class Frm_Cashwithdraw
             End Try
             ' A new sheet is added only when the grid has rows.
             If Dgv_Display.RowCount = 0 Then
+                Call GlobalVariable1.EndProgressBar()
+                MessageBox.Show("No Records Found", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
             Else
                 ' The new sheet goes right after the current sheet and becomes the active sheet,
                 ' so each ActiveSheet below refers to it.
@@ -347,6 +350,9 @@ Partial Public Class Frm_Cashwithdraw
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Call GlobalVariable1.EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
