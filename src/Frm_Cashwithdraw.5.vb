@@ -56,7 +56,7 @@ Partial Public Class Frm_Cashwithdraw
             ' stale one.
             File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", listLines)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
