@@ -14,6 +14,7 @@ Partial Public Class Frm_Cashwithdraw
     Sub Rerun_Cashwithdraw()
         Try
             Try
+                GlobalVariable1.GFName = "Tally_CashWithdrawls"
                 GlobalVariable1.STartProgressBar()
                 Dim XmlResult As String = Nothing
                 GlobalVariable1.RequestXML = Nothing
@@ -132,8 +133,8 @@ Partial Public Class Frm_Cashwithdraw
                 Exit Sub
             End Try
 
-            ' GFName is assigned only here, so the error messages above show whatever GFName held
-            ' from an earlier run. It is also the key for the sheet name and for the delete below.
+            ' GFName is also assigned at the start of the run, so the error messages above show this
+            ' report's name. It is also the key for the sheet name and for the delete below.
             GlobalVariable1.GFName = "Tally_CashWithdrawls"
             If Dgv_Display.RowCount = 0 Then
                 GlobalVariable1.EndProgressBar()
