@@ -9,9 +9,10 @@ Partial Public Class Frm_ConfigureAndCreate
     ''' Checks every chosen option first and exits before the sheet is changed if any check fails.
     ''' It then works in this order: blank rows, a working copy, date repair on "Date" headers,
     ''' combine, column totals, row totals, rename, queued deletions, selected-date repair, the
-    ''' final "_C" copy, blank columns, queued column deletes, and finally removal of "Temp" sheets.
+    ''' final "_C" copy, blank columns, queued column deletes, and finally removal of the working copy.
     ''' </summary>
     Private Sub Btn_Ok_Click(sender As Object, e As EventArgs) Handles Btn_Ok.Click
+        Dim tempSheet As Excel.Worksheet = Nothing
         Try
             ' With DisplayAlerts off, the Worksheet.Delete calls near the end run without Excel's
             ' confirmation prompt; both settings are switched back on only at the end of this
@@ -176,6 +177,7 @@ Partial Public Class Frm_ConfigureAndCreate
                 ' ActiveSheet step therefore changes the copy and leaves the source sheet as it
                 ' was.
                 Globals.ThisAddIn.Application.Worksheets(Sheetname).Copy(After:=Globals.ThisAddIn.Application.Worksheets(Sheetname))
+                tempSheet = CType(Globals.ThisAddIn.Application.ActiveSheet, Excel.Worksheet)
                 Dim tempSheetName As String = ListOfSheetNames("Temp")
                 Globals.ThisAddIn.Application.ActiveSheet.Name = tempSheetName
             Catch ex As Exception
@@ -195,6 +197,7 @@ Partial Public Class Frm_ConfigureAndCreate
                     Try
                         cellValue = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColH).Value.ToString
                     Catch ex As Exception
+                        cellValue = ""
                     End Try
                     Try
                         ' This repair runs whether or not the date option is checked. It matches
@@ -421,6 +424,7 @@ Partial Public Class Frm_ConfigureAndCreate
                             Try
                                 cellValue = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColH).Value.ToString
                             Catch ex As Exception
+                                cellValue = ""
                             End Try
                             Try
                                 ' Unlike the earlier "Date" substring check, this requires the
@@ -558,11 +562,12 @@ Partial Public Class Frm_ConfigureAndCreate
             End If
 
             Try
-                ' Every sheet whose name contains "Temp" is deleted, not only the one made above;
-                ' the match is case-sensitive.
+                ' Only the working copy made above is deleted.
                 For Each Worksheet As Excel.Worksheet In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
-                    If Worksheet.Name.Contains("Temp") Then
+                    If tempSheet IsNot Nothing AndAlso Worksheet.Name = tempSheet.Name Then
                         Worksheet.Delete()
+                        tempSheet = Nothing
+                        Exit For
                     End If
                 Next
                 Globals.ThisAddIn.Application.ActiveWorkbook.Save()
@@ -576,6 +581,19 @@ Partial Public Class Frm_ConfigureAndCreate
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Me.Close()
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Try
+                If tempSheet IsNot Nothing Then
+                    tempSheet.Delete()
+                    tempSheet = Nothing
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                End If
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
