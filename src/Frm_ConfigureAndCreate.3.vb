@@ -33,11 +33,11 @@ Partial Public Class Frm_ConfigureAndCreate
                 ' A to B and then B to C turn an A header into C.
                 For i As Integer = 0 To dgv_renameColumns.Rows.Count - 1
                     For col As Integer = 1 To ColumnsCounts
-                        Dim strCellValue As String = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col).Value.ToString()
+                        Dim strCellValue As String = Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col).Value)
                         ' Cells(2) holds the original header text set on check, and Cells(0) the
                         ' new name typed by the user; every header equal to the original is
-                        ' renamed, duplicates included.
-                        If strCellValue = dgv_renameColumns.Rows(i).Cells(2).Value Then
+                        ' renamed, duplicates included. Rows with no new name are skipped.
+                        If strCellValue = dgv_renameColumns.Rows(i).Cells(2).Value AndAlso Convert.ToString(dgv_renameColumns.Rows(i).Cells(0).Value) <> "" Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, col).Value = dgv_renameColumns.Rows(i).Cells(0).Value.ToString()
                         End If
                     Next
@@ -145,6 +145,8 @@ Partial Public Class Frm_ConfigureAndCreate
             EndPrb()
 
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -221,12 +223,11 @@ Partial Public Class Frm_ConfigureAndCreate
     Private Sub btn_CombineColumnsNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_CombineColumnsNew.Click
         Try
             ' / Making Sure Entred Text Is Unique - So If Datagridview Column Not Contains Entered Column
-            If dgv_combineColumns.Rows.Count = 0 Then
-                If gCFOrderFields.Contains(txt_ColumnName.Text) Then
-                    MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
-                End If
-            Else
+            If gCFOrderFields.Contains(txt_ColumnName.Text) Then
+                MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            If dgv_combineColumns.Rows.Count > 0 Then
                 For R As Integer = 0 To dgv_combineColumns.RowCount - 1
                     If dgv_combineColumns.Rows(R).Cells.Item("NewColumnName").Value = txt_ColumnName.Text Then
                         MessageBox.Show("Column name already exists in the newly combined columns...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -244,6 +245,10 @@ Partial Public Class Frm_ConfigureAndCreate
             ' With nothing checked the string is still Nothing, this call throws, and the catch
             ' leaves the grid unchanged.
             strSelectedColumns = strSelectedColumns.TrimStart("$")
+            If cb_CombineWith.SelectedItem Is Nothing Then
+                MessageBox.Show("Please select a delimiter.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
             ' / Adding Datas To New DGV
             dgv_combineColumns.Rows.Add()
             dgv_combineColumns.Rows.Item(dgv_combineColumns.Rows.Count - 1).Cells("ColumnNames").Value = strSelectedColumns
