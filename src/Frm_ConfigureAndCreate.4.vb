@@ -196,7 +196,7 @@ Partial Public Class Frm_ConfigureAndCreate
                         ' ",d;".
                         ColumnDelimiter = ColumnDelimiter + "d" + dgv_combineColumns.Rows(i).Cells(1).Value.ToString
                     Next
-                    ColumnDelimiter = ColumnDelimiter.TrimStart("d"c)
+                    ColumnDelimiter = ColumnDelimiter.Substring(1)
 
                 Catch ex As Exception
 
@@ -378,6 +378,7 @@ Partial Public Class Frm_ConfigureAndCreate
             Catch ex As Exception
                 con.Close()
                 GlobalVariable1.EndPrb()
+                MessageBox.Show("Could not open the configuration database. Configuration has not been saved.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Try
         Catch ex As Exception
