@@ -81,6 +81,9 @@ Partial Public Class Frm_ConfigureAndCreate
                 cnt.Close()
             Catch ex As Exception
                 cnt.Close()
+                EndPrb()
+                MessageBox.Show("Unable to load the selected settings." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
             ' This is set even when no row matched, so the box always shows the chosen profile
             ' name.
@@ -123,7 +126,7 @@ Partial Public Class Frm_ConfigureAndCreate
                         ' Anything else selects "Others" and puts the text in txt_others.
                         Dim splDel = ColumnDelimiter.Split(New Char() {"d"c})
                         For i = 0 To splDel.Count - 1
-                            dgv_combineColumns.Rows(dgv_combineColumns.RowCount - 1).Cells(1).Value = splDel(i)
+                            If dgv_combineColumns.RowCount - splDel.Count + i >= 0 Then dgv_combineColumns.Rows(dgv_combineColumns.RowCount - splDel.Count + i).Cells(1).Value = splDel(i)
                             If i = splDel.Count - 1 Then
                                 If cb_CombineWith.Items.Contains(splDel(i)) Then
                                     cb_CombineWith.SelectedItem = splDel(i)
@@ -140,7 +143,7 @@ Partial Public Class Frm_ConfigureAndCreate
                         ' between entries. The final name goes into txt_ColumnName.
                         Dim splDel = NewColumnNameCombinedCol.Split(New Char() {"$"c})
                         For i = 0 To splDel.Count - 1
-                            dgv_combineColumns.Rows(dgv_combineColumns.RowCount - 1).Cells(2).Value = splDel(i)
+                            If dgv_combineColumns.RowCount - splDel.Count + i >= 0 Then dgv_combineColumns.Rows(dgv_combineColumns.RowCount - splDel.Count + i).Cells(2).Value = splDel(i)
                             If i = splDel.Count - 1 Then
                                 txt_ColumnName.Text = splDel(i)
                             End If
@@ -177,7 +180,7 @@ Partial Public Class Frm_ConfigureAndCreate
                             ' txt_TotalColName.
                             Dim splDel1 = NewColumnNameMultiCollAdd.Split(New Char() {"*"c})
                             For i = 0 To splDel1.Count - 1
-                                dgv_TotalMultipleColumns.Rows(dgv_TotalMultipleColumns.RowCount - 1).Cells(1).Value = splDel1(i)
+                                If dgv_TotalMultipleColumns.RowCount - splDel1.Count + i >= 0 Then dgv_TotalMultipleColumns.Rows(dgv_TotalMultipleColumns.RowCount - splDel1.Count + i).Cells(1).Value = splDel1(i)
                                 If i = splDel1.Count - 1 Then
                                     txt_TotalColName.Text = splDel1(i)
                                 End If
@@ -244,6 +247,8 @@ Partial Public Class Frm_ConfigureAndCreate
             If RemoveEmptyRows = "Yes" Then chk_RemoveBlanRowsWithNoVAlues.Checked = True
             EndPrb()
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show("Unable to load the selected settings." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -254,15 +259,19 @@ Partial Public Class Frm_ConfigureAndCreate
     Private Sub btn_NextColumnToAdd_Click(sender As Object, e As EventArgs) Handles btn_NextColumnToAdd.Click
         Try
             ' While the grid is empty, the name is checked against gCFOrderFields. Once rows
-            ' exist, it is checked only against names already in the grid.
+            ' exist, it is also checked against names already in the grid.
             If dgv_TotalMultipleColumns.Rows.Count = 0 Then
                 If gCFOrderFields.Contains(txt_TotalColName.Text) Then
                     MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
             Else
+                If gCFOrderFields.Contains(txt_TotalColName.Text) Then
+                    MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
+                End If
                 For k = 0 To dgv_TotalMultipleColumns.RowCount - 1
-                    If dgv_TotalMultipleColumns.Rows(k).Cells.Item("NewColumnName").Value = txt_TotalColName.Text Then
+                    If dgv_TotalMultipleColumns.Rows(k).Cells.Item("NewColNameMultipleCols").Value = txt_TotalColName.Text Then
                         MessageBox.Show("Column name already exists...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
