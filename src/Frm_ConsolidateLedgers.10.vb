@@ -81,9 +81,10 @@ Partial Public Class Frm_ConsolidateLedgers
     End Sub
 
     Private Sub Btn_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Ok.Click
-        ' These are set back only at the very end of this handler.
+        ' These are set back in the Finally at the end of this handler.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Try
 
 
         STartProgressBar()
@@ -104,8 +105,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
             ' Reset per company so a failed lookup never reuses the previous company's prefix.
             ShtPrefix = ""
+            Dim tallyConnection As New OdbcConnection()
             Try
-                Dim tallyConnection As New OdbcConnection()
                 Try
                     ' The process bitness picks the DSN, because a 32-bit Excel can only reach a
                     ' 32-bit ODBC driver and a 64-bit Excel only a 64-bit one.
@@ -123,14 +124,17 @@ Partial Public Class Frm_ConsolidateLedgers
                 ' Quotes are doubled so a company name containing an apostrophe does not end the
                 ' string literal early.
                 Dim selectLedgerCommand As New OdbcCommand("Select $CompanyNumber From ListOfCompanies Where $Name = '" + Replace(Active_CompanyName, "'", "''") + "'", tallyConnection)
-                Dim LedgerReader As OdbcDataReader = selectLedgerCommand.ExecuteReader()
-                ' If several rows match, the last one read wins; if none match, ShtPrefix stays
-                ' empty.
-                While LedgerReader.Read()
-                    ShtPrefix = LedgerReader.Item(0)
-                End While
+                Using LedgerReader As OdbcDataReader = selectLedgerCommand.ExecuteReader()
+                    ' If several rows match, the last one read wins; if none match, ShtPrefix stays
+                    ' empty.
+                    While LedgerReader.Read()
+                        ShtPrefix = LedgerReader.Item(0)
+                    End While
+                End Using
             Catch ex As Exception
 
+            Finally
+                tallyConnection.Dispose()
             End Try
 
 
@@ -278,8 +282,10 @@ Partial Public Class Frm_ConsolidateLedgers
         ' Close does not end this handler, so alerts and screen updating are still restored below.
         Me.Close()
 
-        Globals.ThisAddIn.Application.DisplayAlerts = True
-        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+        End Try
     End Sub
 
 
