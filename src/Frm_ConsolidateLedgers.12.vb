@@ -55,6 +55,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 ' UsedRange.Address looks like "$A$1:$F$20". The part after ":" without "$" gives
                 ' the bottom-right cell, F20, and the copy runs from column A to it.
                 Dim arrData() As String = XL_Selected_Range.Split(":")
+                If arrData.Length = 1 Then arrData = New String() {arrData(0), arrData(0)}
                 arrData(1) = arrData(1).Replace("$", "")
 
 
@@ -245,13 +246,14 @@ Partial Public Class Frm_ConsolidateLedgers
 
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
 
-            Globals.ThisAddIn.Application.ActiveSheet.Columns("H:H").ColumnWidth = 50.0
             Globals.ThisAddIn.Application.Cells.Select() 'Select all cells in sheet
-            Globals.ThisAddIn.Application.Cells.EntireRow.AutoFit() 'AutoFitt All Rows
             Globals.ThisAddIn.Application.Cells.EntireColumn.AutoFit()
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("H:H").ColumnWidth = 50.0
+            Globals.ThisAddIn.Application.Cells.EntireRow.AutoFit() 'AutoFitt All Rows
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
         ' This is reached even after a failure, because every exception above is caught.
