@@ -17,6 +17,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
         If Frm_Navigate.DataGridView1.RowCount = 0 Then
             MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Frm_Navigate.Dispose()
+            Me.Cursor = Cursors.Default
             Exit Sub
         End If
 
