@@ -71,6 +71,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 End Try
             Catch ex As Exception
+                ADR.Close()
+                ADR = Nothing
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Return
@@ -104,7 +106,17 @@ Partial Public Class Frm_ConsolidateLedgers
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RST,
                 Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
-            qt.Refresh()
+            Try
+                qt.Refresh()
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    TempSheet.delete()
+                Catch
+                End Try
+                ADR.Close()
+                Throw
+            End Try
             ' The connection is closed only after Refresh, because Refresh still reads from the
             ' recordset.
             ADR.Close()
@@ -291,6 +303,9 @@ Partial Public Class Frm_ConsolidateLedgers
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
