@@ -87,6 +87,7 @@ Partial Public Class Frm_ConsolidateLedgers
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
+                cn.Close()
                 ' Any failure while opening the recordset is reported to the user as Tally not
                 ' being open, and the form is closed.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "JCCD-BBI", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -124,9 +125,16 @@ Partial Public Class Frm_ConsolidateLedgers
 
             ' The QueryTable is bound to the open recordset and writes field names in row 1 and
             ' the record from row 2, starting at A1.
-            Dim xlQueryTable As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            GlobalVariable1.cDs = New DataSet
-            xlQueryTable.Refresh()
+            Dim xlQueryTable As Excel.QueryTable = Nothing
+            Try
+                xlQueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                GlobalVariable1.cDs = New DataSet
+                xlQueryTable.Refresh()
+            Catch ex As Exception
+                cn.Close()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).[delete]
+                Throw
+            End Try
             ' The connection is closed only after Refresh, because the data must already be in the
             ' cells.
             cn.Close()
@@ -321,9 +329,11 @@ Partial Public Class Frm_ConsolidateLedgers
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).[delete]
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
-                ' Any failure in this block skips the delete, so the temporary sheet stays in the
-                ' workbook.
+                ' Any failure in this block skips the delete above, so the temporary sheet is
+                ' deleted here.
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).[delete]
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -333,6 +343,9 @@ Partial Public Class Frm_ConsolidateLedgers
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
