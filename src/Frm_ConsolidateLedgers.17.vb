@@ -32,10 +32,14 @@ Partial Public Class Frm_ConsolidateLedgers
             Dim Query As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             Dim TypeReport As System.Data.Odbc.OdbcDataAdapter
 
-            odbcCon.Open()
-            TypeReport = New Odbc.OdbcDataAdapter(Query, odbcCon)
-            TypeReport.Fill(dtTypeName)
-            odbcCon.Close()
+            Try
+                odbcCon.Open()
+                TypeReport = New Odbc.OdbcDataAdapter(Query, odbcCon)
+                TypeReport.Fill(dtTypeName)
+            Finally
+                odbcCon.Close()
+                odbcCon.Dispose()
+            End Try
             'Adding data of Voucher Type table
             For Each dr As DataRow In dtTypeName.Rows
                 ' An empty name compares equal to Nothing here, so it is skipped too.
