@@ -41,6 +41,8 @@ Partial Public Class Frm_ConsolidateLedgers
                     ' Only column 0, the company name, goes into the list.
                     Me.Clb_ListOfCompanies.Items.Add(Cmp_READER(0))
                 Loop
+                Cmp_READER.Close()
+                conn.Close()
             Catch exw As Exception
                 HttpReplace()
                 EndProgressBar()
@@ -74,7 +76,7 @@ Partial Public Class Frm_ConsolidateLedgers
     Private Sub chk_SelectAllCompanies_CheckedChanged(sender As Object, e As EventArgs) Handles chk_SelectAllCompanies.CheckedChanged
         If chk_SelectAllCompanies.Checked Then
             SelectAll(Clb_ListOfCompanies)
-        Else
+        ElseIf Clb_ListOfCompanies.CheckedItems.Count = Clb_ListOfCompanies.Items.Count Then
             UnSelectAll(Clb_ListOfCompanies)
         End If
     End Sub
@@ -87,8 +89,8 @@ Partial Public Class Frm_ConsolidateLedgers
             Chk_Append.Visible = False
             chk_Consolidate.Visible = False
         End If
-        ' Setting chk_SelectAllCompanies here raises its CheckedChanged, which applies SelectAll
-        ' or UnSelectAll to the whole list.
+        ' Setting chk_SelectAllCompanies here raises its CheckedChanged, which applies SelectAll,
+        ' or UnSelectAll only while every company is still checked.
         If Clb_ListOfCompanies.Items.Count = Clb_ListOfCompanies.CheckedItems.Count Then
             chk_SelectAllCompanies.Checked = True
         Else
@@ -166,6 +168,8 @@ Partial Public Class Frm_ConsolidateLedgers
             ' response exits here too.
             If value = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -238,12 +242,15 @@ Partial Public Class Frm_ConsolidateLedgers
                     If Chk_Ext_VchType.Items.Count = 0 Then
                         EndProgressBar()
                         MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
                 End If
                 EndProgressBar()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
