@@ -109,10 +109,10 @@ Partial Public Class Frm_ConsolidateLedgers
                 Dim listobject1 As Excel.QueryTable
                 ' Sheets.Add makes the new sheet active. Every ActiveSheet and Selection reference
                 ' below relies on that.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
-                    ' A failed rename is ignored. The deletion further down finds the sheet by
-                    ' this name.
+                    ' A failed rename is ignored. The deletion further down goes through TmpSheet,
+                    ' not through this name.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
                 End Try
@@ -213,7 +213,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     End With
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    With Globals.ThisAddIn.Application.Sheets("ContainsLedger")
+                    With TmpSheet
                         .Select
                     End With
 
@@ -235,6 +235,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
