@@ -6,7 +6,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
     ''' <summary>
     ''' Rebuilds the preview from scratch with one row per grid row. A failure part-way jumps to the
-    ''' outer Catch, which skips EndPrb. Rows already added stay in dtPreview.
+    ''' outer Catch, which calls EndPrb and shows the error. Rows already added stay in dtPreview.
     ''' </summary>
     Protected Sub PreviewData()
         Try
@@ -133,7 +133,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             EndPrb()
 
         Catch ex As Exception
-
+            EndPrb()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
