@@ -46,6 +46,10 @@ Partial Class Frm_ConvertRcptAndPymtData
                 MessageBox.Show("Please select the ledger type.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
+            If cb_CrPartyName.SelectedItem Is Nothing Then
+                MessageBox.Show("Please select the party ledger name column.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
             ' With only one voucher type chosen, one amount column carries every amount, so
             ' separate receipt and payment columns are rejected.
             If chk_Payments.Checked = True And chk_Receipts.Checked = False Then
@@ -180,7 +184,8 @@ Partial Class Frm_ConvertRcptAndPymtData
             End If
             ' The same overwrite order applies here: with both ticked the value ends as "Bank and
             ' Cash". The validation above guarantees at least one box is ticked, so the bank-name
-            ' column is always read.
+            ' column is always read; with none chosen it is saved empty, as the conversion then
+            ' takes the bank name typed in txt_BankName.
             If chk_Bank.Checked = True Then
                 str_BankOrCash = "Bank"
             End If
@@ -188,7 +193,7 @@ Partial Class Frm_ConvertRcptAndPymtData
                 str_BankOrCash = "Cash"
             End If
             If chk_Bank.Checked = True Or chk_Cash.Checked = True Then
-                str_BankNamecol = cb_BankName.SelectedItem.ToString
+                str_BankNamecol = Convert.ToString(cb_BankName.SelectedItem)
             End If
             If chk_Bank.Checked = True And chk_Cash.Checked = True Then
                 str_BankOrCash = "Bank and Cash"
@@ -314,8 +319,8 @@ Partial Class Frm_ConvertRcptAndPymtData
             Dim strCAAT1 As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & sPath3 & "\E2TDB.mdb;Jet OLEDB:Database Password=;"
             Dim sqlstr As String
             Dim cn1 As OleDbConnection = New OleDbConnection(strCAAT1)
-            ' The open is outside the inner Try. If it fails, the outer Catch ends the handler
-            ' with no message, and nothing is deleted or saved.
+            ' The open is outside the inner Try. If it fails, the outer Catch shows the error and
+            ' ends the handler, and nothing is deleted or saved.
             cn1.Open()
             Try
                 ' The earlier configuration for this company is deleted first, so a successful
@@ -350,6 +355,7 @@ Partial Class Frm_ConvertRcptAndPymtData
                 cn1.Close()
             End Try
         Catch ex As Exception
+            MessageBox.Show("Could not save configuration. " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 End Class
