@@ -10,8 +10,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     ''' assignment has its own Try, so one failed restore does not stop the fields after it.
     ''' </summary>
     Private Sub Cb_selectConfigSettings_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_selectConfigSettings.SelectedIndexChanged
-        ' The progress display is shown before the database is opened. EndPrb is reached only at
-        ' the end of the successful path.
+        ' The progress display is shown before the database is opened. EndPrb is reached at the
+        ' end of the successful path and in the outer Catch.
         WINCER_PF.processThread.Show("Loading settings...Please wait")
         Dim compname As String = Nothing
         Dim dateCol As String = Nothing
@@ -64,8 +64,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 Dim command As New OleDbCommand(Str)
                 command.Connection = connect
                 ' OLE DB binds "?" placeholders by position, not by name. With no company
-                ' selected, SelectedItem is Nothing and ToString throws; the Catch below then only
-                ' closes the connection.
+                ' selected, SelectedItem is Nothing and ToString throws; the Catch below then
+                ' closes the connection and passes the error on.
                 command.Parameters.AddWithValue("@CompanyName", cb_selectConfigSettings.SelectedItem.ToString)
                 Dim reader As OleDbDataReader = command.ExecuteReader
                 ' Every matching row overwrites the same locals, so with duplicate company rows
@@ -118,6 +118,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 connect.Close()
             Catch ex As Exception
                 connect.Close()
+                Throw
             End Try
 
             ' If no row matched, compname is Nothing, and the text box is set to Nothing.
@@ -135,13 +136,15 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
             End Try
 
-            ' Only the three stored strings below are recognised, compared case-sensitively. These
-            ' branches only ever check boxes and never uncheck one. The split column is restored
+            ' Only the three stored strings below are recognised, compared case-sensitively. Each
+            ' branch sets both boxes to the stored state. The split column is restored
             ' only for "Payments and Receipts".
             If vchtypeCol = "Receipts" Then
                 chk_Receipts.Checked = True
+                chk_Payments.Checked = False
             ElseIf vchtypeCol = "Payments" Then
                 chk_Payments.Checked = True
+                chk_Receipts.Checked = False
             ElseIf vchtypeCol = "Payments and Receipts" Then
                 chk_Receipts.Checked = True
                 chk_Payments.Checked = True
@@ -154,13 +157,15 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             End If
             ' These bank and cash assignments and the amount assignments below sit outside the
             ' per-field Try blocks. An exception here jumps to the outer Catch and skips every
-            ' later restore, including EndPrb.
+            ' later restore; the outer Catch then calls EndPrb.
             If BnkOrCashCol = "Bank" Then
                 chk_Bank.Checked = True
+                chk_Cash.Checked = False
                 cb_BankName.SelectedItem = bnknmeCol
             End If
             If BnkOrCashCol = "Cash" Then
                 chk_Cash.Checked = True
+                chk_Bank.Checked = False
                 cb_BankName.SelectedItem = bnknmeCol
             End If
             If BnkOrCashCol = "Bank and Cash" Then
@@ -322,7 +327,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             EndPrb()
 
         Catch ex As Exception
-
+            EndPrb()
+            MsgBox(ex.Message)
         End Try
 
     End Sub
