@@ -201,7 +201,7 @@ Partial Public Class Frm_BankBook
                                 ' Substring throw in the Catch too. That error is swallowed by the
                                 ' handler around the whole voucher loop, which ends this ledger's
                                 ' parsing.
-                                If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                                If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                     VDate = CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4))
                                     VDate = VoucherDate.Substring(6, 2) + " " + getMonthName(VoucherDate.Substring(4, 2)) + " " + VoucherDate.Substring(0, 4)
                                 End If

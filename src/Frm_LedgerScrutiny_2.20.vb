@@ -583,7 +583,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If (Dt IsNot Nothing Or Dt <> "") Then
+                            If (Dt IsNot Nothing AndAlso Dt <> "") Then
                                 ' DATE arrives as eight digits: year in characters 0-3, month in
                                 ' 4-5, day in 6-7. CDate only checks that the parts form a date
                                 ' under the current culture. The shown value is always "dd

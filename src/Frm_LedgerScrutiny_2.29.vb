@@ -667,7 +667,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If DateOfVch IsNot Nothing Or DateOfVch <> "" Then
+                            If DateOfVch IsNot Nothing AndAlso DateOfVch <> "" Then
                                 DateOfVch_formatted = CDate(DateOfVch.Substring(6, 2) & "/" & DateOfVch.Substring(4, 2) & "/" & DateOfVch.Substring(0, 4))
 
                                 DateOfVch_formatted = DateOfVch.Substring(6, 2) & " " & getMonthName(DateOfVch.Substring(4, 2)) & " " & DateOfVch.Substring(0, 4)

@@ -705,7 +705,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                         End Try
 
                         Try
-                            If Date_Ext IsNot Nothing Or Date_Ext <> "" Then
+                            If Date_Ext IsNot Nothing AndAlso Date_Ext <> "" Then
                                 Date_NewFormat = CDate(Date_Ext.Substring(6, 2) & "/" & Date_Ext.Substring(4, 2) & "/" & Date_Ext.Substring(0, 4))
                                 Date_NewFormat = Date_Ext.Substring(6, 2) & " " & getMonthName(Date_Ext.Substring(4, 2)) & " " & Date_Ext.Substring(0, 4)
                             End If

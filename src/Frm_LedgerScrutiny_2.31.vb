@@ -675,7 +675,7 @@ Partial Public Class Frm_LedgerScrutiny_2
                             ' DATE is taken as eight digits: year, month, day. "20230415" gives
                             ' "15 ", then getMonthName("04"), then " 2023". If CDate rejects the
                             ' text, the catch builds the same string.
-                            If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                            If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                 NewSheetDate = CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4))
                                 NewSheetDate = VoucherDate.Substring(6, 2) & " " & getMonthName((VoucherDate.Substring(4, 2))) & " " & VoucherDate.Substring(0, 4)
                             End If

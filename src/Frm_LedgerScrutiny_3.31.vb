@@ -589,11 +589,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                ' Ledger_Name is never Nothing here, so this test always passes.
-                                ' An empty or short DATE makes Substring throw in both the Try and
+                                ' An empty DATE skips this block. A short DATE makes Substring
+                                ' throw in both the Try and
                                 ' the Catch. That exception reaches the outer handler and drops
                                 ' the remaining vouchers of this ledger.
-                                If Ledger_Name IsNot Nothing Or Ledger_Name <> "" Then
+                                If Ledger_Name IsNot Nothing AndAlso Ledger_Name <> "" Then
                                     ' DATE is read as yyyyMMdd: characters 0-3 are the year, 4-5
                                     ' the month and 6-7 the day. The CDate value is overwritten on
                                     ' the next line. Whether or not it parses, the cell gets day,

@@ -677,7 +677,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' DATE shorter than eight characters makes the handler throw as well.
                             ' The handler around all vouchers then drops the rest of this ledger's
                             ' vouchers.
-                            If InnerText1 IsNot Nothing Or InnerText1 <> "" Then
+                            If InnerText1 IsNot Nothing AndAlso InnerText1 <> "" Then
                                 InnerText4 = CDate(InnerText1.Substring(6, 2) & "/" & InnerText1.Substring(4, 2) & "/" & InnerText1.Substring(0, 4))
                                 InnerText4 = InnerText1.Substring(6, 2) & " " & getMonthName(InnerText1.Substring(4, 2)) & " " & InnerText1.Substring(0, 4)
                             End If

@@ -659,7 +659,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
 
                         Try
-                            If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                            If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                 strDay = CStr(CDate(VoucherDate.Substring(6, 2) & "/" & VoucherDate.Substring(4, 2) & "/" & VoucherDate.Substring(0, 4)))
                                 ' The voucher date is read as yyyyMMdd. Characters 7–8 are the
                                 ' day, 5–6 are passed to getMonthName, and 1–4 are the year. This

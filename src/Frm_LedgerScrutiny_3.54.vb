@@ -582,11 +582,11 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
                         Try
-                            If VchDateAsString IsNot Nothing Or VchDateAsString <> "" Then
+                            If VchDateAsString IsNot Nothing AndAlso VchDateAsString <> "" Then
                                 ' DATE is read as yyyyMMdd, so "20230415" gives "15 " &
                                 ' getMonthName("04") & " 2023". The CDate result is overwritten on
                                 ' the next line, so both paths produce the same text. A DATE
-                                ' shorter than 8 characters, including an empty one, makes the
+                                ' shorter than 8 characters makes the
                                 ' Substring in the Catch throw as well. That exception reaches the
                                 ' Catch of the enclosing Try, and the remaining vouchers of this
                                 ' ledger are skipped.

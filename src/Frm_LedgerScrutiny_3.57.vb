@@ -180,10 +180,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                         Catch ex As Exception
                         End Try
                         Try
-                            ' tDate starts as "" and is never Nothing, so this test always holds.
+                            ' An empty tDate skips this block.
                             ' DATE is read as yyyyMMdd: characters 0 to 3 are the year, 4 to 5 the
                             ' month and 6 to 7 the day.
-                            If tDate IsNot Nothing Or tDate <> "" Then
+                            If tDate IsNot Nothing AndAlso tDate <> "" Then
                                 ' CDate only tests that the parts form a date in day/month/year
                                 ' order, and its result is overwritten on the next line. Whether
                                 ' it succeeds or the Catch runs, the text ends as the day, the

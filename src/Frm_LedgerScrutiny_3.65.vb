@@ -337,7 +337,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                         End Try
                         Try
-                            If txgldate IsNot Nothing Or txgldate <> "" Then
+                            If txgldate IsNot Nothing AndAlso txgldate <> "" Then
                                 txglrefnodate = CDate(txgldate.Substring(6, 2) & "/" & txgldate.Substring(4, 2) & "/" & txgldate.Substring(0, 4))
                                 ' DATE is read as yyyyMMdd; for example, "20230405" gives "05 " &
                                 ' getMonthName("04") & " 2023". Whether CDate on the line above

@@ -670,7 +670,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                         End Try
 
                         Try
-                            If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                            If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
                                 ' DATE is read as yyyyMMdd: characters 0 to 3 are the year, 4 to 5
                                 ' the month and 6 to 7 the day. The CDate result is replaced on
                                 ' the next line, and the catch builds the same text. Both paths
@@ -682,7 +682,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                             End If
                         Catch ex As Exception
-                            ' A DATE shorter than eight characters, including a missing one,
+                            ' A DATE shorter than eight characters
                             ' throws again here. That leaves the voucher loop and skips the
                             ' remaining vouchers of this ledger.
                             VOUCHER_Date = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)

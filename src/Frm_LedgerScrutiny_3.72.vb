@@ -648,7 +648,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     End Try
 
                     Try
-                        If V_Convert_Dt IsNot Nothing Or Not V_Convert_Dt = "" Then
+                        If V_Convert_Dt IsNot Nothing AndAlso Not V_Convert_Dt = "" Then
                             ' DATE is read as yyyyMMdd. Example: "20240401" gives day "01", month
                             ' "04" and year "2024". The CDate result is overwritten at once, and
                             ' the Catch builds the same text, so a parse failure does not change
@@ -1626,7 +1626,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                     Catch ex As Exception
                     End Try
                     Try
-                        If V_Convert_Dt IsNot Nothing Or Not V_Convert_Dt = "" Then
+                        If V_Convert_Dt IsNot Nothing AndAlso Not V_Convert_Dt = "" Then
                             dateString = CDate(V_Convert_Dt.Substring(6, 2) & "/" & V_Convert_Dt.Substring(4, 2) & "/" & V_Convert_Dt.Substring(0, 4))
                             dateString = V_Convert_Dt.Substring(6, 2) & " " & getMonthName(V_Convert_Dt.Substring(4, 2)) & " " & V_Convert_Dt.Substring(0, 4)
                         End If

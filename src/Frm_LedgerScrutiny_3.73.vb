@@ -676,7 +676,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' 4–5 the month and 6–7 the day. The cell shows the day, the value
                             ' getMonthName returns for the month digits, and the year, separated
                             ' by spaces.
-                            If LDate IsNot Nothing Or LDate <> "" Then
+                            If LDate IsNot Nothing AndAlso LDate <> "" Then
                                 formattedDate = CDate(LDate.Substring(6, 2) & "/" & LDate.Substring(4, 2) & "/" & LDate.Substring(0, 4))
                                 formattedDate = LDate.Substring(6, 2) & " " & getMonthName(LDate.Substring(4, 2)) & " " & LDate.Substring(0, 4)
                             End If

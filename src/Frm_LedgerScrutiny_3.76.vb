@@ -831,13 +831,13 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' and 6-7 the day. The CDate call only checks that the parts form a
                             ' valid date. The displayed text is then rebuilt as day, getMonthName
                             ' of the month digits, and year.
-                            If DateVal IsNot Nothing Or DateVal <> "" Then
+                            If DateVal IsNot Nothing AndAlso DateVal <> "" Then
                                 dates = CStr(CDate(DateVal.Substring(6, 2) + "/" + DateVal.Substring(4, 2) + "/" + DateVal.Substring(0, 4)))
                                 dates = DateVal.Substring(6, 2) + " " + getMonthName(DateVal.Substring(4, 2)) + " " + DateVal.Substring(0, 4)
                             End If
 
                         Catch ex As Exception
-                            ' With an empty or short DATE this Substring throws as well. The outer
+                            ' With a short DATE this Substring throws as well. The outer
                             ' handler then ends the voucher loop for this ledger, and only the
                             ' rows added so far reach the sheet.
                             dates = DateVal.Substring(6, 2) + " " + getMonthName(DateVal.Substring(4, 2)) + " " + DateVal.Substring(0, 4)

@@ -637,7 +637,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' than 8 characters makes Substring throw inside the Catch as
                                 ' well. That abandons the remaining vouchers of this ledger
                                 ' through the outer Catch.
-                                If Date1 IsNot Nothing Or Not Date1 = "" Then
+                                If Date1 IsNot Nothing AndAlso Not Date1 = "" Then
                                     New_Date = CDate(Date1.Substring(6, 2) & "/" & Date1.Substring(4, 2) & "/" & Date1.Substring(0, 4))
                                     New_Date = Date1.Substring(6, 2) & " " & getMonthName(Date1.Substring(4, 2)) & " " & Date1.Substring(0, 4)
                                 End If

@@ -561,7 +561,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             Catch ex As Exception
                             End Try
                             Try
-                                If DateNew IsNot Nothing Or DateNew <> "" Then
+                                If DateNew IsNot Nothing AndAlso DateNew <> "" Then
                                     ' The date text is yyyyMMdd: characters 0-3 are the year, 4-5
                                     ' the month, 6-7 the day. CDate only checks that the parts
                                     ' form a valid date. Its result is overwritten on the next

@@ -567,7 +567,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             End Try
 
                             Try
-                                If dateval IsNot Nothing Or dateval <> "" Then
+                                If dateval IsNot Nothing AndAlso dateval <> "" Then
                                     ' DATE is read as yyyymmdd. Characters 6-7 are the day, 4-5
                                     ' the month passed to getMonthName, and 0-3 the year, giving
                                     ' "dd Month yyyy". The Catch builds the same text.
