@@ -470,7 +470,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' "04", year = "2023". The CDate result is overwritten on the next
                             ' line, and the catch builds the same text, so either path yields the
                             ' day, getMonthName of the month digits, and the year.
-                            If POrderDate IsNot Nothing Or POrderDate <> "" Then
+                            If POrderDate IsNot Nothing AndAlso POrderDate <> "" Then
                                 PurchaseOrderDate = CDate(POrderDate.Substring(6, 2) & "/" & POrderDate.Substring(4, 2) & "/" & POrderDate.Substring(0, 4))
                                 PurchaseOrderDate = POrderDate.Substring(6, 2) & " " & getMonthName(POrderDate.Substring(4, 2)) & " " & POrderDate.Substring(0, 4)
                             End If
@@ -484,7 +484,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                             ' The same yyyyMMdd split as the order date. A voucher with no DATE
                             ' node leaves VchDate Nothing, and then nothing is built.
-                            If VchDate IsNot Nothing Or VchDate <> "" Then
+                            If VchDate IsNot Nothing AndAlso VchDate <> "" Then
                                 VchExpDate = CDate(VchDate.Substring(6, 2) & "/" & VchDate.Substring(4, 2) & "/" & VchDate.Substring(0, 4))
                                 VchExpDate = VchDate.Substring(6, 2) & " " & getMonthName(VchDate.Substring(4, 2)) & " " & VchDate.Substring(0, 4)
                             End If

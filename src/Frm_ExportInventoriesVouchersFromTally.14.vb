@@ -154,8 +154,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Try
                         ' DATE is read as yyyyMMdd. For "20240415", the pieces are day "15", month
                         ' "04" and year "2024", giving "15 " & getMonthName("04") & " 2024". A
-                        ' Nothing date skips this, because Nothing <> "" is False in VB.
-                        If DateStr IsNot Nothing Or DateStr <> "" Then
+                        ' Nothing or empty date skips this.
+                        If DateStr IsNot Nothing AndAlso DateStr <> "" Then
                             FinalDate = CDate(DateStr.Substring(6, 2) & "/" & DateStr.Substring(4, 2) & "/" & DateStr.Substring(0, 4))
                             FinalDate = DateStr.Substring(6, 2) & " " & getMonthName(DateStr.Substring(4, 2)) & " " & DateStr.Substring(0, 4)
                         End If

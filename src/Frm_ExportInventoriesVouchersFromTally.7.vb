@@ -412,9 +412,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' the day. The result is always "DD <month name> YYYY" from
                             ' getMonthName. The CDate value is overwritten on the next line, and
                             ' the Catch builds the same string when CDate rejects the value. When
-                            ' the variable is Nothing, VB treats it as "" in the <> test, so this
-                            ' block is skipped.
-                            If BasicOrderDate IsNot Nothing Or BasicOrderDate <> "" Then
+                            ' the variable is Nothing or "", this block is skipped.
+                            If BasicOrderDate IsNot Nothing AndAlso BasicOrderDate <> "" Then
                                 VL_Date = CDate(BasicOrderDate.Substring(6, 2) & "/" & BasicOrderDate.Substring(4, 2) & "/" & BasicOrderDate.Substring(0, 4))
                                 VL_Date = BasicOrderDate.Substring(6, 2) & " " & getMonthName(BasicOrderDate.Substring(4, 2)) & " " & BasicOrderDate.Substring(0, 4)
                             End If
@@ -425,7 +424,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Try
                             ' Same YYYYMMDD to "DD <month name> YYYY" conversion as above, applied
                             ' to the voucher date in column 0.
-                            If VouchLedgDate IsNot Nothing Or VouchLedgDate <> "" Then
+                            If VouchLedgDate IsNot Nothing AndAlso VouchLedgDate <> "" Then
                                 Vouch_LedgDate = CDate(VouchLedgDate.Substring(6, 2) & "/" & VouchLedgDate.Substring(4, 2) & "/" & VouchLedgDate.Substring(0, 4))
                                 Vouch_LedgDate = VouchLedgDate.Substring(6, 2) & " " & getMonthName(VouchLedgDate.Substring(4, 2)) & " " & VouchLedgDate.Substring(0, 4)
                             End If

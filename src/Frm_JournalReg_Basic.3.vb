@@ -138,7 +138,7 @@ Partial Public Class Frm_JournalReg_Basic
                 End Try
 
                 Try
-                    If DateS IsNot Nothing Or DateS <> "" Then
+                    If DateS IsNot Nothing AndAlso DateS <> "" Then
                         ' DATE is read as YYYYMMDD: Substring(0,4) is the year, (4,2) the month
                         ' and (6,2) the day. The CDate result is overwritten on the next line, and
                         ' both this path and the Catch produce "DD Mon YYYY" through getMonthName.

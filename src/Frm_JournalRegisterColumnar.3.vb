@@ -150,10 +150,8 @@ Partial Public Class Frm_JournalRegisterColumnar
 
                     End Try
                     Try
-                        ' Or evaluates both sides. When VoucherDate is Nothing the second test is
-                        ' also false, because Nothing equals an empty string, so a missing DATE
-                        ' leaves VDate as Nothing.
-                        If VoucherDate IsNot Nothing Or VoucherDate <> "" Then
+                        ' A missing or empty DATE leaves VDate as Nothing.
+                        If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
 
                             ' DATE is read as eight characters in year, month, day order: for
                             ' "20240305" the parts are "05", "03" and "2024".

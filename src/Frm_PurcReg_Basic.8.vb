@@ -138,9 +138,8 @@ Partial Public Class Frm_PurcReg_Basic
                     End Try
 
                     Try
-                        ' Or does not short-circuit. That causes no error here, because both tests
-                        ' are False for Nothing.
-                        If dbDateG IsNot Nothing Or dbDateG <> "" Then
+                        ' A Nothing or empty date skips this block.
+                        If dbDateG IsNot Nothing AndAlso dbDateG <> "" Then
                             ' The date is read as four year characters, then two month characters,
                             ' then two day characters. The CDate result is discarded and the text
                             ' is rebuilt at 123. If CDate throws, the handler builds the same

@@ -224,7 +224,7 @@ Partial Public Class Frm_PurchaseRegType2
                     Try
                         ' DATE is expected as yyyymmdd. For example, "20240315" is shown as "15",
                         ' the month name returned by getMonthName for "03", then "2024".
-                        If DATENode IsNot Nothing Or DATENode <> "" Then
+                        If DATENode IsNot Nothing AndAlso DATENode <> "" Then
                             datcorr = CDate(DATENode.Substring(6, 2) & "/" & DATENode.Substring(4, 2) & "/" & DATENode.Substring(0, 4))
                             datcorr = DATENode.Substring(6, 2) & " " & getMonthName(DATENode.Substring(4, 2)) & " " & DATENode.Substring(0, 4)
                         End If

@@ -169,9 +169,8 @@ Partial Public Class Frm_PurchaseRegisters
                         End Try
                         Try
 
-                            ' Or evaluates both sides, and VB compares Nothing as equal to "", so
-                            ' this holds only for a non-empty date.
-                            If insDate IsNot Nothing Or insDate <> "" Then
+                            ' This holds only for a non-empty date.
+                            If insDate IsNot Nothing AndAlso insDate <> "" Then
 
                                 ' DATE is read as yyyymmdd: characters 0-3 are the year, 4-5 the
                                 ' month and 6-7 the day. The CDate result is overwritten on the

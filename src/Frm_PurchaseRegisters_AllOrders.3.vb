@@ -175,9 +175,8 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
 
                         Try
 
-                            ' A Nothing DATE skips formatting, because Nothing <> "" is False in
-                            ' Visual Basic.
-                            If Date3 IsNot Nothing Or Date3 <> "" Then
+                            ' A Nothing or empty DATE skips formatting.
+                            If Date3 IsNot Nothing AndAlso Date3 <> "" Then
                                 ' DATE is expected as yyyyMMdd: characters 0-3 are the year, 4-5
                                 ' the month, 6-7 the day. CDate only validates the string here,
                                 ' because the next line overwrites its result with text.

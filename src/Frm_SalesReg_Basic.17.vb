@@ -169,9 +169,8 @@ Partial Public Class Frm_SalesReg_Basic
 
                     End Try
                     Try
-                        ' Or does not short-circuit in Visual Basic, and Nothing <> "" is False,
-                        ' so a Nothing date skips this block and leaves Tally_Date as Nothing.
-                        If (Billnodedate IsNot Nothing Or Billnodedate <> "") Then
+                        ' A Nothing or empty date skips this block and leaves Tally_Date as Nothing.
+                        If (Billnodedate IsNot Nothing AndAlso Billnodedate <> "") Then
 
                             ' The CDate result is overwritten on the next line. The display text
                             ' is built from the raw yyyyMMdd parts whether or not CDate succeeds

@@ -600,7 +600,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Catch ex As Exception
                         End Try
                         Try
-                            If vDate IsNot Nothing Or vDate <> "" Then
+                            If vDate IsNot Nothing AndAlso vDate <> "" Then
                                 VchDate = CDate(vDate.Substring(6, 2) & "/" & vDate.Substring(4, 2) & "/" & vDate.Substring(0, 4))
                                 ' DATE is YYYYMMDD, so "20240415" becomes "15 " &
                                 ' getMonthName("04") & " 2024". The value from the CDate line
@@ -609,7 +609,7 @@ Partial Public Class Frm_SalesReg_Basic
                             End If
                         Catch ex As Exception
                             ' A DATE shorter than 8 characters makes Substring throw again inside
-                            ' this Catch. That includes the empty string left by a missing DATE.
+                            ' this Catch.
                             ' The exception escapes to the ledger-level Catch, and the rest of
                             ' this ledger's vouchers are dropped.
                             VchDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)

@@ -207,7 +207,7 @@ Partial Public Class Frm_SalesRegister4Zen
                         ' 6-7 the day. The value from CDate is overwritten on the following line,
                         ' so CDate acts only as a check. Pass or fail, the cell gets day, month
                         ' name and year separated by spaces.
-                        If Str_Date IsNot Nothing Or Str_Date <> "" Then
+                        If Str_Date IsNot Nothing AndAlso Str_Date <> "" Then
 
                             Str_NEWDATE = CDate(Str_Date.Substring(6, 2) & "/" & Str_Date.Substring(4, 2) & "/" & Str_Date.Substring(0, 4))
 
