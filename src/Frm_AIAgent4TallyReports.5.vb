@@ -166,7 +166,7 @@ Partial Public Class Frm_AIAgent4TallyReports
                     End Try
 
                     Try
-                        If Vch_Date IsNot Nothing Or Vch_Date <> "" Then
+                        If Vch_Date IsNot Nothing AndAlso Vch_Date <> "" Then
                             ' DATE is read as yyyymmdd: characters 6-7 are the day, 4-5 the month
                             ' and 0-3 the year. CDate only checks that the dd/mm/yyyy text is a
                             ' valid date under the current culture. Its result is overwritten on
@@ -177,7 +177,7 @@ Partial Public Class Frm_AIAgent4TallyReports
                         End If
 
                     Catch ex As Exception
-                        ' A DATE shorter than eight characters, including an empty or missing one,
+                        ' A DATE shorter than eight characters
                         ' makes this line throw as well. That exception escapes the voucher loop,
                         ' so all remaining vouchers are skipped at the outer Catch.
                         Fomatted_Date = Vch_Date.Substring(6, 2) + " " + getMonthName(Vch_Date.Substring(4, 2)) + " " + Vch_Date.Substring(0, 4)

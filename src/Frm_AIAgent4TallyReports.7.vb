@@ -165,7 +165,7 @@ Partial Public Class Frm_AIAgent4TallyReports
                         ' "2024", and the cell gets "15 " & getMonthName("03") & " 2024". A DATE
                         ' shorter than eight characters throws again in the Catch below, and that
                         ' ends the whole parse through the outer handler.
-                        If dateValue IsNot Nothing Or dateValue <> "" Then
+                        If dateValue IsNot Nothing AndAlso dateValue <> "" Then
                             ' CDate only checks that "dd/MM/yyyy" parses under the current
                             ' culture. Its result is overwritten on the next line, and the Catch
                             ' builds the same text, so the displayed value is identical either

@@ -612,9 +612,8 @@ Partial Public Class Frm_Assurance_MasterInfo
                         Catch ex As Exception
                         End Try
                         Try
-                            ' VchDate starts as "", never Nothing, so this test passes even
-                            ' for an empty date. DATE is read as yyyyMMdd.
-                            If VchDate IsNot Nothing Or VchDate <> "" Then
+                            ' An empty VchDate skips this block. DATE is read as yyyyMMdd.
+                            If VchDate IsNot Nothing AndAlso VchDate <> "" Then
                                 VchDt = CDate(VchDate.Substring(6, 2) & "/" & VchDate.Substring(4, 2) & "/" & VchDate.Substring(0, 4))
                                 ' For example, "20230415" gives "15", the name getMonthName
                                 ' returns for "04", and "2023", separated by spaces.

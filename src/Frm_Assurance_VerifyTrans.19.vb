@@ -703,7 +703,7 @@ Partial Public Class Frm_Assurance_VerifyTrans
                             ' DATE is yyyymmdd: Substring(6, 2) is the day, (4, 2) the month and
                             ' (0, 4) the year. The cell shows day, month name from getMonthName,
                             ' and year, separated by spaces.
-                            If Customer_DateF IsNot Nothing Or Customer_DateF <> "" Then
+                            If Customer_DateF IsNot Nothing AndAlso Customer_DateF <> "" Then
                                 VouDate = CDate(Customer_DateF.Substring(6, 2) & "/" & Customer_DateF.Substring(4, 2) & "/" & Customer_DateF.Substring(0, 4))
                                 VouDate = Customer_DateF.Substring(6, 2) & " " & getMonthName(Customer_DateF.Substring(4, 2)) & " " & Customer_DateF.Substring(0, 4)
                             End If

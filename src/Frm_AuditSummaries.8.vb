@@ -124,10 +124,11 @@ Partial Public Class Frm_AuditSummaries
                     Try
                         ' DATE is read as yyyyMMdd: Substring(6,2) is the day, (4,2) the month and
                         ' (0,4) the year. The result is "dd MonthName yyyy". If DATE was missing,
-                        ' Vch_Date is "" and Substring throws in both branches. The exception then
+                        ' Vch_Date is "" and this is skipped. A shorter DATE makes Substring throw
+                        ' in both branches. The exception then
                         ' leaves the voucher loop through the outer Catch, so no later vouchers
                         ' are listed.
-                        If Vch_Date IsNot Nothing Or Vch_Date <> "" Then
+                        If Vch_Date IsNot Nothing AndAlso Vch_Date <> "" Then
                             TransDate = CDate(Vch_Date.Substring(6, 2) & "/" & Vch_Date.Substring(4, 2) & "/" & Vch_Date.Substring(0, 4))
                             TransDate = Vch_Date.Substring(6, 2) & " " & getMonthName(Vch_Date.Substring(4, 2)) & " " & Vch_Date.Substring(0, 4)
                         End If

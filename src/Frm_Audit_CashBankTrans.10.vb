@@ -189,10 +189,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' DATE is read as yyyyMMdd: characters 6–7 are the day, 4–5 the month,
                             ' 0–3 the year. vcDate1 ends as day, getMonthName of the month digits
                             ' and year, joined by spaces, whether or not CDate succeeds; the CDate
-                            ' value is overwritten. If DATE is blank or shorter than 8 characters,
+                            ' value is overwritten. If DATE is shorter than 8 characters,
                             ' the Substring in the Catch throws as well. That exception leaves the
                             ' voucher loop, so later vouchers of this ledger are not read.
-                            If vcDate IsNot Nothing Or vcDate <> "" Then
+                            If vcDate IsNot Nothing AndAlso vcDate <> "" Then
                                 vcDate1 = CDate(vcDate.Substring(6, 2) & "/" & vcDate.Substring(4, 2) & "/" & vcDate.Substring(0, 4))
                                 vcDate1 = vcDate.Substring(6, 2) & " " & getMonthName(vcDate.Substring(4, 2)) & " " & vcDate.Substring(0, 4)
                             End If

@@ -213,7 +213,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' DATE is read as yyyymmdd: "20230415" gives "15 " &
                             ' getMonthName("04") & " 2023". Both the Try and the Catch leave this
                             ' same display string in Vch_Date.
-                            If Vch_Date1 IsNot Nothing Or Vch_Date1 <> "" Then
+                            If Vch_Date1 IsNot Nothing AndAlso Vch_Date1 <> "" Then
                                 Vch_Date = CDate(Vch_Date1.Substring(6, 2) & "/" & Vch_Date1.Substring(4, 2) & "/" & Vch_Date1.Substring(0, 4))
                                 Vch_Date = Vch_Date1.Substring(6, 2) & " " & getMonthName(Vch_Date1.Substring(4, 2)) & " " & Vch_Date1.Substring(0, 4)
                             End If

@@ -594,7 +594,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                         ' 0-3 the year, so "YYYYMMDD" ends as "DD " & getMonthName("MM") & "
                         ' YYYY".
                         Try
-                            If dat IsNot Nothing Or dat <> "" Then
+                            If dat IsNot Nothing AndAlso dat <> "" Then
                                 refdate = CDate(dat.Substring(6, 2) & "/" & dat.Substring(4, 2) & "/" & dat.Substring(0, 4))
 
                                 refdate = dat.Substring(6, 2) & " " & getMonthName((dat.Substring(4, 2))) & " " & dat.Substring(0, 4)

@@ -660,7 +660,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                             ' month and 0-3 the year. A DATE shorter than 8 characters throws
                             ' again inside the Catch, which ends processing of this ledger's
                             ' remaining vouchers.
-                            If GetDate IsNot Nothing Or GetDate <> "" Then
+                            If GetDate IsNot Nothing AndAlso GetDate <> "" Then
                                 GetVNo_New = CDate(GetDate.Substring(6, 2) & "/" & GetDate.Substring(4, 2) & "/" & GetDate.Substring(0, 4))
                                 ' getMonthName receives the two-digit month text, so the cell
                                 ' reads day, month name and year separated by spaces.

@@ -653,7 +653,7 @@ Partial Public Class Frm_Audit_Compliances
                         ' getMonthName. Both paths produce the same text, and a date shorter than
                         ' 8 characters throws in either path.
                         Try
-                            If Vch_Dt IsNot Nothing Or (Vch_Dt <> "") Then
+                            If Vch_Dt IsNot Nothing AndAlso (Vch_Dt <> "") Then
 
                                 DateTrnsfr = CDate(Vch_Dt.Substring(6, 2) & "/" & Vch_Dt.Substring(4, 2) & "/" & Vch_Dt.Substring(0, 4))
                                 DateTrnsfr = Vch_Dt.Substring(6, 2) & " " & getMonthName(Vch_Dt.Substring(4, 2)) & " " & Vch_Dt.Substring(0, 4)

@@ -587,11 +587,11 @@ Partial Public Class Frm_Audit_Compliances
                         Catch ex As Exception
                         End Try
                         Try
-                            ' With Or, an empty tdsdate still enters this block, since "" IsNot
-                            ' Nothing is True. Substring then throws here and again in the Catch.
+                            ' An empty tdsdate skips this block. A shorter one makes Substring throw
+                            ' here and again in the Catch.
                             ' That leaves the voucher loop through the outer Catch, so this
                             ' ledger's remaining vouchers are dropped.
-                            If tdsdate IsNot Nothing Or tdsdate <> "" Then
+                            If tdsdate IsNot Nothing AndAlso tdsdate <> "" Then
                                 ' DATE is read as yyyymmdd. For example, "20230415" is tried as
                                 ' "15/04/2023", which depends on the culture's date order. The
                                 ' CDate result is only a check and is overwritten at once, so the

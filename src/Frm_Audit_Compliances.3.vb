@@ -2106,7 +2106,7 @@ Partial Public Class Frm_Audit_Compliances
                         End Try
                         Try
 
-                            If VchDate IsNot Nothing Or VchDate <> "" Then
+                            If VchDate IsNot Nothing AndAlso VchDate <> "" Then
                                 VchDate_New = CStr(CDate(VchDate.Substring(6, 2) & "/" & VchDate.Substring(4, 2) & "/" & VchDate.Substring(0, 4)))
                                 VchDate_New = VchDate.Substring(6, 2) & " " & getMonthName(VchDate.Substring(4, 2)) & " " & VchDate.Substring(0, 4)
                             End If

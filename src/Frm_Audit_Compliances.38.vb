@@ -584,7 +584,7 @@ Partial Public Class Frm_Audit_Compliances
                         End Try
 
                         Try
-                            If Vr_PDate IsNot Nothing Or Vr_PDate <> "" Then
+                            If Vr_PDate IsNot Nothing AndAlso Vr_PDate <> "" Then
                                 Vr_PDate1 = CStr(CDate(Vr_PDate.Substring(6, 2) + "/" + Vr_PDate.Substring(4, 2) + "/" + Vr_PDate.Substring(0, 4)))
                                 Vr_PDate1 = Vr_PDate.Substring(6, 2) & " " & getMonthName(Vr_PDate.Substring(4, 2)) & " " & Vr_PDate.Substring(0, 4)
                             End If

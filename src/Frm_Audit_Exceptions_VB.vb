@@ -550,12 +550,12 @@ Partial Public Class Frm_Audit_Exceptions
                         End Try
 #Region "Date Format"
                         Try
-                            ' CVDate_1 is never Nothing here, so the test is true even for an
-                            ' empty string. DATE is read as yyyyMMdd: "20230415" is checked as
+                            ' An empty CVDate_1 skips this block. DATE is read as yyyyMMdd:
+                            ' "20230415" is checked as
                             ' "15/04/2023", then shown as "15 " plus getMonthName("04") plus "
                             ' 2023". CDate only validates; its result is overwritten on the next
                             ' line.
-                            If CVDate_1 IsNot Nothing Or CVDate_1 <> "" Then
+                            If CVDate_1 IsNot Nothing AndAlso CVDate_1 <> "" Then
                                 Date_V1 = CDate(CVDate_1.Substring(6, 2) & "/" & CVDate_1.Substring(4, 2) & "/" & CVDate_1.Substring(0, 4))
                                 Date_V1 = CVDate_1.Substring(6, 2) & " " & getMonthName(CVDate_1.Substring(4, 2)) & " " & CVDate_1.Substring(0, 4)
                             End If

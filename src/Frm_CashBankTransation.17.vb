@@ -136,7 +136,7 @@ Partial Public Class Frm_CashBankTransation
 
                     End Try
                     Try
-                        If Vrc_Date IsNot Nothing Or Vrc_Date <> "" Then
+                        If Vrc_Date IsNot Nothing AndAlso Vrc_Date <> "" Then
                             ' DATE is read as yyyyMMdd, so 20230415 gives 15, then
                             ' getMonthName("04"), then 2023. The CDate value is replaced on
                             ' the next line, and the Catch builds the same text, so the result
@@ -146,7 +146,7 @@ Partial Public Class Frm_CashBankTransation
 
                         End If
                     Catch ex As Exception
-                        ' A DATE shorter than 8 characters, including a missing one, makes
+                        ' A DATE shorter than 8 characters makes
                         ' this line throw too. That exception ends the whole voucher loop, and
                         ' rows already added stay in the grid.
                         myVrcDate = Vrc_Date.Substring(6, 2) & " " & getMonthName(Vrc_Date.Substring(4, 2)) & " " & Vrc_Date.Substring(0, 4)

@@ -231,15 +231,14 @@ Partial Public Class Frm_CashBankTransation
                         End Try
 
                         Try
-                            ' DATE_MW starts as "" and InnerText never returns Nothing, so this
-                            ' branch always runs, even for "". The CDate result is discarded and
+                            ' An empty DATE_MW skips this branch. The CDate result is discarded and
                             ' overwritten on the next line; it acts only as a check, and the catch
                             ' builds the same text. The date is read as yyyymmdd: "20230415"
                             ' becomes "15 " & getMonthName("04") & " 2023". A date shorter than
-                            ' eight characters, including a missing DATE element, makes the
+                            ' eight characters makes the
                             ' Substring in the catch throw. The catch around the voucher loop then
                             ' drops this voucher and every later voucher of the current ledger.
-                            If DATE_MW IsNot Nothing Or DATE_MW <> "" Then
+                            If DATE_MW IsNot Nothing AndAlso DATE_MW <> "" Then
                                 DATE_Value = CDate(DATE_MW.Substring(6, 2) + "/" + DATE_MW.Substring(4, 2) + "/" + DATE_MW.Substring(0, 4))
                                 DATE_Value = DATE_MW.Substring(6, 2) & " " & getMonthName(DATE_MW.Substring(4, 2)) & " " & DATE_MW.Substring(0, 4)
                             End If

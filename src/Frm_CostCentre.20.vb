@@ -194,7 +194,7 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If date1 IsNot Nothing Or date1 <> "" Then
+                        If date1 IsNot Nothing AndAlso date1 <> "" Then
                             ' DATE is taken as eight characters in year, month, day order:
                             ' "20240315" gives day "15", month "03" and year "2024". The CDate
                             ' result is overwritten on the next line, so CDate only decides
@@ -211,8 +211,7 @@ Partial Public Class Frm_CostCentre
 
                     Catch ex As Exception
                         ' Same text as the Try path, built without CDate. A DATE shorter than
-                        ' eight characters throws again here, and so does the empty string
-                        ' left when DATE is missing. That exception is not caught inside the
+                        ' eight characters throws again here. That exception is not caught inside the
                         ' voucher loop. It reaches the outer Catch, and the vouchers from this
                         ' one to the end of the reply add no rows.
                         u = date1.Substring(6, 2) & " " & getMonthName(date1.Substring(4, 2)) & " " & date1.Substring(0, 4)
@@ -1724,7 +1723,7 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If date1 IsNot Nothing Or date1 <> "" Then
+                        If date1 IsNot Nothing AndAlso date1 <> "" Then
                             ' Same date handling as the All branch. It runs before the filter,
                             ' so a short DATE stops the import even for a voucher whose type
                             ' is not checked.

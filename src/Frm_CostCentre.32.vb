@@ -175,7 +175,7 @@ Partial Public Class Frm_CostCentre
 
                     Try
                         ''convert xml date to desired date format 
-                        If Date_Ext_Select IsNot Nothing Or Date_Ext_Select <> "" Then
+                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select <> "" Then
                             ' DATE is read as yyyyMMdd: characters 1 to 4 are the year, 5 and 6
                             ' the month, 7 and 8 the day. The Date parsed here uses the current
                             ' culture and is overwritten by the next line. Whether it parses or
@@ -1813,7 +1813,7 @@ Partial Public Class Frm_CostCentre
 
                     Try
                         ''convert xml date to desired date format 
-                        If Date_Ext_Select IsNot Nothing Or Date_Ext_Select <> "" Then
+                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select <> "" Then
                             ' Same yyyyMMdd reading as the all-types branch. The parsed Date is
                             ' discarded and Ext_Date becomes "dd <getMonthName(MM)> yyyy" either
                             ' way.

@@ -162,7 +162,7 @@ Partial Public Class Frm_PayRoll_Transactions
                             ' and 6-7 the day. They are parsed exactly in that order and
                             ' reformatted as "dd MMM yyyy". The catch builds the same shape
                             ' through getMonthName when the text cannot be parsed.
-                            If Date1 IsNot Nothing Or Date1 <> "" Then
+                            If Date1 IsNot Nothing AndAlso Date1 <> "" Then
                                 tt_Narration = Format(Date.ParseExact(Date1.Substring(0, 8), "yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture), "dd MMM yyyy")
                             End If
                         Catch ex As Exception
