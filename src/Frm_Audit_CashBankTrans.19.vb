@@ -698,7 +698,7 @@ Partial Public Class Frm_Audit_CashBankTrans
 
                         End Try
                         Try
-                            If Not (xNode_date) Is Nothing Or xNode_date <> "" Then
+                            If Not (xNode_date) Is Nothing AndAlso xNode_date <> "" Then
                                 ' DATE is read as yyyyMMdd. For "20230415", Substring(6,2) = "15",
                                 ' (4,2) = "04" and (0,4) = "2023". CDate gets "15/04/2023", and
                                 ' the shown value becomes "15 " & getMonthName("04") & " 2023". If

@@ -169,7 +169,7 @@ Partial Public Class Frm_BankBook
                         Catch ex As Exception
                         End Try
                         Try
-                            If Not Date1 Is Nothing Or Date1 <> "" Then
+                            If Not Date1 Is Nothing AndAlso Date1 <> "" Then
                                 ' DATE is read as YYYYMMDD. CDate only tests that the parts form a
                                 ' real date. Either way the shown value is day, month name from
                                 ' getMonthName, and year, e.g. "20240315" gives "15 " &

@@ -185,7 +185,7 @@ Partial Public Class Frm_CashBankTransation
 
                         End Try
                         Try
-                            If Not dateStr Is Nothing Or Not dateStr = "" Then
+                            If Not dateStr Is Nothing AndAlso Not dateStr = "" Then
                                 formattedDate = CDate(dateStr.Substring(6, 2) & "/" & dateStr.Substring(4, 2) & "/" & dateStr.Substring(0, 4))
 
                                 ' DATE is yyyymmdd: "20230415" becomes "15 " & getMonthName("04")

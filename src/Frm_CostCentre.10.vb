@@ -186,12 +186,11 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        ' sVoucherDate is never Nothing here, and Or evaluates both sides, so the
-                        ' test is true even for an empty DATE. A DATE shorter than eight
+                        ' An empty DATE skips this block. A DATE shorter than eight
                         ' characters makes Substring throw. The Catch below repeats the same
                         ' Substring calls and throws again, which ends the whole run in the
                         ' handler after the voucher loop with that exception's message.
-                        If Not sVoucherDate Is Nothing Or Not sVoucherDate = "" Then
+                        If Not sVoucherDate Is Nothing AndAlso Not sVoucherDate = "" Then
 
 
                             ' DATE is read as yyyyMMdd: characters 0 to 3 are the year, 4 to 5 the

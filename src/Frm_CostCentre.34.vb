@@ -182,7 +182,7 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        If Not tdate Is Nothing Or tdate <> "" Then
+                        If Not tdate Is Nothing AndAlso tdate <> "" Then
                             ProperDate = CStr(CDate(tdate.Substring(6, 2) & "/" & tdate.Substring(4, 2) & "/" & tdate.Substring(0, 4)))
                             ' DATE is read by position as yyyyMMdd: characters 0-3 are the year,
                             ' 4-5 the month and 6-7 the day. The shown text is the day, the month
@@ -192,7 +192,7 @@ Partial Public Class Frm_CostCentre
                         End If
                     Catch ex As Exception
                         ' Builds the same text as the Try does. If DATE is shorter than eight
-                        ' characters, or missing, Substring throws here as well. That exception
+                        ' characters, Substring throws here as well. That exception
                         ' leaves the voucher loop through the outer Catch, and no further vouchers
                         ' are read.
                         ProperDate = tdate.Substring(6, 2) & " " & getMonthName(tdate.Substring(4, 2)) & " " & tdate.Substring(0, 4)
@@ -1497,7 +1497,7 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        If Not tdate Is Nothing Or tdate <> "" Then
+                        If Not tdate Is Nothing AndAlso tdate <> "" Then
                             ProperDate = CStr(CDate(tdate.Substring(6, 2) & "/" & tdate.Substring(4, 2) & "/" & tdate.Substring(0, 4)))
                             ' Characters 0-3 are the year, 4-5 the month and 6-7 the day, shown as
                             ' day, getMonthName text and year.

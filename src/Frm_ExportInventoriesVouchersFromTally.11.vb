@@ -147,7 +147,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' Dates arrive as yyyyMMdd. Example: "20240415" becomes "15 " &
                             ' getMonthName("04") & " 2024". The Catch builds the same text, so a
                             ' CDate failure under another culture does not change the result.
-                            If Not VBPODate Is Nothing Or VBPODate <> "" Then
+                            If Not VBPODate Is Nothing AndAlso VBPODate <> "" Then
                                 VBPODate2 = CDate(VBPODate.Substring(6, 2) & "/" & VBPODate.Substring(4, 2) & "/" & VBPODate.Substring(0, 4))
                                 VBPODate2 = VBPODate.Substring(6, 2) & " " & getMonthName(VBPODate.Substring(4, 2)) & " " & VBPODate.Substring(0, 4)
                             End If
@@ -157,7 +157,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Try
                             ' Same yyyyMMdd conversion for the voucher date. A missing DATE leaves
                             ' VTypeDate Nothing and cell 0 empty.
-                            If Not VDate Is Nothing Or VDate <> "" Then
+                            If Not VDate Is Nothing AndAlso VDate <> "" Then
                                 VTypeDate = CDate(VDate.Substring(6, 2) & "/" & VDate.Substring(4, 2) & "/" & VDate.Substring(0, 4))
                                 VTypeDate = VDate.Substring(6, 2) & " " & getMonthName(VDate.Substring(4, 2)) & " " & VDate.Substring(0, 4)
                             End If

@@ -137,7 +137,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             ' 0-3. A DATE shorter than 8 characters makes Substring throw in
                             ' the Catch too. Only the Try around the whole voucher loop
                             ' catches that, so this ledger's remaining vouchers are skipped.
-                            If Not Date1 Is Nothing Or Date1 <> "" Then
+                            If Not Date1 Is Nothing AndAlso Date1 <> "" Then
                                 DateValue = CDate(Date1.Substring(6, 2) + "/" + Date1.Substring(4, 2) + "/" + Date1.Substring(0, 4))
                                 DateValue = Date1.Substring(6, 2) + " " + getMonthName(Date1.Substring(4, 2)) + " " + Date1.Substring(0, 4)
                             End If

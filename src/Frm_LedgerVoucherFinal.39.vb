@@ -217,7 +217,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     Try
 
                         ' Same yyyyMMdd rule and failure behaviour for the voucher date.
-                        If Not strDate Is Nothing Or strDate <> "" Then
+                        If Not strDate Is Nothing AndAlso strDate <> "" Then
                             strDate1 = CDate(strDate.Substring(6, 2) & "/" & strDate.Substring(4, 2) & "/" & strDate.Substring(0, 4))
 
                             strDate1 = strDate.Substring(6, 2) & " " & getMonthName(strDate.Substring(4, 2)) & " " & strDate.Substring(0, 4)

@@ -230,10 +230,8 @@ Partial Public Class Frm_PurcReg_Basic
                     Dim newDate As String = Nothing
 
                     Try
-                        ' With Or, both sides are evaluated. A missing DATE leaves Dt as Nothing,
-                        ' and VB treats Nothing as equal to "", so the whole test is False and the
-                        ' date cell stays empty.
-                        If Not Dt Is Nothing Or Dt <> "" Then
+                        ' A missing or empty DATE skips this, and the date cell stays empty.
+                        If Not Dt Is Nothing AndAlso Dt <> "" Then
                             newDate = CDate(Dt.Substring(6, 2) & "/" & Dt.Substring(4, 2) & "/" & Dt.Substring(0, 4))
 
                             ' DATE is read as yyyyMMdd: characters 0-3 give the year, 4-5 the

@@ -590,7 +590,7 @@ Partial Public Class Frm_PurchaseRegisters
                         End Try
 
                         Try
-                            If Not Vch_Date Is Nothing Or Vch_Date <> "" Then
+                            If Not Vch_Date Is Nothing AndAlso Vch_Date <> "" Then
                                 ' Vch_Date is read as yyyymmdd: characters 0–3 are the year, 4–5
                                 ' the month and 6–7 the day. Example: "20240415" becomes "15 " &
                                 ' getMonthName("04") & " 2024".

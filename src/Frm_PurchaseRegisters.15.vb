@@ -177,7 +177,7 @@ Partial Public Class Frm_PurchaseRegisters
                         ' throws, the catch builds the same text anyway. A date shorter than eight
                         ' characters makes the catch itself throw, which aborts the whole month
                         ' through the outer handler with a message.
-                        If Not Voucher_Date Is Nothing Or Not Voucher_Date = "" Then
+                        If Not Voucher_Date Is Nothing AndAlso Not Voucher_Date = "" Then
                             Final_Date = CDate(Voucher_Date.Substring(6, 2) & "/" & Voucher_Date.Substring(4, 2) & "/" & Voucher_Date.Substring(0, 4))
                             Final_Date = Voucher_Date.Substring(6, 2) & " " & getMonthName(Voucher_Date.Substring(4, 2)) & " " & Voucher_Date.Substring(0, 4)
                         End If

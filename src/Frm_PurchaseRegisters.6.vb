@@ -396,7 +396,7 @@ Partial Public Class Frm_PurchaseRegisters
                     Dim newDate As String = Nothing
 
                     Try
-                        If Not Dt Is Nothing Or Dt <> "" Then
+                        If Not Dt Is Nothing AndAlso Dt <> "" Then
                             newDate = CDate(Dt.Substring(6, 2) & "/" & Dt.Substring(4, 2) & "/" & Dt.Substring(0, 4))
 
                             newDate = Dt.Substring(6, 2) & " " & getMonthName(Dt.Substring(4, 2)) & " " & Dt.Substring(0, 4)

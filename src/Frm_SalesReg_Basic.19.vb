@@ -173,7 +173,7 @@ Partial Public Class Frm_SalesReg_Basic
 
                     Dim fd As String = Nothing
                     Try
-                        If Not dt Is Nothing Or dt <> "" Then
+                        If Not dt Is Nothing AndAlso dt <> "" Then
                             fd = CDate(dt.Substring(6, 2) & "/" & dt.Substring(4, 2) & "/" & dt.Substring(0, 4))
                             ' The date is read as yyyyMMdd by position. For example "20240415"
                             ' becomes "15 " & getMonthName("04") & " 2024".
