@@ -255,12 +255,12 @@ Partial Public Class Frm_CostCentre
                 DebitVal = Globals.ThisAddIn.Application.Cells(r, d_n).value
                 CreditVal = Globals.ThisAddIn.Application.Cells(r, c_n).value
                 Try
-                    ' Debit mode: when both sides are non-zero the amount is Debit minus Credit,
-                    ' e.g. 500 and 200 give 300; when only Credit is set it is kept as is; when
+                    ' Debit mode: when both sides are non-zero the amount is Credit minus Debit,
+                    ' e.g. 500 and 200 give -300; when only Credit is set it is kept as is; when
                     ' only Debit is set it is written negated, e.g. 500 gives -500.
                     If DB_Trendline4 = "Debit" Then
                         If DebitVal <> 0 And CreditVal <> 0 Then
-                            Dim TotVal = DebitVal - CreditVal
+                            Dim TotVal = CreditVal - DebitVal
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = TotVal
                         ElseIf DebitVal = 0 Then
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = CreditVal
@@ -276,7 +276,7 @@ Partial Public Class Frm_CostCentre
                         End If
                     ElseIf DB_Trendline4 = "Credit" Then
                         If CreditVal <> 0 And DebitVal <> 0 Then
-                            Dim TotVal = CreditVal - DebitVal
+                            Dim TotVal = DebitVal - CreditVal
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = TotVal
                         ElseIf CreditVal = 0 Then
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = DebitVal

@@ -266,15 +266,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 b = Globals.ThisAddIn.Application.Cells(r, c_n).value
 
                 Try
-                    ' In Debit mode the net is debit minus credit when both are non-zero. Only
+                    ' In Debit mode the net is credit minus debit when both are non-zero. Only
                     ' credit gives the credit as it stands. Only debit gives the debit with a
                     ' minus sign, kept as is if already negative. For example, 500 and 200 give
-                    ' 300, 0 and 200 give 200, and 500 and 0 give -500.
+                    ' -300, 0 and 200 give 200, and 500 and 0 give -500.
                     If DB_Trendline4 = "Debit" Then
                         If a <> 0 And b <> 0 Then
                             Dim total As Integer = 0
 
-                            total = a - b
+                            total = b - a
 
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = total
 
@@ -291,7 +291,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         If b <> 0 And a <> 0 Then
                             Dim total As Integer = 0
 
-                            total = b - a
+                            total = a - b
 
                             Globals.ThisAddIn.Application.Cells(r, totalCol).value = total
 

@@ -247,12 +247,12 @@ Partial Public Class Frm_JournalReg_Basic
 
                     Try
 
-                        ' Debit-first rules: when both amounts are nonzero the net is debit minus
-                        ' credit (500 and 200 give 300). A zero debit copies the credit unchanged.
+                        ' Debit-first rules: when both amounts are nonzero the net is credit minus
+                        ' debit (500 and 200 give -300). A zero debit copies the credit unchanged.
                         ' Otherwise the debit is written negated.
                         If DB_Trendline4 = "Debit" Then
                             If debitR <> 0 And creditR <> 0 Then
-                                Dim total As Integer = debitR - creditR
+                                Dim total As Integer = creditR - debitR
 
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
 
@@ -269,7 +269,7 @@ Partial Public Class Frm_JournalReg_Basic
                             End If
                         ElseIf DB_Trendline4 = "Credit" Then
                             If creditR <> 0 And debitR <> 0 Then
-                                Dim total As Integer = creditR - debitR
+                                Dim total As Integer = debitR - creditR
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
                             ElseIf creditR = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = debitR

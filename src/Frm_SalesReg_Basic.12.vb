@@ -165,7 +165,7 @@ Partial Public Class Frm_SalesReg_Basic
 
     ''' <summary>
     ''' Writes a net column after the last used column, headed by CheckListOfFieldName("DR_CR"). In
-    ''' Debit mode, debit 500 and credit 200 give 300, debit 0 and credit 200 give 200, and debit
+    ''' Debit mode, debit 500 and credit 200 give -300, debit 0 and credit 200 give 200, and debit
     ''' 500 with credit 0 gives -500. Credit mode mirrors this with the roles swapped.
     ''' </summary>
     Private Sub Combine_Columns()
@@ -231,7 +231,7 @@ Partial Public Class Frm_SalesReg_Basic
                     If DB_Trendline4 = "Debit" Then
                         If val <> 0 And val_Cr <> 0 Then
                             Dim op As Double
-                            op = val - val_Cr
+                            op = val_Cr - val
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = op
 
                         ElseIf val = 0 Then
@@ -249,7 +249,7 @@ Partial Public Class Frm_SalesReg_Basic
                     ElseIf DB_Trendline4 = "Credit" Then
                         If val_Cr <> 0 And val <> 0 Then
                             Dim opCredit As Double
-                            opCredit = val_Cr - val
+                            opCredit = val - val_Cr
                             Globals.ThisAddIn.Application.Cells(j, totalCol).value = opCredit
 
                         ElseIf val_Cr = 0 Then
