@@ -232,14 +232,14 @@ Partial Public Class Frm_CostCentre
 
             For i As Integer = 1 To column
                 ' Header matching ignores case and stops at the first match.
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value.ToString) = LCase(debitCol) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, i).value)) = LCase(debitCol) Then
                     d_n = i
                     Exit For
                 End If
             Next
 
             For j As Integer = 1 To column
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value.ToString) = LCase(creditCol) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, j).value)) = LCase(creditCol) Then
                     c_n = j
                     Exit For
                 End If
@@ -248,10 +248,10 @@ Partial Public Class Frm_CostCentre
             ' Row 1 holds headers, so data rows start at 2; row is the used-range row count, so
             ' blank rows above the used range would shift this.
             For r = 2 To row
-                ' Cell values are converted to Integer, so blank cells read as 0 and fractional
-                ' amounts are rounded.
-                Dim DebitVal As Integer
-                Dim CreditVal As Integer
+                ' Cell values are converted to Double, so blank cells read as 0 and fractional
+                ' amounts are kept.
+                Dim DebitVal As Double
+                Dim CreditVal As Double
                 DebitVal = Globals.ThisAddIn.Application.Cells(r, d_n).value
                 CreditVal = Globals.ThisAddIn.Application.Cells(r, c_n).value
                 Try

@@ -235,7 +235,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' keeps whatever value it held before.
             For d = 1 To column
 
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, d).[value].ToString()) = LCase(debitCol) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, d).[value])) = LCase(debitCol) Then
                     d_n = d
 
                     Exit For
@@ -245,7 +245,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
             For c = 1 To column
 
-                If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).[value].ToString()) = LCase(creditCol) Then
+                If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, c).[value])) = LCase(creditCol) Then
                     c_n = c
 
                     Exit For
@@ -257,10 +257,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' Row 1 holds headers, so data starts at row 2.
             For r As Long = 2 To row
 
-                Dim a As Integer
-                Dim b As Integer
+                Dim a As Double
+                Dim b As Double
 
-                ' Both cells are converted to Integer, so fractional amounts are rounded before
+                ' Both cells are converted to Double, so fractional amounts are kept when
                 ' netting.
                 a = Globals.ThisAddIn.Application.Cells(r, d_n).value
                 b = Globals.ThisAddIn.Application.Cells(r, c_n).value
@@ -272,7 +272,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     ' -300, 0 and 200 give 200, and 500 and 0 give -500.
                     If DB_Trendline4 = "Debit" Then
                         If a <> 0 And b <> 0 Then
-                            Dim total As Integer = 0
+                            Dim total As Double = 0
 
                             total = b - a
 
@@ -289,7 +289,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         End If
                     ElseIf DB_Trendline4 = "Credit" Then
                         If b <> 0 And a <> 0 Then
-                            Dim total As Integer = 0
+                            Dim total As Double = 0
 
                             total = a - b
 

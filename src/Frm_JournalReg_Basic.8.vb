@@ -222,14 +222,14 @@ Partial Public Class Frm_JournalReg_Basic
                 ' Header matching ignores case and stops at the first match, so a duplicated
                 ' header name uses its leftmost column.
                 For col As Integer = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, col).value.ToString) = LCase(debitCol) Then
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, col).value)) = LCase(debitCol) Then
                         d_n = col
                         Exit For
                     End If
                 Next
 
                 For col As Integer = 1 To column
-                    If LCase(Globals.ThisAddIn.Application.ActiveSheet.cells(1, col).value.ToString) = LCase(creditCol) Then
+                    If LCase(CStr(Globals.ThisAddIn.Application.ActiveSheet.cells(1, col).value)) = LCase(creditCol) Then
                         c_n = col
                         Exit For
                     End If
@@ -239,11 +239,11 @@ Partial Public Class Frm_JournalReg_Basic
                 ' which assumes the data starts in row 1.
                 For i = 2 To row
 
-                    ' Cell values are converted to Integer, so fractions are rounded (12.5 becomes
-                    ' 12) and empty cells become 0. A non-numeric cell throws here, outside the
+                    ' Cell values are converted to Double, so fractions are kept and empty cells
+                    ' become 0. A non-numeric cell throws here, outside the
                     ' per-row Try, and the outer catch then ends the whole loop.
-                    Dim debitR As Integer = Globals.ThisAddIn.Application.Cells(i, d_n).value
-                    Dim creditR As Integer = Globals.ThisAddIn.Application.Cells(i, c_n).value
+                    Dim debitR As Double = Globals.ThisAddIn.Application.Cells(i, d_n).value
+                    Dim creditR As Double = Globals.ThisAddIn.Application.Cells(i, c_n).value
 
                     Try
 
@@ -252,7 +252,7 @@ Partial Public Class Frm_JournalReg_Basic
                         ' Otherwise the debit is written negated.
                         If DB_Trendline4 = "Debit" Then
                             If debitR <> 0 And creditR <> 0 Then
-                                Dim total As Integer = creditR - debitR
+                                Dim total As Double = creditR - debitR
 
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
 
@@ -269,7 +269,7 @@ Partial Public Class Frm_JournalReg_Basic
                             End If
                         ElseIf DB_Trendline4 = "Credit" Then
                             If creditR <> 0 And debitR <> 0 Then
-                                Dim total As Integer = debitR - creditR
+                                Dim total As Double = debitR - creditR
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = total
                             ElseIf creditR = 0 Then
                                 Globals.ThisAddIn.Application.Cells(i, totalCol).value = debitR
