@@ -58,8 +58,7 @@ Partial Public Class Frm_CostCentre
                 AddGroupByClauseForDrillDown(i, DataGridView1)
                 ' The clause is lowercased so the "Where " prefix matches "where" and becomes "
                 ' and ". This lets it follow the first-field condition in the same WHERE.
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ", 1, 1)
                 Try
                     CelValue = CelValue.trim
                 Catch ex As Exception

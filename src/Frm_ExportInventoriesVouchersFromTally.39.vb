@@ -59,8 +59,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Dim CntValue_AS = DataGridView1.Rows(intc).Cells(0).Value
                 Dim tmp_LoadQuery As String = Nothing
                 AddGroupByClauseForDrillDown(intc, DataGridView1)
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ", 1, 1)
 
                 Try
                     CelValue = CelValue.trim()

@@ -63,8 +63,7 @@ Partial Public Class Frm_JournalReg_Basic
                 Dim CelValuwhich_is_original As Object = DataGridView1.Rows(currow).Cells(0).Value
                 Dim gDbCondition As String = Nothing
                 AddGroupByClauseForDrillDown(currow, DataGridView1)
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ")
-                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), ",", " and ")
+                gDGVcurrentValueGroupBy = Replace(LCase(gDGVcurrentValueGroupBy), "where", " and ", 1, 1)
                 Try
                     CelValue = CelValue.trim
                 Catch ex As Exception

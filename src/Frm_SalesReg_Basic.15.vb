@@ -46,10 +46,7 @@ Partial Public Class Frm_SalesReg_Basic
 
 
                 AddGroupByClauseForDrillDown(k, DataGridView1)
-                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), "where", " and ")
-
-                'added on 12/07/2021
-                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), ",", " and ")
+                GlobalVariable1.gDGVcurrentValueGroupBy = Replace(LCase(GlobalVariable1.gDGVcurrentValueGroupBy), "where", " and ", 1, 1)
 
                 Try
                     GlobalVariable1.CelValue = GlobalVariable1.CelValue.trim
