@@ -225,7 +225,7 @@ Partial Public Class Frm_JournalReg_Basic
                     If IsDBNull(CntValue) Then
                         cndn = cndn & SBSplit.GetValue(i).ToString & " IS NULL"
                     Else
-                        cndn = cndn & SBSplit.GetValue(i).ToString & " = format('" & Replace(CStr(CntValue), "'", "''") & "'.'mm/dd/yyyy')" & ","
+                        cndn = cndn & SBSplit.GetValue(i).ToString & " = format('" & Replace(CStr(CntValue), "'", "''") & "','mm/dd/yyyy')" & ","
                     End If
                 ElseIf isNumericField(SBSplit.GetValue(i).ToString) = True Then
                     If IsDBNull(CntValue) Then

@@ -202,7 +202,7 @@ Partial Public Class Frm_SalesReg_Basic
 
 
                     Else
-                        RGrpby = RGrpby & grpByArr.GetValue(i).ToString & " = format('" & Replace(CStr(CntValue), "'", "''") & "'.'mm/dd/yyyy'),"
+                        RGrpby = RGrpby & grpByArr.GetValue(i).ToString & " = format('" & Replace(CStr(CntValue), "'", "''") & "','mm/dd/yyyy'),"
                     End If
 
 
