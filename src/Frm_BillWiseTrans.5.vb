@@ -80,5 +80,6 @@ Partial Public Class Frm_BillWiseTrans
         Dim F_Obj As New Frm_TCAAT_TipOftheDay
         ' ShowDialog is modal, so this form waits until the tip window closes.
         F_Obj.ShowDialog()
+        F_Obj.Dispose()
     End Sub
 End Class
