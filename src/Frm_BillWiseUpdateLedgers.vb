@@ -152,6 +152,10 @@ Public Class Frm_BillWiseUpdateLedgers
 
             request = WebRequest.Create("http://" + ipAddress + ":9000")
         Catch ex As Exception
+            exitStatus = True
+            EndPrb()
+            MessageBox.Show("Unable to connect to the tally server", "Bill-Wise Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         DirectCast(request, HttpWebRequest).UserAgent = ".NET Framework Example Client"
@@ -180,6 +184,7 @@ Public Class Frm_BillWiseUpdateLedgers
                 EndPrb()
                 exitStatusG = True
                 MessageBox.Show("Unknown Request, cannot be processed.", "Bill-Wise Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                postresponse.Close()
                 Exit Sub
             End If
             Dim iLast As Integer = 0
@@ -322,6 +327,7 @@ Public Class Frm_BillWiseUpdateLedgers
                 Catch ex As Exception
                     EndPrb()
                     MessageBox.Show("Please check tally.imp file for details", "Bill-Wise Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    postresponse.Close()
                     Exit Sub
                 End Try
                 postreqreader.Close()
@@ -499,6 +505,7 @@ Public Class Frm_BillWiseUpdateLedgers
                 ' This message is shown after the catch as well, so a failed import is always
                 ' reported as failed.
                 MessageBox.Show("Failed to POST! ," & exitstatuss, "Bill-Wise Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                postresponse.Close()
             End If
 
         Catch ex As Exception
@@ -582,6 +589,8 @@ Public Class Frm_BillWiseUpdateLedgers
 
                 ' The name sits inside a double-quoted attribute, which is why change_symbol turns
                 ' quotes into &quot;.
+                cLedgerName = Replace(Replace(cLedgerName, "<", "&lt;"), ">", "&gt;")
+                bParent = Replace(Replace(bParent, "<", "&lt;"), ">", "&gt;")
                 strXml = strXml & "<LEDGER NAME=""" & cLedgerName & """ ACTION=""Alter"">" & vbCrLf
                 strXml = strXml & "<NAME.LIST><NAME> " & cLedgerName & "</NAME></NAME.LIST>" & vbCrLf
                 strXml = strXml & "<PARENT>" & bParent & "</PARENT>" & vbCrLf
@@ -711,6 +720,7 @@ SkipLedger:
             ' =COUNTIF(A4:A6,B3), so each row counts only names below it.
             Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range(columnalph & "2:" & columnalph & actRows))
             Globals.ThisAddIn.Application.ActiveSheet.Range(columnalph & "2:" & columnalph & actRows).Select()
+            Dim sortPasses As Integer = 0
 redo:
             ' Re-entry point after each sort: the helper values are read again because the
             ' formulas recalculate once rows move.
@@ -720,8 +730,8 @@ redo:
                 newcol.Add(val.ToString())
             Next
             ' Only the exact text "1" keeps this going; the sort repeats until no helper cell
-            ' reads 1.
-            Do While newcol.Contains("1")
+            ' reads 1, for at most one pass per row.
+            Do While newcol.Contains("1") And sortPasses < actRows
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(workSheetName).Sort.SortFields.Clear()
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(workSheetName).Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range(columnalph & "2"), SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
                 With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(workSheetName).Sort
@@ -733,6 +743,7 @@ redo:
                     .SortMethod = Excel.XlSortMethod.xlPinYin
                     .Apply()
                 End With
+                sortPasses = sortPasses + 1
                 GoTo redo
             Loop
             ' Removes the helper column so it is not left in the user's sheet or touched by the
