@@ -682,7 +682,7 @@ Partial Public Class Frm_BillWiseTrans
                     ' the current millisecond, 0 to 999. For example, if Monthly_ShtName is "Txn"
                     ' and that sheet exists, the new name is like "Txn_457". The retry has no
                     ' catch of its own. If it also fails, the outer handler ends the branch
-                    ' silently, and the new sheet keeps Excel's default name and receives no data.
+                    ' with a message, and the new sheet keeps Excel's default name and receives no data.
                     Try
 
                         SheetFileName = Monthly_ShtName
@@ -731,7 +731,7 @@ Partial Public Class Frm_BillWiseTrans
                     ' Clipboard calls need a single-threaded apartment thread, as the Windows
                     ' Forms UI thread is. Running this method on a worker thread makes SetText
                     ' throw. SetText also throws if clipboardData is Nothing or empty, and that
-                    ' exception ends the branch through the outer handler without a message.
+                    ' exception ends the branch through the outer handler with a message.
                     ' SetText replaces whatever the user had copied, and the Clear below leaves
                     ' the clipboard empty.
                     Clipboard.SetText(clipboardData, TextDataFormat.UnicodeText)
@@ -823,11 +823,11 @@ Partial Public Class Frm_BillWiseTrans
 
                 End If
                 ' Runs on both paths. It is skipped if any step above throws, because the
-                ' surrounding catch swallows the exception without a message.
+                ' surrounding catch ends the branch with a message.
                 Optimise_Code6()
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         ElseIf Rb_Group1.Checked = True Then
@@ -1437,7 +1437,7 @@ Partial Public Class Frm_BillWiseTrans
                     Dim Sratus = GFName
 
                     ' A rejected name is retried with "_" and the current millisecond appended. A
-                    ' second failure ends the branch silently through the outer handler.
+                    ' second failure ends the branch through the outer handler, with a message.
                     Try
 
                         SheetFileName = Monthly_ShtName
@@ -1546,7 +1546,7 @@ Partial Public Class Frm_BillWiseTrans
                 Optimise_Code6()
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         ElseIf Rb_Mon_Contains.Checked = True Then
@@ -2153,7 +2153,7 @@ Partial Public Class Frm_BillWiseTrans
                     Dim Sratus = GFName
 
                     ' A rejected name is retried with "_" and the current millisecond appended. A
-                    ' second failure ends the branch without a message.
+                    ' second failure ends the branch with a message.
                     Try
 
                         SheetFileName = Monthly_ShtName
@@ -2259,11 +2259,11 @@ Partial Public Class Frm_BillWiseTrans
                 Optimise_Code6()
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         End If
-        ' Runs after whichever branch was taken, including after a swallowed exception. The
+        ' Runs after whichever branch was taken, including after a caught exception. The
         ' Returns for an empty voucher-type selection and for a connection error leave the method
         ' before reaching it. The connection-error path ends the progress bar itself first.
         EndProgressBar()
