@@ -545,20 +545,22 @@ Partial Public Class Frm_BillWiseTrans
 
                     Globals.ThisAddIn.Application.Columns("A:A").Select()
                     ' Only the first cell in column A whose formula text contains the label is
-                    ' marked, with no regard to case. If no cell matches, Find returns Nothing and
-                    ' Select throws, so the months after it are not marked.
-                    Globals.ThisAddIn.Application.Selection.Find(What:=MonSht, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt _
+                    ' marked, with no regard to case. If no cell matches, that month is skipped
+                    ' and the months after it are still marked.
+                    Dim Found As Object = Globals.ThisAddIn.Application.Selection.Find(What:=MonSht, After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt _
                         :=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, _
                         SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, _
-                        SearchFormat:=False).Select()
-
-                    With Globals.ThisAddIn.Application.Selection.Interior
-                        .Pattern = Excel.XlPattern.xlPatternSolid
-                        .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
-                        .Color = 16751001
-                        .TintAndShade = 0
-                        .PatternTintAndShade = 0
-                    End With
+                        SearchFormat:=False)
+                    If Found IsNot Nothing Then
+                        Found.Select()
+                        With Globals.ThisAddIn.Application.Selection.Interior
+                            .Pattern = Excel.XlPattern.xlPatternSolid
+                            .PatternColorIndex = Excel.XlPattern.xlPatternAutomatic
+                            .Color = 16751001
+                            .TintAndShade = 0
+                            .PatternTintAndShade = 0
+                        End With
+                    End If
                     Globals.ThisAddIn.Application.Range("A2").Select()
                 Next q
 
