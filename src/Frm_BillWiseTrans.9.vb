@@ -60,6 +60,7 @@ Partial Public Class Frm_BillWiseTrans
             ' values they already had.
             Frm = New Frm_DB_Monthly
             Frm.ShowDialog()
+            Frm.Dispose()
         Catch ex As Exception : End Try
 
         Try
