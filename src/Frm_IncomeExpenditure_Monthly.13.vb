@@ -28,7 +28,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
 
                     currentCell = Globals.ThisAddIn.Application.ActiveSheet.cells(1, currentColumn)
-                    If currentCell.value IsNot DBNull.Value Then
+                    If currentCell.value IsNot Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.Columns(currentColumn).EntireColumn.Delete
                     End If
                 End If
