@@ -73,6 +73,7 @@ Partial Public Class Frm_CashBankTransation
                 End Try
 
             Catch ex As Exception
+                If Constr IsNot Nothing Then Constr.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -107,12 +108,15 @@ Partial Public Class Frm_CashBankTransation
 
             cDs = New DataSet
 
-            qt.Refresh()
-
-            ' The connection is closed only after Refresh, because the QueryTable reads from the
-            ' open recordset.
-            Constr.Close()
-            Constr = Nothing
+            Try
+                qt.Refresh()
+            Finally
+                ' The recordset and connection are closed only after Refresh, because the
+                ' QueryTable reads from the open recordset.
+                oRs.Close()
+                Constr.Close()
+                Constr = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -339,6 +343,7 @@ Partial Public Class Frm_CashBankTransation
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
 
     End Sub
 
