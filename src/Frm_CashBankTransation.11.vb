@@ -401,6 +401,7 @@ Partial Public Class Frm_CashBankTransation
 
             GlobalVariable1.EndProgressBar()
         End Try
+        Globals.ThisAddIn.Application.ScreenUpdating = True
 
     End Sub
 
