@@ -126,6 +126,7 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
                 ' Any failure of the query is reported as Tally not being open or no company being
                 ' selected, and the form is closed.
+                If TallyConn IsNot Nothing Then TallyConn.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
