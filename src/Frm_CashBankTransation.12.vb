@@ -49,12 +49,12 @@ Partial Public Class Frm_CashBankTransation
             For Each ic In Chk_Grpledger.CheckedItems
                 Ledger = ic.ToString
                 ' The ledger name is spliced into the XML request, and a bare "&" would make the
-                ' request malformed, so it is escaped. Quote characters are removed only from
-                ' names that also contain "&".
+                ' request malformed, so it is escaped. Double quotes are removed only from names
+                ' that also contain "&", and apostrophes in them are written as entities.
                 If Ledger.Contains("&") Then
                     Try
                         Ledger = Ledger.Replace("&", "&amp;")
-                        Ledger = Ledger.Replace("'", "")
+                        Ledger = Ledger.Replace("'", "&apos;")
                         Ledger = Ledger.Replace("""", "")
                     Catch ex As Exception
 
@@ -809,10 +809,13 @@ Partial Public Class Frm_CashBankTransation
 
                         Dim Mappingstr As String = ""
                         Mappingstr = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-                        MappingTallyconn.Open()
-                        Dim tallyda As New Odbc.OdbcDataAdapter(Mappingstr, MappingTallyconn)
-                        tallyda.Fill(objLedMappingTable)
-                        MappingTallyconn.Close()
+                        Try
+                            MappingTallyconn.Open()
+                            Dim tallyda As New Odbc.OdbcDataAdapter(Mappingstr, MappingTallyconn)
+                            tallyda.Fill(objLedMappingTable)
+                        Finally
+                            MappingTallyconn.Close()
+                        End Try
                         ' This runs once per ticked ledger and matches every grid row, including
                         ' rows of earlier ledgers. Names are compared case-insensitively. Any
                         ' failure here, including a failed Open, is swallowed and leaves columns 8
@@ -898,7 +901,8 @@ Partial Public Class Frm_CashBankTransation
                 SheetFileName = ListOfSheetNames(SheetNameText)
                 Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
+                SheetFileName = SheetFileName & Now.Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName
             End Try
 
             Try
@@ -1052,11 +1056,11 @@ Partial Public Class Frm_CashBankTransation
                 ' down.
                 OBType = "'" + Txt_StartingPeriod.Text.Replace("'", "''") + "' as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
                 CBType = "'" + Txt_EndingPeriod.Text.Replace("'", "''") + "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
+                Dim tallyconn As Object = Nothing
                 Try
                     STartProgressBar()
 
                     Dim accQt As Excel.QueryTable
-                    Dim tallyconn As Object = Nothing
                     Dim objADOCmd As Object = Nothing
                     Dim cCount As Integer
                     Dim cbRow As Integer
@@ -1082,16 +1086,15 @@ Partial Public Class Frm_CashBankTransation
                         ' adLockOptimistic.
                         objADOCmd.CursorLocation = 3
                         Try
-                            ' Ledger still holds the last ledger of the loop above, so balances
-                            ' are fetched for that ledger only. Rb_Greater keeps only a positive
-                            ' opening balance; the closing balance query has no such filter.
+                            ' Balances are fetched for every ticked ledger. Rb_Greater keeps only a
+                            ' positive opening balance; the closing balance query has no such filter.
                             If Rb_All.Checked Then
-                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "'", tallyconn, 1, 3)
+                                objADOCmd.Open("Select " + OBType + " from  Ledger Where " + BalanceLedgerFilter(""), tallyconn, 1, 3)
                             ElseIf Rb_Greater.Checked Then
-                                objADOCmd.Open("Select " + OBType + " from  Ledger Where $Name = '" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "' And $OpeningBalance > 0", tallyconn, 1, 3)
+                                objADOCmd.Open("Select " + OBType + " from  Ledger Where " + BalanceLedgerFilter(" And $OpeningBalance > 0"), tallyconn, 1, 3)
                             End If
                         Catch ex As Exception
-
+                            Throw
                         End Try
                         Try
                             HttpReplace()
@@ -1133,7 +1136,7 @@ Partial Public Class Frm_CashBankTransation
                     Try
                         objADOCmd = CreateObject("ADODB.Recordset")
                         objADOCmd.CursorLocation = 3
-                        objADOCmd.Open("Select " + CBType + " from  Ledger Where $Name ='" + Ledger.Replace("&amp;", "&").Replace("'", "''") + "'", tallyconn, 1, 3)
+                        objADOCmd.Open("Select " + CBType + " from  Ledger Where " + BalanceLedgerFilter(""), tallyconn, 1, 3)
 
 
                         Try
@@ -1324,6 +1327,8 @@ Partial Public Class Frm_CashBankTransation
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                Finally
+                    If tallyconn IsNot Nothing AndAlso tallyconn.State <> 0 Then tallyconn.Close()
                 End Try
             End If
             Try
@@ -1403,4 +1408,13 @@ Partial Public Class Frm_CashBankTransation
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
+
+    ' One "$Name = '...'" term per ticked ledger, each followed by extra, joined with Or.
+    Private Function BalanceLedgerFilter(extra As String) As String
+        Dim parts As New List(Of String)
+        For Each item In Chk_Grpledger.CheckedItems
+            parts.Add("$Name = '" & item.ToString.Replace("'", "''") & "'" & extra)
+        Next
+        Return String.Join(" Or ", parts)
+    End Function
 End Class
