@@ -99,10 +99,13 @@ Partial Public Class Frm_CashBankTransation
             End Try
             Dim sql As String = Nothing
             sql = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-            Tallycon.Open()
-            Dim adapter As New OdbcDataAdapter(sql, Tallycon)
-            adapter.Fill(DT)
-            Tallycon.Close()
+            Try
+                Tallycon.Open()
+                Dim adapter As New OdbcDataAdapter(sql, Tallycon)
+                adapter.Fill(DT)
+            Finally
+                Tallycon.Close()
+            End Try
             For Each row As System.Data.DataRow In DT.Rows
                 For AryCount As Integer = 0 To AryLedgerName.Count - 1 Step 1
                     ' Each ledger read over ODBC is checked against every sheet entry, so a name
