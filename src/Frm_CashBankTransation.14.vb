@@ -28,8 +28,8 @@ Partial Class Frm_CashBankTransation
         gReMinVal = Txt_EndingPeriod_CT.Text
         Try
             ' RequestXML is rebuilt inside the loop, so here it still holds whatever was last
-            ' assigned to it. That value is kept in gReSecFld and passed to the activity log
-            ' through ALgReSecFld.
+            ' assigned to it. Each pass then stores its own request in gReSecFld, which is passed
+            ' to the activity log through ALgReSecFld.
             gReSecFld = RequestXML
         Catch ex As Exception
         End Try
@@ -231,6 +231,7 @@ Partial Class Frm_CashBankTransation
             ' CHILDOF, so a quote in the name would end that value early. FETCH asks for the
             ' ledger entries, party name and narration of each voucher under the group.
             RequestXML = "<ENVELOPE><HEADER><VERSION>1</VERSION><TALLYREQUEST>Export</TALLYREQUEST><TYPE>Collection</TYPE><ID>Vouchers of Party</ID></HEADER><BODY><DESC><STATICVARIABLES><SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate_CT.Value.Day & "/" & Dtp_StartDate_CT.Value.Month & "/" & Dtp_StartDate_CT.Value.Year & """</SVFROMDATE><SVTODATE TYPE=""Date"">""" & Dtp_EndDate_CT.Value.Day & "/" & Dtp_EndDate_CT.Value.Month & "/" & Dtp_EndDate_CT.Value.Year & """</SVTODATE><EXPLODEFLAG>Yes</EXPLODEFLAG><SVEXPORTFORMAT>$$SysName:XML</SVEXPORTFORMAT></STATICVARIABLES><TDL><TDLMESSAGE><COLLECTION NAME=""Vouchers of Party"" ISMODIFY=""No""><TYPE>VOUCHERS:LEDGER</TYPE><CHILDOF>""" & PGrp_Name & """</CHILDOF><FETCH>ALLLEDGERENTRIES.LIST,PARTYNAME,Narration</FETCH></COLLECTION></TDLMESSAGE></TDL></DESC></BODY></ENVELOPE>"
+            gReSecFld = RequestXML
             ResponseData = Nothing
             ResponseData = Response_TallyRequest()
             Try
@@ -623,6 +624,7 @@ Partial Class Frm_CashBankTransation
 
 
             Catch ex As Exception
+                MessageBox.Show("The transactions of """ & PGrp_Name & """ could not be read completely. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ' Parent and primary group are filled by matching every ledger from the ODBC list
@@ -925,10 +927,10 @@ Partial Class Frm_CashBankTransation
                 ob_sql = "'" & Txt_StartingPeriod_CT.Text.Replace("'", "") & "' as [Date] ,$Name as [Ledger Name],'OB' as [VrcType],' ' as [VrcNo], $OpeningBalance,' ' as Debit,' ' as Credit"
                 cb_sql = "'" & Txt_EndingPeriod_CT.Text.Replace("'", "") & "' as [Date] ,$Name as [Ledger Name],'CB' as [VrcType],' ' as [VrcNo], $_ClosingBalance,' ' as Debit, ' ' as Credit"
                 Dim qt As QueryTable
+                Dim ODBCCon As Object = Nothing
+                Dim Rec2 As Object = Nothing
                 Try
                     STartProgressBar()
-                    Dim ODBCCon As Object = Nothing
-                    Dim Rec2 As Object = Nothing
                     Try
                         If IntPtr.Size = 4 Then
                             ODBCCon = CreateObject("ADODB.Connection")
@@ -998,6 +1000,7 @@ Partial Class Frm_CashBankTransation
                     qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rec2, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     qt.Refresh()
                     Try
+                        If Rec2.State <> 0 Then Rec2.Close()
                         Rec2 = CreateObject("ADODB.Recordset")
                         Rec2.CursorLocation = 3
 
@@ -1264,11 +1267,15 @@ Partial Class Frm_CashBankTransation
                     Catch ex As Exception
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        MessageBox.Show("The opening and closing balances could not be added to the cash book. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
-
+                    MessageBox.Show("The opening and closing balances could not be added to the cash book. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Finally
+                    If Rec2 IsNot Nothing AndAlso Rec2.State <> 0 Then Rec2.Close()
+                    If ODBCCon IsNot Nothing AndAlso ODBCCon.State <> 0 Then ODBCCon.Close()
                 End Try
             End If
             Try
