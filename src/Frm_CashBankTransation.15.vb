@@ -427,15 +427,14 @@ Partial Public Class Frm_CashBankTransation
                                                             strarray = Amount1.Split("=")
 
                                                             ' A matching pay head is summed into its existing
-                                                            ' row. CInt rounds to a whole number using banker's
-                                                            ' rounding, so "1500.50" adds 1500 and "1500.5" also
-                                                            ' adds 1500. An empty cell counts as 0. For example,
+                                                            ' row. CDec keeps the decimal part, so "1500.50"
+                                                            ' adds 1500.50. An empty cell counts as 0. For example,
                                                             ' an existing 1200 plus "-300" leaves 1500 in column
                                                             ' 4.
-                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value = CInt(DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value) + CInt(strarray(1).Replace("-₹ ", ""))
+                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value = CDec(DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value) + CDec(strarray(1).Replace("-₹ ", ""))
 
                                                         Else
-                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value = CInt(DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value) + CInt(Amount1.Replace("-", ""))
+                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value = CDec(DGV_Display_BT.Rows(CheckedRowNum).Cells(4).Value) + CDec(Amount1.Replace("-", ""))
                                                         End If
                                                     Else
 
@@ -444,11 +443,11 @@ Partial Public Class Frm_CashBankTransation
                                                             Dim strarray() As String
                                                             strarray = Amount1.Split("=")
 
-                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value = CInt(DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value) + CInt(strarray(1).Replace(" ₹ ", ""))
+                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value = CDec(DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value) + CDec(strarray(1).Replace(" ₹ ", ""))
 
 
                                                         Else
-                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value = CInt(DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value) + CInt(Amount1)
+                                                            DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value = CDec(DGV_Display_BT.Rows(CheckedRowNum).Cells(5).Value) + CDec(Amount1)
 
                                                         End If
                                                     End If
@@ -956,11 +955,14 @@ Partial Public Class Frm_CashBankTransation
                             Dim Query As String = ""
                             Query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
-                            conn.Open()
+                            Try
+                                conn.Open()
 
-                            Dim da As New OdbcDataAdapter(Query, conn)
-                            da.Fill(dTable)
-                            conn.Close()
+                                Dim da As New OdbcDataAdapter(Query, conn)
+                                da.Fill(dTable)
+                            Finally
+                                conn.Close()
+                            End Try
 
                             ' Each ledger's parent and primary group are copied to every grid row
                             ' whose column 1 matches its name, ignoring case. Pay-head rows are
@@ -987,7 +989,7 @@ Partial Public Class Frm_CashBankTransation
                         ' Each amount cell is reduced to digits and '.' only, for example
                         ' "1,234.50 Dr" becomes "1234.50". Commas, currency signs, spaces and
                         ' minus signs all go, so the column alone now carries debit or credit.
-                        ' Whole numbers stored by CInt come back as text.
+                        ' Numbers stored by CDec come back as text.
                         For ek As Integer = 0 To DGV_Display_BT.Rows.Count - 1
                             If DGV_Display_BT.Rows(ek).Cells(4).Value IsNot Nothing Then
                                 Dim onlyNumbers As String
@@ -1389,7 +1391,7 @@ Partial Public Class Frm_CashBankTransation
 
                                 Catch ex As Exception
                                     Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
-                                    TblName = "TrailBalance" & "_" & Now.Second
+                                    TblName = Globals.ThisAddIn.Application.ActiveSheet.Name
 
                                 End Try
 
@@ -1424,6 +1426,7 @@ Partial Public Class Frm_CashBankTransation
 
                                 Catch ex As Exception
                                     EndProgressBar()
+                                    adoCon.Close()
                                     Globals.ThisAddIn.Application.ScreenUpdating = True
                                     MessageBox.Show("Tally is not Connected.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     Exit Sub
@@ -1769,7 +1772,7 @@ Partial Public Class Frm_CashBankTransation
             If Chk_OldOBCB_BT.Checked Then
             End If
 
-            TableRng = TableRng.TrimEnd(",")
+            If TableRng IsNot Nothing Then TableRng = TableRng.TrimEnd(",")
 
             GetCompanyName()
             GFName = "BankTrans"
