@@ -2189,17 +2189,17 @@ Partial Public Class Frm_CashBankTransation
                                                     If LedAmount.Contains("=") Then
                                                         Dim TotalAmount() As String
                                                         TotalAmount = LedAmount.Split("=")
-                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CInt(TotalAmount(1).Replace("-₹ ", ""))
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CDec(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CDec(TotalAmount(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CInt(LedAmount.Replace("-", ""))
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(4).Value = CDec(DGV_Display_BT.Rows(LedIndex).Cells(4).Value) + CDec(LedAmount.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If LedAmount.Contains("=") Then
                                                         Dim TotalAmount() As String
                                                         TotalAmount = LedAmount.Split("=")
-                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CInt(TotalAmount(1).Replace(" ₹ ", ""))
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CDec(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CDec(TotalAmount(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CInt(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CInt(LedAmount)
+                                                        DGV_Display_BT.Rows(LedIndex).Cells(5).Value = CDec(DGV_Display_BT.Rows(LedIndex).Cells(5).Value) + CDec(LedAmount)
                                                     End If
                                                 End If
                                             Else
@@ -2777,7 +2777,7 @@ Partial Public Class Frm_CashBankTransation
                         TblName = "TrailBalance"
                     Catch ex As Exception
                         Globals.ThisAddIn.Application.ActiveSheet.Name = "TrailBalance" & "_" & Now.Second
-                        TblName = "TrailBalance" & "_" & Now.Second
+                        TblName = Globals.ThisAddIn.Application.ActiveSheet.Name
                     End Try
 
                     Try
