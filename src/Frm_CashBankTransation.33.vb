@@ -313,7 +313,7 @@ Partial Public Class Frm_CashBankTransation
 
                                             ' Pay-head names are compared as exact text. A match
                                             ' adds this amount to the existing row's Debit or
-                                            ' Credit cell through CInt. No match adds a new row.
+                                            ' Credit cell through CDec. No match adds a new row.
                                             For r = Rw_Count To DGV_CashAndBank.RowCount - 1
                                                 If DGV_CashAndBank.Rows(r).Cells(1).Value = sname Then
                                                     ldgNameExists = True
@@ -328,16 +328,16 @@ Partial Public Class Frm_CashBankTransation
                                                 If samt.Contains("-") Then
                                                     If samt.Contains("=") Then
                                                         Dim svalue() As String = samt.Split("=")
-                                                        DGV_CashAndBank.Rows(rwIndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows(rwIndex).Cells(4).Value) + CInt(svalue(1).Replace("-₹ ", ""))
+                                                        DGV_CashAndBank.Rows(rwIndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows(rwIndex).Cells(4).Value) + CDec(svalue(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows(rwIndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows(rwIndex).Cells(4).Value) + CInt(samt.Replace("-", ""))
+                                                        DGV_CashAndBank.Rows(rwIndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows(rwIndex).Cells(4).Value) + CDec(samt.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If samt.Contains("=") Then
                                                         Dim svalue() As String = samt.Split("=")
-                                                        DGV_CashAndBank.Rows(rwIndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows(rwIndex).Cells(5).Value) + CInt(svalue(1).Replace(" ₹ ", ""))
+                                                        DGV_CashAndBank.Rows(rwIndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows(rwIndex).Cells(5).Value) + CDec(svalue(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows(rwIndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows(rwIndex).Cells(5).Value) + CInt(samt)
+                                                        DGV_CashAndBank.Rows(rwIndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows(rwIndex).Cells(5).Value) + CDec(samt)
                                                     End If
                                                 End If
                                             Else
@@ -707,9 +707,12 @@ Partial Public Class Frm_CashBankTransation
                     ' row(2) the primary group. The select order must not change.
                     cmd = ("Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers")
                     con.Open()
-                    Dim da As New Odbc.OdbcDataAdapter(cmd, con)
-                    da.Fill(dt)
-                    con.Close()
+                    Try
+                        Dim da As New Odbc.OdbcDataAdapter(cmd, con)
+                        da.Fill(dt)
+                    Finally
+                        con.Close()
+                    End Try
 
                     For Each row As DataRow In dt.Rows
                         ' This lookup runs once per selected ledger over every grid row so far and
@@ -793,7 +796,7 @@ Partial Public Class Frm_CashBankTransation
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_ShtName = SheetFileName & Now.Second
+                    Org_ShtName = SheetFileName
                 End Try
                 Exit Sub
             End If
@@ -811,7 +814,7 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
                 Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                 SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                Org_ShtName = SheetFileName & Now.Second
+                Org_ShtName = SheetFileName
             End Try
 
             Try
