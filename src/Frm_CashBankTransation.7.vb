@@ -254,8 +254,12 @@ Partial Public Class Frm_CashBankTransation
                                 Globals.ThisAddIn.Application.ActiveSheet.Name = "ConsolidateDB"
                             Catch ex As Exception
                                 ' Taken when the name already exists. The current second is added,
-                                ' giving a name such as ConsolidateDB_37.
-                                Globals.ThisAddIn.Application.ActiveSheet.Name = "ConsolidateDB" & "_" & Now.Second
+                                ' giving a name such as ConsolidateDB_37. If that name is taken
+                                ' too, the sheet keeps the name Excel gave it.
+                                Try
+                                    Globals.ThisAddIn.Application.ActiveSheet.Name = "ConsolidateDB" & "_" & Now.Second
+                                Catch ex2 As Exception
+                                End Try
                             End Try
                             DB_ConsolidateShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
                             Globals.ThisAddIn.Application.Columns("C:D").Select()
