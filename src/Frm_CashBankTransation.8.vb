@@ -162,6 +162,7 @@ Partial Public Class Frm_CashBankTransation
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                ADOConnect.Close()
                 Exit Sub
             End Try
             Try
@@ -171,7 +172,7 @@ Partial Public Class Frm_CashBankTransation
             End Try
 
             '******* remove items if true false started on 7/6/2014
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 ' Renaming fails if a sheet named Ledger already exists, and that error is
                 ' ignored.
@@ -185,6 +186,7 @@ Partial Public Class Frm_CashBankTransation
             ' Refresh writes the recordset to the new sheet from A1, with the field names in row
             ' 1.
             qt.Refresh()
+            ADORs.Close()
             ADOConnect.Close()
             ADOConnect = Nothing
             '****** ended on 7/6/2014
@@ -227,7 +229,7 @@ Partial Public Class Frm_CashBankTransation
                 End If
                 ' "Cash" goes only into the first list, never into the BT list.
                 Chk_Grpledger.Items.Add("Cash")
-                Globals.ThisAddIn.Application.Sheets(("Ledger")).Select()
+                TempSheet.Select()
                 ' DisplayAlerts is False at this point, so Excel deletes the temporary sheet
                 ' without asking for confirmation.
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
