@@ -119,4 +119,26 @@ Public Class DayBookTests
         Assert.True(alerts)
         Assert.True(updating)
     End Sub
+
+    <Fact>
+    Public Sub CashAndBankTransactionsLeaveTheUsersOwnLedgerSheet()
+        ' Opening the form lists the bank ledgers through a sheet of its own, which it then deletes.
+        host.Run(Sub()
+                     Dim ws = host.Excel.ActiveWorkbook.Worksheets.Add()
+                     ws.Name = "Ledger"
+                     ws.Range("A1").Value = "Budget"
+                 End Sub)
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub()
+                     before = host.SheetNames()
+                     Jobs.Click(Of T_CAAT.Frm_CashBankTransation)(host.Ribbon.Mnu_TCAAT_BankCashTransaction, Sub(f) Exit Sub)
+                 End Sub)
+        host.Run(Sub()
+                     Assert.Equal(before, host.SheetNames())
+                     Assert.Equal("Budget", CStr(host.Excel.ActiveWorkbook.Worksheets("Ledger").Range("A1").Value))
+                     host.Excel.DisplayAlerts = False
+                     host.Excel.ActiveWorkbook.Worksheets("Ledger").Delete()
+                     host.Excel.DisplayAlerts = True
+                 End Sub)
+    End Sub
 End Class
