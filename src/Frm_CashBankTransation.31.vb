@@ -446,16 +446,15 @@ Partial Public Class Frm_CashBankTransation
 
                                                         Dim str1 As String = Split_Amt(1) 'TO HAVE ONLY CALCULATED VALUES WITH DECIMALS
 
-                                                        ' Sums here are Integers, because CInt rounds each
-                                                        ' side to the nearest whole number with halves going
-                                                        ' to even. An existing 1200.50 plus 300.25 is stored
-                                                        ' as 1500, and an empty cell counts as 0. If either
+                                                        ' Sums here go through CDec and keep their decimals:
+                                                        ' an existing 1200.50 plus 300.25 is stored as
+                                                        ' 1500.75, and an empty cell counts as 0. If either
                                                         ' side cannot be converted, the catch of the payroll
                                                         ' block ends work on this voucher, and its Salary
                                                         ' Payable row is not added.
-                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value) + CInt(str1.Replace("-₹ ", ""))
+                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value) + CDec(str1.Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value) + CInt(Amount.Replace("-", ""))
+                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(4).Value) + CDec(Amount.Replace("-", ""))
                                                     End If
 
                                                 Else
@@ -466,9 +465,9 @@ Partial Public Class Frm_CashBankTransation
 
                                                         Dim str1 As String = Split_Amt(1) 'TO HAVE ONLY CALCULATED VALUES WITH DECIMALS
 
-                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value) + CInt(str1.Replace(" ₹ ", ""))
+                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value) + CDec(str1.Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value) + CInt(Amount)
+                                                        DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows.Item(nRowIndex).Cells(5).Value) + CDec(Amount)
 
                                                     End If
 

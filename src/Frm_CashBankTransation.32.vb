@@ -360,21 +360,20 @@ Partial Public Class Frm_CashBankTransation
                                                     If v_Amt.Contains("=") Then
                                                         Dim Strarr As String() = v_Amt.Split("=")
                                                         ' Both the running total and the new amount go
-                                                        ' through CInt. An empty cell counts as 0, and a
-                                                        ' fraction is rounded to a whole number half to
-                                                        ' even, so 1500.5 becomes 1500. Text that is not a
+                                                        ' through CDec, so fractions are kept. An empty cell
+                                                        ' counts as 0. Text that is not a
                                                         ' number throws; the Catch at 167 takes it and the
                                                         ' rest of this voucher is skipped.
-                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value) + CInt(Strarr(1).Replace("-₹ ", ""))
+                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value) + CDec(Strarr(1).Replace("-₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value = CInt(DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value) + CInt(v_Amt.Replace("-", ""))
+                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value = CDec(DGV_CashAndBank.Rows(Get_row_ndex).Cells(4).Value) + CDec(v_Amt.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If v_Amt.Contains("=") Then
                                                         Dim Strarr As String() = v_Amt.Split("=")
-                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value) + CInt(Strarr(1).Replace(" ₹ ", ""))
+                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value) + CDec(Strarr(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value = CInt(DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value) + CInt(v_Amt)
+                                                        DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value = CDec(DGV_CashAndBank.Rows(Get_row_ndex).Cells(5).Value) + CDec(v_Amt)
                                                     End If
                                                 End If
                                             Else

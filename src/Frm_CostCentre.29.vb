@@ -2626,25 +2626,23 @@ Partial Public Class Frm_CostCentre
                                                 If subLedgerAmount.Contains("-") Then
                                                     If subLedgerAmount.Contains("=") Then
                                                         Dim arAmount() = subLedgerAmount.Split("=")
-                                                        ' Merged pay-head totals are whole numbers, because
-                                                        ' both the stored text and the new amount go through
-                                                        ' CInt, which rounds halves to even. For example,
-                                                        ' 1500.50 already stored plus 200.25 gives 1500 +
-                                                        ' 200 = 1700. A side never written holds Nothing,
-                                                        ' which CInt reads as 0, so a pay head first seen as
-                                                        ' a credit can still collect debits. A value outside
-                                                        ' the Integer range throws and ends this voucher as
-                                                        ' described at the top of the payroll branch.
-                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value = CInt(M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value) + CInt(arAmount(1).Replace("-₹ ", ""))
+                                                        ' Both the stored text and the new amount go through
+                                                        ' CDec, so 1500.50 already stored plus 200.25 gives
+                                                        ' 1700.75. A side never written holds Nothing,
+                                                        ' which CDec reads as 0, so a pay head first seen as
+                                                        ' a credit can still collect debits. Text that is not
+                                                        ' a number throws and ends this voucher as described
+                                                        ' at the top of the payroll branch.
+                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value = CDec(M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value) + CDec(arAmount(1).Replace("-₹ ", ""))
                                                     Else
-                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value = CInt(M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value) + CInt(subLedgerAmount.Replace("-", ""))
+                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value = CDec(M_DGV_DisplayExt.Rows(exist_i).Cells(4).Value) + CDec(subLedgerAmount.Replace("-", ""))
                                                     End If
                                                 Else
                                                     If subLedgerAmount.Contains("=") Then
                                                         Dim arAmount() = subLedgerAmount.Split("=")
-                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value = CInt(M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value) + CInt(arAmount(1).Replace(" ₹ ", ""))
+                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value = CDec(M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value) + CDec(arAmount(1).Replace(" ₹ ", ""))
                                                     Else
-                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value = CInt(M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value) + CInt(subLedgerAmount)
+                                                        M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value = CDec(M_DGV_DisplayExt.Rows(exist_i).Cells(5).Value) + CDec(subLedgerAmount)
                                                     End If
                                                 End If
                                             Else
