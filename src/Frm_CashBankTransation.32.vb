@@ -849,7 +849,7 @@ Partial Public Class Frm_CashBankTransation
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_ShtName = SheetFileName & Now.Second
+                    Org_ShtName = SheetFileName
                 End Try
                 Exit Sub
             Else
@@ -868,7 +868,7 @@ Partial Public Class Frm_CashBankTransation
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_ShtName = SheetFileName & Now.Second
+                    Org_ShtName = SheetFileName
                 End Try
                 Try
                     GlobalVariable1.Delimiters()
