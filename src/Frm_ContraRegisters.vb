@@ -709,8 +709,8 @@ Public Class Frm_ContraRegisters
 
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.displayalerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.displayalerts = True
             MessageBox.Show(ex.Message.ToString, "" & "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Call GlobalVariable1.EndProgressBar()
         End Try

@@ -194,8 +194,8 @@ Public Class Frm_IntRec
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
-            Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             GlobalVariable1.EndProgressBar()
         End Try
