@@ -56,8 +56,6 @@ Partial Public Class Frm_CostCentre
     End Sub
 
     Public Sub DB_TrendLines()
-        Globals.ThisAddIn.Application.DisplayAlerts = False
-        Globals.ThisAddIn.Application.ScreenUpdating = False
         ' A primary column and a column to transpose are both required before any change is made
         ' to the sheet.
         If DB_Trendline5 = "" Then
@@ -69,6 +67,8 @@ Partial Public Class Frm_CostCentre
             MessageBox.Show("Please select Column to Transpose.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        Globals.ThisAddIn.Application.DisplayAlerts = False
+        Globals.ThisAddIn.Application.ScreenUpdating = False
 
         ''Combine debit and credit columns 
         Try
@@ -153,13 +153,16 @@ Partial Public Class Frm_CostCentre
                     ' HDR=YES makes the first worksheet row the field names, so DB_Trendline5 and
                     ' DB_Trendline7 must match header text; the sheet is addressed as [name$].
                     MyConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";Extended Properties=""Excel 12.0;HDR=YES;""")
-                    MyConnection.Open()
+                    Try
+                        MyConnection.Open()
 
-                    'Get records from excel
-                    Dim MyCommand As OleDbDataAdapter = New OleDbDataAdapter("Select " & DB_Trendline5 & "," & DB_Trendline7 & " from [" & tabname & "$]", MyConnection)
+                        'Get records from excel
+                        Dim MyCommand As OleDbDataAdapter = New OleDbDataAdapter("Select [" & DB_Trendline5 & "],[" & DB_Trendline7 & "] from [" & tabname & "$]", MyConnection)
 
-                    MyCommand.Fill(ds2)
-                    MyConnection.Close()
+                        MyCommand.Fill(ds2)
+                    Finally
+                        MyConnection.Close()
+                    End Try
 
                     Try
                         If DB_Trendline20 = "DisplayForm" Then
