@@ -304,7 +304,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
                 '' Import data to sheet
                 Dim listobject1 As Excel.QueryTable
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -384,7 +384,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     End With
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    With Globals.ThisAddIn.Application.Sheets("ContainsLedger")
+                    With TmpSheet
                         .Select
                     End With
 
@@ -402,6 +402,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         ElseIf Rb_Revenue.Checked = True Then
             Try
@@ -475,7 +476,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 End Try
                 '' Import data to sheet
                 Dim listobject1 As Excel.QueryTable
-                Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -558,7 +559,7 @@ Partial Public Class Frm_ConsolidateLedgers
                     End With
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
-                    With Globals.ThisAddIn.Application.Sheets("ContainsLedger")
+                    With TmpSheet
                         .Select
                     End With
 
@@ -575,6 +576,7 @@ Partial Public Class Frm_ConsolidateLedgers
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         End If
