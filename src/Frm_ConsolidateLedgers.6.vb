@@ -75,7 +75,7 @@ Partial Public Class Frm_ConsolidateLedgers
             TableName = "ListofAllLedgers"
             ' Strips the trailing " Or " one character class at a time, e.g. `$Parent = "Cash" Or
             ' ` becomes `$Parent = "Cash"`. If DB_PriGrp_List is empty, A is still Nothing here,
-            ' TrimEnd throws, and the outer Catch only ends the progress bar.
+            ' TrimEnd throws, and the outer Catch ends the progress bar and shows the error.
             A = A.TrimEnd(" ")
             A = A.TrimEnd("r")
             A = A.TrimEnd("O")
@@ -115,6 +115,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
             Catch ex As Exception
                 EndProgressBar()
+                cnString.Close()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -138,6 +139,7 @@ Partial Public Class Frm_ConsolidateLedgers
             QT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             QT.Refresh()
+            rs.Close()
             cnString.Close()
             cnString = Nothing
             Try
@@ -217,6 +219,10 @@ Partial Public Class Frm_ConsolidateLedgers
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            MessageBox.Show("Unable to load the ledger groups. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
         EndProgressBar()
     End Sub
