@@ -50,6 +50,8 @@ Partial Public Class Frm_ConsolidateLedgers
                     End If
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -81,7 +83,10 @@ Partial Public Class Frm_ConsolidateLedgers
 
                     End Try
                 Catch ex As Exception
+                    If connection1 IsNot Nothing Then connection1.Close()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -104,10 +109,15 @@ Partial Public Class Frm_ConsolidateLedgers
                 cDs = New DataSet
                 ' Refresh writes the field names in row 1 and one ledger per row from A2 down.
                 ' After that the data lives on the sheet, so the connection is closed.
-                qt.Refresh()
-
-                connection1.Close()
-                connection1 = Nothing
+                Try
+                    qt.Refresh()
+                Catch
+                    TempSheet1.Delete()
+                    Throw
+                Finally
+                    connection1.Close()
+                    connection1 = Nothing
+                End Try
                 Try
 
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -192,8 +202,13 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Try
+                        TempSheet1.Delete()
+                    Catch
+                    End Try
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 EndProgressBar()
             Catch ex As Exception
