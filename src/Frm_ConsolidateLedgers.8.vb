@@ -105,6 +105,7 @@ Partial Public Class Frm_ConsolidateLedgers
 
             LoadContainsLedger()
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
 
         End Try
 
