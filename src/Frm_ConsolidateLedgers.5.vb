@@ -214,8 +214,14 @@ Partial Public Class Frm_ConsolidateLedgers
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    Try
+                        TmpSheet.Delete()
+                    Catch
+                    End Try
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show("Primary groups could not be loaded: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 EndProgressBar()
             Catch ex As Exception
