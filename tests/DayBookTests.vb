@@ -141,4 +141,22 @@ Public Class DayBookTests
                      host.Excel.DisplayAlerts = True
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub ConsolidateLedgersUntickingOneCompanyKeepsTheOthersTicked()
+        Dim ticked As Integer = -1
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Jobs.Click(Of T_CAAT.Frm_ConsolidateLedgers)(host.Ribbon.Mnu_TCAAT_ConsolidateLegders,
+                        Sub(f)
+                            ' Both loaded companies start ticked; the user unticks the first.
+                            f.Clb_ListOfCompanies.SetItemChecked(0, False)
+                            f.Clb_ListOfCompanies.SelectedIndex = 0
+                            ticked = f.Clb_ListOfCompanies.CheckedItems.Count
+                        End Sub)
+                End Sub)
+        End Using
+        Assert.Equal(1, ticked)
+    End Sub
 End Class
