@@ -70,6 +70,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -94,6 +96,8 @@ Partial Public Class Frm_ConsolidateLedgers
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -257,6 +261,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -277,6 +283,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -404,6 +412,8 @@ Partial Public Class Frm_ConsolidateLedgers
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -426,6 +436,8 @@ Partial Public Class Frm_ConsolidateLedgers
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
