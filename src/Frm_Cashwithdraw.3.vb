@@ -27,6 +27,7 @@ Partial Public Class Frm_Cashwithdraw
             End Try
 
             Try
+                GFName = "Tally_CashWithdrawls"
                 STartProgressBar()
                 Dim ResponseXML As String = Nothing
 
@@ -156,8 +157,6 @@ Partial Public Class Frm_Cashwithdraw
                     Next
                 Catch ex As Exception
                     EndProgressBar()
-                    ' GFName is only set after the fetch, so this message starts with whatever
-                    ' GFName held before the run.
                     MessageBox.Show(GFName & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True

@@ -23,6 +23,7 @@ Partial Public Class Frm_Cashwithdraw
             Catch ex As Exception
             End Try
             Try
+                GFName = "Tally_CashWithdrawls"
                 Call GlobalVariable1.STartProgressBar()
                 Dim StrStringValue As String = Nothing
                 GlobalVariable1.RequestXML = Nothing
@@ -179,8 +180,8 @@ Partial Public Class Frm_Cashwithdraw
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
-            ' GFName is set only here, so messages shown before this point are prefixed with
-            ' whatever GFName held already.
+            ' GFName is also set at the start of the run, so messages shown before this point
+            ' are prefixed with this report's name.
             GFName = "Tally_CashWithdrawls"
 
             Try

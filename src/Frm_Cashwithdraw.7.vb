@@ -16,6 +16,7 @@ Partial Public Class Frm_Cashwithdraw
         Dim CurrentYear As String
         Try
             Try
+                GFName = "Tally_CashWithdrawls"
                 GlobalVariable1.STartProgressBar()
                 aURL = Nothing
                 GlobalVariable1.RequestXML = Nothing
@@ -130,8 +131,8 @@ Partial Public Class Frm_Cashwithdraw
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
-            ' This is set only after the request and parse steps, so error messages raised above
-            ' start with whatever GFName held before.
+            ' This is also set at the start of the run, so error messages raised above start
+            ' with this report's name.
             GFName = "Tally_CashWithdrawls"
             ' No sheet is created when no rows were read.
             If Dgv_Display.RowCount = 0 Then
