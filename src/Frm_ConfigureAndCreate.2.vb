@@ -275,15 +275,13 @@ Partial Public Class Frm_ConfigureAndCreate
             Try
                 If chk_CombineColumns.Checked = True Then
                     Try
-                        If dgv_combineColumns.Rows.Count = 0 Then
-                            ' With no earlier combine, the new name is checked against
-                            ' gCFOrderFields; otherwise it is checked only against names already
-                            ' in the combine grid.
-                            If gCFOrderFields.Contains(txt_ColumnName.Text) Then
-                                MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                Exit Sub
-                            End If
-                        Else
+                        ' The new name is checked against gCFOrderFields and against names
+                        ' already in the combine grid.
+                        If gCFOrderFields.Contains(txt_ColumnName.Text) Then
+                            MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Exit Sub
+                        End If
+                        If dgv_combineColumns.Rows.Count > 0 Then
                             For cols As Integer = 0 To dgv_combineColumns.RowCount - 1
                                 If dgv_combineColumns.Rows(cols).Cells("NewColumnName").Value = txt_ColumnName.Text Then
                                     MessageBox.Show(
@@ -341,12 +339,11 @@ Partial Public Class Frm_ConfigureAndCreate
                 If chk_TotalMultipleColumns.Checked = True Then
                     processThread.Show("Multiple columns are being added...Please wait")
                     Try
-                        If dgv_TotalMultipleColumns.Rows.Count = 0 Then
-                            If gCFOrderFields.Contains(txt_TotalColName.Text) Then
-                                MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                Exit Sub
-                            End If
-                        Else
+                        If gCFOrderFields.Contains(txt_TotalColName.Text) Then
+                            MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Exit Sub
+                        End If
+                        If dgv_TotalMultipleColumns.Rows.Count > 0 Then
                             For cols As Integer = 0 To dgv_TotalMultipleColumns.RowCount - 1
                                 If dgv_TotalMultipleColumns.Rows(cols).Cells("NewColNameMultipleCols").Value = txt_TotalColName.Text Then
                                     MessageBox.Show(
