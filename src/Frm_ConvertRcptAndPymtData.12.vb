@@ -131,7 +131,9 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             cb_CompanyName.AutoCompleteSource = AutoCompleteSource.CustomSource
             odbcConTally.Close()
         Catch ex As Exception
-
+            ' Reported, and passed on so the caller keeps the company name text box.
+            MessageBox.Show(ex.Message)
+            Throw
         Finally
             If odbcConTally IsNot Nothing Then odbcConTally.Close()
         End Try
