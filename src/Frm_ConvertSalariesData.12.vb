@@ -448,6 +448,9 @@ Partial Public Class Frm_ConvertSalariesData
             cnTallySales.Close()
 
         Catch ex As Exception
+            ' Reported, and passed on so the caller keeps the company name text box.
+            MessageBox.Show(ex.Message)
+            Throw
         Finally
             If cnTallySales IsNot Nothing Then cnTallySales.Close()
         End Try

@@ -5,8 +5,8 @@ Partial Public Class Frm_ServicesConvertData
 
 
     ''' <summary>
-    ''' Fills the company list with autocomplete. Any failure is swallowed, which can leave the list
-    ''' empty or partly filled.
+    ''' Fills the company list with autocomplete. A failure is reported and passed on, so the
+    ''' caller keeps the company name text box.
     ''' </summary>
     Protected Sub GetCompanyNames()
         Dim lst1 As New List(Of String)
@@ -50,13 +50,15 @@ Partial Public Class Frm_ServicesConvertData
             cb_CompanyName.AutoCompleteSource = AutoCompleteSource.CustomSource
             cn.Close()
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Throw
         Finally
             If Dptr IsNot Nothing Then Dptr.Close()
             If cn IsNot Nothing Then cn.Dispose()
         End Try
     End Sub
     ''' <summary>
-    ''' Fills the voucher type list with autocomplete. Errors are swallowed, as in GetCompanyNames.
+    ''' Fills the voucher type list with autocomplete. Errors are swallowed.
     ''' </summary>
     Protected Sub GetVoucherTypes()
         Dim cn As OdbcConnection = Nothing
