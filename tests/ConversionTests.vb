@@ -875,4 +875,25 @@ Public Class ConversionTests
         host.Run(Sub() lines = Sheets.Rows(host.Excel, "DuplicateColumns_InSales"))
         Assert.Equal("BA", CStr(lines.Single()("ColumnRange")))
     End Sub
+
+    <Fact>
+    Public Sub HarmoniseSheetKeepsTheUsersOtherSheetWhoseNameHoldsTemp()
+        Dim names As List(Of String) = Nothing
+        Using answers = host.Answering(DialogResult.OK)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Party", "Amount"}, {"Alpha", 100})
+                    host.Excel.ActiveWorkbook.Worksheets.Add(After:=host.Excel.ActiveSheet).Name = "Templates"
+                    host.Excel.ActiveWorkbook.Worksheets("Data").Activate()
+                    OnForm(Of T_CAAT.Frm_ConfigureAndCreate)(
+                        Sub(f)
+                            f.chk_RemoveBlanRowsWithNoVAlues.Checked = True
+                            f.Btn_Ok.PerformClick()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_HarmoniseSheet.PerformClick()
+                    names = host.SheetNames()
+                End Sub)
+        End Using
+        Assert.Equal({"Data", "Data_C", "Templates"}, names.ToArray())
+    End Sub
 End Class
