@@ -14,6 +14,7 @@ Partial Public Class Frm_BillWiseTrans
     Private Sub GettingActiveFinYearStart()
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim oCon As Object = Nothing
         Try
             Dim StrFields As String = Nothing
             Dim StrTables As String = Nothing
@@ -22,7 +23,6 @@ Partial Public Class Frm_BillWiseTrans
 
             Dim oQT As Excel.QueryTable
             Dim oRS As Object = Nothing
-            Dim oCon As Object = Nothing
             Dim iStart As Integer
             Try
                 ' Picks the DSN that matches the process bitness: a size of 4 means 32-bit, 8
@@ -59,6 +59,7 @@ Partial Public Class Frm_BillWiseTrans
                 End Try
             Catch cexc As Exception
                 ' A failed query also returns before the temporary sheet exists.
+                If oCon IsNot Nothing Then oCon.Close()
                 HttpReplace()
                 EndProgressBar()
                 Return
@@ -313,9 +314,14 @@ Partial Public Class Frm_BillWiseTrans
 
             Catch exc As Exception
 
-                ' Any failure while laying out or reading the sheet ends here, before the
+                ' Any failure while laying out or reading the sheet ends here, and the
                 ' temporary sheet is deleted.
                 EndProgressBar()
+                Try
+                    objTempSheet.delete()
+                Catch ex As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
                 Return
@@ -325,6 +331,7 @@ Partial Public Class Frm_BillWiseTrans
         Catch ex As Exception
 
             EndProgressBar()
+            If oCon IsNot Nothing Then oCon.Close()
 
         End Try
     End Sub
