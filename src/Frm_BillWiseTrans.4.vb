@@ -65,6 +65,7 @@ Partial Public Class Frm_BillWiseTrans
                 End Try
 
             Catch ex As Exception
+                If conODBC4 IsNot Nothing Then conODBC4.Close()
                 HttpReplace()
                 EndProgressBar()
                 ' Any failure while opening the recordset is reported as the accounting system not
