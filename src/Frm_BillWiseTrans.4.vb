@@ -311,6 +311,11 @@ Partial Public Class Frm_BillWiseTrans
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    objTempSheet.delete()
+                Catch dexc As Exception
+
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
