@@ -213,9 +213,12 @@ Partial Public Class Frm_BillWiseTrans
                 ' are listed.
                 query = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 conn.Open()
-                Dim da As New Odbc.OdbcDataAdapter(query, conn)
-                da.Fill(dt)
-                conn.Close()
+                Try
+                    Dim da As New Odbc.OdbcDataAdapter(query, conn)
+                    da.Fill(dt)
+                Finally
+                    conn.Close()
+                End Try
                 For Each row As DataRow In dt.Rows
                     ' Names already present, including the two fixed entries, are skipped along
                     ' with empty values.
@@ -252,9 +255,12 @@ Partial Public Class Frm_BillWiseTrans
                 Dim query As String = ""
                 query = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 conn.Open()
-                Dim da As New Odbc.OdbcDataAdapter(query, conn)
-                da.Fill(dt)
-                conn.Close()
+                Try
+                    Dim da As New Odbc.OdbcDataAdapter(query, conn)
+                    da.Fill(dt)
+                Finally
+                    conn.Close()
+                End Try
                 For Each row As DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(row(0)) Then
                     ElseIf (row(0) = Nothing) Then
@@ -292,9 +298,12 @@ Partial Public Class Frm_BillWiseTrans
                 ' primary groups, with the same nonzero-activity filter.
                 query = "Select $_PrimaryGroup From ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 conn.Open()
-                Dim da As New Odbc.OdbcDataAdapter(query, conn)
-                da.Fill(dt)
-                conn.Close()
+                Try
+                    Dim da As New Odbc.OdbcDataAdapter(query, conn)
+                    da.Fill(dt)
+                Finally
+                    conn.Close()
+                End Try
                 For Each row As DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(row(0)) Then
                     ElseIf (row(0) = Nothing) Then
@@ -404,9 +413,12 @@ Partial Public Class Frm_BillWiseTrans
                 Dim query As String = ""
                 query = "Select $Name as [Name] from ListofAllLedgers Where " & PriGrp_Query & ""
                 conn.Open()
-                Dim da As New Odbc.OdbcDataAdapter(query, conn)
-                da.Fill(dt)
-                conn.Close()
+                Try
+                    Dim da As New Odbc.OdbcDataAdapter(query, conn)
+                    da.Fill(dt)
+                Finally
+                    conn.Close()
+                End Try
                 For Each row As DataRow In dt.Rows
                     ' Chk_Grpledger1 is not cleared here, so repeated loads skip names already
                     ' listed. lst and MySource keep growing.

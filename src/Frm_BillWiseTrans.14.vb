@@ -78,9 +78,12 @@ Partial Public Class Frm_BillWiseTrans
                     Str = "Select $Name as [Name] from ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(Str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(Str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     ' The combo already holds the placeholder, so this skips repeated names. The
                     ' checked list, the combo and lst get the same items in the same order, so
@@ -147,9 +150,12 @@ Partial Public Class Frm_BillWiseTrans
                     Str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(Str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(Str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     If Cbo_LedgerName1.Items.Contains(row.Item(0)) Then
                         Continue For
@@ -209,9 +215,12 @@ Partial Public Class Frm_BillWiseTrans
                     Str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(Str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(Str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     If Cbo_LedgerName1.Items.Contains(row.Item(0)) Then
                         Continue For
@@ -372,9 +381,12 @@ Partial Public Class Frm_BillWiseTrans
                     str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     ' Only repeats already in the search list are skipped. The search list is kept
                     ' apart from the combo and the main checked list.
@@ -420,9 +432,12 @@ Partial Public Class Frm_BillWiseTrans
                     str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "'"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     If Chlb_Conledger1.Items.Contains(row.Item(0)) Then
                         Continue For
@@ -468,9 +483,12 @@ Partial Public Class Frm_BillWiseTrans
                     str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
                 End If
                 TC1.Open()
-                Dim tallyda As New OdbcDataAdapter(str, TC1)
-                tallyda.Fill(Dt_TCAT)
-                TC1.Close()
+                Try
+                    Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.Fill(Dt_TCAT)
+                Finally
+                    TC1.Close()
+                End Try
                 For Each row As DataRow In Dt_TCAT.Rows
                     If Chlb_Conledger1.Items.Contains(row.Item(0)) Then
                         Continue For

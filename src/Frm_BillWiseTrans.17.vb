@@ -143,9 +143,12 @@ Partial Public Class Frm_BillWiseTrans
             End If
             Dim tbl As New DataTable
             Con.Open()
-            Dim Tadaptr As OdbcDataAdapter = New OdbcDataAdapter("Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers", Con)
-            Tadaptr.Fill(tbl)
-            Con.Close()
+            Try
+                Dim Tadaptr As OdbcDataAdapter = New OdbcDataAdapter("Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers", Con)
+                Tadaptr.Fill(tbl)
+            Finally
+                Con.Close()
+            End Try
             Dim Groups As New Dictionary(Of String, DataRow)
             For Each rows As DataRow In tbl.Rows
                 Groups(LCase(rows(0).ToString)) = rows
@@ -332,9 +335,12 @@ Partial Public Class Frm_BillWiseTrans
                 End If
                 Dim tbl As New DataTable
                 Con.Open()
-                Dim da As New OdbcDataAdapter("Select $Name, $OpeningBalance, $_ClosingBalance From ListofAllLedgers", Con)
-                da.Fill(tbl)
-                Con.Close()
+                Try
+                    Dim da As New OdbcDataAdapter("Select $Name, $OpeningBalance, $_ClosingBalance From ListofAllLedgers", Con)
+                    da.Fill(tbl)
+                Finally
+                    Con.Close()
+                End Try
                 For Each row As DataRow In tbl.Rows
                     Balances(LCase(row(0).ToString)) = New Decimal() {CDec(Val(row(1).ToString)), CDec(Val(row(2).ToString))}
                 Next
