@@ -159,4 +159,29 @@ Public Class DayBookTests
         End Using
         Assert.Equal(1, ticked)
     End Sub
+
+    <Fact>
+    Public Sub CashAndBankTransactionsGiveEveryTickedLedgerItsOpeningBalance()
+        Dim before As List(Of String) = Nothing
+        Dim ticked As New List(Of String)
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_CashBankTransation)(host.Ribbon.Mnu_TCAAT_BankCashTransaction,
+                        Sub(f)
+                            For i = 0 To f.Chk_Grpledger.Items.Count - 1
+                                f.Chk_Grpledger.SetItemChecked(i, True)
+                                ticked.Add(f.Chk_Grpledger.Items(i).ToString)
+                            Next
+                            f.Chk_BBOBCB.Checked = True
+                            f.cmdOK.PerformClick()
+                        End Sub)
+                End Sub)
+            Assert.True(answers.Texts.Count = 0, String.Join(" | ", answers.Texts))
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Assert.Equal(ticked.OrderBy(Function(n) n), lines.Where(Function(l) CStr(l("VchType")) = "OB").Select(Function(l) CStr(l("Particulars"))).OrderBy(Function(n) n))
+    End Sub
 End Class
