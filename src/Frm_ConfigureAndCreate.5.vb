@@ -258,18 +258,13 @@ Partial Public Class Frm_ConfigureAndCreate
     ''' </summary>
     Private Sub btn_NextColumnToAdd_Click(sender As Object, e As EventArgs) Handles btn_NextColumnToAdd.Click
         Try
-            ' While the grid is empty, the name is checked against gCFOrderFields. Once rows
-            ' exist, it is also checked against names already in the grid.
-            If dgv_TotalMultipleColumns.Rows.Count = 0 Then
-                If gCFOrderFields.Contains(txt_TotalColName.Text) Then
-                    MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
-                End If
-            Else
-                If gCFOrderFields.Contains(txt_TotalColName.Text) Then
-                    MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Exit Sub
-                End If
+            ' The name is checked against gCFOrderFields and, once rows exist, against names
+            ' already in the grid.
+            If gCFOrderFields.Contains(txt_TotalColName.Text) Then
+                MessageBox.Show("Column name already exists in the selected sheet...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            If dgv_TotalMultipleColumns.Rows.Count > 0 Then
                 For k = 0 To dgv_TotalMultipleColumns.RowCount - 1
                     If dgv_TotalMultipleColumns.Rows(k).Cells.Item("NewColNameMultipleCols").Value = txt_TotalColName.Text Then
                         MessageBox.Show("Column name already exists...Please enter new column name.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
