@@ -55,7 +55,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     ' cell.
                     If CellValue = "" Or CellValue = Nothing Then
                         Globals.ThisAddIn.Application.ActiveSheet.rows(K).entirerow.delete
-                    ElseIf CellValue.Distinct().Count() = 1 Or CellValue.Contains("Total") Then
+                    ElseIf (CellValue.Distinct().Count() = 1 AndAlso Not Char.IsLetterOrDigit(CellValue(0))) Or CellValue.Contains("Total") Then
                         Globals.ThisAddIn.Application.ActiveSheet.rows(K).entirerow.delete
                     End If
                 Next
@@ -92,7 +92,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
         End Try
 
-        Globals.ThisAddIn.Application.ScreenUpdating = False
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
     Public Sub RemovetranswithoutDebitCreditDate_Mulitple(ByVal StartRowNo As Integer)
