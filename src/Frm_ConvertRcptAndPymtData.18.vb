@@ -66,10 +66,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Dim dt_SQLSTR As String = ""
             dt_SQLSTR = "Select $Name as [Name] From VoucherType"
             cn.Open()
-            'Initialization of DataAdapter'
-            Dim DA As New Odbc.OdbcDataAdapter(dt_SQLSTR, cn)
-            DA.Fill(dt)
-            cn.Close()
+            Try
+                'Initialization of DataAdapter'
+                Dim DA As New Odbc.OdbcDataAdapter(dt_SQLSTR, cn)
+                DA.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             Cbo_VchType4Rct.Items.Clear()
             Cbo_VchType4Pymt.Items.Clear()
             For Each r As DataRow In dt.Rows
@@ -191,7 +194,10 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             copied = True
             ' If a sheet with this name already exists, the rename fails and is caught, and
             ' rounding goes ahead on the copy under its default name.
-            Globals.ThisAddIn.Application.ActiveSheet.Name = Ac_SheetName & "_Copy"
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = Ac_SheetName & "_Copy"
+            Catch ex As Exception
+            End Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             Globals.ThisAddIn.Application.DisplayAlerts = False
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
