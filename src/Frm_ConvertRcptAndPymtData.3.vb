@@ -43,8 +43,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
     ''' <summary>
     ''' Fills the configuration selector with every company name in ReceiptAndPaymentConfiguration.
-    ''' Any failure is swallowed, so the list may end up partly filled or empty, and EndPrb runs on
-    ''' both the success and the failure path.
+    ''' A failure is shown to the user in a message, the list may end up partly filled or empty, and
+    ''' EndPrb runs on both the success and the failure path.
     ''' </summary>
     Protected Sub LoadconfigSettings()
         Try
@@ -71,12 +71,14 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     cnAdoDotNet.Close()
                 Catch ex As Exception
                     cnAdoDotNet.Close()
+                    MsgBox("Unable to read the configuration settings: " & ex.Message, MsgBoxStyle.Exclamation)
                 End Try
                 cnAdoDotNet.Close()
                 EndPrb()
             Catch ex As Exception
                 cnAdoDotNet.Close()
                 EndPrb()
+                MsgBox("Unable to open the configuration database: " & ex.Message, MsgBoxStyle.Exclamation)
             End Try
         Catch ex As Exception
 
