@@ -454,13 +454,21 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             For n As Integer = 0 To cb_BankName.Items.Count - 1 '+++++Repeat for number of records
                 Dim strLcase As String = ""
                 strLcase = LCase(cb_BankName.Items.Item(n).ToString)
-                ' Any heading containing "name" matches. With headings Date, Party Name, Bank
-                ' Name, this picks "Party Name", because it comes first.
-                If strLcase.Contains(LCase("Bank Name")) Or strLcase.Contains(LCase("BankName")) Or strLcase.Contains(LCase("Name")) Then '                       ||++++Changed on 31.10.2022
+                ' A bank-name heading is looked for first. Only when none exists does the first
+                ' heading containing "name" get chosen, in the loop below.
+                If strLcase.Contains(LCase("Bank Name")) Or strLcase.Contains(LCase("BankName")) Then '                       ||++++Changed on 31.10.2022
                     cb_BankName.SelectedIndex = n
                     Exit For
                 End If
             Next
+            If cb_BankName.SelectedIndex = -1 Then
+                For n As Integer = 0 To cb_BankName.Items.Count - 1
+                    If LCase(cb_BankName.Items.Item(n).ToString).Contains(LCase("Name")) Then
+                        cb_BankName.SelectedIndex = n
+                        Exit For
+                    End If
+                Next
+            End If
         Catch ex As Exception
 
         End Try
@@ -469,8 +477,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             For n As Integer = 0 To cb_CrPartyName.Items.Count - 1 '+++++Repeat for number of records
                 Dim strLcase As String = ""
                 strLcase = LCase(cb_CrPartyName.Items.Item(n).ToString)
-                ' Like the bank picker, this stops at the first heading containing "name", so both
-                ' pickers can select the same column.
+                ' This stops at the first heading containing "name", which can be the column the
+                ' bank picker falls back to when no bank-name heading exists.
                 If strLcase.Contains(LCase("Recipient Name")) Or strLcase.Contains(LCase("RecipientName")) Or strLcase.Contains(LCase("Name")) Then '                       ||++++Changed on 31.10.2022
                     cb_CrPartyName.SelectedIndex = n
                     Exit For
