@@ -63,8 +63,8 @@ Partial Public Class Frm_ConvertSalariesData
                 Dim cmd11 As New OleDbCommand(qrystr)
                 cmd11.Connection = Conn
                 ' OLE DB binds ? placeholders by position, so the parameter name has no effect and
-                ' only its order matters. If nothing is selected, ToString on Nothing throws, the
-                ' inner Catch absorbs it, and every field stays Nothing.
+                ' only its order matters. If nothing is selected, ToString on Nothing throws, and the
+                ' inner Catch closes the connection and passes the error on.
                 cmd11.Parameters.AddWithValue("@CompanyName", cb_selectConfigSettings.SelectedItem.ToString)
                 Dim dtr As OleDbDataReader = cmd11.ExecuteReader()
 
@@ -111,6 +111,7 @@ Partial Public Class Frm_ConvertSalariesData
                 Conn.Close()
             Catch ex As Exception
                 Conn.Close()
+                Throw
             End Try
 
             txt_CompanyName.Text = CompanyName
@@ -142,9 +143,11 @@ Partial Public Class Frm_ConvertSalariesData
                     Next
                     For lp As Integer = 0 To chkl_SelectEarnings.Items.Count - 1
                         If lstEarnings.Contains(chkl_SelectEarnings.Items.Item(lp).ToString) Then
-                            ' Items are only ever checked, never unchecked, so checks left from an
-                            ' earlier selection remain.
+                            ' Items not in the stored list are unchecked, so checks left from an
+                            ' earlier selection are cleared.
                             chkl_SelectEarnings.SetItemChecked(lp, True)
+                        Else
+                            chkl_SelectEarnings.SetItemChecked(lp, False)
                         End If
                     Next
                 End If
@@ -162,6 +165,8 @@ Partial Public Class Frm_ConvertSalariesData
                 For lp As Integer = 0 To chkl_SelectDeductions.Items.Count - 1
                     If lstDeduction.Contains(chkl_SelectDeductions.Items.Item(lp).ToString) Then
                         chkl_SelectDeductions.SetItemChecked(lp, True)
+                    Else
+                        chkl_SelectDeductions.SetItemChecked(lp, False)
                     End If
                 Next
             Catch ex As Exception
@@ -225,16 +230,17 @@ Partial Public Class Frm_ConvertSalariesData
                     Dim CostCentre As String = Nothing
                     ' Only the first checked category is used, and it is paired with every checked
                     ' centre. Category "Dept" with centres "A" and "B" gives grid rows (Dept, A)
-                    ' and (Dept, B). With no category checked, CheckedItems(0) throws and control
-                    ' goes to the Catch at the end of the outer block, so none of the party and
-                    ' tax selections below are applied.
-                    CostCategory = chkl_CostCategory.CheckedItems(0).ToString
-                    For lp As Integer = 0 To chkl_CostCentre.CheckedItems.Count - 1
-                        CostCentre = chkl_CostCentre.CheckedItems(lp).ToString
-                        ' Rows are appended to whatever the grid already holds; nothing in this
-                        ' handler clears it.
-                        dgv_CostCategoryCentres.Rows.Add(CostCategory, CostCentre)
-                    Next
+                    ' and (Dept, B). With no category checked, no rows are added and the party
+                    ' and tax selections below are still applied.
+                    dgv_CostCategoryCentres.Rows.Clear()
+                    If chkl_CostCategory.CheckedItems.Count > 0 Then
+                        CostCategory = chkl_CostCategory.CheckedItems(0).ToString
+                        For lp As Integer = 0 To chkl_CostCentre.CheckedItems.Count - 1
+                            CostCentre = chkl_CostCentre.CheckedItems(lp).ToString
+                            ' Rows are added to the grid emptied just above.
+                            dgv_CostCategoryCentres.Rows.Add(CostCategory, CostCentre)
+                        Next
+                    End If
                     Try
 
 
@@ -353,11 +359,13 @@ Partial Public Class Frm_ConvertSalariesData
             Catch ex As Exception
             End Try
 
-            ' If opening the database throws, control jumps to the outer Catch and this call does
-            ' not run.
+            ' If opening the database throws, control jumps to the outer Catch, which closes
+            ' the progress window there.
             EndPrb()
 
         Catch ex As Exception
+            EndPrb()
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
