@@ -136,7 +136,7 @@ Partial Public Class Frm_ConvertSalariesData
                         ' These are grid column Names, not header texts or preview column names.
                         If dgv_SalesData.Columns(i).Name = "BillType" Or dgv_SalesData.Columns(i).Name = "BillRefName" Or
                             dgv_SalesData.Columns(i).Name = "BWDebit" Or dgv_SalesData.Columns(i).Name = "BWCredit" Or
-                            dgv_SalesData.Columns(i).Name = "CreditPeriod" Then
+                            dgv_SalesData.Columns(i).Name = "BillCreditPeriod" Then
                             dgv_SalesData.Columns(i).Visible = True
                         End If
                     End If
