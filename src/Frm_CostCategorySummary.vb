@@ -58,6 +58,8 @@ Public Class Frm_CostCategorySummary
             ' Compares dates only; the time part of each picker is ignored.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             GlobalVariable1.STartProgressBar()
@@ -134,6 +136,8 @@ Public Class Frm_CostCategorySummary
             ' here.
             If ResXml = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -277,6 +281,7 @@ Public Class Frm_CostCategorySummary
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -413,7 +418,7 @@ Public Class Frm_CostCategorySummary
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
 
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(("B2:F2")).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range(("B2:G2")).Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
@@ -674,6 +679,8 @@ Public Class Frm_CostCategorySummary
 
             If ResXml = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -810,6 +817,7 @@ Public Class Frm_CostCategorySummary
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -818,6 +826,7 @@ Public Class Frm_CostCategorySummary
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
 
             End If
@@ -899,7 +908,7 @@ Public Class Frm_CostCategorySummary
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
 
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range(("B2:F2")).Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range(("B2:G2")).Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
