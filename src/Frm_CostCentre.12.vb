@@ -32,23 +32,23 @@ Partial Public Class Frm_CostCentre
             ' test the column that moved into startColumn.
             For startColumn = 40 To 1 Step -1
 
-                If Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value = "Category4" Then
+                If Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value) = "Category4" Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(startColumn).Select
                     Globals.ThisAddIn.Application.Selection.Delete
                 End If
 
 
-                If Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value = "Category3" Then
+                If Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value) = "Category3" Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(startColumn).Select
                     Globals.ThisAddIn.Application.Selection.Delete
                 End If
 
-                If Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value = "Category2" Then
+                If Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value) = "Category2" Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(startColumn).Select
                     Globals.ThisAddIn.Application.Selection.Delete
                 End If
 
-                If Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value = "Category1" Then
+                If Convert.ToString(Globals.ThisAddIn.Application.ActiveSheet.Cells(columnSearchRow, startColumn).Value) = "Category1" Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(startColumn).Select
                     Globals.ThisAddIn.Application.Selection.Delete
                 End If
