@@ -46,10 +46,10 @@ Partial Public Class Frm_CostCentre
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
             With Globals.ThisAddIn.Application.ActiveSheet.Cells
                 ' The search starts after A1 and goes row by row, so A1 itself is checked last. It
-                ' matches part of a formula and ignores case, so the first cell anywhere whose
-                ' formula contains the text wins.
+                ' matches the whole formula and ignores case, so the first cell anywhere whose
+                ' formula is exactly the text wins.
                 .Find(What:="CC_Parent", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Microsoft.Office.Interop.Excel.XlFindLookIn.xlFormulas, LookAt _
-                    :=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:= _
+                    :=Microsoft.Office.Interop.Excel.XlLookAt.xlWhole, SearchOrder:= _
                     Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, SearchDirection:=Microsoft.Office.Interop.Excel.XlSearchDirection.xlNext, _
                     MatchCase:=False, SearchFormat:=False).Select()
             End With
