@@ -16,13 +16,13 @@ Partial Public Class Frm_CostCentre
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Any error from loading the ledgers is discarded, with no message shown.
+    ''' Any error from loading the ledgers is shown in a message.
     ''' </summary>
     Private Sub M_Btn_LoadLedger_Click(sender As Object, e As EventArgs) Handles M_Btn_LoadLedger.Click
         Try
             Call M_LoadContainsLedger()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     ''' <summary>
@@ -104,6 +104,8 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -115,6 +117,8 @@ Partial Public Class Frm_CostCentre
             ' response therefore exits here as well.
             If MKVText = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             Else
                 Try
@@ -140,8 +144,8 @@ Partial Public Class Frm_CostCentre
                     Dim mdlXmlDoc As Xml.XmlDocument = New Xml.XmlDocument()
                     Try
                         ' If the response will not parse from memory, GetNewXMLFile is called and
-                        ' test_Db.XML under pfFolderPath is loaded instead. A failure there falls
-                        ' into the silent catch below.
+                        ' test_Db.XML under pfFolderPath is loaded instead. A failure there is
+                        ' reported by the catch below.
                         mdlXmlDoc.Load(New StringReader(MKVText))
                     Catch ex As Exception
                         GetNewXMLFile(MKVText)
@@ -186,12 +190,15 @@ Partial Public Class Frm_CostCentre
                         If M_Chk_Ext_VchType.Items.Count = 0 Then
                             EndProgressBar()
                             MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
                             Exit Sub
                         End If
                     End If
                     EndProgressBar()
                 Catch ex As Exception
-
+                    EndProgressBar()
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -238,9 +245,12 @@ Partial Public Class Frm_CostCentre
                 ' balance, cash inflow or cash outflow.
                 str = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 proTallyConnection.Open()
-                Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
-                dataAdapter.Fill(propTable)
-                proTallyConnection.Close()
+                Try
+                    Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
+                    dataAdapter.Fill(propTable)
+                Finally
+                    proTallyConnection.Close()
+                End Try
                 For Each row As DataRow In propTable.Rows
                     ' The query returns one row per group or ledger, so the same primary group
                     ' repeats. Repeats and empty names are not added.
@@ -287,9 +297,12 @@ Partial Public Class Frm_CostCentre
                 str = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 proTallyConnection.Open()
 
-                Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
-                dataAdapter.Fill(propTable)
-                proTallyConnection.Close()
+                Try
+                    Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
+                    dataAdapter.Fill(propTable)
+                Finally
+                    proTallyConnection.Close()
+                End Try
                 For Each row As DataRow In propTable.Rows
                     If M_Cb_PrimaryGroupList.Items.Contains(row(0)) Then
                         Continue For
@@ -336,9 +349,12 @@ Partial Public Class Frm_CostCentre
                     " And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 proTallyConnection.Open()
 
-                Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
-                dataAdapter.Fill(propTable)
-                proTallyConnection.Close()
+                Try
+                    Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
+                    dataAdapter.Fill(propTable)
+                Finally
+                    proTallyConnection.Close()
+                End Try
                 For Each row As DataRow In propTable.Rows
                     If M_Cb_PrimaryGroupList.Items.Contains(row(0)) Then
                         Continue For
@@ -383,9 +399,9 @@ Partial Public Class Frm_CostCentre
         Dim propTable As DataTable
         Dim proTallyConnection As Odbc.OdbcConnection
         Dim parent As String
-        parent = Nothing
-        ' DB_PriGrp_List needs at least one entry. With none, parent stays Nothing and no Where
-        ' clause is built.
+        parent = ""
+        ' DB_PriGrp_List needs at least one entry. With none, parent stays empty, the query below
+        ' fails and its error is shown.
         For i = 0 To DB_PriGrp_List.Count - 1 Step 1
             Dim mg As String
             mg = Nothing
@@ -425,9 +441,12 @@ Partial Public Class Frm_CostCentre
             ' ListofAllLedgers Where $Parent = "Sales Accounts" Or $Parent Contains "A.B"`.
             str = "Select $Name as [Name] from ListofAllLedgers Where " & parent & ""
             proTallyConnection.Open()
-            Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
-            dataAdapter.Fill(propTable)
-            proTallyConnection.Close()
+            Try
+                Dim dataAdapter As New Odbc.OdbcDataAdapter(str, proTallyConnection)
+                dataAdapter.Fill(propTable)
+            Finally
+                proTallyConnection.Close()
+            End Try
             For Each row As DataRow In propTable.Rows
                 If M_Chk_Grpledger.Items.Contains(row(0)) Then
                     Continue For
@@ -446,8 +465,11 @@ Partial Public Class Frm_CostCentre
 
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
 End Class
