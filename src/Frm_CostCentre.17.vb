@@ -58,9 +58,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Cbo_LedgerName.Items.Contains(values(0)) Then
@@ -85,7 +88,7 @@ Partial Public Class Frm_CostCentre
                 End Try
                 M_Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf M_Rb_Exp_Ledgers.Checked Then
             Try
@@ -222,6 +225,8 @@ Partial Public Class Frm_CostCentre
         If Trim(M_Txt_Containing.Text) = "" Then
             EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Return
         End If
 
@@ -246,12 +251,12 @@ Partial Public Class Frm_CostCentre
                     SelectedGroupLedger = M_Cb_PrimaryGroupList.SelectedItem.ToString()
 
                     If SelectedGroupLedger = "All" Then
-                        strcom = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                        strcom = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                     Else
-                        strcom = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
+                        strcom = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
                     End If
                 Else
-                    strcom = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                    strcom = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                 End If
 
                 mycon.Open()
