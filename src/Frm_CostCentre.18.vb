@@ -82,7 +82,7 @@ Partial Public Class Frm_CostCentre
 
                     Try
 
-                        LedgerName = LedgerName.Replace("&amp;", "")
+                        LedgerName = LedgerName.Replace("&", "&amp;")
 
                     Catch ex As Exception
                     End Try
@@ -93,14 +93,16 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from AllCostCentre Where $Parent = ? And $Category = ?"
 
                     dbConnection.Open()
-                    Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
-                    ' Must stay first so that it binds to the `$Parent = ?` marker, with Category
-                    ' second.
-                    dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Parent", LedgerName)
-                    dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Category", GroupName)
-                    dbEtAdaptor.Fill(dt)
-
-                    dbConnection.Close()
+                    Try
+                        Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
+                        ' Must stay first so that it binds to the `$Parent = ?` marker, with Category
+                        ' second.
+                        dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Parent", LedgerName)
+                        dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Category", GroupName)
+                        dbEtAdaptor.Fill(dt)
+                    Finally
+                        dbConnection.Close()
+                    End Try
 
                     For Each r As DataRow In dt.Rows
 
@@ -125,6 +127,7 @@ Partial Public Class Frm_CostCentre
                     Next
 
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
             Else
@@ -165,11 +168,13 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from AllCostCentre Where $Category = ?"
 
                     dbConnection.Open()
-                    Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
-                    dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Category", ItemName)
-                    dbEtAdaptor.Fill(dt)
-
-                    dbConnection.Close()
+                    Try
+                        Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
+                        dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Category", ItemName)
+                        dbEtAdaptor.Fill(dt)
+                    Finally
+                        dbConnection.Close()
+                    End Try
 
                     For Each r As DataRow In dt.Rows
 
@@ -281,11 +286,13 @@ Partial Public Class Frm_CostCentre
             query = "Select $Name as [Name] from AllCostCentre Where $Name Contains ?"
 
             dbConnection.Open()
-            Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
-            dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
-            dbEtAdaptor.Fill(dt)
-
-            dbConnection.Close()
+            Try
+                Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
+                dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
+                dbEtAdaptor.Fill(dt)
+            Finally
+                dbConnection.Close()
+            End Try
 
             For Each r As DataRow In dt.Rows
 
@@ -391,11 +398,13 @@ Partial Public Class Frm_CostCentre
                 query = "Select $Category as [Category] from AllCostCentre Where $Parent = ?"
 
                 dbConnection.Open()
-                Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
-                dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Parent", LedgerName)
-                dbEtAdaptor.Fill(dt)
-
-                dbConnection.Close()
+                Try
+                    Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
+                    dbEtAdaptor.SelectCommand.Parameters.AddWithValue("Parent", LedgerName)
+                    dbEtAdaptor.Fill(dt)
+                Finally
+                    dbConnection.Close()
+                End Try
 
                 For Each r As DataRow In dt.Rows
 
@@ -420,11 +429,12 @@ Partial Public Class Frm_CostCentre
 
                 Try
 
-                    MySource.AddRange(lst.ToArray)
+                    Dim GroupSource As New AutoCompleteStringCollection
+                    GroupSource.AddRange(lst.ToArray)
 
-                    CC_Cbo_LedgerName.AutoCompleteCustomSource = MySource
-                    CC_Cbo_LedgerName.AutoCompleteMode = AutoCompleteMode.SuggestAppend
-                    CC_Cbo_LedgerName.AutoCompleteSource = AutoCompleteSource.CustomSource
+                    CC_Cbo_LoadGroup.AutoCompleteCustomSource = GroupSource
+                    CC_Cbo_LoadGroup.AutoCompleteMode = AutoCompleteMode.SuggestAppend
+                    CC_Cbo_LoadGroup.AutoCompleteSource = AutoCompleteSource.CustomSource
 
                 Catch ex As Exception
                 End Try
@@ -439,6 +449,9 @@ Partial Public Class Frm_CostCentre
 
         Catch ex As Exception
         End Try
+
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
 
@@ -532,10 +545,12 @@ Partial Public Class Frm_CostCentre
             query = "Select $Name as [Name] from AllCostCentre"
 
             dbConnection.Open()
-            Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
-            dbEtAdaptor.Fill(dt)
-
-            dbConnection.Close()
+            Try
+                Dim dbEtAdaptor As New OdbcDataAdapter(query, dbConnection)
+                dbEtAdaptor.Fill(dt)
+            Finally
+                dbConnection.Close()
+            End Try
 
             For Each r As DataRow In dt.Rows
 
