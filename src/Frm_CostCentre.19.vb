@@ -22,10 +22,10 @@ Partial Public Class Frm_CostCentre
         CC_Cbo_LoadGroup.Items.Clear()
         CC_Chk_Grpledger.Items.Clear()
         CC_Cbo_LoadGroup.Items.Clear()
-        ' lst and MySource are shared by both loaders, so each clears them before refilling to
-        ' keep only the current list's names.
+        ' lst and MySource are shared by both loaders, so each clears lst and starts a fresh
+        ' MySource before refilling to keep only the current list's names.
         lst.Clear()
-        MySource.Clear()
+        MySource = New AutoCompleteStringCollection()
         ' The placeholder goes in first so it sits at index 0, which is selected once loading
         ' ends.
         Cbo_Extract_Parent.Items.Add("--Please Select Parent Name--")
@@ -53,10 +53,14 @@ Partial Public Class Frm_CostCentre
             Dim SQL As String = ""
 
             SQL = "Select $Parent as [Parent] from AllCostCentre"
-            TallyConnection.Open()
-            Dim COMMAND As New Odbc.OdbcDataAdapter(SQL, TallyConnection)
-            COMMAND.Fill(dt)
-            TallyConnection.Close()
+            Try
+                TallyConnection.Open()
+                Dim COMMAND As New Odbc.OdbcDataAdapter(SQL, TallyConnection)
+                COMMAND.Fill(dt)
+            Finally
+                TallyConnection.Close()
+                TallyConnection.Dispose()
+            End Try
 
             For Each RW As DataRow In dt.Rows
                 ' Each parent name is added once, in the order the query returns it.
@@ -80,10 +84,14 @@ Partial Public Class Frm_CostCentre
             Cbo_Extract_Parent.SelectedIndex = 0
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+            Cbo_Extract_Parent.SelectedIndex = 0
         End Try
 
         Call EndProgressBar()
+
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
     'This sub help to to passed values of cost category in the cost category combo box
@@ -99,7 +107,7 @@ Partial Public Class Frm_CostCentre
         CC_Chk_Grpledger.Items.Clear()
         CC_Cbo_LoadGroup.Items.Clear()
         lst.Clear()
-        MySource.Clear()
+        MySource = New AutoCompleteStringCollection()
 
         CC_Cbo_LoadGroup.Items.Add("--Please Select Cost Category--")
         Try
@@ -124,10 +132,14 @@ Partial Public Class Frm_CostCentre
             Dim SQL As String = ""
 
             SQL = "Select $Category as [Category] from AllCostCentre"
-            TallyConnection.Open()
-            Dim COMMAND As New Odbc.OdbcDataAdapter(SQL, TallyConnection)
-            COMMAND.Fill(dt)
-            TallyConnection.Close()
+            Try
+                TallyConnection.Open()
+                Dim COMMAND As New Odbc.OdbcDataAdapter(SQL, TallyConnection)
+                COMMAND.Fill(dt)
+            Finally
+                TallyConnection.Close()
+                TallyConnection.Dispose()
+            End Try
 
             For Each RW As DataRow In dt.Rows
                 ' Each cost category is added once, in query order.
@@ -148,7 +160,7 @@ Partial Public Class Frm_CostCentre
             CC_Cbo_LoadGroup.SelectedIndex = 0
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
         Call EndProgressBar()
@@ -163,7 +175,7 @@ Partial Public Class Frm_CostCentre
         Try
             ' Walk from the last column down to 1, so deleting a column never shifts a column that
             ' has not been checked yet.
-            For I As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
+            For I As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1 To 1 Step -1
                 ' CountA counts every non-empty cell in the whole column, including formulas that
                 ' return empty text, so only truly blank columns are deleted.
                 If (Globals.ThisAddIn.Application.WorksheetFunction.CountA((Globals.ThisAddIn.Application.ActiveSheet.Columns(I))) = 0) Then
