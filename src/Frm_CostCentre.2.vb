@@ -100,10 +100,13 @@ Partial Public Class Frm_CostCentre
         End Try
 
         Try
-            ' Each OpenSubKey returns Nothing when its key is missing, so the chained call throws
+            ' Each OpenSubKey returns Nothing when its key is missing, so the next call throws
             ' and the Catch leaves msoffice as Nothing. The default value of CurVer holds the
             ' ProgID of the installed Excel version.
-            Dim rk As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
+            Dim rk As RegistryKey = Nothing
+            Using parentKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                rk = parentKey.OpenSubKey("CurVer", False)
+            End Using
             msoffice = rk.GetValue("").ToString
             ' If GetValue throws, this Close is skipped.
             rk.Close()
