@@ -70,10 +70,13 @@ Partial Public Class Frm_CostCentre
             End Try
             Dim M_COM_DATAQue As String = ""
             M_COM_DATAQue = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
-            M_COM_DATACmd.Open()
-            Dim M_COM_DATADa As New Odbc.OdbcDataAdapter(M_COM_DATAQue, M_COM_DATACmd)
-            M_COM_DATADa.Fill(M_COM_DATADt)
-            M_COM_DATACmd.Close()
+            Try
+                M_COM_DATACmd.Open()
+                Dim M_COM_DATADa As New Odbc.OdbcDataAdapter(M_COM_DATAQue, M_COM_DATACmd)
+                M_COM_DATADa.Fill(M_COM_DATADt)
+            Finally
+                M_COM_DATACmd.Close()
+            End Try
 
             Dim iEN2 As System.Collections.IEnumerator
             Dim iDR2 As System.Data.DataRow
@@ -107,10 +110,13 @@ Partial Public Class Frm_CostCentre
             Dim M_CC_DataTbl As New DataTable
             Dim M_QuryCc As String = ""
             M_QuryCc = "Select $Name,$Parent from AllCostCentre"
-            M_COM_DATACmd.Open()
-            Dim M_COM_DATADa As New Odbc.OdbcDataAdapter(M_QuryCc, M_COM_DATACmd)
-            M_COM_DATADa.Fill(M_CC_DataTbl)
-            M_COM_DATACmd.Close()
+            Try
+                M_COM_DATACmd.Open()
+                Dim M_COM_DATADa As New Odbc.OdbcDataAdapter(M_QuryCc, M_COM_DATACmd)
+                M_COM_DATADa.Fill(M_CC_DataTbl)
+            Finally
+                M_COM_DATACmd.Close()
+            End Try
 
             ' The same cost-centre table is matched against four name columns: 9, 13, 17 and 21.
             ' Their parents go to 26, 27, 28 and 29. Each has its own Try, so a failure in one
@@ -205,13 +211,13 @@ Partial Public Class Frm_CostCentre
                 If M_Chk_CostCentre1.Checked = True Then
                 Else
                     ' Columns are removed from the highest index down, so each index still points
-                    ' at the original column. This removes 8 through 27, which is 20 columns. The
-                    ' columns at 28 and above shift down to 8. If one removal throws, the rest are
-                    ' skipped.
+                    ' at the original column. This removes 8 through 23 and 26 through 29, which is
+                    ' 20 columns. Columns 24 and 25 shift down to 8 and 9. If one removal throws, the
+                    ' rest are skipped.
+                    M_DGV_DisplayExt.Columns.RemoveAt(29)
+                    M_DGV_DisplayExt.Columns.RemoveAt(28)
                     M_DGV_DisplayExt.Columns.RemoveAt(27)
                     M_DGV_DisplayExt.Columns.RemoveAt(26)
-                    M_DGV_DisplayExt.Columns.RemoveAt(25)
-                    M_DGV_DisplayExt.Columns.RemoveAt(24)
                     M_DGV_DisplayExt.Columns.RemoveAt(23)
                     M_DGV_DisplayExt.Columns.RemoveAt(22)
                     M_DGV_DisplayExt.Columns.RemoveAt(21)
