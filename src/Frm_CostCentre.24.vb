@@ -8,8 +8,8 @@ Partial Public Class Frm_CostCentre
     ''' still lets the later stages run.
     ''' </summary>
     Private Sub Optimise_Code5()
-        Try
-            For J = 0 To (M_DGV_DisplayExt.Rows.Count - 1)
+        For J = 0 To (M_DGV_DisplayExt.Rows.Count - 1)
+            Try
                 If M_DGV_DisplayExt.Rows(J).Cells(4).Value IsNot Nothing Then
                     ' The minus sign is removed before stripping, so column 4 keeps only the size
                     ' of the amount. Column 5's hyphens are removed by the character loop below.
@@ -44,10 +44,10 @@ Partial Public Class Frm_CostCentre
                     End If
                     M_DGV_DisplayExt.Rows(J).Cells(5).Value = stringToReplace1
                 End If
-            Next
-        Catch ex As Exception
+            Catch ex As Exception
 
-        End Try
+            End Try
+        Next
         Try
             Dim cn As New OdbcConnection
             Dim dt1 As New DataTable()
@@ -70,11 +70,15 @@ Partial Public Class Frm_CostCentre
             ' If no connection string was set, Open throws and the outer Catch skips all the
             ' ledger lookups.
             cn.Open()
-            Dim da1 As New OdbcDataAdapter(query1, cn)
-            da1.Fill(dt1)
-            cn.Close()
+            Try
+                Dim da1 As New OdbcDataAdapter(query1, cn)
+                da1.Fill(dt1)
+            Finally
+                cn.Close()
+            End Try
 
             For Each dr As DataRow In dt1.Rows
+                If IsDBNull(dr(0)) Then Continue For
                 For d = 0 To (M_DGV_DisplayExt.RowCount - 1)
                     ' Matching ignores case and scans every grid row, so every row for the same
                     ' ledger gets filled. Rows with no match keep their old values.
@@ -105,9 +109,12 @@ Partial Public Class Frm_CostCentre
             query4 = ""
             query4 = "Select $Name,$Parent from AllCostCentre"
             cn1.Open()
-            Dim da4 As New OdbcDataAdapter(query4, cn1)
-            da4.Fill(dt5)
-            cn1.Close()
+            Try
+                Dim da4 As New OdbcDataAdapter(query4, cn1)
+                da4.Fill(dt5)
+            Finally
+                cn1.Close()
+            End Try
 
             Try
                 ' The four passes map cost-centre columns 9, 13, 17 and 21 to parent columns 26 to
@@ -186,13 +193,13 @@ Partial Public Class Frm_CostCentre
             If M_Chk_CostCentre1.Checked = True Then
             Else
                 ' Columns go from the highest index down so that each remaining index still points
-                ' at its intended column. Columns 8 to 27 are removed, so old columns 28 and 29
+                ' at its intended column. Columns 8 to 23 and 26 to 29 are removed, so old columns 24 and 25
                 ' become 8 and 9. This must run after the row filter and the lookups, which read
                 ' and write cells by their original indexes.
+                M_DGV_DisplayExt.Columns.RemoveAt(29)
+                M_DGV_DisplayExt.Columns.RemoveAt(28)
                 M_DGV_DisplayExt.Columns.RemoveAt(27)
                 M_DGV_DisplayExt.Columns.RemoveAt(26)
-                M_DGV_DisplayExt.Columns.RemoveAt(25)
-                M_DGV_DisplayExt.Columns.RemoveAt(24)
                 M_DGV_DisplayExt.Columns.RemoveAt(23)
                 M_DGV_DisplayExt.Columns.RemoveAt(22)
                 M_DGV_DisplayExt.Columns.RemoveAt(21)
