@@ -9,7 +9,7 @@ Partial Public Class Frm_CostCentre
     Inherits System.Windows.Forms.Form
 
     Private Sub Optimise_Code8()
-        ' Any exception here ends the amount cleanup for the remaining rows without notice.
+        ' Any exception here ends the amount cleanup for the remaining rows and is reported.
         Try
             'start Optimization
             '08.03.2025
@@ -54,6 +54,7 @@ Partial Public Class Frm_CostCentre
             '08.03.2025
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         Try
             '-----------------------Parent Adding in Display Pop-up Module.
@@ -74,9 +75,12 @@ Partial Public Class Frm_CostCentre
             Str = ""
             Str = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
             ODBC.Open()
-            Dim Da As New Odbc.OdbcDataAdapter(Str, ODBC)
-            Da.Fill(dta)
-            ODBC.Close()
+            Try
+                Dim Da As New Odbc.OdbcDataAdapter(Str, ODBC)
+                Da.Fill(dta)
+            Finally
+                ODBC.Close()
+            End Try
 
             For Each ro As DataRow In dta.Rows
                 For KO As Integer = 0 To M_DGV_DisplayExt.RowCount - 1
@@ -89,7 +93,7 @@ Partial Public Class Frm_CostCentre
                 Next
             Next
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
         Try
 
@@ -108,9 +112,12 @@ Partial Public Class Frm_CostCentre
             Str = ""
             Str = "Select $Name,$Parent from AllCostCentre"
             ODBC.Open()
-            Dim Da As New Odbc.OdbcDataAdapter(Str, ODBC)
-            Da.Fill(dt)
-            ODBC.Close()
+            Try
+                Dim Da As New Odbc.OdbcDataAdapter(Str, ODBC)
+                Da.Fill(dt)
+            Finally
+                ODBC.Close()
+            End Try
             ' Each cost-centre column (9, 13, 17, 21) fills its parent column (26 to 29) in its
             ' own Try, so a failure in one leaves the others running.
             Try
@@ -154,6 +161,7 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         Try
             ' Column-wise results keep rows that carry no amount.
