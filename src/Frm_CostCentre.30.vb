@@ -70,9 +70,12 @@ Partial Public Class Frm_CostCentre
             MyQ1 = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
             Conn_STR.Open()
-            Dim adp As OdbcDataAdapter = New OdbcDataAdapter(MyQ1, Conn_STR)
-            adp.Fill(Rs)
-            Conn_STR.Close()
+            Try
+                Dim adp As OdbcDataAdapter = New OdbcDataAdapter(MyQ1, Conn_STR)
+                adp.Fill(Rs)
+            Finally
+                Conn_STR.Close()
+            End Try
 
             For Each dtRow As DataRow In Rs.Rows
                 For i As Integer = 0 To M_DGV_DisplayExt.RowCount - 1
@@ -108,9 +111,12 @@ Partial Public Class Frm_CostCentre
 
             Conn_STR.Open()
 
-            Dim adp As OdbcDataAdapter = New OdbcDataAdapter(MyQ1, Conn_STR)
-            adp.Fill(Rs)
-            Conn_STR.Close()
+            Try
+                Dim adp As OdbcDataAdapter = New OdbcDataAdapter(MyQ1, Conn_STR)
+                adp.Fill(Rs)
+            Finally
+                Conn_STR.Close()
+            End Try
 
             Try
                 ' Cost-centre names in cells 9, 13, 17 and 21 get their parents in cells 26, 27,
