@@ -479,7 +479,7 @@ Partial Public Class Frm_CostCentre
                                                 Try
                                                     ' Row-wise cost centres: n counts rows used by
                                                     ' earlier categories of this ledger, and once it
-                                                    ' exceeds 2 the writes go to row RowCount - n
+                                                    ' exceeds 1 the writes go to row RowCount - n
                                                     ' instead of the last row. Example: a first category
                                                     ' with three centres fills rows r, r+1 and r+2 and
                                                     ' sets n to 3. A second category with two centres
@@ -487,7 +487,7 @@ Partial Public Class Frm_CostCentre
                                                     ' 3). It adds row r+3 and writes its second centre
                                                     ' on row r+1, leaving r+3 empty, and n becomes 3 + 2
                                                     ' - 1 = 4.
-                                                    If n > 2 Then
+                                                    If n > 1 Then
                                                         Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             ' Each named slot has its own four columns. Slot 1
@@ -683,11 +683,11 @@ Partial Public Class Frm_CostCentre
                                                         End Try
 
                                                     Else
-                                                        ' Unlike the n > 2 path, CATEGORY is read and
+                                                        ' Unlike the n > 1 path, CATEGORY is read and
                                                         ' matched here and every write targets the last row.
                                                         Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
-                                                            ' Below the n > 2 threshold every write goes to the
+                                                            ' Below the n > 1 threshold every write goes to the
                                                             ' last row. Example: a first category with one
                                                             ' centre sets n to 1, so a second category's first
                                                             ' centre lands beside it on the same row. Each
@@ -711,7 +711,7 @@ Partial Public Class Frm_CostCentre
                                                                         M_DGV_DisplayExt.Rows.Add()
 
                                                                     End If
-                                                                    ' With n at most 2, slot 1 goes to the newest row,
+                                                                    ' With n at most 1, slot 1 goes to the newest row,
                                                                     ' so a category that follows a single-centre
                                                                     ' category sits beside it.
                                                                     M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - 1).Cells(8).Value = Ledger_CostCentreCategory
