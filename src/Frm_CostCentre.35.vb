@@ -68,10 +68,13 @@ Partial Public Class Frm_CostCentre
             ' Open sits outside the inner Try, so if it fails the outer Catch skips the whole
             ' ledger lookup and columns 24 and 25 stay unfilled.
             M_DBNameChk.Open()
-            Dim M_Da As New OdbcDataAdapter(Str, M_DBNameChk)
-            M_Da.Fill(M_Dt)
-
-            M_DBNameChk.Close()
+            Try
+                Dim M_Da As New OdbcDataAdapter(Str, M_DBNameChk)
+                M_Da.Fill(M_Dt)
+            Finally
+                M_DBNameChk.Close()
+                M_DBNameChk.Dispose()
+            End Try
 
             For Each dr1 As DataRow In M_Dt.Rows
                 For i8 As Integer = 0 To M_DGV_DisplayExt.RowCount - 1
@@ -104,10 +107,13 @@ Partial Public Class Frm_CostCentre
             Str = "Select $Name,$Parent from AllCostCentre"
 
             M_DBNameChk.Open()
-            Dim M_Da As New OdbcDataAdapter(Str, M_DBNameChk)
-            M_Da.Fill(M_Dt)
-
-            M_DBNameChk.Close()
+            Try
+                Dim M_Da As New OdbcDataAdapter(Str, M_DBNameChk)
+                M_Da.Fill(M_Dt)
+            Finally
+                M_DBNameChk.Close()
+                M_DBNameChk.Dispose()
+            End Try
 
             ' Each cost-centre column has its own Try, so a failure in one lookup does not stop
             ' the others. Columns 9, 13, 17 and 21 feed columns 26 to 29.
