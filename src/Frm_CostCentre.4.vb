@@ -54,6 +54,7 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                System.Windows.Forms.MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
 
@@ -79,6 +80,7 @@ Partial Public Class Frm_CostCentre
                 End Try
 
             Catch
+                If tallyODBC IsNot Nothing Then tallyODBC.Close()
                 HttpReplace()
                 EndProgressBar()
                 System.Windows.Forms.MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -116,7 +118,16 @@ Partial Public Class Frm_CostCentre
             cDs = New DataSet
             ' Refresh reads the open recordset, so the connection can only be closed after it. Row
             ' 1 receives the field names and row 2 onward receives the data.
-            queryTable.Refresh()
+            Try
+                queryTable.Refresh()
+            Catch
+                tallyODBC.Close()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(endYearSheetName).Delete()
+                Catch
+                End Try
+                Throw
+            End Try
             tallyODBC.Close()
             tallyODBC = Nothing
 
@@ -320,6 +331,9 @@ Partial Public Class Frm_CostCentre
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 #End Region
