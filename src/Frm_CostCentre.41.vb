@@ -9,21 +9,20 @@ Partial Public Class Frm_CostCentre
     Friend WithEvents Chk_CCVouchers As CheckBox
 
     Private Sub LedgersList()
+        Dim ObjRst As Object = Nothing
+        Dim ObjCon As Object = Nothing
         Try
             Dim TableName As String = Nothing
             Dim Colm As String = "$Name as [Name], $Parent as [Parent],$_PrimaryGroup as [Primary Group]"
 
             TableName = "ListofAllLedgers"
 
-            Dim ObjRst As Object = Nothing
-            Dim ObjCon As Object = Nothing
-
             Dim xlqt As Excel.QueryTable
 
             Try
                 ' The DSN must match the bitness of the Excel process: a 4-byte pointer means
                 ' 32-bit Office and the 32-bit driver, an 8-byte pointer means 64-bit. Any failure
-                ' to open is swallowed here.
+                ' to open is reported to the user and ends the run.
                 If IntPtr.Size = 4 Then
                     ObjCon = CreateObject("ADODB.Connection")
                     ObjCon.Open("DSN=TallyODBC_9000;")
@@ -32,7 +31,8 @@ Partial Public Class Frm_CostCentre
                     ObjCon.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
-
+                MsgBox(ex.Message)
+                Throw
             End Try
 
             Try
@@ -54,7 +54,8 @@ Partial Public Class Frm_CostCentre
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
-
+                MsgBox(ex.Message)
+                Throw
             End Try
 
             Try
@@ -162,6 +163,15 @@ Partial Public Class Frm_CostCentre
         Catch ex As Exception
             ' The progress bar is ended only when an error reaches this outer handler.
             Call EndProgressBar()
+        Finally
+            Try
+                If ObjRst IsNot Nothing AndAlso ObjRst.State <> 0 Then ObjRst.Close()
+            Catch
+            End Try
+            Try
+                If ObjCon IsNot Nothing AndAlso ObjCon.State <> 0 Then ObjCon.Close()
+            Catch
+            End Try
         End Try
     End Sub
 
