@@ -39,10 +39,12 @@ Partial Public Class Frm_CostCentre
             End Try
             Sql_Str = "Select $Name as [Name] from ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
             Cn.Open()
-            Da = New OdbcDataAdapter(Sql_Str, Cn)
-            Da.Fill(Dt)
-
-            Cn.Close()
+            Try
+                Da = New OdbcDataAdapter(Sql_Str, Cn)
+                Da.Fill(Dt)
+            Finally
+                Cn.Close()
+            End Try
 
             '' *****FILL UP THE LIST BOX WITH LEDGER NAMES
 
@@ -59,9 +61,9 @@ Partial Public Class Frm_CostCentre
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
-        ' Reached on success or failure, because every exception above is swallowed.
+        ' Reached on success or failure, because every exception above is caught.
         EndProgressBar()
     End Sub
 
