@@ -24,9 +24,12 @@ Partial Public Class Frm_CostCentre
             ' Only voucher types with more than one voucher are listed.
             Dim strSql As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             ConnectionODBC.Open()
-            Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
-            adpt.Fill(ObjTable)
-            ConnectionODBC.Close()
+            Try
+                Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
+                adpt.Fill(ObjTable)
+            Finally
+                ConnectionODBC.Close()
+            End Try
             For Each item As DataRow In ObjTable.Rows
                 If item.Item(0) = Nothing Then
                 Else
@@ -39,6 +42,7 @@ Partial Public Class Frm_CostCentre
                 End If
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
     'Specific VouchType, Monthly Extract Tab
@@ -59,9 +63,12 @@ Partial Public Class Frm_CostCentre
             End Try
             Dim strSql As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             ConnectionODBC.Open()
-            Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
-            adpt.Fill(ObjTable)
-            ConnectionODBC.Close()
+            Try
+                Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
+                adpt.Fill(ObjTable)
+            Finally
+                ConnectionODBC.Close()
+            End Try
             For Each item As DataRow In ObjTable.Rows
                 If item.Item(0) = Nothing Then
                 Else
@@ -72,6 +79,7 @@ Partial Public Class Frm_CostCentre
                 End If
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
     'Specific VouchType, Cost Category Tab
@@ -92,9 +100,12 @@ Partial Public Class Frm_CostCentre
             End Try
             Dim strSql As String = "Select $Name As [Name] From VoucherType Where $_TotalVouchers > 1"
             ConnectionODBC.Open()
-            Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
-            adpt.Fill(ObjTable)
-            ConnectionODBC.Close()
+            Try
+                Dim adpt As New OdbcDataAdapter(strSql, ConnectionODBC)
+                adpt.Fill(ObjTable)
+            Finally
+                ConnectionODBC.Close()
+            End Try
             For Each item As DataRow In ObjTable.Rows
                 If item.Item(0) = Nothing Then
                 Else
@@ -105,6 +116,7 @@ Partial Public Class Frm_CostCentre
                 End If
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
