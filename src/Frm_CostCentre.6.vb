@@ -37,6 +37,8 @@ Partial Public Class Frm_CostCentre
                             'Do Nothing
                         ElseIf result = DialogResult.No Then
                             '* Dont Execute and exit the code
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                             Exit Sub
                         End If
 
@@ -58,6 +60,7 @@ Partial Public Class Frm_CostCentre
                         CostCentre_Ledgers()
                     End If
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf TabControl1.SelectedTab.Name = "TabPage1" Then
@@ -193,6 +196,7 @@ Partial Public Class Frm_CostCentre
                                 ' renamed to the same name, because two sheets in a workbook
                                 ' cannot share a name. DisplayAlerts is False, so Excel does
                                 ' not ask to confirm the deletion.
+                                If MyReportSheet_key = "" Then Exit Try
                                 Globals.ThisAddIn.Application.Sheets(Custm_FileName).Delete()
                                 Globals.ThisAddIn.Application.Sheets(MyReportSheet_key).Select()
                                 Globals.ThisAddIn.Application.ActiveSheet.Name = Custm_FileName
@@ -371,6 +375,7 @@ Partial Public Class Frm_CostCentre
                     ' right after it closes and are compared with the exact text "Yes".
                     Dim DB_Monthly As New Frm_DB_Monthly
                     DB_Monthly.ShowDialog()
+                    DB_Monthly.Dispose()
                 Catch ex As Exception
                 End Try
                 Try
@@ -422,6 +427,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '--------------------May
 
@@ -773,9 +779,10 @@ Partial Public Class Frm_CostCentre
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' The form closes and Excel settings are restored even after the outer Catch has
-        ' swallowed an exception. The Exit Sub branches above return before reaching these
+        ' reported an exception. The Exit Sub branches above return before reaching these
         ' lines.
         Me.Close()
         Globals.ThisAddIn.Application.DisplayAlerts = True
