@@ -9,7 +9,7 @@ Partial Public Class Frm_CostCentre
             Dim EndRange As Long
             Dim colCount As Long
 
-            EndRange = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            EndRange = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Walk from right to left so each deletion shifts only columns already checked.
             For colCount = EndRange To 1 Step -1
@@ -20,10 +20,12 @@ Partial Public Class Frm_CostCentre
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
     Private Sub ExtractVisibleCells()
+        Dim previousAlerts As Boolean = Globals.ThisAddIn.Application.DisplayAlerts
         Try
             ' Only cells the filter leaves visible are copied.
             Globals.ThisAddIn.Application.ActiveSheet.usedrange.specialcells(Microsoft.Office.Interop.Excel.XlCellType.xlCellTypeVisible).copy()
@@ -60,7 +62,9 @@ Partial Public Class Frm_CostCentre
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
 
         Catch ex As Exception
-
+            Throw
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = previousAlerts
         End Try
     End Sub
 End Class
