@@ -273,6 +273,17 @@ Public Class Frm_CostCentre_Select_Option
             Cbo_DB_SummarizedOnSec.Items.Add("Credit")
             Cbo_DB_SummarizedOnSec.Items.Add("Debit1")
             Cbo_DB_SummarizedOnSec.Items.Add("Credit1")
+        Else
+            Cbo_DB_SelectFld.Items.Add("LedgerName")
+            Cbo_DB_SelectFld.Items.Add("VchType")
+
+            Cbo_DB_SummarizedOn.Items.Add("VchNumber")
+            Cbo_DB_SummarizedOn.Items.Add("Debit")
+            Cbo_DB_SummarizedOn.Items.Add("Credit")
+
+            Cbo_DB_SummarizedOnSec.Items.Add("VchNumber")
+            Cbo_DB_SummarizedOnSec.Items.Add("Debit")
+            Cbo_DB_SummarizedOnSec.Items.Add("Credit")
         End If
         Cbo_DB_SelectFld.SelectedIndex = 0
         Cbo_DB_SummarizedOn.SelectedIndex = 0
@@ -315,7 +326,9 @@ Public Class Frm_CostCentre_Select_Option
                 Ary_ListOfCC.Add(obj_rw.Item(0))
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            obj_Conn.Dispose()
         End Try
     End Sub
 End Class
