@@ -169,6 +169,7 @@ Public Class Frm_Customer_Feedback
             End Try
 
         Catch ex As Exception
+            MessageBox.Show("Your Feedback could not be saved, please try again", software, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End Try
 
@@ -265,26 +266,28 @@ Public Class Frm_Customer_Feedback
                         body = body & "<br />"
                         mailMsg.Body = body
                         mailMsg.IsBodyHtml = True
-                        Dim smtp As New SmtpClient
-                        smtp.Host = "smtpout.secureserver.net"
-                        Dim EnableSsl As Boolean = True
-                        smtp.EnableSsl = EnableSsl
-                        Dim NetworkCred As New System.Net.NetworkCredential(clientmail, "SMTP_PASSWORD")
-                        mailMsg.From = mailAddress
-                        smtp.UseDefaultCredentials = True
-                        smtp.Credentials = NetworkCred
-                        smtp.Port = 80
-                        smtp.Send(mailMsg)
+                        Using smtp As New SmtpClient
+                            smtp.Host = "smtpout.secureserver.net"
+                            Dim EnableSsl As Boolean = True
+                            smtp.EnableSsl = EnableSsl
+                            Dim NetworkCred As New System.Net.NetworkCredential(clientmail, "SMTP_PASSWORD")
+                            mailMsg.From = mailAddress
+                            smtp.UseDefaultCredentials = True
+                            smtp.Credentials = NetworkCred
+                            smtp.Port = 80
+                            smtp.Send(mailMsg)
+                        End Using
 
                     End Using
                     processThread.Close()
                 Catch ex As Exception
                     processThread.Close()
-                    Exit Sub
+                    Throw
                 End Try
                 MessageBox.Show("Your Feedback has been sent to T-CAAT Suite Support Team, We will get back to you shortly", software, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
             Catch ex As Exception
+                MessageBox.Show("Your Feedback has been saved, but the email to the Support Team could not be sent", software, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 command_addevnt_Assign_table = "Update [Bug_Report_Master ] set [Mail_sent_status]= 0 where Ticket_ref_No = '" & ticks & "'"
                 Using cn As New SqlConnection(connectionstring)
                     cn.Open()
