@@ -76,6 +76,8 @@ Partial Public Class Frm_DailyBreakup
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    GlobalVariable1.EndProgressBar()
+                    MessageBox.Show("Daily BreakUp extraction could not be completed." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             ElseIf Rb_StockItem.Checked = True Then
                 Try
@@ -162,6 +164,7 @@ Partial Public Class Frm_DailyBreakup
                     ' Any failure in the stock item path ends the progress display here. Control
                     ' then falls through to the shared close and restore steps below.
                     GlobalVariable1.EndProgressBar()
+                    MessageBox.Show("Daily BreakUp extraction could not be completed." & vbCrLf & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
         Catch ex As Exception
