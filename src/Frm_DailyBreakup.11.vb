@@ -12,6 +12,7 @@ Partial Public Class Frm_DailyBreakup
 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim oConnection_close As Object = Nothing
 
         Try
             Dim FetingData As String = Nothing
@@ -22,7 +23,6 @@ Partial Public Class Frm_DailyBreakup
 
             FetingFrom = "StatCompanyOperations"
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim oConnection_close As Object = Nothing
             Dim rst2 As Object = Nothing
 
             ''Connection establish with odbc
@@ -335,6 +335,15 @@ Partial Public Class Frm_DailyBreakup
         Catch ex As Exception
             EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Try
+                If oConnection_close IsNot Nothing AndAlso oConnection_close.State <> 0 Then
+                    oConnection_close.Close()
+                End If
+            Catch ex As Exception
+            End Try
         End Try
 
     End Sub
