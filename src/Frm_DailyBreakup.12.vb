@@ -87,6 +87,10 @@ Partial Public Class Frm_DailyBreakup
 
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
+                If dbconnection IsNot Nothing Then
+                    dbconnection.Close()
+                    dbconnection = Nothing
+                End If
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
                 Return
@@ -123,11 +127,15 @@ Partial Public Class Frm_DailyBreakup
             GlobalVariable1.cDs = New DataSet
 
             'The next code refreshes the data in our ExcelQueryTable
-            ExcelQueryT.Refresh()
-
-            ' The connection is closed only after Refresh has written the rows to the sheet.
-            dbconnection.Close()
-            dbconnection = Nothing
+            Try
+                ExcelQueryT.Refresh()
+            Finally
+                oRS.Close()
+                oRS = Nothing
+                ' The connection is closed only after Refresh has finished with it.
+                dbconnection.Close()
+                dbconnection = Nothing
+            End Try
             Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -337,6 +345,8 @@ Partial Public Class Frm_DailyBreakup
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
