@@ -40,10 +40,11 @@ Partial Public Class Frm_DailyBreakup
 
 #Region "GetNewXMLFile"
     ''' <summary>
-    ''' Saves XmlStr as test_Db.XML with every line holding a UDF open or close tag removed. Every
-    ''' error is swallowed, so callers get no failure signal.
+    ''' Saves XmlStr as test_Db.XML with every line holding a UDF open or close tag removed. A failed
+    ''' write is raised to the caller; other errors are swallowed.
     ''' </summary>
     Private Sub GetNewXMLFile(ByVal XmlStr As String)
+        Dim writeError As Exception = Nothing
         Try
             Try
                 If System.IO.File.Exists(pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML") Then
@@ -66,9 +67,13 @@ Partial Public Class Frm_DailyBreakup
                 Next
                 System.IO.File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\" & "test_Db.XML", lst1)
             Catch ex As Exception
+                writeError = ex
             End Try
         Catch ex As Exception
         End Try
+        If writeError IsNot Nothing Then
+            Throw New IOException("Could not write test_Db.XML.", writeError)
+        End If
     End Sub
 #End Region
 
