@@ -93,9 +93,13 @@ Partial Public Class Frm_DailyBreakup
             ' than zero are read.
             SqlString = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
             DB_Connection.Open()
-            Dim DB_DataAdapter As New Odbc.OdbcDataAdapter(SqlString, DB_Connection)
-            DB_DataAdapter.Fill(DB_DataTable)
-            DB_Connection.Close()
+            Try
+                Dim DB_DataAdapter As New Odbc.OdbcDataAdapter(SqlString, DB_Connection)
+                DB_DataAdapter.Fill(DB_DataTable)
+            Finally
+                DB_Connection.Close()
+                DB_Connection.Dispose()
+            End Try
             ' Many groups share one primary group, so repeated values are skipped. Rows whose
             ' value equals Nothing are skipped too.
             For Each o As DataRow In DB_DataTable.Rows
@@ -108,7 +112,7 @@ Partial Public Class Frm_DailyBreakup
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load primary groups: " + ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' The placeholder was added before the Try, so index 0 exists even when the query fails.
         ' Setting it also raises SelectedIndexChanged, which clears the ledger lists.
@@ -203,9 +207,13 @@ Partial Public Class Frm_DailyBreakup
             ' one $Parent match.
             SqlString = "Select $Name As [Name] From ListofAllLedgers Where " + LoadLedgerCriteria + ""
             DB_Connection.Open()
-            Dim DB_DataAdapter As New Odbc.OdbcDataAdapter(SqlString, DB_Connection)
-            DB_DataAdapter.Fill(DB_DataTable)
-            DB_Connection.Close()
+            Try
+                Dim DB_DataAdapter As New Odbc.OdbcDataAdapter(SqlString, DB_Connection)
+                DB_DataAdapter.Fill(DB_DataTable)
+            Finally
+                DB_Connection.Close()
+                DB_Connection.Dispose()
+            End Try
             For Each o As DataRow In DB_DataTable.Rows
                 If Chk_Grpledger.Items.Contains(o(0)) = True Then
                 Else
@@ -216,7 +224,7 @@ Partial Public Class Frm_DailyBreakup
                 End If
             Next
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load ledgers: " + ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         EndProgressBar()
 
