@@ -67,9 +67,12 @@ Partial Public Class Frm_DailyBreakup
             End If
 
             MyOdbcConnection.Open()
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(strSql, MyOdbcConnection)
-            da.Fill(dt)
-            MyOdbcConnection.Close()
+            Try
+                Dim da As OdbcDataAdapter = New OdbcDataAdapter(strSql, MyOdbcConnection)
+                da.Fill(dt)
+            Finally
+                MyOdbcConnection.Close()
+            End Try
             For Each r As DataRow In dt.Rows
                 If Chk_SelectLedger.Items.Contains(r(0)) Then
                     Continue For
@@ -94,7 +97,7 @@ Partial Public Class Frm_DailyBreakup
             End Try
             Cbo_LedgerName.SelectedIndex = 0
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         EndProgressBar()
     End Sub
@@ -177,9 +180,12 @@ Partial Public Class Frm_DailyBreakup
             End If
 
             MyOdbcConnection.Open()
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(strSql, MyOdbcConnection)
-            da.Fill(dt)
-            MyOdbcConnection.Close()
+            Try
+                Dim da As OdbcDataAdapter = New OdbcDataAdapter(strSql, MyOdbcConnection)
+                da.Fill(dt)
+            Finally
+                MyOdbcConnection.Close()
+            End Try
             For Each r As DataRow In dt.Rows
                 If Chk_Containing.Items.Contains(r(0)) Then
                     Continue For
@@ -194,7 +200,7 @@ Partial Public Class Frm_DailyBreakup
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         EndProgressBar()
     End Sub
