@@ -187,13 +187,13 @@ Partial Public Class Frm_CostCentre
                 If M_Chk_CostCentre1.Checked = True Then
                 Else
                     ' Columns go from the highest index down so each RemoveAt still hits its
-                    ' intended column. This drops columns 8 through 27 and shifts 28 and 29 down
-                    ' to 8 and 9. It must stay last, since every earlier step addresses cells by
-                    ' fixed index.
+                    ' intended column. This drops columns 8 through 23 and 26 through 29 and shifts
+                    ' 24 and 25 down to 8 and 9. It must stay last, since every earlier step
+                    ' addresses cells by fixed index.
+                    M_DGV_DisplayExt.Columns.RemoveAt(29)
+                    M_DGV_DisplayExt.Columns.RemoveAt(28)
                     M_DGV_DisplayExt.Columns.RemoveAt(27)
                     M_DGV_DisplayExt.Columns.RemoveAt(26)
-                    M_DGV_DisplayExt.Columns.RemoveAt(25)
-                    M_DGV_DisplayExt.Columns.RemoveAt(24)
                     M_DGV_DisplayExt.Columns.RemoveAt(23)
                     M_DGV_DisplayExt.Columns.RemoveAt(22)
                     M_DGV_DisplayExt.Columns.RemoveAt(21)

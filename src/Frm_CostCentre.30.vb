@@ -191,12 +191,12 @@ Partial Public Class Frm_CostCentre
             If M_Chk_CostCentre1.Checked = True Then
 
             Else
-                ' Removes columns 27 down to 8, highest first, so each lower index still points at
-                ' its original column. Columns 28 and 29 survive and shift to 8 and 9.
+                ' Removes columns 29 down to 8 but for 25 and 24, highest first, so each lower index
+                ' still points at its original column. Columns 24 and 25 survive and shift to 8 and 9.
+                M_DGV_DisplayExt.Columns.RemoveAt(29)
+                M_DGV_DisplayExt.Columns.RemoveAt(28)
                 M_DGV_DisplayExt.Columns.RemoveAt(27)
                 M_DGV_DisplayExt.Columns.RemoveAt(26)
-                M_DGV_DisplayExt.Columns.RemoveAt(25)
-                M_DGV_DisplayExt.Columns.RemoveAt(24)
                 M_DGV_DisplayExt.Columns.RemoveAt(23)
                 M_DGV_DisplayExt.Columns.RemoveAt(22)
                 M_DGV_DisplayExt.Columns.RemoveAt(21)

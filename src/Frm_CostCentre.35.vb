@@ -186,12 +186,12 @@ Partial Public Class Frm_CostCentre
             If M_Chk_CostCentre1.Checked Then
             Else
                 ' Removes from the highest index down so each index still names its original
-                ' column. Original columns 8 to 27 go, and columns 28 onward shift down to index
-                ' 8.
+                ' column. Original columns 8 to 23 and 26 to 29 go, and columns 24 and 25 shift
+                ' down to index 8.
+                M_DGV_DisplayExt.Columns.RemoveAt(29)
+                M_DGV_DisplayExt.Columns.RemoveAt(28)
                 M_DGV_DisplayExt.Columns.RemoveAt(27)
                 M_DGV_DisplayExt.Columns.RemoveAt(26)
-                M_DGV_DisplayExt.Columns.RemoveAt(25)
-                M_DGV_DisplayExt.Columns.RemoveAt(24)
                 M_DGV_DisplayExt.Columns.RemoveAt(23)
                 M_DGV_DisplayExt.Columns.RemoveAt(22)
                 M_DGV_DisplayExt.Columns.RemoveAt(21)
