@@ -442,13 +442,13 @@ Partial Public Class Frm_CostCentre
                                                 Try
                                                     ' n is an offset counted back from the end of the
                                                     ' grid. Categories after the first write to row
-                                                    ' RowCount - n, but only while n is above 2. With n
-                                                    ' of 0, 1 or 2 they write to the last row, as the
+                                                    ' RowCount - n, but only while n is above 1. With n
+                                                    ' of 0 or 1 they write to the last row, as the
                                                     ' first category did. Each Rows.Add inside the
                                                     ' centre loop moves RowCount on by one, so with a
                                                     ' fixed n the centres of one category fall on
                                                     ' successive rows.
-                                                    If n > 2 Then
+                                                    If n > 1 Then
                                                         ' A category allocation without CATEGORY throws
                                                         ' here, and the Catch below skips it with k still 0.
                                                         vCostCategory = row1.SelectSingleNode("CATEGORY").InnerText
@@ -588,7 +588,7 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                     Else
-                                                        ' While n is 2 or less, every centre is written to
+                                                        ' While n is 1 or less, every centre is written to
                                                         ' the last row, which each Rows.Add keeps moving
                                                         ' down.
                                                         vCostCategory = row1.SelectSingleNode("CATEGORY").InnerText
@@ -924,7 +924,7 @@ Partial Public Class Frm_CostCentre
                                                 Catch ex As Exception
                                                 End Try
                                                 Try
-                                                    If n > 2 Then
+                                                    If n > 1 Then
                                                         vCostCategory = row1.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If vCostCategory = vCC0 Then
@@ -1330,6 +1330,16 @@ Partial Public Class Frm_CostCentre
                     Catch ex As Exception
                     End Try
                 Next
+                ' The last voucher has no following voucher to run the check above, so it is
+                ' checked here.
+                If Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                        For c As Integer = 0 To 29
+                            M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
+                Ary_TransWithoutCC_Month.Clear()
             Catch ex As Exception
             End Try
         ElseIf M_Rb_Ext_Select.Checked = True Then
@@ -1653,7 +1663,7 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                         Try
-                                                            If n > 2 Then
+                                                            If n > 1 Then
                                                                 vCostCategory = row1.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If vCostCategory = vCC0 Then
@@ -2093,7 +2103,7 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                         Try
-                                                            If n > 2 Then
+                                                            If n > 1 Then
                                                                 vCostCategory = row1.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If vCostCategory = vCC0 Then
@@ -2733,10 +2743,21 @@ Partial Public Class Frm_CostCentre
                             Catch ex As Exception
 
                             End Try
-
+                            ' The payroll voucher is listed once, whatever other items are checked.
+                            Exit For
                         End If
                     Next
                 Next
+                ' The last voucher has no following voucher to run the check above, so it is
+                ' checked here.
+                If Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                        For c As Integer = 0 To 29
+                            M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
+                Ary_TransWithoutCC_Month.Clear()
             Catch ex As Exception
             End Try
         End If
