@@ -1116,11 +1116,11 @@ Partial Public Class Frm_CostCentre
 
                                                 End Try
                                                 Try
-                                                    ' Same offset rule as above. With n over 2, writes
+                                                    ' Same offset rule as above. With n over 1, writes
                                                     ' go to row RowCount - n, which can be above this
                                                     ' entry's own row once n exceeds the rows this entry
                                                     ' has added.
-                                                    If n > 2 Then
+                                                    If n > 1 Then
                                                         Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If Ledger_CostCentreCategory = Category1 Then
@@ -1295,7 +1295,7 @@ Partial Public Class Frm_CostCentre
                                                         End Try
 
                                                     Else
-                                                        ' With n at most 2, every centre of this category
+                                                        ' With n at most 1, every centre of this category
                                                         ' writes on the newest row.
                                                         Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
@@ -1668,6 +1668,16 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so it is
+                ' checked here.
+                If Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                        For c As Integer = 0 To 29
+                            M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
+                Ary_TransWithoutCC_Month.Clear()
 
             Catch ex As Exception
 
@@ -2110,11 +2120,11 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                         Try
-                                                            ' Same offset rule as the all-types branch: above 2,
+                                                            ' Same offset rule as the all-types branch: above 1,
                                                             ' writes go to row RowCount - n. Example: after a
                                                             ' three-centre category, n is 3 and the next
                                                             ' category starts three rows up from the bottom.
-                                                            If n > 2 Then
+                                                            If n > 1 Then
                                                                 ' CATEGORY is read inside the outer Try. If it is
                                                                 ' missing, this category writes nothing and n is not
                                                                 ' updated.
@@ -2297,7 +2307,7 @@ Partial Public Class Frm_CostCentre
                                                                 End Try
 
                                                             Else
-                                                                ' With n at most 2 every centre is written on the
+                                                                ' With n at most 1 every centre is written on the
                                                                 ' newest row.
                                                                 Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
@@ -2718,9 +2728,9 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                         Try
-                                                            ' Same threshold as above: n over 2 moves the writes
+                                                            ' Same threshold as above: n over 1 moves the writes
                                                             ' to row RowCount - n.
-                                                            If n > 2 Then
+                                                            If n > 1 Then
                                                                 Ledger_CostCentreCategory = ledTag2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If Ledger_CostCentreCategory = Category1 Then
@@ -3269,6 +3279,16 @@ Partial Public Class Frm_CostCentre
                     Next
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so it is
+                ' checked here.
+                If Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                        For c As Integer = 0 To 29
+                            M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
+                Ary_TransWithoutCC_Month.Clear()
             Catch ex As Exception
 
             End Try
