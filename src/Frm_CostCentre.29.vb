@@ -721,11 +721,11 @@ Partial Public Class Frm_CostCentre
                                                 ' becomes n + k - 1. For example, a first category
                                                 ' with 3 centres leaves n = 3, and a second with 2
                                                 ' centres then gives n = 3 + 2 - 1 = 4. A category
-                                                ' that matched no list entry has k = 0, so n stays 0
-                                                ' or drops by one.
+                                                ' that matched no list entry has k = 0 and leaves n
+                                                ' as it was.
                                                 If n = 0 Then
                                                     n = k
-                                                Else
+                                                ElseIf k > 0 Then
                                                     n = n + k - 1
                                                 End If
                                                 j = j + 4
@@ -1184,7 +1184,7 @@ Partial Public Class Frm_CostCentre
                                                 ' category and n + k - 1 after later ones.
                                                 If n = 0 Then
                                                     n = k
-                                                Else
+                                                ElseIf k > 0 Then
                                                     n = n + k - 1
                                                 End If
                                                 j = j + 4
@@ -1923,7 +1923,7 @@ Partial Public Class Frm_CostCentre
                                                         ' after later ones.
                                                         If n = 0 Then
                                                             n = k
-                                                        Else
+                                                        ElseIf k > 0 Then
                                                             n = n + k - 1
                                                         End If
                                                         j = j + 4
@@ -2362,7 +2362,7 @@ Partial Public Class Frm_CostCentre
                                                         ' Same n update as in the other Row-Wise blocks.
                                                         If n = 0 Then
                                                             n = k
-                                                        Else
+                                                        ElseIf k > 0 Then
                                                             n = n + k - 1
                                                         End If
                                                         j = j + 4

@@ -863,12 +863,12 @@ Partial Public Class Frm_CostCentre
                                                     ' less one, because its first centre reuses an
                                                     ' existing row. Example: counts 3 and 2 give n = 3,
                                                     ' then 4. A category that matched no slot leaves k
-                                                    ' at 0 and lowers a non-zero n by one. A missing
+                                                    ' at 0 and n as it was. A missing
                                                     ' CATEGORY node throws before this point, so n is
                                                     ' not updated for that category.
                                                     If n = 0 Then
                                                         n = k
-                                                    Else
+                                                    ElseIf k > 0 Then
                                                         n = n + k - 1
                                                     End If
                                                 Catch ex As Exception
@@ -1465,7 +1465,7 @@ Partial Public Class Frm_CostCentre
                                                     ' 4.
                                                     If n = 0 Then
                                                         n = k
-                                                    Else
+                                                    ElseIf k > 0 Then
                                                         n = n + k - 1
                                                     End If
                                                 Catch ex As Exception
@@ -2480,7 +2480,7 @@ Partial Public Class Frm_CostCentre
                                                             ' one. Example: counts 2 and 2 give n = 2, then 3.
                                                             If n = 0 Then
                                                                 n = k
-                                                            Else
+                                                            ElseIf k > 0 Then
                                                                 n = n + k - 1
                                                             End If
                                                         Catch ex As Exception
@@ -3069,11 +3069,11 @@ Partial Public Class Frm_CostCentre
 
                                                             End If
                                                             ' n grows by each category's centre count less one.
-                                                            ' A category with no matched centres lowers a
-                                                            ' non-zero n by one.
+                                                            ' A category with no matched centres leaves n as
+                                                            ' it was.
                                                             If n = 0 Then
                                                                 n = k
-                                                            Else
+                                                            ElseIf k > 0 Then
                                                                 n = n + k - 1
                                                             End If
                                                         Catch ex As Exception
