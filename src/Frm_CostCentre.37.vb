@@ -76,8 +76,16 @@ Partial Public Class Frm_CostCentre
             ' read.
             If DB_Trendline1 = "CombineDebitAndCredit" Then
                 Combine_Columns()
+                If DB_Trendline2 = DB_Trendline3 Then
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
+                End If
             End If
         Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
         End Try
 
         ' Only for Excel.Application.14: blank cells in the column to transpose are replaced with
@@ -144,6 +152,7 @@ Partial Public Class Frm_CostCentre
                 WINCER_PF.processThread.Show("Adding Trendline...Please wait.")
 
                 Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                     s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
                     tabname = Globals.ThisAddIn.Application.ActiveSheet.Name
 
@@ -172,7 +181,7 @@ Partial Public Class Frm_CostCentre
                         End If
 
                     Catch ex As Exception
-
+                        MessageBox.Show("Trendline could not be added. " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End Try
 
                     If DB_Trendline15 = "Chart" Then
