@@ -65,7 +65,7 @@ Partial Public Class Frm_CostCentre
                 End Try
                 Try
                     ' An empty first cell is queried as IS NULL on the first field.
-                    If CelValue = Nothing Then
+                    If IsDBNull(CelValue) OrElse CelValue = Nothing Then
                         SQLstr = "Select  " & str1 & " from [" & tabname & "] WHERE " & gReFirstFld & " Is Null " & Replace(gReActualcond, "WHERE", " and ") & " " & gDGVcurrentValueGroupBy
                     Else
                         If IsDate(CelValue) Then
@@ -82,6 +82,7 @@ Partial Public Class Frm_CostCentre
                     End If
                     Ds1 = FillDataset(SQLstr, CommandType.Text, Nothing)
                 Catch ex As Exception
+                    Continue For
                 End Try
                 Try
                     Dim Ivar_COUNT As String = Nothing
