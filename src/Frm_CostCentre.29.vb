@@ -186,14 +186,13 @@ Partial Public Class Frm_CostCentre
                         ' rejects still shows. CDate uses the current culture, so whether it
                         ' accepts the text can differ between machines without changing the
                         ' display.
-                        If (vDate IsNot Nothing) Or vDate <> "" Then
+                        If vDate IsNot Nothing AndAlso vDate.Length >= 8 Then
                             vDispDate = CDate((vDate.Substring(6, 2) & "/" & vDate.Substring(4, 2) & "/" & vDate.Substring(0, 4)))
                             vDispDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' DATE must be at least eight characters. A Substring failure inside this
-                        ' Catch is handled only by the Try around the whole voucher loop, which
-                        ' ends the run for all remaining vouchers.
+                        ' Same text as the Try path. A DATE shorter than eight characters, or a
+                        ' missing DATE, never reaches here and leaves the date empty.
                         vDispDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)
                     End Try
                     Dim f As Integer = M_DGV_DisplayExt.RowCount
@@ -1449,9 +1448,9 @@ Partial Public Class Frm_CostCentre
                     Catch ex As Exception
                     End Try
                     Try
-                        ' DATE must be at least eight characters here too; a failure inside the
-                        ' Catch ends the whole run.
-                        If (vDate IsNot Nothing) Or vDate <> "" Then
+                        ' A DATE shorter than eight characters, or a missing DATE, leaves the
+                        ' date empty here too.
+                        If vDate IsNot Nothing AndAlso vDate.Length >= 8 Then
                             vDispDate = CDate((vDate.Substring(6, 2) & "/" & vDate.Substring(4, 2) & "/" & vDate.Substring(0, 4)))
                             vDispDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)
                         End If

@@ -175,7 +175,7 @@ Partial Public Class Frm_CostCentre
 
                     Try
                         ''convert xml date to desired date format 
-                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select <> "" Then
+                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select.Length >= 8 Then
                             ' DATE is read as yyyyMMdd: characters 1 to 4 are the year, 5 and 6
                             ' the month, 7 and 8 the day. The Date parsed here uses the current
                             ' culture and is overwritten by the next line. Whether it parses or
@@ -184,9 +184,8 @@ Partial Public Class Frm_CostCentre
                             Ext_Date = Date_Ext_Select.Substring(6, 2) + " " + getMonthName(Date_Ext_Select.Substring(4, 2)) + " " + Date_Ext_Select.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' A DATE shorter than 8 characters makes these Substring calls throw
-                        ' again, this time outside any inner Try. That exception leaves the
-                        ' voucher loop through the outer Catch, and no later voucher is read.
+                        ' A DATE shorter than 8 characters, or a missing DATE, never reaches
+                        ' here and leaves the date empty.
                         Ext_Date = Date_Ext_Select.Substring(6, 2) + " " + getMonthName(Date_Ext_Select.Substring(4, 2)) + " " + Date_Ext_Select.Substring(0, 4)
                     End Try
                     Try
@@ -1823,7 +1822,7 @@ Partial Public Class Frm_CostCentre
 
                     Try
                         ''convert xml date to desired date format 
-                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select <> "" Then
+                        If Date_Ext_Select IsNot Nothing AndAlso Date_Ext_Select.Length >= 8 Then
                             ' Same yyyyMMdd reading as the all-types branch. The parsed Date is
                             ' discarded and Ext_Date becomes "dd <getMonthName(MM)> yyyy" either
                             ' way.
@@ -1831,8 +1830,8 @@ Partial Public Class Frm_CostCentre
                             Ext_Date = Date_Ext_Select.Substring(6, 2) + " " + getMonthName(Date_Ext_Select.Substring(4, 2)) + " " + Date_Ext_Select.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' A DATE shorter than 8 characters throws again here, outside any inner
-                        ' Try, and ends the run through the outer Catch.
+                        ' A DATE shorter than 8 characters, or a missing DATE, never reaches
+                        ' here.
                         Ext_Date = Date_Ext_Select.Substring(6, 2) + " " + getMonthName(Date_Ext_Select.Substring(4, 2)) + " " + Date_Ext_Select.Substring(0, 4)
                     End Try
 
