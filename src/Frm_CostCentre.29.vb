@@ -62,21 +62,21 @@ Partial Public Class Frm_CostCentre
                 ' Only VOUCHER elements at exactly this absolute path are read. An export with a
                 ' different envelope gives an empty list and adds no rows.
                 Dim rowsList As XmlNodeList = document.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each row As XmlNode In rowsList
                     Try
                         ' Ary_TransWithoutCC_Month still holds the previous voucher's flags at
                         ' this point. Each flag stands for one ALLLEDGERENTRIES line seen in
                         ' Column-Wise mode while Rb_Monthly_CCVouchers was on: "1" means the line
                         ' had no category allocation and "0" means it had one. When no flag is
-                        ' "0", the last m rows of the grid are blanked, where m is the number of
-                        ' flags. An empty list gives m = 0 and changes nothing.
+                        ' "0", all of that voucher's rows, from Prev_FirstRow to the bottom, are
+                        ' blanked. An empty list gives m = 0 and changes nothing.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
-                            ' Blanking counts back from the last row, one row per flag. The rows
-                            ' are emptied, not removed, so they stay in the grid as empty lines.
-                            ' When i passes RowCount the index throws, and the Catch ends the
-                            ' blanking for this voucher.
-                            Dim m As Integer = Ary_TransWithoutCC_Month.Count
+                            ' Blanking counts back from the last row to the voucher's first row,
+                            ' inventory rows included. The rows are emptied, not removed, so they
+                            ' stay in the grid as empty lines.
+                            Dim m As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                             For i As Integer = 1 To m
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
@@ -210,6 +210,7 @@ Partial Public Class Frm_CostCentre
                     ' This is the voucher's first row and the only one carrying the narration. The
                     ' first ledger entry found in any of the three lists below writes its name and
                     ' amount into this row instead of adding one.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(0).Value = vDispDate
                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(2).Value = vType
@@ -1332,7 +1333,7 @@ Partial Public Class Frm_CostCentre
                 ' The last voucher has no following voucher to run the check above, so it is
                 ' checked here.
                 If Not Ary_TransWithoutCC_Month.Contains("0") Then
-                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                    For i As Integer = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                         For c As Integer = 0 To 29
                             M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
                         Next
@@ -1358,13 +1359,14 @@ Partial Public Class Frm_CostCentre
                     document.Load(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End Try
                 Dim rowsList As XmlNodeList = document.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each row As XmlNode In rowsList
                     Try
                         ' Same flag check as in the all-vouchers branch; it must stay before the
                         ' Clear that follows.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
-                            Dim m As Integer = Ary_TransWithoutCC_Month.Count
+                            Dim m As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                             For i As Integer = 1 To m
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
@@ -1459,6 +1461,7 @@ Partial Public Class Frm_CostCentre
                     End Try
                     ' Each checked item is tried in turn. With nothing checked, x is -1 and the
                     ' voucher adds no rows.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     Dim x As Integer = M_Chk_Ext_VchType.CheckedItems.Count - 1
                     For h As Integer = 0 To x
                         ' A non-payroll voucher is shown when its type equals a checked item,
@@ -2750,7 +2753,7 @@ Partial Public Class Frm_CostCentre
                 ' The last voucher has no following voucher to run the check above, so it is
                 ' checked here.
                 If Not Ary_TransWithoutCC_Month.Contains("0") Then
-                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                    For i As Integer = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                         For c As Integer = 0 To 29
                             M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
                         Next

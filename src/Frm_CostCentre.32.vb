@@ -50,6 +50,7 @@ Partial Public Class Frm_CostCentre
                 ' DocumentElement is the context node. If no VOUCHER nodes match, the list is
                 ' empty and no rows are added.
                 xmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
 
                 ' Each VOUCHER produces one header row plus rows for its ledger lines, in document
                 ' order.
@@ -65,13 +66,11 @@ Partial Public Class Frm_CostCentre
 
                         Else
                             'hide all blank rows for respective column-wise vouchers
-                            Dim HideBlankRows As Integer = Ary_TransWithoutCC_Month.Count
-                            ' Counts up from the bottom of the grid, one row per flag, whichever
-                            ' loop added those rows. Example: flags {"1","1"} empty cells 0 to 29
-                            ' of the last two rows. Rows are emptied, not removed, so RowCount
-                            ' does not change and later RowCount - 1 writes still reach the newest
-                            ' row. If Count is larger than RowCount, the index goes below zero and
-                            ' the Catch stops the blanking.
+                            Dim HideBlankRows As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
+                            ' Counts up from the bottom of the grid to the voucher's first row
+                            ' (Prev_FirstRow), whichever loop added those rows. Rows are emptied,
+                            ' not removed, so RowCount does not change and later RowCount - 1
+                            ' writes still reach the newest row.
                             For i = 1 To HideBlankRows
                                 M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
@@ -201,6 +200,7 @@ Partial Public Class Frm_CostCentre
                     ' The voucher header row is added for every voucher not skipped, even one with
                     ' no ledger lines. Such a voucher shows only date, type, number, party and
                     ' narration.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
                     M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - 1).Cells(0).Value = Ext_Date
                     M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - 1).Cells(2).Value = VchType_Ext_Select
@@ -1670,7 +1670,7 @@ Partial Public Class Frm_CostCentre
                 ' The last voucher has no following voucher to run the check above, so it is
                 ' checked here.
                 If Not Ary_TransWithoutCC_Month.Contains("0") Then
-                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                    For i As Integer = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                         For c As Integer = 0 To 29
                             M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
                         Next
@@ -1714,6 +1714,7 @@ Partial Public Class Frm_CostCentre
                 ' Absolute path, so it is evaluated from the document root. No matches means no
                 ' rows.
                 xmlNodeList = tallyXmlDocument.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
 
                 ' Every voucher is parsed, but rows are added only when its type matches a checked
                 ' item below.
@@ -1725,8 +1726,8 @@ Partial Public Class Frm_CostCentre
 
                         Else
                             'hide all blank rows for respective column-wise vouchers
-                            Dim HideBlankRows As Integer = Ary_TransWithoutCC_Month.Count
-                            ' Empties cells 0 to 29 of the last Count rows without removing them,
+                            Dim HideBlankRows As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
+                            ' Empties cells 0 to 29 of that voucher's rows without removing them,
                             ' so RowCount and the RowCount - 1 targets stay aligned.
                             For i = 1 To HideBlankRows
                                 M_DGV_DisplayExt.Rows.Item(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
@@ -1837,6 +1838,7 @@ Partial Public Class Frm_CostCentre
 
                     ' Each checked item is tested on its own, so a type name checked twice writes
                     ' the voucher twice.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     For vchTypeIndex = 0 To M_Chk_Ext_VchType.CheckedItems.Count - 1
                         ' The type must equal the checked item ignoring case, and SelectedVoucher1
                         ' must also contain that item. And is not short-circuiting, so both sides
@@ -3281,7 +3283,7 @@ Partial Public Class Frm_CostCentre
                 ' The last voucher has no following voucher to run the check above, so it is
                 ' checked here.
                 If Not Ary_TransWithoutCC_Month.Contains("0") Then
-                    For i As Integer = 1 To Ary_TransWithoutCC_Month.Count
+                    For i As Integer = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                         For c As Integer = 0 To 29
                             M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(c).Value = ""
                         Next
