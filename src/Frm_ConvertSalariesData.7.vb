@@ -405,8 +405,8 @@ Partial Public Class Frm_ConvertSalariesData
                 If frm.CCAvailable = True Then
                     frm.dgv_PreviewData.Columns("CostCategory").HeaderCell.Style.ForeColor = Color.Red
                     frm.dgv_PreviewData.Columns("CostCentre").HeaderCell.Style.ForeColor = Color.Red
-                    frm.dgv_PreviewData.Columns("CCDebit").HeaderCell.Style.ForeColor = Color.Red
-                    frm.dgv_PreviewData.Columns("CCCredit").HeaderCell.Style.ForeColor = Color.Red
+                    frm.dgv_PreviewData.Columns("CC_Debit").HeaderCell.Style.ForeColor = Color.Red
+                    frm.dgv_PreviewData.Columns("CC_Credit").HeaderCell.Style.ForeColor = Color.Red
                 End If
             Catch ex As Exception
 
@@ -414,7 +414,7 @@ Partial Public Class Frm_ConvertSalariesData
             Try
                 If frm.BWAvailable = True Then
                     frm.dgv_PreviewData.Columns("BillType").HeaderCell.Style.ForeColor = Color.Red
-                    frm.dgv_PreviewData.Columns("BillRefName").HeaderCell.Style.ForeColor = Color.Red
+                    frm.dgv_PreviewData.Columns("RefName").HeaderCell.Style.ForeColor = Color.Red
                     frm.dgv_PreviewData.Columns("BWDebit").HeaderCell.Style.ForeColor = Color.Red
                     frm.dgv_PreviewData.Columns("BWCredit").HeaderCell.Style.ForeColor = Color.Red
                     frm.dgv_PreviewData.Columns("CreditPeriod").HeaderCell.Style.ForeColor = Color.Red
