@@ -142,7 +142,7 @@ Partial Public Class Frm_ConvertSalariesData
                 dtPartyWiseSum.Rows(dtPartyWiseSum.Rows.Count - 1)(0) = dtG.Rows(0)("PartyName") ''party name
                 dtPartyWiseSum.Rows(dtPartyWiseSum.Rows.Count - 1)(1) = DtTotl ''totaldebittotal
                 dtPartyWiseSum.Rows(dtPartyWiseSum.Rows.Count - 1)(2) = CrTotl ''totalcredit
-                dtPartyWiseSum.Rows(dtPartyWiseSum.Rows.Count - 1)(3) = dtG.Rows.Count - 1
+                dtPartyWiseSum.Rows(dtPartyWiseSum.Rows.Count - 1)(3) = dtG.Rows.Count
             Next
 
         Catch ex As Exception
@@ -221,8 +221,7 @@ Partial Public Class Frm_ConvertSalariesData
                 SumCredits = (From x In dtTemp Where IsNumeric(x("CreditAmount")) Select Convert.ToDouble(x("CreditAmount"))).Sum()
             End Try
         Catch ex As Exception
-            ''Sum of credits
-            SumCredits = (From x In dtTemp Select Convert.ToDouble(x("CreditAmount"))).Sum()
+
         End Try
 
         ' '' count of blank rows
