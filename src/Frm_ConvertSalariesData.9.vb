@@ -156,7 +156,7 @@ Partial Public Class Frm_ConvertSalariesData
                         pmax = sheetRows
                     Else
                         sheetRows = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                        pmax = sheetRows + sheetRows
+                        pmax = pmax + sheetRows
                     End If
                 Next
                 ProgressBar1.Maximum = pmax + 75
@@ -234,10 +234,11 @@ Partial Public Class Frm_ConvertSalariesData
     End Sub
     Private Sub btn_FillData_Click(sender As Object, e As EventArgs) Handles btn_FillData.Click
         Try
-            ' An empty round-off value exits this handler, so Salaries is not called. Any
-            ' exception during rounding is swallowed, and Salaries still runs.
+            ' A round-off value that is empty or not a number exits this handler, so Salaries is
+            ' not called. RoundingOff catches its own errors; any other exception here is
+            ' reported, and Salaries is not called.
             If Chk_RoundOff.Checked = True Then
-                If Txt_RoundOff.Text = "" Then
+                If Not IsNumeric(Txt_RoundOff.Text) Then
                     MessageBox.Show("Please enter round-off decimal value.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 Else
@@ -248,6 +249,8 @@ Partial Public Class Frm_ConvertSalariesData
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Me.Salaries()
