@@ -253,10 +253,10 @@ Partial Public Class Frm_ConvertSalariesData
             Else
                 CostCentreListType = "Column"
                 Try
-                    ' The categories and centres saved here come from the items currently checked
-                    ' in the two lists, not from the grid rows.
-                    For kc1 As Integer = 0 To chkl_CostCategory.CheckedItems.Count - 1
-                        LstCostCat = LstCostCat + "*" + chkl_CostCategory.CheckedItems(kc1).ToString
+                    ' The categories and centres saved here come from the grid rows, one pair per
+                    ' row, in the same order in both lists.
+                    For Each row As DataGridViewRow In dgv_CostCategoryCentres.Rows
+                        LstCostCat = LstCostCat + "*" + row.Cells("Col_CostCategory").Value.ToString
                     Next
                     LstCostCat = LstCostCat.TrimStart("*")
                 Catch ex As Exception
@@ -264,8 +264,8 @@ Partial Public Class Frm_ConvertSalariesData
                 End Try
 
                 Try
-                    For kc1 As Integer = 0 To chkl_CostCentre.CheckedItems.Count - 1
-                        LstCostCentreCol = LstCostCentreCol + "*" + chkl_CostCentre.CheckedItems(kc1).ToString
+                    For Each row As DataGridViewRow In dgv_CostCategoryCentres.Rows
+                        LstCostCentreCol = LstCostCentreCol + "*" + row.Cells("ColCostCentre").Value.ToString
                     Next
                     LstCostCentreCol = LstCostCentreCol.TrimStart("*")
                 Catch ex As Exception
@@ -386,13 +386,14 @@ Partial Public Class Frm_ConvertSalariesData
             Dim cn1 As OleDbConnection = New OleDbConnection(cnString1)
 
             cn1.Open()
+            Dim tx1 As OleDbTransaction = cn1.BeginTransaction()
 
             ' Deleting and then inserting keeps one configuration row per company name. The two
-            ' statements are not in a transaction, so if the insert fails, the company is left
-            ' with no saved row.
+            ' statements are in a transaction, so if the insert fails, the delete is rolled back
+            ' and the company keeps its saved row.
             Try 'Delete Existing data
                 Dim deleteQuery1 = "Delete from [SalariesConfiguration] where CompanyName = ?"
-                Dim deleteCommand1 = New OleDbCommand(deleteQuery1, cn1)
+                Dim deleteCommand1 = New OleDbCommand(deleteQuery1, cn1, tx1)
                 ' OLE DB binds parameters by position, so the "?" name is ignored.
                 deleteCommand1.Parameters.AddWithValue("?", If(CompanyName, ""))
                 deleteCommand1.ExecuteNonQuery()
@@ -405,7 +406,7 @@ Partial Public Class Frm_ConvertSalariesData
 
                     Dim query1 = ("Insert Into [SalariesConfiguration] (CompanyName,VchDate,Narration,EarningOption,ListOfEarnings,ListOfDeductions,SalaryPayable,CreateVoucherAsPer,CostCentreOPtion,ListOfCostCentres,ListOfCostCategoriesCol,ListOfCostCentresCol, TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit )" &
                                 "Values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)")
-                    Dim command1 = New OleDbCommand(query1, cn1)
+                    Dim command1 = New OleDbCommand(query1, cn1, tx1)
                     ' The order of this array must match the column list in the INSERT exactly: 32
                     ' columns, 32 placeholders and 32 values. Changing one without the others
                     ' shifts every later value into the wrong column.
@@ -416,10 +417,12 @@ Partial Public Class Frm_ConvertSalariesData
                     Next
                     command1.ExecuteNonQuery()
                     command1.Cancel()
+                    tx1.Commit()
                     MessageBox.Show("Configuration has been saved.")
                 Catch ex As Exception
 
                     MessageBox.Show("Could not save configuration. Please check selected fields.")
+                    tx1.Rollback()
 
                 End Try
 
