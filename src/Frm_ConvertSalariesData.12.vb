@@ -58,7 +58,12 @@ Partial Public Class Frm_ConvertSalariesData
 
             'Open Workbook
             Globals.ThisAddIn.Application.ScreenUpdating = False
-            Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Try
+                Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Catch ex As Exception
+                txt_BrowsePath.Text = ""
+                Throw
+            End Try
 
             'Get worksheet name in combo box
             Try
@@ -81,7 +86,8 @@ Partial Public Class Frm_ConvertSalariesData
             Call loadcolumndetails()
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -224,13 +230,13 @@ Partial Public Class Frm_ConvertSalariesData
             End Try
         Else
             Grp_BillWise.Visible = False
-            ' The reset assumes each bill-wise combo holds at least one item. An empty combo
-            ' throws here, because this branch has no Try.
-            cb_BillType.SelectedIndex = 0
-            cb_RefName.SelectedIndex = 0
-            cb_BWDebit.SelectedIndex = 0
-            cb_BWCredit.SelectedIndex = 0
-            cb_CreditPeriod.SelectedIndex = 0
+            ' Each bill-wise combo that holds at least one item is reset to its first item. An
+            ' empty combo is left as it is.
+            If cb_BillType.Items.Count > 0 Then cb_BillType.SelectedIndex = 0
+            If cb_RefName.Items.Count > 0 Then cb_RefName.SelectedIndex = 0
+            If cb_BWDebit.Items.Count > 0 Then cb_BWDebit.SelectedIndex = 0
+            If cb_BWCredit.Items.Count > 0 Then cb_BWCredit.SelectedIndex = 0
+            If cb_CreditPeriod.Items.Count > 0 Then cb_CreditPeriod.SelectedIndex = 0
         End If
 
     End Sub
