@@ -201,6 +201,13 @@ Partial Public Class Frm_ConvertSalariesData
                         Next
                     End If
                 Next
+                If rb_LedgerNames.Checked Then
+                    ConvertExcelToDataTable_Salaries_Ledgers(datatab)
+                Else
+                    ConvertExcelToDataTable_Salaries_Total(datatab)
+                End If
+
+                dgv_SalesData.Dock = DockStyle.Fill
 
                 pintMultiple = ProgressBar1.Maximum
                 ProgressBar1.Value = pintMultiple
