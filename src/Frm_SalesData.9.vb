@@ -31,7 +31,7 @@ Partial Public Class Frm_SalesData
                     End If
 
                     If ch_BillWiseDetails.Checked = True Then
-                        If dgv_SalesData.Columns(col).Name = "BillType" Or dgv_SalesData.Columns(col).Name = "BillRefName" Or dgv_SalesData.Columns(col).Name = "BWDebit" Or dgv_SalesData.Columns(col).Name = "BWCredit" Or dgv_SalesData.Columns(col).Name = "CreditPeriod" Then
+                        If dgv_SalesData.Columns(col).Name = "BillType" Or dgv_SalesData.Columns(col).Name = "BillRefName" Or dgv_SalesData.Columns(col).Name = "BWDebit" Or dgv_SalesData.Columns(col).Name = "BWCredit" Or dgv_SalesData.Columns(col).Name = "BillCreditPeriod" Then
                             dgv_SalesData.Columns(col).Visible = True
                         End If
                     End If

@@ -77,7 +77,7 @@ Partial Public Class Frm_ServiceConvertData_SingleRow
                         If dgv_BankStatementTemplateStructure.Columns(i).Name = "BillType" Or
                                  dgv_BankStatementTemplateStructure.Columns(i).Name = "BillRefName" Or dgv_BankStatementTemplateStructure.Columns(i).Name = "BWDebit" Or
                                dgv_BankStatementTemplateStructure.Columns(i).Name = "BWCredit" Or
-                                 dgv_BankStatementTemplateStructure.Columns(i).Name = "CreditPeriod" Then
+                                 dgv_BankStatementTemplateStructure.Columns(i).Name = "BillCreditPeriod" Then
                             dgv_BankStatementTemplateStructure.Columns(i).Visible = True
                         End If
                     End If

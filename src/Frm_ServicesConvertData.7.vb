@@ -311,7 +311,7 @@ Partial Public Class Frm_ServicesConvertData
                     If chk_BillWiseDetails.Checked = True Then
                         ' Keeps all five bill-wise columns visible so the user can see and fill
                         ' them when bill-wise details are chosen.
-                        If dgv_SalesData.Columns(i).Name = "BillType" Or dgv_SalesData.Columns(i).Name = "BillRefName" Or dgv_SalesData.Columns(i).Name = "BWDebit" Or dgv_SalesData.Columns(i).Name = "BWCredit" Or dgv_SalesData.Columns(i).Name = "CreditPeriod" Then
+                        If dgv_SalesData.Columns(i).Name = "BillType" Or dgv_SalesData.Columns(i).Name = "BillRefName" Or dgv_SalesData.Columns(i).Name = "BWDebit" Or dgv_SalesData.Columns(i).Name = "BWCredit" Or dgv_SalesData.Columns(i).Name = "BillCreditPeriod" Then
                             dgv_SalesData.Columns(i).Visible = True
                         End If
                     End If
