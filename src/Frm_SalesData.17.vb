@@ -199,12 +199,12 @@ Partial Public Class Frm_SalesData
             End Try
         Else
             Grp_BillWise.Visible = False
-            ' These resets need non-empty lists, as in the cost-centre handler.
-            cb_BillType.SelectedIndex = 0
-            cb_RefName.SelectedIndex = 0
-            cb_BWDebit.SelectedIndex = 0
-            cb_BWCredit.SelectedIndex = 0
-            cb_CreditPeriod.SelectedIndex = 0
+            ' Only the combos that hold items are reset; an empty one is left as it is.
+            If cb_BillType.Items.Count > 0 Then cb_BillType.SelectedIndex = 0
+            If cb_RefName.Items.Count > 0 Then cb_RefName.SelectedIndex = 0
+            If cb_BWDebit.Items.Count > 0 Then cb_BWDebit.SelectedIndex = 0
+            If cb_BWCredit.Items.Count > 0 Then cb_BWCredit.SelectedIndex = 0
+            If cb_CreditPeriod.Items.Count > 0 Then cb_CreditPeriod.SelectedIndex = 0
         End If
     End Sub
 

@@ -394,14 +394,14 @@ Partial Public Class Frm_ServicesConvertData
             End Try
 
         Else
-            ' All five bill-wise combos must hold at least one item, because index 0 is set
-            ' without a Try.
+            ' Each bill-wise combo that holds at least one item is reset to its first item;
+            ' an empty one is left as it is.
             Grp_BillWise.Visible = False
-            cb_BillType.SelectedIndex = 0
-            cb_RefName.SelectedIndex = 0
-            cb_BWDebit.SelectedIndex = 0
-            cb_BWCredit.SelectedIndex = 0
-            cb_CreditPeriod.SelectedIndex = 0
+            If cb_BillType.Items.Count > 0 Then cb_BillType.SelectedIndex = 0
+            If cb_RefName.Items.Count > 0 Then cb_RefName.SelectedIndex = 0
+            If cb_BWDebit.Items.Count > 0 Then cb_BWDebit.SelectedIndex = 0
+            If cb_BWCredit.Items.Count > 0 Then cb_BWCredit.SelectedIndex = 0
+            If cb_CreditPeriod.Items.Count > 0 Then cb_CreditPeriod.SelectedIndex = 0
             Chk_Services_TotalMultipleTransInSigleRow.Checked = True
             Chk_Services_TotalMultipleTransInSigleRow.Visible = True
         End If
