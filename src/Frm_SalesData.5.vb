@@ -179,7 +179,12 @@ Partial Public Class Frm_SalesData
             NewFileName = txt_BrowsePath.Text
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' The opened workbook becomes active, so the loop below lists its sheets.
-            Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Try
+                Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Catch ex As Exception
+                txt_BrowsePath.Text = ""
+                Throw
+            End Try
             Try
                 cb_worksheets.Items.Clear()
                 For Each sh In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
@@ -193,6 +198,8 @@ Partial Public Class Frm_SalesData
             Activate()
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
     Private Sub cb_worksheets_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_worksheets.SelectedIndexChanged

@@ -549,7 +549,12 @@ Partial Public Class Frm_ServicesConvertData
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ' The opened workbook becomes the active one, which is why ActiveWorkbook below refers
             ' to it.
-            Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Try
+                Globals.ThisAddIn.Application.Workbooks.Open(txt_BrowsePath.Text)
+            Catch ex As Exception
+                txt_BrowsePath.Text = ""
+                Throw
+            End Try
             Try
                 cb_worksheets.Items.Clear()
                 For Each ws In Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets
@@ -565,7 +570,8 @@ Partial Public Class Frm_ServicesConvertData
 
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
-
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
