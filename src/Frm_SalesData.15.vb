@@ -855,13 +855,15 @@ Partial Public Class Frm_SalesData
             Dim connectionString1 As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strFolderName11 & "\E2TDB.mdb;Jet OLEDB:Database Password=;"
             Dim OleConnection1 As New OleDbConnection(connectionString1)
             OleConnection1.Open()
+            Dim tx1 As OleDbTransaction = OleConnection1.BeginTransaction()
             Try
                 Dim strQuery As String = Nothing
                 ' Saving replaces the whole mapping for this company. Its existing row is deleted
                 ' and one new row is inserted, so CompanyName acts as the key of
-                ' SalesAndPurchaseConfiguration.
+                ' SalesAndPurchaseConfiguration. Both run in one transaction, so a failed insert
+                ' keeps the existing row.
                 strQuery = "Delete from [SalesAndPurchaseConfiguration] where CompanyName = ?"
-                Dim command3 As OleDbCommand = New OleDbCommand(strQuery, OleConnection1)
+                Dim command3 As OleDbCommand = New OleDbCommand(strQuery, OleConnection1, tx1)
                 command3.Parameters.AddWithValue("@CompanyName", If(CompanyName, ""))
                 command3.ExecuteNonQuery()
                 command3.Cancel()
@@ -882,7 +884,7 @@ Partial Public Class Frm_SalesData
                 ' always change together. If the column count and the value count differ, Access
                 ' rejects the insert.
                 strQuery = "Insert Into [SalesAndPurchaseConfiguration] (FunctionType ,CompanyName ,VchDate , VoucherType ,VoucherNumber ,Ledgername ,GSTRateColType ,SingleGSTLedger ,SingleGSTAmountCol ,SingleIGSTLedger,SingleIGSTAmount ,SingleCGSTLedger ,SingleCGSTAmount ,SingleSGSTLedger ,SingleSGSTAmount ,SingleCessLedger ,SingleCessAmount ,MultipleTypeTrans ,SelectGSTLedgerName ,MultiRowManualGSTAmount ,MultiRowManualIGSTAmount ,MultiRowManualCGSTAmount ,MultiRowManualSGSTAmount ,MultiRowManualCessAmount ,MultiRowAutoGSTAmount ,MultiRowAutoIGSTAmount ,MultiRowAutoCGSTAmount ,MultiRowAutoSGSTAmount ,MultiRowAutoCessAmount ,MultiRowCGSTSGSTRateCol ,MultiRowGSTLedgerNames ,MultiRowCGSTLedgerNames ,MultiRowSGSTLedgerNames ,MultiRowCessLedgerNames ,MultiRowIGSTRateCol ,MultiRowIGSTGSTLedgerNames ,MultiRowIGSTLedgerNames ,MultiRowIGSTCessLedgerNames ,MultiColManualGSTAmount ,MultiColManualIGSTAmount ,MultiColManualCGSTAmount ,MultiColManualSGSTAmount,MultiColManualCessAmount ,MultiColAutoGSTLedgerNames ,MultiColAutoGSTAmount ,MultiColAutoIGSTLedgerNames ,MultiColAutoIGSTAmount ,MultiColAutoCGSTLedgerNames ,MultiColAutoCSGTAmount ,MultiColAutoSGSTLedgerNames ,MultiColAutoSGSTAmount ,MultiColAutoCessLedgerName ,MultiColAutoCessAmount ,GSTIN ,GSTRegType ,PlaceOfSupply ,SalesRefNo,TransType,PartyName,BuyerName,BillDueDate,EnteredBy,Pan,VatTinNo,CSTNo,Address1,Country,StateName,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit ,ItemName,Rate,Quantity,ItemLedger,UOM,Godown,SingleGSTLedgerOption,SingleIGSTLedgerOption,SingleCGSTLedgerOption,SingleSGSTLedgerOption,SingleCessLedgerOption) Values (" & String.Join(",", Enumerable.Repeat("?", insertValues.Length)) & ")"
-                Dim command2 As OleDbCommand = New OleDbCommand(strQuery, OleConnection1)
+                Dim command2 As OleDbCommand = New OleDbCommand(strQuery, OleConnection1, tx1)
                 For Each insertValue As String In insertValues
                     ' Nothing is stored as an empty string. Every field from an unused mode, and
                     ' every optional column left unselected, is saved as "" rather than NULL. The
@@ -891,9 +893,11 @@ Partial Public Class Frm_SalesData
                 Next
                 command2.ExecuteNonQuery()
                 command2.Cancel()
+                tx1.Commit()
                 MessageBox.Show("Configuration has been saved.")
             Catch ex As Exception
                 MessageBox.Show("Could not save configuration. Please check selected fields.")
+                tx1.Rollback()
             Finally
                 ' The connection is closed here whether the insert succeeded or failed.
                 OleConnection1.Close()

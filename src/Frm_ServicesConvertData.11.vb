@@ -395,12 +395,13 @@ Partial Public Class Frm_ServicesConvertData
             ' An exception while opening reaches the outer Catch, which ends the method with an
             ' error message.
             accessConnection3.Open()
+            Dim tx3 As OleDbTransaction = accessConnection3.BeginTransaction()
             Try
                 ' Deleting and then inserting keeps one row per company name. The two commands are
-                ' not in a transaction, so if the insert fails after the delete succeeds, that
-                ' company has no saved row.
+                ' in a transaction, so if the insert fails, the delete is rolled back and that
+                ' company keeps its saved row.
                 Dim commandText = "Delete from [Servicesconfiguration] where CompanyName = ?"
-                Dim command2 As OleDbCommand = New OleDbCommand(commandText, accessConnection3)
+                Dim command2 As OleDbCommand = New OleDbCommand(commandText, accessConnection3, tx3)
                 command2.Parameters.AddWithValue("?", ComapnyName)
                 ' A failed delete is swallowed here, so the insert still runs and may add a second
                 ' row for the same company.
@@ -416,7 +417,7 @@ Partial Public Class Frm_ServicesConvertData
                 ' RateC, QtyC and LedItem in that order.
                 Dim commandTextt = "Insert Into [Servicesconfiguration] (CompanyName,VchDate,VoucherNumber,VoucherType,DebitDetailsOption,DebitPartyName,debitAmount,DebitDetails,CreditDetailsOption,CreditPartyName,CreditAmount,CreditDetails, TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit ,ItemName,Rate,Quantity,ItemLedger,UOM,Godown,AddLed_Dr,AddLed_Cr)Values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
                 Dim values() As String = {ComapnyName, VchDate, VoucherNumber, VoucherType, DebitDetailsOption, DebitPartyName, debitAmount, DebitDetail, CreditDetailsOption, CreditPartyName, CreditAmount, CreditDetail, TransType, PartyName, BuyerName, BillDueDate, InvoiceNo, EnteredByy, GSTINN, GSTRegType, PanN, Vat_Tin_No, CST_No, Address, CountryLed, StateNam, PlaceOfSupp, CostCate, CostCenteree, CCDebit, CCCredit, BilTyp, BilRefName, CreditPeriodD, BWDebit, BWCredit, ItemNam, RateC, QtyC, LedItem, UOMM, GoD, AddLedDr, AddLedCr}
-                Dim command3 As OleDbCommand = New OleDbCommand(commandTextt, accessConnection3)
+                Dim command3 As OleDbCommand = New OleDbCommand(commandTextt, accessConnection3, tx3)
                 For Each value As String In values
                     ' Any field left as Nothing is stored as an empty string, so every one of the
                     ' 44 placeholders gets a value. Unmapped optional columns read back as "".
@@ -424,9 +425,11 @@ Partial Public Class Frm_ServicesConvertData
                 Next
                 command3.ExecuteNonQuery()
                 command3.Cancel()
+                tx3.Commit()
                 MessageBox.Show("Configuration has been saved.")
             Catch ex As Exception
                 MessageBox.Show("Could not save configuration. Please check selected fields.")
+                tx3.Rollback()
             Finally
                 ' This Finally runs whether the insert succeeds or fails, so the connection opened
                 ' above is always closed once the insert block is reached.
