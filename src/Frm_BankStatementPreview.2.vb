@@ -82,7 +82,7 @@ Partial Public Class Frm_BankStatementPreview
 
 
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns(number).Name = "BillType" Or dgv_PreviewData.Columns(number).Name = "BillRefName" Or dgv_PreviewData.Columns(number).Name = "BWDebit" Or dgv_PreviewData.Columns(number).Name = "BWCredit" Or dgv_PreviewData.Columns(number).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns(number).Name = "BillType" Or dgv_PreviewData.Columns(number).Name = "RefName" Or dgv_PreviewData.Columns(number).Name = "BWDebit" Or dgv_PreviewData.Columns(number).Name = "BWCredit" Or dgv_PreviewData.Columns(number).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns(number).Visible = True
                         End If
                     End If

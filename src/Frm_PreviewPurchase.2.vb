@@ -42,7 +42,7 @@ Partial Public Class Frm_PreviewPurchase
                     End If
                     If BWAvailable = True Then
 
-                        If dgv_PreviewData.Columns.Item(i).Name = "BillType" Or dgv_PreviewData.Columns.Item(i).Name = "Ref. Name" Or dgv_PreviewData.Columns.Item(i).Name = "BWDebit" Or dgv_PreviewData.Columns.Item(i).Name = "BWCredit" Or dgv_PreviewData.Columns.Item(i).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns.Item(i).Name = "BillType" Or dgv_PreviewData.Columns.Item(i).Name = "RefName" Or dgv_PreviewData.Columns.Item(i).Name = "BWDebit" Or dgv_PreviewData.Columns.Item(i).Name = "BWCredit" Or dgv_PreviewData.Columns.Item(i).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns.Item(i).Visible = True
                         End If
                     End If
@@ -79,7 +79,7 @@ Partial Public Class Frm_PreviewPurchase
                         End If
                     End If
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns.Item(i).Name = "BillType" Or dgv_PreviewData.Columns.Item(i).Name = "Ref. Name" Or dgv_PreviewData.Columns.Item(i).Name = "BWDebit" Or dgv_PreviewData.Columns.Item(i).Name = "BWCredit" Or dgv_PreviewData.Columns.Item(i).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns.Item(i).Name = "BillType" Or dgv_PreviewData.Columns.Item(i).Name = "RefName" Or dgv_PreviewData.Columns.Item(i).Name = "BWDebit" Or dgv_PreviewData.Columns.Item(i).Name = "BWCredit" Or dgv_PreviewData.Columns.Item(i).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns.Item(i).Visible = True
                         End If
                     End If

@@ -39,7 +39,7 @@ Partial Public Class Frm_PreviewSalary
                         End If
                     End If
                     If (BWAvailable) Then
-                        If (dgv_PreviewData.Columns(i).Name = "BillType" Or dgv_PreviewData.Columns(i).Name = "BillRefName" Or dgv_PreviewData.Columns(i).Name = "BWDebit" Or dgv_PreviewData.Columns(i).Name = "BWCredit" Or dgv_PreviewData.Columns(i).Name = "CreditPeriod") Then
+                        If (dgv_PreviewData.Columns(i).Name = "BillType" Or dgv_PreviewData.Columns(i).Name = "RefName" Or dgv_PreviewData.Columns(i).Name = "BWDebit" Or dgv_PreviewData.Columns(i).Name = "BWCredit" Or dgv_PreviewData.Columns(i).Name = "CreditPeriod") Then
                             dgv_PreviewData.Columns(i).Visible = True
                         End If
                     End If
@@ -74,7 +74,7 @@ Partial Public Class Frm_PreviewSalary
                     ' Bill-wise columns are shown when bill-wise details are in use, even if they
                     ' are empty.
                     If BWAvailable Then
-                        If (dgv_PreviewData.Columns(i).Name = "BillType" Or dgv_PreviewData.Columns(i).Name = "BillRefName" Or dgv_PreviewData.Columns(i).Name = "BWDebit" Or dgv_PreviewData.Columns(i).Name = "BWCredit" Or dgv_PreviewData.Columns(i).Name = "CreditPeriod") Then
+                        If (dgv_PreviewData.Columns(i).Name = "BillType" Or dgv_PreviewData.Columns(i).Name = "RefName" Or dgv_PreviewData.Columns(i).Name = "BWDebit" Or dgv_PreviewData.Columns(i).Name = "BWCredit" Or dgv_PreviewData.Columns(i).Name = "CreditPeriod") Then
                             dgv_PreviewData.Columns(i).Visible = True
                         End If
                     End If

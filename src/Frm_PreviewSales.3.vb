@@ -36,7 +36,7 @@ Partial Public Class Frm_PreviewSales
                         End If
                     End If
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns(col).Name = "BillType" Or dgv_PreviewData.Columns(col).Name = "BillRefName" Or dgv_PreviewData.Columns(col).Name = "BWDebit" Or dgv_PreviewData.Columns(col).Name = "BWCredit" Or dgv_PreviewData.Columns(col).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns(col).Name = "BillType" Or dgv_PreviewData.Columns(col).Name = "RefName" Or dgv_PreviewData.Columns(col).Name = "BWDebit" Or dgv_PreviewData.Columns(col).Name = "BWCredit" Or dgv_PreviewData.Columns(col).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns(col).Visible = True
                         End If
                     End If
@@ -71,7 +71,7 @@ Partial Public Class Frm_PreviewSales
                         End If
                     End If
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns(col).Name = "BillType" Or dgv_PreviewData.Columns(col).Name = "BillRefName" Or dgv_PreviewData.Columns(col).Name = "BWDebit" Or dgv_PreviewData.Columns(col).Name = "BWCredit" Or dgv_PreviewData.Columns(col).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns(col).Name = "BillType" Or dgv_PreviewData.Columns(col).Name = "RefName" Or dgv_PreviewData.Columns(col).Name = "BWDebit" Or dgv_PreviewData.Columns(col).Name = "BWCredit" Or dgv_PreviewData.Columns(col).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns(col).Visible = True
                         End If
                     End If

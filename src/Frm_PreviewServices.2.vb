@@ -41,7 +41,7 @@ Partial Public Class Frm_PreviewServices
                         End If
                     End If
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns(column).Name = "BillType" Or dgv_PreviewData.Columns(column).Name = "BillRefName" Or dgv_PreviewData.Columns(column).Name = "BWDebit" Or dgv_PreviewData.Columns(column).Name = "BWCredit" Or dgv_PreviewData.Columns(column).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns(column).Name = "BillType" Or dgv_PreviewData.Columns(column).Name = "RefName" Or dgv_PreviewData.Columns(column).Name = "BWDebit" Or dgv_PreviewData.Columns(column).Name = "BWCredit" Or dgv_PreviewData.Columns(column).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns(column).Visible = True
                         End If
                     End If
@@ -71,7 +71,7 @@ Partial Public Class Frm_PreviewServices
                         End If
                     End If
                     If BWAvailable = True Then
-                        If dgv_PreviewData.Columns(column).Name = "BillType" Or dgv_PreviewData.Columns(column).Name = "BillRefName" Or dgv_PreviewData.Columns(column).Name = "BWDebit" Or dgv_PreviewData.Columns(column).Name = "BWCredit" Or dgv_PreviewData.Columns(column).Name = "CreditPeriod" Then
+                        If dgv_PreviewData.Columns(column).Name = "BillType" Or dgv_PreviewData.Columns(column).Name = "RefName" Or dgv_PreviewData.Columns(column).Name = "BWDebit" Or dgv_PreviewData.Columns(column).Name = "BWCredit" Or dgv_PreviewData.Columns(column).Name = "CreditPeriod" Then
                             dgv_PreviewData.Columns(column).Visible = True
                         End If
                     End If
