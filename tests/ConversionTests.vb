@@ -877,6 +877,33 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub SalariesStatisticsCountEveryLineOfALedger()
+        Dim stats As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Employee", "Basic", "HRA", "PF", "Net Pay"},
+                              {New Date(2023, 4, 30), "Asha", 20000, 5000, 1800, 23200}, {New Date(2023, 4, 30), "Ravi", 15000, 4000, 1500, 17500})
+                    OnForm(Of T_CAAT.Frm_ConvertSalariesData)(
+                        Sub(f)
+                            f.txt_CompanyName.Text = "Omega Payroll"
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_employeeName.SelectedItem = "Employee"
+                            f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("Basic"), True)
+                            f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("HRA"), True)
+                            f.chkl_SelectDeductions.SetItemChecked(f.chkl_SelectDeductions.Items.IndexOf("PF"), True)
+                            f.cb_SalaryPayable.SelectedItem = "Net Pay" : f.rb_LedgerNames.Checked = True
+                            f.btn_FillData.PerformClick()
+                            stats = String.Join(";", f.dgv_Statistics.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Col1").Value & "=" & r.Cells("Col2").Value))
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_Salaries.PerformClick()
+                End Sub)
+        End Using
+        Assert.Contains("No. Of Basic=2", stats)
+        Assert.Contains("No. Of Net Pay=2", stats)
+    End Sub
+
+    <Fact>
     Public Sub HarmoniseSheetKeepsTheUsersOtherSheetWhoseNameHoldsTemp()
         Dim names As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.OK)
