@@ -188,7 +188,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
             End Try
 
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
         Catch ex As Exception
