@@ -64,6 +64,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Me.Activate()
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
+            txt_BrowsePath.Text = ""
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -81,11 +83,14 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Try
             ' Worksheets is looked up in the active workbook, so the sheet name must come from
             ' that workbook.
+            If cb_worksheets.SelectedItem Is Nothing Then Exit Sub
             Globals.ThisAddIn.Application.Worksheets(cb_worksheets.SelectedItem.ToString).Activate
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ConvertTextFieldToNumeric()
             Loadcolumndetails()
         Catch ex As Exception
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
