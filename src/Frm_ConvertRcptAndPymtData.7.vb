@@ -8,14 +8,14 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     ''' Checks the choices one at a time and stops at the first one that fails, so the user sees a
     ''' single message or error marker per click. Only when every check passes does it convert the
     ''' data, prune empty rows, log the run and show the result tabs. An exception in the main block
-    ''' ends the run without a message.
+    ''' ends the run with a message.
     ''' </summary>
     Private Sub Btn_FillData_Click(sender As System.Object, e As System.EventArgs) Handles btn_FillData.Click
         Try
-            ' Round-off runs before any validation. An exception here is swallowed and the run
-            ' continues.
+            ' Round-off runs before any validation and needs a number of decimals. RoundingOff
+            ' throws only when no amount column is chosen yet, which the checks below report.
             If Chk_RoundOff.Checked = True Then
-                If Txt_RoundOff.Text = "" Then
+                If Not IsNumeric(Txt_RoundOff.Text) Then
                     MessageBox.Show("Please enter round-off decimal value.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
