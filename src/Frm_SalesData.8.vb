@@ -17,10 +17,10 @@ Partial Public Class Frm_SalesData
         ' audit entry. A failed check shows a message box or an ErrorProvider mark and exits
         ' before any data is loaded.
         Try
-            ' A ticked round-off with a blank value stops the click. Any exception from
-            ' RoundingOff is swallowed, and validation continues.
+            ' A ticked round-off with a blank or non-numeric value stops the click. Any exception
+            ' from RoundingOff is swallowed, and validation continues.
             If Chk_RoundOff.Checked = True Then
-                If Txt_RoundOff.Text = "" Then
+                If Not IsNumeric(Txt_RoundOff.Text) Then
                     MessageBox.Show("Please enter round-off decimal value.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 Else

@@ -18,7 +18,7 @@ Partial Public Class Frm_ServicesConvertData
         ' the conversion still goes ahead if rounding fails.
         Try
             If Chk_RoundOff.Checked = True Then
-                If Txt_RoundOff.Text = "" Then
+                If Not IsNumeric(Txt_RoundOff.Text) Then
                     MessageBox.Show("Please enter round-off decimal value.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 Else
