@@ -2,7 +2,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Shows only columns with at least one non-blank string cell, then re-shows empty cost-centre
+    ''' Shows only columns with at least one non-blank cell, then re-shows empty cost-centre
     ''' or bill-wise columns when their checkbox is ticked.
     ''' </summary>
     Protected Sub MakeColumnsVisibleBasedOnCountOfValues()
@@ -13,10 +13,10 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 Dim k As Integer = 0
 
                 Try
-                    ' A non-string cell value makes DirectCast throw, so k stays 0 and the column
-                    ' counts as empty.
+                    ' Each cell value is converted to its text form, so numeric, date and boolean
+                    ' values count as data.
                     k = dgv_SalesData.Rows.Cast(Of DataGridViewRow).Count(
-                        Function(r) r IsNot Nothing AndAlso Not r.Cells(i).Value Is Nothing AndAlso Not String.IsNullOrWhiteSpace(DirectCast(r.Cells(i).Value, String))
+                        Function(r) r IsNot Nothing AndAlso Not r.Cells(i).Value Is Nothing AndAlso Not String.IsNullOrWhiteSpace(Convert.ToString(r.Cells(i).Value))
                     )
                 Catch ex As Exception
 
