@@ -35,6 +35,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             dtSalesStatistics.Columns(col.Name).Caption = col.HeaderText
         Next
 
+        Dim iBlankRows As Integer
         For Each row As DataGridViewRow In dgv_SalesData.Rows.Cast(Of DataGridViewRow).ToList()
             Dim dr As DataRow = dtSalesStatistics.NewRow
             For Each column As DataColumn In dtSalesStatistics.Columns
@@ -58,6 +59,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                 ' Blank rows are removed from the grid itself, not just left out of the table, so
                 ' every grid-based figure below runs without them.
                 dgv_SalesData.Rows.RemoveAt(row.Index)
+                iBlankRows = iBlankRows + 1
             Else
                 dtSalesStatistics.Rows.Add(dr)
             End If
@@ -235,10 +237,12 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             credit_sum = dtSalesStatistics.AsEnumerable().Sum(Function(x) Convert.ToDouble(x("CreditAmount")))
         End Try
 
-        Dim blank_columns_count As Integer
+        ' The blank rows were counted as they were removed above.
+        Dim blank_columns_count As Integer = iBlankRows
         Try
             Dim txt As String = Nothing
             For i As Integer = 0 To dtSalesStatistics.Rows.Count - 1
+                txt = Nothing
                 Dim listOfItemArray As New List(Of Object)(dtSalesStatistics.Rows(i).ItemArray)
                 For Each item In listOfItemArray
                     txt = txt & item.ToString()
