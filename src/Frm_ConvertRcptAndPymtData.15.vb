@@ -12,10 +12,10 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     Protected Sub CheckForMultipleBankStatements()
 
         Dim p7, p8, p9, p10 As Integer
-        Dim p11, p21, p31 As Integer
+        Dim p11, p12, p21, p31 As Integer
         Try
-            ' p7 and p8 describe the starting sheet only. They are reused later as the row and
-            ' column for sheets that are converted without a header search.
+            ' p7 and p8 describe the starting sheet only. p9 and p12 give its header row and the
+            ' column of its first header text, used for it when no header search is done.
             p7 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             p8 = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             p9 = 1
@@ -26,6 +26,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                     ' RowValues therefore holds only the non-empty header texts, and it is added
                     ' to here, never cleared.
                     RowValues.Add(Globals.ThisAddIn.Application.ActiveSheet.Cells(p9, p11).Value.ToString)
+                    If p12 = 0 Then p12 = p11
                 Catch ex As Exception
                 End Try
             Next p11
@@ -34,7 +35,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             If GlobalVariable1.MultipleType = "Worksheet" Then
                 For p21 = 0 To GlobalVariable1.ListOfSelectedItems.Count - 1
                     ' When the selected sheet is already active, no header search is done and the
-                    ' starting sheet's counts are used instead.
+                    ' starting sheet's header row and first header column are used instead.
                     If Globals.ThisAddIn.Application.ActiveSheet.Name <> GlobalVariable1.ListOfSelectedItems(p21).ToString Then
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ListOfSelectedItems(p21).ToString).Activate
@@ -75,7 +76,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         If chk_RemoveUnwantedRows.Checked = True Then
                             Remove_Empty_Rows_Mulitple(p8)
                         End If
-                        ConvertData_Multiple(p8, p7)
+                        ConvertData_Multiple(p9, p12)
                     End If
                     ' The export runs only in worksheet mode. When neither box is checked, nothing
                     ' is exported.
@@ -87,9 +88,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         ConvertExcelToDataTable_ReceiptAndpayments(datatab)
                     End If
 
-                    ' The bar is set to its maximum after every item, so it reads full from the
-                    ' first item on.
-                    pintMultiple = ProgressBar1.Maximum
+                    ' The bar advances in step with the share of items done.
+                    pintMultiple = CInt((p21 + 1) * ProgressBar1.Maximum / GlobalVariable1.ListOfSelectedItems.Count)
                     ProgressBar1.Value = pintMultiple
                     UpdatePBar()
                 Next p21
@@ -194,14 +194,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                                     ConvertData_Multiple(r, c)
                                 End If
                             Else
-                                ' These are the starting sheet's row and column counts, not a
-                                ' header position found on this sheet.
-                                ConvertData_Multiple(p8, p7)
+                                ' These are the starting sheet's header row and first header column.
+                                ConvertData_Multiple(p9, p12)
                             End If
                         Next p22
                     End If
 
-                    pintMultiple = ProgressBar1.Maximum
+                    pintMultiple = CInt((p21 + 1) * ProgressBar1.Maximum / GlobalVariable1.ListOfSelectedItems.Count)
                     ProgressBar1.Value = pintMultiple
                     UpdatePBar()
                 Next p21
