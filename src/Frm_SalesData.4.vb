@@ -199,7 +199,7 @@ Partial Public Class Frm_SalesData
             End Try
 
 
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
 
         End Try

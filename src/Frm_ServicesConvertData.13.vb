@@ -45,8 +45,8 @@ Partial Public Class Frm_ServicesConvertData
     Private Sub cb_worksheets_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_worksheets.SelectedIndexChanged
         Try
             ' Activate the chosen sheet before the conversion and column load, because both run
-            ' against the active sheet. Screen updating stays off afterwards until Cancel turns it
-            ' back on. Any failure is swallowed and leaves the column lists as they were.
+            ' against the active sheet. Screen updating is off for the conversion, which turns it
+            ' back on at its end. Any failure is swallowed and leaves the column lists as they were.
             Globals.ThisAddIn.Application.Worksheets(cb_worksheets.SelectedItem.ToString).Activate()
             Globals.ThisAddIn.Application.ScreenUpdating = False
             ConvertTextFieldToNumeric()

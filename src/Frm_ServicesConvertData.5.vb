@@ -202,7 +202,7 @@ Partial Public Class Frm_ServicesConvertData
             End Try
 
 
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
         Catch ex As Exception
