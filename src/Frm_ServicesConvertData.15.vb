@@ -282,11 +282,11 @@ End Try
 
                 Dim listValues As New List(Of String)
                 rowStartNum = rowStartNum + 1
-                ' Row 1 is treated as the header, so reading begins at row 2.
-                For kd As Integer = 2 To numOfRows
+                ' The start row is treated as the header, so reading begins on the row after it.
+                For kd As Integer = rowStartNum To numOfRows
 
                     listValues.Clear()
-                    For j As Integer = 1 To numOfCandidateCols
+                    For j As Integer = firstColmNumOfChamberSet1 To numOfCandidateCols
                         Dim cellValue As String = Nothing
                         Dim cellValueTextHtm As String = ""
 
