@@ -136,9 +136,12 @@ Partial Public Class Frm_ServicesConvertData
             ' the steps below round, while the original sheet keeps its values.
             Globals.ThisAddIn.Application.Sheets(If(currentSheetName, "")).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
             copied = True
-            ' If a sheet with this name already exists, Excel refuses the rename, and the Catch
-            ' skips the selection, alert and save steps below.
-            Globals.ThisAddIn.Application.ActiveSheet.Name = currentSheetName & "_Copy"
+            ' If a sheet with this name already exists, Excel refuses the rename, and the copy
+            ' keeps its default name; the save below still runs.
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = currentSheetName & "_Copy"
+            Catch ex As Exception
+            End Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             ' Alerts are off only for the save; the Finally below restores them.
             Globals.ThisAddIn.Application.DisplayAlerts = False
