@@ -270,9 +270,12 @@ Partial Public Class Frm_SalesData
             ' If the connection fails, the outer catch swallows the error and the voucher-type
             ' list is left unchanged.
             Conect2Tally.Open()
-            Dim da As New OdbcDataAdapter(name, Conect2Tally)
-            da.Fill(dtbl)
-            Conect2Tally.Close()
+            Try
+                Dim da As New OdbcDataAdapter(name, Conect2Tally)
+                da.Fill(dtbl)
+            Finally
+                Conect2Tally.Close()
+            End Try
             Cbo_Conect2TallyVchType.Items.Clear()
             lst.Clear()
             For Each row As DataRow In dtbl.Rows
