@@ -338,6 +338,24 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub RctPymtPicksTheBankNameColumnAsTheBankWhenAPartyNameColumnComesFirst()
+        Dim bankColumn As String = Nothing
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Ref No", "Party Name", "Bank Name", "Amount"}, {New Date(2023, 4, 5), "R-1", "Alpha Retail", "HDFC Bank", 2500})
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            bankColumn = CStr(f.cb_BankName.SelectedItem)
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal("Bank Name", bankColumn)
+    End Sub
+
+    <Fact>
     Public Sub SalesReturnsFormatConvertsAsCreditNotes()
         Dim opened As String = Nothing
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
