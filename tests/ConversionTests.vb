@@ -356,6 +356,57 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub RctPymtOfSeveralSheetsTakesNoRowAboveTheHeadersOfASheetWhoseHeadersAreLowerDown()
+        Dim header As Object() = {"Date", "Ref No", "Narration", "Withdrawal", "Deposit"}
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, header, {New Date(2023, 4, 5), "R-1", "Rent", 500, 0})
+                    Dim wb = host.Excel.ActiveWorkbook
+                    Dim may = wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count))
+                    may.Name = "May"
+                    may.Cells(1, 1).Value = "HDFC Bank - May"
+                    may.Cells(2, 1).Value = "Opening Balance" : may.Cells(2, 5).Value = 40000
+                    For c As Integer = 0 To header.Length - 1
+                        may.Cells(3, c + 1).Value = header(c)
+                    Next
+                    may.Cells(4, 1).Value = New Date(2023, 5, 6) : may.Cells(4, 2).Value = "R-2" : may.Cells(4, 3).Value = "Alpha Retail" : may.Cells(4, 4).Value = 0 : may.Cells(4, 5).Value = 2500
+                    Dim jun = wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count))
+                    jun.Name = "Jun"
+                    For c As Integer = 0 To header.Length - 1
+                        jun.Cells(1, c + 1).Value = header(c)
+                    Next
+                    jun.Cells(2, 1).Value = New Date(2023, 6, 7) : jun.Cells(2, 2).Value = "R-3" : jun.Cells(2, 3).Value = "Power" : jun.Cells(2, 4).Value = 300 : jun.Cells(2, 5).Value = 0
+                    wb.Worksheets("Data").Activate()
+                    wb.Save()
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                                Sub(d)
+                                    d.chk_SelectAll.Checked = True
+                                    d.btn_ok.PerformClick()
+                                End Sub)
+                            DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                            f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
+                            f.rb_MultipleCredit.Checked = True
+                            f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal" : f.cb_CrPartyName.SelectedItem = "Narration"
+                            f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
+                            f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
+                End Sub)
+        End Using
+        Assert.DoesNotContain(lines, Function(l) l.Contains("40000"))
+        Assert.Contains("R-2|HDFC Bank|2500|0", lines)
+    End Sub
+
+    <Fact>
     Public Sub SalesReturnsFormatConvertsAsCreditNotes()
         Dim opened As String = Nothing
         Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes)
