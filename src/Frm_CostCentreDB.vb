@@ -7,6 +7,8 @@ Partial Public Class Frm_CostCentre
 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim ODBCConnection As Object = Nothing
+        Dim ODBCRecordSet As Object = Nothing
         Try
             Dim select_field As String = Nothing
             Dim tableName As String = Nothing
@@ -17,8 +19,6 @@ Partial Public Class Frm_CostCentre
             GlobalVariable1.STartProgressBar()
 
 
-            Dim ODBCConnection As Object = Nothing
-            Dim ODBCRecordSet As Object = Nothing
             Dim MyQueryTable As Excel.QueryTable
 
 
@@ -200,6 +200,13 @@ Partial Public Class Frm_CostCentre
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
         Catch exParent As Exception
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show(exParent.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            If ODBCRecordSet IsNot Nothing AndAlso ODBCRecordSet.State <> 0 Then ODBCRecordSet.Close()
+            If ODBCConnection IsNot Nothing AndAlso ODBCConnection.State <> 0 Then ODBCConnection.Close()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
     ''' <summary>
