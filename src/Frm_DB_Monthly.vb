@@ -325,7 +325,7 @@ Public Class Frm_DB_Monthly
 
                     ElseIf GlobalVariable1.Mon_DefaultLocation = "Yes" Then
                         ' The folder is per Windows user name under ProgramData. Nothing here
-                        ' creates it, and a failed SaveAs is swallowed by the Catch below.
+                        ' creates it, and a failed SaveAs is reported by the Catch below.
                         Dim FP As String = "C:\ProgramData\PRISAREX\T_CAAT\" & System.Environment.UserName & "\TemporaryFiles\"
                         Dim FN As String = GlobalVariable1.Mon_WorkBookName & ".xlsx"
                         If File.Exists(FP & FN) Then
@@ -338,6 +338,10 @@ Public Class Frm_DB_Monthly
                     ' the untrimmed name and may carry the timestamp suffix.
                     GlobalVariable1.DB_MonthWiseWBName = Trim(Txt_WorkbookName.Text)
                 Catch ex As Exception
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Exit Sub
                 End Try
             End If
         Catch ex As Exception
@@ -473,7 +477,8 @@ Public Class Frm_DB_Monthly
 
     Private Sub Txt_FinYear_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Txt_FinYear.Leave
         ' The text is compared as a number. 2100 or more and 1900 or less are cleared with an
-        ' error, so only 1901 to 2099 clear the error provider.
+        ' error, so only 1901 to 2099 clear the error provider. An empty box is left as it is.
+        If Txt_FinYear.Text = "" Then Exit Sub
         If Txt_FinYear.Text >= 2100 Then
             ErrorProvider1.SetError(Txt_FinYear, "Please enter a value less then 2100")
             Txt_FinYear.Text = ""
@@ -752,12 +757,14 @@ Public Class Frm_DB_Monthly
     ''' </summary>
     Private Sub Fetch_Matching_Sheets_And_Load_in_CheckBox()
         Dim r As Integer
+        Dim PriCols As New ArrayList(PriLst)
         AppendTBlList.Clear()
         Try
             For i = 0 To cboAppendSecondaryFile.Items.Count - 1
                 ' SecFileFldOrder, lstSelFlds, PriLst and Seclst are reset for each sheet, so one
                 ' sheet's columns do not carry into the next.
                 SecFileFldOrder.Clear()
+                Dim connect As New OleDbConnection
                 Try
                     Dim l As Object = Globals.ThisAddIn.Application.Worksheets(cboAppendSecondaryFile.Items(i).ToString).UsedRange.Columns.Count
                     For j = 1 To l
@@ -768,7 +775,6 @@ Public Class Frm_DB_Monthly
                     lstSelFlds.Items.Clear()
                     PriLst.Clear()
                     Seclst.Clear()
-                    Dim connect As New OleDbConnection
                     Dim dt As New DataTable
                     Dim dt1 As New DataTable
                     Dim dt3 As New DataTable
@@ -814,11 +820,10 @@ Public Class Frm_DB_Monthly
                     ' sheet's. dt3 re-reads the primary schema for every sheet using tabname from
                     ' ActiveSheet, so ActiveSheet must run first.
                     If PriTblColumnCount = SecTblColumnCount Then
-                        ' PriLst was cleared a few lines up, so here it holds only the items of
-                        ' lstRelationAppendFiles, not the primary columns collected in
-                        ' ActiveSheet.
-                        For rel = 0 To lstRelationAppendFiles.Items.Count - 1
-                            PriLst.Add(lstRelationAppendFiles.Items(rel))
+                        ' PriLst was cleared a few lines up, so here it is refilled with the
+                        ' primary columns collected in ActiveSheet.
+                        For rel = 0 To PriCols.Count - 1
+                            PriLst.Add(PriCols(rel))
                         Next
 
                         For col = 0 To dt1.Rows.Count - 1
@@ -892,6 +897,8 @@ Public Class Frm_DB_Monthly
                         End If
                     End If
                 Catch ex As Exception
+                Finally
+                    connect.Close()
                 End Try
             Next
         Catch ex As Exception
