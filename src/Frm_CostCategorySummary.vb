@@ -586,12 +586,11 @@ Public Class Frm_CostCategorySummary
                 End If
             Next
 
-            ' Errors here are swallowed. The caller's reload then reads whatever file is at this
-            ' path, or fails if there is none.
+            ' A failed write goes back to the caller, so its reload never reads an older file.
             File.WriteAllLines(GlobalVariable1.pfFolderPath + "\WINCER\T_CAAT\test_Db.XML", list)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

@@ -252,7 +252,7 @@ Partial Public Class Frm_CostCentre
 
 
     ''' <summary>
-    ''' Any failure is swallowed, leaving the old file deleted or the new one unwritten.
+    ''' A failed delete is ignored; any later failure, such as the write, goes back to the caller.
     ''' </summary>
     Private Sub GetNewXMLFile(XmlStr As String)
 
@@ -289,6 +289,7 @@ Partial Public Class Frm_CostCentre
 
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
