@@ -352,4 +352,20 @@ Public Class ExportTests
                 Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("CashOutFlow")).HorizontalAlignment))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub CategorySummaryRightAlignsTheClosingCreditLikeTheOtherAmounts()
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub() before = host.SheetNames())
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(Sub() host.Ribbon.Mnu_TCAAT_CategorySummary.PerformClick())
+        End Using
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single())
+                Dim col = Function(h As String) Enumerable.Range(1, ws.UsedRange.Columns.Count).Single(Function(c) CStr(ws.Cells(1, c).Value).Replace(" ", "") = h)
+                Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("ClBalDr")).HorizontalAlignment))
+                Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("ClBalCr")).HorizontalAlignment))
+            End Sub)
+    End Sub
 End Class
