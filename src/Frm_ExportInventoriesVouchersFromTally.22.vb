@@ -114,6 +114,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
     Private Sub Fetch_Matching_Sheets_And_Load_in_CheckBox()
 
         Dim schemaRow As Integer
+        Dim PriCols As New ArrayList(PriLst)
 
         AppendTBlList.Clear()
 
@@ -182,8 +183,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     ' compared further. Any other sheet is skipped.
                     If Dt_column_Count_PC = Dt_column_Count_SC Then
 
-                        For i As Integer = 0 To lstRelationAppendFiles.Items.Count - 1
-                            PriLst.Add(lstRelationAppendFiles.Items(i))
+                        For i As Integer = 0 To PriCols.Count - 1
+                            PriLst.Add(PriCols(i))
                         Next
 
                         For K As Integer = 0 To Dt_column_SC.Rows.Count - 1

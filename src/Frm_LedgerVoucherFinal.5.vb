@@ -13,6 +13,7 @@ Partial Public Class Frm_LedgerVoucherFinal
     Private Sub Fetch_Matching_Sheets_And_Load_in_CheckBox()
         Dim r As Integer
         Dim lastRow As Object = Nothing, j As Object = Nothing
+        Dim PriCols As New ArrayList(PriLst)
         AppendTBlList.Clear()
         Try
             'For Next Limit Added to Set Import Process For All Matched Sheets in Single Go
@@ -66,8 +67,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ' Only sheets with the same column count as tabname go on to the name
                     ' comparison. Any other sheet jumps to abs and is not listed.
                     If SelCount = PriCount Then
-                        For ColPri As Integer = 0 To lstRelationAppendFiles.Items.Count - 1
-                            PriLst.Add(lstRelationAppendFiles.Items.Item(ColPri))
+                        For ColPri As Integer = 0 To PriCols.Count - 1
+                            PriLst.Add(PriCols.Item(ColPri))
                         Next
 
                         For ColSec As Integer = 0 To dtaPri.Rows.Count - 1
