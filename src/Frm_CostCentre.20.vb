@@ -53,6 +53,7 @@ Partial Public Class Frm_CostCentre
                 ' list and adds no rows. Vouchers are handled in document order, and that
                 ' order is the order of rows in the grid.
                 Dim NodeList As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 ' Each voucher writes its rows at the bottom of the grid. Every later step
                 ' addresses rows by counting back from RowCount, so the order of steps inside
                 ' this loop decides which cells each write lands in.
@@ -64,20 +65,18 @@ Partial Public Class Frm_CostCentre
                         ' Column-Wise mode with Rb_Monthly_CCVouchers checked. It gets "1" for
                         ' each ALLLEDGERENTRIES ledger that had no cost-centre category and
                         ' "0" for each that had one. When no "0" is present, that voucher had
-                        ' no categories at all, and its last N rows are blanked, N being the
-                        ' list count. An empty list also takes this branch, but the loop then
-                        ' runs zero times and nothing changes.
+                        ' no categories at all, and all of its rows, from Prev_FirstRow to the
+                        ' bottom, are blanked. An empty list also takes this branch, but the
+                        ' loop then runs zero times and nothing changes.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
 
                         Else
                             ' Rows are counted back from the bottom of the grid: i = 1 is the
-                            ' last row. Any rows appended after the flagged ledgers, such as
-                            ' inventory allocation rows, are therefore among the N blanked,
-                            ' and the same number of earlier rows are not. If N exceeds
-                            ' RowCount, the index goes negative. The exception then ends the
-                            ' loop, rows already blanked stay blank, and the Catch moves on to
-                            ' the current voucher.
-                            For i = 1 To Ary_TransWithoutCC_Month.Count
+                            ' last row. Rows appended after the flagged ledgers, such as
+                            ' inventory allocation rows, are blanked with the rest of that
+                            ' voucher. If an exception ends the loop, rows already blanked stay
+                            ' blank, and the Catch moves on to the current voucher.
+                            For i = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                                 ' Cells 0 to 29 are emptied but the row itself is kept, so the
                                 ' grid shows one empty line per flagged row. Cell 30 is left
                                 ' as it was.
@@ -132,9 +131,8 @@ Partial Public Class Frm_CostCentre
                     ' The list is cleared only after the check above has used it, so it only
                     ' ever describes the voucher just before the current one. Clearing comes
                     ' before the Attendance skip, so an Attendance voucher still empties the
-                    ' list and the voucher after it blanks nothing. The check for the last
-                    ' voucher in the reply would only run at the start of a following voucher,
-                    ' so its rows are kept as written.
+                    ' list and the voucher after it blanks nothing. The last voucher in the
+                    ' reply is checked after the loop.
                     Ary_TransWithoutCC_Month.Clear()
                     '===Date
                     Try
@@ -194,7 +192,7 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If date1 IsNot Nothing AndAlso date1 <> "" Then
+                        If date1 IsNot Nothing AndAlso date1.Length >= 8 Then
                             ' DATE is taken as eight characters in year, month, day order:
                             ' "20240315" gives day "15", month "03" and year "2024". The CDate
                             ' result is overwritten on the next line, so CDate only decides
@@ -211,9 +209,8 @@ Partial Public Class Frm_CostCentre
 
                     Catch ex As Exception
                         ' Same text as the Try path, built without CDate. A DATE shorter than
-                        ' eight characters throws again here. That exception is not caught inside the
-                        ' voucher loop. It reaches the outer Catch, and the vouchers from this
-                        ' one to the end of the reply add no rows.
+                        ' eight characters, or a missing DATE, never reaches here and leaves u
+                        ' as Nothing.
                         u = date1.Substring(6, 2) & " " & getMonthName(date1.Substring(4, 2)) & " " & date1.Substring(0, 4)
                     End Try
 
@@ -233,6 +230,7 @@ Partial Public Class Frm_CostCentre
                     ' Header row of the voucher. Only this row gets the narration. Rows
                     ' appended later for further entries repeat the date, type, number and
                     ' party but leave column 7 empty.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
                     ' RowCount - 1 is taken to be the row just added. That holds only while
                     ' the grid shows no new-record row at the bottom. With AllowUserToAddRows
@@ -511,8 +509,8 @@ Partial Public Class Frm_CostCentre
 
                                                 End Try
                                                 Try
-                                                    ' k1 > 2 means the ledger's block already spans
-                                                    ' three or more rows, so each centre is written
+                                                    ' k1 > 1 means the ledger's block already spans
+                                                    ' two or more rows, so each centre is written
                                                     ' RowCount - k1 rows up, level with the ledger's
                                                     ' first row. Example: after a 3-centre first
                                                     ' category, k1 is 3 and the next category's first
@@ -523,11 +521,10 @@ Partial Public Class Frm_CostCentre
                                                     ' centre lands on the block's second row. The newly
                                                     ' appended rows are left empty at the bottom until a
                                                     ' later category reaches them.
-                                                    If k1 > 2 Then
+                                                    If k1 > 1 Then
                                                         ' CATEGORY is read inside the outer Try. If it is
                                                         ' missing, the whole category is skipped with k at
-                                                        ' 0, which then lowers k1 by one when k1 is already
-                                                        ' set.
+                                                        ' 0, which then leaves k1 as it was.
                                                         CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             ' The comparison is exact and case-sensitive. The
@@ -683,14 +680,13 @@ Partial Public Class Frm_CostCentre
                                                         End Try
 
                                                     Else
-                                                        ' With k1 at 0, 1 or 2, centres are written to the
+                                                        ' With k1 at 0 or 1, centres are written to the
                                                         ' current last row and each centre after the first
                                                         ' appends below it. For the first category, and when
                                                         ' k1 is 1, the last row is the ledger's own row.
-                                                        ' When k1 is 2 the last row is the block's second
-                                                        ' row. Example: a first category with 2 centres
-                                                        ' fills rows R and R + 1, then a second category
-                                                        ' starts on R + 1 rather than R.
+                                                        ' Example: a first category with 2 centres fills
+                                                        ' rows R and R + 1, and a second category then
+                                                        ' takes the path above and starts on R.
                                                         CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If CostCentre_Category = Cusot_CC1 Then
@@ -846,11 +842,10 @@ Partial Public Class Frm_CostCentre
                                                 ' then 2, then 4 centres give k1 = 3, then 4, then
                                                 ' 7. The ledger's block then spans 7 rows and
                                                 ' RowCount - 7 is its first row. A category that
-                                                ' wrote no centre (k = 0) lowers k1 by one when k1
-                                                ' is already set, and leaves it at 0 when it is not.
+                                                ' wrote no centre (k = 0) leaves k1 as it was.
                                                 If k1 = 0 Then
                                                     k1 = k
-                                                Else
+                                                ElseIf k > 0 Then
                                                     k1 = k1 + k - 1
                                                 End If
 
@@ -1091,12 +1086,12 @@ Partial Public Class Frm_CostCentre
                                                 '=== Sometimes if the Cat 1 or Cat 2 is [-]-, then..
                                                 '=== it will not go to Try, and comes Straight to CATCH block
                                                 Try
-                                                    ' Same threshold as above. With three or more rows
+                                                    ' Same threshold as above. With two or more rows
                                                     ' already in this ledger's block, writes are placed
                                                     ' RowCount - k1 rows up, level with the ledger's
                                                     ' row. Each further centre still appends one row at
                                                     ' the bottom.
-                                                    If k1 > 2 Then
+                                                    If k1 > 1 Then
                                                         CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If CostCentre_Category = Cusot_CC1 Then
@@ -1242,7 +1237,7 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                     Else
-                                                        ' With k1 at 0, 1 or 2, writes go to the current
+                                                        ' With k1 at 0 or 1, writes go to the current
                                                         ' last row. That row is this ledger's own row only
                                                         ' while k1 is 0 or 1.
                                                         CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
@@ -1387,11 +1382,11 @@ Partial Public Class Frm_CostCentre
                                                 End Try
 
                                                 ' Same update as above: the first category sets k1
-                                                ' to its centre count, and each later one adds k -
-                                                ' 1.
+                                                ' to its centre count, and each later one that wrote
+                                                ' a centre adds k - 1.
                                                 If k1 = 0 Then
                                                     k1 = k
-                                                Else
+                                                ElseIf k > 0 Then
                                                     k1 = k1 + k - 1
                                                 End If
 
@@ -1581,6 +1576,15 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
 
             Catch ex As Exception
 
@@ -1611,6 +1615,7 @@ Partial Public Class Frm_CostCentre
                 ' Matched from the document root. Vouchers are visited in document order,
                 ' whether or not their type is checked.
                 Dim NodeList As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 ' Same per-voucher steps as the All branch. The voucher-type filter below
                 ' decides whether this voucher adds any row.
                 For Each xx As XmlNode In NodeList
@@ -1622,7 +1627,7 @@ Partial Public Class Frm_CostCentre
                         Else
                             ' Counted back from the bottom row. An index below 0 throws, and
                             ' the Catch leaves the rows already blanked as they are.
-                            For i = 1 To Ary_TransWithoutCC_Month.Count
+                            For i = 1 To If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(2).Value = ""
@@ -1723,18 +1728,16 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If date1 IsNot Nothing AndAlso date1 <> "" Then
+                        If date1 IsNot Nothing AndAlso date1.Length >= 8 Then
                             ' Same date handling as the All branch. It runs before the filter,
-                            ' so a short DATE stops the import even for a voucher whose type
-                            ' is not checked.
+                            ' and a short or missing DATE leaves u as Nothing.
                             u = CDate(date1.Substring(6, 2) & "/" & date1.Substring(4, 2) & "/" & date1.Substring(0, 4))
 
                             u = date1.Substring(6, 2) & " " & getMonthName(date1.Substring(4, 2)) & " " & date1.Substring(0, 4)
                         End If
 
                     Catch ex As Exception
-                        ' A DATE shorter than eight characters throws here too, and the outer
-                        ' Catch ends the branch for this voucher and those after it.
+                        ' A DATE shorter than eight characters never reaches here.
                         u = date1.Substring(6, 2) & " " & getMonthName(date1.Substring(4, 2)) & " " & date1.Substring(0, 4)
 
                     End Try
@@ -1745,6 +1748,7 @@ Partial Public Class Frm_CostCentre
                     ' voucher is written once per matching checked item. Two checked items
                     ' whose texts differ only in case both match, and the voucher then appears
                     ' twice.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     For i = 0 To M_Chk_Ext_VchType.CheckedItems.Count - 1
 
                         ' The type comparison ignores case through LCase on both sides. The
@@ -1979,10 +1983,10 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                         Try
-                                                            ' Three or more rows already in the block: write
+                                                            ' Two or more rows already in the block: write
                                                             ' RowCount - k1 rows up so the category lines up
                                                             ' with the ledger's first row.
-                                                            If k1 > 2 Then
+                                                            If k1 > 1 Then
                                                                 CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If CostCentre_Category = Cusot_CC1 Then
@@ -2128,7 +2132,7 @@ Partial Public Class Frm_CostCentre
                                                                 End Try
 
                                                             Else
-                                                                ' k1 at 0, 1 or 2: write to the current last row,
+                                                                ' k1 at 0 or 1: write to the current last row,
                                                                 ' which is the ledger row only while k1 is 0 or 1.
                                                                 CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
@@ -2272,10 +2276,10 @@ Partial Public Class Frm_CostCentre
 
                                                         ' The first category sets k1 to its centre count,
                                                         ' and later categories add k - 1. A category that
-                                                        ' wrote nothing lowers an already set k1 by one.
+                                                        ' wrote nothing leaves k1 as it was.
                                                         If k1 = 0 Then
                                                             k1 = k
-                                                        Else
+                                                        ElseIf k > 0 Then
                                                             k1 = k1 + k - 1
                                                         End If
 
@@ -2474,9 +2478,9 @@ Partial Public Class Frm_CostCentre
                                                         End Try
 
                                                         Try
-                                                            ' Same alignment rule: with k1 above 2, writes are
+                                                            ' Same alignment rule: with k1 above 1, writes are
                                                             ' placed RowCount - k1 rows up.
-                                                            If k1 > 2 Then
+                                                            If k1 > 1 Then
                                                                 CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If CostCentre_Category = Cusot_CC1 Then
@@ -2624,7 +2628,7 @@ Partial Public Class Frm_CostCentre
 
                                                                 End Try
                                                             Else
-                                                                ' k1 at 2 or less: writes go to the bottom row and
+                                                                ' k1 at 1 or less: writes go to the bottom row and
                                                                 ' further centres append below it.
                                                                 CostCentre_Category = ast.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
@@ -2765,11 +2769,11 @@ Partial Public Class Frm_CostCentre
                                                         End Try
 
                                                         ' Same k1 update as in every Row-Wise block: the
-                                                        ' first category sets its count, and later ones add
-                                                        ' k - 1.
+                                                        ' first category sets its count, and later ones with
+                                                        ' centres add k - 1.
                                                         If k1 = 0 Then
                                                             k1 = k
-                                                        Else
+                                                        ElseIf k > 0 Then
                                                             k1 = k1 + k - 1
                                                         End If
                                                         t1 = t1 + 4
@@ -2942,6 +2946,15 @@ Partial Public Class Frm_CostCentre
                     Next
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
 
             Catch ex As Exception
 
