@@ -27,13 +27,14 @@ Partial Public Class Frm_CostCentre
             ' Headers are compared with everything but letters, digits and underscore removed, so
             ' "Voucher Type" matches "VoucherType".
             group = Regex.Replace(strCenterGroup, "[^A-Za-z0-9_]", "")
+            AmtColNo = 0
             Try
                 Dim ColCount As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
 
                 Dim value As String = Nothing
                 For ColNo As Integer = 1 To ColCount
                     value = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ColNo).Value
-                    value = Regex.Replace(value, "[^A-Za-z0-9_]", "")
+                    value = Regex.Replace(If(value, ""), "[^A-Za-z0-9_]", "")
                     If value = group Then
                         AmtColNo = ColNo
                         Exit For
@@ -41,6 +42,7 @@ Partial Public Class Frm_CostCentre
                 Next
             Catch
             End Try
+            If AmtColNo = 0 Then Continue For
             Globals.ThisAddIn.Application.Worksheets(LedgerSheet).Select()
 
             Dim srcRange As Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, AmtColNo), Globals.ThisAddIn.Application.Cells(YeilColNo, AmtColNo))
