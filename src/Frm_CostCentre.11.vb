@@ -56,10 +56,13 @@ Partial Public Class Frm_CostCentre
             sSQl = ""
             sSQl = "Select $Name From CostCategory"
             oConn.Open()
-            Dim oCmd As OdbcDataAdapter
-            oCmd = New OdbcDataAdapter(sSQl, oConn)
-            oCmd.Fill(oDt)
-            oConn.Close()
+            Try
+                Dim oCmd As OdbcDataAdapter
+                oCmd = New OdbcDataAdapter(sSQl, oConn)
+                oCmd.Fill(oDt)
+            Finally
+                oConn.Close()
+            End Try
             For Each oDr As DataRow In oDt.Rows
                 Ary_ListOfCC.Add(oDr.Item(0))
             Next
