@@ -81,6 +81,7 @@ Partial Public Class Frm_CostCentre
                 End Try
 
             Catch ex As Exception 'Connection failed
+                If cn IsNot Nothing Then cn.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -118,7 +119,15 @@ Partial Public Class Frm_CostCentre
             cDs = New DataSet
             ' Refresh copies the recordset onto the sheet, and the connection is closed only after
             ' it.
-            QT.Refresh()
+            Try
+                QT.Refresh()
+            Catch ex As Exception
+                cn.Close()
+                objTempSheet.delete
+                Throw
+            End Try
+            rs.Close()
+            rs = Nothing
             cn.Close()
             cn = Nothing
 
