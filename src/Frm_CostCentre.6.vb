@@ -99,6 +99,8 @@ Partial Public Class Frm_CostCentre
                             'Do Nothing
                         ElseIf result = DialogResult.No Then
                             '* Dont Execute and exit the code
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                             Exit Sub
                         End If
 
@@ -362,6 +364,8 @@ Partial Public Class Frm_CostCentre
                             'Do Nothing
                         ElseIf result = DialogResult.No Then
                             '* Dont Execute and exit the code
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                             Exit Sub
                         End If
 
@@ -736,6 +740,8 @@ Partial Public Class Frm_CostCentre
                             'Do Nothing
                         ElseIf result = DialogResult.No Then
                             '* Dont Execute and exit the code
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
+                            Globals.ThisAddIn.Application.ScreenUpdating = True
                             Exit Sub
                         End If
 
