@@ -285,6 +285,7 @@ Partial Public Class Frm_CostCentre
                             End With
                             'Delete The Sheet Of Original File
                             Try
+                                If MyReportSheet_key = "" Then Exit Try
                                 Globals.ThisAddIn.Application.Sheets(Custm_FileName).Delete()
                                 Globals.ThisAddIn.Application.Sheets(MyReportSheet_key).Select()
                                 Globals.ThisAddIn.Application.ActiveSheet.Name = Custm_FileName
