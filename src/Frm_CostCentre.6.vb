@@ -462,6 +462,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '----------------------------Jun
 
@@ -490,6 +491,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '-------------------Jul
                 Try
@@ -516,6 +518,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '------------------Aug
                 Try
@@ -542,6 +545,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '-------------------------Sep
                 Try
@@ -568,6 +572,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '---------------------------Oct
                 Try
@@ -594,6 +599,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '------------------------------------------------Nov
                 Try
@@ -620,6 +626,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '-------------------------------------------Dec
                 Try
@@ -646,6 +653,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '---------------------------------------Jan
                 Try
@@ -672,6 +680,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '-------------------------------------------Feb
                 Try
@@ -698,6 +707,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
                 '-------------------------------------------Mar
                 Try
@@ -724,6 +734,7 @@ Partial Public Class Frm_CostCentre
                         EndProgressBar()
                     End If
                 Catch ex As Exception
+                    EndProgressBar()
                 End Try
 #End Region
 
