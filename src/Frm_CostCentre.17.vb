@@ -121,9 +121,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Cbo_LedgerName.Items.Contains(values(0)) Then
@@ -181,9 +184,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Cbo_LedgerName.Items.Contains(values(0)) Then
@@ -260,9 +266,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Chk_Containing.Items.Contains(values(0)) Then
@@ -306,9 +315,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Chk_Containing.Items.Contains(values(0)) Then
@@ -353,9 +365,12 @@ Partial Public Class Frm_CostCentre
                 End If
 
                 mycon.Open()
-                Dim da As New OdbcDataAdapter(strcom, mycon)
-                da.Fill(dt)
-                mycon.Close()
+                Try
+                    Dim da As New OdbcDataAdapter(strcom, mycon)
+                    da.Fill(dt)
+                Finally
+                    mycon.Close()
+                End Try
 
                 For Each values As DataRow In dt.Rows
                     If M_Chk_Containing.Items.Contains(values(0)) Then
