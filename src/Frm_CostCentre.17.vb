@@ -306,12 +306,12 @@ Partial Public Class Frm_CostCentre
                     SelectedGroupLedger = M_Cb_PrimaryGroupList.SelectedItem.ToString()
 
                     If SelectedGroupLedger = "All" Then
-                        strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                        strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                     Else
-                        strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
+                        strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
                     End If
                 Else
-                    strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                    strcom = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                 End If
 
                 mycon.Open()
@@ -356,12 +356,12 @@ Partial Public Class Frm_CostCentre
                     SelectedGroupLedger = M_Cb_PrimaryGroupList.SelectedItem.ToString()
 
                     If SelectedGroupLedger = "All" Then
-                        strcom = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                        strcom = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                     Else
-                        strcom = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
+                        strcom = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $_PrimaryGroup = """ & SelectedGroupLedger & """"
                     End If
                 Else
-                    strcom = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                    strcom = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger.Replace("'", "''") & "'"
                 End If
 
                 mycon.Open()
