@@ -151,7 +151,7 @@ Partial Public Class Frm_CostCentre
                 End Try
                 M_Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_MonthlyRevenue.Checked Then
             Try
@@ -215,7 +215,7 @@ Partial Public Class Frm_CostCentre
 
                 M_Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
 
@@ -285,7 +285,7 @@ Partial Public Class Frm_CostCentre
                     End If
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf M_Rb_Exp_Ledgers.Checked Then
             Try
@@ -334,7 +334,7 @@ Partial Public Class Frm_CostCentre
                     End If
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_MonthlyRevenue.Checked Then
             Try
@@ -384,7 +384,7 @@ Partial Public Class Frm_CostCentre
                     End If
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         EndProgressBar()
