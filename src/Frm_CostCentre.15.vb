@@ -59,9 +59,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from ListofAllLedgers Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows()
                     ' Duplicates are checked against the combo box, which also holds the
                     ' placeholder. A ledger whose name equals the placeholder text would be
@@ -124,9 +127,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows
                     If Cbo_LedgerName.Items.Contains(dr(0)) Then
                     Else
@@ -180,9 +186,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows()
                     If Cbo_LedgerName.Items.Contains(dr(0)) Then
                     Else
@@ -253,9 +262,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from ListofAllLedgers"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 ' The name fragment is applied here in code, not in the query.
                 For Each dr As DataRow In Dt.Rows()
                     If Chk_Containing.Items.Contains(dr(0)) Then
@@ -295,9 +307,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from LedgerUnderExpensesGroup"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows()
                     If Chk_Containing.Items.Contains(dr(0)) Then
                     Else
@@ -336,9 +351,12 @@ Partial Public Class Frm_CostCentre
                     query = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')"
                 End If
                 Odbccon.Open()
-                Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
-                sda.Fill(Dt)
-                Odbccon.Close()
+                Try
+                    Dim sda As New Odbc.OdbcDataAdapter(query, Odbccon)
+                    sda.Fill(Dt)
+                Finally
+                    Odbccon.Close()
+                End Try
                 For Each dr As DataRow In Dt.Rows()
                     If Chk_Containing.Items.Contains(dr(0)) Then
                     Else
