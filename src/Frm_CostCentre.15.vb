@@ -230,6 +230,8 @@ Partial Public Class Frm_CostCentre
         If (Trim(Txt_Containing.Text) = "") Then
             GlobalVariable1.EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
         GlobalVariable1.STartProgressBar()
