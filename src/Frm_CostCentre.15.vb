@@ -97,6 +97,7 @@ Partial Public Class Frm_CostCentre
                 ' Index 0 is the placeholder, so no ledger is selected after a load.
                 Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -154,6 +155,7 @@ Partial Public Class Frm_CostCentre
                 End Try
                 Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Ext_Revenue.Checked = True Then
             Try
@@ -213,6 +215,7 @@ Partial Public Class Frm_CostCentre
                 End Try
                 Cbo_LedgerName.SelectedIndex = 0
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         GlobalVariable1.EndProgressBar()
@@ -283,6 +286,7 @@ Partial Public Class Frm_CostCentre
                 Next
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Exp_Ledgers.Checked = True Then
             Try
@@ -327,6 +331,7 @@ Partial Public Class Frm_CostCentre
                 Next
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         ElseIf Rb_Ext_Revenue.Checked = True Then
             Try
@@ -371,6 +376,7 @@ Partial Public Class Frm_CostCentre
                 Next
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         GlobalVariable1.EndProgressBar()
