@@ -532,8 +532,9 @@ Partial Public Class Frm_CostCentre
 
         lst.Clear()
         MySource.Clear()
-        Dim s As String = Nothing
-        ' DB_PriGrp_List must hold at least one name, or s stays Nothing before the trims below.
+        Dim s As String = ""
+        ' DB_PriGrp_List must hold at least one name. With none, s stays empty, the query below fails
+        ' and its error is shown.
         For l As Integer = 0 To DB_PriGrp_List.Count - 1
             Dim name As String = Nothing
             name = DB_PriGrp_List(l).ToString
