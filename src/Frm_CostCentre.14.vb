@@ -573,9 +573,12 @@ Partial Public Class Frm_CostCentre
             Str = If("Select $Name as [Name] from ListofAllLedgers Where " & s, "")
 
             ASLConnection.Open()
-            AdpAcc = New OdbcDataAdapter(Str, ASLConnection)
-            AdpAcc.Fill(tbl)
-            ASLConnection.Close()
+            Try
+                AdpAcc = New OdbcDataAdapter(Str, ASLConnection)
+                AdpAcc.Fill(tbl)
+            Finally
+                ASLConnection.Close()
+            End Try
             For Each ro As DataRow In tbl.Rows
                 ' Ledgers already in the list are not added twice.
                 If Chk_Grpledger.Items.Contains(ro.Item(0)) Then
