@@ -600,6 +600,7 @@ Partial Public Class Frm_CostCentre
 
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         EndProgressBar()
     End Sub
