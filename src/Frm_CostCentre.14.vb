@@ -210,6 +210,8 @@ Partial Public Class Frm_CostCentre
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
@@ -221,6 +223,8 @@ Partial Public Class Frm_CostCentre
 
             If resXML = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             ''============================================================================================================================================
@@ -307,6 +311,8 @@ Partial Public Class Frm_CostCentre
                     If Chk_Ext_VchType.Items.Count = 0 Then
                         EndProgressBar()
                         MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
                 End If
