@@ -319,8 +319,8 @@ Partial Public Class Frm_CostCentre
                 EndProgressBar()
 
             Catch ex As Exception
-
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
