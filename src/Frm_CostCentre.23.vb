@@ -149,7 +149,7 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If trnsDate IsNot Nothing AndAlso trnsDate <> "" Then
+                        If trnsDate IsNot Nothing AndAlso trnsDate.Length >= 8 Then
                             ' DATE is split as yyyyMMdd, so "20230415" gives "15", "04" and
                             ' "2023". The CDate result is overwritten on the next line, so CDate
                             ' only decides which path runs. Both paths produce "15 " &
@@ -159,10 +159,8 @@ Partial Public Class Frm_CostCentre
                             Formatted_Date = (trnsDate.Substring(6, 2) & " " & getMonthName(trnsDate.Substring(4, 2)) & " " & trnsDate.Substring(0, 4))
                         End If
                     Catch ex As Exception
-                        ' A DATE shorter than 8 characters makes Substring throw again here.
-                        ' Nothing inside the voucher
-                        ' loop catches it, so the outer Catch ends the pass and no later voucher
-                        ' is read.
+                        ' Same text as the Try path. A DATE shorter than eight characters, or a
+                        ' missing DATE, never reaches here.
                         Formatted_Date = (trnsDate.Substring(6, 2) & " " & getMonthName(trnsDate.Substring(4, 2)) & " " & trnsDate.Substring(0, 4))
                     End Try
                     Try
@@ -1568,13 +1566,15 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     Try
-                        If trnsDate IsNot Nothing AndAlso trnsDate <> "" Then
+                        If trnsDate IsNot Nothing AndAlso trnsDate.Length >= 8 Then
                             ' Same yyyyMMdd split as the All branch. A DATE shorter than 8
-                            ' characters throws out of the Catch and ends the pass.
+                            ' characters, or a missing DATE, leaves the date empty.
                             Formatted_Date = CStr(CDate((trnsDate.Substring(6, 2) & "/" & trnsDate.Substring(4, 2) & "/" & trnsDate.Substring(0, 4))))
                             Formatted_Date = (trnsDate.Substring(6, 2) & " " & getMonthName(trnsDate.Substring(4, 2)) & " " & trnsDate.Substring(0, 4))
                         End If
                     Catch ex As Exception
+                        ' Same text as the Try path. A DATE shorter than eight characters, or a
+                        ' missing DATE, never reaches here.
                         Formatted_Date = (trnsDate.Substring(6, 2) & " " & getMonthName(trnsDate.Substring(4, 2)) & " " & trnsDate.Substring(0, 4))
                     End Try
                     ' A voucher produces rows only when some checked item matches; unlike the All

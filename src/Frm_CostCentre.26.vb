@@ -190,7 +190,7 @@ Partial Public Class Frm_CostCentre
                     'Convert date into readable format
                     Try
                         '20230422
-                        If M_NodeVchDate IsNot Nothing AndAlso M_NodeVchDate <> "" Then
+                        If M_NodeVchDate IsNot Nothing AndAlso M_NodeVchDate.Length >= 8 Then
                             ' CDate parses "dd/mm/yyyy" built from the yyyymmdd text under the
                             ' current culture. Its result is overwritten on the next line, so it
                             ' only decides whether the catch runs. Example: "20230422" gives
@@ -208,10 +208,8 @@ Partial Public Class Frm_CostCentre
 
                         ' Reached when CDate rejects the text, for example "22/04/2023" under a
                         ' month-first culture. The same text is built here, so the display does
-                        ' not depend on culture. A DATE shorter than 8 characters
-                        ' makes Substring throw again. That
-                        ' exception escapes to the outermost Try, and no further vouchers are
-                        ' listed.
+                        ' not depend on culture. A DATE shorter than 8 characters, or a missing
+                        ' DATE, never reaches here.
                         M_NodeDocVchDate = M_NodeVchDate.Substring(6, 2) & " " & getMonthName(M_NodeVchDate.Substring(4, 2)) & " " & M_NodeVchDate.Substring(0, 4)
                     End Try
 
@@ -1951,7 +1949,7 @@ Partial Public Class Frm_CostCentre
                     'Convert date into readable format
                     Try
                         '20230422
-                        If M_NodeVchDate IsNot Nothing AndAlso M_NodeVchDate <> "" Then
+                        If M_NodeVchDate IsNot Nothing AndAlso M_NodeVchDate.Length >= 8 Then
                             ' Culture-dependent parse whose value is replaced on the next line; it
                             ' only routes invalid or culture-mismatched dates to the catch.
                             ' Example: "20230422" gives "22/04/2023".
@@ -1966,8 +1964,7 @@ Partial Public Class Frm_CostCentre
                     Catch ex As Exception
 
                         ' Builds the same text as the line above when CDate fails. A DATE under 8
-                        ' characters throws again here and ends the listing through the outermost
-                        ' Try.
+                        ' characters, or a missing DATE, never reaches here.
                         M_NodeDocVchDate = M_NodeVchDate.Substring(6, 2) & " " & getMonthName(M_NodeVchDate.Substring(4, 2)) & " " & M_NodeVchDate.Substring(0, 4)
                     End Try
 

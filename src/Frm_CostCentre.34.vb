@@ -182,7 +182,7 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        If Not tdate Is Nothing AndAlso tdate <> "" Then
+                        If Not tdate Is Nothing AndAlso tdate.Length >= 8 Then
                             ProperDate = CStr(CDate(tdate.Substring(6, 2) & "/" & tdate.Substring(4, 2) & "/" & tdate.Substring(0, 4)))
                             ' DATE is read by position as yyyyMMdd: characters 0-3 are the year,
                             ' 4-5 the month and 6-7 the day. The shown text is the day, the month
@@ -191,10 +191,8 @@ Partial Public Class Frm_CostCentre
                             ProperDate = tdate.Substring(6, 2) & " " & getMonthName(tdate.Substring(4, 2)) & " " & tdate.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' Builds the same text as the Try does. If DATE is shorter than eight
-                        ' characters, Substring throws here as well. That exception
-                        ' leaves the voucher loop through the outer Catch, and no further vouchers
-                        ' are read.
+                        ' Same text as the Try path. A DATE shorter than eight characters, or a
+                        ' missing DATE, never reaches here.
                         ProperDate = tdate.Substring(6, 2) & " " & getMonthName(tdate.Substring(4, 2)) & " " & tdate.Substring(0, 4)
                     End Try
 
@@ -1497,15 +1495,15 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        If Not tdate Is Nothing AndAlso tdate <> "" Then
+                        If Not tdate Is Nothing AndAlso tdate.Length >= 8 Then
                             ProperDate = CStr(CDate(tdate.Substring(6, 2) & "/" & tdate.Substring(4, 2) & "/" & tdate.Substring(0, 4)))
                             ' Characters 0-3 are the year, 4-5 the month and 6-7 the day, shown as
                             ' day, getMonthName text and year.
                             ProperDate = tdate.Substring(6, 2) & " " & getMonthName(tdate.Substring(4, 2)) & " " & tdate.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' A DATE shorter than eight characters throws here too, ending the loop
-                        ' over all remaining vouchers through the outer Catch.
+                        ' Same text as the Try path. A DATE shorter than eight characters, or a
+                        ' missing DATE, never reaches here.
                         ProperDate = tdate.Substring(6, 2) & " " & getMonthName(tdate.Substring(4, 2)) & " " & tdate.Substring(0, 4)
                     End Try
 
