@@ -416,7 +416,7 @@ Partial Public Class Frm_CostCentre
                                                 End Try
                                                 Try
                                                     ' MainLine counts the rows this ledger line has
-                                                    ' grown to. Once it exceeds 2, each category starts
+                                                    ' grown to. Once it exceeds 1, each category starts
                                                     ' writing at RowCount - MainLine, which is the
                                                     ' ledger line's own row, so categories sit side by
                                                     ' side in their column blocks instead of below each
@@ -424,7 +424,7 @@ Partial Public Class Frm_CostCentre
                                                     ' fills rows R0 to R2 and sets MainLine to 3, so
                                                     ' category B's first entry goes to RowCount - 3 =
                                                     ' R0.
-                                                    If MainLine > 2 Then
+                                                    If MainLine > 1 Then
                                                         Category1 = category.SelectSingleNode("CATEGORY").InnerText
 
                                                         Try
@@ -596,11 +596,9 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                     Else
-                                                        ' This path is used while MainLine is 0, 1 or 2, and
-                                                        ' entries go to the newest row, RowCount - 1. For
-                                                        ' the first category, and with MainLine 1, that is
-                                                        ' the ledger line's own row; with MainLine 2 it is
-                                                        ' the second row of the line.
+                                                        ' This path is used while MainLine is 0 or 1, and
+                                                        ' entries go to the newest row, RowCount - 1, which
+                                                        ' is then the ledger line's own row.
                                                         Category1 = category.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If Category1 = Col1 Then
@@ -757,10 +755,10 @@ Partial Public Class Frm_CostCentre
                                                 ' 2 cost centres give 3, then 3 + 2 - 1 = 4,
                                                 ' matching R0 to R3. A category that matches no Col
                                                 ' or has no allocations leaves iAryCt at 0, which
-                                                ' keeps MainLine at 0 or lowers it by 1.
+                                                ' leaves MainLine as it was.
                                                 If MainLine = 0 Then
                                                     MainLine = iAryCt
-                                                Else
+                                                ElseIf iAryCt > 0 Then
                                                     MainLine = MainLine + iAryCt - 1
                                                 End If
 
@@ -976,7 +974,7 @@ Partial Public Class Frm_CostCentre
                                                     ' The same MainLine rule as for the first line
                                                     ' applies; MainLine restarts at 0 for every ledger
                                                     ' line.
-                                                    If MainLine > 2 Then
+                                                    If MainLine > 1 Then
                                                         Category1 = category.SelectSingleNode("CATEGORY").InnerText
 
                                                         Try
@@ -1282,7 +1280,7 @@ Partial Public Class Frm_CostCentre
                                                 ' the rows this ledger line occupies.
                                                 If MainLine = 0 Then
                                                     MainLine = iAryCt
-                                                Else
+                                                ElseIf iAryCt > 0 Then
                                                     MainLine = MainLine + iAryCt - 1
                                                 End If
 
@@ -1799,10 +1797,10 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                         Try
-                                                            ' Above 2, each category starts at RowCount -
+                                                            ' Above 1, each category starts at RowCount -
                                                             ' MainLine, the ledger line's own row, so categories
                                                             ' line up side by side.
-                                                            If MainLine > 2 Then
+                                                            If MainLine > 1 Then
                                                                 Category1 = category.SelectSingleNode("CATEGORY").InnerText
 
                                                                 Try
@@ -2110,11 +2108,11 @@ Partial Public Class Frm_CostCentre
                                                         End Try
                                                         ' This keeps MainLine equal to the rows used: the
                                                         ' first count, then plus each later count less one.
-                                                        ' A category with no written entries lowers it by 1
-                                                        ' unless it is 0.
+                                                        ' A category with no written entries leaves it as it
+                                                        ' was.
                                                         If MainLine = 0 Then
                                                             MainLine = iAryCt
-                                                        Else
+                                                        ElseIf iAryCt > 0 Then
                                                             MainLine = MainLine + iAryCt - 1
                                                         End If
 
@@ -2311,9 +2309,9 @@ Partial Public Class Frm_CostCentre
 
                                                         End Try
                                                         Try
-                                                            ' Same side-by-side rule: above 2, writes start at
+                                                            ' Same side-by-side rule: above 1, writes start at
                                                             ' the ledger line's own row.
-                                                            If MainLine > 2 Then
+                                                            If MainLine > 1 Then
                                                                 Category1 = category.SelectSingleNode("CATEGORY").InnerText
 
                                                                 Try
@@ -2620,7 +2618,7 @@ Partial Public Class Frm_CostCentre
                                                         ' because it is declared inside this branch.
                                                         If MainLine = 0 Then
                                                             MainLine = iAryCt
-                                                        Else
+                                                        ElseIf iAryCt > 0 Then
                                                             MainLine = MainLine + iAryCt - 1
                                                         End If
 

@@ -525,14 +525,13 @@ Partial Public Class Frm_CostCentre
                                                 ' lands in this catch, so the category is skipped
                                                 ' with M_Cnt_CC_2 still 0.
                                                 Try
-                                                    ' Only above 2 do later categories write relative to
+                                                    ' Only above 1 do later categories write relative to
                                                     ' RowCount - M_Cnt_CC_1, the ledger row, so each
                                                     ' slot's first cost centre sits beside the first
-                                                    ' category's first one. At 1 or 2 the branch below
-                                                    ' writes on the current last row instead. With 1
-                                                    ' that is still the ledger row; with 2 it is the row
-                                                    ' under it.
-                                                    If M_Cnt_CC_1 > 2 Then
+                                                    ' category's first one. At 1 the branch below writes
+                                                    ' on the current last row, which is still the ledger
+                                                    ' row.
+                                                    If M_Cnt_CC_1 > 1 Then
                                                         M_NodeStockItem = C_Node_Lvl.SelectSingleNode("CATEGORY").InnerText
 
                                                         ' A cost centre without NAME or AMOUNT ends this
@@ -734,7 +733,7 @@ Partial Public Class Frm_CostCentre
 
                                                     Else
 
-                                                        ' With M_Cnt_CC_1 at 0, 1 or 2, every write goes to
+                                                        ' With M_Cnt_CC_1 at 0 or 1, every write goes to
                                                         ' the last row. The first cost centre shares that
                                                         ' row with whatever is already there, and each
                                                         ' further one goes on a freshly appended row.
@@ -753,9 +752,7 @@ Partial Public Class Frm_CostCentre
                                                                         M_DGV_DisplayExt.Rows.Add()
                                                                     End If
 
-                                                                    ' Last-row writes: for the first category this is
-                                                                    ' the ledger row. For a later one after two rows it
-                                                                    ' is R+1, not R.
+                                                                    ' Last-row writes: this is the ledger row.
                                                                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(8).Value = M_NodeStockItem
 
                                                                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(9).Value = M_NodeLedName
@@ -929,11 +926,9 @@ Partial Public Class Frm_CostCentre
                                                     ' read, leaves it at 0, so the next category is
                                                     ' handled as the first.
                                                     M_Cnt_CC_1 = M_Cnt_CC_2
-                                                Else
+                                                ElseIf M_Cnt_CC_2 > 0 Then
                                                     ' A category that wrote nothing leaves M_Cnt_CC_2 at
-                                                    ' 0 and lowers this value by one, for example 4 + 0
-                                                    ' - 1 = 3. The next category then starts one row
-                                                    ' further down.
+                                                    ' 0 and does not come here, so this value stays.
                                                     M_Cnt_CC_1 = M_Cnt_CC_1 + (M_Cnt_CC_2) - 1
                                                 End If
 
@@ -1193,9 +1188,9 @@ Partial Public Class Frm_CostCentre
                                                 ' is skipped.
                                                 Try
                                                     ' Same threshold as in the first-entry branch. Only
-                                                    ' above 2 are writes anchored to the ledger row; at
-                                                    ' 1 or 2 the last row is used.
-                                                    If M_Cnt_CC_1 > 2 Then
+                                                    ' above 1 are writes anchored to the ledger row; at
+                                                    ' 1 the last row is used.
+                                                    If M_Cnt_CC_1 > 1 Then
 
                                                         M_NodeStockItem = C_Node_Lvl.SelectSingleNode("CATEGORY").InnerText
 
@@ -1574,10 +1569,10 @@ Partial Public Class Frm_CostCentre
                                                     ' a leading unmatched category does not shift later
                                                     ' ones.
                                                     M_Cnt_CC_1 = M_Cnt_CC_2
-                                                Else
+                                                ElseIf M_Cnt_CC_2 > 0 Then
                                                     ' Each category adds the rows it appended, which is
                                                     ' its cost-centre count minus one. A category that
-                                                    ' wrote nothing subtracts one.
+                                                    ' wrote nothing leaves it as it was.
                                                     M_Cnt_CC_1 = M_Cnt_CC_1 + (M_Cnt_CC_2) - 1
                                                 End If
 
@@ -2248,10 +2243,10 @@ Partial Public Class Frm_CostCentre
                                                         ' A missing CATEGORY is caught here, leaving
                                                         ' M_Cnt_CC_2 at 0.
                                                         Try
-                                                            ' Above 2, writes are anchored to the ledger row
-                                                            ' through RowCount - M_Cnt_CC_1. At 1 or 2 the last
-                                                            ' row is used.
-                                                            If M_Cnt_CC_1 > 2 Then
+                                                            ' Above 1, writes are anchored to the ledger row
+                                                            ' through RowCount - M_Cnt_CC_1. At 1 the last row
+                                                            ' is used.
+                                                            If M_Cnt_CC_1 > 1 Then
                                                                 M_NodeStockItem = C_Node_Lvl.SelectSingleNode("CATEGORY").InnerText
 
                                                                 ' A missing NAME or AMOUNT ends this category early.
@@ -2617,9 +2612,9 @@ Partial Public Class Frm_CostCentre
                                                         ' cost centres give 3, then 4.
                                                         If M_Cnt_CC_1 = 0 Then
                                                             M_Cnt_CC_1 = M_Cnt_CC_2
-                                                        Else
-                                                            ' An empty or unmatched category subtracts one here,
-                                                            ' moving the next category's start one row down.
+                                                        ElseIf M_Cnt_CC_2 > 0 Then
+                                                            ' An empty or unmatched category does not come here
+                                                            ' and leaves the value as it was.
                                                             M_Cnt_CC_1 = M_Cnt_CC_1 + (M_Cnt_CC_2) - 1
                                                         End If
 
@@ -2857,10 +2852,9 @@ Partial Public Class Frm_CostCentre
                                                         ' A missing CATEGORY is caught and the category
                                                         ' skipped.
                                                         Try
-                                                            ' Only above 2 are writes anchored to the ledger
-                                                            ' row; with 1 or 2 the branch below uses the last
-                                                            ' row.
-                                                            If M_Cnt_CC_1 > 2 Then
+                                                            ' Only above 1 are writes anchored to the ledger
+                                                            ' row; with 1 the branch below uses the last row.
+                                                            If M_Cnt_CC_1 > 1 Then
 
                                                                 M_NodeStockItem = C_Node_Lvl.SelectSingleNode("CATEGORY").InnerText
 
@@ -3229,9 +3223,8 @@ Partial Public Class Frm_CostCentre
                                                         ' 1 + 2 - 1 = 2.
                                                         If M_Cnt_CC_1 = 0 Then
                                                             M_Cnt_CC_1 = M_Cnt_CC_2
-                                                        Else
-                                                            ' Zero cost centres in this category lowers the
-                                                            ' value by one.
+                                                        ElseIf M_Cnt_CC_2 > 0 Then
+                                                            ' A category with no cost centres does not come here.
                                                             M_Cnt_CC_1 = M_Cnt_CC_1 + (M_Cnt_CC_2) - 1
                                                         End If
 

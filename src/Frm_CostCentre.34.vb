@@ -441,12 +441,12 @@ Partial Public Class Frm_CostCentre
                                                 Catch ex As Exception
                                                 End Try
                                                 Try
-                                                    ' Once the ledger spans more than two rows, each
+                                                    ' Once the ledger spans more than one row, each
                                                     ' category is written relative to the ledger row
                                                     ' through R_Count rather than to the current last
                                                     ' row. That keeps the centres of a later category
                                                     ' beside those of the first.
-                                                    If Max_RowCount_Actual > 2 Then
+                                                    If Max_RowCount_Actual > 1 Then
                                                         ' A missing CATEGORY throws and is caught by the
                                                         ' surrounding Try, so this category is skipped and
                                                         ' counts as zero centres.
@@ -603,9 +603,9 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                     Else
-                                                        ' With Max_RowCount_Actual at 2 or less, writes
-                                                        ' start at the current last row. When Max is 0 or 1,
-                                                        ' that last row is the ledger row itself.
+                                                        ' With Max_RowCount_Actual at 1 or less, writes
+                                                        ' start at the current last row, which is the ledger
+                                                        ' row itself.
                                                         CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If CostCategory = Bef_THROUGH_BILLS Then
@@ -737,11 +737,10 @@ Partial Public Class Frm_CostCentre
                                                 ' its first centre reuses a row that already exists.
                                                 ' Example: centres 3 then 3 give 3, then 3 + 3 - 1 =
                                                 ' 5, which matches rows L to L+4. A category that
-                                                ' writes no centre leaves 0 at 0 but lowers any
-                                                ' other value by one.
+                                                ' writes no centre leaves the value as it was.
                                                 If Max_RowCount_Actual = 0 Then
                                                     Max_RowCount_Actual = RowCount_Actual
-                                                Else
+                                                ElseIf RowCount_Actual > 0 Then
                                                     Max_RowCount_Actual = Max_RowCount_Actual + RowCount_Actual - 1
                                                 End If
                                                 PrintCount = PrintCount + 4
@@ -947,7 +946,7 @@ Partial Public Class Frm_CostCentre
                                                     ' Once this ledger spans more than two rows,
                                                     ' positions are computed back from the end through
                                                     ' R_Count.
-                                                    If Max_RowCount_Actual > 2 Then
+                                                    If Max_RowCount_Actual > 1 Then
                                                         CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             ' Nothing compares equal to "" here, so a missing
@@ -1082,8 +1081,8 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                     Else
-                                                        ' With Max at 2 or less, writes follow the current
-                                                        ' last row. At 0 or 1 that is this ledger's own row.
+                                                        ' With Max at 1 or less, writes follow the current
+                                                        ' last row, which is this ledger's own row.
                                                         CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                         Try
                                                             If CostCategory = Bef_THROUGH_BILLS Then
@@ -1207,11 +1206,10 @@ Partial Public Class Frm_CostCentre
 
                                                 ' Example: a first category with 2 centres gives 2;
                                                 ' a second with 4 gives 2 + 4 - 1 = 5. A category
-                                                ' with no matched centre subtracts one from any
-                                                ' non-zero value.
+                                                ' with no matched centre leaves the value as it was.
                                                 If Max_RowCount_Actual = 0 Then
                                                     Max_RowCount_Actual = RowCount_Actual
-                                                Else
+                                                ElseIf RowCount_Actual > 0 Then
                                                     Max_RowCount_Actual = Max_RowCount_Actual + RowCount_Actual - 1
                                                 End If
                                                 PrintCount = PrintCount + 4
@@ -1727,10 +1725,10 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                         Try
-                                                            ' Above two rows, each category's first centre goes
+                                                            ' From two rows on, each category's first centre goes
                                                             ' back to the ledger row RowCount -
                                                             ' Max_RowCount_Actual.
-                                                            If Max_RowCount_Actual > 2 Then
+                                                            If Max_RowCount_Actual > 1 Then
                                                                 CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     ' Nothing equals "" under VB's =, so a missing entry
@@ -1864,9 +1862,8 @@ Partial Public Class Frm_CostCentre
                                                                 Catch ex As Exception
                                                                 End Try
                                                             Else
-                                                                ' At 2 or less, writing starts at the current last
-                                                                ' row, which is the ledger row only when Max is 0 or
-                                                                ' 1.
+                                                                ' At 1 or less, writing starts at the current last
+                                                                ' row, which is the ledger row.
                                                                 CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If CostCategory = Bef_THROUGH_BILLS Then
@@ -1993,7 +1990,7 @@ Partial Public Class Frm_CostCentre
                                                         ' gives 3 + 2 - 1 = 4.
                                                         If Max_RowCount_Actual = 0 Then
                                                             Max_RowCount_Actual = RowCount_Actual
-                                                        Else
+                                                        ElseIf RowCount_Actual > 0 Then
                                                             Max_RowCount_Actual = Max_RowCount_Actual + RowCount_Actual - 1
                                                         End If
                                                         PrintCount = PrintCount + 4
@@ -2184,9 +2181,9 @@ Partial Public Class Frm_CostCentre
                                                         Catch ex As Exception
                                                         End Try
                                                         Try
-                                                            ' Above two rows, positions are counted back from
+                                                            ' From two rows on, positions are counted back from
                                                             ' the end through R_Count.
-                                                            If Max_RowCount_Actual > 2 Then
+                                                            If Max_RowCount_Actual > 1 Then
                                                                 CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     ' Only the first Ary_ListOfCC entry holding this
@@ -2320,7 +2317,7 @@ Partial Public Class Frm_CostCentre
                                                                 Catch ex As Exception
                                                                 End Try
                                                             Else
-                                                                ' At 2 or less, writes follow the current last row.
+                                                                ' At 1 or less, writes follow the current last row.
                                                                 CostCategory = row2.SelectSingleNode("CATEGORY").InnerText
                                                                 Try
                                                                     If CostCategory = Bef_THROUGH_BILLS Then
@@ -2445,7 +2442,7 @@ Partial Public Class Frm_CostCentre
                                                         ' Example: counts 2, 2 and 1 give 2, then 3, then 3.
                                                         If Max_RowCount_Actual = 0 Then
                                                             Max_RowCount_Actual = RowCount_Actual
-                                                        Else
+                                                        ElseIf RowCount_Actual > 0 Then
                                                             Max_RowCount_Actual = Max_RowCount_Actual + RowCount_Actual - 1
                                                         End If
                                                         PrintCount = PrintCount + 4
