@@ -42,22 +42,20 @@ Partial Public Class Frm_CostCentre
                 ' ENVELOPE/BODY/DATA/COLLECTION are read, with names matched case-sensitively. No
                 ' match gives zero rows.
                 Dim ThisNode As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each voucher As XmlNode In ThisNode
                     Try
                         ' This reads the flags the previous voucher left in
                         ' Ary_TransWithoutCC_Month, so it has to run before the Clear further
-                        ' down. When no flag is "0", cells 0 to 29 of the last Count rows are
-                        ' emptied. For example, a voucher whose 3 ALLLEDGERENTRIES lines all had
-                        ' no category allocations left "1","1","1", so its last 3 rows are blanked
-                        ' here. A single "0" keeps every row. An empty list blanks nothing,
+                        ' down. When no flag is "0", cells 0 to 29 of all that voucher's rows,
+                        ' from Prev_FirstRow to the bottom, are emptied, inventory rows
+                        ' included. A single "0" keeps every row. An empty list blanks nothing,
                         ' because the loop then runs 0 times. Blanked rows stay in the grid as
                         ' empty rows.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
-                            Dim TotalAryCt As Integer = Ary_TransWithoutCC_Month.Count
-                            ' i = 1 is the newest row and i = Count the oldest of the block. If
-                            ' the grid holds fewer than Count rows, the index throws and the Catch
-                            ' below skips the rest of the blanking.
+                            Dim TotalAryCt As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
+                            ' i = 1 is the newest row and the last i the voucher's first row.
                             For i As Integer = 1 To TotalAryCt
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
@@ -103,8 +101,8 @@ Partial Public Class Frm_CostCentre
                     Dim LedName1 As String = Nothing, LedName2 As String = Nothing, Amount2 As String = Nothing, TransType1 As String = Nothing
                     Dim IsOptional As String = "NO"
                     ' Clear runs after the blanking above and before the Attendance check, so even
-                    ' a skipped voucher discards the previous voucher's flags. The flags of the
-                    ' last voucher in the response are still in the list when the method returns.
+                    ' a skipped voucher discards the previous voucher's flags. The last voucher
+                    ' in the response is checked after the loop.
                     Ary_TransWithoutCC_Month.Clear()
 
                     Try
@@ -176,6 +174,7 @@ Partial Public Class Frm_CostCentre
 
                     ' This row is added before any line is read, so a voucher without ledger lines
                     ' still shows one row with date, type, number, party and narration.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
                     ' RowCount - 1 is the row just added only when the grid has no new-row
                     ' placeholder. With AllowUserToAddRows True, Rows.Add inserts above the
@@ -1455,6 +1454,15 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
             Catch ex As Exception
 
             End Try
@@ -1479,6 +1487,7 @@ Partial Public Class Frm_CostCentre
                 End Try
 
                 Dim ThisNode As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each voucher As XmlNode In ThisNode
                     Try
                         ' This runs before the type filter and checks the preceding voucher's
@@ -1486,7 +1495,7 @@ Partial Public Class Frm_CostCentre
                         ' nothing.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
-                            Dim TotalAryCt As Integer = Ary_TransWithoutCC_Month.Count
+                            Dim TotalAryCt As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                             For i As Integer = 1 To TotalAryCt
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - i).Cells(1).Value = ""
@@ -1577,6 +1586,7 @@ Partial Public Class Frm_CostCentre
                     End Try
                     ' A voucher produces rows only when some checked item matches; unlike the All
                     ' branch, a voucher with no match adds nothing at all.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     For j As Integer = 0 To M_Chk_Ext_VchType.CheckedItems.Count - 1
 
                         ' The item must be in SelectedVoucher1 and equal the voucher type ignoring
@@ -2786,6 +2796,15 @@ Partial Public Class Frm_CostCentre
                         End If
                     Next
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
             Catch ex As Exception
 
             End Try

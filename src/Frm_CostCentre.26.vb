@@ -59,6 +59,7 @@ Partial Public Class Frm_CostCentre
 
                 ' Each pass first acts on the flags left by the previous voucher. The last
                 ' voucher's flags are still in Ary_TransWithoutCC_Month when this loop ends.
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each T_node As XmlNode In nodeList
 
                     'Rows added for past vouchers which does not have cost centres
@@ -67,20 +68,17 @@ Partial Public Class Frm_CostCentre
                         ' it is cleared only further down. "1" marks an all-ledger entry with no
                         ' categories and "0" one with categories. Flags are added only in
                         ' Column-Wise with Rb_Monthly_CCVouchers checked. If no "0" is present,
-                        ' the last Count rows are emptied. An empty list has no "0" but a Count of
-                        ' 0, so nothing changes.
+                        ' all the previous voucher's rows are emptied. An empty list has no "0"
+                        ' but nothing is blanked for it.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
 
                         Else
 
-                            ' One flag was added per all-ledger entry of the previous voucher, so
-                            ' Count is the number of those entries.
-                            Dim M_Counter As Integer = Ary_TransWithoutCC_Month.Count
+                            ' The previous voucher's rows run from Prev_FirstRow to the bottom.
+                            Dim M_Counter As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
 
-                            ' Works up from the bottom, from row RowCount - 1 to row RowCount -
-                            ' Count, whatever entries produced those rows. If Count exceeds the
-                            ' rows in the grid the index goes negative and the exception is
-                            ' swallowed below. Rows emptied before that point stay empty.
+                            ' Works up from the bottom, from row RowCount - 1 to the previous
+                            ' voucher's first row.
                             For M_Counter_Ctrl As Integer = 1 To M_Counter
 
                                 ' Cells 0 to 29 are every column this method writes; column 30 of
@@ -228,6 +226,7 @@ Partial Public Class Frm_CostCentre
                     ' entries still shows one row with empty ledger and amount cells. Every write
                     ' uses RowCount - 1, which must be this row. A new-row placeholder at the
                     ' bottom (AllowUserToAddRows) would make RowCount - 1 that placeholder.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
 
                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(0).Value = M_NodeDocVchDate
@@ -1785,6 +1784,15 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
 
             Catch ex As Exception
 
@@ -1826,18 +1834,19 @@ Partial Public Class Frm_CostCentre
                 ' As in the other branch, each voucher first handles the flags of the one before
                 ' it. This happens before the voucher-type filter, so it runs even when the
                 ' current voucher is not listed.
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each T_node As XmlNode In nodeList
 
                     'Rows added for past vouchers which does not have cost centres
                     Try
                         ' Flags are those left by the previous voucher, from Column-Wise with
                         ' Rb_Monthly_CCVouchers. All "1", meaning no entry had categories, empties
-                        ' the last Count rows; an empty list changes nothing.
+                        ' all its rows; an empty list changes nothing.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
 
                         Else
 
-                            Dim M_Counter As Integer = Ary_TransWithoutCC_Month.Count
+                            Dim M_Counter As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
 
                             ' Row RowCount - 1 up to row RowCount - Count. A count larger than the
                             ' grid throws on the negative index, and the catch below ends the
@@ -1964,6 +1973,7 @@ Partial Public Class Frm_CostCentre
                     End Try
 
                     'Check extraction of which voucher type is TRUE in excel
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     For M_Chk_Extract_VchType As Integer = 0 To M_Chk_Ext_VchType.CheckedItems.Count - 1
 
                         ' A voucher is listed once for each checked item that equals its type,
@@ -3434,6 +3444,15 @@ Partial Public Class Frm_CostCentre
                     Next   'Next for each voucher type from Selected Voucher
 
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
 
             Catch ex As Exception
 

@@ -63,26 +63,24 @@ Partial Public Class Frm_CostCentre
                 ' Each voucher first gets one header row with date, type, number, party and
                 ' narration. Its first ledger entry of any kind is written into that same row;
                 ' each further entry gets a row of its own.
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each node In nodes
                     Try
                         ' Ary_TransWithoutCC_Month still holds the previous voucher's flags at
-                        ' this point, because it is cleared only further down. The last Count rows
-                        ' are blanked unless at least one flag is "0". Example: flags "1","1"
-                        ' blank the last 2 rows, "1","0" blank nothing, and an empty list blanks
-                        ' nothing because Count is 0.
+                        ' this point, because it is cleared only further down. All of that
+                        ' voucher's rows are blanked unless at least one flag is "0". Example:
+                        ' flags "1","1" blank its rows, "1","0" blank nothing, and an empty list
+                        ' blanks nothing.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
                             ' Flags are only added in Column-Wise mode with Rb_Monthly_CCVouchers
                             ' checked. In every other mode the list stays empty and this loop
                             ' never runs.
-                            Dim TransWithoutCC_Count As Integer = Ary_TransWithoutCC_Month.Count
+                            Dim TransWithoutCC_Count As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                             For k = 1 To TransWithoutCC_Count
                                 ' k starts at 1, so RowCount - k is the last row on the first
                                 ' pass. Cells are emptied rather than rows deleted, which keeps
-                                ' RowCount and every later RowCount-based index unchanged. If
-                                ' Count exceeds the number of rows, the index goes negative and
-                                ' the Try ends the loop. Rows blanked before that point stay
-                                ' blank.
+                                ' RowCount and every later RowCount-based index unchanged.
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - k).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - k).Cells(1).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - k).Cells(2).Value = ""
@@ -210,6 +208,7 @@ Partial Public Class Frm_CostCentre
                     ' only while the grid has no new-row placeholder. With AllowUserToAddRows on,
                     ' Rows.Add inserts above the placeholder, and RowCount - 1 then points at the
                     ' placeholder instead.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     M_DGV_DisplayExt.Rows.Add()
                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(0).Value = ProperDate
                     M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - 1).Cells(2).Value = voucherType
@@ -1369,6 +1368,15 @@ Partial Public Class Frm_CostCentre
                     Catch ex As Exception
                     End Try
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
             Catch ex As Exception
             End Try
         ElseIf M_Rb_Ext_Select.Checked = True Then
@@ -1395,6 +1403,7 @@ Partial Public Class Frm_CostCentre
                 ' rows.
                 Dim nodes As XmlNodeList = doc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/COLLECTION/VOUCHER")
 
+                Dim Prev_FirstRow As Integer = M_DGV_DisplayExt.RowCount
                 For Each node In nodes
                     Try
                         ' Flags come from the previous voucher node whether or not it matched a
@@ -1402,9 +1411,8 @@ Partial Public Class Frm_CostCentre
                         ' is blanked after it.
                         If Ary_TransWithoutCC_Month.Contains("0") Then
                         Else
-                            ' Blanks the last Count rows in place. A Count larger than the row
-                            ' count ends the loop at the first invalid index.
-                            Dim TransWithoutCC_Count As Integer = Ary_TransWithoutCC_Month.Count
+                            ' Blanks the previous voucher's rows in place.
+                            Dim TransWithoutCC_Count As Integer = If(Ary_TransWithoutCC_Month.Count = 0, 0, M_DGV_DisplayExt.RowCount - Prev_FirstRow)
                             For k = 1 To TransWithoutCC_Count
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - k).Cells(0).Value = ""
                                 M_DGV_DisplayExt.Rows(M_DGV_DisplayExt.RowCount - k).Cells(1).Value = ""
@@ -1508,6 +1516,7 @@ Partial Public Class Frm_CostCentre
                     ' Each checked item in M_Chk_Ext_VchType is tried in turn, and a voucher is
                     ' written once for every checked item that matches it. Two checked items that
                     ' differ only in case would write the same voucher twice.
+                    Prev_FirstRow = M_DGV_DisplayExt.RowCount
                     For selectedvoucher As Integer = 0 To M_Chk_Ext_VchType.CheckedItems.Count - 1
                         ' Both conditions must hold: the item text must be in SelectedVoucher1,
                         ' and the voucher type must equal it ignoring case. VB's And evaluates
@@ -2600,6 +2609,15 @@ Partial Public Class Frm_CostCentre
                         End If
                     Next
                 Next
+                ' The last voucher has no following voucher to run the check above, so
+                ' it is checked here.
+                If Ary_TransWithoutCC_Month.Count > 0 AndAlso Not Ary_TransWithoutCC_Month.Contains("0") Then
+                    For r = Prev_FirstRow To M_DGV_DisplayExt.RowCount - 1
+                        For c = 0 To 29
+                            M_DGV_DisplayExt.Rows(r).Cells(c).Value = ""
+                        Next
+                    Next
+                End If
             Catch ex As Exception
             End Try
         End If
