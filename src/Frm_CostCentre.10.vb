@@ -186,11 +186,9 @@ Partial Public Class Frm_CostCentre
 
                     End Try
                     Try
-                        ' An empty DATE skips this block. A DATE shorter than eight
-                        ' characters makes Substring throw. The Catch below repeats the same
-                        ' Substring calls and throws again, which ends the whole run in the
-                        ' handler after the voucher loop with that exception's message.
-                        If Not sVoucherDate Is Nothing AndAlso Not sVoucherDate = "" Then
+                        ' A DATE that is empty or shorter than eight characters skips this
+                        ' block and leaves the date empty.
+                        If Not sVoucherDate Is Nothing AndAlso sVoucherDate.Length >= 8 Then
 
 
                             ' DATE is read as yyyyMMdd: characters 0 to 3 are the year, 4 to 5 the
