@@ -33,7 +33,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         End If
                     End If
                     If chk_BillWiseDetails.Checked = True Then
-                        If dgv_SalesData.Columns(i).Name = "BillType" Or dgv_SalesData.Columns(i).Name = "BillRefName" Or dgv_SalesData.Columns(i).Name = "BWDebit" Or dgv_SalesData.Columns(i).Name = "BWCredit" Or dgv_SalesData.Columns(i).Name = "CreditPeriod" Then
+                        If dgv_SalesData.Columns(i).Name = "BillType" Or dgv_SalesData.Columns(i).Name = "BillRefName" Or dgv_SalesData.Columns(i).Name = "BWDebit" Or dgv_SalesData.Columns(i).Name = "BWCredit" Or dgv_SalesData.Columns(i).Name = "BillCreditPeriod" Then
                             dgv_SalesData.Columns(i).Visible = True
                         End If
                     End If
