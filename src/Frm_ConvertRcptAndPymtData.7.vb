@@ -212,8 +212,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             If RB_Multiple.Checked = True Then
                 ProgressBar1.Visible = True
                 ' Each Activate changes ActiveSheet, so the last listed sheet is active
-                ' afterwards. pmax is not a running total. For example, sheets of 100, 40 and 30
-                ' used rows leave pmax = 30 + 30 = 60.
+                ' afterwards. pmax adds up the used rows of every listed sheet.
                 For i As Integer = 0 To ListOfSelectedItems.Count - 1
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(ListOfSelectedItems(i).ToString).Activate()
                     If i = 0 Then
@@ -221,7 +220,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         pmax = llast
                     Else
                         llast = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
-                        pmax = llast + llast
+                        pmax = pmax + llast
                     End If
                 Next
                 ' Extra 50 steps beyond the row estimate for the multi-sheet path.
