@@ -422,12 +422,12 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             End Try
         Else
             Grp_CostCentres.Visible = False
-            ' Unchecking resets each combo to its first item. Index 0 must exist: on an empty list
-            ' this assignment throws, and it is outside any Try.
-            cb_Category.SelectedIndex = 0
-            cb_CostCentre.SelectedIndex = 0
-            cb_CCDebit.SelectedIndex = 0
-            cb_CCCredit.SelectedIndex = 0
+            ' Unchecking resets each combo that holds items to its first item; an empty one is
+            ' left as it is.
+            If cb_Category.Items.Count > 0 Then cb_Category.SelectedIndex = 0
+            If cb_CostCentre.Items.Count > 0 Then cb_CostCentre.SelectedIndex = 0
+            If cb_CCDebit.Items.Count > 0 Then cb_CCDebit.SelectedIndex = 0
+            If cb_CCCredit.Items.Count > 0 Then cb_CCCredit.SelectedIndex = 0
             ' Clearing this box raises its CheckedChanged handler, which re-enables cb_CCDebit.
             Chk_Dr_Amt_as_CC_DR.Checked = False
         End If
@@ -524,13 +524,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
         Else
             Grp_BillWise.Visible = False
 
-            ' As with the cost-centre group, each of these lists needs at least one item, or the
-            ' index assignment throws.
-            cb_BillType.SelectedIndex = 0
-            cb_RefName.SelectedIndex = 0
-            cb_BWDebit.SelectedIndex = 0
-            cb_BWCredit.SelectedIndex = 0
-            cb_CreditPeriod.SelectedIndex = 0
+            ' As with the cost-centre group, only the combos that hold items are reset; an empty
+            ' one is left as it is.
+            If cb_BillType.Items.Count > 0 Then cb_BillType.SelectedIndex = 0
+            If cb_RefName.Items.Count > 0 Then cb_RefName.SelectedIndex = 0
+            If cb_BWDebit.Items.Count > 0 Then cb_BWDebit.SelectedIndex = 0
+            If cb_BWCredit.Items.Count > 0 Then cb_BWCredit.SelectedIndex = 0
+            If cb_CreditPeriod.Items.Count > 0 Then cb_CreditPeriod.SelectedIndex = 0
 
         End If
     End Sub
