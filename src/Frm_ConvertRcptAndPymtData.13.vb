@@ -322,12 +322,14 @@ Partial Class Frm_ConvertRcptAndPymtData
             ' The open is outside the inner Try. If it fails, the outer Catch shows the error and
             ' ends the handler, and nothing is deleted or saved.
             cn1.Open()
+            Dim tx1 As OleDbTransaction = cn1.BeginTransaction()
             Try
                 ' The earlier configuration for this company is deleted first, so a successful
                 ' save leaves only the new row for it. A failure in the delete is ignored and the
-                ' insert still runs.
+                ' insert still runs. Both run in one transaction, so a failed insert keeps the
+                ' saved row.
                 Dim qryforBnkName As String = "Delete from [ReceiptAndPaymentConfiguration] where CompanyName = ?"
-                Dim command As OleDbCommand = New OleDbCommand(qryforBnkName, cn1)
+                Dim command As OleDbCommand = New OleDbCommand(qryforBnkName, cn1, tx1)
                 command.Parameters.AddWithValue("?", If(str_CompanyName, ""))
                 command.ExecuteNonQuery()
                 command.Cancel()
@@ -338,7 +340,7 @@ Partial Class Frm_ConvertRcptAndPymtData
                 ' must stay in the same order as the 37 values in paramValues below. Adding or
                 ' moving a column means changing both lists together.
                 sqlstr = "Insert Into [ReceiptAndPaymentConfiguration] (CompanyName,VchDate,VoucherNumber,VoucherType,VoucherTypeColumn,BankOrcash,BankNamecol,BankOrcashCol,PartyLedgerName,TypeOfAmount,AmountCol,ReceiptAmountCol,PaymentAmountCol, TransType,PartyName,BuyerName,BillDueDate,InvoiceNo,EnteredBy,GSTIN,GSTRegType,Pan,VatTinNo,CSTNo,Address1,Country,StateName,PlaceOfSupply,CostCategory,CostCentre,CCDebit,CCCredit,BillType,BillRefName,CreditPeriod,BWDebit,BWCredit )Values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
-                Dim comm1 As OleDbCommand = New OleDbCommand(sqlstr, cn1)
+                Dim comm1 As OleDbCommand = New OleDbCommand(sqlstr, cn1, tx1)
                 Dim paramValues As String() = {str_CompanyName, str_VchSelectDate, str_VchNumber, str_VchType, str_VchTypeCol, str_BankOrCash, str_BankNamecol, str_BankOrCashLedgerName, str_PartyLedgerName, str_Amttype, str_Amtcol, str_RcptAmtcol, str_PymtAmtcol, str_TransType, str_PartyName, str_BuyerName, str_BillDueDate, str_InvoiceNo, str_EnteredBy, str_GSTIN, str_GSTRegType, str_PAN, str_VatTinNo, str_CST, str_Address, str_Country, str_StateName, str_PlaceOfSupply, str_CostCategory, str_CostCentre, str_CCDebit, str_CCCredit, str_BillType, str_BillRefName, str_CreditPeriod, str_BWDebit, str_BWCredit}
                 For Each paramValue As String In paramValues
                     ' Any field left as Nothing is stored as an empty string, not NULL, so readers
@@ -347,9 +349,11 @@ Partial Class Frm_ConvertRcptAndPymtData
                 Next
                 comm1.ExecuteNonQuery()
                 comm1.Cancel()
+                tx1.Commit()
                 MessageBox.Show("Configuration has been saved.")
             Catch ex As Exception
                 MessageBox.Show("Could not save configuration. Please check selected fields.")
+                tx1.Rollback()
             Finally
                 ' The connection is closed whether the insert succeeds or fails.
                 cn1.Close()
