@@ -9,7 +9,7 @@ Partial Public Class Frm_ConvertSalariesData
     ''' </summary>
     Protected Sub CheckForMultipleBankStatements()
         Try
-            Dim icolumncount, irowCount As Integer
+            Dim icolumncount, irowCount, ifirstcol As Integer
             icolumncount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             irowCount = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             For i As Integer = 1 To icolumncount
@@ -18,6 +18,7 @@ Partial Public Class Frm_ConvertSalariesData
                     ' skipped. RowValues therefore holds only non-empty labels, appended to
                     ' whatever it already contains.
                     RowValues.Add(Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value.ToString())
+                    If ifirstcol = 0 Then ifirstcol = i
                 Catch ex As Exception
                 End Try
             Next
@@ -29,8 +30,8 @@ Partial Public Class Frm_ConvertSalariesData
             ' only resets the progress bar.
             If GlobalVariable1.MultipleType = "Worksheet" Then
                 For s As Integer = 0 To GlobalVariable1.ListOfSelectedItems.Count - 1
-                    ' The sheet the headers came from is not searched. It is converted using its
-                    ' own used-range row and column counts.
+                    ' The sheet the headers came from is not searched. It is converted from its
+                    ' header row 1 and the column of its first header label.
                     If Globals.ThisAddIn.Application.ActiveSheet.Name <> GlobalVariable1.ListOfSelectedItems(s).ToString() Then
 
                         Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(GlobalVariable1.ListOfSelectedItems(s).ToString).Activate()
@@ -74,7 +75,7 @@ Partial Public Class Frm_ConvertSalariesData
                         If chk_RemoveUnwantedRows.Checked = True Then
                             Remove_Empty_Rows_Mulitple(irowCount)
                         End If
-                        convertData_Multiple(irowCount, icolumncount)
+                        convertData_Multiple(1, ifirstcol)
 
                     End If
                 Next
@@ -192,9 +193,9 @@ Partial Public Class Frm_ConvertSalariesData
                                 End If
 
                             Else
-                                ' The header sheet itself is converted with the row and column
-                                ' counts taken at the start.
-                                convertData_Multiple(irowCount, icolumncount)
+                                ' The header sheet itself is converted from its header row 1 and
+                                ' the column of its first header label.
+                                convertData_Multiple(1, ifirstcol)
 
                             End If
 
@@ -240,11 +241,11 @@ Partial Public Class Frm_ConvertSalariesData
 
                 Dim listValues As New List(Of String)
                 rowStartNum = rowStartNum + 1
-                ' Row 1 is treated as the header, so reading begins at row 2.
-                For kd As Integer = 2 To numOfRows
+                ' The start row is treated as the header, so reading begins on the row after it.
+                For kd As Integer = rowStartNum To numOfRows
 
                     listValues.Clear()
-                    For j As Integer = 1 To numOfCandidateCols
+                    For j As Integer = firstColmNumOfChamberSet1 To numOfCandidateCols
                         Dim cellValue As String = Nothing
                         Dim cellValueTextHtm As String = ""
 
