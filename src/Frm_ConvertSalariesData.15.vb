@@ -63,7 +63,12 @@ Partial Public Class Frm_ConvertSalariesData
             ' step edits the copy and leaves the source sheet unchanged.
             Globals.ThisAddIn.Application.Sheets(ActiveSheet).Copy(After:=Globals.ThisAddIn.Application.Sheets(Globals.ThisAddIn.Application.ActiveSheet.Name))
             copied = True
-            Globals.ThisAddIn.Application.ActiveSheet.Name = (ActiveSheet & "_Copy")
+            ' If a sheet with this name already exists, Excel refuses the rename, and the copy
+            ' keeps its default name; the save below still runs.
+            Try
+                Globals.ThisAddIn.Application.ActiveSheet.Name = (ActiveSheet & "_Copy")
+            Catch ex As Exception
+            End Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
             ' Excel alerts are off only for the save; the Finally below restores them.
             Globals.ThisAddIn.Application.DisplayAlerts = False
