@@ -199,7 +199,7 @@ Partial Public Class Frm_ConvertSalariesData
             Catch ex As Exception
             End Try
 
-            Globals.ThisAddIn.Application.ScreenUpdating = False
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
 
         Catch ex As Exception
