@@ -119,10 +119,9 @@ Partial Public Class Frm_ConvertSalariesData
                 Dim td As Integer = i
                 Dim cnt As Integer = 0
                 Try
-                    ' The cell value is an Object, so the comparison is late-bound, and a Nothing
-                    ' cell compares equal to "" and counts as empty. Any failure while counting
-                    ' leaves cnt at 0, so the column is hidden.
-                    cnt = (From r As DataGridViewRow In dgv_SalesData.Rows Where r.Cells(td).Value <> "").Count
+                    ' Each cell value is converted to its text form, so numeric values count as
+                    ' data and a Nothing cell counts as empty.
+                    cnt = (From r As DataGridViewRow In dgv_SalesData.Rows Where Convert.ToString(r.Cells(td).Value) <> "").Count
                 Catch ex As Exception
 
                 End Try
