@@ -973,6 +973,59 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub SalariesOfSeveralSheetsTakesNoRowAboveTheHeadersOfASheetWhoseHeadersAreLowerDown()
+        Dim header As Object() = {"Date", "Employee", "Basic", "HRA", "PF", "Net Pay"}
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, header, {New Date(2023, 4, 30), "Asha", 20000, 5000, 1800, 23200})
+                    Dim wb = host.Excel.ActiveWorkbook
+                    Dim may = wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count))
+                    may.Name = "May"
+                    may.Cells(1, 1).Value = "Payroll - May"
+                    may.Cells(2, 1).Value = "Advance" : may.Cells(2, 3).Value = 40000
+                    For c As Integer = 0 To header.Length - 1
+                        may.Cells(3, c + 1).Value = header(c)
+                    Next
+                    may.Cells(4, 1).Value = New Date(2023, 5, 31) : may.Cells(4, 2).Value = "Ravi" : may.Cells(4, 3).Value = 15000 : may.Cells(4, 4).Value = 4000 : may.Cells(4, 5).Value = 1500 : may.Cells(4, 6).Value = 17500
+                    ' The last listed sheet is active when the header labels are read, so it keeps them on row 1.
+                    Dim jun = wb.Worksheets.Add(After:=wb.Worksheets(wb.Worksheets.Count))
+                    jun.Name = "Jun"
+                    For c As Integer = 0 To header.Length - 1
+                        jun.Cells(1, c + 1).Value = header(c)
+                    Next
+                    jun.Cells(2, 1).Value = New Date(2023, 6, 30) : jun.Cells(2, 2).Value = "Mira" : jun.Cells(2, 3).Value = 10000 : jun.Cells(2, 4).Value = 2000 : jun.Cells(2, 5).Value = 1000 : jun.Cells(2, 6).Value = 11000
+                    wb.Worksheets("Data").Activate()
+                    wb.Save()
+                    OnForm(Of T_CAAT.Frm_ConvertSalariesData)(
+                        Sub(f)
+                            OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                                Sub(d)
+                                    d.chk_SelectAll.Checked = True
+                                    d.btn_ok.PerformClick()
+                                End Sub)
+                            DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                            f.txt_CompanyName.Text = "Omega Payroll"
+                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_employeeName.SelectedItem = "Employee"
+                            f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("Basic"), True)
+                            f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("HRA"), True)
+                            f.chkl_SelectDeductions.SetItemChecked(f.chkl_SelectDeductions.Items.IndexOf("PF"), True)
+                            f.cb_SalaryPayable.SelectedItem = "Net Pay" : f.rb_LedgerNames.Checked = True
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value, r.Cells("EmployeeName").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_Salaries.PerformClick()
+                End Sub)
+        End Using
+        Assert.DoesNotContain(lines, Function(l) l.Contains("40000"))
+        Assert.Contains("2|Basic|15000|0|Ravi", lines)
+    End Sub
+
+    <Fact>
     Public Sub HarmoniseSheetKeepsTheUsersOtherSheetWhoseNameHoldsTemp()
         Dim names As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.OK)
