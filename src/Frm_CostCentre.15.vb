@@ -237,6 +237,7 @@ Partial Public Class Frm_CostCentre
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
+        ContainsLedger = Trim(Txt_Containing.Text)
         GlobalVariable1.STartProgressBar()
         Chk_Containing.Items.Clear()
         If Rb_All_Ledgers.Checked = True Then
