@@ -87,6 +87,25 @@ Public Class XmlReportsTests
     End Sub
 
     <Fact>
+    Public Sub CostCentreTransactionsContainingSearchListsOnlyTheLedgersHoldingTheText()
+        Dim found As List(Of String) = Nothing
+        Using dialogs = host.Answering()
+            host.Run(Sub() Jobs.Click(Of T_CAAT.Frm_CostCentre)(host.Ribbon.Mnu_TCAAT_CCTransactions,
+                Sub(f)
+                    f.TabControl1.SelectedTab = f.TabPage1
+                    f.Rb_Containing.PerformClick()
+                    f.Rb_All_Ledgers.Checked = True
+                    f.Txt_Containing.Text = "Cash"
+                    f.Btn_LoadLedger.PerformClick()
+                    found = f.Chk_Containing.Items.Cast(Of Object)().Select(Function(x) CStr(x)).ToList()
+                End Sub))
+            Assert.True(dialogs.Texts.Count = 0, String.Join(" | ", dialogs.Texts))
+        End Using
+        Assert.NotEmpty(found)
+        Assert.All(found, Sub(n) Assert.Contains("cash", n.ToLower()))
+    End Sub
+
+    <Fact>
     Public Sub CostCentreTransactionsCarryTheInvoicesAllocations()
         Dim lines = RunJob(Of T_CAAT.Frm_CostCentre)(Sub() host.Ribbon.Mnu_TCAAT_CCTransactions.PerformClick(),
             Sub(f)
