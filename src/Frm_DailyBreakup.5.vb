@@ -64,7 +64,7 @@ Partial Public Class Frm_DailyBreakup
                                            "<SVPERIODICITY>Daily</SVPERIODICITY>" &
                                            "<DSPSHOWDAILY>Yes</DSPSHOWDAILY>" &
                                            "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
-                                           "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                                           "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                                            "</STATICVARIABLES>" &
                                            "<REPORTNAME>Ledger Daily</REPORTNAME>" &
                                            "</REQUESTDESC>" &
@@ -92,7 +92,7 @@ Partial Public Class Frm_DailyBreakup
                                           "<DSPSHOWALLACCOUNTS>Yes</DSPSHOWALLACCOUNTS>" &
                                           "<SVFROMDATE TYPE=""Date"">""" & Dtp_StartDate.Value.Day & "/" & Dtp_StartDate.Value.Month & "/" & Dtp_StartDate.Value.Year & """</SVFROMDATE>" &
                                            "<SVTODATE TYPE=""Date"">""" & Dtp_EndDate.Value.Day & "/" & Dtp_EndDate.Value.Month & "/" & Dtp_EndDate.Value.Year & """</SVTODATE>" &
-                                        "<LEDGERNAME>" & Selected_Item & "</LEDGERNAME>" &
+                                        "<LEDGERNAME>" & System.Security.SecurityElement.Escape(Selected_Item) & "</LEDGERNAME>" &
                                           "</STATICVARIABLES>" &
                                           "<REPORTNAME>Ledger Daily</REPORTNAME>" &
                                           "</REQUESTDESC>" &
@@ -510,7 +510,8 @@ Partial Public Class Frm_DailyBreakup
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
-
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         GlobalVariable1.EndProgressBar()
     End Sub
