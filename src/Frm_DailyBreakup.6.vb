@@ -41,7 +41,7 @@ Partial Public Class Frm_DailyBreakup
             For i As Integer = 0 To InventoryTrans_Category_List.Count - 1
                 Dim Inventory_Category_Item As String = Nothing
                 Inventory_Category_Item = InventoryTrans_Category_List.Item(i).ToString
-                Filter_Condition = Filter_Condition & "$Category = '" & Inventory_Category_Item & "' Or "
+                Filter_Condition = Filter_Condition & "$Category = '" & Inventory_Category_Item.Replace("'", "''") & "' Or "
             Next
             Filter_Condition = Filter_Condition.TrimEnd(" "c)
             ' Each category adds "$Category = '<name>' Or ", so the trims drop only the last " Or
@@ -68,10 +68,13 @@ Partial Public Class Frm_DailyBreakup
 
             End Try
             Dim dstrQuery As String = "Select $Name from StockItem Where " & Filter_Condition & ""
-            Odbc_Connection1.Open()       'To open ODBC Connection
-            Dim TallyODBCCmd As New Odbc.OdbcDataAdapter(dstrQuery, Odbc_Connection1)
-            TallyODBCCmd.Fill(TallyODBCDataset)          'To Fill into dataset first
-            Odbc_Connection1.Close()    'Close the connection
+            Try
+                Odbc_Connection1.Open()       'To open ODBC Connection
+                Dim TallyODBCCmd As New Odbc.OdbcDataAdapter(dstrQuery, Odbc_Connection1)
+                TallyODBCCmd.Fill(TallyODBCDataset)          'To Fill into dataset first
+            Finally
+                Odbc_Connection1.Close()    'Close the connection
+            End Try
             'Code for searchable ComboBox
             Chlb_Inv_Category_New.Items.Clear()
             Cbo_Inv_Category_New.Items.Clear()
@@ -79,6 +82,7 @@ Partial Public Class Frm_DailyBreakup
             ' nothing in the list.
             Cbo_Inv_Category_New.Items.Add("--Please select stock item(s)--")
             ' The prompt is also offered as an autocomplete suggestion.
+            Inv_lst_Category.Clear()
             Inv_lst_Category.Add("--Please select stock item(s)--")
             For Each R As DataRow In TallyODBCDataset.Rows
                 Chlb_Inv_Category_New.Items.Add(R(0))
@@ -86,6 +90,7 @@ Partial Public Class Frm_DailyBreakup
                 Inv_lst_Category.Add(CStr(R(0)))
             Next
             Try
+                Inv_MySource_Category.Clear()
                 Inv_MySource_Category.AddRange(Inv_lst_Category.ToArray)
                 Cbo_Inv_Category_New.AutoCompleteCustomSource = Inv_MySource_Category
                 Cbo_Inv_Category_New.AutoCompleteMode = AutoCompleteMode.SuggestAppend
@@ -97,7 +102,7 @@ Partial Public Class Frm_DailyBreakup
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
