@@ -37,9 +37,12 @@ Partial Public Class Frm_DailyBreakup
 
             Dim gQuery As String = "Select $Name from StockGroup"
             EOdbc.Open()
-            Dim EDabt As New OdbcDataAdapter(gQuery, EOdbc)
-            EDabt.Fill(DtblNew)
-            EOdbc.Close()
+            Try
+                Dim EDabt As New OdbcDataAdapter(gQuery, EOdbc)
+                EDabt.Fill(DtblNew)
+            Finally
+                EOdbc.Close()
+            End Try
             ND_Stock.Clear()
             For Each drs As DataRow In DtblNew.Rows
                 ND_Stock.Add(drs(0))
@@ -198,9 +201,11 @@ Partial Public Class Frm_DailyBreakup
             End Try
 
             GFName = "StockGroupItem" : Dim strWorkSheetNameFromTo1 As String
-            ' With no rows, no sheet is added and the formatting below acts on the current active
-            ' sheet.
+            ' With no rows, no sheet is added and nothing further is done, so the current active
+            ' sheet is left untouched.
             If Dgv_StockSummary.RowCount = 0 Then
+                Call EndProgressBar()
+                Exit Sub
             Else
                 Dim wks As Object
 
