@@ -85,9 +85,12 @@ Partial Public Class Frm_DailyBreakup
             End Try
             Dim strquery As String = "Select $Name from StockItem Where " & str & ""
             conn.Open()
-            custDA = New OdbcDataAdapter(strquery, conn)
-            custDA.Fill(custDs)
-            conn.Close()
+            Try
+                custDA = New OdbcDataAdapter(strquery, conn)
+                custDA.Fill(custDs)
+            Finally
+                conn.Close()
+            End Try
             ' The list is cleared only after Fill succeeds, so a failed query leaves the previous
             ' items in place.
             Chlb_Inv_Parent_New.Items.Clear()
@@ -96,6 +99,7 @@ Partial Public Class Frm_DailyBreakup
                 Chlb_Inv_Parent_New.Items.Add(rw(0))
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -132,9 +136,12 @@ Partial Public Class Frm_DailyBreakup
             ' Contains test, and its quotes are doubled as in the parent filter.
             Dim strquery As String = "Select $Name from StockItem Where $Name Contains '" & Trim(Txt_Inv_Contains_New.Text).Replace("'", "''") & "'"
             conn.Open()
-            custDA = New OdbcDataAdapter(strquery, conn)
-            custDA.Fill(custDs)
-            conn.Close()
+            Try
+                custDA = New OdbcDataAdapter(strquery, conn)
+                custDA.Fill(custDs)
+            Finally
+                conn.Close()
+            End Try
 
             Chlb_Inv_Contains_New.Items.Clear()
 
@@ -144,6 +151,7 @@ Partial Public Class Frm_DailyBreakup
             Next
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -178,10 +186,13 @@ Partial Public Class Frm_DailyBreakup
             ' This query has no filter and returns every stock item.
             Dim strquery As String = "Select $Name from StockItem"
             conn.Open()
-            custDA = New OdbcDataAdapter(strquery, conn)
-            custDA.Fill(custDs)
-            conn.Close()
-            Chlb_inv_StockItem_New.Items.Clear() : Cbo_Inv_StockItem_New.Items.Clear()
+            Try
+                custDA = New OdbcDataAdapter(strquery, conn)
+                custDA.Fill(custDs)
+            Finally
+                conn.Close()
+            End Try
+            Chlb_inv_StockItem_New.Items.Clear() : Cbo_Inv_StockItem_New.Items.Clear() : Inv_lst.Clear()
             ' The placeholder sits at index 0 of the combo and the autocomplete list but not in
             ' the checked list. Selecting it therefore checks nothing.
             Cbo_Inv_StockItem_New.Items.Add("--Please select stock item(s)--") : Inv_lst.Add("--Please select stock item(s)--")
@@ -189,6 +200,7 @@ Partial Public Class Frm_DailyBreakup
                 Chlb_inv_StockItem_New.Items.Add(rw(0)) : Cbo_Inv_StockItem_New.Items.Add(rw(0)) : Inv_lst.Add(rw(0))
             Next
             Try
+                Inv_MySource.Clear()
                 Inv_MySource.AddRange(Inv_lst.ToArray)
                 Cbo_Inv_StockItem_New.AutoCompleteCustomSource = Inv_MySource
                 Cbo_Inv_StockItem_New.AutoCompleteMode = AutoCompleteMode.SuggestAppend
