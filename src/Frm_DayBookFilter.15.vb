@@ -554,13 +554,13 @@ Partial Public Class Frm_DayBookFilter
 
     ''' <summary>
     ''' CheckedChanged fires on both checking and unchecking, so LoadGroup runs for each. Any
-    ''' exception it raises is caught here and not reported.
+    ''' exception it raises is caught here and shown in a message box.
     ''' </summary>
     Private Sub Rb_CondGroup_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Rb_CondGroup.CheckedChanged
         Try
             LoadGroup()
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
