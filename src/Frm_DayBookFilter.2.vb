@@ -18,7 +18,7 @@ Partial Public Class Frm_DayBookFilter
             Field()
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 #End Region
