@@ -142,11 +142,11 @@ Partial Public Class Frm_DebtorFollowUp
         Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=VLOOKUP(RC[-12]," + CurrentSheetName + "!ExternalData_1,14,0)"
 
         Globals.ThisAddIn.Application.ActiveSheet.Range("D5:M5").Select()
-        ' Lookups are filled only down to row 45. Rows below that in the pivot get no currency or
-        ' contact details.
-        Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D5:M45"))
+        ' Lookups are filled down to the last pivot row, or to row 45 if the pivot is shorter.
+        Dim lastPivotRow As Integer = Max(45, pvtTable.TableRange1.Row + pvtTable.TableRange1.Rows.Count - 1)
+        Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.ActiveSheet.Range("D5:M" & lastPivotRow))
 
-        Globals.ThisAddIn.Application.ActiveSheet.Range("D5:M45").Select()
+        Globals.ThisAddIn.Application.ActiveSheet.Range("D5:M" & lastPivotRow).Select()
         Globals.ThisAddIn.Application.Selection.Copy
         Globals.ThisAddIn.Application.ActiveSheet.Range("D5").Select()
 
@@ -155,7 +155,7 @@ Partial Public Class Frm_DebtorFollowUp
         Globals.ThisAddIn.Application.Selection.PasteSpecial(Paste:=Excel.XlPasteType.xlPasteValues, Operation:=Excel.Constants.xlNone, SkipBlanks:=False, Transpose:=False)
 
         ' After the paste, the selection is the pasted block, so both replacements below act only
-        ' on D5:M45. LookAt whole means only a cell equal to exactly 0 is cleared, such as an
+        ' on the filled lookup block. LookAt whole means only a cell equal to exactly 0 is cleared, such as an
         ' empty source field returned by VLOOKUP; 1000 stays. #N/A marks a debtor not found in the
         ' lookup table.
         Globals.ThisAddIn.Application.CutCopyMode = False 'Delete copy 
