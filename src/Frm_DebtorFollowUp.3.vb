@@ -23,10 +23,13 @@ Partial Public Class Frm_DebtorFollowUp
         End Try
         StrQuery = ""
         StrQuery = "Select $AuditedUpto From Company"
-        Odbc_Connection.Open()
-        da = New Odbc.OdbcDataAdapter(StrQuery, Odbc_Connection)
-        da.Fill(dt)
-        Odbc_Connection.Close()
+        Try
+            Odbc_Connection.Open()
+            da = New Odbc.OdbcDataAdapter(StrQuery, Odbc_Connection)
+            da.Fill(dt)
+        Finally
+            Odbc_Connection.Close()
+        End Try
         ' Each row overwrites LastEnteredDate, so the last row's value is kept; with no rows, the
         ' earlier value stays.
         For Each dr In dt.Rows
