@@ -73,7 +73,7 @@ Public Class Frm_DisplayFields_ListOfLedgers
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Created On" Then
                     TCAAT_DisplayFldList.Add("$CreatedDate as [Create Date]")
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Created By" Then
-                    TCAAT_DisplayFldList.Add("$CreatedOn as [CreatedOn]")
+                    TCAAT_DisplayFldList.Add("$CreatedBy as [Created By]")
                 End If
             Next
         Catch ex As Exception
