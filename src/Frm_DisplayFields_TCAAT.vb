@@ -509,7 +509,7 @@ Public Class Frm_DisplayFields_TCAAT
     ''' </summary>
     Private Sub Btn_OK_Click(sender As Object, e As EventArgs) Handles Btn_OK.Click
         Try
-            If GlobalVariable1.TCAAT_DisplayFlds = "Accounting_ListofLedger" Then
+            If GlobalVariable1.TCAAT_DisplayFlds = "Accounting_ListofLedger" Or GlobalVariable1.TCAAT_DisplayFlds = "Accounting_RevenueLedgers" Then
                 ' CheckedItems yields the checked entries in list-index order, not in the order
                 ' they were clicked. The columns therefore come out in the order Load added the
                 ' labels. With nothing checked, Count - 1 is -1 and the loop body never runs, so
