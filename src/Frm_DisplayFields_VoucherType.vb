@@ -48,7 +48,7 @@ Public Class Frm_DisplayFields_VoucherType
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Is Tax Invoice" Then
                     TCAAT_DisplayFldList.Add("$IsTaxInvoice as [Is Tax Invoice]")
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Use For Excise Trader Invoice" Then
-                    TCAAT_DisplayFldList.Add("$UseForExciseTraderInvoice as [UseForExciseTraderInvoice]")
+                    TCAAT_DisplayFldList.Add("$UseForExciseTraderInvoice as [Use For Excise Trader Invoice]")
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Use For Excise" Then
                     TCAAT_DisplayFldList.Add("$UseForExcise as [Use For Excise]")
                 ElseIf Chk_DisplayFlds.CheckedItems(i).ToString = "Beginning Number" Then
