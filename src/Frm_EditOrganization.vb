@@ -14,7 +14,7 @@ Public Class Frm_EditOrganization
             OledbConn.Open()
 
             ' E_SC_No must be set before the form loads and is inserted into the SQL as it stands.
-            ' If it is Nothing the query fails, the Catch stays silent and every box stays blank.
+            ' If it is Nothing the query fails, the Catch reports it and every box stays blank.
             Qry = "Select [company_name],[address],[city],[state],[pincode],[email_address],[phone_no],[fax],[contact_person] From [Organization_Details] where [sc_no]=" & E_SC_No & ""
 
             OledbCmd = New OleDbCommand(Qry, OledbConn)
@@ -84,6 +84,11 @@ Public Class Frm_EditOrganization
             OledbCmd.Cancel()
 
         Catch ex As Exception
+            btn_OK.Enabled = False
+            MessageBox.Show("Details could not be loaded: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If DR IsNot Nothing AndAlso Not DR.IsClosed Then DR.Close()
+            OledbConn.Close()
         End Try
     End Sub
 
