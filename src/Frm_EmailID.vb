@@ -120,6 +120,7 @@ Public Class Frm_EmailID
             ' sends no period, and Custom builds its period from FAStartYear.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
         Catch ex As Exception
@@ -214,6 +215,7 @@ Public Class Frm_EmailID
             ' message and no log entry.
             If XmlResult = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
             Try
@@ -280,13 +282,14 @@ Public Class Frm_EmailID
                         End Try
                     Next
 
-                    ' Blank addresses are not added, so EmailIDColl holds only non-blank values
-                    ' and can be shorter than the name list.
+                    ' Blank addresses are kept too, so EmailIDColl stays aligned with the name
+                    ' list.
                     Dim eml As XmlNodeList = root.SelectNodes("DSPLEDEMAIL")
                     For Each node4 As XmlNode In eml
                         Try
                             EmailIDValue = node4.InnerText
                             If EmailIDValue = "" Then
+                                EmailIDColl.Add(EmailIDValue)
                             Else
                                 EmailIDColl.Add(EmailIDValue)
                             End If
@@ -298,7 +301,7 @@ Public Class Frm_EmailID
                     ' When no ledger has a non-blank e-mail, no rows are added, even if names and
                     ' phone numbers came back. The grid stays empty and the run ends on the
                     ' no-records path.
-                    If EmailIDColl.Count = 0 Then
+                    If EmailIDColl.Count = 0 OrElse String.Concat(EmailIDColl.ToArray()) = "" Then
                         If gReintFld = "Active" Then
                             GFName = "Email_IDs"
                         ElseIf gReintFld = "Custom" Then
@@ -526,6 +529,7 @@ Public Class Frm_EmailID
                 ' by GFName, so it is found only when it was named exactly that.
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = VariantType.Empty Then
                     Globals.ThisAddIn.Application.Worksheets(GFName).Delete()
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     EndProgressBar()
                     MessageBox.Show("Email IDs: No Records Found", "eCAAT", MessageBoxButtons.OK)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -543,10 +547,13 @@ Public Class Frm_EmailID
             End Try
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).Select()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Email IDs: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
             Exit Sub
