@@ -118,6 +118,7 @@ Partial Public Class Frm_ExpenseLedgers
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
         Dim oFrm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
         oFrm_TCAAT_TipOftheDay.ShowDialog()
+        oFrm_TCAAT_TipOftheDay.Dispose()
     End Sub
 
     ''' <summary>
@@ -128,6 +129,7 @@ Partial Public Class Frm_ExpenseLedgers
         If Me.Rb_Display_Flds.Checked Then
             Dim oFrm_DisplayFields_ExpLedger As New Frm_DisplayFields_ExpLedger
             oFrm_DisplayFields_ExpLedger.ShowDialog()
+            oFrm_DisplayFields_ExpLedger.Dispose()
         ElseIf Me.Rb_Default.Checked Then
         End If
     End Sub
