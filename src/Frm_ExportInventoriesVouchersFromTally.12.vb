@@ -664,12 +664,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Try
 
                 ' Excel refuses a sheet name that is a duplicate, longer than 31 characters or
-                ' contains certain characters. When the rename throws, "_" and the current
-                ' second (0 to 59) are added, such as "Vch_Bolts_37".
+                ' contains certain characters. When the rename throws, the item part is cut to
+                ' 24 characters and "_" and the current second (0 to 59) are added, such as
+                ' "Vch_Bolts_37".
                 SelStockitems = GlobalVariable1.REMOVEALPHANUMERIC(SelStockitems)
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Vch_" & SelStockitems
             Catch ex As Exception
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "Vch_" & SelStockitems & "_" & Now().Second
+                Globals.ThisAddIn.Application.ActiveSheet.Name = "Vch_" & Mid(SelStockitems, 1, 24) & "_" & Now().Second
             End Try
 
             Dim MySheetName As String
