@@ -22,6 +22,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' times is accepted.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -57,6 +59,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Catch exc As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & exc.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -71,6 +74,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' reply ends here silently with no message.
             If TallyResponse = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -384,6 +389,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -439,6 +445,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
