@@ -107,7 +107,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         ' One progress window is shown per item. These windows are ended together
                         ' after the loop, one EndProgressBar per entry in selectedLedgers.
                         WINCER_PF.processThread.Show("Extracting """ & Selected_StockItem & """ Stock Item Transactions...Please wait.")
-                        InventoryTransactionTab_New()
+                        Try
+                            InventoryTransactionTab_New()
+                        Catch ex As Exception
+                            MessageBox.Show("Extracting """ & Selected_StockItem & """ failed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End Try
                     Next
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
@@ -220,7 +224,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     For idx As Integer = 0 To intRowIndex
                         Selected_Item = Chlb_EM_Category.CheckedItems(idx).ToString
                         WINCER_PF.processThread.Show("Extracting """ & Selected_Item & """ Transactions...Please wait.")
-                        Extract_Monthly_Reports()
+                        Try
+                            Extract_Monthly_Reports()
+                        Catch ex As Exception
+                            MessageBox.Show("Extracting """ & Selected_Item & """ failed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        End Try
                         ' In this tab each item's progress window is ended inside the loop, not
                         ' after it.
                         GlobalVariable1.EndProgressBar()
@@ -377,9 +385,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' CurVer under HKEY_CLASSES_ROOT\Excel.Application holds the ProgID
                             ' string compared below. If the key or value is missing, the exception
                             ' is caught and semiString stays Nothing, so the Else colour is used.
-                            registryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-                            semiString = registryKey.GetValue("").ToString()
-                            registryKey.Close()
+                            Using excelKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                                registryKey = excelKey.OpenSubKey("CurVer", False)
+                                Using registryKey
+                                    semiString = registryKey.GetValue("").ToString()
+                                End Using
+                            End Using
                         Catch ex As Exception
                         End Try
                         Globals.ThisAddIn.Application.Sheets(If(ws_Name, "")).Select()
@@ -482,7 +493,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Try
                                 Dim rownum As Integer
                                 rownum = 0
-                                rownum = Globals.ThisAddIn.Application.ActiveSheet.Rows.Count + 1
+                                rownum = Globals.ThisAddIn.Application.ActiveSheet.Cells(Globals.ThisAddIn.Application.ActiveSheet.Rows.Count, 1).End(XlDirection.xlUp).Row + 1
                                 Globals.ThisAddIn.Application.Rows("" & rownum & ":" & rownum & "").Select()
                                 Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
                                 Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)
@@ -646,7 +657,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Try
                                 Dim rownum As Integer
                                 rownum = 0
-                                rownum = Globals.ThisAddIn.Application.ActiveSheet.Rows.Count + 1
+                                rownum = Globals.ThisAddIn.Application.ActiveSheet.Cells(Globals.ThisAddIn.Application.ActiveSheet.Rows.Count, 1).End(XlDirection.xlUp).Row + 1
                                 Globals.ThisAddIn.Application.Rows("" & rownum & ":" & rownum & "").Select()
                                 Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
                                 Globals.ThisAddIn.Application.Selection.Delete(Shift:=XlDirection.xlUp)
