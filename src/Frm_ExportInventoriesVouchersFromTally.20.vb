@@ -446,6 +446,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
             End Try
         End If
+        If Cb_PrimaryGroupList1.SelectedIndex < 0 Then Cb_PrimaryGroupList1.SelectedIndex = 0
         Call EndProgressBar()
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -459,8 +460,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         ' Txt_Finyear.Text + 1 makes Visual Basic convert the text to a number, so the box must
         ' hold a numeric year. For example, "2023" gives FinYearStart "2023" and FinYearEnd
         ' "2024".
+        If Not IsNumeric(Txt_FinYear.Text) Then
+            Call EndProgressBar()
+            MessageBox.Show("Please enter financial year", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Exit Sub
+        End If
         FinYearEnd = CStr(Txt_FinYear.Text + 1)
-        Dim TotalSh1 As String = Nothing
+        Dim TotalSh1 As String = ""
         ' This adds one $Parent clause per entry of DB_PriGrp_List, so a ledger matches if its
         ' direct parent is any chosen group. Entries are put into the query text as they are.
         For i As Integer = 0 To DB_PriGrp_List.Count - 1
