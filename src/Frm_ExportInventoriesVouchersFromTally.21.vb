@@ -12,6 +12,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         Dim SelectedGroup As String = Nothing
         If Txt_FinYear.Text = "" Then
             MessageBox.Show("Please enter Fin. Year Beginning", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         Else
 
@@ -38,7 +40,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Try
                         ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one, and each
                         ' needs its own DSN. If neither holds, OdbcCon has no connection string
-                        ' and Open throws. The outer Catch then swallows that, leaving only the
+                        ' and Open throws. The outer Catch then reports that, leaving only the
                         ' placeholder in the combo.
                         If IntPtr.Size = 4 Then
                             OdbcCon = New Odbc.OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
@@ -70,9 +72,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                     End If
                     OdbcCon.Open()
-                    OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
-                    OdbcDa.Fill(Tab)
-                    OdbcCon.Close()
+                    Try
+                        OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
+                        OdbcDa.Fill(Tab)
+                    Finally
+                        OdbcCon.Close()
+                    End Try
 
                     For Each row As DataRow In Tab.Rows
 
@@ -103,7 +108,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     ' prompt, not on a ledger.
                     Cbo_LedgerName1.SelectedIndex = 0
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf Rb_Exp_ledger1.Checked = True Then
@@ -140,9 +145,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
 
                     OdbcCon.Open()
-                    OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
-                    OdbcDa.Fill(Tab)
-                    OdbcCon.Close()
+                    Try
+                        OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
+                        OdbcDa.Fill(Tab)
+                    Finally
+                        OdbcCon.Close()
+                    End Try
 
                     For Each Row As DataRow In Tab.Rows
 
@@ -165,7 +173,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     End Try
                     Cbo_LedgerName1.SelectedIndex = 0
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             ElseIf Rb_Monthly_Revenue.Checked = True Then
@@ -204,9 +212,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     End If
 
                     OdbcCon.Open()
-                    OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
-                    OdbcDa.Fill(Tab)
-                    OdbcCon.Close()
+                    Try
+                        OdbcDa = New Odbc.OdbcDataAdapter(tableName, OdbcCon)
+                        OdbcDa.Fill(Tab)
+                    Finally
+                        OdbcCon.Close()
+                    End Try
 
                     For Each Row As DataRow In Tab.Rows
 
@@ -229,7 +240,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     End Try
                     Cbo_LedgerName1.SelectedIndex = 0
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If
@@ -280,7 +291,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
     ''' <summary>
     ''' This method rebuilds the active sheet's header order, its columns grouped by data type, and
-    ''' the sheet lists used for appending. Any failure is swallowed, leaving whatever lists were
+    ''' the sheet lists used for appending. Any failure is reported, leaving whatever lists were
     ''' filled up to that point.
     ''' </summary>
     Private Sub ActiveSheet()
@@ -321,6 +332,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' saved copy, not from unsaved edits.
             _Connection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & Globals.ThisAddIn.Application.ActiveWorkbook.FullName & ";Extended Properties=""Excel 12.0;HDR=YES;""")
             _Connection.Open()
+            Try
             tabname = PriName
             ' A sheet name containing a space, a leading digit or a listed symbol must be quoted
             ' as 'Name$' to match the provider's table name. A plain name only gets the $ suffix.
@@ -377,12 +389,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     End Select
                 End If
             Next
-            _Connection.Close()
+            Finally
+                _Connection.Close()
+            End Try
 
             cboAppendSecondaryFile.Items.Clear()
+            cboAppendPrimaryFile.Items.Clear()
             Dim sName As String = Nothing
             Dim rcnt As Integer
-            For rcnt = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Count
+            For rcnt = 1 To Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Count
 
                 sName = Globals.ThisAddIn.Application.Worksheets(rcnt).Name
 
@@ -404,7 +419,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             If ChkLB_AppendFiles.Items.Count = 0 Then Exit Sub
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
