@@ -20,13 +20,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         ' This is cleared first so that an early exit leaves no sheet name from a previous run.
         CurrentSheetName = Nothing
         Try
+            Dim adoCon As Object = Nothing
             Try
                 Dim Strfields As String = Nothing
                 Dim Strtables As String = Nothing
                 Strfields = "$Name,$Parent,$Category,$OpeningBalance,$OpeningRate,$OpeningValue,$_ClosingBalance,$_ClosingRate,$_ClosingValue"
                 Strtables = "StockItem"
                 processThread.Show("Loading Stock Item List Results...Please Wait")
-                Dim adoCon As Object = Nothing
                 Dim adoRs As Object = Nothing
                 Dim ADOExcelTempSheet As QueryTable
                 Try
@@ -62,6 +62,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    adoCon.Close()
                     EndProgressBar()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -144,12 +145,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Globals.ThisAddIn.Application.Cells(1, 1).value = "Name"
                     Globals.ThisAddIn.Application.Cells(1, 2).value = "Parent"
                     Globals.ThisAddIn.Application.Cells(1, 3).value = "Category"
-                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Opening Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 10).value = "Opening Rate"
-                    Globals.ThisAddIn.Application.Cells(1, 14).value = "Opening Value"
-                    Globals.ThisAddIn.Application.Cells(1, 13).value = "Closing Balance"
-                    Globals.ThisAddIn.Application.Cells(1, 18).value = "Closing Rate"
-                    Globals.ThisAddIn.Application.Cells(1, 17).value = "Closing Value"
+                    Globals.ThisAddIn.Application.Cells(1, 4).value = "Opening Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 5).value = "Opening Rate"
+                    Globals.ThisAddIn.Application.Cells(1, 6).value = "Opening Value"
+                    Globals.ThisAddIn.Application.Cells(1, 7).value = "Closing Balance"
+                    Globals.ThisAddIn.Application.Cells(1, 8).value = "Closing Rate"
+                    Globals.ThisAddIn.Application.Cells(1, 9).value = "Closing Value"
                     Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                     Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
                     Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
@@ -211,13 +212,18 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     End Try
 
 
-                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                 Catch ex As Exception
                     EndProgressBar()
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    If adoCon IsNot Nothing Then adoCon.Close()
+                Catch
+                End Try
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End Try
         Catch ex As Exception
             EndProgressBar()
