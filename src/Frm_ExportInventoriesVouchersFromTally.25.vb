@@ -47,9 +47,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             End Try
             Dim strQuery As String = "Select $Name from StockItem Where " + Cat_Filter & ""
             objODBCtallyConnection.Open()
-            Dim odbQuery As OdbcDataAdapter = New OdbcDataAdapter(strQuery, objODBCtallyConnection)
-            odbQuery.Fill(objDatasetTallyStockGroup)
-            objODBCtallyConnection.Close()
+            Try
+                Dim odbQuery As OdbcDataAdapter = New OdbcDataAdapter(strQuery, objODBCtallyConnection)
+                odbQuery.Fill(objDatasetTallyStockGroup)
+            Finally
+                objODBCtallyConnection.Close()
+            End Try
             Chlb_Inv_Category_New.Items.Clear()
             Cbo_Inv_Category_New.Items.Clear()
             ' The placeholder sits at index 0 so SelectedIndex = 0 shows the prompt. It matches no
