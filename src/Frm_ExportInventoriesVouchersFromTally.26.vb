@@ -39,9 +39,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' If this connection fails, rDt is empty and every summary line is written as a stock
             ' item.
             cn.Open()
-            da = New System.Data.Odbc.OdbcDataAdapter(QryString, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                da = New System.Data.Odbc.OdbcDataAdapter(QryString, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             rDt.Clear()
             For Each Sg_Row As DataRow In dt.Rows
                 rDt.Add(Sg_Row.Item(0))
@@ -200,7 +203,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
             GFName = "StockGroupItem"
             If Dgv_StockSummary.RowCount = 0 Then
-
+                EndProgressBar()
+                Exit Sub
             Else
                 Dim objSheet
 
@@ -429,6 +433,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         End Try
         ' This runs on every path that reaches the end. The early exits above end the progress bar
         ' themselves.
+        Globals.ThisAddIn.Application.ScreenUpdating = True
         EndProgressBar()
     End Sub
 End Class
