@@ -99,9 +99,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' $Parent = 'A' Or $Parent = 'B'".
             Dim stritem As String = "Select $Name from StockItem Where " + str + ""
             cn.Open()
-            Dim da As New OdbcDataAdapter(stritem, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                Dim da As New OdbcDataAdapter(stritem, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             ' The list is cleared before refilling, so a repeated query replaces the old entries
             ' instead of adding to them.
             Chlb_Inv_Parent_New.Items.Clear()
@@ -151,9 +154,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' The text is trimmed and its quotes doubled before it goes into the Contains literal.
             Dim str As String = "Select $Name from StockItem Where $Name Contains '" + Trim(Txt_Inv_Contains_New.Text).Replace("'", "''") + "'"
             cn.Open()
-            Dim da As New OdbcDataAdapter(str, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                Dim da As New OdbcDataAdapter(str, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             Chlb_Inv_Contains_New.Items.Clear()
             For Each dr As DataRow In dt.Rows
                 Chlb_Inv_Contains_New.Items.Add(dr.Item(0))
@@ -200,16 +206,20 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             End Try
             Dim str As String = "Select $Name from StockItem"
             cn.Open()
-            Dim da As New OdbcDataAdapter(str, cn)
-            da.Fill(dt)
-            cn.Close()
+            Try
+                Dim da As New OdbcDataAdapter(str, cn)
+                da.Fill(dt)
+            Finally
+                cn.Close()
+            End Try
             Chlb_inv_StockItem_New.Items.Clear()
             Cbo_Inv_StockItem_New.Items.Clear()
             ' The placeholder sits at index 0 in the combo and in Inv_lst. It never goes into the
             ' checklist.
             Cbo_Inv_StockItem_New.Items.Add("--Please select stock item(s)--")
-            ' Inv_lst and Inv_MySource must exist before this runs. Inv_lst is not cleared here,
-            ' so each call appends to it.
+            ' Inv_lst and Inv_MySource must exist before this runs. Both are cleared here, so
+            ' each call replaces their entries.
+            Inv_lst.Clear()
             Inv_lst.Add("--Please select stock item(s)--")
             For Each dr As DataRow In dt.Rows
                 Chlb_inv_StockItem_New.Items.Add(dr.Item(0))
@@ -217,6 +227,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Inv_lst.Add(dr.Item(0))
             Next
             Try
+                Inv_MySource.Clear()
                 Inv_MySource.AddRange(Inv_lst.ToArray)
                 Cbo_Inv_StockItem_New.AutoCompleteCustomSource = Inv_MySource
                 Cbo_Inv_StockItem_New.AutoCompleteMode = AutoCompleteMode.SuggestAppend
