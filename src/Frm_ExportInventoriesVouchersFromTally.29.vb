@@ -14,7 +14,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             For I = 0 To InventoryTrans_Category_List.Count - 1
                 Dim Mystr2 As String = Nothing
                 Mystr2 = InventoryTrans_Category_List.Item(I).ToString
-                MyStr = MyStr & "$Category = '" & Mystr2 & "' Or "
+                MyStr = MyStr & "$Category = '" & Mystr2.Replace("'", "''") & "' Or "
             Next
             ' The four trims strip the trailing " Or " left by the loop, so "$Category = 'A' Or
             ' $Category = 'B' Or " becomes "$Category = 'A' Or $Category = 'B'". The order
@@ -42,10 +42,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Dim strselect1 As String
             strselect1 = "Select $Name from StockItem Where " & MyStr & ""
             cn1.Open()
-
-            Dim adp_svno As OdbcDataAdapter = New OdbcDataAdapter(strselect1, cn1)
-            adp_svno.Fill(table1)
-            cn1.Close()
+            Try
+                Dim adp_svno As OdbcDataAdapter = New OdbcDataAdapter(strselect1, cn1)
+                adp_svno.Fill(table1)
+            Finally
+                cn1.Close()
+            End Try
             Chlb_EM_Category.Items.Clear()
             Cbo_EM_Category.Items.Clear()
             ' The prompt sits at index 0 of the combo and of the autocomplete list, but not in the
@@ -68,6 +70,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
     Private Sub Cbo_EM_Category_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cbo_EM_Category.SelectedIndexChanged
@@ -106,8 +109,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_EM_StockItem.Visible = False
 
             ''''''''' Load Group ---------------------------------------------
-            Dim obj As New Frm_InventoryTransaction_Group
-            obj.ShowDialog()
+            Using obj As New Frm_InventoryTransaction_Group
+                obj.ShowDialog()
+            End Using
             ' Stock items are loaded only when Close_LoadingBox is not "Close" after the dialog
             ' returns.
             If Close_LoadingBox = "Close" Then
@@ -121,6 +125,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Globals.ThisAddIn.Application.Sheets(ActSheetName).Delete()
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             GlobalVariable1.EndProgressBar()
         End If
     End Sub
