@@ -90,7 +90,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
             Next
             IO.File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", MyList)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 #End Region
