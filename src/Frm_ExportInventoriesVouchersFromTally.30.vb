@@ -51,6 +51,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Next
 
             Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
 
             End Try
 
@@ -251,13 +255,16 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Next
 
             Catch ex As Exception
+                MessageBox.Show("Error in reading Tally data: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
 
             GlobalVariable1.GFName = "StockGroupItem"
 
-            ' With no rows no sheet is added.
+            ' With no rows no sheet is added and nothing further is done.
             If Dgv_StockSummary1.RowCount = 0 Then
+                GlobalVariable1.EndProgressBar()
+                Exit Sub
             Else
                 ' The new sheet is added after the active one and becomes the active sheet. Every
                 ' ActiveSheet call below works on it.
