@@ -34,7 +34,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
     Private Sub Cbo_EM_Group_KeyDown(sender As Object, e As KeyEventArgs) Handles Cbo_EM_Group.KeyDown
 
-        Cbo_Inv_Group_New.DroppedDown = False
+        Cbo_EM_Group.DroppedDown = False
     End Sub
 
     Private Sub Chk_EM_GroupSelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles Chk_EM_GroupSelectAll.CheckedChanged
@@ -102,9 +102,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' inside the outer Try, and the parent list keeps its old items.
             Dim Query_INVTRANS As String = "Select $Name from StockItem Where " + InvTrans_StockLst + ""
             InvTrans_Odbconn.Open()
-            Dim InvTrans_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_INVTRANS, InvTrans_Odbconn)
-            InvTrans_Odbcda.Fill(InvTrans_dt)
-            InvTrans_Odbconn.Close()
+            Try
+                Dim InvTrans_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_INVTRANS, InvTrans_Odbconn)
+                InvTrans_Odbcda.Fill(InvTrans_dt)
+            Finally
+                InvTrans_Odbconn.Close()
+            End Try
             ' The list is cleared only after Fill succeeds, so any ODBC failure leaves the
             ' previous entries on screen.
             Chlb_EM_Parent.Items.Clear()
@@ -146,12 +149,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
             Catch ex As Exception
             End Try
-            ' The entered text is trimmed and placed between single quotes as is.
-            Dim Query_CUSTOMERCON_CONTAIN As String = "Select $Name from StockItem Where $Name Contains '" + Trim(Txt_EM_Contains.Text) + "'"
+            ' The entered text is trimmed, its single quotes are doubled, and it is placed between single quotes.
+            Dim Query_CUSTOMERCON_CONTAIN As String = "Select $Name from StockItem Where $Name Contains '" + Replace(Trim(Txt_EM_Contains.Text), "'", "''") + "'"
             CustomerCon_Contain_Odbconn.Open()
-            Dim CustomerCon_Contain_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_CUSTOMERCON_CONTAIN, CustomerCon_Contain_Odbconn)
-            CustomerCon_Contain_Odbcda.Fill(CustomerCon_Contain_dt)
-            CustomerCon_Contain_Odbconn.Close()
+            Try
+                Dim CustomerCon_Contain_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_CUSTOMERCON_CONTAIN, CustomerCon_Contain_Odbconn)
+                CustomerCon_Contain_Odbcda.Fill(CustomerCon_Contain_dt)
+            Finally
+                CustomerCon_Contain_Odbconn.Close()
+            End Try
             Chlb_EM_Containing.Items.Clear()
             For Each dr As DataRow In CustomerCon_Contain_dt.Rows
                 Chlb_EM_Containing.Items.Add(dr(0))
@@ -205,12 +211,14 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' The placeholder sits at index 0 of the combo box and of Inv_lst but never goes into
             ' the checked list.
             Cbo_EM_StockItem.Items.Add("--Please select stock item(s)--")
+            Inv_lst.Clear()
+            Inv_MySource.Clear()
             Inv_lst.Add("--Please select stock item(s)--")
             For Each dr As DataRow In Godown_dt.Rows
                 Chlb_EM_StockItem.Items.Add(dr(0))
                 Cbo_EM_StockItem.Items.Add(dr(0))
-                ' Inv_lst and Inv_MySource are only appended to here. Each reload adds the full
-                ' list again on top of what is already there.
+                ' Inv_lst and Inv_MySource are cleared above, so each reload holds the
+                ' list only once.
                 Inv_lst.Add(dr(0))
             Next
             Try
