@@ -705,12 +705,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
         Catch ex As Exception
 
-            ' Any failure ends the same way as success. The partly built trend sheet is left in
-            ' the workbook, and the source column keeps its pasted values.
+            ' Any failure is reported to the user, then ends the same way as success. The partly
+            ' built trend sheet is left in the workbook, and the source column keeps its pasted
+            ' values.
             EndPrb()
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
+
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
             Me.Close()
 
