@@ -142,7 +142,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Globals.ThisAddIn.Application.Range("B2:G2").Select()
                 ' R1C1 references are relative, so filling down makes each row compute over its
                 ' own data.
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & nRows & ""))
+                If nRows > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("B2:G" & nRows & ""))
+                End If
                 Globals.ThisAddIn.Application.Range("B2:G" & nRows & "").Select()
                 Try
                     ' Pasting values over the formulas freezes the results. Deleting the Minimum
@@ -184,7 +186,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Globals.ThisAddIn.Application.Range("H2").Select()
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "=(RC[-1]-RC[-2])/RC[-2]"
                 Globals.ThisAddIn.Application.Range("C2:H2").Select()
-                Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & nRows & ""))
+                If nRows > 2 Then
+                    Globals.ThisAddIn.Application.Selection.AutoFill(Destination:=Globals.ThisAddIn.Application.Range("C2:H" & nRows & ""))
+                End If
                 Globals.ThisAddIn.Application.Range("C2:H" & nRows & "").Select()
                 Try
                     Globals.ThisAddIn.Application.Selection.Copy()
