@@ -39,6 +39,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     cn.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message)
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -50,14 +52,18 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' 3 is adUseClient, so the whole result is fetched into a client-side cursor that
                 ' a QueryTable can read.
                 RecAct.CursorLocation = 3
-                ' 1 and 3 are adOpenKeyset and adLockOptimistic. Any failure here is swallowed, so
-                ' later steps can run with RecAct unopened.
+                ' 1 and 3 are adOpenKeyset and adLockOptimistic. Any failure here is reported and
+                ' ends the routine.
                 RecAct.Open("Select " & Columns & " From  " & TableName & " ", cn, 1, 3)
                 Try
                     HttpReplace()
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                MsgBox(ex.Message)
+                cn.Close()
+                cn = Nothing
+                Throw
             End Try
 
             Try
@@ -87,13 +93,16 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             End Try
 
             ' Sheets.Add made the new sheet active, so the QueryTable writes to it starting at A1.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecAct, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New System.Data.DataSet
-            qt.Refresh()
-            ' The connection is closed only after Refresh, because Refresh reads the recordset
-            ' through it.
-            cn.Close()
-            cn = Nothing
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RecAct, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New System.Data.DataSet
+                qt.Refresh()
+            Finally
+                ' The connection is closed only after Refresh, because Refresh reads the recordset
+                ' through it.
+                cn.Close()
+                cn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
