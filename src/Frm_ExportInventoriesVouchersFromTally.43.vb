@@ -62,6 +62,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
     ''' </summary>
     Private Sub Classify_LedgerName()
         Dim Sl_Sht As String
+        Dim Exported As Boolean = False
         Try
             ' Alerts are off so the sheet deletes below run without prompts. Screen updating is
             ' off while rows are inserted one at a time.
@@ -97,6 +98,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                     .LoadClassify()
                     .ExportToExcel()
+                    Exported = True
                 End If
             End With
 
@@ -104,8 +106,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
         End Try
 
-        ' This block runs even if the export above failed or was skipped. It reads whichever sheet
-        ' is active and then deletes it.
+        ' This block reads the active sheet and then deletes it, only once the export above has
+        ' run.
         Try
             Dim lastrow, h As Integer
             Dim VoucherNumber As String
@@ -115,6 +117,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Org_ShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
             Ary_VchNo.Clear()
             Ary_CntVchNo.Clear()
+            If Not Exported Then Exit Try
 
             ' Taken as the last row, which holds only while the used range starts at row 1.
             lastrow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
@@ -142,10 +145,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("E:E").Select()
                 ' Exact, case-insensitive match in column E, searching on from the active cell and
-                ' wrapping. If the number is not found, Find returns Nothing and Select throws.
-                ' The outer Catch then ends the loop for all remaining vouchers.
-                Globals.ThisAddIn.Application.Selection.Find(What:=Ary_VchNo.Item(Jh).ToString() & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlWhole, SearchOrder _
-                :=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select()
+                ' wrapping. If the number is not found, Find returns Nothing and this voucher is
+                ' skipped.
+                Dim FoundVch As Excel.Range = Globals.ThisAddIn.Application.Selection.Find(What:=Ary_VchNo.Item(Jh).ToString() & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=Excel.XlFindLookIn.xlFormulas, LookAt:=Excel.XlLookAt.xlWhole, SearchOrder _
+                :=Excel.XlSearchOrder.xlByRows, SearchDirection:=Excel.XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False)
+                If FoundVch Is Nothing Then Continue For
+                FoundVch.Select()
                 Dim Addr_Jh As String
                 Dim Chkh_BreakInst As Integer
                 Addr_Jh = Globals.ThisAddIn.Application.Selection.Address()
@@ -217,11 +222,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         tRowAryShtColSelectValueHideCell = Nothing
                         tRowAryShtColSelectValueHideCell = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i).Value()
 
-                        ' An empty header cell gives Nothing here and Regex.Replace throws, which
-                        ' ends the search for this name. rColumnTypeCol then keeps the previous
+                        ' An empty header cell gives Nothing here, read as an empty string so the
+                        ' search goes on. If no header matches, rColumnTypeCol keeps the previous
                         ' column, or 0 on the first pass. Spaces and punctuation are stripped from
                         ' both sides, so "Vch Number" matches "VchNumber".
-                        rRowAryShtColSelectValueHideCell = System.Text.RegularExpressions.Regex.Replace(tRowAryShtColSelectValueHideCell, "[^A-Za-z0-9_]", "")
+                        rRowAryShtColSelectValueHideCell = System.Text.RegularExpressions.Regex.Replace(tRowAryShtColSelectValueHideCell & "", "[^A-Za-z0-9_]", "")
                         If rRowAryShtColSelectValueHideCell = rAryClName Then
                             rColumnTypeCol = i
                             Exit For
