@@ -31,6 +31,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Globals.ThisAddIn.Application.Sheets(StrSheetNmae).Select()
                 Dim SelectedAddress As String = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim AddRangeArray() As String = SelectedAddress.Split(New Char() {CChar(":")})
+                If AddRangeArray.Length = 1 Then AddRangeArray = New String() {AddRangeArray(0), AddRangeArray(0)}
                 ' Address comes back as "$A$1:$F$20"; the part after ":" with "$" stripped gives
                 ' "F20" as the copy's bottom-right corner.
                 AddRangeArray(1) = AddRangeArray(1).Replace("$", "")
@@ -61,21 +62,27 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Globals.ThisAddIn.Application.Cells.Select()
             Globals.ThisAddIn.Application.Cells.EntireColumn.AutoFit()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            Dim PrevDisplayAlerts As Boolean = True
             Try
                 ' Alerts are turned off so that Delete does not ask for confirmation on each
                 ' sheet.
+                PrevDisplayAlerts = Globals.ThisAddIn.Application.DisplayAlerts
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 For j As Integer = 0 To Ary_AppendFileNames.Count - 1
                     Dim StrSheetNmae As String = Ary_AppendFileNames(j).ToString
+                    StrSheetNmae = StrSheetNmae.Replace("$", "")
                     Globals.ThisAddIn.Application.Sheets(StrSheetNmae).Delete()
                 Next
             Catch ex As Exception
 
+            Finally
+                Globals.ThisAddIn.Application.DisplayAlerts = PrevDisplayAlerts
             End Try
             Globals.ThisAddIn.Application.Sheets(TmpSheetName).Select()
         Catch ex As Exception
             Globals.ThisAddIn.Application.ActiveSheet.Columns().AutoFit()
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
         Globals.ThisAddIn.Application.ActiveSheet.Columns().AutoFit()
