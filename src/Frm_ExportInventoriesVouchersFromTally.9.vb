@@ -316,17 +316,20 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Globals.ThisAddIn.Application.Columns("A:A").Select()
                     ' Because the sheet is sorted by column A, the first cell containing a month
                     ' label marks where that month starts. The search is partial and
-                    ' case-insensitive. If a label is not found, Find returns Nothing, and the
-                    ' exception ends the whole highlighting loop for the remaining months.
-                    Globals.ThisAddIn.Application.Selection.Find(What:=Strs & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlPart, _
-                          SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False).Select()
-                    With Globals.ThisAddIn.Application.Selection.Interior
-                        .Pattern = XlPattern.xlPatternSolid
-                        .PatternColorIndex = XlPattern.xlPatternAutomatic
-                        .Color = 16751001
-                        .TintAndShade = 0
-                        .PatternTintAndShade = 0
-                    End With
+                    ' case-insensitive. If a label is not found, Find returns Nothing, and that
+                    ' month is skipped without highlighting.
+                    Dim Found As Object = Globals.ThisAddIn.Application.Selection.Find(What:=Strs & "", After:=Globals.ThisAddIn.Application.ActiveCell, LookIn:=XlFindLookIn.xlFormulas, LookAt:=XlLookAt.xlPart, _
+                          SearchOrder:=XlSearchOrder.xlByRows, SearchDirection:=XlSearchDirection.xlNext, MatchCase:=False, SearchFormat:=False)
+                    If Found IsNot Nothing Then
+                        Found.Select()
+                        With Globals.ThisAddIn.Application.Selection.Interior
+                            .Pattern = XlPattern.xlPatternSolid
+                            .PatternColorIndex = XlPattern.xlPatternAutomatic
+                            .Color = 16751001
+                            .TintAndShade = 0
+                            .PatternTintAndShade = 0
+                        End With
+                    End If
                     ' The selection goes back to A2 before the next label is searched.
                     Globals.ThisAddIn.Application.Range("A2").Select()
                 Next
