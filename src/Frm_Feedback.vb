@@ -52,8 +52,8 @@ Public Class Frm_Feedback
         Try
             If Mail_Format_for_Customers_for_Feedback() = True Then
                 MessageBox.Show("Thank you for your valuable feedback", "T-CAAT Suite", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Me.Close()
             End If
-            Me.Close()
         Catch ex As Exception
 
         End Try
@@ -96,7 +96,7 @@ Public Class Frm_Feedback
                 mailbody += "<br />"
                 m.Body = mailbody
                 m.IsBodyHtml = True
-                Dim SMTP As New SmtpClient
+                Using SMTP As New SmtpClient
                 SMTP.Host = "smtpout.secureserver.net"
                 SMTP.EnableSsl = True
 
@@ -106,12 +106,14 @@ Public Class Frm_Feedback
                 SMTP.Credentials = NetworkCred
                 SMTP.Port = 80
                 SMTP.Send(m)
+                End Using
 
             End Using
             PRISAREX_PF.processThread.Close()
             Return True
         Catch ex As Exception
             PRISAREX_PF.processThread.Close()
+            MessageBox.Show("Unable to send feedback: " & ex.Message, "T-CAAT Suite", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
     End Function
