@@ -23,6 +23,7 @@ Partial Public Class Frm_FixedAssets
 
                 ' This returns before any request is sent or any sheet is added.
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
         Catch ex As Exception
@@ -81,6 +82,8 @@ Partial Public Class Frm_FixedAssets
             ' Replace above throws and that error is swallowed.
             If ResponseStr = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -91,8 +94,8 @@ Partial Public Class Frm_FixedAssets
                 Catch ex As Exception
                     ' A response that fails to parse from memory is retried from the file at
                     ' pfFolderPath\PRISAREX\T_CAAT\test_Db.XML once GetNewXMLFile has run. If that
-                    ' load also throws, the catch below runs and the sheet is built from whatever
-                    ' the grid already holds.
+                    ' load also throws, the catch below runs, reports the error and ends the run
+                    ' without building the sheet.
                     GetNewXMLFile(ResponseStr)
                     ResponseXmlDoc.Load(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
                 End Try
@@ -233,6 +236,9 @@ Partial Public Class Frm_FixedAssets
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
 
             GFName = "FixedAssets"
@@ -297,6 +303,8 @@ Partial Public Class Frm_FixedAssets
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
                     ' This returns early, so none of the formatting below applies to the
                     ' empty-result sheet.
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 Catch ex As Exception
                 End Try
@@ -376,11 +384,11 @@ Partial Public Class Frm_FixedAssets
             End If
 
             Try
-                ' Columns A and B are text and are left-aligned; C to E are right-aligned.
+                ' Columns A and B are left-aligned; C to G, which hold amounts, are right-aligned.
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2:B2").Select() '' This Range should change Accordingly
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
-                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:E2").Select() '' This Range should change Accordingly
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:G2").Select() '' This Range should change Accordingly
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
 
@@ -463,6 +471,7 @@ Partial Public Class Frm_FixedAssets
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
 
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
             ' Any uncaught error ends up here, which closes the progress bar, reports the error
