@@ -23,6 +23,7 @@ Partial Public Class Frm_FixedAssets
             ' order.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
         Catch ex As Exception
@@ -74,6 +75,8 @@ Partial Public Class Frm_FixedAssets
             ' both a null and an empty reply stop here.
             If tResponse = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -318,6 +321,8 @@ Partial Public Class Frm_FixedAssets
                     Globals.ThisAddIn.Application.Selection.font.bold = True
                     ' Returns from inside the Try, so none of the formatting below runs for an
                     ' empty grid.
+                    GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 Catch ex As Exception
                 End Try
@@ -464,6 +469,8 @@ Partial Public Class Frm_FixedAssets
             End Try
 
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Catch ex As Exception
             ' Any other failure ends here: the progress bar is closed, the message is shown, and
             ' screen updating is restored.
