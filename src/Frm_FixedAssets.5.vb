@@ -327,6 +327,9 @@ Partial Public Class Frm_FixedAssets
             Catch ex As Exception
             End Try
 
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.EntireRow.Select()
