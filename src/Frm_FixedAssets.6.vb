@@ -387,6 +387,8 @@ Partial Public Class Frm_FixedAssets
 
             End Try
 
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             EndProgressBar()
 
         Catch ex As Exception
