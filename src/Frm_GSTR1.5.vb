@@ -90,6 +90,7 @@ Partial Public Class Frm_GSTR1
             Catch ex As Exception
                 ' Any failure to open the recordset, including a missing connection, is reported
                 ' as Tally not being open, and the form is closed.
+                If DB IsNot Nothing Then DB.Close()
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -97,6 +98,8 @@ Partial Public Class Frm_GSTR1
                 Exit Sub
             End Try
             '-------------------------------------------------------------------------------
+            Dim EndYearSheetName As String = "EndYear"
+            Try
             STartProgressBar()
             Try
                 HttpReplace()
@@ -108,7 +111,6 @@ Partial Public Class Frm_GSTR1
                 .ActiveWorkbook.Sheets.Add()
             End With
             '-------------------------------------------------------------------------------
-            Dim EndYearSheetName As String = "EndYear"
             Try
                 ' Renaming fails when a sheet named EndYear already exists, and the fallback
                 ' appends the current millisecond, e.g. EndYear_417. EndYearSheetName keeps the
@@ -128,8 +130,10 @@ Partial Public Class Frm_GSTR1
             qT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New System.Data.DataSet
             qT.Refresh()
-            DB.Close()
-            DB = Nothing
+            Finally
+                DB.Close()
+                DB = Nothing
+            End Try
             '-------------------------------------------------------------------------------
             Try
                 With Globals.ThisAddIn.Application
@@ -338,6 +342,8 @@ Partial Public Class Frm_GSTR1
             '---------------------------------------------------------------------
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 #End Region
