@@ -58,6 +58,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -229,6 +230,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -238,6 +240,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
