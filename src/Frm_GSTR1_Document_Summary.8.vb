@@ -12,6 +12,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
         Dim QuickTip_obj As New Frm_TCAAT_TipOftheDay 'Add Frm_Form_Object
         ' ShowDialog blocks this summary screen until the tip window closes.
         Call QuickTip_obj.ShowDialog() 'Call SHowDialog Box of That Form
+        QuickTip_obj.Dispose()
     End Sub
 
 End Class
