@@ -590,9 +590,11 @@ Partial Public Class Frm_DailyBreakup
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
         Catch ex As Exception
-            ' Any error not handled above ends up here. The progress bar is stopped and nothing is
-            ' reported to the user.
+            ' Any error not handled above ends up here. The progress bar is stopped and the error
+            ' is shown to the user.
             EndProgressBar()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
         EndProgressBar()
     End Sub
