@@ -171,6 +171,10 @@ Partial Public Class Frm_DailyBreakup
             ' This catches anything thrown outside the inner handlers, so the dialog is still
             ' closed and Excel settings are restored.
             GlobalVariable1.EndProgressBar()
+        Finally
+            ' Also reached by the validation exits above, which leave the dialog open.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
         ' This point is reached after both a successful run and a caught failure. Only the
         ' validation exits above return before it.
