@@ -376,6 +376,7 @@ Partial Public Class Frm_DailyBreakup
                         Cbo_Inv_Group_New.Items.Clear()
                         ' The placeholder sits at index 0, and SelectedIndex 0 shows it first.
                         Cbo_Inv_Group_New.Items.Add("--Please select stock item(s)--")
+                        Inv_lst_Parent.Clear()
                         Inv_lst_Parent.Add("--Please select stock item(s)--")
                         For Each dr As DataRow In dt.Rows
                             Chlb_Inv_Groups_New.Items.Add(dr(0))
@@ -383,6 +384,7 @@ Partial Public Class Frm_DailyBreakup
                             Inv_lst_Parent.Add(dr(0))
                         Next
                         Try
+                            Inv_MySource_Parent.Clear()
                             Inv_MySource_Parent.AddRange(Inv_lst_Parent.ToArray())
                             Cbo_Inv_Group_New.AutoCompleteCustomSource = Inv_MySource_Parent
                             Cbo_Inv_Group_New.AutoCompleteMode = AutoCompleteMode.SuggestAppend
