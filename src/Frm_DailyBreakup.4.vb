@@ -54,7 +54,7 @@ Partial Public Class Frm_DailyBreakup
 
             If Chk_PrimaryGroup.Checked = True Then
                 Dim PrimaryGroupValue As String = Nothing
-                PrimaryGroupValue = Cb_PrimaryGroupList.SelectedItem.ToString()
+                PrimaryGroupValue = Cb_PrimaryGroupList.SelectedItem.ToString().Replace("'", "''")
                 If PrimaryGroupValue = "All" Then
                     strSql = "Select $Name As [Name] From ListofAllLedgers  " &
                              "Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
@@ -165,10 +165,10 @@ Partial Public Class Frm_DailyBreakup
             End Try
 
             Dim strSql As String = ""
-            ContainsLedger = Trim(Txt_Containing.Text)
+            ContainsLedger = Trim(Txt_Containing.Text).Replace("'", "''")
             If Chk_PrimaryGroup.Checked = True Then
                 Dim PrimaryGroupValue As String = Nothing
-                PrimaryGroupValue = Cb_PrimaryGroupList.SelectedItem.ToString()
+                PrimaryGroupValue = Cb_PrimaryGroupList.SelectedItem.ToString().Replace("'", "''")
                 If PrimaryGroupValue = "All" Then
                     strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
                 Else
