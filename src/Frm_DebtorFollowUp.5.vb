@@ -34,6 +34,7 @@ Partial Public Class Frm_DebtorFollowUp
                 recXL.CursorLocation = 3
                 recXL.Open("Select $Name As [Name], $Parent As [Parent], $OpeningBalance As [OpeningBalance], $_ClosingBalance As [ClosingBalance], $CurrencyName As [CurrencyName], $LedgerContact As [ContactPerson], $LedgerPhone As [PhoneNumber], $LedgerMobile As [MobileNumber], $LedgerCountryISDCode As [ISDCode], $CountryName As [Country], $Address As [Address], $Email As [EmailID], $EmailCC As [EmailCC], $Website As [Website] From Ledger Where $_PrimaryGroup = 'Sundry Debtors'", conXL, 1, 3)
             Catch ex As Exception
+                If conXL IsNot Nothing AndAlso conXL.State = 1 Then conXL.Close()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -66,9 +67,12 @@ Partial Public Class Frm_DebtorFollowUp
             Catch ex As Exception
             End Try
             CurrentSheetName = Globals.ThisAddIn.Application.ActiveSheet.Name
-            Dim QueryTab As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(recXL, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
-            QueryTab.Refresh()
-            conXL.Close()
+            Try
+                Dim QueryTab As Excel.QueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables.Add(recXL, Globals.ThisAddIn.Application.ActiveSheet.Range("A1"))
+                QueryTab.Refresh()
+            Finally
+                conXL.Close()
+            End Try
             conXL = Nothing
             Dim Headers As String() = {"Name", "Parent", "OpeningBalance", "ClosingBalance", "CurrencyName", "ContactPerson", "PhoneNumber", "MobileNumber", "ISDCode", "Country", "Address", "EmailID", "EmailCC", "Website"}
             For iCol As Integer = 0 To Headers.Length - 1
