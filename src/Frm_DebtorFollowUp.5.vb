@@ -37,6 +37,7 @@ Partial Public Class Frm_DebtorFollowUp
                 If conXL IsNot Nothing AndAlso conXL.State = 1 Then conXL.Close()
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -84,6 +85,7 @@ Partial Public Class Frm_DebtorFollowUp
                 Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Value = "No Records Found"
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Me.Close()
                 Exit Sub
             End If
