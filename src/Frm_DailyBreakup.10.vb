@@ -200,6 +200,7 @@ Partial Public Class Frm_DailyBreakup
         ' The tip form is opened modally, so this dialog waits until it is closed.
         Dim TipoftheDay = New Frm_TCAAT_TipOftheDay
         TipoftheDay.ShowDialog()
+        TipoftheDay.Dispose()
     End Sub
 
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
