@@ -27,6 +27,7 @@ Partial Public Class Frm_DailyBreakup
             Grp_Inv_StockItem_New.Visible = False
             Dim Frm As New Frm_InventoryTransaction_Category
             Frm.ShowDialog()
+            Frm.Dispose()
             ' A value of "Close" skips loading, but the progress bar is ended either way.
             If Close_LoadingBox = "Close" Then
             Else
@@ -145,6 +146,7 @@ Partial Public Class Frm_DailyBreakup
             Grp_Inv_StockItem_New.Visible = False
             Dim Frm As New Frm_InventoryTransaction_Group
             Frm.ShowDialog()
+            Frm.Dispose()
             If Close_LoadingBox = "Close" Then
             Else
                 Load_StockItem_UnderGroup()
