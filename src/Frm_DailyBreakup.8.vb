@@ -41,6 +41,7 @@ Partial Public Class Frm_DailyBreakup
             Grp_Inv_Contains_New.Visible = False : Grp_Inv_StockItem_New.Visible = False
             Dim par As New Frm_InventoryTransaction_Parent
             par.ShowDialog()
+            par.Dispose()
             ' Stock items under the chosen parents load only when Close_LoadingBox is not "Close"
             ' once the parent dialog has returned. EndProgressBar runs in both cases.
             If Close_LoadingBox <> "Close" Then Load_StockItem_UnderParent()
