@@ -25,6 +25,7 @@ Partial Public Class Frm_DebtorFollowUp
 
         Dim frm As New Frm_TCAAT_TipOftheDay
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
 
