@@ -232,6 +232,35 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoRevenueLedgersWriteTheFieldsChosenForThem()
+        Dim revenueGroups = {"Direct Expenses", "Direct Incomes", "Indirect Expenses", "Indirect Incomes", "Purchase Accounts", "Sales Accounts"}
+        Dim books = Accounting.Query("Select $Name, $_PrimaryGroup from Ledger").Rows.Cast(Of DataRow)().
+            Where(Function(r) revenueGroups.Contains(CStr(r(1)))).Select(Function(r) CStr(r(0))).OrderBy(Function(n) n).ToList()
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                        Sub(f)
+                            f.Rb_Display_Flds.Checked = True
+                            Jobs.Run(Of T_CAAT.Frm_DisplayFields_TCAAT)(Sub() f.Chk_RevenueLedgers.Checked = True,
+                                Sub(d)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Name"), True)
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("PrimaryGroup"), True)
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Btn_OK.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_RevenueLedgers")))
+                End Sub)
+        End Using
+        Assert.NotEmpty(books)
+        Assert.All(lines, Sub(l) Assert.Equal({"Name", "PrimaryGroup"}, l.Keys))
+        Assert.Equal(books, lines.Select(Function(l) CStr(l("Name"))).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
     Public Sub MasterInfoTdsRatesKeepsTheAlterIds()
         Dim books = Accounting.Query("Select $TdsRateChallanCode, $Alterid from TDSRate").Rows.Cast(Of DataRow)().
             ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
