@@ -58,6 +58,27 @@ Public Class QueryMastersTests
     End Sub
 
     <Fact>
+    Public Sub ListOfLedgersUnderDisplayFieldsShowsWhoCreatedEachLedger()
+        Dim books = Accounting.Query("Select $Name, $CreatedBy from Ledger").Rows.Cast(Of DataRow)().
+            ToDictionary(Function(r) CStr(r(0)), Function(r) CStr(r(1)))
+        Dim added = RunJob(Of T_CAAT.Frm_Ledgers)(Function() host.Ribbon.Mnu_TCAAT_ListOfLedgers,
+                                                 Sub(f)
+                                                     Jobs.Run(Of T_CAAT.Frm_DisplayFields_ListOfLedgers)(Sub() f.Rb_Display_Flds.Checked = True,
+                                                         Sub(d)
+                                                             d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Name"), True)
+                                                             d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Created By"), True)
+                                                             d.Btn_OK.PerformClick()
+                                                         End Sub)
+                                                     f.Chk_AllLedgers.Checked = True
+                                                     f.Btn_OK.PerformClick()
+                                                 End Sub)
+        Dim lines = SheetRows(added, "Led_All")
+        Assert.Equal(books.Count, lines.Count)
+        Assert.All(lines, Sub(l) Assert.Equal({"Name", "CreatedBy"}, l.Keys))
+        Assert.All(lines, Sub(l) Assert.Equal(books(CStr(l("Name"))), CStr(l("CreatedBy"))))
+    End Sub
+
+    <Fact>
     Public Sub LedgerGroupsListsTheGroupsWithDebits()
         Dim added = RunJob(Of T_CAAT.Frm_VoucherGroup)(Function() host.Ribbon.Mnu_TCAAT_LedgerGroups,
                                                       Sub(f)
