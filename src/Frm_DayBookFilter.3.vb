@@ -217,8 +217,8 @@ Partial Public Class Frm_DayBookFilter
             ' Removes the trailing spaces left by the unused rows at the end, so the connector of
             ' the last used row becomes the final text.
             Str_Filter = Str_Filter.TrimEnd(" ")
-            Str_Filter = Str_Filter.TrimEnd("OR")
-            Str_Filter = Str_Filter.TrimEnd("AND")
+            If Str_Filter.EndsWith(" OR") Then Str_Filter = Str_Filter.Substring(0, Str_Filter.Length - 3).TrimEnd(" ")
+            If Str_Filter.EndsWith(" AND") Then Str_Filter = Str_Filter.Substring(0, Str_Filter.Length - 4).TrimEnd(" ")
             Qry = Str_Filter
         Else
             Str_Filter = Nothing
@@ -278,6 +278,7 @@ Partial Public Class Frm_DayBookFilter
         ' The placeholder stays at index 0 and is selected once loading succeeds. Real group names
         ' start at index 1.
         Cbo_Group.Items.Add("--Please Select Group Name--")
+        Dim cnn As Object = Nothing
         Try
             Dim strFields As String = Nothing
             Dim strTables As String = Nothing
@@ -286,7 +287,6 @@ Partial Public Class Frm_DayBookFilter
 
             STartProgressBar()
             Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-            Dim cnn As Object = Nothing
             Dim xlRst As Object = Nothing
             Dim currentEnvironment As Integer
             ' A 32-bit process can use only a 32-bit ODBC DSN, and a 64-bit process only a 64-bit
@@ -385,8 +385,12 @@ Partial Public Class Frm_DayBookFilter
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' Runs on the early exits too, so a failed query leaves no open connection and Excel
+            ' gets its screen updating and alerts back.
+            If cnn IsNot Nothing AndAlso cnn.State <> 0 Then cnn.Close()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
-        Globals.ThisAddIn.Application.ScreenUpdating = True
-        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 End Class
