@@ -17,6 +17,7 @@ Partial Public Class Frm_DayBookFilter
             .ScreenUpdating = False
             .DisplayAlerts = False
         End With
+        Dim oConnection As Object = Nothing, objMyCommand As Object = Nothing
         Try
             Dim fields As String = Nothing, Filter As String = Nothing, From As String = Nothing
             fields = "$Name as [Name],$_TotalVouchers as [Total Vouchers]"
@@ -26,7 +27,6 @@ Partial Public Class Frm_DayBookFilter
             STartProgressBar()
 
 
-            Dim oConnection As Object = Nothing, objMyCommand As Object = Nothing
             Try
                 ' The DSN must match the bitness of the Excel process. A 4-byte pointer means a
                 ' 32-bit process, so it needs the 32-bit DSN.
@@ -55,24 +55,25 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                ' If the rename fails, the new sheet keeps its default name.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    ' If the rename fails, the new sheet keeps its default name.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
 
-            End Try
+                End Try
 
-            ' Sheets.Add makes the new sheet active, so ActiveSheet.index points the query table
-            ' at A1 of that sheet.
-            Dim Q1 As Microsoft.Office.Interop.Excel.QueryTable = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objMyCommand, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
-            cDs = New DataSet
-            ' Refresh writes a header row, then one row per voucher type.
-            Q1.Refresh()
-            ' The rows are now on the sheet, so the connection is no longer needed.
-            oConnection.Close()
-            oConnection = Nothing
-            Try
+                ' Sheets.Add makes the new sheet active, so ActiveSheet.index points the query table
+                ' at A1 of that sheet.
+                Dim Q1 As Microsoft.Office.Interop.Excel.QueryTable = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objMyCommand, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
+                cDs = New DataSet
+                ' Refresh writes a header row, then one row per voucher type.
+                Q1.Refresh()
+                ' The rows are now on the sheet, so the connection is no longer needed.
+                oConnection.Close()
+                oConnection = Nothing
                 With Globals.ThisAddIn.Application
                     .DisplayAlerts = False
                     .Cells(1, 1).select()
@@ -120,14 +121,19 @@ Partial Public Class Frm_DayBookFilter
                 End With
             Catch ex As Exception
                 EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 With Globals.ThisAddIn.Application
                     .ScreenUpdating = True
                     .DisplayAlerts = True
                 End With
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' A failed query or sheet step must not leave the connection open.
+            If oConnection IsNot Nothing AndAlso oConnection.State <> 0 Then oConnection.Close()
         End Try
 
         With Globals.ThisAddIn.Application
@@ -146,6 +152,7 @@ Partial Public Class Frm_DayBookFilter
             .ScreenUpdating = False
             .DisplayAlerts = False
         End With
+        Dim oConnection As Object = Nothing, objMyCommand As Object = Nothing
         Try
             Dim fields As String = Nothing, Filter As String = Nothing, From As String = Nothing
             fields = "$Name as [Name],$_TotalVouchers as [Total Vouchers]"
@@ -155,7 +162,6 @@ Partial Public Class Frm_DayBookFilter
             STartProgressBar()
 
 
-            Dim oConnection As Object = Nothing, objMyCommand As Object = Nothing
             Try
                 If IntPtr.Size = 4 Then
                     oConnection = CreateObject("ADODB.Connection")
@@ -179,19 +185,20 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
 
-            End Try
+                End Try
 
-            Dim Q1 As Microsoft.Office.Interop.Excel.QueryTable = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objMyCommand, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
-            cDs = New DataSet
-            Q1.Refresh()
-            oConnection.Close()
-            oConnection = Nothing
-            Try
+                Dim Q1 As Microsoft.Office.Interop.Excel.QueryTable = CType(Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objMyCommand, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")), Microsoft.Office.Interop.Excel.QueryTable)
+                cDs = New DataSet
+                Q1.Refresh()
+                oConnection.Close()
+                oConnection = Nothing
                 With Globals.ThisAddIn.Application
                     .DisplayAlerts = False
                     .Cells(1, 1).select()
@@ -230,14 +237,19 @@ Partial Public Class Frm_DayBookFilter
                 End With
             Catch ex As Exception
                 EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 With Globals.ThisAddIn.Application
                     .ScreenUpdating = True
                     .DisplayAlerts = True
                 End With
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' A failed query or sheet step must not leave the connection open.
+            If oConnection IsNot Nothing AndAlso oConnection.State <> 0 Then oConnection.Close()
         End Try
 
         With Globals.ThisAddIn.Application
