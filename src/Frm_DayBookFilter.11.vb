@@ -14,6 +14,7 @@ Partial Public Class Frm_DayBookFilter
         ' they are turned back on at the end of the method.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim cn1 As Object = Nothing
         Try
 
 
@@ -29,7 +30,7 @@ Partial Public Class Frm_DayBookFilter
 
             GlobalVariable1.STartProgressBar()
 
-            Dim cn1, rs As Object
+            Dim rs As Object
 
 
             cn1 = Nothing
@@ -77,27 +78,28 @@ Partial Public Class Frm_DayBookFilter
 
             ' Sheets.Add makes the new sheet active, and the steps below reach it only through
             ' ActiveSheet and Selection.
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
 
-            End Try
+                End Try
 
-            Dim que As Excel.QueryTable
-            que =
-                Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs,
-                            Destination:=Globals.ThisAddIn.Application.Worksheets(
-                            Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            GlobalVariable1.cDs = New System.Data.DataSet
-            ' The query table reads through the open connection, so the connection is closed only
-            ' after Refresh has written the header row and data rows from A1.
-            que.Refresh()
-            cn1.Close()
-            cn1 = Nothing
+                Dim que As Excel.QueryTable
+                que =
+                    Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs,
+                                Destination:=Globals.ThisAddIn.Application.Worksheets(
+                                Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                GlobalVariable1.cDs = New System.Data.DataSet
+                ' The query table reads through the open connection, so the connection is closed only
+                ' after Refresh has written the header row and data rows from A1.
+                que.Refresh()
+                cn1.Close()
+                cn1 = Nothing
 
 
-            Try
 
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -150,13 +152,18 @@ Partial Public Class Frm_DayBookFilter
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             GlobalVariable1.EndProgressBar()
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            ' A failed query or sheet step must not leave the connection open.
+            If cn1 IsNot Nothing AndAlso cn1.State <> 0 Then cn1.Close()
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -169,6 +176,7 @@ Partial Public Class Frm_DayBookFilter
     Private Sub LoadVoucherType3()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim cn1 As Object = Nothing
         Try
 
 
@@ -182,7 +190,7 @@ Partial Public Class Frm_DayBookFilter
 
             GlobalVariable1.STartProgressBar()
 
-            Dim cn1, rs As Object
+            Dim rs As Object
 
 
             cn1 = Nothing
@@ -224,25 +232,26 @@ Partial Public Class Frm_DayBookFilter
                 Exit Sub
             End Try
 
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
 
-            End Try
+                End Try
 
-            Dim que As Excel.QueryTable
-            que =
-                Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs,
-                            Destination:=Globals.ThisAddIn.Application.Worksheets(
-                            Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            GlobalVariable1.cDs = New System.Data.DataSet
-            que.Refresh()
-            cn1.Close()
-            cn1 = Nothing
+                Dim que As Excel.QueryTable
+                que =
+                    Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs,
+                                Destination:=Globals.ThisAddIn.Application.Worksheets(
+                                Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                GlobalVariable1.cDs = New System.Data.DataSet
+                que.Refresh()
+                cn1.Close()
+                cn1 = Nothing
 
 
-            Try
 
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -286,13 +295,18 @@ Partial Public Class Frm_DayBookFilter
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             GlobalVariable1.EndProgressBar()
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            ' A failed query or sheet step must not leave the connection open.
+            If cn1 IsNot Nothing AndAlso cn1.State <> 0 Then cn1.Close()
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = True
