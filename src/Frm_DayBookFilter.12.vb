@@ -16,6 +16,7 @@ Partial Public Class Frm_DayBookFilter
         ' These settings hide the temporary sheet work and Excel prompts while the method runs.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim oConnection As Object = Nothing
         Try
 
             Dim FlStrFields As String = Nothing
@@ -29,7 +30,6 @@ Partial Public Class Frm_DayBookFilter
             GlobalVariable1.STartProgressBar()
 
             Dim qT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim oConnection As Object = Nothing
             Dim oRecordSet As Object = Nothing
 
             Try
@@ -137,6 +137,9 @@ Partial Public Class Frm_DayBookFilter
 
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            ' A failed query or refresh must not leave the connection open.
+            If oConnection IsNot Nothing AndAlso oConnection.State <> 0 Then oConnection.Close()
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -149,6 +152,7 @@ Partial Public Class Frm_DayBookFilter
     Private Sub LoadVoucherType5()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim oConnection As Object = Nothing
         Try
 
             Dim FlStrFields As String = Nothing
@@ -162,7 +166,6 @@ Partial Public Class Frm_DayBookFilter
             GlobalVariable1.STartProgressBar()
 
             Dim qT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim oConnection As Object = Nothing
             Dim oRecordSet As Object = Nothing
             Try
                 ' The DSN is chosen by process bitness, as in LoadVoucherType4.
@@ -251,6 +254,9 @@ Partial Public Class Frm_DayBookFilter
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            ' A failed query or refresh must not leave the connection open.
+            If oConnection IsNot Nothing AndAlso oConnection.State <> 0 Then oConnection.Close()
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
