@@ -20,6 +20,7 @@ Partial Public Class Frm_DayBookFilter
         Globals.ThisAddIn.Application.ScreenUpdating = False
         ' Alerts are off so that deleting the temporary sheet does not ask the user to confirm.
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim TallyConObject As Object = Nothing, recSetObject As Object = Nothing
         Try
             Dim strfieldname As String = Nothing, strcriteria As String = Nothing, strtablename As String = Nothing
             strfieldname = "$Name as [Name],$_TotalVouchers as [Total Vouchers]"
@@ -27,7 +28,6 @@ Partial Public Class Frm_DayBookFilter
             strtablename = "VoucherType"
             STartProgressBar()
             Dim xlQtable As Microsoft.Office.Interop.Excel.QueryTable
-            Dim TallyConObject As Object = Nothing, recSetObject As Object = Nothing
             Try
                 ' An ODBC DSN only works in a process of the same bitness. A pointer size of 4
                 ' means 32-bit Excel and 8 means 64-bit, and each uses its own DSN.
@@ -117,6 +117,9 @@ Partial Public Class Frm_DayBookFilter
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' A failed query or refresh must not leave the connection open.
+            If TallyConObject IsNot Nothing AndAlso TallyConObject.State <> 0 Then TallyConObject.Close()
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -128,6 +131,7 @@ Partial Public Class Frm_DayBookFilter
     Private Sub LoadVoucherType7()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim TallyConObject As Object = Nothing, recSetObject As Object = Nothing
         Try
             Dim strfieldname As String = Nothing, strcriteria As String = Nothing, strtablename As String = Nothing
             strfieldname = "$Name as [Name],$_TotalVouchers as [Total Vouchers]"
@@ -135,7 +139,6 @@ Partial Public Class Frm_DayBookFilter
             strtablename = "VoucherType"
             STartProgressBar()
             Dim xlQtable As Microsoft.Office.Interop.Excel.QueryTable
-            Dim TallyConObject As Object = Nothing, recSetObject As Object = Nothing
             Try
                 ' Pointer size 4 is a 32-bit process and 8 is a 64-bit one. Each needs the DSN of
                 ' its own bitness.
@@ -214,6 +217,9 @@ Partial Public Class Frm_DayBookFilter
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' A failed query or refresh must not leave the connection open.
+            If TallyConObject IsNot Nothing AndAlso TallyConObject.State <> 0 Then TallyConObject.Close()
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
