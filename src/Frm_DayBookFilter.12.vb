@@ -62,24 +62,25 @@ Partial Public Class Frm_DayBookFilter
                 Return
             End Try
 
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                ' If a sheet with this name already exists, the rename error is ignored and the
-                ' new sheet keeps its default name.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
-            End Try
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    ' If a sheet with this name already exists, the rename error is ignored and the
+                    ' new sheet keeps its default name.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
+                End Try
 
 
-            qT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            GlobalVariable1.cDs = New DataSet
-            ' The rows are written to the sheet here, so the connection can be closed right after.
-            qT.Refresh()
-            oConnection.Close()
-            oConnection = Nothing
+                GlobalVariable1.cDs = New DataSet
+                ' The rows are written to the sheet here, so the connection can be closed right after.
+                qT.Refresh()
+                oConnection.Close()
+                oConnection = Nothing
 
-            Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -128,9 +129,11 @@ Partial Public Class Frm_DayBookFilter
             Catch ex As Exception
 
                 GlobalVariable1.EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             GlobalVariable1.EndProgressBar()
@@ -193,21 +196,22 @@ Partial Public Class Frm_DayBookFilter
                 Return
             End Try
 
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
-            End Try
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
+                End Try
 
 
-            qT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                qT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            GlobalVariable1.cDs = New DataSet
-            qT.Refresh()
-            oConnection.Close()
-            oConnection = Nothing
+                GlobalVariable1.cDs = New DataSet
+                qT.Refresh()
+                oConnection.Close()
+                oConnection = Nothing
 
-            Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -245,8 +249,10 @@ Partial Public Class Frm_DayBookFilter
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             GlobalVariable1.EndProgressBar()
