@@ -59,20 +59,21 @@ Partial Public Class Frm_DayBookFilter
             End Try
             ' The new sheet becomes the active sheet, and every ActiveSheet reference below relies
             ' on that.
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
-            End Try
-            Dim opConQTable As Object = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recSetObject, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            xlQtable = opConQTable
-            cDs = New DataSet
-            ' No data reaches the sheet until Refresh runs. The connection is only closed after
-            ' this.
-            xlQtable.Refresh()
-            TallyConObject.Close()
-            TallyConObject = Nothing
-            Try
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
+                End Try
+                Dim opConQTable As Object = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recSetObject, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                xlQtable = opConQTable
+                cDs = New DataSet
+                ' No data reaches the sheet until Refresh runs. The connection is only closed after
+                ' this.
+                xlQtable.Refresh()
+                TallyConObject.Close()
+                TallyConObject = Nothing
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
 
@@ -111,8 +112,10 @@ Partial Public Class Frm_DayBookFilter
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
@@ -168,19 +171,20 @@ Partial Public Class Frm_DayBookFilter
                 Exit Sub
             End Try
             ' The added sheet becomes active, and ActiveSheet below refers to it.
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TempSheet As Object = Nothing
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
-            Catch ex As Exception
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "VoucherType"
+                Catch ex As Exception
 
-            End Try
-            Dim opConQTable As Object = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recSetObject, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            xlQtable = opConQTable
-            cDs = New DataSet
-            xlQtable.Refresh()
-            TallyConObject.Close()
-            TallyConObject = Nothing
-            Try
+                End Try
+                Dim opConQTable As Object = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=recSetObject, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                xlQtable = opConQTable
+                cDs = New DataSet
+                xlQtable.Refresh()
+                TallyConObject.Close()
+                TallyConObject = Nothing
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
 
@@ -211,8 +215,10 @@ Partial Public Class Frm_DayBookFilter
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
