@@ -326,22 +326,23 @@ Partial Public Class Frm_DayBookFilter
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
-            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Nothing
             Try
-                ' The cleanup below deletes the sheet through the reference kept when it was
-                ' added. A failed rename is ignored.
-                Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
-            Catch ex As Exception
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                Try
+                    ' The cleanup below deletes the sheet through the reference kept when it was
+                    ' added. A failed rename is ignored.
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
+                Catch ex As Exception
 
-            End Try
-            ' The query table writes the recordset into the new sheet starting at A1, with column
-            ' names in row 1. Refresh performs the fetch, after which the connection is closed.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=xlRst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            qt.Refresh()
-            cnn.Close()
-            cnn = Nothing
-            Try
+                End Try
+                ' The query table writes the recordset into the new sheet starting at A1, with column
+                ' names in row 1. Refresh performs the fetch, after which the connection is closed.
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=xlRst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                qt.Refresh()
+                cnn.Close()
+                cnn = Nothing
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlToRight)).Select()
@@ -379,8 +380,10 @@ Partial Public Class Frm_DayBookFilter
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then TmpSheet.Delete()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
