@@ -471,6 +471,7 @@ Partial Public Class Frm_FixedAssets
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
 
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
 
         Catch ex As Exception
