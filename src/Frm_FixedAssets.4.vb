@@ -263,9 +263,11 @@ Partial Public Class Frm_FixedAssets
                     Next
                 Next
             Catch ex As Exception
-                ' On a parse failure the rows already added are kept, and the run continues to the
-                ' sheet output.
+                ' On a parse failure the error is reported and the run ends without a sheet.
                 GlobalVariable1.EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Exit Sub
             End Try
             ' GFName is used for the sheet-name lookup, the activity log, and the sheet deletion
             ' near the end.
@@ -393,11 +395,11 @@ Partial Public Class Frm_FixedAssets
 
             End If
             Try
-                ' A:B are the name and first days column and align left. C:E align right.
+                ' A:B are the name and first days column and align left. C:G align right.
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2:B2").Select
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
-                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:E2").Select
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:G2").Select
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
