@@ -45,9 +45,10 @@ Partial Public Class Frm_FixedAssets
             End Try
 
             ' For a String, "= Nothing" is also true for "", so an empty reply exits here just
-            ' like a null one, with no message.
+            ' like a null one.
             If reply = Nothing Then
                 Call EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -298,7 +299,7 @@ Partial Public Class Frm_FixedAssets
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2:B2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
-                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:E2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Try
