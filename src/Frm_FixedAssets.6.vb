@@ -61,6 +61,7 @@ Partial Public Class Frm_FixedAssets
             ' response also ends here.
             If tsr = Nothing Then
                 EndProgressBar()
+                MessageBox.Show("Fixed Asset Analysis: No response received from Tally.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -328,7 +329,7 @@ Partial Public Class Frm_FixedAssets
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignLeft
 
-                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:E2").Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Range("C2:G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight
 
