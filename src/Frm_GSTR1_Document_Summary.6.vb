@@ -66,6 +66,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 End Try
             Catch ex As Exception
                 HttpReplace()
+                ObjConn.Close()
                 EndProgressBar()
                 Exit Sub
             End Try
@@ -95,9 +96,12 @@ Partial Public Class Frm_GSTR1_Document_Summary
             TallyQ = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsSls, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             ' Refresh pulls the rows through ObjConn, so the connection is closed only after this.
-            TallyQ.Refresh()
-            ObjConn.Close()
-            ObjConn = Nothing
+            Try
+                TallyQ.Refresh()
+            Finally
+                ObjConn.Close()
+                ObjConn = Nothing
+            End Try
             Try
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -300,6 +304,9 @@ Partial Public Class Frm_GSTR1_Document_Summary
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
 
