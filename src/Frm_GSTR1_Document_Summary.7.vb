@@ -67,6 +67,7 @@ Partial Public Class Frm_GSTR1_Document_Summary
                 End Try
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
+                acConn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
@@ -99,11 +100,15 @@ Partial Public Class Frm_GSTR1_Document_Summary
             queryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(acCmd, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
 
-            queryTable.Refresh()
-            ' The connection is closed only after Refresh, because the rows are copied onto the
-            ' sheet during Refresh.
-            acConn.Close()
-            acConn = Nothing
+            Try
+                queryTable.Refresh()
+            Finally
+                ' The recordset and connection are closed only after Refresh, because the rows
+                ' are copied onto the sheet during Refresh.
+                acCmd.Close()
+                acConn.Close()
+                acConn = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -281,6 +286,9 @@ Partial Public Class Frm_GSTR1_Document_Summary
 
         Catch ex As exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
