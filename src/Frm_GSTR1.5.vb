@@ -131,6 +131,7 @@ Partial Public Class Frm_GSTR1
             cDs = New System.Data.DataSet
             qT.Refresh()
             Finally
+                RS.Close()
                 DB.Close()
                 DB = Nothing
             End Try
@@ -343,6 +344,7 @@ Partial Public Class Frm_GSTR1
         Catch ex As Exception
             EndProgressBar()
         Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
