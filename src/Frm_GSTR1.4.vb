@@ -76,6 +76,7 @@ Partial Public Class Frm_GSTR1
 
             Catch ex As Exception
                 Call HttpReplace()
+                ADODB_conn1.Close()
                 EndProgressBar()
                 Exit Sub
             End Try
@@ -103,9 +104,13 @@ Partial Public Class Frm_GSTR1
             GlobalVariable1.cDs = New DataSet()
             ' Refresh reads through the recordset, so it has to run before the connection is
             ' closed.
-            QT_TrialBalance.Refresh()
-            ADODB_conn1.Close()
-            ADODB_conn1 = Nothing
+            Try
+                QT_TrialBalance.Refresh()
+            Finally
+                ADODB_rs1.Close()
+                ADODB_conn1.Close()
+                ADODB_conn1 = Nothing
+            End Try
 
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -331,6 +336,9 @@ Partial Public Class Frm_GSTR1
 
             EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
