@@ -128,6 +128,7 @@ Partial Public Class Frm_GSTR2
 
             Catch ex As Exception
                 HttpReplace()
+                con.Close()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
             End Try
@@ -158,10 +159,13 @@ Partial Public Class Frm_GSTR2
             ' A1. Refresh pulls the data, after which the connection is no longer needed.
             query = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            query.Refresh()
-
-            con.Close()
-            con = Nothing
+            Try
+                query.Refresh()
+            Finally
+                rs.Close()
+                con.Close()
+                con = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -385,6 +389,9 @@ Partial Public Class Frm_GSTR2
 
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
 
