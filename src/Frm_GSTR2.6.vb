@@ -16,7 +16,7 @@ Partial Public Class Frm_GSTR2
     Private Sub GettingActiveFinYearEnd()
 
         ' Alerts and screen updates are off while the temporary sheet is built, so the user sees
-        ' no prompts or flicker. Screen updating is turned back on only on the early-exit paths.
+        ' no prompts or flicker. Both are turned back on when the method ends.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
@@ -67,6 +67,7 @@ Partial Public Class Frm_GSTR2
                 End Try
             Catch ex As Exception
                 HttpReplace()
+                db.Close()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
@@ -98,9 +99,13 @@ Partial Public Class Frm_GSTR2
             ' the data rows, after which the connection is no longer needed.
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(rs, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            qt.Refresh()
-            db.Close()
-            db = Nothing
+            Try
+                qt.Refresh()
+            Finally
+                rs.Close()
+                db.Close()
+                db = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -336,6 +341,9 @@ Partial Public Class Frm_GSTR2
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
