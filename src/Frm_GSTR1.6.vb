@@ -11,6 +11,7 @@ Partial Public Class Frm_GSTR1
         Dim frmQuickTip As New Frm_TCAAT_TipOftheDay
         ' Modal: the return screen stays blocked until the tip dialog is closed.
         frmQuickTip.ShowDialog()
+        frmQuickTip.Dispose()
 
     End Sub
 End Class
