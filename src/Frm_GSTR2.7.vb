@@ -26,5 +26,6 @@ Partial Public Class Frm_GSTR2
         ' ShowDialog is modal, so this screen accepts no input until the user closes the tip
         ' dialog.
         _Frm_TCAAT_TipOftheDay.ShowDialog()
+        _Frm_TCAAT_TipOftheDay.Dispose()
     End Sub
 End Class
