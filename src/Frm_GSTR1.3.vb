@@ -128,13 +128,13 @@ Partial Public Class Frm_GSTR1
                 ' makes it active. The later ActiveSheet calls rely on this.
                 Dim oWSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
                 Dim Wsheet As String = "B2B"
-                ' If a sheet named B2B already exists, the rename fails silently and the next line
-                ' selects that existing sheet.
+                ' If a sheet named B2B already exists, the rename fails silently and the new sheet
+                ' keeps its default name.
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = Wsheet
                 Catch ex As Exception
                 End Try
-                Globals.ThisAddIn.Application.Sheets(Wsheet).Select()
+                oWSheet.Select()
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.Font.Bold = True
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "No Record Found"
@@ -202,6 +202,7 @@ Partial Public Class Frm_GSTR1
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 End Class
