@@ -58,6 +58,29 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
+    Public Sub GstFormsLeaveExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
+        Dim frozen As New List(Of String)
+        host.Run(
+            Sub()
+                Dim readYear = Sub(form As Form, custom As RadioButton)
+                                   form.Show()
+                                   custom.Checked = True
+                                   If Not (host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts) Then frozen.Add(form.Name)
+                                   host.Excel.ScreenUpdating = True
+                                   host.Excel.DisplayAlerts = True
+                                   form.Close()
+                               End Sub
+                Dim gstr1 As New T_CAAT.Frm_GSTR1()
+                readYear(gstr1, gstr1.Rb_Custom)
+                Dim summary As New T_CAAT.Frm_GSTR1_Document_Summary()
+                readYear(summary, summary.Rb_Custom)
+                Dim gstr2 As New T_CAAT.Frm_GSTR2()
+                readYear(gstr2, gstr2.Rb_Custom)
+            End Sub)
+        Assert.Empty(frozen)
+    End Sub
+
+    <Fact>
     Public Sub AuditSummariesExpenseColumnarKeepsEachLedgersOpeningAndClosingRows()
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.Yes)
