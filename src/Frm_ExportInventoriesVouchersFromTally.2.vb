@@ -592,9 +592,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Dim semiString As String = Nothing
                         Dim registryKey As RegistryKey
                         Try
-                            registryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False).OpenSubKey("CurVer", False)
-                            semiString = registryKey.GetValue("").ToString()
-                            registryKey.Close()
+                            Using excelKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application", False)
+                                registryKey = excelKey.OpenSubKey("CurVer", False)
+                                Using registryKey
+                                    semiString = registryKey.GetValue("").ToString()
+                                End Using
+                            End Using
                         Catch ex As Exception
                         End Try
                         Globals.ThisAddIn.Application.Sheets(If(ws_Name, "")).Select()
