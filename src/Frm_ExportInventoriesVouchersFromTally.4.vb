@@ -618,10 +618,13 @@ GetOut:
                     sSQL = ""
                     sSQL = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     oConnection.Open()
-                    Dim oDataAdapter As OdbcDataAdapter
-                    oDataAdapter = New OdbcDataAdapter(sSQL, oConnection)
-                    oDataAdapter.Fill(dtTable)
-                    oConnection.Close()
+                    Try
+                        Dim oDataAdapter As OdbcDataAdapter
+                        oDataAdapter = New OdbcDataAdapter(sSQL, oConnection)
+                        oDataAdapter.Fill(dtTable)
+                    Finally
+                        oConnection.Close()
+                    End Try
                     ' Every grid row whose ledger name in cell 1 matches a ledger
                     ' case-insensitively gets $Parent in cell 15 and $_PrimaryGroup in cell 16. If
                     ' a name appears twice in the list, the last match wins. The nested loops cost
