@@ -578,9 +578,12 @@ JP:                     StockItemName = ""
                     ' Any failure in opening, filling or matching is swallowed, leaving cells
                     ' 15 and 16 empty; the export itself continues.
                     SqlConnection.Open()
-                    ledgerAdapter = New OdbcDataAdapter(gnl3lin, SqlConnection)
-                    ledgerAdapter.Fill(SqlDatasetLed)
-                    SqlConnection.Close()
+                    Try
+                        ledgerAdapter = New OdbcDataAdapter(gnl3lin, SqlConnection)
+                        ledgerAdapter.Fill(SqlDatasetLed)
+                    Finally
+                        SqlConnection.Close()
+                    End Try
                     For Each row As DataRow In SqlDatasetLed.Rows
                         For obgdi As Integer = 0 To DGV_Display.RowCount - 1
                             ' Ledger names match against cell 1 without regard to case, and
