@@ -747,10 +747,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         End Try
 
                         Try
-                            ' Accounting allocations are paired with inventory entries by
-                            ' position. The k-th allocation (k from 1) starts the inner loop at
-                            ' inventory index k-1, and Exit For stops it after one pass. So
-                            ' allocation 1 takes item 0, allocation 2 takes item 1, and so on.
+                            ' Each accounting allocation takes the item, quantity and rate of the
+                            ' inventory entry that holds it. The inner loop starts at index 0,
+                            ' and Exit For stops it after one pass.
                             Dim allLedgerI As XmlNodeList = node.SelectNodes("ALLINVENTORYENTRIES.LIST")
                             Dim allAccAll As XmlNodeList = node.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
                             Dim cnt As Integer = 0
@@ -761,7 +760,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Dim Dep As String = ""
                             For Each allLedger1 As XmlNode In allAccAll
                                 cnt = cnt + 1
-                                Dim NoofCount As Integer = cnt - 1
+                                Dim NoofCount As Integer = 0
                                 Dim TotCtn As Integer = allLedgerI.Count - 1
                                 For Indexx As Integer = NoofCount To TotCtn
                                     Item = ""
@@ -769,9 +768,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                     Rt = ""
                                     Dep = ""
                                     Try
-                                        Item = allLedgerI(Indexx).SelectSingleNode("STOCKITEMNAME").InnerText
-                                        Qty = allLedgerI(Indexx).SelectSingleNode("ACTUALQTY").InnerText
-                                        Rt = allLedgerI(Indexx).SelectSingleNode("RATE").InnerText
+                                        Item = allLedger1.ParentNode.SelectSingleNode("STOCKITEMNAME").InnerText
+                                        Qty = allLedger1.ParentNode.SelectSingleNode("ACTUALQTY").InnerText
+                                        Rt = allLedger1.ParentNode.SelectSingleNode("RATE").InnerText
                                         StockItemName = Item
                                     Catch ex As Exception
                                     End Try
@@ -933,9 +932,12 @@ Skip_inner:
                     Dim Query As String = ""
                     Query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     connect.Open()
-                    Dim d_adapter = New OdbcDataAdapter(Query, connect)
-                    d_adapter.Fill(ledgerTable)
-                    connect.Close()
+                    Try
+                        Dim d_adapter = New OdbcDataAdapter(Query, connect)
+                        d_adapter.Fill(ledgerTable)
+                    Finally
+                        connect.Close()
+                    End Try
                     ' Every ledger row from ODBC is compared, case-insensitively, with column 1 of
                     ' every grid row. Matches receive the Parent in column 15 and the Primary
                     ' Group in column 16. The cost grows with ledger count times row count.
@@ -1295,7 +1297,7 @@ Skip_inner:
                 ChlAry_SpCh = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim columnr() As String = ChlAry_SpCh.Split(":"c)
                 Dim columnr_Range As String = ""
-                columnr_Range = columnr(1)
+                columnr_Range = columnr(columnr.Length - 1)
                 columnr_Range = REMOVEALPHA(columnr_Range)
                 'Sort the Data in ascending Order starting From Range A2:A & row_count.                
                 Try
@@ -1308,7 +1310,7 @@ Skip_inner:
                             DataOption:=Excel.XlSortDataOption.xlSortNormal)
                     With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName & "").Sort
                         .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & columnr_Range & rowCount_1 & ""))
-                        .Header = Excel.XlYesNoGuess.xlGuess
+                        .Header = Excel.XlYesNoGuess.xlNo
                         .MatchCase = False
                         .Orientation = Excel.Constants.xlBoth
                         .SortMethod = Excel.XlSortMethod.xlPinYin
