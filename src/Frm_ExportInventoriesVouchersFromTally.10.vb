@@ -43,7 +43,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
                 If Ledger.Contains("'") = True Then
                     Try
-                        Ledger = Ledger.Replace("'", "")
+                        ' The apostrophe is legal inside the quoted CHILDOF value, so it is
+                        ' kept (as &apos;) and the request still names this ledger.
+                        Ledger = Ledger.Replace("'", "&apos;")
                     Catch ex As Exception
 
                     End Try
@@ -274,6 +276,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Ledger = Ledger
 
                 End If
+                ' A bare < would make the request ill-formed, like a bare &.
+                Ledger = Ledger.Replace("<", "&lt;")
 
 
                 Try
@@ -350,11 +354,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                 End Try
 
-                ' On a String, = Nothing is also True for "". So an empty reply for any ledger
-                ' ends the whole run with no message and no sheet, not only this ledger.
+                ' On a String, = Nothing is also True for "". An empty reply for a ledger skips
+                ' only that ledger, and the run goes on with the next one.
                 If TallyResponse = Nothing Then
-                    GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 'String Cleaning
@@ -792,11 +795,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             For Each oNode1 As XmlNode In ListAllInventories
                                 cnt = cnt + 1
 
-                                ' Because of the Exit For below, this loop reads exactly one
-                                ' inventory line, at index cnt-1. If cnt-1 is past the last line,
-                                ' the body never runs, and the item values from the previous
-                                ' allocation stay in place for this row.
-                                For lineIndex As Integer = cnt - 1 To ListALInventory_Line.Count - 1
+                                ' Lines other than the one holding this allocation are passed
+                                ' over, and because of the Exit For below, this loop reads exactly
+                                ' that one inventory line.
+                                For lineIndex As Integer = 0 To ListALInventory_Line.Count - 1
+                                    If ListALInventory_Line(lineIndex) IsNot oNode1.ParentNode Then Continue For
                                     ItemName = ""
                                     ItemUnit = ""
                                     ItemCloseUnit = ""
@@ -1008,9 +1011,12 @@ NextVoucher:
                     dataQueryGroups = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     oDbConnection.Open()
-                    Dim dataAdapterGroups = New OdbcDataAdapter(dataQueryGroups, oDbConnection)
-                    dataAdapterGroups.Fill(dataTableGroups)
-                    oDbConnection.Close()
+                    Try
+                        Dim dataAdapterGroups = New OdbcDataAdapter(dataQueryGroups, oDbConnection)
+                        dataAdapterGroups.Fill(dataTableGroups)
+                    Finally
+                        oDbConnection.Close()
+                    End Try
 
                     ' Loop through each row of the DataTable
                     For Each row As DataRow In dataTableGroups.Rows
