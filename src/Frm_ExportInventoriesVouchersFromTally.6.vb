@@ -92,8 +92,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Ledger = ListOfLedgers(i).ToString
 
                 ' The ledger name is placed inside the CHILDOF element of the request XML and
-                ' wrapped in double quotes. A bare "&" would make the request unparsable, and a
-                ' quote would end the quoted name, so these are escaped or removed. Accented
+                ' wrapped in double quotes. A bare "&" or "<" would make the request unparsable,
+                ' and a quote would end the quoted name, so these are escaped or removed; an
+                ' apostrophe is legal there and is sent as &apos;. Accented
                 ' letters become numeric character references, for example "Â" (code point 194)
                 ' becomes "&#194;".
                 If Ledger.Contains("&") Then
@@ -105,7 +106,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
                 If Ledger.Contains("'") Then
                     Try
-                        Ledger = Ledger.Replace("'", "")
+                        Ledger = Ledger.Replace("'", "&apos;")
                     Catch ex As Exception
 
                     End Try
@@ -274,6 +275,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Else
                     Ledger = Ledger
                 End If
+                Ledger = Ledger.Replace("<", "&lt;")
 
 
                 Try
@@ -377,11 +379,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End Try
 
                 ' In Visual Basic a String compared with Nothing also matches "", so an empty
-                ' response ends the run as well. In that case no worksheet is written and the
-                ' remaining ledgers are not requested.
+                ' response skips only this ledger, and the remaining ledgers are still requested.
                 If XL_ResultStr = Nothing Then
-                    EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
