@@ -99,14 +99,16 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
                 If Ledger.Contains("'") Then
                     Try
-                        ' Quotes are removed, not escaped, because CHILDOF wraps the name in
-                        ' literal double quotes and an inner quote would end it early.
-                        Ledger = Ledger.Replace("'", "")
+                        ' An apostrophe is legal inside the double-quoted CHILDOF value, so it is
+                        ' kept (as &apos;) and the request still names this ledger.
+                        Ledger = Ledger.Replace("'", "&apos;")
                     Catch ex As Exception
                     End Try
                 End If
                 If Ledger.Contains(ControlChars.Quote) Then
                     Try
+                        ' Double quotes are removed, not escaped, because CHILDOF wraps the name
+                        ' in literal double quotes and an inner quote would end it early.
                         Ledger = Ledger.Replace(ControlChars.Quote, "")
                     Catch ex As Exception
                     End Try
@@ -271,6 +273,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Else
                     Ledger = Ledger
                 End If
+                ' A bare < would make the request ill-formed, like a bare &.
+                Ledger = Ledger.Replace("<", "&lt;")
 
                 'Start of Api call XML integration
                 Try
@@ -318,10 +322,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End Try
 
                 ' In VB, comparing a String to Nothing is also true for "", so an empty response
-                ' ends the run like no response does. Ledgers after this one are not fetched.
+                ' is skipped like no response. Ledgers after this one are still fetched.
                 If dt = Nothing Then
-                    EndProgressBar()
-                    Exit Sub
+                    Continue For
                 Else
                     Try
                         Dim input1 As String = dt
@@ -669,9 +672,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         End Try
                         Try
                             Dim NdAllInventoryEntryListChild1 As XmlNodeList = ND.SelectNodes("ALLINVENTORYENTRIES.LIST")
-                            ' Allocations are read flat across all inventory entries. Their
-                            ' position is used to match each one to an inventory entry, by index,
-                            ' in the loop below.
+                            ' Allocations are read flat across all inventory entries. Each one is
+                            ' matched to the inventory entry that holds it in the loop below.
                             Dim NdAllInventoryEntryListChild As XmlNodeList = ND.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
                             Dim inv_cnt As Integer = 0
                             Dim StkItem As String = ""
@@ -679,17 +681,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Dim VL_ActualQty1 As String = ""
                             Dim VL_Rate As String = ""
                             Dim Units As String = ""
-                            ' inv_cnt numbers the allocations 1, 2, 3... across all inventory
-                            ' entries. The inner loop starts at index inv_cnt - 1 and leaves after
-                            ' one pass, so the 2nd allocation reads its stock item, quantity and
-                            ' rate from the 2nd ALLINVENTORYENTRIES.LIST. When there are more
-                            ' allocations than inventory entries, Start is greater than End1 and
-                            ' the stock fields keep the previous allocation's values.
+                            ' The inner loop passes over the entries other than the one holding
+                            ' this allocation and leaves after reading that one, so each
+                            ' allocation gets the stock item, quantity and rate of its own entry.
                             For Each InvNd As XmlNode In NdAllInventoryEntryListChild
                                 inv_cnt = inv_cnt + 1
-                                Dim Start As Integer = inv_cnt - 1
+                                Dim Start As Integer = 0
                                 Dim End1 As Integer = NdAllInventoryEntryListChild1.Count - 1
                                 For a As Integer = Start To End1
+                                    If NdAllInventoryEntryListChild1.Item(a) IsNot InvNd.ParentNode Then Continue For
                                     StkItem = ""
                                     ActualQty = ""
                                     VL_Rate = ""
