@@ -434,10 +434,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' The three entry lists share the counter i, so only the first entry
                             ' of the whole voucher fills the row added before the loops. Here wacc
                             ' is one flat list of every accounting allocation under every
-                            ' inventory entry. Allocation number l is paired by position with
-                            ' inventory entry l-1, not by its parent node. Example: two inventory
-                            ' entries with one allocation each pair as allocation 1 with entry 0
-                            ' and allocation 2 with entry 1.
+                            ' inventory entry. Each allocation is paired with the inventory entry
+                            ' that holds it (its parent node).
                             Dim ALEI As XmlNodeList = Xnode.SelectNodes("ALLINVENTORYENTRIES.LIST")
                             Dim wacc As XmlNodeList = Xnode.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
 
@@ -449,11 +447,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Dim SItemUnit As String = ""
                             For Each wa As XmlNode In wacc
                                 l += 1
-                                ' Exit For ends this loop after one pass, so it only reads entry
-                                ' l-1. When allocations outnumber entries, the range is empty and
-                                ' the item fields keep the previous pass's values. Example: one
-                                ' entry with two allocations gives two rows showing the same item.
-                                For m = l - 1 To ALEI.Count - 1
+                                ' Entries other than the one holding this allocation are passed
+                                ' over, and Exit For ends this loop after reading that one.
+                                For m = 0 To ALEI.Count - 1
+                                    If ALEI(m) IsNot wa.ParentNode Then Continue For
                                     SItemName = ""
                                     SItemQty = ""
                                     SItemRate = ""
