@@ -512,13 +512,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         For Each INV_ALED_Single_Node As XmlNode In INV_AccAlloc_Entries_List_Nodes
 
                             x = x + 1
-                            ' Because of Exit For, this inner loop runs at most once and reads
-                            ' inventory entry x-1 for the x-th accounting allocation. When a
-                            ' voucher has more allocations than inventory entries, k1 passes the
-                            ' last index and the body is skipped. The stock values from the
-                            ' previous allocation are then written again.
-                            Dim k1 As Integer = x - 1
+                            ' Entries other than the one holding this allocation are passed
+                            ' over, and because of Exit For this inner loop reads only that one.
+                            Dim k1 As Integer = 0
                             For k = k1 To INV_ALed_Entries_List_Nodes.Count - 1
+                                If INV_ALed_Entries_List_Nodes(k) IsNot INV_ALED_Single_Node.ParentNode Then Continue For
                                 TrExpStockItemName = ""
                                 TrExpActQty = ""
                                 TrExpUnit = ""
