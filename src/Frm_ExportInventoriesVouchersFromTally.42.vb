@@ -412,14 +412,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Dim ActUQC2 As String = ""
                         Dim AmtVal1 As String = ""
                         Dim UQC2 As String = ""
-                        ' The n-th accounting allocation, counted across all inventory entries, is
-                        ' paired with the n-th inventory entry. The inner loop reads just that one
-                        ' entry and exits. This lines up only when each inventory entry carries
-                        ' exactly one allocation. When allocations outnumber entries, the item
-                        ' values from the previous pass are reused.
+                        ' Each accounting allocation is paired with the inventory entry that
+                        ' holds it. The inner loop passes over the other entries, reads that one
+                        ' and exits.
                         For Each objNd1 As XmlNode In ledgerentries4
                             sr_INV = sr_INV + 1
-                            For i As Integer = sr_INV - 1 To ledgerentries3.Count - 1
+                            For i As Integer = 0 To ledgerentries3.Count - 1
+                                If ledgerentries3(i) IsNot objNd1.ParentNode Then Continue For
                                 InvName1 = ""
                                 ActQty1 = ""
                                 AmtVal1 = ""
