@@ -63,9 +63,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' If the DSN or driver is missing, Open throws and the outer Catch swallows it.
                 ' The combo then holds only the placeholder, and SelectedIndex is not reset.
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     ' The membership test runs against Cbo_LedgerName, so duplicate names in the
@@ -236,6 +239,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         If Trim(Txt_Containing.Text) = "" Then
             Call EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            With Globals.ThisAddIn.Application
+                .ScreenUpdating = True
+                .DisplayAlerts = True
+            End With
             Exit Sub
         Else
             Call STartProgressBar()
