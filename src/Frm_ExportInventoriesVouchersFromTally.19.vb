@@ -128,9 +128,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
 
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     If Cbo_LedgerName.Items.Contains(row(0)) Then
@@ -187,9 +190,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
 
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     If Cbo_LedgerName.Items.Contains(row(0)) Then
@@ -280,9 +286,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
 
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     ' Chk_Containing was cleared above, so this drops only repeated names within
@@ -325,9 +334,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
 
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     If Chk_Containing.Items.Contains(row(0)) Then
@@ -373,9 +385,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 End If
 
                 Ledger_Odbc_Connection.Open()
-                Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
-                Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
-                Ledger_Odbc_Connection.Close()
+                Try
+                    Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
+                Finally
+                    Ledger_Odbc_Connection.Close()
+                End Try
 
                 For Each row As DataRow In Ledger_Data_Table.Rows
                     If Chk_Containing.Items.Contains(row(0)) Then
