@@ -838,10 +838,13 @@ Exit2:
                     CmdStr = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
                     MyCon.Open()
-                    Dim MyDa As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(CmdStr, MyCon)
+                    Try
+                        Dim MyDa As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(CmdStr, MyCon)
 
-                    MyDa.Fill(LedgerDt)
-                    MyCon.Close()
+                        MyDa.Fill(LedgerDt)
+                    Finally
+                        MyCon.Close()
+                    End Try
                     Dim drow As DataRow
                     ' Every ledger is compared with every grid row, so the work grows as ledgers
                     ' times rows. The match against column 1 ignores case.
