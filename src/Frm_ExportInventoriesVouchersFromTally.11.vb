@@ -632,9 +632,12 @@ SkipVoucher:
                     ' Any ODBC failure, such as the server not running, is swallowed. The export
                     ' continues without cells 15 and 16.
                     vCn.Open()
-                    Dim vDa As New OdbcDataAdapter(sSql, vCn)
-                    vDa.Fill(vrs)
-                    vCn.Close()
+                    Try
+                        Dim vDa As New OdbcDataAdapter(sSql, vCn)
+                        vDa.Fill(vrs)
+                    Finally
+                        vCn.Close()
+                    End Try
 
                     ' Ledger names are matched case-insensitively against cell 1 of every row, so
                     ' cost grows with ledgers times rows.
