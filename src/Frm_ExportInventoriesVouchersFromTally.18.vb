@@ -218,9 +218,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' or cash outflow are listed, so groups with no activity are left out.
                 ODBCQuery = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 ODBCconnection.Open()
-                Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
-                ODBCdataadapter.Fill(ODBCdatatable)
-                ODBCconnection.Close()
+                Try
+                    Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
+                    ODBCdataadapter.Fill(ODBCdatatable)
+                Finally
+                    ODBCconnection.Close()
+                End Try
 
                 For Each dr As DataRow In ODBCdatatable.Rows
                     ' Many rows share one primary group, so a value already in the list is
@@ -264,9 +267,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Dim ODBCQuery = ""
                 ODBCQuery = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 ODBCconnection.Open()
-                Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
-                ODBCdataadapter.Fill(ODBCdatatable)
-                ODBCconnection.Close()
+                Try
+                    Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
+                    ODBCdataadapter.Fill(ODBCdatatable)
+                Finally
+                    ODBCconnection.Close()
+                End Try
 
                 For Each dr As DataRow In ODBCdatatable.Rows
                     If Cb_PrimaryGroupList.Items.Contains(dr(0)) Then Continue For
@@ -306,9 +312,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' in brackets.
                 ODBCQuery = "Select $_PrimaryGroup From ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 ODBCconnection.Open()
-                Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
-                ODBCdataadapter.Fill(ODBCdatatable)
-                ODBCconnection.Close()
+                Try
+                    Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
+                    ODBCdataadapter.Fill(ODBCdatatable)
+                Finally
+                    ODBCconnection.Close()
+                End Try
 
                 For Each dr As DataRow In ODBCdatatable.Rows
                     If Cb_PrimaryGroupList.Items.Contains(dr(0)) Then Continue For
@@ -382,9 +391,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Dim ODBCQuery = ""
             ODBCQuery = "Select $Name as [Name] from ListofAllLedgers Where " & LedgerQuery & ""
             ODBCconnection.Open()
-            Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
-            ODBCdataadapter.Fill(ODBCdatatable)
-            ODBCconnection.Close()
+            Try
+                Dim ODBCdataadapter As New Odbc.OdbcDataAdapter(ODBCQuery, ODBCconnection)
+                ODBCdataadapter.Fill(ODBCdatatable)
+            Finally
+                ODBCconnection.Close()
+            End Try
 
             For Each dr As DataRow In ODBCdatatable.Rows
                 ' A ledger already in the list is skipped, so lst holds each name once for the
