@@ -716,10 +716,13 @@ next_vch:
                     MySQLeee =
                      "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
                     cn.Open()
-                    Dim daT As Odbc.OdbcDataAdapter
-                    daT = New Odbc.OdbcDataAdapter(MySQLeee, cn)
-                    daT.Fill(dtTable)
-                    cn.Close()
+                    Try
+                        Dim daT As Odbc.OdbcDataAdapter
+                        daT = New Odbc.OdbcDataAdapter(MySQLeee, cn)
+                        daT.Fill(dtTable)
+                    Finally
+                        cn.Close()
+                    End Try
                     For Each dr As DataRow In dtTable.Rows
 
                         For z As Integer = 0 To DGV_Display.RowCount - 1
