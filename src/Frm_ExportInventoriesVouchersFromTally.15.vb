@@ -13,7 +13,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
 
     Private Sub TL_DeleteColumn()
         Try
-            Dim lastCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim lastCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             Dim i As Long
             ' Walks from the right because deleting a column shifts later columns left, so a
             ' forward loop would skip the column that moves into position i.
@@ -29,7 +29,7 @@ Partial Class Frm_ExportInventoriesVouchersFromTally
 
     Private Sub TL_BlankColumn()
         Try
-            Dim lastCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            Dim lastCol As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
             Dim i As Long
             For i = lastCol To 1 Step -1
                 ' CountA of 1 means the column holds exactly one non-empty cell, such as a
