@@ -10,7 +10,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         Try
             ' Columns are walked from the right end of the used range. Deleting a column shifts
             ' later columns left, so a forward loop would skip the column after each deleted one.
-            For Col As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count To 1 Step -1
+            For Col As Long = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1 To 1 Step -1
                 If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.ActiveSheet.Columns(Col)) = 0 Then
                     Globals.ThisAddIn.Application.ActiveSheet.Columns(Col).EntireColumn.Delete
                 End If
