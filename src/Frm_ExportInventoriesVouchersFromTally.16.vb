@@ -25,15 +25,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
     ''' </summary>
     Private Sub GettingActiveFinYearStart()
         ' Alerts and screen updating stay off while the temporary sheet is built and deleted, so
-        ' the user sees no prompts or flicker.
+        ' the user sees no prompts or flicker; both are turned back on at the end.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim Rs2 As Object = Nothing
+        Dim Cn2 As Object = Nothing
         Try
             Dim ListOfFields As String = Nothing
             Dim SourceTable As String = Nothing
             Dim TallyCrtObj As excel.QueryTable
-            Dim Rs2 As Object = Nothing
-            Dim Cn2 As Object = Nothing
             Dim nVal As Integer
 
             ListOfFields = "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3"
@@ -315,6 +315,19 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' Whichever way the routine ends, the recordset and connection are closed and Excel's
+            ' screen updating and alerts are turned back on.
+            Try
+                If Rs2 IsNot Nothing AndAlso Rs2.State <> 0 Then Rs2.Close()
+            Catch ex As Exception
+            End Try
+            Try
+                If Cn2 IsNot Nothing AndAlso Cn2.State <> 0 Then Cn2.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
