@@ -16,9 +16,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
     Private Sub GettingActiveFinYearEnd()
         ' Alerts and screen updates are turned off up front so the sheet insertion, reshaping and
-        ' deletion run without prompts or flicker.
+        ' deletion run without prompts or flicker; both are turned back on at the end.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim cnn As Object = Nothing
+        Dim rs As Object = Nothing
         Try
             Dim FieldsNeeded_Str As String = Nothing
             Dim ActiveSheetorTableName As String = Nothing
@@ -29,8 +31,6 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             FieldsNeeded_Str = "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3" 'should be alias name in TallyCollection
             ActiveSheetorTableName = "StatCompanyOperations"
             Dim Qtable As Excel.QueryTable
-            Dim cnn As Object = Nothing
-            Dim rs As Object = Nothing
             Dim i As Integer
             Try
                 ' The DSN is chosen to match the process bitness: 4-byte pointers use the 32-bit
@@ -303,6 +303,20 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ' Whichever way the routine ends, including a failed query or query table, the
+            ' recordset and connection are closed and Excel's screen updating and alerts are
+            ' turned back on.
+            Try
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+            Catch ex As Exception
+            End Try
+            Try
+                If cnn IsNot Nothing AndAlso cnn.State <> 0 Then cnn.Close()
+            Catch ex As Exception
+            End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
