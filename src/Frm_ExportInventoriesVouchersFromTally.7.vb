@@ -1149,7 +1149,7 @@ Exit2:
                 RangeSplitString = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Address
                 Dim RangeSplitString2() As String = RangeSplitString.Split(":")
                 Dim RangeSplitStringSelect As String = ""
-                RangeSplitStringSelect = RangeSplitString2(1)
+                RangeSplitStringSelect = RangeSplitString2(RangeSplitString2.Length - 1)
                 RangeSplitStringSelect = RemoveAlpha(RangeSplitStringSelect)
 
                 Try
@@ -1163,7 +1163,7 @@ Exit2:
                     Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName_Trendline & "").Sort.SortFields.Add(Key:=Globals.ThisAddIn.Application.ActiveSheet.Range("A2:A" & iRowcnt & ""), SortOn:=XlSortOn.xlSortOnValues, Order:=XlSortOrder.xlAscending, DataOption:=XlSortDataOption.xlSortNormal)
                     With Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName_Trendline & "").Sort
                         .SetRange(Globals.ThisAddIn.Application.ActiveSheet.Range("A2:" & RangeSplitStringSelect & "" & iRowcnt & ""))
-                        .Header = XlYesNoGuess.xlGuess
+                        .Header = XlYesNoGuess.xlNo
                         .MatchCase = False
                         .Orientation = Excel.Constants.xlBoth
                         .SortMethod = Excel.XlSortMethod.xlPinYin
