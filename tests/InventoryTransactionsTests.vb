@@ -61,4 +61,35 @@ Public Class InventoryTransactionsTests
                 Assert.Equal("Omega Suppliers/Purchase/26", rows.Last())
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub MonthlyTabLeavesExcelScreenUpdatingAndAlertsOn()
+        ' Picking the tab reads the year start from the books; the user may then close the form.
+        Dim updating, alerts As Boolean
+        RunForm(
+            Sub(f)
+                Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                tabs.SelectedTab = tabs.TabPages("Monthly")
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
+
+    <Fact>
+    Public Sub CustomPeriodLeavesExcelScreenUpdatingAndAlertsOn()
+        ' Choosing a custom period reads the year start and end from the books.
+        Dim updating, alerts As Boolean
+        RunForm(
+            Sub(f)
+                Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                tabs.SelectedTab = tabs.TabPages("Inventory")
+                Find(Of RadioButton)(f, "Rb_Inv_CustomYr_New").Checked = True
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
 End Class
