@@ -63,6 +63,40 @@ Public Class InventoryTransactionsTests
     End Sub
 
     <Fact>
+    Public Sub ExtractTabListsTheItemsSoldToALedgerWithAnApostrophe()
+        Dim party = "Ram's Traders"
+        Dim request = <ENVELOPE><HEADER><TALLYREQUEST>Import Data</TALLYREQUEST></HEADER><BODY><IMPORTDATA><REQUESTDATA><TALLYMESSAGE>
+                          <LEDGER NAME=<%= party %> ACTION="Create"><PARENT>Sundry Debtors</PARENT></LEDGER>
+                          <VOUCHER ACTION="Create"><DATE>20230601</DATE><VOUCHERTYPENAME>Sales</VOUCHERTYPENAME><PARTYLEDGERNAME><%= party %></PARTYLEDGERNAME>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME><%= party %></LEDGERNAME><AMOUNT>-1200</AMOUNT></ALLLEDGERENTRIES.LIST>
+                              <ALLINVENTORYENTRIES.LIST><STOCKITEMNAME>USB Cable</STOCKITEMNAME><RATE>600.00/Nos</RATE><ACTUALQTY> 2 Nos</ACTUALQTY><AMOUNT>1200</AMOUNT>
+                                  <ACCOUNTINGALLOCATIONS.LIST><LEDGERNAME>Sales - Local</LEDGERNAME><AMOUNT>1200</AMOUNT></ACCOUNTINGALLOCATIONS.LIST></ALLINVENTORYENTRIES.LIST></VOUCHER>
+                      </TALLYMESSAGE></REQUESTDATA></IMPORTDATA></BODY></ENVELOPE>
+        Try
+            Using web As New Net.WebClient()
+                web.UploadString("http://localhost:9000", request.ToString())
+            End Using
+            Dim before As List(Of String) = Nothing
+            host.Run(Sub() before = host.SheetNames())
+            RunForm(
+                Sub(f)
+                    Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                    tabs.SelectedTab = tabs.TabPages("Extract")
+                    Find(Of RadioButton)(f, "Rb_Ledger").PerformClick()
+                    Dim ledgers = Find(Of CheckedListBox)(f, "Chk_SelectLedger")
+                    ledgers.SetItemChecked(ledgers.Items.IndexOf(party), True)
+                    Find(Of Button)(f, "cmdOK").PerformClick()
+                End Sub)
+            Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+            host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Single(Function(n) Not before.Contains(n))))
+            Assert.Contains(lines, Function(l) CStr(l("LedgerName")) = party)
+            Assert.Contains(lines, Function(l) CStr(l("ItemName")) = "USB Cable")
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MonthlyTabLeavesExcelScreenUpdatingAndAlertsOn()
         ' Picking the tab reads the year start from the books; the user may then close the form.
         Dim updating, alerts As Boolean
