@@ -42,12 +42,16 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         ' the sheet.
         If DB_Trendline5 = "" Then
             MessageBox.Show("Please select Primary Column.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
 
         End If
 
         If DB_Trendline7 = "" Then
             MessageBox.Show("Please select Column to Transpose.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
 
         End If
@@ -56,10 +60,20 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             If DB_Trendline1 = "CombineDebitAndCredit" Then
 
                 Combine_Columns()
+                ' Combine_Columns refuses the same column for debit and credit; the trendline
+                ' is then not built.
+                If DB_Trendline2 = DB_Trendline3 Then
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Exit Sub
+                End If
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
         End Try
 
         If msoffice = "Excel.Application.14" Then
@@ -143,9 +157,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim da As OleDbDataAdapter
                     da = New OleDbDataAdapter(strQuery, excelConn)
 
-                    da.Fill(Dt)
-
-                    excelConn.Close()
+                    Try
+                        da.Fill(Dt)
+                    Finally
+                        excelConn.Close()
+                    End Try
 
                     Try
 
@@ -316,6 +332,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Me.Close()
 
         Catch ex As Exception
+            Throw
         End Try
         Me.Close()
 
