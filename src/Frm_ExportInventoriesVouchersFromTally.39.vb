@@ -87,6 +87,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                 Catch ex As Exception
                     Dim ex1 As Exception = ex
+                    ' Ds1 still holds the previous row's data, so this row is skipped.
+                    Continue For
                 End Try
 
                 Try
