@@ -58,8 +58,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' The placeholder sits at index 0 so SelectedIndex = 0 shows the prompt. It matches no
             ' checklist item.
             Cbo_Inv_Category_New.Items.Add("--Please select stock item(s)--")
-            ' Inv_lst_Category and Inv_MySource_Category are never cleared here, so each call
-            ' appends to them.
+            ' Inv_lst_Category and Inv_MySource_Category start afresh on each call, so a reload
+            ' holds each name once.
+            Inv_lst_Category.Clear()
+            Inv_MySource_Category = New AutoCompleteStringCollection()
             Inv_lst_Category.Add("--Please select stock item(s)--")
             For Each dr As DataRow In objDatasetTallyStockGroup.Rows
                 Chlb_Inv_Category_New.Items.Add(dr(0))
