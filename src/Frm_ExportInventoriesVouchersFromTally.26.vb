@@ -399,6 +399,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Cbo_Inv_Group_New.Items.Clear()
                         ' The placeholder sits at index 0, and SelectedIndex 0 below selects it.
                         Cbo_Inv_Group_New.Items.Add("--Please select stock item(s)--")
+                        Inv_lst_Parent.Clear()
+                        Inv_MySource_Parent = New AutoCompleteStringCollection()
                         Inv_lst_Parent.Add("--Please select stock item(s)--")
                         For Each Grp_Row As DataRow In Grp_Dt.Rows
                             Chlb_Inv_Groups_New.Items.Add(Grp_Row(0))
@@ -406,8 +408,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             Inv_lst_Parent.Add(CStr(Grp_Row(0)))
                         Next
                         Try
-                            ' AddRange appends. Inv_lst_Parent and Inv_MySource_Parent are not
-                            ' cleared here, so each call adds to what is already there.
+                            ' Inv_lst_Parent and Inv_MySource_Parent were started afresh above, so
+                            ' each name is listed once.
                             Inv_MySource_Parent.AddRange(Inv_lst_Parent.ToArray())
                             Cbo_Inv_Group_New.AutoCompleteCustomSource = Inv_MySource_Parent
                             Cbo_Inv_Group_New.AutoCompleteMode = AutoCompleteMode.SuggestAppend
