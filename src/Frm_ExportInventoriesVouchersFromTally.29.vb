@@ -53,6 +53,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' The prompt sits at index 0 of the combo and of the autocomplete list, but not in the
             ' checked list, so choosing it checks nothing.
             Cbo_EM_Category.Items.Add("--Please select stock item(s)--")
+            Inv_lst_Category.Clear()
+            Inv_MySource_Category = New AutoCompleteStringCollection()
             Inv_lst_Category.Add("--Please select stock item(s)--")
             For Each row As DataRow In table1.Rows
                 Chlb_EM_Category.Items.Add(row(0))
