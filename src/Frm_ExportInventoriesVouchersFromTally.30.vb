@@ -474,6 +474,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         ' The prompt sits at index 0 in both the combo box and the autocomplete
                         ' list. SelectedIndex 0 below shows it.
                         Cbo_EM_Group.Items.Add("--Please select stock item(s)--")
+                        Inv_lst_Parent.Clear()
+                        Inv_MySource_Parent = New AutoCompleteStringCollection()
                         Inv_lst_Parent.Add("--Please select stock item(s)--")
 
                         For Each drrow As System.Data.DataRow In dd.Rows
