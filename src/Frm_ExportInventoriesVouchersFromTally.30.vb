@@ -514,6 +514,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
         End Try
 
+        Globals.ThisAddIn.Application.ScreenUpdating = True
         GlobalVariable1.EndProgressBar()
     End Sub
 End Class
