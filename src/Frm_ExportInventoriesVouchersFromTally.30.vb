@@ -40,9 +40,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                 Dim parent_sqlquery As String = "Select $Name from StockGroup"
                 OdbcConnTally.Open()
-                Dim parent_adp As New OdbcDataAdapter(parent_sqlquery, OdbcConnTally)
-                parent_adp.Fill(dtbl_Parent)
-                OdbcConnTally.Close()
+                Try
+                    Dim parent_adp As New OdbcDataAdapter(parent_sqlquery, OdbcConnTally)
+                    parent_adp.Fill(dtbl_Parent)
+                Finally
+                    OdbcConnTally.Close()
+                End Try
 
                 Inv_lst_Parent_Group.Clear()
 
