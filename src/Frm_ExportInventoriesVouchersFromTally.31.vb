@@ -200,9 +200,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             End Try
             Dim Query_CostCatType As String = "Select $Name from StockItem"
             Godown_Odbconn.Open()
-            Dim Godown_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_CostCatType, Godown_Odbconn)
-            Godown_Odbcda.Fill(Godown_dt)
-            Godown_Odbconn.Close()
+            Try
+                Dim Godown_Odbcda As New Data.Odbc.OdbcDataAdapter(Query_CostCatType, Godown_Odbconn)
+                Godown_Odbcda.Fill(Godown_dt)
+            Finally
+                Godown_Odbconn.Close()
+            End Try
 
             ' Both lists are rebuilt from the same rows, so combo box entries after index 0 match
             ' checked-list entries by text.
