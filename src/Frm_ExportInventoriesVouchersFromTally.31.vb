@@ -72,7 +72,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             For Stock_Iterator As Integer = 0 To InventoryTrans_Parent_List.Count - 1
                 Dim StockItem As String = Nothing
                 StockItem = InventoryTrans_Parent_List.Item(Stock_Iterator).ToString
-                InvTrans_StockLst += "$Parent = '" + StockItem + "' Or "
+                InvTrans_StockLst += "$Parent = '" + StockItem.Replace("'", "''") + "' Or "
             Next
             ' With two parents the loop leaves "$Parent = 'Raw' Or $Parent = 'Pack' Or ". These
             ' four trims strip the trailing " Or " one piece at a time, giving "... = 'Pack'".
