@@ -119,8 +119,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_Inv_Parent_New.Visible = False
             Grp_Inv_Contains_New.Visible = False
             Grp_Inv_StockItem_New.Visible = False
-            Dim frm As New Frm_InventoryTransaction_Group
-            frm.ShowDialog()
+            Using frm As New Frm_InventoryTransaction_Group
+                frm.ShowDialog()
+            End Using
             If GlobalVariable1.Close_LoadingBox = "Close" Then
             Else
                 Load_StockItem_UnderGroup()
