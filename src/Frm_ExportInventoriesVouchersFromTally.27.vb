@@ -44,8 +44,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_Inv_StockItem_New.Visible = False
             ' ShowDialog blocks, so InventoryTrans_Parent_List is read only after this dialog
             ' closes.
-            Dim obj As New Frm_InventoryTransaction_Parent
-            obj.ShowDialog()
+            Using obj As New Frm_InventoryTransaction_Parent
+                obj.ShowDialog()
+            End Using
             ' The stock items are loaded only when Close_LoadingBox is not "Close". EndProgressBar
             ' runs in both cases.
             If Close_LoadingBox = "Close" Then
