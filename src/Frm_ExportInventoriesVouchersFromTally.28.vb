@@ -259,8 +259,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_EM_Containing.Visible = False
             Grp_EM_StockItem.Visible = False
 
-            Dim obj As New Frm_InventoryTransaction_Category
-            obj.ShowDialog()
+            Using obj As New Frm_InventoryTransaction_Category
+                obj.ShowDialog()
+            End Using
             ' The stock items load unless the dialog left Close_LoadingBox set to "Close". The
             ' progress bar ends either way.
             If GlobalVariable1.Close_LoadingBox <> "Close" Then
@@ -294,8 +295,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_Inv_Parent_New.Visible = False
             Grp_Inv_Contains_New.Visible = False
             Grp_Inv_StockItem_New.Visible = False
-            Dim obj As New Frm_InventoryTransaction_Category
-            obj.ShowDialog()
+            Using obj As New Frm_InventoryTransaction_Category
+                obj.ShowDialog()
+            End Using
             ' The stock items load unless the dialog left Close_LoadingBox set to "Close". The
             ' progress bar ends either way.
             If GlobalVariable1.Close_LoadingBox <> "Close" Then
