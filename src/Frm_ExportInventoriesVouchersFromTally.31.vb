@@ -54,8 +54,9 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Grp_EM_Parent.Visible = True
             Grp_EM_Containing.Visible = False
             Grp_EM_StockItem.Visible = False
-            Dim FORM As New Frm_InventoryTransaction_Parent
-            FORM.ShowDialog()
+            Using FORM As New Frm_InventoryTransaction_Parent
+                FORM.ShowDialog()
+            End Using
             ' When Close_LoadingBox is "Close", the stock items are not reloaded. EndProgressBar
             ' runs either way.
             If Close_LoadingBox = "Close" Then
