@@ -133,6 +133,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Catch ex As Exception
 
             End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             GlobalVariable1.EndProgressBar()
         End If
     End Sub
