@@ -185,9 +185,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
                     End If
                     Conn.Open()
-                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                    SelectCommand.Fill(dt)
-                    Conn.Close()
+                    Try
+                        Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.Fill(dt)
+                    Finally
+                        Conn.Close()
+                    End Try
                     For Each r As DataRow In dt.Rows
                         ' Items already in the list and empty names are skipped, so each ledger
                         ' name appears once.
@@ -227,9 +230,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
                     End If
                     Conn.Open()
-                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                    SelectCommand.Fill(dt)
-                    Conn.Close()
+                    Try
+                        Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.Fill(dt)
+                    Finally
+                        Conn.Close()
+                    End Try
                     For Each r As DataRow In dt.Rows
                         If Chlb_Conledger1.Items.Contains(r.Item(0)) Then
                         ElseIf r.Item(0) = Nothing Then
@@ -275,9 +281,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                        " And $Name Contains '" & ContainsLedger & "'"
                     End If
                     Conn.Open()
-                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                    SelectCommand.Fill(dt)
-                    Conn.Close()
+                    Try
+                        Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.Fill(dt)
+                    Finally
+                        Conn.Close()
+                    End Try
                     For Each r As DataRow In dt.Rows
                         If Chlb_Conledger1.Items.Contains(r.Item(0)) Then
                         ElseIf r.Item(0) = Nothing Then
@@ -336,9 +345,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' are offered. Groups with no figures do not appear in the list.
                 sql_S = "Select $_PrimaryGroup From Groups Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 Conn.Open()
-                Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                SelectCommand.Fill(dt)
-                Conn.Close()
+                Try
+                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                    SelectCommand.Fill(dt)
+                Finally
+                    Conn.Close()
+                End Try
                 For Each r As DataRow In dt.Rows
                     ' The query returns one row per group or ledger, and many rows share a primary
                     ' group. The Contains check keeps one entry per primary group.
@@ -381,9 +393,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' Groups, so only groups holding expense ledgers appear.
                 sql_S = "Select $_PrimaryGroup From LedgerUnderExpensesGroup Where $OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0"
                 Conn.Open()
-                Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                SelectCommand.Fill(dt)
-                Conn.Close()
+                Try
+                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                    SelectCommand.Fill(dt)
+                Finally
+                    Conn.Close()
+                End Try
                 For Each r As DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(r.Item(0)) Then
                     ElseIf r.Item(0) = Nothing Then
@@ -423,9 +438,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     "($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')" &
                     " And ($OpeningBalance <> 0 Or $_ThisYearBalance <> 0 Or $_CashInFlow <> 0 Or $_CashOutFlow <> 0)"
                 Conn.Open()
-                Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-                SelectCommand.Fill(dt)
-                Conn.Close()
+                Try
+                    Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                    SelectCommand.Fill(dt)
+                Finally
+                    Conn.Close()
+                End Try
                 For Each r As DataRow In dt.Rows
                     If Cb_PrimaryGroupList1.Items.Contains(r.Item(0)) Then
                     ElseIf r.Item(0) = Nothing Then
@@ -499,9 +517,12 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Dim sql_S As String = ""
             sql_S = "Select $Name as [Name] from ListofAllLedgers Where " & TotalSh1 & ""
             Conn.Open()
-            Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
-            SelectCommand.Fill(dt)
-            Conn.Close()
+            Try
+                Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                SelectCommand.Fill(dt)
+            Finally
+                Conn.Close()
+            End Try
             For Each r As DataRow In dt.Rows
                 If Chk_Grpledger1.Items.Contains(r.Item(0)) Then
                 ElseIf r.Item(0) = Nothing Then
