@@ -175,7 +175,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim sql_S As String = ""
                     If Chk_PrimaryGroup1.Checked = True Then
                         Dim ListV As String = Nothing
-                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString
+                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString.Replace("'", "''")
                         If ListV = "All" Then
                             sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
                         Else
@@ -220,7 +220,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim sql_S As String = ""
                     If Chk_PrimaryGroup1.Checked = True Then
                         Dim ListV As String = Nothing
-                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString
+                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString.Replace("'", "''")
                         If ListV = "All" Then
                             sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
                         Else
@@ -263,7 +263,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim sql_S As String = ""
                     If Chk_PrimaryGroup1.Checked = True Then
                         Dim ListV As String = Nothing
-                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString
+                        ListV = Cb_PrimaryGroupList1.SelectedItem.ToString.Replace("'", "''")
                         If ListV = "All" Then
                             ' Revenue mode limits ledgers to the six income and expense primary
                             ' groups listed here.
@@ -488,10 +488,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         FinYearEnd = CStr(Txt_FinYear.Text + 1)
         Dim TotalSh1 As String = ""
         ' This adds one $Parent clause per entry of DB_PriGrp_List, so a ledger matches if its
-        ' direct parent is any chosen group. Entries are put into the query text as they are.
+        ' direct parent is any chosen group. Single quotes in the entries are doubled.
         For i As Integer = 0 To DB_PriGrp_List.Count - 1
             Dim SelectedGroupLedger As String = Nothing
-            SelectedGroupLedger = DB_PriGrp_List.Item(i).ToString
+            SelectedGroupLedger = DB_PriGrp_List.Item(i).ToString.Replace("'", "''")
             TotalSh1 = TotalSh1 & "$Parent = '" & SelectedGroupLedger & "' Or "
         Next
         ' The three trims strip the trailing " Or " left by the loop. The closing quote of the
