@@ -126,4 +126,33 @@ Public Class InventoryTransactionsTests
         Assert.True(updating)
         Assert.True(alerts)
     End Sub
+
+    <Fact>
+    Public Sub PickingStockGroupsLeavesExcelRedrawingAndAlertsOn()
+        ' The Group option opens the group picker; with Electronics chosen the group's items are read
+        ' through a staging sheet, and Excel must redraw and warn again once that is done.
+        Dim updating, alerts As Boolean
+        RunForm(
+            Sub(f)
+                Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                tabs.SelectedTab = tabs.TabPages("Inventory")
+                Dim picker As New Timer With {.Interval = 200}
+                AddHandler picker.Tick,
+                    Sub()
+                        Dim d = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Name = "Frm_InventoryTransaction_Group" AndAlso x.Visible)
+                        If d Is Nothing Then Exit Sub
+                        picker.Stop()
+                        Dim groups = Find(Of CheckedListBox)(d, "Chk_SelectGroup")
+                        groups.SetItemChecked(groups.Items.IndexOf("Electronics"), True)
+                        Find(Of Button)(d, "Btn_Ok").PerformClick()
+                    End Sub
+                picker.Start()
+                Find(Of RadioButton)(f, "Rb_Inv_Group_New").Checked = True
+                picker.Dispose()
+                updating = host.Excel.ScreenUpdating
+                alerts = host.Excel.DisplayAlerts
+            End Sub)
+        Assert.True(updating)
+        Assert.True(alerts)
+    End Sub
 End Class
