@@ -252,6 +252,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Exit Sub
         Else
             Call STartProgressBar()
+            ContainsLedger = Trim(Txt_Containing.Text)
         End If
 
         Chk_Containing.Items.Clear()
@@ -274,9 +275,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim PrimaryGroup As String = Nothing
                     PrimaryGroup = Cb_PrimaryGroupList.SelectedItem.ToString()
                     If PrimaryGroup = "All" Then
-                        ' The search text comes from the ContainsLedger field, not directly from
-                        ' Txt_Containing, so ContainsLedger must be set before this runs. With
-                        ' "All", only the name filter applies.
+                        ' With "All", only the name filter applies.
                         Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
                     Else
                         Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"

@@ -143,8 +143,6 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
         ' blank-text path and the query path switch them back on.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
-        ' Only the text box is checked for being blank here. The queries below filter on
-        ' ContainsLedger, not on Txt_Mon_Contains.
         If Trim(Txt_Mon_Contains.Text) = "" Then
             Call EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -152,6 +150,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Else
             Call STartProgressBar()
+            ContainsLedger = Trim(Txt_Mon_Contains.Text)
 
             Chlb_Conledger1.Items.Clear()
             If Rb_All_Ledger1.Checked = True Then
