@@ -155,4 +155,21 @@ Public Class InventoryTransactionsTests
         Assert.True(updating)
         Assert.True(alerts)
     End Sub
+
+    <Fact>
+    Public Sub ExtractTabContainingSearchListsOnlyTheLedgersHoldingTheText()
+        Dim found As List(Of String) = Nothing
+        RunForm(
+            Sub(f)
+                Dim tabs = Find(Of TabControl)(f, "TabControl1")
+                tabs.SelectedTab = tabs.TabPages("Extract")
+                Find(Of RadioButton)(f, "Rb_Containing").PerformClick()
+                Find(Of RadioButton)(f, "Rb_All_Ledgers").Checked = True
+                Find(Of TextBox)(f, "Txt_Containing").Text = "Cash"
+                Find(Of Button)(f, "Btn_LoadLedger").PerformClick()
+                found = Find(Of CheckedListBox)(f, "Chk_Containing").Items.Cast(Of Object)().Select(Function(x) CStr(x)).ToList()
+            End Sub)
+        Assert.NotEmpty(found)
+        Assert.All(found, Sub(n) Assert.Contains("cash", n.ToLower()))
+    End Sub
 End Class
