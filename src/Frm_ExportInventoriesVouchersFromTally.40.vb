@@ -79,10 +79,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     ' the current millisecond (0–999), for example "All_ListofLedgers_457". A
                     ' second clash goes to the outer Catch.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "All_ListofLedgers"
-                    LedgersListShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                    LedgersListName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "All_ListofLedgers_" & [Now].Millisecond
-                    LedgersListShtName = Globals.ThisAddIn.Application.ActiveSheet.Name
+                    LedgersListName = Globals.ThisAddIn.Application.ActiveSheet.Name
                 End Try
 
             End With
