@@ -107,11 +107,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         ' One progress window is shown per item. These windows are ended together
                         ' after the loop, one EndProgressBar per entry in selectedLedgers.
                         WINCER_PF.processThread.Show("Extracting """ & Selected_StockItem & """ Stock Item Transactions...Please wait.")
-                        Try
-                            InventoryTransactionTab_New()
-                        Catch ex As Exception
-                            MessageBox.Show("Extracting """ & Selected_StockItem & """ failed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        End Try
+                        InventoryTransactionTab_New()
                     Next
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
@@ -224,11 +220,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     For idx As Integer = 0 To intRowIndex
                         Selected_Item = Chlb_EM_Category.CheckedItems(idx).ToString
                         WINCER_PF.processThread.Show("Extracting """ & Selected_Item & """ Transactions...Please wait.")
-                        Try
-                            Extract_Monthly_Reports()
-                        Catch ex As Exception
-                            MessageBox.Show("Extracting """ & Selected_Item & """ failed: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        End Try
+                        Extract_Monthly_Reports()
                         ' In this tab each item's progress window is ended inside the loop, not
                         ' after it.
                         GlobalVariable1.EndProgressBar()
