@@ -748,8 +748,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                         Try
                             ' Each accounting allocation takes the item, quantity and rate of the
-                            ' inventory entry that holds it. The inner loop starts at index 0,
-                            ' and Exit For stops it after one pass.
+                            ' inventory entry that holds it: the inner loop passes over the other
+                            ' entries, and Exit For stops it after reading that one.
                             Dim allLedgerI As XmlNodeList = node.SelectNodes("ALLINVENTORYENTRIES.LIST")
                             Dim allAccAll As XmlNodeList = node.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")
                             Dim cnt As Integer = 0
@@ -763,14 +763,15 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                                 Dim NoofCount As Integer = 0
                                 Dim TotCtn As Integer = allLedgerI.Count - 1
                                 For Indexx As Integer = NoofCount To TotCtn
+                                    If allLedgerI(Indexx) IsNot allLedger1.ParentNode Then Continue For
                                     Item = ""
                                     Qty = ""
                                     Rt = ""
                                     Dep = ""
                                     Try
-                                        Item = allLedger1.ParentNode.SelectSingleNode("STOCKITEMNAME").InnerText
-                                        Qty = allLedger1.ParentNode.SelectSingleNode("ACTUALQTY").InnerText
-                                        Rt = allLedger1.ParentNode.SelectSingleNode("RATE").InnerText
+                                        Item = allLedgerI(Indexx).SelectSingleNode("STOCKITEMNAME").InnerText
+                                        Qty = allLedgerI(Indexx).SelectSingleNode("ACTUALQTY").InnerText
+                                        Rt = allLedgerI(Indexx).SelectSingleNode("RATE").InnerText
                                         StockItemName = Item
                                     Catch ex As Exception
                                     End Try
