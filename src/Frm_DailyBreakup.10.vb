@@ -180,10 +180,8 @@ Partial Public Class Frm_DailyBreakup
         ' validation exits above return before it.
         Me.Close()
         ' Ending the progress display again covers the paths where no loop ran, or where an
-        ' exception skipped the per-item call.
+        ' exception skipped the per-item call. The Finally above has already restored Excel.
         GlobalVariable1.EndProgressBar()
-        Globals.ThisAddIn.Application.DisplayAlerts = True
-        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
     ''' <summary>
