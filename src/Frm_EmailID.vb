@@ -288,11 +288,7 @@ Public Class Frm_EmailID
                     For Each node4 As XmlNode In eml
                         Try
                             EmailIDValue = node4.InnerText
-                            If EmailIDValue = "" Then
-                                EmailIDColl.Add(EmailIDValue)
-                            Else
-                                EmailIDColl.Add(EmailIDValue)
-                            End If
+                            EmailIDColl.Add(EmailIDValue)
 
                         Catch ex As Exception
                         End Try
