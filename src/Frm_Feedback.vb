@@ -97,15 +97,15 @@ Public Class Frm_Feedback
                 m.Body = mailbody
                 m.IsBodyHtml = True
                 Using SMTP As New SmtpClient
-                SMTP.Host = "smtpout.secureserver.net"
-                SMTP.EnableSsl = True
+                    SMTP.Host = "smtpout.secureserver.net"
+                    SMTP.EnableSsl = True
 
-                Dim NetworkCred As New System.Net.NetworkCredential(mail_Adminuser, "SMTP_PASSWORD_PLACEHOLDER")
-                m.From = senderAddress
-                SMTP.UseDefaultCredentials = True
-                SMTP.Credentials = NetworkCred
-                SMTP.Port = 80
-                SMTP.Send(m)
+                    Dim NetworkCred As New System.Net.NetworkCredential(mail_Adminuser, "SMTP_PASSWORD_PLACEHOLDER")
+                    m.From = senderAddress
+                    SMTP.UseDefaultCredentials = True
+                    SMTP.Credentials = NetworkCred
+                    SMTP.Port = 80
+                    SMTP.Send(m)
                 End Using
 
             End Using
