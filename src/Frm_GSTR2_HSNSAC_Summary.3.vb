@@ -22,6 +22,9 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             ' Only the date parts are compared, so a start and end on the same day are accepted.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Dim strPath As String
@@ -67,6 +70,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -82,6 +86,8 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             ' a missing response and an empty response end the run here.
             If strPath = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             Else
                 Try
@@ -388,6 +394,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                     EndProgressBar()
                     MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 ' Logging failures are swallowed, so the log never blocks building the sheet.
