@@ -36,6 +36,9 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             ' Only the date parts are compared, so equal start and end dates are accepted as a
             ' one-day range.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
+                EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -66,6 +69,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -78,6 +82,8 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             ' exits here as well, with no message.
             If ResponseXml = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             '.............................................................................................    
@@ -377,6 +383,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -387,6 +394,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             '.................................................................................................................
