@@ -20,6 +20,9 @@ Partial Public Class Frm_GSTR3B
             ' A start date after the end date stops before any request is built.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
 
             End If
@@ -80,6 +83,7 @@ Partial Public Class Frm_GSTR3B
                 ' Only failures while building or sending the request land here.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -92,6 +96,8 @@ Partial Public Class Frm_GSTR3B
             ' ends here too.
             If Response = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
 
             End If
@@ -523,7 +529,7 @@ Partial Public Class Frm_GSTR3B
 
             End Try
             Try
-                Globals.ThisAddIn.Application.ActiveSheet.Columns("C:J").EntireColumn.Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(If(Rb_SummaryFormat.Checked = True, "B:I", "C:J")).EntireColumn.Select()
                 Globals.ThisAddIn.Application.Selection.Style = "Comma"
             Catch ex As Exception
 
