@@ -58,6 +58,7 @@ Partial Public Class Frm_GSTR3B
                 ' and screen updating restored before the message is shown.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -71,6 +72,8 @@ Partial Public Class Frm_GSTR3B
             ' one ends the run without a message.
             If errmsg = vbNullString Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -323,6 +326,7 @@ Partial Public Class Frm_GSTR3B
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim filename As String = Nothing
@@ -331,6 +335,7 @@ Partial Public Class Frm_GSTR3B
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -480,7 +485,7 @@ Partial Public Class Frm_GSTR3B
 
                 ' "Comma" is a built-in Excel cell style, applied here to whole columns including
                 ' the header row.
-                Globals.ThisAddIn.Application.ActiveSheet.Columns(("C:J")).EntireColumn.Select()
+                Globals.ThisAddIn.Application.ActiveSheet.Columns(If(Rb_SummaryFormat.Checked, "B:I", "C:J")).EntireColumn.Select()
                 Globals.ThisAddIn.Application.Selection.Style = "Comma"
 
             Catch ex As Exception
