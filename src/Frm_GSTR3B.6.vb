@@ -62,6 +62,7 @@ Partial Public Class Frm_GSTR3B
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                oConn.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -72,11 +73,14 @@ Partial Public Class Frm_GSTR3B
             End Try
             ' The new sheet becomes the active sheet. Everything below reaches it only through
             ' ActiveSheet or Selection, so nothing in between may activate another sheet.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim vNewSheet As Object = Nothing
             Dim vSheetName As String = "StartYear"
+            Try
+            vNewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' A workbook cannot hold two sheets with the same name, so a leftover "StartYear"
             ' sheet makes the rename throw. The fallback adds the current millisecond, e.g.
-            ' "StartYear_417", and a second clash goes to the outer handler.
+            ' "StartYear_417", and a second clash goes to the handler below, which deletes the
+            ' new sheet.
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = vSheetName
             Catch
@@ -93,6 +97,14 @@ Partial Public Class Frm_GSTR3B
             qts.Refresh()
             oConn.Close()
             oConn = Nothing
+            Catch ex As Exception
+                If oConn IsNot Nothing Then oConn.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                If vNewSheet IsNot Nothing Then vNewSheet.Delete()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                EndProgressBar()
+                Exit Sub
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -259,11 +271,18 @@ Partial Public Class Frm_GSTR3B
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    vNewSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
