@@ -24,7 +24,10 @@ Partial Public Class Frm_GSTRates1
             ' A start date equal to the end date is allowed. Only a start date after the end
             ' date is rejected.
             If dtp_SDate > dtp_EDate Then
+                EndProgressBar()
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -81,6 +84,7 @@ Partial Public Class Frm_GSTRates1
                 ' and do not reach this handler.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -212,6 +216,8 @@ DDD:
             ' gateway response stops here as well as a missing one.
             If TallyResponse = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Try
@@ -412,6 +418,7 @@ DDD:
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim Entity As String = Nothing
@@ -446,6 +453,7 @@ DDD:
                 EndProgressBar()
                 MessageBox.Show("No Records meet the Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             ' Worksheets.Add activates the new sheet. Every ActiveSheet reference from here on
