@@ -30,8 +30,9 @@ Partial Public Class Frm_GSTRelatedLedgers
             Frm2.ShowDialog()
             Frm2.DisplayFields = False
 
-            ' Names are appended to whatever the box already holds, each preceded by a comma. With
-            ' an empty list the text is unchanged.
+            ' The box is cleared, then each name is appended, preceded by a comma. With an empty
+            ' list the box stays empty.
+            txt_SelectedFields.Text = ""
             For intRow = 0 To SelectedFieldsToDisplay.Count - 1
                 txt_SelectedFields.Text = txt_SelectedFields.Text & "," & SelectedFieldsToDisplay(intRow)
             Next
