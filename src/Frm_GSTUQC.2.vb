@@ -27,6 +27,9 @@ Partial Public Class Frm_GSTUQC
             ' dates.
             If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
                 MessageBox.Show("Check the Start and End Period Dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -168,6 +171,7 @@ Partial Public Class Frm_GSTUQC
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -183,6 +187,8 @@ Partial Public Class Frm_GSTUQC
             ' response stops here as well as a missing one.
             If Myrequest = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -316,6 +322,7 @@ Partial Public Class Frm_GSTUQC
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -472,6 +479,7 @@ Partial Public Class Frm_GSTUQC
 
             'AUTOFILTER'
             Try
+                If DGV_Display.RowCount() = 0 Then Exit Try
                 Globals.ThisAddIn.Application.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.AutoFilter()
             Catch ex As Exception
@@ -480,6 +488,7 @@ Partial Public Class Frm_GSTUQC
             'End'
 
             Try
+                If DGV_Display.RowCount() = 0 Then Exit Try
                 HormoniseColName()
                 HormoniseWorksheetName()
             Catch ex As Exception
@@ -487,8 +496,9 @@ Partial Public Class Frm_GSTUQC
             End Try
 
             Try
-                ' If columns A to E in row 2 are all empty, the sheet contents are cleared and
-                ' only a no-records message is left in A1.
+                ' On a newly added report sheet, if columns A to E in row 2 are all empty, the
+                ' sheet contents are cleared and only a no-records message is left in A1.
+                If DGV_Display.RowCount() = 0 Then Exit Try
                 If Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 1).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 2).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 3).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 4).Value = Nothing And Globals.ThisAddIn.Application.ActiveSheet.Cells(2, 5).Value = Nothing Then
                     Globals.ThisAddIn.Application.ActiveSheet.Range("A1:XFD1048576").Select()
                     Globals.ThisAddIn.Application.Selection.ClearContents()
