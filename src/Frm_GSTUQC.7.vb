@@ -5,10 +5,11 @@ Partial Public Class Frm_GSTUQC
 
     Private Sub Btn_QuickTip_Click(sender As Object, e As EventArgs) Handles Btn_QuickTip.Click
 
-        Dim frm_FR_ToD As New Frm_TCAAT_TipOftheDay
+        Using frm_FR_ToD As New Frm_TCAAT_TipOftheDay
 
-        ' ShowDialog blocks here; the import screen waits until tips close.
-        frm_FR_ToD.ShowDialog()
+            ' ShowDialog blocks here; the import screen waits until tips close.
+            frm_FR_ToD.ShowDialog()
+        End Using
 
     End Sub
 
