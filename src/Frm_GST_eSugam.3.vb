@@ -148,6 +148,7 @@ Partial Public Class Frm_GST_eSugam
                 ' Screen updating is restored before leaving.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex1.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Exit Sub
             End Try
@@ -562,6 +563,7 @@ Partial Public Class Frm_GST_eSugam
                 EndProgressBar()
                 MessageBox.Show(ex_1.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
