@@ -21,6 +21,8 @@ Partial Public Class Frm_GeneralInfo
             ' the Sheet1 cleanup and the closing lines.
             If Chk_CompanyInfo.Checked = False And Chk_CompanyFeatures.Checked = False And Chk_SecurityFeatures.Checked = False And Chk_SysInfo.Checked = False And Chk_LicInfo.Checked = False And Chk_StatutoryInfo.Checked = False And Chk_IndexSheet.Checked = True Then
                 MessageBox.Show("Please select atleast one from General Info to perform this function.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
 
@@ -103,6 +105,12 @@ Partial Public Class Frm_GeneralInfo
 
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Try
+                            account.Close()
+                        Catch
+                        End Try
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
                         Exit Sub
                     End Try
                     GFName = "GeneralInfo_CompanyInfo"
@@ -168,15 +176,18 @@ Partial Public Class Frm_GeneralInfo
                     End Try
                     ' Passing the open Recordset as the Connection lets Refresh write its field
                     ' names into row 1 and one row per record below, starting at A1.
-                    Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objrs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                    Try
+                        Dim qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objrs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-                    GlobalVariable1.cDs = New DataSet
-                    qt.Refresh()
+                        GlobalVariable1.cDs = New DataSet
+                        qt.Refresh()
 
-                    ' The connection is closed only after Refresh has written the rows into the
-                    ' sheet.
-                    account.Close()
-                    account = Nothing
+                    Finally
+                        ' The connection is closed once Refresh has finished, whether or not it
+                        ' wrote the rows into the sheet.
+                        account.Close()
+                        account = Nothing
+                    End Try
 
                     Try
 
@@ -377,7 +388,12 @@ Partial Public Class Frm_GeneralInfo
 
                         EndProgressBar()
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Try
+                            objAdCon.Close()
+                        Catch
+                        End Try
                         Exit Sub
                     End Try
 
@@ -802,7 +818,9 @@ Partial Public Class Frm_GeneralInfo
                         ' Same address swap as in the features section. With 14 columns and one
                         ' record, "$A$1:$N$2" becomes "$A$2:$N$2".
                         copycolname = copycolname.Replace("$A$1", "$A$2")
-                        Globals.ThisAddIn.Application.ActiveSheet.Range(copycolname).Select
+                        ' Only the switch columns A:E and M:N take part in the Yes/No pass, so the
+                        ' numeric settings in F:L keep their values.
+                        Globals.ThisAddIn.Application.Intersect(Globals.ThisAddIn.Application.ActiveSheet.Range(copycolname), Globals.ThisAddIn.Application.ActiveSheet.Range("A:E,M:N")).Select()
 
                         ' Whole-cell matching, as in the features section. The "-1" pass coming
                         ' first does not change the result.
@@ -1021,6 +1039,10 @@ Partial Public Class Frm_GeneralInfo
                             EndProgressBar()
                             MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
+                            Try
+                                activa.Close()
+                            Catch
+                            End Try
                             Exit Sub
                         End Try
 
@@ -1296,7 +1318,9 @@ Partial Public Class Frm_GeneralInfo
                 ' Alerts are off so the delete does not ask for confirmation. It fails, silently,
                 ' when there is no sheet of that name or when that sheet is the workbook's last
                 ' visible one.
-                Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+                If Globals.ThisAddIn.Application.WorksheetFunction.CountA(Globals.ThisAddIn.Application.Sheets("Sheet1").UsedRange) = 0 Then
+                    Globals.ThisAddIn.Application.Sheets("Sheet1").Delete()
+                End If
             Catch ex As Exception
 
             End Try
