@@ -21,25 +21,26 @@ Partial Public Class Frm_GeneralInfo
         Dim Sql_Query As String
         Dim SysDate As Date = Now.Date
 
-        Dim AccessConn As New OleDbConnection
-        AccessConn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
-        AccessConn.Open()
+        Using AccessConn As New OleDbConnection
+            AccessConn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=C:\ProgramData\PRISAREX\T_CAAT\Prisarex.mdb;Jet OLEDB:Database Password=;"
+            AccessConn.Open()
 
-        Sql_Query = Nothing
-        ' Task_Date comes from the database's Now() at insert time and includes the time of day.
-        Sql_Query = "Insert Into [TCT_WorkNBackground] ([TCT_Temp],[Function_Name],[Condition],[Task_Date]) values (?,?,?,Now())"
+            Sql_Query = Nothing
+            ' Task_Date comes from the database's Now() at insert time and includes the time of day.
+            Sql_Query = "Insert Into [TCT_WorkNBackground] ([TCT_Temp],[Function_Name],[Condition],[Task_Date]) values (?,?,?,Now())"
 
-        Using cmd As New OleDbCommand(Sql_Query)
-            Using sda As New OleDbDataAdapter()
-                cmd.Connection = AccessConn
-                ' OLE DB ignores parameter names and binds "?" markers by position, so these three
-                ' must stay in the column order of the INSERT. Appending "" turns Nothing into an
-                ' empty string, so no parameter is left without a value.
-                cmd.Parameters.AddWithValue("?", TCT_Check & "")
-                cmd.Parameters.AddWithValue("?", GFName & "")
-                cmd.Parameters.AddWithValue("?", gReintFld & "")
+            Using cmd As New OleDbCommand(Sql_Query)
+                Using sda As New OleDbDataAdapter()
+                    cmd.Connection = AccessConn
+                    ' OLE DB ignores parameter names and binds "?" markers by position, so these three
+                    ' must stay in the column order of the INSERT. Appending "" turns Nothing into an
+                    ' empty string, so no parameter is left without a value.
+                    cmd.Parameters.AddWithValue("?", TCT_Check & "")
+                    cmd.Parameters.AddWithValue("?", GFName & "")
+                    cmd.Parameters.AddWithValue("?", gReintFld & "")
 
-                cmd.ExecuteNonQuery()
+                    cmd.ExecuteNonQuery()
+                End Using
             End Using
         End Using
     End Sub
