@@ -37,21 +37,24 @@ Partial Public Class Frm_ImportIntegratedVouchers
             Dim myMessageBox As DialogResult
             myOleDbConnection = New OleDbConnection("Provider=Microsoft.Ace.OLEDB.12.0;Data Source=" & s & ";" & "Extended Properties=""Excel 12.0;HDR=YES;""")
             myOleDbConnection.Open()
-            gREQryStr = "SELECT [VchNumber] " & " FROM [" & gReFirstFld & "] where [VchNumber] is not null"
-            myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
-            myOleDbCommand.CommandTimeout = 300
-            AssignParameters(myOleDbCommand, myOleDbParameter)
-            myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
-            myOleDbDataAdapter.Fill(VchNodatset)
-            myOleDbCommand.Cancel()
-            gREQryStr = "SELECT [Trans Id] " & " FROM [" & gReFirstFld & "] where [Trans Id] is not null"
-            myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
-            myOleDbCommand.CommandTimeout = 300
-            AssignParameters(myOleDbCommand, myOleDbParameter)
-            myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
-            myOleDbDataAdapter.Fill(TransnoDataset)
-            myOleDbCommand.Cancel()
-            myOleDbConnection.Close()
+            Try
+                gREQryStr = "SELECT [VchNumber] " & " FROM [" & gReFirstFld & "] where [VchNumber] is not null"
+                myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
+                myOleDbCommand.CommandTimeout = 300
+                AssignParameters(myOleDbCommand, myOleDbParameter)
+                myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
+                myOleDbDataAdapter.Fill(VchNodatset)
+                myOleDbCommand.Cancel()
+                gREQryStr = "SELECT [Trans Id] " & " FROM [" & gReFirstFld & "] where [Trans Id] is not null"
+                myOleDbCommand = New OleDbCommand(gREQryStr, myOleDbConnection)
+                myOleDbCommand.CommandTimeout = 300
+                AssignParameters(myOleDbCommand, myOleDbParameter)
+                myOleDbDataAdapter = New OleDbDataAdapter(myOleDbCommand)
+                myOleDbDataAdapter.Fill(TransnoDataset)
+                myOleDbCommand.Cancel()
+            Finally
+                myOleDbConnection.Close()
+            End Try
             vchNo = VchNodatset.Tables(0)
             TransId = TransnoDataset.Tables(0)
             ' The flags are only ever set to True here, so a True from an earlier call on this
@@ -109,8 +112,11 @@ Partial Public Class Frm_ImportIntegratedVouchers
                         ' fails keeps an empty LastNumber, and its numbering starts at 1.
                         Vchsdt.Rows(k).Item(1) = myReader(0).ToString
                     End While
+                    myReader.Close()
                 Catch ex As Exception
 
+                Finally
+                    If MyOdbcConnection IsNot Nothing Then MyOdbcConnection.Dispose()
                 End Try
             Next
         Catch ex As Exception
@@ -268,6 +274,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
             Next
             Globals.ThisAddIn.Application.ActiveWorkbook.Save()
         Catch ex As Exception
+            MessageBox.Show(ex.ToString, "DORVOZO-Soft")
         End Try
     End Sub
 
