@@ -29,15 +29,18 @@ Partial Public Class Frm_ImportIntegratedVouchers
             Dim cmd3 As OdbcCommand = New OdbcCommand(cmd2)
 
             con.Open()
-
-            cmd3.Connection = con
-            Dim dr As OdbcDataReader = cmd3.ExecuteReader
-            ' If several rows match, the last one's parent is returned. If none match, the result
-            ' stays empty.
-            While dr.Read
-                ParentNM = dr.Item(0).ToString
-            End While
-            con.Close()
+            Try
+                cmd3.Connection = con
+                Using dr As OdbcDataReader = cmd3.ExecuteReader
+                    ' If several rows match, the last one's parent is returned. If none match, the result
+                    ' stays empty.
+                    While dr.Read
+                        ParentNM = dr.Item(0).ToString
+                    End While
+                End Using
+            Finally
+                con.Close()
+            End Try
 
         Catch ex As Exception
 
