@@ -307,7 +307,11 @@ Partial Public Class Frm_ImportIntegratedVouchers
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(Me, ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
