@@ -42,6 +42,10 @@ Partial Public Class Frm_ImportLedgers
 
             request = WebRequest.Create("http://" & IP4Address & ":9000")
         Catch ex As Exception
+            exitStatus = True
+            GlobalVariable1.EndPrb()
+            MessageBox.Show("Unable to connect to the tally server", "Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         CType(request, HttpWebRequest).UserAgent = ".NET Framework Example Client"
@@ -76,6 +80,8 @@ Partial Public Class Frm_ImportLedgers
                 GlobalVariable1.EndPrb()
                 exitStatusG = True
                 MessageBox.Show("Unknown Request, cannot be processed.", "Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                reader.Close()
+                response.Close()
                 Exit Sub
             End If
             Dim errFirstPosition As Integer = 0
@@ -251,6 +257,8 @@ Partial Public Class Frm_ImportLedgers
                     ' The summary is not shown.
                     GlobalVariable1.EndPrb()
                     MessageBox.Show("Please check tally.imp file for details", "Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    reader.Close()
+                    response.Close()
                     Exit Sub
                 End Try
                 ' The reader is closed first, then its stream and the response.
@@ -433,6 +441,8 @@ Partial Public Class Frm_ImportLedgers
                     MessageBox.Show("Please check tally.imp for details.", "Ledgers", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
 
+                reader.Close()
+                response.Close()
                 ' The failure path always sets exitStatus. The success path leaves it unchanged,
                 ' and the unknown-request reply sets exitStatusG instead.
                 exitStatus = True
