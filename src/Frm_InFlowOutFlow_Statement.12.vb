@@ -19,8 +19,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
     Inherits System.Windows.Forms.Form
 
     Private Sub GettingActiveFinYearEnd()
-        ' Alerts and screen updating are turned off for the whole routine. Each exit path has to
-        ' restore what it needs.
+        ' Alerts and screen updating are turned off for the whole routine. The Finally below turns
+        ' both back on at every exit.
         With (Globals.ThisAddIn.Application)
             .DisplayAlerts = False
             .ScreenUpdating = False
@@ -72,6 +72,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    ADOConn.Close()
                     HttpReplace()
                     EndProgressBar()
                     MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -85,27 +86,32 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                 End Try
 
-                .ActiveWorkbook.Sheets.Add() ' Add a new worksheet
                 Try
-                    ' Sheet names must be unique in a workbook. If "EndYear" already exists, a
-                    ' millisecond suffix (0 to 999) is used instead, such as "EndYear_437".
-                    ' strSheetName is updated so the later delete removes this sheet and not an
-                    ' older one.
-                    .ActiveSheet.Name = strSheetName ' Name a new worksheet
-                Catch ex As Exception
-                    strSheetName = "EndYear_" & Now.Millisecond
-                    .ActiveSheet.Name = strSheetName
-                End Try
+                    .ActiveWorkbook.Sheets.Add() ' Add a new worksheet
+                    Try
+                        ' Sheet names must be unique in a workbook. If "EndYear" already exists, a
+                        ' millisecond suffix (0 to 999) is used instead, such as "EndYear_437".
+                        ' strSheetName is updated so the later delete removes this sheet and not an
+                        ' older one.
+                        .ActiveSheet.Name = strSheetName ' Name a new worksheet
+                    Catch ex As Exception
+                        strSheetName = "EndYear_" & Now.Millisecond
+                        .ActiveSheet.Name = strSheetName
+                    End Try
 
-                Try
-                    Delimiters()
+                    Try
+                        Delimiters()
+                    Catch ex As Exception
+                    End Try
+                    ' The query table writes the recordset's field names into row 1 and each returned
+                    ' record in the rows below it, starting at A1 of the new sheet.
+                    qtData = .Worksheets(.ActiveSheet.index).QueryTables.Add(Connection:=rsTMP, Destination:=.Worksheets(.ActiveSheet.index).Range("A1"))
+                    cDs = New DataSet
+                    qtData.Refresh()
                 Catch ex As Exception
+                    ADOConn.Close()
+                    Throw
                 End Try
-                ' The query table writes the recordset's field names into row 1 and each returned
-                ' record in the rows below it, starting at A1 of the new sheet.
-                qtData = .Worksheets(.ActiveSheet.index).QueryTables.Add(Connection:=rsTMP, Destination:=.Worksheets(.ActiveSheet.index).Range("A1"))
-                cDs = New DataSet
-                qtData.Refresh()
 
                 ' The connection is only closed after Refresh, because the query table reads from
                 ' the recordset during Refresh.
@@ -291,11 +297,19 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 Catch ex As Exception
                     EndProgressBar()
+                    .DisplayAlerts = False
+                    Try
+                        .ActiveWorkbook.Worksheets(strSheetName).delete
+                    Catch ex2 As Exception
+                    End Try
                     .DisplayAlerts = True
                 End Try
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+            Finally
+                .DisplayAlerts = True
+                .ScreenUpdating = True
             End Try
         End With
     End Sub
