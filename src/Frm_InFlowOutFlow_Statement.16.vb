@@ -25,9 +25,12 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Dim CommandText As String = ""
             CommandText = "Select $Name From CostCategory"
             conn.Open()
-            Dim da = New OdbcDataAdapter(CommandText, conn)
-            da.Fill(dt)
-            conn.Close()
+            Try
+                Dim da = New OdbcDataAdapter(CommandText, conn)
+                da.Fill(dt)
+            Finally
+                conn.Close()
+            End Try
 
             For Each Row As DataRow In dt.Rows
                 Ary_ListOfCC.Add(Row(0))
