@@ -155,8 +155,8 @@ Public Class Frm_InOutFlow_Condition
     End Sub
     ''' <summary>
     ''' Fills Ary_ListOfCC with the names from the CostCategory collection over ODBC. Any failure,
-    ''' such as a missing DSN, a refused connection or a query error, is swallowed and leaves the
-    ''' list empty.
+    ''' such as a missing DSN, a refused connection or a query error, is shown to the user and
+    ''' leaves the list empty.
     ''' </summary>
     Private Sub ListOfCostCategory()
         ' Cleared before the query so a failed call leaves an empty list, not the names from an
@@ -185,9 +185,13 @@ Public Class Frm_InOutFlow_Condition
             ' If neither DSN branch was taken, con_Co is still the OdbcConnection from its
             ' declaration with no connection string. Open then throws into the outer Catch.
             con_Co.Open()
-            Dim da As New OdbcDataAdapter(Str_Qry, con_Co)
-            da.Fill(DT_Cost)
-            con_Co.Close()
+            Try
+                Dim da As New OdbcDataAdapter(Str_Qry, con_Co)
+                da.Fill(DT_Cost)
+            Finally
+                con_Co.Close()
+                con_Co.Dispose()
+            End Try
 
             ' Takes the first column of each row. Duplicate names are kept, and each one counts
             ' toward Ary_ListOfCC.Count.
@@ -195,7 +199,7 @@ Public Class Frm_InOutFlow_Condition
                 Ary_ListOfCC.Add(row(0))
             Next
         Catch ex As Exception
-
+            MessageBox.Show("Cost categories could not be read. Row-Wise fields will not be available." & vbNewLine & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
