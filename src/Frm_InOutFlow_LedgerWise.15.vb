@@ -31,9 +31,12 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             sqlstr = "Select $Name From CostCategory"
 
             con.Open()
-            Dim da As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(sqlstr, con)
-            da.Fill(dt)
-            con.Close()
+            Try
+                Dim da As Odbc.OdbcDataAdapter = New Odbc.OdbcDataAdapter(sqlstr, con)
+                da.Fill(dt)
+            Finally
+                con.Close()
+            End Try
 
             ' Only the first column is kept, in returned row order. Items 0 to 3 become
             ' CostCentre1 to CostCentre4 below.
