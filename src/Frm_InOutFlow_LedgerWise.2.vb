@@ -33,8 +33,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 LoadContainsLedger()
                 Chk_Con_SelectAll.Checked = True
             End If
-            ' This shares the Try with the GST preset, so an exception there skips loading the
-            ' cost categories.
+        Catch ex As Exception
+        End Try
+        ' The cost categories have their own Try, so an exception in the GST preset does not skip
+        ' loading them.
+        Try
             Call ListOfCostCategory()
         Catch ex As Exception
         End Try
