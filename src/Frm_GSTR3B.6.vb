@@ -95,6 +95,7 @@ Partial Public Class Frm_GSTR3B
             cDs = New DataSet
             ' The refresh reads the recordset, so it has to run before the connection is closed.
             qts.Refresh()
+            oRs.Close()
             oConn.Close()
             oConn = Nothing
             Catch ex As Exception
@@ -282,6 +283,7 @@ Partial Public Class Frm_GSTR3B
         Catch ex As Exception
             EndProgressBar()
         Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
