@@ -73,6 +73,7 @@ Partial Public Class Frm_GSTR3B
 
       Catch ex As Exception
         HttpReplace()
+        objectConnection.Close()
         EndProgressBar()
         MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT",
                                  MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -110,11 +111,18 @@ Partial Public Class Frm_GSTR3B
       ' A1 of the new sheet.
       _QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objectResultSet, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
       cDs = New DataSet
-      _QueryTable.Refresh()
-
-      ' After Refresh the data already sits on the sheet, so the connection is closed.
-      objectConnection.Close()
-      objectConnection = Nothing
+      Try
+        _QueryTable.Refresh()
+      Catch ex As Exception
+        objTempSheet.delete()
+        Throw
+      Finally
+        ' After Refresh the data already sits on the sheet, so the recordset and the connection
+        ' are closed.
+        objectResultSet.Close()
+        objectConnection.Close()
+        objectConnection = Nothing
+      End Try
 
 
       ' Only the enum members are used, reached through these variables. The variables' own values
@@ -322,11 +330,18 @@ Partial Public Class Frm_GSTR3B
 
       Catch ex As Exception
         EndProgressBar()
+        Try
+          objTempSheet.delete()
+        Catch
+        End Try
         Globals.ThisAddIn.Application.DisplayAlerts = True
       End Try
       EndProgressBar()
     Catch ex As Exception
       EndProgressBar()
+    Finally
+      Globals.ThisAddIn.Application.DisplayAlerts = True
+      Globals.ThisAddIn.Application.ScreenUpdating = True
     End Try
 
   End Sub
