@@ -57,6 +57,7 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                 End Try
             Catch ex As Exception
                 HttpReplace()
+                comTemp1.Close
                 EndProgressBar()
                 Exit Sub
             End Try
@@ -82,9 +83,16 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             ' connection is closed only after the data has been written to the sheet.
             DtTemp = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rst, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            DtTemp.Refresh()
-            comTemp1.Close
-            comTemp1 = Nothing
+            Try
+                DtTemp.Refresh()
+            Catch ex As Exception
+                objTempSheet.delete
+                Throw
+            Finally
+                rst.Close
+                comTemp1.Close
+                comTemp1 = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -253,16 +261,22 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                     objTempSheet.delete
                 End Try
 
-                ' Alerts are restored only on this path and in the catch below.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             ' The progress bar is ended on success as well as on every failure path.
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
