@@ -84,6 +84,7 @@ Partial Class Frm_GSTR2_HSNSAC_Summary
                 End Try
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
+                cnt.Close()
                 GlobalVariable1.EndProgressBar()
                 ' Every failure of the query is reported as Tally not being open, and the form is
                 ' closed.
@@ -125,12 +126,18 @@ Partial Class Frm_GSTR2_HSNSAC_Summary
             ' starting at A1.
             q1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
-            q1.Refresh()
-
-            ' The data is already in cells after Refresh, so the ODBC connection is no longer
-            ' needed.
-            cnt.Close()
-            cnt = Nothing
+            Try
+                q1.Refresh()
+            Catch ex As Exception
+                objTempSheet.delete
+                Throw
+            Finally
+                ' The data is already in cells after Refresh, so the ODBC connection is no longer
+                ' needed.
+                Rs.Close()
+                cnt.Close()
+                cnt = Nothing
+            End Try
 
 
             Try
@@ -322,13 +329,20 @@ Partial Class Frm_GSTR2_HSNSAC_Summary
 
             Catch ex As Exception
                 ' Any formatting or deletion error ends here silently, leaving the progress bar
-                ' stopped and alerts back on.
+                ' stopped, the temporary sheet removed and alerts back on.
                 GlobalVariable1.EndProgressBar()
+                Try
+                    objTempSheet.delete
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
