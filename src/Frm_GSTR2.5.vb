@@ -161,6 +161,9 @@ Partial Public Class Frm_GSTR2
             cDs = New DataSet
             Try
                 query.Refresh()
+            Catch ex As Exception
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(SheetName).delete
+                Throw
             Finally
                 rs.Close()
                 con.Close()
