@@ -101,6 +101,9 @@ Partial Public Class Frm_GSTR2
             cDs = New DataSet
             Try
                 qt.Refresh()
+            Catch ex As Exception
+                objTempSheet.delete
+                Throw
             Finally
                 rs.Close()
                 db.Close()
