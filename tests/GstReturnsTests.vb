@@ -113,4 +113,25 @@ Public Class GstReturnsTests
         Next
         Return res
     End Function
+
+    <Fact>
+    Public Sub Gstr3bSummaryFormatGivesTheTaxableValueColumnTheAmountStyle()
+        Dim before As List(Of String) = Nothing
+        host.Run(Sub() before = host.SheetNames())
+        ' Summary format drops the table column, so the taxable value moves from C to B.
+        RunReturn(Of T_CAAT.Frm_GSTR3B)(host, Sub() T_CAAT.Globals.ThisAddIn.GST_Reports_GSTR3B.Execute(), "GSTR3B",
+            Sub(f)
+                f.Rb_SummaryFormat.Checked = True
+                f.cmdOK.PerformClick()
+            End Sub)
+        Dim taxable As String = Nothing, igst As String = Nothing
+        host.Run(
+            Sub()
+                Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single())
+                taxable = CStr(ws.Range("B2").NumberFormat)
+                igst = CStr(ws.Range("C2").NumberFormat)
+            End Sub)
+        Assert.NotEqual("General", igst)
+        Assert.Equal(igst, taxable)
+    End Sub
 End Class
