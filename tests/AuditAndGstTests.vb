@@ -76,6 +76,10 @@ Public Class AuditAndGstTests
                 readYear(summary, summary.Rb_Custom)
                 Dim gstr2 As New T_CAAT.Frm_GSTR2()
                 readYear(gstr2, gstr2.Rb_Custom)
+                Dim gstr3b As New T_CAAT.Frm_GSTR3B()
+                readYear(gstr3b, gstr3b.Rb_Custom)
+                Dim hsnSac As New T_CAAT.Frm_GSTR2_HSNSAC_Summary()
+                readYear(hsnSac, hsnSac.Rb_Custom)
             End Sub)
         Assert.Empty(frozen)
     End Sub
