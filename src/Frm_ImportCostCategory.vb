@@ -203,7 +203,7 @@ Public Class Frm_ImportCostCategory
         End Try
     End Sub
     ''' <summary>
-    ''' Escapes, in place across the active sheet's used range, the two characters that would break
+    ''' Escapes, in place across the active sheet's used range, the characters (&amp;, " and &lt;) that would break
     ''' the generated XML. Example: a cell holding R&amp;D "North" becomes R&amp;amp;D
     ''' &amp;quot;North&amp;quot;.
     ''' </summary>
@@ -217,6 +217,7 @@ Public Class Frm_ImportCostCategory
         ' new "&quot;" into "&amp;quot;".
         Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="<", Replacement:="&lt;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
     End Sub
@@ -232,6 +233,7 @@ Public Class Frm_ImportCostCategory
         ' The quote entity is turned back first and "&amp;" last, the reverse of the escape
         ' order.
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&lt;", Replacement:="<", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -977,6 +979,7 @@ jm:
                 PFJoiningStr = ""
                 Try
                     originalDateOfJoin = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 7).Value
+                    If originalDateOfJoin = Date.MinValue Then Exit Try
                     Dim year As String = originalDateOfJoin.Year.ToString()
                     Dim month As String = originalDateOfJoin.Month.ToString()
                     Dim day As String = originalDateOfJoin.Day.ToString()
@@ -1013,6 +1016,7 @@ jm:
                 End Try
                 Try
                     PFJoining = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 9).Value
+                    If PFJoining = Date.MinValue Then Exit Try
                     Dim year As String = PFJoining.Year.ToString()
                     Dim month As String = PFJoining.Month.ToString()
                     Dim day As String = PFJoining.Day.ToString()
@@ -1231,6 +1235,7 @@ jm:
                 PFJoiningStr = ""
                 Try
                     originalDateOfJoin = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 7).Value
+                    If originalDateOfJoin = Date.MinValue Then Exit Try
                     Dim year As String = originalDateOfJoin.Year.ToString()
                     Dim month As String = originalDateOfJoin.Month.ToString()
                     Dim day As String = originalDateOfJoin.Day.ToString()
@@ -1267,6 +1272,7 @@ jm:
                 End Try
                 Try
                     PFJoining = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 9).Value
+                    If PFJoining = Date.MinValue Then Exit Try
                     Dim year As String = PFJoining.Year.ToString()
                     Dim month As String = PFJoining.Month.ToString()
                     Dim day As String = PFJoining.Day.ToString()
