@@ -270,11 +270,9 @@ Public Class Frm_ImportStockItems
                 ' so blank optional columns leave their tag out altogether.
                 Name = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 1).Value
                 parent_name = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 2).Value
-                ' An empty cell gives Nothing here, so Contains throws. The whole run then ends in
-                ' the Catch below, with nothing written or sent and no message. Any parent that
-                ' contains "Primary" anywhere, such as "Primary" or "Primary Group", is sent as an
-                ' empty parent.
-                If parent_name.Contains("Primary") Then
+                ' An empty cell gives Nothing here and is sent as an empty parent, as is any parent
+                ' that contains "Primary" anywhere, such as "Primary" or "Primary Group".
+                If parent_name IsNot Nothing AndAlso parent_name.Contains("Primary") Then
                     parent_name = ""
                 End If
                 FNameLang = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 3).Value
@@ -561,7 +559,7 @@ Public Class Frm_ImportStockItems
                 Name = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 2).Value
                 Name1 = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 1).Value
                 parent_name = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 3).Value
-                If parent_name.Contains("Primary") Then
+                If parent_name IsNot Nothing AndAlso parent_name.Contains("Primary") Then
                     parent_name = ""
                 End If
                 FNameLang = Globals.ThisAddIn.Application.ActiveSheet.Cells(irow, 4).Value
@@ -652,7 +650,6 @@ Public Class Frm_ImportStockItems
                 FtallyXML = FtallyXML + "</NAME.LIST>" + vbCrLf
                 FtallyXML = FtallyXML + "<LANGUAGEID>1033</LANGUAGEID>" + vbCrLf
                 FtallyXML = FtallyXML + "</LANGUAGENAME.LIST>" + vbCrLf
-                FtallyXML = FtallyXML + "</STOCKGROUP>" + vbCrLf
                 FtallyXML = FtallyXML + "<GSTDETAILS.LIST>" + vbCrLf
                 If hsn_code <> "" Then
                     FtallyXML = FtallyXML + "<HSNCODE>" + hsn_code + "</HSNCODE>" + vbCrLf
@@ -687,6 +684,7 @@ Public Class Frm_ImportStockItems
                 FtallyXML = FtallyXML + "</RATEDETAILS.LIST>" + vbCrLf
                 FtallyXML = FtallyXML + "</STATEWISEDETAILS.LIST>" + vbCrLf
                 FtallyXML = FtallyXML + "</GSTDETAILS.LIST>" + vbCrLf
+                FtallyXML = FtallyXML + "</STOCKGROUP>" + vbCrLf
 
             End While
             FtallyXML = FtallyXML + "</TALLYMESSAGE>" + vbCrLf
@@ -767,6 +765,7 @@ Public Class Frm_ImportStockItems
         ' inside each new "&quot;" would become "&amp;quot;". Example: A&"B becomes A&amp;&quot;B.
         Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="<", Replacement:="&lt;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -781,6 +780,7 @@ Public Class Frm_ImportStockItems
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&lt;", Replacement:="<", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
