@@ -296,7 +296,7 @@ Public Class Frm_ImportCostCentres
 
                 ' Any parent containing "Primary", even as part of a longer name, is sent as an
                 ' empty PARENT element.
-                If DParent.Contains("Primary") Then
+                If DParent IsNot Nothing AndAlso DParent.Contains("Primary") Then
                     DParent = ""
                 End If
                 count = count + 1
@@ -467,7 +467,7 @@ FINISH:
                 DForJobCosting = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 8).Value
                 DIsEmployeeGroup = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 9).Value
 
-                If DParent.Contains("Primary") Then
+                If DParent IsNot Nothing AndAlso DParent.Contains("Primary") Then
                     DParent = ""
                 End If
                 count = count + 1
@@ -576,10 +576,11 @@ FINISH:
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
         ' Cell text is concatenated straight into the XML, with the name inside a double-quoted
-        ' attribute, so & and " are escaped in the sheet itself. & must be replaced first, or the
+        ' attribute, so &, " and < are escaped in the sheet itself. & must be replaced first, or the
         ' & inside each new &quot; would be escaped again.
         Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="<", Replacement:="&lt;", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
     End Sub
@@ -590,6 +591,7 @@ FINISH:
         Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Select()
         ' Reverses change_symbol on the used range of the active sheet.
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&lt;", Replacement:="<", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Microsoft.Office.Interop.Excel.XlLookAt.xlPart, SearchOrder:=Microsoft.Office.Interop.Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
