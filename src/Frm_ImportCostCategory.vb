@@ -669,10 +669,9 @@ jm:
                 i = i + 1
                 attendanceTypeName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value
                 parentName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 2).Value
-                ' Column 2 must hold text. For an empty cell parentName is Nothing, Contains
-                ' throws, and the Catch below ends the run with nothing saved or sent. Any value
-                ' containing "Primary" (case-sensitive) is sent as an empty PARENT.
-                If parentName.Contains("Primary") Then
+                ' An empty column 2 and any value containing "Primary" (case-sensitive) are sent
+                ' as an empty PARENT.
+                If parentName IsNot Nothing AndAlso parentName.Contains("Primary") Then
                     parentName = ""
                 End If
                 attProductionType = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 3).Value
@@ -797,7 +796,7 @@ jm:
                 attendanceTypeName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value
                 costCategory = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 2).Value
                 parentName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 3).Value
-                If parentName.Contains("Primary") Then
+                If parentName IsNot Nothing AndAlso parentName.Contains("Primary") Then
                     parentName = ""
                 End If
                 attProductionType = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 4).Value
@@ -940,9 +939,9 @@ jm:
                 i = i + 1
                 empName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value
                 costCategory = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 2).Value
-                ' Same rule as the attendance parent: an empty column 2 throws and ends the run in
-                ' the Catch, and any value containing "Primary" is sent as an empty PARENT.
-                If costCategory.Contains("Primary") Then
+                ' Same rule as the attendance parent: an empty column 2 and any value containing
+                ' "Primary" are sent as an empty PARENT.
+                If costCategory IsNot Nothing AndAlso costCategory.Contains("Primary") Then
                     costCategory = ""
                 End If
                 empCategory = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 3).Value
@@ -1205,7 +1204,7 @@ jm:
                 ' employee and the NAME element written into it are always equal.
                 empName = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 1).Value
                 costCategory = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 2).Value
-                If costCategory.Contains("Primary") Then
+                If costCategory IsNot Nothing AndAlso costCategory.Contains("Primary") Then
                     costCategory = ""
                 End If
                 empCategory = Globals.ThisAddIn.Application.ActiveSheet.Cells(i, 3).Value
