@@ -811,9 +811,12 @@ SameSorting:
             ' row order.
             Dim Dataarray As Object = Globals.ThisAddIn.Application.ActiveSheet.Range(columnTobeSorted & "2:" & columnTobeSorted & rngs).Value
             Dim arrayCollect As New ArrayList
-            For Each element In Dataarray
-                arrayCollect.Add(element.ToString)
-            Next
+            ' A single data row reads as one value, not an array, and needs no sorting.
+            If IsArray(Dataarray) Then
+                For Each element In Dataarray
+                    arrayCollect.Add(element.ToString)
+                Next
+            End If
 
             ' Sort again while any row still shows a count of exactly 1. On the alter sheet column
             ' A holds old names and column B new names, so such a row has a new name that is still
