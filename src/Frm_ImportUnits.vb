@@ -229,7 +229,7 @@ Public Class Frm_ImportUnits
 
     End Sub
     ''' <summary>
-    ''' Escapes &amp; and " in the cells of the sheet itself, so values copied into the XML string
+    ''' Escapes &amp;, " and &lt; in the cells of the sheet itself, so values copied into the XML string
     ''' are already escaped. The sheet stays changed until undo_change_symbol runs.
     ''' </summary>
     Protected Sub change_symbol()
@@ -243,6 +243,9 @@ Public Class Frm_ImportUnits
         Globals.ThisAddIn.Application.Selection.Replace(What:="&", Replacement:="&amp;", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, _
         SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="""", Replacement:="&quot;", LookAt:=Excel.XlLookAt.xlPart, _
+            SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, _
+            ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="<", Replacement:="&lt;", LookAt:=Excel.XlLookAt.xlPart, _
             SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, _
             ReplaceFormat:=False)
 
@@ -261,6 +264,8 @@ Public Class Frm_ImportUnits
         Globals.ThisAddIn.Application.Selection.Replace(What:="&quot;", Replacement:="""", LookAt:=Excel.XlLookAt.xlPart, _
             SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, SearchFormat:=False, _
             ReplaceFormat:=False)
+        Globals.ThisAddIn.Application.Selection.Replace(What:="&lt;", Replacement:="<", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, _
+        SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.Selection.Replace(What:="&amp;", Replacement:="&", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows, MatchCase:=False, _
         SearchFormat:=False, ReplaceFormat:=False)
         Globals.ThisAddIn.Application.ScreenUpdating = False
@@ -561,6 +566,7 @@ Public Class Frm_ImportUnits
 
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show("Units could not be imported: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ' The sheet may still hold escaped text when an error occurs, so it is restored here
             ' as well.
             undo_change_symbol()
@@ -668,7 +674,7 @@ Public Class Frm_ImportUnits
 
                 Else
 
-                    textToWrite = textToWrite & "<UNIT NAME=" & Chr(34) & uniName & Chr(34) & " RESERVEDNAME=" & Chr(34) & Chr(34) & ">" & vbCrLf
+                    textToWrite = textToWrite & "<UNIT NAME=" & Chr(34) & alterName & Chr(34) & "  ACTION=" & Chr(34) & "Alter" & Chr(34) & ">" & vbCrLf
                     textToWrite = textToWrite & "<NAME>" & uniName & "</NAME>" & vbCrLf
 
                     If reser <> "" Then
@@ -755,6 +761,7 @@ Public Class Frm_ImportUnits
 
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show("Units could not be altered: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             undo_change_symbol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
 
@@ -809,9 +816,12 @@ Loop1:
             ' Store Values in Array List
             Dim ArrayObj As New ArrayList
 
-            For Each element As Object In ModArray
-                ArrayObj.Add(element.ToString())
-            Next
+            ' A single data row reads as one value, not an array, and needs no sorting.
+            If IsArray(ModArray) Then
+                For Each element As Object In ModArray
+                    ArrayObj.Add(element.ToString())
+                Next
+            End If
 
             ' Only a count of exactly 1 starts another pass. Sorting ascending on the helper
             ' column moves rows that name a unit still defined further down below the rows that
@@ -878,9 +888,12 @@ Loop1:
             ' Store Values in Array List
             Dim ArrayObj As New ArrayList
 
-            For Each element As Object In ModArray
-                ArrayObj.Add(element.ToString())
-            Next
+            ' A single data row reads as one value, not an array, and needs no sorting.
+            If IsArray(ModArray) Then
+                For Each element As Object In ModArray
+                    ArrayObj.Add(element.ToString())
+                Next
+            End If
 
             Do While ArrayObj.Contains("1")
 
