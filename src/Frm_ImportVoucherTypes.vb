@@ -31,10 +31,10 @@ Public Class Frm_ImportVoucherTypes
         Dim xml As String = ""
         Dim message As String
         Dim byteArray As Byte()
-        Dim response As WebResponse
+        Dim response As WebResponse = Nothing
         Dim stat As String
         Dim Str As Stream
-        Dim reader As StreamReader
+        Dim reader As StreamReader = Nothing
         Dim responseFromServer As String
 
         Dim Index As Integer
@@ -208,6 +208,9 @@ Public Class Frm_ImportVoucherTypes
             exitStatus = True
             MessageBox.Show("Unable to connect to the tally server", "Voucher Types", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If response IsNot Nothing Then response.Close()
         End Try
 
 
@@ -450,6 +453,7 @@ Public Class Frm_ImportVoucherTypes
 
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show("Voucher Types could not be imported: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             undo_change_symbol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).select()
@@ -687,6 +691,7 @@ Public Class Frm_ImportVoucherTypes
 
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show("Voucher Types could not be altered: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
 
             undo_change_symbol()
@@ -885,6 +890,7 @@ Public Class Frm_ImportVoucherTypes
             Globals.ThisAddIn.Application.Cursor = XlMousePointer.xlDefault
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
+            MessageBox.Show("Voucher Types could not be imported: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         End Try
     End Sub
@@ -960,6 +966,7 @@ Public Class Frm_ImportVoucherTypes
 
                 End Try
             End While
+            odbConn.Close()
             cb_Parent.DataSource = New BindingSource(hash, Nothing)
             cb_Parent.DisplayMember = "Value"
             cb_Parent.ValueMember = "Key"
@@ -968,8 +975,6 @@ Public Class Frm_ImportVoucherTypes
             ' the catch takes over.
             cb_Parent.SelectedIndex = 1
             cb_Parent.SelectedIndex = 0
-
-            odbConn.Close()
 
         Catch ex As Exception
 
@@ -1023,12 +1028,12 @@ Public Class Frm_ImportVoucherTypes
         Dim data As New List(Of Long)()
         Dim i2 As Long = 1
         Dim i1 As Long = 1
-        Parent = cb_Parent.Text.ToString()
-        ' change_symbol is not run on this path, so the ampersand in the typed name is escaped
-        ' here directly.
-        NAME = Replace(txt_VoucherTypeName.Text, "&", "&amp;")
+        Parent = Replace(cb_Parent.Text.ToString(), "&", "&amp;")
+        ' change_symbol is not run on this path, so the ampersand, quote and less-than sign in the
+        ' typed names are escaped here directly.
+        NAME = Replace(Replace(Replace(txt_VoucherTypeName.Text, "&", "&amp;"), """", "&quot;"), "<", "&lt;")
 
-        MailingName = txt_mailingName.Text
+        MailingName = Replace(Replace(txt_mailingName.Text, "&", "&amp;"), "<", "&lt;")
 
         ' SelectedItem is set for each of these combos in the Load handler. ToString on an empty
         ' selection would throw.
@@ -1091,10 +1096,9 @@ Public Class Frm_ImportVoucherTypes
 
 
         If rb_XML.Checked = True Or AsXMlData = True Then
-            ' Second(Now) only yields 0 to 59, so this path can produce at most sixty distinct
-            ' names. A file left by an earlier run with the same second triggers "File already
-            ' exists".
-            Dim path As String = savePAth & "\" & "VoucherTypes" & "_" & Second(Now) & ".xml"
+            ' The file name is stamped to the second. A file left by an earlier run within the
+            ' same second triggers "File already exists".
+            Dim path As String = savePAth & "\" & "VoucherTypes" & "_" & Date.Now.ToString("dd_MMM_yyyy_HH_mm_ss") & ".xml"
             If Not File.Exists(path) Then
 
                 File.WriteAllText(path, xml)
