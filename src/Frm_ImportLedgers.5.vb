@@ -50,7 +50,6 @@ Partial Public Class Frm_ImportLedgers
     ''' each selected ledger, and sends it through TallyPushData.
     ''' </summary>
     Private Sub DeleteXMLParty()
-        processThread.Show("Deleting Ledger...Please wait")
         Dim colledgerlist As New List(Of String)
 
         For Each dgvrow As DataGridViewRow In Dgv_Ledgers.SelectedRows
@@ -63,6 +62,7 @@ Partial Public Class Frm_ImportLedgers
             Exit Sub
         End If
 
+        processThread.Show("Deleting Ledger...Please wait")
         Dim st As String
         st = ""
         st = st + "<ENVELOPE>" + vbCrLf
@@ -153,6 +153,8 @@ Partial Public Class Frm_ImportLedgers
             myconn.Close()
         Catch ex As Exception
             myconn.Close()
+            Dgv_Ledgers.DataSource = Nothing
+            MessageBox.Show("Unable to load ledgers: " & ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
