@@ -213,8 +213,9 @@ Partial Public Class Frm_importIntegratedMasters
     End Sub
 
     Private Sub btn_BrowseForFolder_Click(sender As Object, e As EventArgs) Handles btn_BrowseForFolder.Click
-        FolderBrowserDialog1.ShowDialog()
-        txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath.ToString
+        If FolderBrowserDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath.ToString
+        End If
     End Sub
 
     Private Sub btn_Cancel_Click(sender As Object, e As EventArgs) Handles btn_Cancel.Click
@@ -273,8 +274,9 @@ Partial Public Class Frm_importIntegratedMasters
     End Sub
 
     Private Sub btn_BrowseForNewWB_Click(sender As Object, e As EventArgs) Handles btn_BrowseForNewWB.Click
-        FolderBrowserDialog1.ShowDialog()
-        txt_folderNewWb.Text = FolderBrowserDialog1.SelectedPath
+        If FolderBrowserDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            txt_folderNewWb.Text = FolderBrowserDialog1.SelectedPath
+        End If
     End Sub
 
     Private Sub chk_withTallyData_CheckedChanged(sender As Object, e As EventArgs) Handles chk_withTallyData.CheckedChanged
