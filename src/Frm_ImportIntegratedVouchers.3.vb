@@ -415,9 +415,9 @@ Partial Public Class Frm_ImportIntegratedVouchers
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i + 1).Value = ValidationSummaryData.Columns(i).ColumnName
                         Next
 
-                        ' The Link header is written only when two or more checks fail. A single
-                        ' failing check still gets its hyperlink in column C.
-                        If validationdv.ToTable.Rows.Count > 1 Then
+                        ' The Link header is written whenever at least one check fails, since each
+                        ' failing check gets its hyperlink in column C.
+                        If validationdv.ToTable.Rows.Count > 0 Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 3).Value = ValidationSummaryData.Columns(2).ColumnName
                         End If
                         Dim r As Integer = 1
@@ -925,7 +925,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i + 1).Value = ValidationSummaryData.Columns(i).ColumnName
                         Next
 
-                        If validationdv.ToTable.Rows.Count > 1 Then
+                        If validationdv.ToTable.Rows.Count > 0 Then
                             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 3).Value = ValidationSummaryData.Columns(2).ColumnName
                         End If
                         Dim r As Integer = 1
