@@ -263,4 +263,34 @@ Public Class ImportTests
         Assert.StartsWith("Created: 1 ", log.Last())
         Assert.True(Date.ParseExact(log(log.Length - 2).Split({"  "}, StringSplitOptions.None)(0), "d-MMM-yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) >= started)
     End Sub
+
+    <Fact>
+    Public Sub MastersGodownSheetOfOneRowKeepsItsColumns()
+        Try
+            Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim columns As Integer = 0
+            Dim extra As Object = Nothing
+            Using answers = host.Answering(DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Dim ws = host.Excel.Workbooks.Add().ActiveSheet
+                        ws.Name = "Godowns"
+                        Dim cells = {({"Godown Name", "Alias", "Parent"}), ({"Store " & tag, "", "Primary"})}
+                        For r = 0 To cells.Length - 1
+                            For c = 0 To cells(r).Length - 1
+                                ws.Cells(r + 1, c + 1).Value = cells(r)(c)
+                            Next
+                        Next
+                        Jobs.Click(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_ImportMasters, Sub(f) f.btn_Ok.PerformClick())
+                        columns = ws.UsedRange.Columns.Count
+                        extra = ws.Cells(1, 4).Value
+                    End Sub)
+            End Using
+            ' The sheet is left with the columns it had: no helper column of the sorting pass.
+            Assert.Null(extra)
+            Assert.Equal(3, columns)
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
 End Class
