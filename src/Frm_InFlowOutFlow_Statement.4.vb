@@ -290,6 +290,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
         If Rb_All_Ledgers.Checked Then
 
+            Dim TmpSheet As Object = Nothing
             Try
 
                 Dim FieldName As String = Nothing
@@ -315,6 +316,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -330,8 +333,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    Conn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -342,7 +348,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.ScreenUpdating = False
-                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     ' If the rename fails, the sheet keeps its default name; the delete below
@@ -355,10 +361,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 ' the sheet just added, which is the active one.
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet()
-                qt.Refresh()
                 ' The rows are already on the sheet after Refresh, so the connection can be closed
-                ' here.
-                Conn.Close()
+                ' here, and also when Refresh fails.
+                Try
+                    qt.Refresh()
+                Finally
+                    Conn.Close()
+                End Try
                 Conn = Nothing
 
                 Try
@@ -441,6 +450,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             Catch ex As Exception
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then TmpSheet.Delete()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         End If
