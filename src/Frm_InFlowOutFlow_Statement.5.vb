@@ -58,6 +58,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim Invxtr As Integer = 1
@@ -76,8 +78,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 End Try
 
             Catch ex As Exception
+                DSN.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -102,8 +107,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             GlobalVariable1.cDs = New DataSet
             ' Refresh must run while the recordset is still open, so it comes before rs.Close.
-            myCustomQueryTable.Refresh()
-            rs.Close()
+            ' The connection is closed with it, also when Refresh fails.
+            Try
+                myCustomQueryTable.Refresh()
+                rs.Close()
+            Finally
+                DSN.Close()
+            End Try
             rs = Nothing
 
 
