@@ -78,6 +78,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 End Try
 
             Catch ex As Exception
+                objConn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -102,9 +103,12 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             qt1 = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New Data.DataSet
             ' Refresh pulls the rows while the connection is open, so the connection is closed
-            ' only afterwards.
-            qt1.Refresh()
-            objConn.Close()
+            ' only afterwards, also when Refresh fails.
+            Try
+                qt1.Refresh()
+            Finally
+                objConn.Close()
+            End Try
             objConn = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -181,6 +185,9 @@ Jump:
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
         EndProgressBar()
     End Sub
@@ -329,7 +336,8 @@ Jump:
 
                 EndProgressBar()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -341,6 +349,9 @@ Jump:
 
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub
