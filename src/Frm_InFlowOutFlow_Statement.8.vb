@@ -29,6 +29,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
 
         If Rb_All_Ledgers.Checked = True Then
+            Dim TempSheet As Object = Nothing
             Try
                 Dim Selclause1 As String = Nothing
                 Dim SelClause2 As String = Nothing
@@ -54,6 +55,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End Try
 
@@ -71,8 +74,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                     End Try
                 Catch ex As Exception
+                    conn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
                     Exit Sub
                 End Try
 
@@ -87,7 +93,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 ' The new sheet becomes the active sheet. The following steps address it through
                 ' ActiveSheet.
-                Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledgers"
@@ -98,10 +104,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
                 GlobalVariable1.cDs = New DataSet()
-                qt.Refresh()
                 ' The connection is closed only after Refresh, because the query table reads from
-                ' the open recordset.
-                conn.Close()
+                ' the open recordset; it is closed also when Refresh fails.
+                Try
+                    qt.Refresh()
+                Finally
+                    conn.Close()
+                End Try
                 conn = Nothing
 
                 Try
@@ -193,6 +202,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             Catch ex As Exception
                 EndProgressBar()
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
 
@@ -225,6 +236,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -236,6 +249,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
         ' An empty or missing response ends the load without a message.
         If lngTickCount = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Else
 
             Try
@@ -273,7 +288,12 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 End Try
                 Dim nodeList As XmlNodeList = xmlDoc.DocumentElement.SelectNodes("/ENVELOPE/BODY/DATA/TALLYMESSAGE/LEDGER/LANGUAGENAME.LIST/NAME.LIST")
 
-                ' Unlike the ODBC path, this path has no duplicate check.
+                ' The lists are cleared so a reload does not add to earlier names. Unlike the ODBC
+                ' path, this path has no duplicate check.
+                Chk_SelectLedger.Items.Clear()
+                Cbo_LedgerName.Items.Clear()
+                lst.Clear()
+                MySource.Clear()
                 For Each node As XmlNode In nodeList
 
                     ' Only the first NAME in each list is taken. A list without NAME throws here,
@@ -302,6 +322,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
 
             End Try
