@@ -14,9 +14,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
         Globals.ThisAddIn.Application.DisplayAlerts = False
         STartProgressBar()
         Chk_SelectLedger.Items.Clear()
+        Cbo_LedgerName.Items.Clear()
+        lst.Clear()
+        MySource.Clear()
 
         Chk_GrpSelectAll.CheckState = CheckState.Unchecked
 
+        Dim TempSheet As Object = Nothing
         Try
 
             NameText = Nothing
@@ -41,6 +45,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -51,6 +57,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
             End If
@@ -66,8 +74,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 objRS.Open("Select " & NameText & " from  " & Opttext & " where " & WhereCondition & "", objConn, 1, 3)
 
             Catch ex As Exception
+                objConn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -79,7 +90,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             ''''' Query Table Add to Ledger Sheet ''''
 
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
@@ -90,10 +101,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
             ' The query table reads the recordset during this refresh, so the connection is closed
-            ' only afterwards.
-            qt.Refresh()
-            'Close and clean all the object  
-            objConn.Close()
+            ' only afterwards, also when it fails.
+            Try
+                qt.Refresh()
+            Finally
+                'Close and clean all the object  
+                objConn.Close()
+            End Try
             objConn = Nothing
 
             '' Remove Extra char ($) From Cell Value ''' 
@@ -167,6 +181,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+            If TempSheet IsNot Nothing Then TempSheet.Delete()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
