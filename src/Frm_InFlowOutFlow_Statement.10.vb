@@ -53,7 +53,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     oRecordSet.CursorLocation = 3
                     ' Doubling single quotes keeps the entered text inside the quoted literal of
                     ' the query.
-                    oRecordSet.Open("Select " + CStr(sFetch) + " from " + CStr(sType) + " where $Name Contains '" + CStr(ContainsLedger).Replace("'", "''") + "' And $Parent Contains 'Bank' Or $Parent Contains 'Cash'", oConn, 1, 3)
+                    oRecordSet.Open("Select " + CStr(sFetch) + " from " + CStr(sType) + " where $Name Contains '" + CStr(ContainsLedger).Replace("'", "''") + "' And ($Parent Contains 'Bank' Or $Parent Contains 'Cash')", oConn, 1, 3)
                     Try
                         HttpReplace()
                     Catch ex As Exception
