@@ -14,12 +14,15 @@ Partial Public Class Frm_InFlowOutFlow_Statement
         If Trim(Txt_Containing.Text) = "" Then
             EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
         STartProgressBar()
         Chk_Containing.Items.Clear()
         ' Only the all-ledgers option fetches names. Otherwise the list is just cleared.
         If Rb_All_Ledgers.Checked = True Then
+            Dim TmpSheet As Object = Nothing
             Try
                 Dim sFetch As String = Nothing
                 Dim sCompany As String = Nothing
@@ -44,6 +47,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 intResults = 1
@@ -61,8 +66,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                     End Try
 
                 Catch ex As Exception
+                    oConn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -70,7 +78,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Catch ex As Exception
 
                 End Try
-                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
                 Try
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger"
                 Catch ex As Exception
@@ -80,9 +88,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 ' A1 of the temporary sheet. Nothing is written until Refresh runs.
                 qt = Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRecordSet, Destination:=Globals.ThisAddIn.Application.Worksheets.Item(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
-                qt.Refresh()
-                ' The rows are on the sheet after Refresh, so the connection is no longer needed.
-                oConn.Close()
+                ' The rows are on the sheet after Refresh, so the connection is no longer needed. It
+                ' is closed also when Refresh fails.
+                Try
+                    qt.Refresh()
+                Finally
+                    oConn.Close()
+                End Try
                 oConn = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -141,6 +153,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then TmpSheet.Delete()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
         Globals.ThisAddIn.Application.ScreenUpdating = True
