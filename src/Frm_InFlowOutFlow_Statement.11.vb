@@ -94,6 +94,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
             Catch ex As Exception
                 ' No sheet has been added yet on this path, so there is nothing to delete.
+                MyConnection.Close()
                 HttpReplace()
 
                 EndProgressBar()
@@ -137,11 +138,13 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             qt = CType(qt1, Excel.QueryTable)
             cDs = New DataSet
 
-            qt.Refresh()
-
-
-            ' The connection is closed only after Refresh, because the recordset reads through it.
-            MyConnection.Close()
+            ' The connection is closed only after Refresh, because the recordset reads through it,
+            ' and also when Refresh fails.
+            Try
+                qt.Refresh()
+            Finally
+                MyConnection.Close()
+            End Try
             MyConnection = Nothing
 
 
@@ -355,9 +358,14 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
 
             Catch ex As Exception
-                ' A failure after the sheet was added skips the delete step, so the temporary
-                ' sheet stays in the workbook.
+                ' A failure after the sheet was added skips the delete step above, so the
+                ' temporary sheet is deleted here.
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    objTempSheet.delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
@@ -370,6 +378,9 @@ Partial Public Class Frm_InFlowOutFlow_Statement
         Catch ex As Exception
             EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
