@@ -145,9 +145,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 For i As Integer = 1 To ColumnCountNew  'Take for loop upto last column in excel file
                     Dim HeaderCell As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, i)
                     Cell_RemoveValue = HeaderCell.Value
-                    ' An empty header cell gives Nothing, which makes Regex.Replace throw and ends
-                    ' the search for this header.
-                    Cell_RemoveValue = System.Text.RegularExpressions.Regex.Replace(Cell_RemoveValue, "[^A-Za-z0-9_]", "")
+                    ' An empty header cell gives Nothing, which is read as "" so the search goes on.
+                    Cell_RemoveValue = System.Text.RegularExpressions.Regex.Replace(If(Cell_RemoveValue, ""), "[^A-Za-z0-9_]", "")
                     If Cell_RemoveValue = HeaderText_Remove Then
                         FromRowStart = i
                         Exit For
@@ -156,6 +155,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Catch
 
             End Try
+            If FromRowStart = 0 Then Continue For
 
             Dim se As Object = Globals.ThisAddIn.Application.Worksheets(str4).Select
             Dim rg As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, FromRowStart), Globals.ThisAddIn.Application.Cells(RowCount, FromRowStart))
