@@ -97,7 +97,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             FRM4 = Nothing
             Me.Cursor = Cursors.Default
         Catch ex As Exception
-
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -204,9 +205,12 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             query = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
 
             odbcConnx.Open()
-            Dim myadapter As New OdbcDataAdapter(query, odbcConnx)
-            myadapter.Fill(dataTable)
-            odbcConnx.Close()
+            Try
+                Dim myadapter As New OdbcDataAdapter(query, odbcConnx)
+                myadapter.Fill(dataTable)
+            Finally
+                odbcConnx.Close()
+            End Try
 
             For Each Drow As DataRow In dataTable.Rows
                 For i As Integer = 0 To AryLedgerName.Count - 1
@@ -230,8 +234,10 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 End Class
