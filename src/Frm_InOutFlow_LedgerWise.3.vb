@@ -234,6 +234,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         MySource.Clear()
         Cbo_LoadGroup.Items.Add("--Please Select Parent Name--")
         If Rb_All_Ledgers.Checked = True Then
+            Dim MyconSr As Object = Nothing
             Try
                 Dim FetchingFields As String = Nothing
                 Dim Condition As String = Nothing
@@ -241,7 +242,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 FetchingFields = "$Name as [Name]"
                 TallyObjectName = "Groups"
                 Dim TD As QueryTable
-                Dim MyconSr As Object
                 Dim Rs As Object
                 Dim TypeName As Integer = 1
                 Try
@@ -258,6 +258,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -272,8 +274,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     Catch ex As Exception
                     End Try
                 Catch previous As Exception
+                    MyconSr.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -358,11 +363,16 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    Try
+                        TmpSheet.Delete()
+                    Catch
+                    End Try
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
                 EndProgressBar()
             Catch ex As Exception
+                If MyconSr IsNot Nothing AndAlso MyconSr.State <> 0 Then MyconSr.Close()
                 EndProgressBar()
             End Try
         End If
