@@ -16,6 +16,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         ' Cleared first so that loading another group does not add to the previous list.
         Chk_Grpledger.Items.Clear()
         Chk_GrpSelectAll.CheckState = False
+        Dim objConn As Object = Nothing
         Try
 
             Dim ListofAllLedgers As String = Nothing
@@ -30,8 +31,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Dim objRS1 As Object = Nothing
             Const adOpenStatic As Integer = 3
             Const adLockOptimistic = 3
-
-            Dim objConn As Object = Nothing
 
             Try
                 ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one. An ODBC DSN must
@@ -48,6 +47,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -62,8 +63,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 End Try
             Catch ex As Exception
+                objConn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -153,6 +157,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             EndProgressBar()
 
         Catch ex As Exception
+            If objConn IsNot Nothing AndAlso objConn.State <> 0 Then objConn.Close()
             EndProgressBar()
         End Try
 
