@@ -43,6 +43,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         ' deleted without prompts or flicker.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim ADOConnect As Object = Nothing
         Try
 
 
@@ -60,7 +61,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             TableNames = "StatCompanyOperations"
 
             'Start Connection
-            Dim ADOConnect As Object = Nothing
             Dim ADORecordset As Object = Nothing
             Try
                 ' The DSN must match the bitness of the Excel process, because a 32-bit process
@@ -105,6 +105,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
 
             Catch ex As Exception
+                If ADOConnect IsNot Nothing AndAlso ADOConnect.State <> 0 Then ADOConnect.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -334,6 +335,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             EndProgressBar()
         Catch ex As Exception
 
+            If ADOConnect IsNot Nothing AndAlso ADOConnect.State <> 0 Then ADOConnect.Close()
             EndProgressBar()
         End Try
     End Sub
