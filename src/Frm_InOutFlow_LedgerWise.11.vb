@@ -9,6 +9,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim cn As Object = Nothing
         Try
             Dim db_fields As String = Nothing
             Dim tbl As String = Nothing
@@ -71,7 +72,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             tbl = "StatCompanyOperations"
 
             Dim qt As Excel.QueryTable
-            Dim cn As Object = Nothing
             Dim Rst As Object = Nothing
 
             Dim ER As Integer
@@ -88,6 +88,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 End If
             Catch ex As Exception
                 EndProgressBar()
+                MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
@@ -113,6 +114,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 End Try
             Catch ex As Exception
+                cn.Close()
                 Call HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -383,6 +385,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             End Try
             EndProgressBar()
         Catch ex As Exception
+            If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
             EndProgressBar()
         End Try
     End Sub
