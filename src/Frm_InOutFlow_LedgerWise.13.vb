@@ -133,6 +133,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         rowcnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
         colcnt = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
         For c As Integer = 0 To ls.Count - 1
+            rowPosition = 0
             rngString = ls(c).ToString
             ' Header matching ignores anything except letters, digits and underscores, so a header
             ' of "Vch Number" matches "VchNumber".
@@ -143,7 +144,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Dim cellString As String = Nothing
                 For k As Integer = 1 To ccnt
                     cellString = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, k).Value
-                    cellString = System.Text.RegularExpressions.Regex.Replace(cellString, "[^A-Za-z0-9_]", "")
+                    cellString = System.Text.RegularExpressions.Regex.Replace(If(cellString, ""), "[^A-Za-z0-9_]", "")
                     If cellString = colString Then
                         rowPosition = k
                         Exit For
@@ -151,6 +152,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Next
             Catch ex As Exception
             End Try
+            If rowPosition = 0 Then Continue For
 
             Globals.ThisAddIn.Application.Worksheets(sheet_name).Select()
             Dim Blank As Excel.Range
@@ -217,22 +219,22 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 ' Row-Wise leaves headers unchanged.
                 If GlobalVariable1.DB_DisplayResults = "Row-Wise" Then
                 ElseIf GlobalVariable1.DB_DisplayResults = "Column-Wise" Then
-                    ' xlPart replaces substrings in every cell of the sheet, so "Debit10" would
-                    ' become "CC_Debit0". These renames run once for each of the four names, and
-                    ' later passes find nothing left to change.
-                    Globals.ThisAddIn.Application.Cells.Replace(What:="Category1", Replacement:="Category",
+                    ' xlPart replaces substrings in every cell of the header row, so a header
+                    ' "Debit10" would become "CC_Debit0". These renames run once for each of the
+                    ' four names, and later passes find nothing left to change.
+                    Globals.ThisAddIn.Application.Range("1:1").Replace(What:="Category1", Replacement:="Category",
                                 LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows,
                                 MatchCase:=False, SearchFormat:=False,
                                 ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Cells.Replace(What:="CostCentre1", Replacement:="CostCentre",
+                    Globals.ThisAddIn.Application.Range("1:1").Replace(What:="CostCentre1", Replacement:="CostCentre",
                                 LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows,
                                 MatchCase:=False, SearchFormat:=False,
                                 ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Cells.Replace(What:="Debit1", Replacement:="CC_Debit",
+                    Globals.ThisAddIn.Application.Range("1:1").Replace(What:="Debit1", Replacement:="CC_Debit",
                                 LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows,
                                 MatchCase:=False, SearchFormat:=False,
                                 ReplaceFormat:=False)
-                    Globals.ThisAddIn.Application.Cells.Replace(What:="Credit1", Replacement:="CC_Credit",
+                    Globals.ThisAddIn.Application.Range("1:1").Replace(What:="Credit1", Replacement:="CC_Credit",
                                           LookAt:=XlLookAt.xlPart, SearchOrder:=XlSearchOrder.xlByRows,
                                           MatchCase:=False, SearchFormat:=False,
                                           ReplaceFormat:=False)
