@@ -101,6 +101,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Me.Cursor = Cursors.Default
             End With
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
