@@ -27,6 +27,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Str_PriGrp = Str_PriGrp & "$Parent = '" & Val1.Replace("'", "''") & "' Or "
         Next
 
+        Dim _MyConnector As Object = Nothing
         Try
             Dim Str_List As String = Nothing
             Dim Str_Tdp_Name As String = Nothing
@@ -42,7 +43,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Str_PriGrp = Str_PriGrp.TrimEnd("O")
             Str_PriGrp = Str_PriGrp.TrimEnd(" ")
 
-            Dim _MyConnector As Object = Nothing
             Dim _MyRecordSet As Object = Nothing
 
             Try
@@ -74,6 +74,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 End Try
             Catch ex As Exception
+                _MyConnector.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -181,6 +182,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             End Try
             EndProgressBar()
         Catch ex As Exception
+            If _MyConnector IsNot Nothing AndAlso _MyConnector.State <> 0 Then _MyConnector.Close()
             EndProgressBar()
         End Try
         EndProgressBar()
@@ -216,6 +218,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -228,6 +232,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             ' This is also true for an empty response string.
             If myxml = Nothing Then
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
