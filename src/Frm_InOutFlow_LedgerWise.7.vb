@@ -21,6 +21,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         Cbo_LedgerName.Items.Add("--Please Select Ledger Name--")
         ' When All Ledgers is not checked, only the placeholder is loaded.
         If Rb_All_Ledgers.Checked = True Then
+            Dim conn As Object = Nothing
             Try
                 Dim LisFields As String = Nothing
                 Dim LisFroms As String = Nothing
@@ -30,7 +31,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 Dim xlSheet As Microsoft.Office.Interop.Excel.Worksheet
                 Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-                Dim conn As Object = Nothing
                 Dim rs As Object = Nothing
                 Dim fldCount As Integer
                 Dim i As Integer
@@ -49,6 +49,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 fldCount = 1
@@ -66,8 +68,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                     End Try
                 Catch ex As Exception
+                    conn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -183,6 +188,7 @@ Invalid_Ledger:
                 End Try
                 EndProgressBar()
             Catch ex As Exception
+                If conn IsNot Nothing AndAlso conn.State <> 0 Then conn.Close()
                 EndProgressBar()
 
             End Try
