@@ -24,6 +24,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
         If Rb_All_Ledgers.Checked Then
 
+            Dim pamu_Cn As Object = Nothing
             Try
                 Dim strParam, strParam2, objVoucher As String
                 Dim objQuery As QueryTable
@@ -37,7 +38,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 ContainsLedger = Trim(Txt_Containing.Text)
 
-                Dim pamu_Cn As Object = Nothing
                 Dim paam_Rs As Object = Nothing
                 Dim PamI As Integer = 1
                 ' The ODBC DSN must match the process bitness: a pointer size of 4 means a 32-bit
@@ -49,6 +49,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     Catch ex As Exception
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
                 ElseIf IntPtr.Size = 8 Then
@@ -58,6 +60,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     Catch ex As Exception
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
                 End If
@@ -74,8 +78,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    pamu_Cn.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -166,6 +173,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 EndProgressBar()
 
             Catch ex As Exception
+                If pamu_Cn IsNot Nothing AndAlso pamu_Cn.State <> 0 Then pamu_Cn.Close()
                 EndProgressBar()
             End Try
         End If
