@@ -72,7 +72,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                     paam_Rs.CursorLocation = 3
                     ' Single quotes are doubled so a name such as "Owner's A/c" is sent as
                     ' 'Owner''s A/c' and stays inside the string literal.
-                    paam_Rs.Open("Select " & strParam & " from " & objVoucher & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $Parent Contains 'Bank' Or $Parent Contains 'Cash'", pamu_Cn, PamI, 3)
+                    paam_Rs.Open("Select " & strParam & " from " & objVoucher & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And ($Parent Contains 'Bank' Or $Parent Contains 'Cash')", pamu_Cn, PamI, 3)
                     Try
                         HttpReplace()
                     Catch ex As Exception

@@ -75,7 +75,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                     objRecordset.CursorLocation = 3
                     ' Single quotes in the search text are doubled so a name containing an
                     ' apostrophe cannot close the string literal early.
-                    objRecordset.Open("Select " & SearchString & " from " & ItemString & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And $Parent Contains 'Bank' Or $Parent Contains 'Cash'", objConnection, 1, 3)
+                    objRecordset.Open("Select " & SearchString & " from " & ItemString & " where $Name Contains '" & ContainsLedger.Replace("'", "''") & "' And ($Parent Contains 'Bank' Or $Parent Contains 'Cash')", objConnection, 1, 3)
                     Try
 
                         GlobalVariable1.HttpReplace()
