@@ -456,6 +456,7 @@ Partial Public Class Frm_GSTUQC
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select
 
             Try
+                If DGV_Display.RowCount() = 0 Then Exit Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.EntireRow.Select()
                 Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignCenter
