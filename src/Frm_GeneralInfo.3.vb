@@ -702,7 +702,7 @@ Partial Public Class Frm_GeneralInfo
                         objAdRs = CreateObject("ADODB.Recordset")
                         objAdRs.CursorLocation = 3
                         ' A failure here shows the message and leaves the handler. Screen updating
-                        ' is turned back on, but alerts are not.
+                        ' and alerts are turned back on.
                         objAdRs.Open("Select " & StrComp & " from  Company " & TCmpName & "", objAdCon, 1, 3)
 
                         Try
@@ -719,6 +719,11 @@ Partial Public Class Frm_GeneralInfo
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
+                        Try
+                            objAdCon.Close()
+                        Catch
+                        End Try
                         Exit Sub
                     End Try
 
@@ -996,7 +1001,7 @@ Partial Public Class Frm_GeneralInfo
                         Dim rs As Object = Nothing
 
                         ' Unlike the other sections, a failed connection here is reported at once
-                        ' and ends the handler. Screen updating is restored before exiting.
+                        ' and ends the handler. Screen updating and alerts are restored before exiting.
                         Try
                             If IntPtr.Size = 4 Then
                                 activa = CreateObject("ADODB.Connection")
@@ -1011,6 +1016,7 @@ Partial Public Class Frm_GeneralInfo
                             EndProgressBar()
                             MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
                             Exit Sub
 
                         End Try
@@ -1039,6 +1045,7 @@ Partial Public Class Frm_GeneralInfo
                             EndProgressBar()
                             MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Globals.ThisAddIn.Application.ScreenUpdating = True
+                            Globals.ThisAddIn.Application.DisplayAlerts = True
                             Try
                                 activa.Close()
                             Catch
