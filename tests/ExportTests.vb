@@ -397,4 +397,52 @@ Public Class ExportTests
                 Assert.Equal(CInt(Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignRight), CInt(ws.Cells(2, col("ClBalCr")).HorizontalAlignment))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub GeneralInfoSecurityFeaturesKeepThePasswordNumbers()
+        ' A password length of 0 is a number, not the No of a switch.
+        Dim length = CStr(Accounting.Query("Select $PwdLength from Company").Rows(0)(0))
+        Dim value As Object = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_GeneralInfo)(host.Ribbon.Mnu_tCAAT_CompanyGeneralInfo,
+                                                         Sub(f)
+                                                             f.Chk_SecurityFeatures.Checked = True
+                                                             f.Chk_IndexSheet.Checked = False
+                                                             f.Btn_Ok.PerformClick()
+                                                         End Sub)
+                    Dim ws = host.Excel.ActiveWorkbook.Worksheets(host.SheetNames().Except(before).Single(Function(n) n.StartsWith("SecurityFeaturesEnabled")))
+                    For r As Integer = 1 To ws.UsedRange.Rows.Count
+                        If CStr(ws.Cells(r, 1).Value).Replace(" ", "") = "PasswordLength" Then value = ws.Cells(r, 2).Value
+                    Next
+                End Sub)
+        End Using
+        Assert.Equal(length, CStr(value))
+    End Sub
+
+    <Fact>
+    Public Sub GeneralInfoKeepsTheUsersSheet1()
+        Dim names As List(Of String) = Nothing
+        Dim kept As Object = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim wb = host.Excel.Workbooks.Add()
+                    wb.Worksheets("Sheet1").Range("A1").Value = "Cash count 31 March"
+                    Jobs.Click(Of T_CAAT.Frm_GeneralInfo)(host.Ribbon.Mnu_tCAAT_CompanyGeneralInfo,
+                                                         Sub(f)
+                                                             f.Chk_CompanyInfo.Checked = True
+                                                             f.Chk_IndexSheet.Checked = False
+                                                             f.Btn_Ok.PerformClick()
+                                                         End Sub)
+                    names = host.SheetNames()
+                    If names.Contains("Sheet1") Then kept = wb.Worksheets("Sheet1").Range("A1").Value
+                    wb.Close(False)
+                End Sub)
+        End Using
+        Assert.Contains("Sheet1", names)
+        Assert.Equal("Cash count 31 March", kept)
+    End Sub
 End Class
