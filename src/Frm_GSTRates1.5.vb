@@ -281,6 +281,9 @@ Partial Public Class Frm_GSTRates1
             EndProgressBar()
         Catch Ex1 As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
     ''' <summary>
@@ -553,6 +556,9 @@ Partial Public Class Frm_GSTRates1
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
