@@ -80,6 +80,12 @@ Public Class AuditAndGstTests
                 readYear(gstr3b, gstr3b.Rb_Custom)
                 Dim hsnSac As New T_CAAT.Frm_GSTR2_HSNSAC_Summary()
                 readYear(hsnSac, hsnSac.Rb_Custom)
+                Dim uqc As New T_CAAT.Frm_GSTUQC()
+                readYear(uqc, uqc.Rb_Custom)
+                Dim rates As New T_CAAT.Frm_GSTRates1()
+                readYear(rates, rates.Rb_Custom)
+                Dim eSugam As New T_CAAT.Frm_GST_eSugam()
+                readYear(eSugam, eSugam.Rb_Custom)
             End Sub)
         Assert.Empty(frozen)
     End Sub
