@@ -76,28 +76,28 @@ Partial Public Class Frm_GSTR3B
             Dim vNewSheet As Object = Nothing
             Dim vSheetName As String = "StartYear"
             Try
-            vNewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
-            ' A workbook cannot hold two sheets with the same name, so a leftover "StartYear"
-            ' sheet makes the rename throw. The fallback adds the current millisecond, e.g.
-            ' "StartYear_417", and a second clash goes to the handler below, which deletes the
-            ' new sheet.
-            Try
-                Globals.ThisAddIn.Application.ActiveSheet.Name = vSheetName
-            Catch
-                vSheetName = "StartYear_" & Now.Millisecond
-                Globals.ThisAddIn.Application.ActiveSheet.Name = vSheetName
-            End Try
-            Try
-                Delimiters()
-            Catch
-            End Try
-            qts = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            ' The refresh reads the recordset, so it has to run before the connection is closed.
-            qts.Refresh()
-            oRs.Close()
-            oConn.Close()
-            oConn = Nothing
+                vNewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                ' A workbook cannot hold two sheets with the same name, so a leftover "StartYear"
+                ' sheet makes the rename throw. The fallback adds the current millisecond, e.g.
+                ' "StartYear_417", and a second clash goes to the handler below, which deletes the
+                ' new sheet.
+                Try
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = vSheetName
+                Catch
+                    vSheetName = "StartYear_" & Now.Millisecond
+                    Globals.ThisAddIn.Application.ActiveSheet.Name = vSheetName
+                End Try
+                Try
+                    Delimiters()
+                Catch
+                End Try
+                qts = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=oRs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                ' The refresh reads the recordset, so it has to run before the connection is closed.
+                qts.Refresh()
+                oRs.Close()
+                oConn.Close()
+                oConn = Nothing
             Catch ex As Exception
                 If oConn IsNot Nothing Then oConn.Close()
                 Globals.ThisAddIn.Application.DisplayAlerts = False
