@@ -100,9 +100,7 @@ Partial Public Class Frm_GSTR3B
                 oConn = Nothing
             Catch ex As Exception
                 If oConn IsNot Nothing Then oConn.Close()
-                Globals.ThisAddIn.Application.DisplayAlerts = False
                 If vNewSheet IsNot Nothing Then vNewSheet.Delete()
-                Globals.ThisAddIn.Application.DisplayAlerts = True
                 EndProgressBar()
                 Exit Sub
             End Try
