@@ -71,6 +71,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 HttpReplace()
                 EndProgressBar()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                cn.Close()
+                cn = Nothing
                 Close()
                 Exit Sub
             End Try
@@ -101,9 +103,12 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             ' cn.Close, because the data is only pulled at that point.
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            qt.Refresh()
-            cn.Close()
-            cn = Nothing
+            Try
+                qt.Refresh()
+            Finally
+                cn.Close()
+                cn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
@@ -284,14 +289,22 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
             Catch ex As Exception
                 ' Any failure while laying out the sheet lands here. The temporary sheet is then
-                ' left in the workbook.
+                ' removed from the workbook.
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(TempSheetName).delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
