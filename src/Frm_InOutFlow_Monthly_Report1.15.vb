@@ -36,9 +36,12 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             ' Any failure from here on falls to the outer Catch and leaves the list empty.
             objCmd_SelectOdbc.Open()
 
-            objAdapter1 = New OdbcDataAdapter(strSQLQuery, objCmd_SelectOdbc)
-            objAdapter1.Fill(objTable)
-            objCmd_SelectOdbc.Close()
+            Try
+                objAdapter1 = New OdbcDataAdapter(strSQLQuery, objCmd_SelectOdbc)
+                objAdapter1.Fill(objTable)
+            Finally
+                objCmd_SelectOdbc.Close()
+            End Try
 
             For Each pRow As DataRow In objTable.Rows
                 Ary_ListOfCC.Add(pRow.Item(0))
