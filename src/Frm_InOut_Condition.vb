@@ -187,10 +187,13 @@ Public Class Frm_InOut_Condition
             ' Open throws when the DSN cannot be connected. The outer Catch then ends the method
             ' with the list empty.
             SqlCon.Open()
-            Dim da As Odbc.OdbcDataAdapter
-            da = New Odbc.OdbcDataAdapter(str, SqlCon)
-            da.Fill(dt_Ledger)
-            SqlCon.Close()
+            Try
+                Dim da As Odbc.OdbcDataAdapter
+                da = New Odbc.OdbcDataAdapter(str, SqlCon)
+                da.Fill(dt_Ledger)
+            Finally
+                SqlCon.Close()
+            End Try
             For Each dbRow As DataRow In dt_Ledger.Rows
                 ' Column 0 holds the name. Values are stored as returned, without conversion.
                 Ary_ListOfCC.Add(dbRow(0))
@@ -549,6 +552,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Please select group by field")
                 Cbo_GroupBy.Items.Add("LedgerName")
                 Cbo_GroupBy.Items.Add("Category")
+                Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Ary_ListOfCC.Count = 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
@@ -832,6 +836,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Please select group by field")
                 Cbo_GroupBy.Items.Add("LedgerName")
                 Cbo_GroupBy.Items.Add("Category")
+                Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Ary_ListOfCC.Count = 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
