@@ -19,13 +19,14 @@ Partial Public Class Frm_IncomeExpenditure
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim Db1 As Object = Nothing               'Database variable
+        Dim TempSheet As Object = Nothing
         Try
             Dim CmpInformcolumn As String = Nothing
             Dim CmpsqlQuery As String = Nothing
             CmpInformcolumn = "$StartingFrom as [Starting From],$BooksFrom as [Books From],$VatApplDate as [Vat Applicable Date],$Name,$BasicCompanyFormalName as [Company Name],$Address,$EMail,$StateName,$PINCode as [PIN],$PhoneNumber as [Phone Number],$CountryName as [Country],$VATPymtPeriod as [Vat Payment Period],$CSTPymtPeriod as [CST Payment Period],$STPymtPeriod as [ST Payment Period],$TDSPymtPeriod as [TDS Payment Period],$TCSPymtPeriod as [TCS Payment Period],$PFPymtPeriod as [PF Payment Period],$PTPymtPeriod as [PT Payment Period],$ESIPymtPeriod as [ESI Payment Period],$STRegNumber as [Service Tax Reg No],$STAssesseeCode as [Service Tax Assessee Code],$STOrgType as [Service Tax Entity Type],$STMajorService as [Service Tax Major Service],$STDivisionCode as [Service Tax Division Code],$STDivisionName as [Service Tax Division Name],$STRangeCode as [Service Tax Range Code],$STRangeName as [Service Tax Range Name],$STCommrtCode as [Service Tax Commrt Code],$STCommrtName as [Service Tax Commrt Name],$STPremisesCodeNo as [Service Tax Premises Code No],$VATDealerType as [VAT Dealer Type],$ConnectName as [Connect Name],$MobileNumbers as [Mobile Numbers],$CompanyNumber as [Company Number in Tally],$StatutoryVersion as [Statutory Version of Tally],$VATPymtDueDate as [VAT Payment Due Date],$CSTPymtDueDate as [CST Payment Due Date],$STPymtDueDate as [ST Payment Due Date],$TDSPymtDueDate as [TDS Payment Due Date],$TCSPymtDueDate as [TCS Payment Due Date],$PFPymtDueDate as [PF Payment Due Date],$PTPymtDueDate as [PT Payment Due Date],$ESIPymtDueDate as [ESI Payment Due Date],$UserAccountIds as [User Account Ids],$_DBName as [Database Name],$_ThisYearBeg as [This Year Begin Date],$_ThisYearEnd as [This Year End Date],$_PrevYearBeg as [Previous Year Begin Date],$_PrevYearEnd as [Previous Year End Date],$_ThisQuarterBeg as [This Quarter Begin Date],$_ThisQuarterEnd as [This Quarter End Date],$_PrevQuarterBeg as [Previous Quarter Begin Date],$_PrevQuarterEnd as [Previous Quarter End Date],$_Name,$_Address1,$_Address2,$_Address3"
             CmpsqlQuery = "StatCompanyOperations"
             Dim qt1 As Excel.QueryTable
-            Dim Db1 As Object = Nothing               'Database variable
             Dim Rs1 As Object = Nothing               'Recordset variable
             Try
                 ' IntPtr.Size gives the process bitness, not the OS bitness. 32-bit and 64-bit
@@ -70,8 +71,11 @@ Partial Public Class Frm_IncomeExpenditure
 
                 End Try
             Catch ex As Exception
-                ' The recordset failed to open and no sheet has been added yet, so there is
-                ' nothing to clean up.
+                ' The recordset failed to open and no sheet has been added yet, so only the
+                ' connection and the application settings need restoring.
+                If Db1 IsNot Nothing Then Db1.Close()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -82,7 +86,7 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
 
             End Try
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             ' The sheet's name is kept so it can be deleted by name at the end, whichever sheet is
             ' active by then.
             Dim TempSheetName As String = "StartYear"
@@ -284,11 +288,11 @@ Partial Public Class Frm_IncomeExpenditure
                     StartDate1 = Everything
                     Try
                         ' If the text parses, it becomes dd-MM-yyyy, ten characters, so the last
-                        ' four are the year. If it doesn't parse, the raw clipboard text is kept
-                        ' and the last four characters are taken from that.
+                        ' four are the year. If it doesn't parse, the error is passed on and no
+                        ' year is taken.
                         Everything = Format(CDate(Everything), "dd-MM-yyyy")
                     Catch ex As Exception
-
+                        Throw
                     End Try
                     Mon_Year = Everything.Substring(Everything.Length - 4)
 
@@ -321,6 +325,17 @@ Partial Public Class Frm_IncomeExpenditure
 
             EndProgressBar()
         Catch ex As Exception
+            Try
+                If Db1 IsNot Nothing Then Db1.Close()
+            Catch
+            End Try
+            Db1 = Nothing
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            Try
+                If TempSheet IsNot Nothing Then TempSheet.Delete()
+            Catch
+            End Try
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndProgressBar()
         End Try
 
