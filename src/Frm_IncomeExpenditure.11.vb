@@ -21,6 +21,7 @@ Partial Public Class Frm_IncomeExpenditure
         ' Select calls below.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim conn As Object = Nothing
 
         Try
             Dim SQSelectString As String = Nothing
@@ -35,7 +36,6 @@ Partial Public Class Frm_IncomeExpenditure
             Dim QT As Excel.QueryTable
 
             Dim ErrorCount As Integer
-            Dim conn As Object = Nothing
             Dim rs As Object = Nothing
 
             Try
@@ -309,6 +309,10 @@ Partial Public Class Frm_IncomeExpenditure
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            If conn IsNot Nothing AndAlso conn.State <> 0 Then conn.Close()
         End Try
     End Sub
 
