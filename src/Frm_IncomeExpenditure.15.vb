@@ -29,9 +29,13 @@ Partial Public Class Frm_IncomeExpenditure
             qString = ""
             qString = "Select $Name From CostCategory"
             con.Open()
-            Dim da As New OdbcDataAdapter(qString, con)
-            da.Fill(dt)
-            con.Close()
+            Try
+                Dim da As New OdbcDataAdapter(qString, con)
+                da.Fill(dt)
+            Finally
+                con.Close()
+                con.Dispose()
+            End Try
             For Each R As DataRow In dt.Rows
                 Ary_ListOfCC.Add(R(0))
             Next
