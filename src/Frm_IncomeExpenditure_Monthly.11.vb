@@ -77,6 +77,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' form closes.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Close()
+                MyCon.Close()
                 Exit Sub
             End Try
 
@@ -111,6 +112,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             qt.Refresh()
 
             ' The connection is closed only after Refresh has written the rows to the sheet.
+            objCmd.Close()
             MyCon.Close()
             MyCon = Nothing
 
@@ -306,6 +308,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tempSheetName).delete
+                Catch exDel As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             End Try
@@ -314,6 +320,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 

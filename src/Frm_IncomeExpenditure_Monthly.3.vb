@@ -5,7 +5,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
     Private Sub Frm_DayBook_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        ' Screen updating and alerts stay off while the form is open; Cancel turns both back on.
+        ' Screen updating and alerts are off while the form loads; Cancel turns both back on.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         DB_PriGrp_Status = "False"
