@@ -32,10 +32,13 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             Dim strSQL As String = ""
             strSQL = "Select $Name From CostCategory"
             Connection.Open()
-            Dim da As Odbc.OdbcDataAdapter
-            da = New Odbc.OdbcDataAdapter(strSQL, Connection)
-            da.Fill(dt)
-            Connection.Close()
+            Try
+                Dim da As Odbc.OdbcDataAdapter
+                da = New Odbc.OdbcDataAdapter(strSQL, Connection)
+                da.Fill(dt)
+            Finally
+                Connection.Close()
+            End Try
             For Each ro As DataRow In dt.Rows
                 ' Row order decides the mapping: the first name replaces CostCentre1, the second
                 ' CostCentre2, and so on. Only the first four names are used.
@@ -77,6 +80,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End If
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
         Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select
