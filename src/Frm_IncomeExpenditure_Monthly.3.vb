@@ -15,6 +15,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             GettingActiveFinYearStart()
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("Unable to get the financial year start: " & ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
         End Try
 
@@ -22,6 +23,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             GettingActiveFinYearEnd()
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("Unable to get the financial year end: " & ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
         End Try
 
@@ -43,6 +45,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             End If
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("Unable to load the ledgers: " & ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
         End Try
 
