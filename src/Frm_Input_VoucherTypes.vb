@@ -48,6 +48,10 @@ Public Class Frm_Input_VoucherTypes
                 ErrorProvider1.SetError(cb_Parent, "Please select parent.")
                 Exit Sub
             End If
+            If rb_XML.Checked AndAlso String.IsNullOrEmpty(savePAth) Then
+                ErrorProvider1.SetError(txt_FolderPath, "Please select a folder.")
+                Exit Sub
+            End If
             ' Type is set by the caller. Any value other than these two sends nothing.
             If Type = "Create" Then
                 processThread.Show("Creating Voucher Type...Please wait")
@@ -64,7 +68,8 @@ Public Class Frm_Input_VoucherTypes
 
             End Try
         Catch ex As Exception
-
+            EndPrb()
+            MessageBox.Show(ex.Message, "Voucher Types", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     ''' <summary>
@@ -107,13 +112,13 @@ Public Class Frm_Input_VoucherTypes
         Dim LedCounter As Long = 1
         Dim KCounter As Long = 1
 
-        Dim x_Parent As String = cb_Parent.Text.ToString
-        ' Only & is escaped. The same escaped value fills the NAME attribute, the RESERVEDNAME
-        ' attribute and the NAME element.
-        NameVar = Replace(txt_VoucherTypeName.Text, "&", "&amp;")
-        MailingNameVar = Replace(txt_mailingName.Text, "&", "&amp;")
+        Dim x_Parent As String = System.Security.SecurityElement.Escape(cb_Parent.Text.ToString)
+        ' The XML markup characters are escaped. The same escaped value fills the NAME attribute,
+        ' the RESERVEDNAME attribute and the NAME element.
+        NameVar = System.Security.SecurityElement.Escape(txt_VoucherTypeName.Text)
+        MailingNameVar = System.Security.SecurityElement.Escape(txt_mailingName.Text)
         ' Load sets each of these combos to index 0. If the user types text that is not in the
-        ' list, SelectedItem is Nothing, ToString throws, and Btn_Ok_Click swallows the exception.
+        ' list, SelectedItem is Nothing, ToString throws, and Btn_Ok_Click reports the exception.
         NumberingMethodVar = cb_NumberingMethod.SelectedItem.ToString
         PreventDuplicateVar = cb_PreventDuplicates.SelectedItem.ToString
         AffectsStockVar = Cb_AffectsStock.SelectedItem.ToString
@@ -230,9 +235,9 @@ Public Class Frm_Input_VoucherTypes
         Dim LedCounter As Long = 1
         Dim KCounter As Long = 1
 
-        Dim x_Parent As String = cb_Parent.Text.ToString
-        NameVar = Replace(txt_VoucherTypeName.Text, "&", "&amp;")
-        MailingNameVar = Replace(txt_mailingName.Text, "&", "&amp;")
+        Dim x_Parent As String = System.Security.SecurityElement.Escape(cb_Parent.Text.ToString)
+        NameVar = System.Security.SecurityElement.Escape(txt_VoucherTypeName.Text)
+        MailingNameVar = System.Security.SecurityElement.Escape(txt_mailingName.Text)
         NumberingMethodVar = cb_NumberingMethod.SelectedItem.ToString
         PreventDuplicateVar = cb_PreventDuplicates.SelectedItem.ToString
         AffectsStockVar = Cb_AffectsStock.SelectedItem.ToString
@@ -245,8 +250,8 @@ Public Class Frm_Input_VoucherTypes
         ' NAME carries the name loaded from the server, while RESERVEDNAME and NAME.LIST carry the
         ' edited text, so a renamed type still matches its existing record. If
         ' LoadVoucherTypeSingle found no row, oldVchTypeName is Nothing and this line throws;
-        ' Btn_Ok_Click swallows the exception, so nothing is sent and the form stays open.
-        xml_data = xml_data + "<VOUCHERTYPE NAME=""" & oldVchTypeName.Replace("&", "&amp;") & """ RESERVEDNAME=""" & NameVar & """ Action=""Alter"">" + vbCrLf
+        ' Btn_Ok_Click reports the exception, so nothing is sent and the form stays open.
+        xml_data = xml_data + "<VOUCHERTYPE NAME=""" & System.Security.SecurityElement.Escape(oldVchTypeName.ToString) & """ RESERVEDNAME=""" & NameVar & """ Action=""Alter"">" + vbCrLf
         xml_data = xml_data + "<PARENT>" & x_Parent & "</PARENT>" + vbCrLf
         xml_data = xml_data + "<MAILINGNAME>" & MailingNameVar & "</MAILINGNAME>" + vbCrLf
         xml_data = xml_data + "<NUMBERINGMETHOD>" & NumberingMethodVar & "</NUMBERINGMETHOD>" + vbCrLf
@@ -329,6 +334,7 @@ Public Class Frm_Input_VoucherTypes
         objRequest.ContentType = "application/strXml-www-form-urlencoded"
         objRequest.ContentLength = bytes.Length
         ' set the content length equal to xml string length
+        Dim objResponse As System.Net.WebResponse = Nothing
         Try
             Dim requestStream As IO.Stream = objRequest.GetRequestStream()
             requestStream.Write(bytes, 0, bytes.Length)
@@ -336,7 +342,7 @@ Public Class Frm_Input_VoucherTypes
 
             'get the RESPONSE into a dataset
 
-            Dim objResponse As System.Net.WebResponse = objRequest.GetResponse()
+            objResponse = objRequest.GetResponse()
 
             Dim responseDesc As String = DirectCast(objResponse, System.Net.HttpWebResponse).StatusDescription.ToString()
             requestStream = objResponse.GetResponseStream()
@@ -458,6 +464,8 @@ Public Class Frm_Input_VoucherTypes
             exitStatus = True
             MessageBox.Show("Unable to connect to the tally server", "Voucher Types", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+        Finally
+            If objResponse IsNot Nothing Then objResponse.Close()
         End Try
     End Sub
 
@@ -539,20 +547,19 @@ Public Class Frm_Input_VoucherTypes
     ''' just the placeholder.
     ''' </summary>
     Protected Sub LoadParentNew()
+        Dim content As OdbcConnection = Nothing
         Try
             Dim Parentdict As New List(Of String)
             cb_Parent.Items.Clear()
 
             cb_Parent.Items.Add("----------------Select Parent----------------")
-            Dim content As OdbcConnection = Nothing
             Dim ulId As List(Of String) = New List(Of String)()
             If IntPtr.Size = 4 Then
                 content = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
             ElseIf IntPtr.Size = 8 Then
                 content = New OdbcConnection("DSN=TallyODBC64_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
             End If
-            ' Every row is added as it comes, so a parent shared by several voucher types appears
-            ' once per type.
+            ' A parent shared by several voucher types is added only once.
             Dim str As String = "Select $Parent from VoucherType Order By $Parent"
             Dim cmd As New OdbcCommand(str)
             content.Open()
@@ -561,7 +568,9 @@ Public Class Frm_Input_VoucherTypes
 
 
             While dr.Read
-                Parentdict.Add(dr(0).ToString)
+                If Not Parentdict.Contains(dr(0).ToString) Then
+                    Parentdict.Add(dr(0).ToString)
+                End If
 
             End While
 
@@ -573,6 +582,8 @@ Public Class Frm_Input_VoucherTypes
             cb_Parent.SelectedIndex = 0
         Catch ex As Exception
 
+        Finally
+            If content IsNot Nothing Then content.Close()
         End Try
     End Sub
     ''' <summary>
@@ -580,6 +591,7 @@ Public Class Frm_Input_VoucherTypes
     ''' for the alter request.
     ''' </summary>
     Protected Sub LoadVoucherTypeSingle()
+        Dim content As OdbcConnection = Nothing
         Try
 
             Dim AffectsStock As String
@@ -587,7 +599,6 @@ Public Class Frm_Input_VoucherTypes
             Dim IsTaxInvoice As String
             Dim UseForExciseTraderInvoice As String
             Dim UseForExcise As String
-            Dim content As OdbcConnection = Nothing
             Dim ulId As List(Of String) = New List(Of String)()
             If IntPtr.Size = 4 Then
                 content = New OdbcConnection("DSN=TallyODBC_9000;PORT=9000;DRIVER=Tally ODBC Driver;SERVER={(local)}")
@@ -649,7 +660,9 @@ Public Class Frm_Input_VoucherTypes
             End While
             content.Close()
         Catch ex As Exception
-
+            MessageBox.Show("Unable to connect to the tally server", "Voucher Types", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            If content IsNot Nothing Then content.Close()
         End Try
     End Sub
 
