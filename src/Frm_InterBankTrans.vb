@@ -256,8 +256,9 @@ Public Class Frm_InterBankTrans
                     For Each childnode As XmlNode In VOUCHER
 
                         ' The field variables are declared outside the loop, and a missing element
-                        ' makes InnerText throw into an empty Catch. A voucher that lacks a field
-                        ' therefore carries the previous voucher's value in that column.
+                        ' makes InnerText throw into a Catch. A voucher that lacks a field other
+                        ' than the bank date therefore carries the previous voucher's value in that
+                        ' column; a missing bank date is left blank.
                         Try
                             DSPVCHDATE = childnode.SelectSingleNode("DSPVCHDATE").InnerText
                             ' Wraps the date in the literal CDate('...'). The Replace passes on
@@ -305,6 +306,7 @@ Public Class Frm_InterBankTrans
                             TNETSABANKDATE = childnode.SelectSingleNode("TNETSABANKDATE").InnerText
                             TNETSABANKDATE = "CDate('" & TNETSABANKDATE & "')"
                         Catch ex As Exception
+                            TNETSABANKDATE = ""
 
                         End Try
                         Try
@@ -377,6 +379,14 @@ Public Class Frm_InterBankTrans
                     Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                    EndProgressBar()
+                    Try
+                        If System.IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") = True Then
+                            System.IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                        End If
+                    Catch ex As Exception
+
+                    End Try
                     Exit Sub
                 Catch
                 End Try
@@ -760,6 +770,7 @@ Public Class Frm_InterBankTrans
                         Try
                             TNETSABANKDATE = childnode.SelectSingleNode("TNETSABANKDATE").InnerText
                         Catch ex As Exception
+                            TNETSABANKDATE = ""
 
                         End Try
                         Try
@@ -822,6 +833,14 @@ Public Class Frm_InterBankTrans
                     Globals.ThisAddIn.Application.Columns("A:A").EntireColumn.AutoFit()
                     Globals.ThisAddIn.Application.Range("A1").Select()
                     Globals.ThisAddIn.Application.Selection.Font.Bold = True
+                    EndProgressBar()
+                    Try
+                        If System.IO.File.Exists(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") = True Then
+                            System.IO.File.Delete(pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                        End If
+                    Catch ex As Exception
+
+                    End Try
                     Exit Sub
                 Catch
                 End Try
@@ -1080,6 +1099,7 @@ Public Class Frm_InterBankTrans
             ' Filling starts at row 3 because row 2, the first data row, has only the header above
             ' it. valrowcnt was read from UsedRange once, before any column was filled, and serves
             ' as the last row.
+            If valrowcnt < 3 Then Exit For
             Dim rng10 As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, valCol), Globals.ThisAddIn.Application.Cells(valrowcnt, valCol))
 
             ChangeSheetTest = Nothing
@@ -1134,7 +1154,7 @@ Public Class Frm_InterBankTrans
             rng11.Select()
 
             Try
-                Globals.ThisAddIn.Application.Selection.SpecialCells(Excel.XlCellType.xlCellTypeBlanks).select
+                If rng11.Cells.Count > 1 Then Globals.ThisAddIn.Application.Selection.SpecialCells(Excel.XlCellType.xlCellTypeBlanks).select
                 Globals.ThisAddIn.Application.Selection.ClearContents()
 
                 ' Each selected blank gets a formula pointing at the cell directly above. A run of
@@ -1167,6 +1187,8 @@ Public Class Frm_InterBankTrans
             End Try
 
         Next
+
+        EndProgressBar()
 
     End Sub
 
