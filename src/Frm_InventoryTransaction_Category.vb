@@ -55,14 +55,18 @@ Public Class Frm_InventoryTransaction_Category
             End Try
             Dim Str As String = ""
             Str = "Select $Category From StockItem"
-            ' If no connection string was set or the query fails, the outer Try swallows the error
+            ' If no connection string was set or the query fails, the outer Try reports the error
             ' and the dialog shows no categories.
-            MyConnection.Open()
-            Dim Oda As New OdbcDataAdapter(Str, MyConnection)    'Provides the connection between DataSet and Data Source .
-            Oda.Fill(Dset)
-            MyConnection.Close()
+            Try
+                MyConnection.Open()
+                Dim Oda As New OdbcDataAdapter(Str, MyConnection)    'Provides the connection between DataSet and Data Source .
+                Oda.Fill(Dset)
+            Finally
+                MyConnection.Close()
+            End Try
             Chk_SelectCategory.Items.Clear()
             For Each r As DataRow In Dset.Rows
+                If IsDBNull(r(0)) Then Continue For
                 ' Many stock items share a category, so repeats are skipped. The checked list, the
                 ' combo and lst stay in the same order.
                 If Chk_SelectCategory.Items.Contains(r(0)) = True Then
@@ -80,6 +84,7 @@ Public Class Frm_InventoryTransaction_Category
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
