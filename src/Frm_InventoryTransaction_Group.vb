@@ -65,10 +65,13 @@ Public Class Frm_InventoryTransaction_Group
             Dim str, Body As String
             str = "" : Body = ""
             str = "Select $Name from StockGroup"
-            con.Open()
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(str, con)
-            da.Fill(tb)
-            con.Close()
+            Try
+                con.Open()
+                Dim da As OdbcDataAdapter = New OdbcDataAdapter(str, con)
+                da.Fill(tb)
+            Finally
+                con.Close()
+            End Try
             Chk_SelectGroup.Items.Clear()
             For Each dr As DataRow In tb.Rows
                 ' Skips names already listed so each appears once, keeping first-seen order. This
