@@ -66,10 +66,14 @@ Public Class Frm_InventoryTransaction_Parent
             Dim str, Body As String
             str = "" : Body = ""
             str = "Select $Parent From StockItem"
-            con.Open()
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(str, con)
-            da.Fill(tb)
-            con.Close()
+            Try
+                con.Open()
+                Dim da As OdbcDataAdapter = New OdbcDataAdapter(str, con)
+                da.Fill(tb)
+            Finally
+                con.Close()
+                con.Dispose()
+            End Try
             Chk_SelectParent.Items.Clear()
             For Each dr As DataRow In tb.Rows
                 ' Many stock items share one parent, so the query repeats names. Only the first is
