@@ -244,6 +244,9 @@ Partial Public Class Frm_JournalReg_Basic
                 End Try
             End If
         Catch ex As Exception
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Exit Sub
         End Try
 
 
