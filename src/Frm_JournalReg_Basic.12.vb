@@ -17,7 +17,7 @@ Partial Public Class Frm_JournalReg_Basic
             Try
                 ' IntPtr.Size is 4 in a 32-bit process and 8 in a 64-bit one. ODBC drivers must
                 ' match the process's bitness, so each case opens its own DSN. If the connection
-                ' fails, the error is swallowed and cn stays Nothing.
+                ' fails, the error is passed on to the outer handler.
                 If IntPtr.Size = 4 Then
                     cn = CreateObject("ADODB.Connection")
                     cn.Open("DSN=TallyODBC_9000;")
@@ -26,6 +26,7 @@ Partial Public Class Frm_JournalReg_Basic
                     cn.Open("DSN=TallyODBC64_9000;")
                 End If
             Catch ex As Exception
+                Throw
             End Try
             Try
                 HttpReplace()
@@ -65,11 +66,16 @@ Partial Public Class Frm_JournalReg_Basic
             End Try
             ' The QueryTable reads from the open recordset and writes to A1 of the new sheet. The
             ' rows only arrive at Refresh, so cn must stay open until after it.
-            qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet()
-            qt.Refresh()
-            cn.Close()
-            cn = Nothing
+            Try
+                qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet()
+                qt.Refresh()
+            Finally
+                If rs IsNot Nothing AndAlso rs.State <> 0 Then rs.Close()
+                rs = Nothing
+                If cn IsNot Nothing Then cn.Close()
+                cn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select()
@@ -132,8 +138,9 @@ Partial Public Class Frm_JournalReg_Basic
             Catch ex As Exception
             End Try
         Catch ex As Exception
-            ' Any error not caught inside only ends the progress bar here; nothing is reported.
+            ' Any error not caught inside ends the progress bar here and is reported.
             EndProgressBar()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
