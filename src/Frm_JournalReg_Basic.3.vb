@@ -25,6 +25,8 @@ Partial Public Class Frm_JournalReg_Basic
         ' A reversed period is rejected before any request is sent.
         If Dtp_StartDate_Vch.Value.Date > Dtp_EndDate_Vch.Value.Date Then 'Job ID : 1858
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
@@ -66,6 +68,7 @@ Partial Public Class Frm_JournalReg_Basic
 
         Catch ex As Exception
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -80,6 +83,8 @@ Partial Public Class Frm_JournalReg_Basic
         ' the run here as well as a missing one.
         If Response = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
@@ -274,8 +279,13 @@ Partial Public Class Frm_JournalReg_Basic
 
                 conn.Open()
                 Dim adp As New OdbcDataAdapter(str, conn)
-                adp.Fill(dt1)
-                conn.Close()
+                Try
+                    adp.Fill(dt1)
+                Finally
+                    conn.Close()
+                    adp.Dispose()
+                    conn.Dispose()
+                End Try
 
                 ' Ledger names match case-insensitively, and every ledger scans every grid row, so
                 ' the cost is ledgers × rows. Any ODBC failure leaves columns 8 and 9 blank and
