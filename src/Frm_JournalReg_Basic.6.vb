@@ -78,6 +78,7 @@ Partial Public Class Frm_JournalReg_Basic
                 End Try
             Catch
                 ' If the query fails, the method ends before any sheet is created.
+                cnTallyConnection.Close()
                 HttpReplace()
                 EndProgressBar()
                 Exit Sub
@@ -110,13 +111,22 @@ Partial Public Class Frm_JournalReg_Basic
 
             ' The QueryTable is bound to the open recordset and writes the field names into row 1
             ' from A1, with the data rows below.
-            qtTallyConnection = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsTallyRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+            Try
+                qtTallyConnection = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rsTallyRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
-            cDs = New DataSet
-            ' A foreground refresh finishes writing rows to the sheet before returning, so the
-            ' connection can be closed on the next line.
-            qtTallyConnection.Refresh(BackgroundQuery:=False)
-            ' The data already sits on the sheet, so the connection is no longer needed.
+                cDs = New DataSet
+                ' A foreground refresh finishes writing rows to the sheet before returning, so the
+                ' connection can be closed on the next line.
+                qtTallyConnection.Refresh(BackgroundQuery:=False)
+            Catch
+                StartSheet.Delete
+                rsTallyRecordset.Close()
+                cnTallyConnection.Close()
+                Throw
+            End Try
+            ' The data already sits on the sheet, so the recordset and connection are no longer needed.
+            rsTallyRecordset.Close()
+            rsTallyRecordset = Nothing
             cnTallyConnection.Close()
             cnTallyConnection = Nothing
 
@@ -309,6 +319,10 @@ Partial Public Class Frm_JournalReg_Basic
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
+                Try
+                    StartSheet.Delete
+                Catch
+                End Try
                 ' Alerts are restored if the layout steps throw.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -317,6 +331,9 @@ Partial Public Class Frm_JournalReg_Basic
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
