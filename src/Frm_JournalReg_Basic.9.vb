@@ -104,12 +104,12 @@ Partial Public Class Frm_JournalReg_Basic
                 ' the final group also closes.
                 For k = 2 To RowCount
                     KrCount = 0
-                    CompString = Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k, AmtColnum).Value
-                    If CompString = Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k + 1, AmtColnum).Value Then
+                    CompString = Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k, SrColnum).Value
+                    If CompString = Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k + 1, SrColnum).Value Then
                         lst.Add(k)
                         lstvalues.Add(Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k, GrpColnum).Value)
                     Else
-                        If CompString <> Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k + 1, AmtColnum).Value Then
+                        If CompString <> Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k + 1, SrColnum).Value Then
                             lst.Add(k)
                             lstvalues.Add(Globals.ThisAddIn.Application.Worksheets(mySheetname).Cells(k, GrpColnum).Value)
                             ' The spread is the percentage by which the group's largest value
