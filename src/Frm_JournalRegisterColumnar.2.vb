@@ -39,12 +39,16 @@ Partial Public Class Frm_JournalRegisterColumnar
 
             ' OpenSubKey returns Nothing when a key is absent, so msoffice stays Nothing if
             ' Excel's CurVer is not registered.
-            regKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application").OpenSubKey("CurVer")
+            Using appKey As RegistryKey = My.Computer.Registry.ClassesRoot.OpenSubKey("Excel.Application")
+                regKey = appKey.OpenSubKey("CurVer")
+            End Using
 
-            ' An empty name reads the key's default value.
-            msoffice = regKey.GetValue("").ToString()
+            Using regKey
+                ' An empty name reads the key's default value.
+                msoffice = regKey.GetValue("").ToString()
 
-            regKey.Close()
+                regKey.Close()
+            End Using
 
         Catch ex As Exception
 
