@@ -68,6 +68,7 @@ Partial Public Class Frm_JournalRegisterColumnar
 
             ' Only failures while building or sending the request land here.
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -84,6 +85,8 @@ Partial Public Class Frm_JournalRegisterColumnar
         If ExcludeData = Nothing Then
 
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Else
 
             Try
