@@ -79,6 +79,7 @@ Partial Class Frm_JournalRegisterColumnar
 
                 EndProgressBar()
 
+                If TheConnection IsNot Nothing Then TheConnection.Close()
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.Close()
                 Exit Sub
@@ -114,7 +115,23 @@ Partial Class Frm_JournalRegisterColumnar
 
             cDs = New System.Data.DataSet
 
-            TheDataTable1.Refresh()
+            Try
+                TheDataTable1.Refresh()
+            Catch
+                Try
+                    TheRecord.Close()
+                Catch
+                End Try
+                Try
+                    TheConnection.Close()
+                Catch
+                End Try
+                Try
+                    Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(EndYearSheetName).delete
+                Catch
+                End Try
+                Throw
+            End Try
 
             ' The connection is closed only after Refresh has pulled all rows onto the sheet.
             TheConnection.Close()
@@ -335,6 +352,9 @@ Partial Class Frm_JournalRegisterColumnar
             GlobalVariable1.EndProgressBar()
         Catch EX As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
