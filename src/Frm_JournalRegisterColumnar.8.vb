@@ -176,7 +176,8 @@ Partial Public Class Frm_JournalRegisterColumnar
                             Dim ReplaceCell As String = Nothing
                             ReplaceCell = Globals.ThisAddIn.Application.Selection.Address
                             ReplaceCell = GlobalVariable1.REMOVEALPHA(ReplaceCell)
-                            Globals.ThisAddIn.Application.ActiveSheet.Range(ReplaceCell & "" & rowindex2 & "").Value = Debit
+                            Dim PriorAmount As Object = Globals.ThisAddIn.Application.ActiveSheet.Range(ReplaceCell & "" & rowindex2 & "").Value
+                            Globals.ThisAddIn.Application.ActiveSheet.Range(ReplaceCell & "" & rowindex2 & "").Value = If(PriorAmount Is Nothing, 0, CDbl(PriorAmount)) + If(Debit = "", 0, CDbl(Debit))
 
                             Globals.ThisAddIn.Application.ActiveSheet.Range(ReplaceCell & "" & rowindex2 & "").Select()
                             Globals.ThisAddIn.Application.Selection.Style = "Comma"
