@@ -88,10 +88,13 @@ Partial Public Class Frm_JournalType1
                 Globals.ThisAddIn.Application.Range("A1").Select()
 
             Catch ex As Exception
+                Throw
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         Try
             Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
