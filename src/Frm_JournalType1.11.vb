@@ -71,11 +71,15 @@ Partial Public Class Frm_JournalType1
                 ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 ThisAddIn.Application.Range("A1").Select
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
         Catch ex As Exception
-
+            EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Try
