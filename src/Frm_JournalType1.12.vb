@@ -61,8 +61,14 @@ Partial Public Class Frm_JournalType1
                 Globals.ThisAddIn.Application.ActiveCell.FormulaR1C1 = "Count"
                 Globals.ThisAddIn.Application.Range("A1").Select()
             Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         Catch ex As Exception
+            GlobalVariable1.EndProgressBar()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         Try
