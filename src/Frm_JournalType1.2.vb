@@ -17,9 +17,10 @@ Partial Public Class Frm_JournalType1
     Private Sub Old_JournalExtract()
         Try
             STartProgressBar()
-            ' Only the date parts are compared, so time of day is ignored. The check runs for
-            ' every option, including the whole-period one that sends no dates.
-            If Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
+            ' Only the date parts are compared, so time of day is ignored. The check runs only
+            ' for the custom option, the one that sends dates.
+            If Rb_Custom_Ext.Checked = True AndAlso Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
+                EndProgressBar()
                 MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -167,11 +168,11 @@ Partial Public Class Frm_JournalType1
 
                         Try
                             ' LedName and the amounts are declared outside the loops, so a missing
-                            ' node leaves the previous ledger's value in place. If the first
-                            ' amount lacks a node, the value is Nothing and Replace throws, so the
-                            ' row already added keeps only the name.
+                            ' node resets the value to empty instead of keeping the previous
+                            ' ledger's value.
                             LedName = nodeValue_Jour.SelectSingleNode("DSPDISPNAME").InnerText
                         Catch ex As Exception
+                            LedName = ""
 
                         End Try
 
@@ -207,12 +208,14 @@ Partial Public Class Frm_JournalType1
                                 Try
                                     lOpeningDrAmt = nodeValue_LedName.SelectSingleNode("EXTRACTDRAMT").InnerText
                                 Catch ex As Exception
+                                    lOpeningDrAmt = ""
 
                                 End Try
 
                                 Try
                                     lOpeningCrAmt = nodeValue_LedName.SelectSingleNode("EXTRACTCRAMT").InnerText
                                 Catch ex As Exception
+                                    lOpeningCrAmt = ""
 
                                 End Try
                             End If
@@ -220,9 +223,9 @@ Partial Public Class Frm_JournalType1
 
                             If Rb_Details_Ext.Checked = True Then
                                 If Not skipRow Then
-                                    ' GFName is set only where rows are added, so with no rows it
-                                    ' keeps its earlier value. That value names the new sheet and
-                                    ' the log entry.
+                                    ' GFName is also set after the loops, so with no rows it still
+                                    ' matches this run. That value names the new sheet and the
+                                    ' log entry.
                                     GFName = "JournalExtract_Details"
                                     Try
                                         'Adding Row To DataGridView
@@ -271,6 +274,11 @@ Partial Public Class Frm_JournalType1
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
+            If Rb_Details_Ext.Checked = True Then
+                GFName = "JournalExtract_Details"
+            ElseIf Rb_Summary_Ext.Checked = True Then
+                GFName = "JournalExtract_Summary"
+            End If
             Try
                 ' A rerun skips only the activity log; the sheet is still built.
                 If TCAAT_Rerun_Status = "Yes" Then
