@@ -184,6 +184,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         Catch ex As Exception
             If _MyConnector IsNot Nothing AndAlso _MyConnector.State <> 0 Then _MyConnector.Close()
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
         EndProgressBar()
     End Sub
@@ -312,7 +315,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 End If
                 EndProgressBar()
             Catch ex As Exception
-
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             Globals.ThisAddIn.Application.ScreenUpdating = True
@@ -323,6 +327,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
