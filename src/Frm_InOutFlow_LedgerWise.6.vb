@@ -8,6 +8,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
     Private Sub LoadAllLedger()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim conn As Object = Nothing
         Try
             Dim cName As String = Nothing
             Dim comp As String = Nothing
@@ -17,7 +18,6 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             comp = "$_TotalVouchers > 0"
             tbl = "VoucherType"
             Dim SQLQuery As Excel.QueryTable
-            Dim conn As Object = Nothing
             Dim rs As Object = Nothing
             Dim rowcount As Integer
             Try
@@ -33,6 +33,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -50,8 +52,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Catch
                 End Try
             Catch ex As Exception
+                conn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -90,8 +95,10 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
                 ' The names are taken from A2 down to the last non-blank cell before the first gap
-                ' in column A.
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
+                ' in column A; with A3 empty, A2 alone is taken.
+                If CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Value) <> "" Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select()
+                End If
                 Globals.ThisAddIn.Application.Selection.Copy()
                 ' The clipboard text has one cell per line and ends with a newline. Trim removes
                 ' that last newline and any leading spaces, so "Sales\r\nPayment\r\n" splits into
@@ -109,7 +116,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
                 ' The checklist is filled only in select mode, but the sheet is still built and
                 ' deleted in every case.
-                If Rb_Ext_Select.Checked = True Then
+                If Rb_Ext_Select.Checked = True AndAlso n <> "" Then
                     For Each s As String In ArrLedgr
                         Chk_Ext_VchType.Items.Add(s)
                     Next
@@ -124,11 +131,17 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
+            If conn IsNot Nothing AndAlso conn.State <> 0 Then conn.Close()
             EndProgressBar()
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
