@@ -16,6 +16,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         If Trim(Txt_Containing.Text) = "" Then
             EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Exit Sub
         End If
 
@@ -25,6 +27,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         If Rb_All_Ledgers.Checked Then
 
             Dim pamu_Cn As Object = Nothing
+            Dim TmpSheet As Object = Nothing
             Try
                 Dim strParam, strParam2, objVoucher As String
                 Dim objQuery As QueryTable
@@ -90,7 +93,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Catch ex As Exception
                 End Try
 
-                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()  'Add SHEET
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()  'Add SHEET
                 Try
                     ' The cleanup below deletes this temporary sheet through its reference.
                     Globals.ThisAddIn.Application.ActiveSheet.Name = "ContainsLedger" 'Sheet Name
@@ -175,7 +178,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Catch ex As Exception
                 If pamu_Cn IsNot Nothing AndAlso pamu_Cn.State <> 0 Then pamu_Cn.Close()
                 EndProgressBar()
+                If TmpSheet IsNot Nothing Then TmpSheet.Delete()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
+        Else
+            EndProgressBar()
         End If
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
