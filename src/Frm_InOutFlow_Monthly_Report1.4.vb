@@ -18,7 +18,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Chk_Grpledger.Items.Clear()
         Chk_GrpSelectAll.CheckState = CheckState.Unchecked
-
+        Dim oCN As Object = Nothing
+        Dim TempSheet As Object = Nothing
         Try
 
             Dim GroupList As String = Nothing
@@ -31,7 +32,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 " And ($_ThisYearBalance > 0 Or $OpeningBalance > 0)"
             GroupListPeriodic = "ListofAllLedgers"
             Dim oQT As QueryTable
-            Dim oCN As Object = Nothing
             Dim oRS As Object = Nothing
             Try
                 ' The DSN has to match the bitness of the Excel process: a 4-byte pointer means
@@ -46,6 +46,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Return
             End Try
             Dim fc As Integer = 1
@@ -62,8 +64,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 End Try
 
             Catch ex As Exception
+                oCN.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
 
             End Try
@@ -73,7 +78,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             End Try
             ' The added sheet becomes the active sheet, and every ActiveSheet reference below
             ' depends on that.
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
@@ -130,13 +135,21 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             EndProgressBar()
         Catch ex As Exception
+            If oCN IsNot Nothing AndAlso oCN.State <> 0 Then oCN.Close()
             EndProgressBar()
+            If TempSheet IsNot Nothing Then TempSheet.Delete()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
