@@ -93,6 +93,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 End Try
             Catch ex As Exception
+                Conn.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -113,9 +114,13 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             End Try
             qt = ThisAddIn.Application.Worksheets(ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=RS, Destination:=ThisAddIn.Application.Worksheets(ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
-            ' Refresh copies all rows into the sheet, so the connection can be closed right after.
-            qt.Refresh()
-            Conn.Close()
+            ' Refresh copies all rows into the sheet, so the connection can be closed right after,
+            ' and also when Refresh fails.
+            Try
+                qt.Refresh()
+            Finally
+                Conn.Close()
+            End Try
             Conn = Nothing
             Try
                 ThisAddIn.Application.DisplayAlerts = False
@@ -183,7 +188,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
-                ' ScreenUpdating and DisplayAlerts are set back to True only on this failure path.
+                ' ScreenUpdating and DisplayAlerts are set back to True here and on every exit.
                 ThisAddIn.Application.ScreenUpdating = True
                 ThisAddIn.Application.DisplayAlerts = True
             End Try
@@ -191,6 +196,9 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            ThisAddIn.Application.ScreenUpdating = True
+            ThisAddIn.Application.DisplayAlerts = True
         End Try
 
         EndProgressBar()
@@ -310,6 +318,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 End If
                 EndProgressBar()
             Catch ex As Exception
+                EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             ThisAddIn.Application.ScreenUpdating = True
@@ -322,6 +332,9 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             EndProgressBar()
             Exit Sub
+        Finally
+            ThisAddIn.Application.ScreenUpdating = True
+            ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class
