@@ -33,6 +33,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             ERLM = 1
@@ -47,8 +49,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 End Try
             Catch ex As Exception
+                con.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
