@@ -6,6 +6,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
     Private Sub LoadAllLedger()
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim con As Object = Nothing
         Try
             Dim src As String = Nothing
             Dim where As String = Nothing
@@ -17,7 +18,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             where = "$_TotalVouchers > 0"
             group = "VoucherType"
             Dim qtb As Microsoft.Office.Interop.Excel.QueryTable
-            Dim con As Object = Nothing
             Dim rst As Object = Nothing
             Dim ERLM As Integer
             Try
@@ -88,8 +88,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.Cells(1, 2).value = "Total Vouchers"
                 ' Only column A is copied, from A2 down to the last filled cell, so each clipboard
                 ' line is one voucher type name without its count.
+                ' With A3 empty, A2 alone is taken.
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(excel.XlDirection.xlDown)).Select()
+                If CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Value) <> "" Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(excel.XlDirection.xlDown)).Select()
+                End If
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Dim str As String = Clipboard.GetText
                 Try
@@ -102,7 +105,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Dim row() As String = str.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
                 ' The list is filled only when the select option is checked. The temporary sheet
                 ' is deleted in either case.
-                If Rb_Ext_Select.Checked Then
+                If Rb_Ext_Select.Checked AndAlso str <> "" Then
                     For Each S As String In row
                         Chk_Ext_VchType.Items.Add(S)
                     Next
@@ -114,12 +117,18 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
+            If con IsNot Nothing AndAlso con.State <> 0 Then con.Close()
             GlobalVariable1.EndProgressBar()
         End Try
 
