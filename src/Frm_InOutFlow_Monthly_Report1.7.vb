@@ -23,7 +23,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         Cbo_LedgerName.Items.Add("--Please Select Ledger Name--")
 
         If (Rb_All_Ledgers.Checked = True) Then
-
+            Dim QueryDb As Object = Nothing
             Try
 
                 Dim Select_Query_Fields As String = Nothing
@@ -33,7 +33,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Select_Query_Fields = "$Name as [Name]"
                 ListFrom = "ListofAllLedgers"
 
-                Dim QueryDb As Object = Nothing
                 Dim ADORs As Object = Nothing
                 Dim xls As QueryTable
 
@@ -55,6 +54,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -75,8 +76,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                     End Try
 
                 Catch ex As Exception
+                    QueryDb.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -196,6 +200,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 EndProgressBar()
 
             Catch ex As Exception
+                If QueryDb IsNot Nothing AndAlso QueryDb.State <> 0 Then QueryDb.Close()
                 EndProgressBar()
 
             End Try
@@ -232,6 +237,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         Catch Ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " + Ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
 
@@ -243,6 +250,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         ' Comparing with Nothing also catches an empty response.
         If Response = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
 
@@ -305,6 +314,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         Catch Ex As Exception
             EndProgressBar()
             MessageBox.Show(Ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
 
