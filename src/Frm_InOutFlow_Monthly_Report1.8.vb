@@ -23,6 +23,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
         GlobalVariable1.STartProgressBar()
         Chk_SelectLedger.Items.Clear()
         Chk_GrpSelectAll.CheckState = False
+        Dim strConn As Object = Nothing
 
         Try
             Dim TDLFields As String = Nothing
@@ -37,7 +38,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
             Dim qt As Excel.QueryTable
 
-            Dim strConn As Object
             Dim cdb As Object
             Dim rs As Object
 
@@ -82,6 +82,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
 
             Catch ex As Exception
+                strConn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -177,14 +178,20 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
 
             GlobalVariable1.EndProgressBar()
 
         Catch ex As Exception
+            If strConn IsNot Nothing AndAlso strConn.State <> 0 Then strConn.Close()
             GlobalVariable1.EndProgressBar()
 
         End Try
