@@ -16,7 +16,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
     Public Sub ListOfLedger()
 
-        ' These settings are restored on the normal path and in the inner error handler.
+        ' These settings are restored on the normal path, the early exits and in the inner error
+        ' handler.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
 
@@ -58,6 +59,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -85,6 +88,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 strConn.Close()
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Try
