@@ -19,12 +19,15 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
             EndProgressBar()
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             Return
         End If
         STartProgressBar()
         Chk_Containing.Items.Clear()
         If Rb_All_Ledgers.Checked Then
-
+            Dim objConnection As Object = Nothing
+            Dim TmpSheet As Object = Nothing
 
             Try
 
@@ -43,7 +46,6 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 Dim QT As Microsoft.Office.Interop.Excel.QueryTable
 
-                Dim objConnection As Object = Nothing
                 Dim objRecordset As Object = Nothing
                 Dim connect As Integer = 1
                 Try
@@ -65,6 +67,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -85,8 +89,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 Catch ex As Exception
 
+                    objConnection.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
 
@@ -99,7 +106,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
 
 
-                Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+                TmpSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
 
                 Try
                     ' The later delete goes through the reference kept when the sheet was added.
@@ -186,10 +193,14 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 GlobalVariable1.EndProgressBar()
             Catch ex As Exception
+                If objConnection IsNot Nothing AndAlso objConnection.State <> 0 Then objConnection.Close()
                 GlobalVariable1.EndProgressBar()
-                Exit Sub
+                If TmpSheet IsNot Nothing Then TmpSheet.Delete()
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End Try
+        Else
+            EndProgressBar()
         End If
 
 
