@@ -149,6 +149,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
         For e1 = 0 To list1.Count - 1
             hjhj = list1(e1).ToString
+            ColNo1 = 0
             ' Header and key are both reduced to letters, digits and underscores so spacing or
             ' punctuation in headers still match.
             cname1 = Regex.Replace(hjhj, "[^A-Za-z0-9_]", "")
@@ -158,7 +159,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Dim rgsr1 As String = Nothing
                 For ert = 1 To lastrowcoun5
                     rgsr1 = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, ert).Value
-                    rgsr1 = Regex.Replace(rgsr1, "[^A-Za-z0-9_]", "")
+                    rgsr1 = Regex.Replace(If(rgsr1, ""), "[^A-Za-z0-9_]", "")
                     If rgsr1 = cname1 Then
                         ColNo1 = ert
                         Exit For
@@ -167,6 +168,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Catch ex As Exception
 
             End Try
+            If ColNo1 = 0 Then Continue For
 
             Dim rgcc As Range
             With Globals.ThisAddIn.Application.Worksheets(XLSheetName).Select
@@ -213,20 +215,23 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             End With
             rg.Select()
             Try
-                ' SpecialCells throws when the range has no blanks; the Catch then skips the rest
-                ' of this column.
-                Globals.ThisAddIn.Application.Selection.SpecialCells(XlCellType.xlCellTypeBlanks).Select()
+                ' SpecialCells throws when the range has no blanks; the inner Catch then skips
+                ' filling this column, and the headers are still renamed.
+                Try
+                    Globals.ThisAddIn.Application.Selection.SpecialCells(XlCellType.xlCellTypeBlanks).Select()
 
-                Globals.ThisAddIn.Application.Selection.ClearContents()
-                ' Each blank refers to the cell above, so a run of blanks repeats the last filled
-                ' value down the run.
-                Globals.ThisAddIn.Application.Selection.FormulaR1C1 = "=R[-1]C"
+                    Globals.ThisAddIn.Application.Selection.ClearContents()
+                    ' Each blank refers to the cell above, so a run of blanks repeats the last filled
+                    ' value down the run.
+                    Globals.ThisAddIn.Application.Selection.FormulaR1C1 = "=R[-1]C"
 
-                With rg
-                    ' Turns the fill formulas into static values.
-                    .Value = .Value
-                End With
-                Globals.ThisAddIn.Application.Selection.NumberFormat = val2
+                    With rg
+                        ' Turns the fill formulas into static values.
+                        .Value = .Value
+                    End With
+                    Globals.ThisAddIn.Application.Selection.NumberFormat = val2
+                Catch ex2 As Exception
+                End Try
 
 
                 Globals.ThisAddIn.Application.Columns("A:A").Select()
