@@ -199,17 +199,20 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             sourcerange = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(start_cell, rowPosition), Globals.ThisAddIn.Application.Cells(rowcnt, rowPosition))
             sourcerange.Select()
             Try
-                ' If the range has no blank cells, SpecialCells raises an error and every
-                ' remaining step in this Try is skipped, including the renames.
-                Globals.ThisAddIn.Application.Selection.SpecialCells(XlCellType.xlCellTypeBlanks).Select()
-                Globals.ThisAddIn.Application.Selection.ClearContents()
-                ' The R1C1 formula points at the cell directly above, so a run of blanks chains
-                ' down from the last filled value.
-                Globals.ThisAddIn.Application.Selection.FormulaR1C1 = "=R[-1]C"
-                ' Turns the fill formulas into fixed values so that later edits or column
-                ' deletions cannot change them.
-                sourcerange.Value = sourcerange.Value
-                Globals.ThisAddIn.Application.Selection.NumberFormat = TYPE_
+                ' If the range has no blank cells, SpecialCells raises an error and the inner
+                ' Catch skips the fill of this column; the renames still run.
+                Try
+                    Globals.ThisAddIn.Application.Selection.SpecialCells(XlCellType.xlCellTypeBlanks).Select()
+                    Globals.ThisAddIn.Application.Selection.ClearContents()
+                    ' The R1C1 formula points at the cell directly above, so a run of blanks chains
+                    ' down from the last filled value.
+                    Globals.ThisAddIn.Application.Selection.FormulaR1C1 = "=R[-1]C"
+                    ' Turns the fill formulas into fixed values so that later edits or column
+                    ' deletions cannot change them.
+                    sourcerange.Value = sourcerange.Value
+                    Globals.ThisAddIn.Application.Selection.NumberFormat = TYPE_
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.Columns("A:A").Select()
                 ' Always formats column A, whichever column holds Date.
                 Globals.ThisAddIn.Application.Selection.NumberFormat = "m/d/yyyy"
