@@ -26,6 +26,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
             If ab.DataGridView1.RowCount = 0 Then
                 MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                ab.Dispose()
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
@@ -122,7 +124,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
-
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
     Private Sub Delete_DupHeader()
@@ -276,6 +279,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
         End Try
 
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
 
