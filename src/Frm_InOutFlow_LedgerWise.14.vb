@@ -212,9 +212,12 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             TdlCompany = Nothing
             TdlCompany = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
             Connection.Open()
-            OdDataAdapter = New OdbcDataAdapter(TdlCompany, Connection)
-            OdDataAdapter.Fill(DtLedgerList)
-            Connection.Close()
+            Try
+                OdDataAdapter = New OdbcDataAdapter(TdlCompany, Connection)
+                OdDataAdapter.Fill(DtLedgerList)
+            Finally
+                Connection.Close()
+            End Try
             For Each dr As DataRow In DtLedgerList.Rows
                 For I = 0 To AryLedgerName.Count - 1
                     ' Both the ledger name from ODBC and the sheet entry are lowercased, so the

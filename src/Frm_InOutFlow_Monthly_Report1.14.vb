@@ -247,9 +247,12 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             sql100 = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
             con.Open()
 
-            Dim cmd100 As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sql100, con)
-            cmd100.Fill(dt_100)
-            con.Close()
+            Try
+                Dim cmd100 As System.Data.Odbc.OdbcDataAdapter = New System.Data.Odbc.OdbcDataAdapter(sql100, con)
+                cmd100.Fill(dt_100)
+            Finally
+                con.Close()
+            End Try
 
             For Each myrow100 As DataRow In dt_100.Rows
                 For i As Integer = 0 To AryLedgerName.Count - 1
