@@ -24,6 +24,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 ' unchanged.
                 If fr.DataGridView1.RowCount = 0 Then
                     MessageBox.Show("No Records meet the set Criteria", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    fr.Dispose()
+                    Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
                 Dim ws, ActiveSheet As Object
@@ -101,6 +103,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
                 Me.Cursor = Cursors.Default
             End With
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
@@ -236,6 +239,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Next
         Catch ex As Exception
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 #End Region
 End Class
