@@ -72,6 +72,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 
                 End Try
             Catch ex As Exception
+                oConn.Close()
                 GlobalVariable1.HttpReplace()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
@@ -103,11 +104,12 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
             ' Refresh copies the recordset onto the sheet, so it has to run before the connection
-            ' is closed below.
-            DBSource.Refresh()
-
-            ' The data is already on the sheet, so the connection is no longer needed.
-            oConn.Close()
+            ' is closed below. The connection is closed also when Refresh fails.
+            Try
+                DBSource.Refresh()
+            Finally
+                oConn.Close()
+            End Try
             oConn = Nothing
 
             Try
@@ -293,6 +295,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch rt As Exception
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    objTempSheet.delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             ' The progress bar is ended on every path that reaches the end of the method,
@@ -300,6 +307,9 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
