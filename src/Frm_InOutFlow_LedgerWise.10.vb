@@ -330,6 +330,11 @@ Partial Public Class Frm_InOutFlow_LedgerWise
             Catch ex As Exception
 
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    objTempSheet.delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
@@ -337,6 +342,9 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             If ADOConnect IsNot Nothing AndAlso ADOConnect.State <> 0 Then ADOConnect.Close()
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 

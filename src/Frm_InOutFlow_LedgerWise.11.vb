@@ -381,12 +381,20 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    objTempSheet.delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
             EndProgressBar()
         Catch ex As Exception
             If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
