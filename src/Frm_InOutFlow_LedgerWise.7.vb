@@ -245,6 +245,8 @@ Invalid_Ledger:
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -256,6 +258,8 @@ Invalid_Ledger:
         ' This covers both no reply and an empty reply, and it ends without any message.
         If response = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Exit Sub
         End If
@@ -321,6 +325,8 @@ Invalid_Ledger:
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
 
             Exit Sub
         End Try
