@@ -249,6 +249,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 		Cbo_LoadGroup.Items.Add("--Please Select Parent Name--")
 		
 		If Rb_All_Ledgers.Checked = True Then
+			Dim Con As Object = Nothing
 			Try
 				Dim cf, tfile As String
 				
@@ -258,9 +259,7 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 				tfile = "Groups"
 				
 				Dim qt As Microsoft.Office.Interop.Excel.QueryTable
-				Dim Con As Object
 				Dim Rs As Object
-				Con = Nothing
 				Rs = Nothing
 				Try
 					' The DSN follows the process bitness. IntPtr.Size is 4 in a 32-bit Excel and
@@ -275,6 +274,8 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 				Catch ex As Exception
 					EndProgressBar()
 					MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+					Globals.ThisAddIn.Application.ScreenUpdating = True
+					Globals.ThisAddIn.Application.DisplayAlerts = True
 					Exit Sub
 				End Try
 				Try
@@ -289,8 +290,11 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 					Catch ex As Exception
 					End Try
 				Catch ex As Exception
+					Con.Close()
 					EndProgressBar()
 					MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+					Globals.ThisAddIn.Application.ScreenUpdating = True
+					Globals.ThisAddIn.Application.DisplayAlerts = True
 					Exit Sub
 				End Try
 				
@@ -393,11 +397,16 @@ Partial Public Class Frm_InOutFlow_Monthly_Report1
 					EndProgressBar()
 				Catch ex As Exception
 					EndProgressBar()
+					Try
+						TmpSheet.Delete()
+					Catch
+					End Try
 					Globals.ThisAddIn.Application.ScreenUpdating = True
 					Globals.ThisAddIn.Application.DisplayAlerts = True
 				End Try
 				EndProgressBar()
 			Catch ex As Exception
+				If Con IsNot Nothing AndAlso Con.State <> 0 Then Con.Close()
 				EndProgressBar()
 			End Try
 			
