@@ -17,6 +17,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         Chk_Grpledger.Items.Clear()
         Chk_GrpSelectAll.CheckState = False
         Dim objConn As Object = Nothing
+        Dim TempSheet As Object = Nothing
         Try
 
             Dim ListofAllLedgers As String = Nothing
@@ -77,7 +78,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             End Try
 
-            Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Missing.Value, Missing.Value, Missing.Value, Missing.Value)
+            TempSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add(Missing.Value, Missing.Value, Missing.Value, Missing.Value)
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
 
@@ -150,8 +151,13 @@ Partial Public Class Frm_InOutFlow_LedgerWise
 
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
             EndProgressBar()
@@ -159,6 +165,8 @@ Partial Public Class Frm_InOutFlow_LedgerWise
         Catch ex As Exception
             If objConn IsNot Nothing AndAlso objConn.State <> 0 Then objConn.Close()
             EndProgressBar()
+            If TempSheet IsNot Nothing Then TempSheet.Delete()
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         Globals.ThisAddIn.Application.ScreenUpdating = True
