@@ -156,6 +156,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 If TmpSheet IsNot Nothing Then TmpSheet.Delete()
                 MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
+        Else
+            EndProgressBar()
         End If
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
