@@ -16,6 +16,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim Connection2 As Object = Nothing
 
         Try
 
@@ -28,7 +29,6 @@ Partial Public Class Frm_InFlowOutFlow_Statement
             strFrmTablename = "VoucherType"
 
             Dim QT As QueryTable
-            Dim Connection2 As Object = Nothing
             Dim _Connection2 As Object = Nothing
 
             'Open the Connection to Tally ODBC Server.
@@ -46,6 +46,8 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 ' Any failure to open the DSN is reported as the package not being open.
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -63,8 +65,11 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 End Try
             Catch ex As Exception
+                Connection2.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -111,8 +116,10 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
 
                 ' The selection runs down from A2 to the last contiguous name, so the names must
-                ' have no blank cell between them.
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select
+                ' have no blank cell between them; with A3 empty, A2 alone is taken.
+                If CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Value) <> "" Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(XlDirection.xlDown)).Select
+                End If
 
                 Globals.ThisAddIn.Application.Selection.Copy()
 
@@ -128,7 +135,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
 
                 Dim arrayFromList As String() = list.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
 
-                If Rb_Ext_Select.Checked = True Then
+                If Rb_Ext_Select.Checked = True AndAlso list <> "" Then
                     For Each item As String In arrayFromList
                         Chk_Ext_VchType.Items.Add(item)
                     Next
@@ -142,11 +149,17 @@ Partial Public Class Frm_InFlowOutFlow_Statement
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
                 EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             EndProgressBar()
         Catch ex As Exception
+            If Connection2 IsNot Nothing AndAlso Connection2.State <> 0 Then Connection2.Close()
             EndProgressBar()
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
