@@ -62,8 +62,9 @@ Partial Public Class Frm_IncomeExpenditure
             lst.Clear()
             If Rb_All_Ledgers.Checked = True Then
                 DB_Ledgers_Status = "All"
+            Else
+                DB_Ledgers_Status = "Expense"
             End If
-            DB_Ledgers_Status = "Expense"
 
             Dim Frm_AB As New Frm_SelectLedgerBasedOnParent
 
@@ -220,7 +221,7 @@ Partial Public Class Frm_IncomeExpenditure
 
     End Sub
     Private Sub LoadGroup()
-        ' Screen updating and alerts are turned back on at the end of the method.
+        ' Screen updating and alerts are turned back on before the method returns.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         STartProgressBar()
@@ -234,6 +235,7 @@ Partial Public Class Frm_IncomeExpenditure
         ' Groups are fetched only when "all ledgers" is chosen. Otherwise the lists are just
         ' emptied.
         If Rb_All_Ledgers.Checked = True Then
+            Dim cons = Nothing
             Try
                 Dim strCols As String = Nothing
                 Dim cdsn As String = Nothing
@@ -242,7 +244,6 @@ Partial Public Class Frm_IncomeExpenditure
                 strCols = "$Name as [Name]"
                 strFrom = "Groups"
                 Dim results As Microsoft.Office.Interop.Excel.QueryTable
-                Dim cons = Nothing
                 Dim cmd = Nothing
                 Try
 
@@ -261,6 +262,8 @@ Partial Public Class Frm_IncomeExpenditure
                 Catch ex As Exception
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -278,8 +281,11 @@ Partial Public Class Frm_IncomeExpenditure
                     End Try
 
                 Catch ex As Exception
+                    cons.Close()
                     EndProgressBar()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     Exit Sub
                 End Try
                 Try
@@ -414,6 +420,7 @@ Partial Public Class Frm_IncomeExpenditure
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If cons IsNot Nothing AndAlso cons.State <> 0 Then cons.Close()
             End Try
         End If
 
