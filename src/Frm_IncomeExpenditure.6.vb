@@ -40,6 +40,8 @@ Partial Public Class Frm_IncomeExpenditure
                 End If
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -53,6 +55,10 @@ Partial Public Class Frm_IncomeExpenditure
                 rs.Open("Select " & Name & " from  " & Table & " where " & Condi & " ", cn, 1, 3)
             Catch ex As Exception
                 EndProgressBar()
+                cn.Close()
+                cn = Nothing
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -69,11 +75,14 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
             End Try
 
-            qt = (Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(rs, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")))
-            cDs = New DataSet()
-            qt.Refresh()
-            cn.Close()
-            cn = Nothing
+            Try
+                qt = (Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(rs, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1")))
+                cDs = New DataSet()
+                qt.Refresh()
+            Finally
+                cn.Close()
+                cn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
 
