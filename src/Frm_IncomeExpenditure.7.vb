@@ -49,6 +49,8 @@ Partial Public Class Frm_IncomeExpenditure
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -68,7 +70,10 @@ Partial Public Class Frm_IncomeExpenditure
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    objCN.Close()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -93,10 +98,12 @@ Partial Public Class Frm_IncomeExpenditure
                 cDs = New DataSet
 
                 ' Refresh writes the recordset rows onto the new sheet from A1, so it must run
-                ' before the connection is closed.
-                qtb.Refresh()
-
-                objCN.Close()
+                ' before the connection is closed; the connection is closed also when it fails.
+                Try
+                    qtb.Refresh()
+                Finally
+                    objCN.Close()
+                End Try
                 objCN = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -172,10 +179,13 @@ Partial Public Class Frm_IncomeExpenditure
                     Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
                     EndProgressBar()
                 Catch ex As Exception
-                    ' On failure the screen and alerts are turned back on here.
+                    ' On failure the temporary sheet is deleted, the screen and alerts are turned
+                    ' back on and the error is shown here.
                     EndProgressBar()
+                    TempSheet1.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 EndProgressBar()
             Catch ex As Exception
@@ -208,6 +218,8 @@ Partial Public Class Frm_IncomeExpenditure
 
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -223,7 +235,10 @@ Partial Public Class Frm_IncomeExpenditure
                     Catch ex As Exception
                     End Try
                 Catch ex As Exception
+                    objCN.Close()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End Try
@@ -242,9 +257,11 @@ Partial Public Class Frm_IncomeExpenditure
                 Dim qtb As Excel.QueryTable = starth.Add(Connection:=objRS, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 cDs = New DataSet
 
-                qtb.Refresh()
-
-                objCN.Close()
+                Try
+                    qtb.Refresh()
+                Finally
+                    objCN.Close()
+                End Try
                 objCN = Nothing
                 Try
                     Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -298,8 +315,10 @@ Partial Public Class Frm_IncomeExpenditure
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    TempSheet2.Delete()
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
                 EndProgressBar()
             Catch ex As Exception
