@@ -31,6 +31,8 @@ Partial Public Class Frm_IncomeExpenditure
         Catch ex As Exception
             EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Try
@@ -41,6 +43,8 @@ Partial Public Class Frm_IncomeExpenditure
         ' ends the load here too.
         If _xmlResponse = Nothing Then
             EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         Else
             Try
@@ -94,6 +98,8 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -143,6 +149,8 @@ Partial Public Class Frm_IncomeExpenditure
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Dim i As Integer = 1
@@ -160,8 +168,11 @@ Partial Public Class Frm_IncomeExpenditure
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                ED_CON.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Try
@@ -171,7 +182,7 @@ Partial Public Class Frm_IncomeExpenditure
             'Adding and defining query table
             Dim TempSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
-                ' The name Ledger is what the deletion step uses to find this sheet.
+                ' The deletion step uses the reference kept from Sheets.Add to find this sheet.
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Ledger"
             Catch ex As Exception
             End Try
@@ -182,9 +193,12 @@ Partial Public Class Frm_IncomeExpenditure
                       Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
 
-            QT.Refresh()
-            'Closing Connection
-            ED_CON.Close()
+            Try
+                QT.Refresh()
+            Finally
+                'Closing Connection
+                ED_CON.Close()
+            End Try
             ED_CON = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
