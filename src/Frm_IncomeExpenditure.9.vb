@@ -26,6 +26,7 @@ Partial Public Class Frm_IncomeExpenditure
             Chk_Containing.Items.Clear()
 
             If Rb_All_Ledgers.Checked = True Then
+                Dim cn As Object = Nothing
                 Try
 
                     Dim Query, Field, SheetName As String
@@ -39,7 +40,6 @@ Partial Public Class Frm_IncomeExpenditure
 
                     ContainsLedger = Trim(Txt_Containing.Text)
 
-                    Dim cn As Object = Nothing
                     Dim rs As Object = Nothing
 
                     Try
@@ -57,6 +57,8 @@ Partial Public Class Frm_IncomeExpenditure
                         ' being open.
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
 
@@ -75,8 +77,11 @@ Partial Public Class Frm_IncomeExpenditure
                         Catch ex As Exception
                         End Try
                     Catch ex As Exception
+                        cn.Close()
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
                     Try
@@ -177,9 +182,12 @@ Partial Public Class Frm_IncomeExpenditure
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             Else
 
+                Dim cn As Object = Nothing
                 Try
 
                     Dim Query, Field, SheetName As String
@@ -192,7 +200,6 @@ Partial Public Class Frm_IncomeExpenditure
                     SheetName = "LedgerUnderExpensesGroup"
                     ContainsLedger = Trim(Txt_Containing.Text)
 
-                    Dim cn As Object = Nothing
                     Dim rs As Object = Nothing
 
                     Try
@@ -206,6 +213,8 @@ Partial Public Class Frm_IncomeExpenditure
                     Catch ex As Exception
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
 
@@ -221,8 +230,11 @@ Partial Public Class Frm_IncomeExpenditure
 
                         End Try
                     Catch ex As Exception
+                        cn.Close()
                         EndProgressBar()
                         MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End Try
 
@@ -308,14 +320,16 @@ Partial Public Class Frm_IncomeExpenditure
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    If cn IsNot Nothing AndAlso cn.State <> 0 Then cn.Close()
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Try
             End If
-
-            ' Also reached after the empty-text message, so Excel's settings are restored on that
-            ' path too.
-            Globals.ThisAddIn.Application.ScreenUpdating = True
-            Globals.ThisAddIn.Application.DisplayAlerts = True
         End If
+
+        ' Also reached after the empty-text message, so Excel's settings are restored on that
+        ' path too.
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
 
     End Sub
 
