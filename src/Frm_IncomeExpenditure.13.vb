@@ -119,12 +119,14 @@ Partial Public Class Frm_IncomeExpenditure
             ' matches "VchType".
             IRData = Regex.Replace(HeadingName, "[^A-Za-z0-9_]", "")
             Dim ID As Integer
+            srNo = 0
             Try
                 ID = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                 Dim cell As String = Nothing
                 For J As Integer = 1 To ID
                     cell = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, J).Value
-                    cell = Regex.Replace(cell, "[^A-Za-z0-9_]", "")
+                    ' An empty header cell gives Nothing, which is read as "" so the search goes on.
+                    cell = Regex.Replace(If(cell, ""), "[^A-Za-z0-9_]", "")
                     If cell = IRData Then
                         srNo = J
                         Exit For
@@ -132,6 +134,8 @@ Partial Public Class Frm_IncomeExpenditure
                 Next
             Catch ex As Exception
             End Try
+            ' A heading that is not on the sheet is skipped.
+            If srNo = 0 Then Continue For
             Globals.ThisAddIn.Application.Worksheets(SheetName).Select()
             ' Rows 1 and 2 are left out of the fill.
             Dim sourceRng As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, srNo), Globals.ThisAddIn.Application.Cells(TotalRows, srNo))
