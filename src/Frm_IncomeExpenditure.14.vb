@@ -112,6 +112,8 @@ Partial Public Class Frm_IncomeExpenditure
                 End If
             End With
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -191,11 +193,14 @@ Partial Public Class Frm_IncomeExpenditure
             Dim strSelectQuery As String = Nothing
             strSelectQuery = ("Select $Name,$Parent,$_PrimaryGroup" + " from ListofAllLedgers")
             conGroup.Open()
-            Dim mydaGroup As New Data.Odbc.OdbcDataAdapter(strSelectQuery, conGroup)
-            mydaGroup.Fill(dtGroups)
-            ' The connection is closed before matching, and the matching loop uses only the filled
-            ' table.
-            conGroup.Close()
+            ' The connection is closed before matching, also when Fill fails, and the matching
+            ' loop uses only the filled table.
+            Try
+                Dim mydaGroup As New Data.Odbc.OdbcDataAdapter(strSelectQuery, conGroup)
+                mydaGroup.Fill(dtGroups)
+            Finally
+                conGroup.Close()
+            End Try
 
             For Each rowJV As DataRow In dtGroups.Rows
                 For iE As Integer = 0 To AryLedgerName.Count - 1
@@ -216,6 +221,9 @@ Partial Public Class Frm_IncomeExpenditure
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
+        Globals.ThisAddIn.Application.DisplayAlerts = True
+        Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 End Class
