@@ -86,6 +86,7 @@ Partial Public Class Frm_IncomeExpenditure
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                ODBConnection.Close()
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -108,11 +109,13 @@ Partial Public Class Frm_IncomeExpenditure
 
             Dim Qt As Excel.QueryTable = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=ODBRecordset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New Data.DataSet()
-            Qt.Refresh()
-
             ' The rows are already on the sheet after Refresh, so the connection is closed before
-            ' the sheet is read.
-            ODBConnection.Close()
+            ' the sheet is read, and also when Refresh fails.
+            Try
+                Qt.Refresh()
+            Finally
+                ODBConnection.Close()
+            End Try
             ODBConnection = Nothing
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
@@ -179,6 +182,9 @@ Partial Public Class Frm_IncomeExpenditure
             EndProgressBar()
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
         EndProgressBar()
@@ -314,6 +320,9 @@ Partial Public Class Frm_IncomeExpenditure
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             EndProgressBar()
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
