@@ -57,8 +57,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             lst.Clear()
             If Rb_All_Ledgers.Checked = True Then
                 DB_Ledgers_Status = "All"
+            Else
+                DB_Ledgers_Status = "Expense"
             End If
-            DB_Ledgers_Status = "Expense"
             Dim frm As New Frm_SelectLedgerBasedOnParent
             frm.ShowDialog()
             frm.Dispose()
@@ -245,6 +246,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End If
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -265,6 +268,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End Try
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
+                    GCon.Close()
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -289,8 +295,11 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 ' Refresh copies the recordset onto the sheet, so the connection is closed only
                 ' after this call.
-                tDs.Refresh()
-                GCon.Close()
+                Try
+                    tDs.Refresh()
+                Finally
+                    GCon.Close()
+                End Try
                 GCon = Nothing
 
                 Try
