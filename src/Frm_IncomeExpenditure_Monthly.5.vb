@@ -86,6 +86,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 '----------------------------------------------------
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -104,6 +106,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                tcn.Close()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -128,10 +133,16 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             ' The recordset lands at A1 with a header row, so ledger names start at A2.
             tsql = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=trs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
-            tsql.Refresh()
             ' The rows are already on the sheet after Refresh, so the connection can be closed
-            ' here.
-            tcn.Close()
+            ' here; a failed Refresh closes it too and removes the staging sheet.
+            Try
+                tsql.Refresh()
+            Catch
+                TmpSheet.Delete()
+                Throw
+            Finally
+                tcn.Close()
+            End Try
 
 
             tcn = Nothing
@@ -204,8 +215,14 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 GlobalVariable1.EndProgressBar()
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    Globals.ThisAddIn.Application.DisplayAlerts = False
+                    TmpSheet.Delete()
+                Catch ex2 As Exception
+                End Try
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             GlobalVariable1.EndProgressBar()
         Catch ex As Exception
@@ -213,6 +230,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         End Try
 
         GlobalVariable1.EndProgressBar()
+        Globals.ThisAddIn.Application.ScreenUpdating = True
+        Globals.ThisAddIn.Application.DisplayAlerts = True
     End Sub
 
     ''' <summary>
@@ -249,6 +268,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -261,6 +282,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             ' This covers both a null response and an empty one.
             If strCmpInfo = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
 
@@ -327,12 +350,16 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ElseIf Rb_Ext_Select.Checked = True Then
                     If Chk_Ext_VchType.Items.Count = 0 Then
                         GlobalVariable1.EndProgressBar()
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
                 End If
                 GlobalVariable1.EndProgressBar()
             Catch ex As Exception
+                GlobalVariable1.EndProgressBar()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
