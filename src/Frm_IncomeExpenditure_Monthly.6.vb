@@ -9,6 +9,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
+        Dim Conn As Object = Nothing
         Try
             Dim fieldT As String = Nothing
             Dim whereCondN As String = Nothing
@@ -19,7 +20,6 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             ObjSheet = "VoucherType"
             '########################################################
             Dim DT As Microsoft.Office.Interop.Excel.QueryTable
-            Dim Conn As Object = Nothing
             Dim Rs As Object = Nothing
             Conn = Nothing
             Dim i As Integer
@@ -38,6 +38,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -57,7 +59,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End Try
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                If Conn IsNot Nothing Then Conn.Close()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -80,7 +85,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             ' sheet just added.
             DT = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet
-            DT.Refresh()
+            Try
+                DT.Refresh()
+            Catch
+                TempSheet.Delete()
+                Throw
+            End Try
             ' The connection is closed only after Refresh, because Refresh reads the rows through
             ' it.
             Conn.Close()
@@ -97,9 +107,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Globals.ThisAddIn.Application.Cells(1, 1).value = "Name"
                 Globals.ThisAddIn.Application.Cells(1, 2).value = "Total Vouchers"
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
-                ' Selects from A2 down to the end of the filled block in column A, so the copied
+                ' Selects from A2 down to the last filled cell in column A, so the copied
                 ' text holds only names.
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Microsoft.Office.Interop.Excel.XlDirection.xlDown)).Select()
+                Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.Cells(Globals.ThisAddIn.Application.ActiveSheet.Rows.Count, 1).End(Microsoft.Office.Interop.Excel.XlDirection.xlUp).Row
+                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.ActiveSheet.Cells(LastRow, 1)).Select()
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Dim cRangeClp As String = Windows.Forms.Clipboard.GetText
                 Try
@@ -112,7 +123,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' Split on CRLF, one voucher type per row. The Trim above drops the trailing line
                 ' break, so "Sales\r\nPurchase\r\n" gives 2 items, not 3.
                 Dim Rlen = cRangeClp.Split({Environment.NewLine}, StringSplitOptions.None)
-                If Rb_Ext_Select.Checked Then
+                If Rb_Ext_Select.Checked AndAlso LastRow >= 2 Then
                     For Each clr In Rlen
                         Chk_Ext_VchType.Items.Add(clr)
                     Next
@@ -125,6 +136,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 '################################################
             Catch exp As Exception
                 GlobalVariable1.EndProgressBar()
+                Try
+                    TempSheet.Delete()
+                Catch ex As Exception
+
+                End Try
+                MessageBox.Show("Voucher types could not be loaded. " & exp.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -134,6 +151,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             '#############################################
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
+            If Conn IsNot Nothing AndAlso Conn.State <> 0 Then Conn.Close()
 
         End Try
         Globals.ThisAddIn.Application.ScreenUpdating = True
