@@ -27,13 +27,13 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         ' The placeholder sits at index 0 and is reselected after loading.
         Cbo_LedgerName.Items.Add("--Please Select Ledger Name--")
         If Rb_All_Ledgers.Checked = True Then
+            Dim DBconnection1 As Object = Nothing
             Try
                 Dim Columns As String = Nothing
                 Dim Criteria As String = Nothing
                 Dim DataSourceName As String = Nothing
                 Columns = "$Name as [Name]"
                 DataSourceName = "ListofAllLedgers"
-                Dim DBconnection1 As Object = Nothing
                 Dim DBRecordset1 As Object = Nothing
                 Dim Cunt As Integer
                 Try
@@ -49,6 +49,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End If
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -64,7 +66,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                     End Try
                 Catch Err As Exception
+                    DBconnection1.Close()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -86,7 +91,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' names in row 1 and one ledger per row beneath.
                 With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=DBRecordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     GlobalVariable1.cDs = New DataSet
-                    .Refresh()
+                    Try
+                        .Refresh()
+                    Catch
+                        TempSheet1.Delete()
+                        Throw
+                    End Try
                 End With
                 ' The connection is closed only after Refresh, because Refresh reads the recordset
                 ' through it.
@@ -179,9 +189,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Catch ex As Exception
                 EndProgressBar()
+                If DBconnection1 IsNot Nothing AndAlso DBconnection1.State <> 0 Then DBconnection1.Close()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         Else
+            Dim DBconnection1 As Object = Nothing
             Try
 
                 ' This branch repeats the steps above, with only the data source changed.
@@ -190,7 +203,6 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Dim DataSourceName As String = Nothing
                 Columns = "$Name as [Name]"
                 DataSourceName = "LedgerUnderExpensesGroup"
-                Dim DBconnection1 As Object = Nothing
                 Dim DBRecordset1 As Object = Nothing
                 Dim Cunt As Integer
                 Try
@@ -203,6 +215,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End If
                 Catch ex As Exception
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -217,7 +231,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                     End Try
                 Catch Err As Exception
+                    DBconnection1.Close()
                     EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -237,7 +254,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=DBRecordset1, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     GlobalVariable1.cDs = New DataSet
-                    .Refresh()
+                    Try
+                        .Refresh()
+                    Catch
+                        TempSheet2.Delete()
+                        Throw
+                    End Try
                 End With
                 DBconnection1.Close()
                 DBconnection1 = Nothing
@@ -306,6 +328,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 EndProgressBar()
             Catch ex As Exception
                 EndProgressBar()
+                If DBconnection1 IsNot Nothing AndAlso DBconnection1.State <> 0 Then DBconnection1.Close()
+                MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         ' Excel's screen updating and alerts are turned back on once either branch has finished.
