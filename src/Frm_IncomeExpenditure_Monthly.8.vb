@@ -28,6 +28,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         Catch ex As Exception
             Call EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " & ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
 
@@ -39,6 +41,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
         If RespLedger = Nothing Then
             Call EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         Else
             Try
                 ' The paired CR LF reference is stripped before the single ones, so each line
@@ -97,6 +101,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             Catch ex As Exception
                 Call EndProgressBar()
                 MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -136,6 +142,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             Catch ex As Exception
                 Call EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim i As Integer = 1
@@ -149,8 +157,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
+                GConn.Close()
+                GConn = Nothing
                 Call EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
 
@@ -171,9 +183,16 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=Gcmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             cDs = New DataSet
 
-            qt.Refresh()
-            GConn.Close()
-            GConn = Nothing
+            Try
+                qt.Refresh()
+            Catch
+                TempSheet.Delete()
+                Throw
+            Finally
+                Gcmd.Close()
+                GConn.Close()
+                GConn = Nothing
+            End Try
             Try
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 Globals.ThisAddIn.Application.Cells(1, 1).select
