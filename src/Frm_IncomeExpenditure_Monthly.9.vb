@@ -16,6 +16,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         ' Blank or whitespace-only input stops here, before any connection or sheet is created.
         If Trim(Txt_Containing.Text) = "" Then
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show("Please enter ledger name", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
@@ -26,6 +28,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         Chk_Containing.Items.Clear()
 
         If Rb_All_Ledgers.Checked Then
+            Dim TmpSheet As Object = Nothing
 
             Try
                 Dim col_Names As String = Nothing
@@ -51,6 +54,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End If
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -72,6 +77,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End Try
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    CompanyHeaderConnection.Close()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -85,7 +93,6 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 '==================================================================  
 
 
-                Dim TmpSheet As Object
                 With Globals.ThisAddIn.Application.ActiveWorkbook
                     TmpSheet = .Sheets.Add()
                 End With
@@ -101,7 +108,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' ledger name per row below it.
                 With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(CompanyHeaderCommand, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     cDs = New DataSet
-                    .Refresh()
+                    Try
+                        .Refresh()
+                    Catch
+                        CompanyHeaderConnection.Close()
+                        Throw
+                    End Try
 
                 End With
 
@@ -181,6 +193,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     ' If reading the sheet fails, screen updating and alerts are still restored so
                     ' Excel is not left frozen.
                     GlobalVariable1.EndProgressBar()
+                    DeleteTempSheet(TmpSheet)
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
@@ -190,10 +204,13 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                DeleteTempSheet(TmpSheet)
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Else
             ' This branch is the same as the all-ledgers path, except that it queries the
             ' collection of ledgers under the expenses group.
+            Dim TmpSheet As Object = Nothing
             Try
                 Dim col_Names As String = Nothing
                 Dim QueryName As String = Nothing
@@ -216,6 +233,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     End If
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -236,6 +255,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    CompanyHeaderConnection.Close()
+                    Globals.ThisAddIn.Application.ScreenUpdating = True
+                    Globals.ThisAddIn.Application.DisplayAlerts = True
                     MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End Try
@@ -248,7 +270,6 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Catch ex As Exception
                 End Try
 
-                Dim TmpSheet As Object
                 With Globals.ThisAddIn.Application.ActiveWorkbook
                     TmpSheet = .Sheets.Add()
                 End With
@@ -260,7 +281,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(CompanyHeaderCommand, Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                     cDs = New DataSet
-                    .Refresh()
+                    Try
+                        .Refresh()
+                    Catch
+                        CompanyHeaderConnection.Close()
+                        Throw
+                    End Try
 
                 End With
 
@@ -326,6 +352,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 Catch ex As Exception
                     GlobalVariable1.EndProgressBar()
+                    DeleteTempSheet(TmpSheet)
+                    MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
@@ -334,6 +362,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
+                DeleteTempSheet(TmpSheet)
+                MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         End If
@@ -343,6 +373,15 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         Globals.ThisAddIn.Application.ScreenUpdating = True
         Globals.ThisAddIn.Application.DisplayAlerts = True
 
+    End Sub
+
+    Private Sub DeleteTempSheet(ByVal TempSheet As Object)
+        If TempSheet Is Nothing Then Return
+        Try
+            Globals.ThisAddIn.Application.DisplayAlerts = False
+            TempSheet.Delete()
+        Catch ex As Exception
+        End Try
     End Sub
 
 End Class
