@@ -21,6 +21,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         ' removed.
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
+        Dim dbConnection As Object = Nothing
         Try
 
             Dim sbField As String = Nothing
@@ -33,7 +34,6 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             sbTable = "StatCompanyOperations"
 
             Dim MyQueryTable As Excel.QueryTable
-            Dim dbConnection As Object = Nothing
             Dim dbRecordSet As Object = Nothing
             Dim iCount As Integer = 1
 
@@ -79,6 +79,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 End Try
 
 
+                dbConnection.Close()
                 EndProgressBar()
                 Exit Sub
 
@@ -119,9 +120,15 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             ' The newest query table on the sheet is the one just added; Refresh is what actually
             ' copies the recordset rows onto the sheet.
             MyQueryTable = Globals.ThisAddIn.Application.ActiveSheet.QueryTables(Globals.ThisAddIn.Application.ActiveSheet.QueryTables.count)
-            MyQueryTable.Refresh()
+            Try
+                MyQueryTable.Refresh()
+            Catch
+                objTempSheet.delete
+                Throw
+            End Try
 
             ' The connection is closed only after Refresh has put the rows on the sheet.
+            dbRecordSet.Close()
             dbConnection.Close()
             dbConnection = Nothing
 
@@ -382,12 +389,21 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Catch ex As Exception
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = False
+                Try
+                    objTempSheet.delete
+                Catch exDel As Exception
+                End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             End Try
 
             EndProgressBar()
         Catch ex As Exception
+            If dbConnection IsNot Nothing AndAlso dbConnection.State <> 0 Then dbConnection.Close()
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 
