@@ -18,6 +18,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
+        Dim MyCon = Nothing
         Try
 
 
@@ -30,10 +31,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
             Dim qt As QueryTable
             Dim objCmd
-            Dim MyCon
             Dim i As Integer
 
-            MyCon = Nothing
 
             Try
                 ' The DSN must match the process bitness because a 32-bit process can only load a
@@ -109,7 +108,12 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             qt = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=objCmd, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
 
             cDs = New DataSet()
-            qt.Refresh()
+            Try
+                qt.Refresh()
+            Catch
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(tempSheetName).delete
+                Throw
+            End Try
 
             ' The connection is closed only after Refresh has written the rows to the sheet.
             objCmd.Close()
@@ -319,6 +323,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             EndProgressBar()
 
         Catch ex As Exception
+            If MyCon IsNot Nothing AndAlso MyCon.State <> 0 Then MyCon.Close()
             EndProgressBar()
         Finally
             Globals.ThisAddIn.Application.DisplayAlerts = True
