@@ -67,7 +67,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             File.WriteAllLines(pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", abc)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -188,9 +188,10 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 Dim columnCount1 As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
                 Dim currentColumnColName As String = Nothing
+                columnToBeFilled = 0
                 For currentColumn = 1 To columnCount1
                     currentCell = Globals.ThisAddIn.Application.ActiveSheet.Cells(1, currentColumn)
-                    currentColumnColName = currentCell.Value
+                    currentColumnColName = Convert.ToString(currentCell.Value)
                     currentColumnColName = System.Text.RegularExpressions.Regex.Replace(currentColumnColName, "[^A-Za-z0-9_]", "")
                     If currentColumnColName = currentColName Then
                         columnToBeFilled = currentColumn
@@ -200,6 +201,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             Catch ex As Exception
 
             End Try
+
+            If columnToBeFilled = 0 Then Continue For
 
             Globals.ThisAddIn.Application.Worksheets(SheetName).Select()
             Dim fillRange As Excel.Range = Globals.ThisAddIn.Application.Range(Globals.ThisAddIn.Application.Cells(3, columnToBeFilled), Globals.ThisAddIn.Application.Cells(rowCount, columnToBeFilled))
