@@ -116,7 +116,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             End With
             Me.Cursor = Cursors.Default
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -198,10 +198,13 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
             command = "Select $Name,$Parent,$_PrimaryGroup from ListofAllLedgers"
             ' If neither DSN branch ran, the connection has no connection string, and Open throws
             ' into the outer Catch.
-            odbcConnectionNew.Open()
-            Dim dbDataAdapterNew = New OdbcDataAdapter(command, odbcConnectionNew)
-            dbDataAdapterNew.Fill(dbDataSet1)
-            odbcConnectionNew.Close()
+            Try
+                odbcConnectionNew.Open()
+                Dim dbDataAdapterNew = New OdbcDataAdapter(command, odbcConnectionNew)
+                dbDataAdapterNew.Fill(dbDataSet1)
+            Finally
+                odbcConnectionNew.Close()
+            End Try
             For Each data_temp As DataRow In dbDataSet1.Rows
                 ' Every sheet row whose name matches is filled, so duplicate ledger names all
                 ' receive the same parent and group.
@@ -222,6 +225,7 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 Next
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
