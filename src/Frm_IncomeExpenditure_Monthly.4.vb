@@ -373,6 +373,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    DeleteTempSheet(TmpSheet)
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True

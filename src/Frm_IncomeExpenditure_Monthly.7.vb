@@ -182,6 +182,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                     EndProgressBar()
                 Catch ex As Exception
                     EndProgressBar()
+                    DeleteTempSheet(TempSheet1)
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
@@ -322,6 +324,8 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
 
                 Catch ex As Exception
                     EndProgressBar()
+                    DeleteTempSheet(TempSheet2)
+                    MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Globals.ThisAddIn.Application.ScreenUpdating = True
                     Globals.ThisAddIn.Application.DisplayAlerts = True
                 End Try
