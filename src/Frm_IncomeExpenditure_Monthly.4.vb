@@ -297,6 +297,9 @@ Partial Public Class Frm_IncomeExpenditure_Monthly
                 ' after this call.
                 Try
                     tDs.Refresh()
+                Catch
+                    TmpSheet.Delete()
+                    Throw
                 Finally
                     GCon.Close()
                 End Try
