@@ -216,6 +216,8 @@ Public Class Frm_ContraRegisters
                 ' element and the loop runs once or not at all.
                 Dim Enveloper As XmlNodeList = XmlDoc.DocumentElement.SelectNodes("/ENVELOPE")
 
+                DGV_Display.Rows.Clear()
+
                 For Each vouchers As XmlNode In Enveloper
 
                     ' Each field is gathered into its own list in document order.
