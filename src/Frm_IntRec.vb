@@ -188,8 +188,8 @@ Public Class Frm_IntRec
             End Try
 
             Me.Close()
-            ' ScreenUpdating and DisplayAlerts are switched back on only here, after the sheet is
-            ' built.
+            ' ScreenUpdating and DisplayAlerts are switched back on here after the sheet is built,
+            ' and again in Finally on every exit.
             Globals.ThisAddIn.Application.ScreenUpdating = True
             Globals.ThisAddIn.Application.DisplayAlerts = True
         Catch ex As Exception
@@ -198,6 +198,9 @@ Public Class Frm_IntRec
             Globals.ThisAddIn.Application.DisplayAlerts = True
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
