@@ -1030,7 +1030,7 @@ Public Class Frm_ImportVoucherTypes
         Dim data As New List(Of Long)()
         Dim i2 As Long = 1
         Dim i1 As Long = 1
-        Parent = Replace(cb_Parent.Text.ToString(), "&", "&amp;")
+        Parent = Replace(Replace(cb_Parent.Text.ToString(), "&", "&amp;"), "<", "&lt;")
         ' change_symbol is not run on this path, so the ampersand, quote and less-than sign in the
         ' typed names are escaped here directly.
         NAME = Replace(Replace(Replace(txt_VoucherTypeName.Text, "&", "&amp;"), """", "&quot;"), "<", "&lt;")
