@@ -41,7 +41,7 @@ Public Class Frm_InventoryTransaction_Parent
         End If
     End Sub
     ''' <summary>
-    ''' Clears the suggestion buffers first. If the query fails, the outer Try swallows the error
+    ''' Clears the suggestion buffers first. If the query fails, the outer Try reports the error
     ''' and the lists stay as they were, which is empty on first load.
     ''' </summary>
     Private Sub Load_All_Parent()
@@ -93,6 +93,7 @@ Public Class Frm_InventoryTransaction_Parent
             Catch ex As Exception
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
