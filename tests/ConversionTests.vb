@@ -216,6 +216,39 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub PreviewCreatesAVoucherTypeNamedWithALessThanSign()
+        Try
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        UserSheet(host.Excel, Invoices(0), {New Date(2023, 6, 5), "RD/1", "R & D Traders", 1000, 0, 90, 90})
+                        OnForm(Of T_CAAT.Frm_SalesData)(
+                            Sub(f)
+                                MapAndConvert(f, "Sales - Local")
+                                OnForm(Of T_CAAT.Frm_PreviewSales)(
+                                    Sub(p)
+                                        p.rb_LoadTallyData.Checked = True
+                                        OnForm(Of T_CAAT.Frm_Input_VoucherTypes)(
+                                            Sub(v)
+                                                v.txt_VoucherTypeName.Text = "Sales <B2C>" : v.cb_Parent.SelectedItem = "Sales"
+                                                v.Btn_Ok.PerformClick()
+                                            End Sub)
+                                        p.btn_VchType.PerformClick()
+                                        p.Close()
+                                    End Sub)
+                                f.btn_FormView.PerformClick()
+                                f.Close()
+                            End Sub)
+                        host.Ribbon.Mnu_TCAAT_SalesReturns.PerformClick()
+                    End Sub)
+            End Using
+            Assert.Equal("Sales", CStr(Accounting.Query("Select $Parent from VoucherType Where $Name = 'Sales <B2C>'").Rows(0)(0)))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SalesConvertDataPaintsItsGrid()
         Dim painted As Integer = -1
         Using answers = host.Answering(DialogResult.Yes)
