@@ -68,10 +68,11 @@ Partial Public Class Frm_JournalType1
                     lines.RemoveAt(i)
                 End If
             Next
-            ' Any exception is swallowed here, so a failed write leaves the file missing or stale
-            ' with no notice.
+            ' A failed write is passed on to the caller, so a missing or stale file is not read
+            ' as this reply.
             System.IO.File.WriteAllLines(pfFolderPath + "\PRISAREX\T_CAAT\test_Db.XML", lines)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -130,7 +131,9 @@ Partial Public Class Frm_JournalType1
             EndPrb()
         Catch ex As Exception
             ' Also end the progress display when an error stops the loop.
+            Globals.ThisAddIn.Application.DisplayAlerts = True
             EndPrb()
+            MsgBox(ex.Message)
         End Try
     End Sub
 
