@@ -83,6 +83,7 @@ Partial Public Class Frm_JournalRegisterColumnar
 
             Catch ex As Exception
                 GlobalVariable1.HttpReplace()
+                If objAdoConnection IsNot Nothing Then objAdoConnection.Close()
                 GlobalVariable1.EndProgressBar()
                 Exit Sub
             End Try
@@ -113,10 +114,18 @@ Partial Public Class Frm_JournalRegisterColumnar
             With Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables
                 qt6 = .Add(Connection:=objAdorset, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
                 GlobalVariable1.cDs = New DataSet()
-                qt6.Refresh()
+                Try
+                    qt6.Refresh()
+                Catch ex As Exception
+                    objAdorset.Close()
+                    objAdoConnection.Close()
+                    objTempSheet.delete
+                    Throw
+                End Try
             End With
             ' Closed only after Refresh has copied the rows onto the sheet, because the query
             ' table reads from this recordset.
+            objAdorset.Close()
             objAdoConnection.Close()
             objAdoConnection = Nothing
 
@@ -289,13 +298,13 @@ Partial Public Class Frm_JournalRegisterColumnar
                     ' If the text does not convert, the outer Catch leaves the picker at its
                     ' previous value and the method goes on to delete the sheet.
                     StartDate1 = Clipboard.GetText
+                    Dim dtStartDate As Date = CDate(StartDate1)
                     Try
-                        ' If reformatting fails, StartDate1 keeps the raw clipboard text and the
-                        ' CDate below tries that instead.
-                        StartDate1 = Format(CDate(StartDate1), "dd-MM-yyyy")
+                        ' If reformatting fails, StartDate1 keeps the raw clipboard text.
+                        StartDate1 = Format(dtStartDate, "dd-MM-yyyy")
                     Catch ex As Exception
                     End Try
-                    Dtp_StartDate.Value = CDate(StartDate1)
+                    Dtp_StartDate.Value = dtStartDate
                 Catch ex As Exception
                 End Try
 
@@ -323,6 +332,9 @@ Partial Public Class Frm_JournalRegisterColumnar
             ' Every exit path ends the progress bar, including failures not caught by the inner
             ' handlers.
             GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 #End Region
