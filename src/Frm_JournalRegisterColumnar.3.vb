@@ -11,10 +11,12 @@ Partial Public Class Frm_JournalRegisterColumnar
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
-        ' Only the date parts are compared. The check runs for both options, even though the
-        ' all-vouchers request sends no dates.
-        If Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
+        ' Only the date parts are compared. The check runs only for the custom option, the one
+        ' that sends dates.
+        If Rb_Custom.Checked AndAlso Dtp_StartDate.Value.Date > Dtp_EndDate.Value.Date Then
 
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Exit Sub

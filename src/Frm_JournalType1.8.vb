@@ -20,9 +20,8 @@ Partial Public Class Frm_JournalType1
 
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
-        ' This check runs whichever option is selected, so an inverted pair of dates also blocks
-        ' the all-dates extract.
-        If Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
+        ' The check runs only for the custom option, the one that sends dates.
+        If Rb_Custom_Ext.Checked = True AndAlso Dtp_StartDate_Ext.Value.Date > Dtp_EndDate_Ext.Value.Date Then
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
