@@ -134,6 +134,7 @@ Partial Class Frm_JournalRegisterColumnar
             End Try
 
             ' The connection is closed only after Refresh has pulled all rows onto the sheet.
+            TheRecord.Close()
             TheConnection.Close()
 
             TheConnection = Nothing

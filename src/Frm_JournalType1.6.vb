@@ -150,8 +150,17 @@ Partial Public Class Frm_JournalType1
                   Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index) _
                   .QueryTables.Add(Connection:=rsADO, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
             GlobalVariable1.cDs = New DataSet()
-            oQT.Refresh()
+            Try
+                oQT.Refresh()
+            Catch ex As Exception
+                rsADO.Close()
+                cnADO.Close()
+                objTempSheet.delete
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Throw
+            End Try
             ' The connection is closed only after Refresh has pulled the recordset into the sheet.
+            rsADO.Close()
             cnADO.Close()
             cnADO = Nothing
 

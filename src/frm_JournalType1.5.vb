@@ -116,11 +116,13 @@ Partial Public Class Frm_JournalType1
             Try
                 qt.Refresh()
             Catch ex As Exception
+                rssource.Close()
                 ocn1.Close()
                 Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(startYearSheetName).delete
                 EndProgressBar()
                 Exit Sub
             End Try
+            rssource.Close()
             ocn1.Close()
             ocn1 = Nothing
             Try
@@ -356,6 +358,9 @@ Partial Public Class Frm_JournalType1
 
         Catch ex As Exception
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
     End Sub
 End Class
