@@ -54,6 +54,47 @@ Public Class SheetEditsTests
     End Sub
 
     <Fact>
+    Public Sub JournalRegisterColumnarAddsUpALedgerNamedTwiceInOneJournal()
+        ' Cash is credited twice in one journal: its column holds both amounts, not the last one.
+        Dim request = <ENVELOPE><HEADER><TALLYREQUEST>Import Data</TALLYREQUEST></HEADER><BODY><IMPORTDATA><REQUESTDATA><TALLYMESSAGE>
+                          <VOUCHER ACTION="Create"><DATE>20230601</DATE><VOUCHERTYPENAME>Journal</VOUCHERTYPENAME><VOUCHERNUMBER>T-2</VOUCHERNUMBER>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME>Audit Fee</LEDGERNAME><AMOUNT>-300</AMOUNT></ALLLEDGERENTRIES.LIST>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME>Cash</LEDGERNAME><AMOUNT>100</AMOUNT></ALLLEDGERENTRIES.LIST>
+                              <ALLLEDGERENTRIES.LIST><LEDGERNAME>Cash</LEDGERNAME><AMOUNT>200</AMOUNT></ALLLEDGERENTRIES.LIST></VOUCHER>
+                      </TALLYMESSAGE></REQUESTDATA></IMPORTDATA></BODY></ENVELOPE>
+        Dim before As List(Of String) = Nothing
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Try
+            Using web As New Net.WebClient()
+                web.UploadString("http://localhost:9000", request.ToString())
+            End Using
+            Using answers = host.Answering()
+                host.Run(
+                    Sub()
+                        before = host.SheetNames()
+                        Dim driver As New Timer With {.Interval = 200}
+                        AddHandler driver.Tick,
+                            Sub()
+                                Dim f = Application.OpenForms.OfType(Of T_CAAT.Frm_JournalRegisterColumnar)().FirstOrDefault(Function(x) x.Visible)
+                                If f Is Nothing Then Exit Sub
+                                driver.Stop()
+                                f.cmdOK.PerformClick()
+                                If Not f.IsDisposed Then f.Close()
+                            End Sub
+                        driver.Start()
+                        T_CAAT.Globals.ThisAddIn.Reports_Journal_Reg_Columnar.Execute()
+                        driver.Dispose()
+                    End Sub)
+            End Using
+            host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single()))
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+        Dim journal = lines.Single(Function(l) CStr(l("VchNo")) = "T-2")
+        Assert.Equal(-300D, Sheets.Amount(journal, "Cash"))
+    End Sub
+
+    <Fact>
     Public Sub ServicesConversionKeepsEachRowsDate()
         Dim dates = {New Date(2023, 4, 5), New Date(2023, 5, 12), New Date(2023, 6, 25)}
         Dim before As List(Of String) = Nothing
