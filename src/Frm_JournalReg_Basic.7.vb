@@ -84,6 +84,7 @@ Partial Public Class Frm_JournalReg_Basic
                 ' closes.
                 MessageBox.Show("Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+                If conn IsNot Nothing Then conn.Close()
                 Me.Close()
                 Exit Sub
 
@@ -116,8 +117,9 @@ Partial Public Class Frm_JournalReg_Basic
             cDs = New DataSet
             QTL.Refresh()
 
-            ' The connection is only needed for the Refresh above; the data now lives on the
-            ' sheet.
+            ' The recordset and connection are only needed for the Refresh above; the data now
+            ' lives on the sheet.
+            rs.Close()
             conn.Close()
             conn = Nothing
             Try
@@ -323,6 +325,9 @@ Partial Public Class Frm_JournalReg_Basic
 
             Call EndProgressBar()
 
+        Finally
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
         End Try
 
     End Sub
