@@ -113,9 +113,16 @@ Partial Public Class Frm_JournalReg_Basic
             End Try
 
             ' Writes a header row and one row per record, starting at A1.
-            QTL = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
-            cDs = New DataSet
-            QTL.Refresh()
+            Try
+                QTL = Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).QueryTables.Add(Connection:=rs, Destination:=Globals.ThisAddIn.Application.Worksheets(Globals.ThisAddIn.Application.ActiveSheet.index).Range("A1"))
+                cDs = New DataSet
+                QTL.Refresh()
+            Catch
+                objTempSheet.delete()
+                rs.Close()
+                conn.Close()
+                Throw
+            End Try
 
             ' The recordset and connection are only needed for the Refresh above; the data now
             ' lives on the sheet.
@@ -314,6 +321,10 @@ Partial Public Class Frm_JournalReg_Basic
                 End Try
                 Globals.ThisAddIn.Application.DisplayAlerts = True
             Catch ex As Exception
+                Try
+                    objTempSheet.delete()
+                Catch
+                End Try
                 ' Any failure during the sheet work above still ends the progress bar and turns
                 ' alerts back on.
                 Call EndProgressBar()
