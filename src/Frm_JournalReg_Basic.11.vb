@@ -70,7 +70,7 @@ Partial Public Class Frm_JournalReg_Basic
 
                 End Try
                 Try
-                    If CelValue = Nothing Then
+                    If IsDBNull(CelValue) OrElse CelValue = Nothing Then
                         gDbCondition = "Select  " & gReSelFldcmd & " from [" & tabname & "] WHERE " & gReFirstFld &
                             " Is Null " & Replace(gReActualcond, "WHERE", " and ") & " " & gDGVcurrentValueGroupBy
                     Else
@@ -90,7 +90,7 @@ Partial Public Class Frm_JournalReg_Basic
 
                     Ds1 = FillDataset(gDbCondition, CommandType.Text, Nothing)
                 Catch ex As Exception
-
+                    Continue For
                 End Try
                 Try
                     Dim GlobalClMeasures1 As String = Nothing
