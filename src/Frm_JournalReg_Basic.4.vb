@@ -108,8 +108,9 @@ Partial Public Class Frm_JournalReg_Basic
                 Try
                     ' DATE is expected as yyyyMMdd and is shown as day, month name, year; for
                     ' example "20240331" becomes "31 " & getMonthName("03") & " 2024". A voucher
-                    ' with no DATE element leaves the date cell empty.
-                    If v_date IsNot Nothing AndAlso v_date <> "" Then
+                    ' with no DATE element, or one shorter than eight characters, leaves the date
+                    ' cell empty.
+                    If v_date IsNot Nothing AndAlso v_date.Length >= 8 Then
                         v_date_new = CDate(CStr(v_date.Substring(6, 2)) & "/" & CStr(v_date.Substring(4, 2)) & "/" & CStr(v_date.Substring(0, 4)))
 
                         v_date_new = v_date.Substring(6, 2) & " " & getMonthName(v_date.Substring(4, 2)) & " " & v_date.Substring(0, 4)
