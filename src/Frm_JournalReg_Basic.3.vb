@@ -143,7 +143,7 @@ Partial Public Class Frm_JournalReg_Basic
                 End Try
 
                 Try
-                    If DateS IsNot Nothing AndAlso DateS <> "" Then
+                    If DateS IsNot Nothing AndAlso DateS.Length >= 8 Then
                         ' DATE is read as YYYYMMDD: Substring(0,4) is the year, (4,2) the month
                         ' and (6,2) the day. The CDate result is overwritten on the next line, and
                         ' both this path and the Catch produce "DD Mon YYYY" through getMonthName.
@@ -151,9 +151,8 @@ Partial Public Class Frm_JournalReg_Basic
                         DateString = DateS.Substring(6, 2) & " " & getMonthName(DateS.Substring(4, 2)) & " " & DateS.Substring(0, 4) 'Job ID: 1864
                     End If
                 Catch ex As Exception
-                    ' A DATE shorter than 8 characters throws here as well, outside any inner
-                    ' handler, so the outer Catch shows the message and the whole load is
-                    ' abandoned.
+                    ' A DATE shorter than 8 characters never reaches this block; it leaves the
+                    ' date cell empty.
                     DateString = DateS.Substring(6, 2) & " " & getMonthName(DateS.Substring(4, 2)) & " " & DateS.Substring(0, 4) 'Job ID: 1864
                 End Try
 
