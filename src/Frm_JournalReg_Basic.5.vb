@@ -7,7 +7,7 @@ Partial Public Class Frm_JournalReg_Basic
 
             Dim lv_LastColumn As Long
             Dim lv_Count As Long
-            lv_LastColumn = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            lv_LastColumn = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             ' Walks right to left so that deleting a column only shifts columns already checked.
             For lv_Count = lv_LastColumn To 1 Step -1
@@ -34,7 +34,7 @@ Partial Public Class Frm_JournalReg_Basic
             Dim lv_Count As Long
 
 
-            lv_LastColumn = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
+            lv_LastColumn = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Column + Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count - 1
 
             For lv_Count = lv_LastColumn To 1 Step -1
 
