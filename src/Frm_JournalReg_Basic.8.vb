@@ -61,6 +61,9 @@ Partial Public Class Frm_JournalReg_Basic
             Try  'validation check JON-81
                 If DB_Trendline1 = "CombineDebitAndCredit" Then
                     Combine_Columns()
+                    ' The same column for debit and credit was refused there, so no trendline
+                    ' is built either.
+                    If DB_Trendline2 = DB_Trendline3 Then Exit Sub
                 End If
             Catch ex As Exception
             End Try
@@ -144,8 +147,11 @@ Partial Public Class Frm_JournalReg_Basic
                         ' brackets, so they must be plain names with no spaces or reserved words.
                         Dim str01 As String = CStr(("Select ")) & DB_Trendline5 & "," & DB_Trendline7 & " from [" & tabname & "$]"
                         Dim da01 As OleDbDataAdapter = New OleDbDataAdapter(str01, cn01)
-                        da01.Fill(dt01)
-                        cn01.Close()
+                        Try
+                            da01.Fill(dt01)
+                        Finally
+                            cn01.Close()
+                        End Try
                         Try
                             'JON - 111
                             If DB_Trendline20 = "DisplayForm" Then
@@ -176,8 +182,7 @@ Partial Public Class Frm_JournalReg_Basic
         End If
     End Sub
     Private Sub Combine_Columns()
-        ' Return only leaves this method; DB_TrendLines still goes on to the trendline steps
-        ' afterwards.
+        ' Return only leaves this method; DB_TrendLines then stops before the trendline steps.
         If DB_Trendline2 = DB_Trendline3 Then
             EndPrb()
             Globals.ThisAddIn.Application.ScreenUpdating = True
