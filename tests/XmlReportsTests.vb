@@ -351,6 +351,20 @@ Public Class XmlReportsTests
             Accounting.StandIn("reset")
         End Try
     End Sub
+    ''' <summary>Journal › Vouchers, Custom Period: reading the year's dates leaves Excel's screen updating and alerts on while the form stays open.</summary>
+    <Fact>
+    Public Sub JournalVouchersCustomPeriodLeavesExcelScreenUpdatingAndAlertsOn()
+        Dim custom As Boolean
+        Using dialogs = host.Answering()
+            host.Run(Sub() Jobs.Run(Of T_CAAT.Frm_JournalReg_Basic)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Journal_Reg_Vouchers.Execute(),
+                         Sub(f)
+                             f.Rb_Custom_Vch.Checked = True
+                             custom = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                         End Sub))
+            Assert.Empty(dialogs.Texts)
+        End Using
+        Assert.True(custom)
+    End Sub
     ''' <summary>Sales › Vouchers, Month-wise, User Location with the folder dialog cancelled: no save to an unchosen folder is tried, and the month's sheet stays in the workbook.</summary>
     <Fact>
     Public Sub SalesVouchersMonthWiseWithTheFolderDialogCancelledKeepsTheMonthsSheet()
