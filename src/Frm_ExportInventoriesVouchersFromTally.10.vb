@@ -473,7 +473,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' "04", year = "2023". The CDate result is overwritten on the next
                             ' line, and the catch builds the same text, so either path yields the
                             ' day, getMonthName of the month digits, and the year.
-                            If POrderDate IsNot Nothing AndAlso POrderDate <> "" Then
+                            If POrderDate IsNot Nothing AndAlso POrderDate.Length >= 8 Then
                                 PurchaseOrderDate = CDate(POrderDate.Substring(6, 2) & "/" & POrderDate.Substring(4, 2) & "/" & POrderDate.Substring(0, 4))
                                 PurchaseOrderDate = POrderDate.Substring(6, 2) & " " & getMonthName(POrderDate.Substring(4, 2)) & " " & POrderDate.Substring(0, 4)
                             End If
@@ -487,7 +487,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
 
                             ' The same yyyyMMdd split as the order date. A voucher with no DATE
                             ' node leaves VchDate Nothing, and then nothing is built.
-                            If VchDate IsNot Nothing AndAlso VchDate <> "" Then
+                            If VchDate IsNot Nothing AndAlso VchDate.Length >= 8 Then
                                 VchExpDate = CDate(VchDate.Substring(6, 2) & "/" & VchDate.Substring(4, 2) & "/" & VchDate.Substring(0, 4))
                                 VchExpDate = VchDate.Substring(6, 2) & " " & getMonthName(VchDate.Substring(4, 2)) & " " & VchDate.Substring(0, 4)
                             End If

@@ -160,13 +160,13 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         ' DATE is read as yyyyMMdd. For "20240415", the pieces are day "15", month
                         ' "04" and year "2024", giving "15 " & getMonthName("04") & " 2024". A
                         ' Nothing or empty date skips this.
-                        If DateStr IsNot Nothing AndAlso DateStr <> "" Then
+                        If DateStr IsNot Nothing AndAlso DateStr.Length >= 8 Then
                             FinalDate = CDate(DateStr.Substring(6, 2) & "/" & DateStr.Substring(4, 2) & "/" & DateStr.Substring(0, 4))
                             FinalDate = DateStr.Substring(6, 2) & " " & getMonthName(DateStr.Substring(4, 2)) & " " & DateStr.Substring(0, 4)
                         End If
                     Catch ex As Exception
-                        ' If DATE is shorter than eight characters, this Substring also throws.
-                        ' That exception reaches the outer handler and ends the whole load.
+                        ' A DATE shorter than eight characters never reaches this block; it leaves the
+                        ' date cell empty.
                         FinalDate = DateStr.Substring(6, 2) & " " & getMonthName(DateStr.Substring(4, 2)) & " " & DateStr.Substring(0, 4)
                     End Try
 

@@ -416,7 +416,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' getMonthName. The CDate value is overwritten on the next line, and
                             ' the Catch builds the same string when CDate rejects the value. When
                             ' the variable is Nothing or "", this block is skipped.
-                            If BasicOrderDate IsNot Nothing AndAlso BasicOrderDate <> "" Then
+                            If BasicOrderDate IsNot Nothing AndAlso BasicOrderDate.Length >= 8 Then
                                 VL_Date = CDate(BasicOrderDate.Substring(6, 2) & "/" & BasicOrderDate.Substring(4, 2) & "/" & BasicOrderDate.Substring(0, 4))
                                 VL_Date = BasicOrderDate.Substring(6, 2) & " " & getMonthName(BasicOrderDate.Substring(4, 2)) & " " & BasicOrderDate.Substring(0, 4)
                             End If
@@ -427,7 +427,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Try
                             ' Same YYYYMMDD to "DD <month name> YYYY" conversion as above, applied
                             ' to the voucher date in column 0.
-                            If VouchLedgDate IsNot Nothing AndAlso VouchLedgDate <> "" Then
+                            If VouchLedgDate IsNot Nothing AndAlso VouchLedgDate.Length >= 8 Then
                                 Vouch_LedgDate = CDate(VouchLedgDate.Substring(6, 2) & "/" & VouchLedgDate.Substring(4, 2) & "/" & VouchLedgDate.Substring(0, 4))
                                 Vouch_LedgDate = VouchLedgDate.Substring(6, 2) & " " & getMonthName(VouchLedgDate.Substring(4, 2)) & " " & VouchLedgDate.Substring(0, 4)
                             End If

@@ -156,7 +156,7 @@ Partial Public Class Frm_JournalRegisterColumnar
                     End Try
                     Try
                         ' A missing or empty DATE leaves VDate as Nothing.
-                        If VoucherDate IsNot Nothing AndAlso VoucherDate <> "" Then
+                        If VoucherDate IsNot Nothing AndAlso VoucherDate.Length >= 8 Then
 
                             ' DATE is read as eight characters in year, month, day order: for
                             ' "20240305" the parts are "05", "03" and "2024".
@@ -166,8 +166,8 @@ Partial Public Class Frm_JournalRegisterColumnar
                         End If
                     Catch ex As Exception
 
-                        ' A DATE shorter than eight characters throws again here. That escapes to
-                        ' the outer handler, which shows the message and ends the whole run.
+                        ' A DATE shorter than eight characters never reaches this block; it leaves the
+                        ' date cell empty.
                         VDate = VoucherDate.Substring(6, 2) & " " & getMonthName(VoucherDate.Substring(4, 2)) & " " & VoucherDate.Substring(0, 4)
                     End Try
 

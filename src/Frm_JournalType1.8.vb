@@ -176,7 +176,7 @@ Partial Public Class Frm_JournalType1
 
                     Try
 
-                        If dateVoucher IsNot Nothing AndAlso dateVoucher <> "" Then
+                        If dateVoucher IsNot Nothing AndAlso dateVoucher.Length >= 8 Then
                             ' The voucher date arrives as yyyyMMdd. CDate only confirms that the
                             ' parts form a real date. Both the success path and the Catch end with
                             ' the same "dd MonthName yyyy" text built with getMonthName.

@@ -162,9 +162,10 @@ Partial Public Class Frm_PurcReg_Basic
 
                     Dim strDate_MMYYYY As String = Nothing
                     Try
-                        ' The test is false when no DATE element was read or DATE is empty.
+                        ' The test is false when no DATE element was read or DATE is shorter than
+                        ' eight characters.
                         ' DATE is taken apart as yyyyMMdd.
-                        If strDate IsNot Nothing AndAlso strDate <> "" Then
+                        If strDate IsNot Nothing AndAlso strDate.Length >= 8 Then
                             ' The CDate result is overwritten on the next line. For "20240415" the
                             ' text becomes "15 " & getMonthName("04") & " 2024".
                             strDate_MMYYYY = CDate(strDate.Substring(6, 2) & "/" & strDate.Substring(4, 2) & "/" & strDate.Substring(0, 4))

@@ -139,12 +139,12 @@ Partial Public Class Frm_PurcReg_Basic
 
                     Try
                         ' A Nothing or empty date skips this block.
-                        If dbDateG IsNot Nothing AndAlso dbDateG <> "" Then
+                        If dbDateG IsNot Nothing AndAlso dbDateG.Length >= 8 Then
                             ' The date is read as four year characters, then two month characters,
                             ' then two day characters. The CDate result is discarded and the text
                             ' is rebuilt at 123. If CDate throws, the handler builds the same
-                            ' text. A date shorter than eight characters throws again in the
-                            ' handler, and the outer handler at 364 then ends the whole import.
+                            ' text. A date shorter than eight characters never reaches this block;
+                            ' it leaves the date cell empty.
                             dbDate = CDate(dbDateG.Substring(6, 2) & "/" & dbDateG.Substring(4, 2) & "/" & dbDateG.Substring(0, 4))
                             dbDate = dbDateG.Substring(6, 2) & " " & getMonthName(dbDateG.Substring(4, 2)) & " " & dbDateG.Substring(0, 4)
                         End If

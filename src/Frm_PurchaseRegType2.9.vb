@@ -224,14 +224,14 @@ Partial Public Class Frm_PurchaseRegType2
                     Try
                         ' DATE is expected as yyyymmdd. For example, "20240315" is shown as "15",
                         ' the month name returned by getMonthName for "03", then "2024".
-                        If DATENode IsNot Nothing AndAlso DATENode <> "" Then
+                        If DATENode IsNot Nothing AndAlso DATENode.Length >= 8 Then
                             datcorr = CDate(DATENode.Substring(6, 2) & "/" & DATENode.Substring(4, 2) & "/" & DATENode.Substring(0, 4))
                             datcorr = DATENode.Substring(6, 2) & " " & getMonthName(DATENode.Substring(4, 2)) & " " & DATENode.Substring(0, 4)
                         End If
                     Catch ex As Exception
 
-                        ' A DATE shorter than eight characters throws again here, outside any
-                        ' inner handler, and the outer handler stops the whole extract.
+                        ' A DATE shorter than eight characters never reaches this block; it leaves the
+                        ' date cell empty.
                         datcorr = DATENode.Substring(6, 2) & " " & getMonthName(DATENode.Substring(4, 2)) & " " & DATENode.Substring(0, 4)
                     End Try
                     ' Each voucher starts with one row. Its header fields are repeated on every

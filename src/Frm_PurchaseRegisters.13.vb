@@ -193,10 +193,9 @@ Partial Public Class Frm_PurchaseRegisters
                     Try
                         ' DATE is read as yyyyMMdd, so "20240415" becomes "15", the name from
                         ' getMonthName("04"), then "2024", joined by spaces. A Nothing or empty
-                        ' date leaves ModifiedVchDate as Nothing. A short date throws again in the
-                        ' Catch, and ends the whole
-                        ' parse through the outer handler.
-                        If VchDate IsNot Nothing AndAlso Not VchDate = "" Then
+                        ' date leaves ModifiedVchDate as Nothing. A date shorter than eight
+                        ' characters never reaches this block; it leaves the date cell empty.
+                        If VchDate IsNot Nothing AndAlso VchDate.Length >= 8 Then
                             ModifiedVchDate = CDate(VchDate.Substring(6, 2) + "/" + VchDate.Substring(4, 2) + "/" + VchDate.Substring(0, 4))
                             ModifiedVchDate = VchDate.Substring(6, 2) + " " + getMonthName(VchDate.Substring(4, 2)) + " " + VchDate.Substring(0, 4)
                         End If

@@ -208,7 +208,7 @@ Partial Public Class Frm_PurchaseRegisters
                         ' and its result is overwritten by the next assignment. The catch builds
                         ' the same day, month-name and year text, so an unparsable date still gets
                         ' that form.
-                        If date_tally IsNot Nothing AndAlso date_tally <> "" Then
+                        If date_tally IsNot Nothing AndAlso date_tally.Length >= 8 Then
                             'Format date in accordance with Desktop Short Date Format
                             date_tally_New = CStr(CDate(date_tally.Substring(6, 2) & "/" & date_tally.Substring(4, 2) & "/" & date_tally.Substring(0, 4)))
                             date_tally_New = date_tally.Substring(6, 2) & " " & getMonthName(date_tally.Substring(4, 2)) & " " & date_tally.Substring(0, 4)

@@ -169,8 +169,8 @@ Partial Public Class Frm_PurchaseRegisters
                         End Try
                         Try
 
-                            ' This holds only for a non-empty date.
-                            If insDate IsNot Nothing AndAlso insDate <> "" Then
+                            ' This holds only for a date of at least eight characters.
+                            If insDate IsNot Nothing AndAlso insDate.Length >= 8 Then
 
                                 ' DATE is read as yyyymmdd: characters 0-3 are the year, 4-5 the
                                 ' month and 6-7 the day. The CDate result is overwritten on the
@@ -180,9 +180,8 @@ Partial Public Class Frm_PurchaseRegisters
 
                             End If
                         Catch ex As Exception
-                            ' A date shorter than eight characters makes Substring throw here,
-                            ' outside any inner handler. The exception reaches the outer catch and
-                            ' ends the whole load with a message.
+                            ' A date shorter than eight characters never reaches this block; it
+                            ' leaves the date cell empty.
                             insDateFmt = insDate.Substring(6, 2) & " " & getMonthName(insDate.Substring(4, 2)) & " " & insDate.Substring(0, 4)
 
                         End Try

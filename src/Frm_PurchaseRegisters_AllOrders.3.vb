@@ -176,7 +176,7 @@ Partial Public Class Frm_PurchaseRegisters_AllOrders
                         Try
 
                             ' A Nothing or empty DATE skips formatting.
-                            If Date3 IsNot Nothing AndAlso Date3 <> "" Then
+                            If Date3 IsNot Nothing AndAlso Date3.Length >= 8 Then
                                 ' DATE is expected as yyyyMMdd: characters 0-3 are the year, 4-5
                                 ' the month, 6-7 the day. CDate only validates the string here,
                                 ' because the next line overwrites its result with text.

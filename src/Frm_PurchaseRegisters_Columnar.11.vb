@@ -561,7 +561,7 @@ Partial Public Class Frm_PurchaseRegisters_Columnar
 
                         End Try
                         Try
-                            If TransDate IsNot Nothing AndAlso TransDate <> "" Then
+                            If TransDate IsNot Nothing AndAlso TransDate.Length >= 8 Then
                                 ' TransDate is expected as YYYYMMDD. Characters 6-7 are the day,
                                 ' 4-5 the month and 0-3 the year, so the cell gets "DD <month
                                 ' name> YYYY". The Catch builds the same text, which means the

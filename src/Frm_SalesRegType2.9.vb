@@ -100,7 +100,7 @@ Partial Public Class Frm_SalesRegType2
                     Try : String10 = dNode.SelectSingleNode("PLACEOFSUPPLY").InnerText : Catch ex As Exception : End Try
                     Dim DtSD1 As String = Nothing
                     Try
-                        If SalesDate IsNot Nothing AndAlso SalesDate <> "" Then
+                        If SalesDate IsNot Nothing AndAlso SalesDate.Length >= 8 Then
                             ' SalesDate is read as yyyymmdd. For example, "20240315" gives day
                             ' "15", month "03" and year "2024". The month part is passed to
                             ' getMonthName.

@@ -170,7 +170,7 @@ Partial Public Class Frm_SalesReg_Basic
                     End Try
                     Try
                         ' A Nothing or empty date skips this block and leaves Tally_Date as Nothing.
-                        If (Billnodedate IsNot Nothing AndAlso Billnodedate <> "") Then
+                        If (Billnodedate IsNot Nothing AndAlso Billnodedate.Length >= 8) Then
 
                             ' The CDate result is overwritten on the next line. The display text
                             ' is built from the raw yyyyMMdd parts whether or not CDate succeeds

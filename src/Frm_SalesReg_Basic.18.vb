@@ -600,7 +600,7 @@ Partial Public Class Frm_SalesReg_Basic
                         Catch ex As Exception
                         End Try
                         Try
-                            If vDate IsNot Nothing AndAlso vDate <> "" Then
+                            If vDate IsNot Nothing AndAlso vDate.Length >= 8 Then
                                 VchDate = CDate(vDate.Substring(6, 2) & "/" & vDate.Substring(4, 2) & "/" & vDate.Substring(0, 4))
                                 ' DATE is YYYYMMDD, so "20240415" becomes "15 " &
                                 ' getMonthName("04") & " 2024". The value from the CDate line
@@ -608,10 +608,8 @@ Partial Public Class Frm_SalesReg_Basic
                                 VchDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)
                             End If
                         Catch ex As Exception
-                            ' A DATE shorter than 8 characters makes Substring throw again inside
-                            ' this Catch.
-                            ' The exception escapes to the ledger-level Catch, and the rest of
-                            ' this ledger's vouchers are dropped.
+                            ' A DATE shorter than 8 characters never reaches this block; it leaves the
+                            ' date cell empty.
                             VchDate = vDate.Substring(6, 2) & " " & getMonthName(vDate.Substring(4, 2)) & " " & vDate.Substring(0, 4)
                         End Try
 

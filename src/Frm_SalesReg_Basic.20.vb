@@ -733,9 +733,8 @@ Partial Public Class Frm_SalesReg_Basic
                                 ' An empty sk skips this block. DATE is read as yyyyMMdd:
                                 ' "20240415" becomes "15 " &
                                 ' getMonthName("04") & " 2024". A DATE shorter than 8 characters
-                                ' makes the Catch throw again, which ends parsing of this ledger's
-                                ' remaining vouchers.
-                                If sk IsNot Nothing AndAlso Not sk = "" Then
+                                ' never reaches this block; it leaves the date cell empty.
+                                If sk IsNot Nothing AndAlso sk.Length >= 8 Then
 
                                     vchDt = CDate(sk.Substring(6, 2) & "/" & sk.Substring(4, 2) & "/" & sk.Substring(0, 4))
                                     vchDt = sk.Substring(6, 2) & " " & getMonthName(sk.Substring(4, 2)) & " " & sk.Substring(0, 4)

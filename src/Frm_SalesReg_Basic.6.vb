@@ -157,7 +157,7 @@ Partial Public Class Frm_SalesReg_Basic
 
                     Dim newdate As String = Nothing
                     Try
-                        If dt IsNot Nothing AndAlso dt <> "" Then
+                        If dt IsNot Nothing AndAlso dt.Length >= 8 Then
                             ' Tally sends DATE as yyyyMMdd, for example "20240405" becomes "05 " &
                             ' getMonthName("04") & " 2024". The CDate result is overwritten on the
                             ' next line, and the Catch builds the same text, so newdate never

@@ -136,7 +136,7 @@ Partial Public Class Frm_SalesReg_Basic
                         ' The date text is read as yyyyMMdd: characters 0-3 are the year, 4-5 the
                         ' month and 6-7 the day. On both the Try and Catch paths the stored text
                         ' is day, getMonthName of the month, then year.
-                        If icm_Dated IsNot Nothing AndAlso icm_Dated <> "" Then
+                        If icm_Dated IsNot Nothing AndAlso icm_Dated.Length >= 8 Then
                             FGHJVchDt = CDate(icm_Dated.Substring(6, 2) & "/" & icm_Dated.Substring(4, 2) & "/" & icm_Dated.Substring(0, 4))
                             FGHJVchDt = icm_Dated.Substring(6, 2) & " " & getMonthName(icm_Dated.Substring(4, 2)) & " " & icm_Dated.Substring(0, 4)
                         End If

@@ -207,7 +207,7 @@ Partial Public Class Frm_SalesRegister4Zen
                         ' 6-7 the day. The value from CDate is overwritten on the following line,
                         ' so CDate acts only as a check. Pass or fail, the cell gets day, month
                         ' name and year separated by spaces.
-                        If Str_Date IsNot Nothing AndAlso Str_Date <> "" Then
+                        If Str_Date IsNot Nothing AndAlso Str_Date.Length >= 8 Then
 
                             Str_NEWDATE = CDate(Str_Date.Substring(6, 2) & "/" & Str_Date.Substring(4, 2) & "/" & Str_Date.Substring(0, 4))
 
@@ -215,8 +215,8 @@ Partial Public Class Frm_SalesRegister4Zen
                         End If
 
                     Catch ex As Exception
-                        ' A date shorter than eight characters throws again here, outside any
-                        ' inner handler. That ends the whole parse through the outer handler.
+                        ' A date shorter than eight characters never reaches this block; it leaves the
+                        ' date cell empty.
                         Str_NEWDATE = Str_Date.Substring(6, 2) & " " & getMonthName(Str_Date.Substring(4, 2)) & " " & Str_Date.Substring(0, 4)
                     End Try
                     ' Every cell write below targets RowCount - 1. That is the row just added only

@@ -167,7 +167,7 @@ Partial Public Class Frm_SalesRegisters_AllOrders
                         Try
                             ' DATE is read as yyyyMMdd; for example, 20240305 is shown as 05, the
                             ' month name for 03, then 2024.
-                            If dt IsNot Nothing AndAlso dt <> "" Then
+                            If dt IsNot Nothing AndAlso dt.Length >= 8 Then
                                 dataDate = CDate(dt.Substring(6, 2) & "/" & dt.Substring(4, 2) & "/" & dt.Substring(0, 4))
                                 dataDate = (dt.Substring(6, 2) & " " & getMonthName(dt.Substring(4, 2)) & " " & dt.Substring(0, 4))
                             End If

@@ -666,7 +666,7 @@ Partial Public Class Frm_SalesRegisters_Columnar
                         End Try
 
                         Try
-                            If xDate IsNot Nothing AndAlso xDate <> "" Then
+                            If xDate IsNot Nothing AndAlso xDate.Length >= 8 Then
                                 ' DATE is read by position: characters 0–3 are the year, 4–5 the
                                 ' month and 6–7 the day. A value ending in "0405" therefore shows
                                 ' "05", then the month name getMonthName returns for "04", then
