@@ -22,8 +22,9 @@ Partial Public Class Frm_JournalReg_Basic
         Globals.ThisAddIn.Application.DisplayAlerts = False
         Globals.ThisAddIn.Application.ScreenUpdating = False
 
-        ' A reversed period is rejected before any request is sent.
-        If Dtp_StartDate_Vch.Value.Date > Dtp_EndDate_Vch.Value.Date Then 'Job ID : 1858
+        ' A reversed custom period is rejected before any request is sent; the Active Fin. Year
+        ' request sends no dates.
+        If Rb_Custom_Vch.Checked = True AndAlso Dtp_StartDate_Vch.Value.Date > Dtp_EndDate_Vch.Value.Date Then 'Job ID : 1858
             MessageBox.Show("Check the Start and End Period dates.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Globals.ThisAddIn.Application.DisplayAlerts = True
             Globals.ThisAddIn.Application.ScreenUpdating = True
