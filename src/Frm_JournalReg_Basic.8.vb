@@ -12,8 +12,9 @@ Partial Public Class Frm_JournalReg_Basic
     'for excel count
     Private Sub Btn_QuickTip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_QuickTip.Click
 
-        Dim obj_frm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
-        obj_frm_TCAAT_TipOftheDay.ShowDialog()
+        Using obj_frm_TCAAT_TipOftheDay As New Frm_TCAAT_TipOftheDay
+            obj_frm_TCAAT_TipOftheDay.ShowDialog()
+        End Using
     End Sub
 
 
