@@ -98,9 +98,12 @@ Partial Public Class Frm_IncomeExpenditure
 
 
                 ' Only column A is copied, from A2 down to the last filled cell, so the clipboard
-                ' holds the voucher type names without the header or counts, one per line.
+                ' holds the voucher type names without the header or counts, one per line; with A3
+                ' empty, A2 alone is taken.
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select
-                Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select
+                If CStr(Globals.ThisAddIn.Application.ActiveSheet.Range("A3").Value) <> "" Then
+                    Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(Excel.XlDirection.xlDown)).Select
+                End If
                 Globals.ThisAddIn.Application.Selection.Copy()
                 Dim vch As String = Windows.Forms.Clipboard.GetText
                 Try
@@ -117,7 +120,7 @@ Partial Public Class Frm_IncomeExpenditure
 
                 ' Names are added only when the select option is chosen, and added to the items
                 ' already in the list.
-                If Rb_Ext_Select.Checked = True Then
+                If Rb_Ext_Select.Checked = True AndAlso vch <> "" Then
                     For Each Str As String In sp
                         Chk_Ext_VchType.Items.Add(Str)
                     Next
