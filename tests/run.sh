@@ -23,7 +23,12 @@ mkdir -p "$repo/tests/bin/Debug/net48/C:"; ln -sfn /usr/share "$repo/tests/bin/D
 export HOME_FOR_TESTS=$(mktemp -d)
 out=$(mktemp)
 # -noappdomain: unloading a test domain under Mono can deadlock when a timer thread is aborted mid-sort.
-HOME="$HOME_FOR_TESTS" LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow -noappdomain 2>&1 | tee "$out"
+HOME="$HOME_FOR_TESTS" LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow -noappdomain 2>&1 | tee "$out" &
+# Mono can abort in a font finalizer as the runner exits, after the summary, and then hang in its crash
+# reporter: once the summary is out, the runner gets 30 s to end and is then stopped.
+while kill -0 $! 2>/dev/null && ! grep -q "TCAAT.Tests  *Total: [0-9]" "$out"; do sleep 5; done
+for _ in $(seq 1 30); do kill -0 $! 2>/dev/null || break; sleep 1; done
+pkill -9 -f "xunit.console.exe $repo/tests" 2>/dev/null; wait
 total=$(grep -oE "Total: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 errors=$(grep -oE "Errors: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
