@@ -35,6 +35,8 @@ Partial Public Class Frm_AuditSummaries
             gREQryStr = sql
 
             Dim strSheetName As String = ""
+            ' The query reads the workbook's file, so the sheet just written is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             Dim myFsl As New FrmNavigate
             With myFsl

@@ -32,6 +32,8 @@ Partial Public Class Frm_AuditSummaries
                             " From [" & EW_SheetName & "$] Group By [CorrLedgerName],[LedgerName] Order By [LedgerName] Asc"
 
             gREQryStr = EW_SQLStr
+            ' The query reads the workbook's file, so the sheet just written is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             Dim objNavigate As New FrmNavigate
             With objNavigate

@@ -100,6 +100,8 @@ Partial Public Class Frm_JournalType1
         End Try
 
         Try
+            ' The reports below query the workbook's file, so the vouchers sheet is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             If Chk_JE_Group.Checked = True Then
                 Call Extract_OnlyJournal_Group()
             End If

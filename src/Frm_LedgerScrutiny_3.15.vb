@@ -28,6 +28,8 @@ Partial Public Class Frm_LedgerScrutiny_3
             ' sheet is queried as a table named with a trailing "$".
             Dim strqry As String = "Select a.[LedgerName],a.[Parent],a.[PartyGSTIN] From [" & ActShtName4GSTIN & "$] As a Where [PartyGSTIN] In (Select [PartyGSTIN] From [" & ActShtName4GSTIN & "$] As Tmp Group By [PartyGSTIN] Having Count(*) > 1 And [PartyGSTIN] = a.[PartyGSTIN]) Order By [PartyGSTIN]"
             gREQryStr = strqry
+            ' The query reads the workbook's file, so the sheet just written is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             Dim loader = New FrmNavigate()
             With loader

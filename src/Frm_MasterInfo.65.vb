@@ -28,6 +28,8 @@ Partial Public Class Frm_MasterInfo
             ' suffix addresses the worksheet as a table.
             Dim Qry = "Select a.[LedgerName],a.[PANNumber],a.[PANStatus],a.[NameonPAN],a.[PANApplicableFrom] From [" & ActShtName4PAN & "$] As a Where [PANNumber] In (Select [PANNumber] From [" & ActShtName4PAN & "$] As Tmp Group By [PANNumber] Having Count(*) > 1 And [PANNumber] = a.[PANNumber]) Order By [PANNumber]"
             gREQryStr = Qry
+            ' The query reads the workbook's file, so the sheet just written is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             Dim FrmNav1 As New FrmNavigate, ObjFrmNav As FrmNavigate
             ObjFrmNav = FrmNav1
@@ -130,6 +132,8 @@ Partial Public Class Frm_MasterInfo
             ' GSTINs A, B, A return both A rows.
             Dim Qry = "Select a.[LedgerName],a.[GSTApplicable],a.[GSTType],a.[GSTRegistrationType],a.[PartyGSTIN],a.[GSTTypeofSupply],a.[StateName],a.[HSNDescription], a.[HSNCode],a.[IGST],a.[CGST],a.[SGST],a.[Cess] From [" & ActShtName4GSTIN & "$] As a Where [PartyGSTIN] In (Select [PartyGSTIN] From [" & ActShtName4GSTIN & "$] As Tmp Group By [PartyGSTIN] Having Count(*) > 1 And [PartyGSTIN] = a.[PartyGSTIN]) Order By [PartyGSTIN]"
             gREQryStr = Qry
+            ' The query reads the workbook's file, so the sheet just written is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             s = Globals.ThisAddIn.Application.ActiveWorkbook.FullName
             Dim FrmNav1 As New FrmNavigate, ObjFrmNav As FrmNavigate
             ObjFrmNav = FrmNav1

@@ -70,6 +70,8 @@ Partial Public Class Frm_PurchaseRegType2
         ' Each optional report has its own Try, so one failing report does not stop the reports
         ' after it.
         Try
+            ' The reports below query the workbook's file, so the vouchers sheet is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             If Chk_PE_Group.Checked Then
                 Extract_OnlyPurchase_Group()
             End If

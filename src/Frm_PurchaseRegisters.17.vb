@@ -30,6 +30,8 @@ Partial Public Class Frm_PurchaseRegisters
         ' Group, summary and detail steps each sit in their own Try, so a failure in one only ends
         ' the progress bar and the remaining steps still run.
         Try
+            ' The reports below query the workbook's file, so the vouchers sheet is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             If Chk_PE_Group.Checked = True Then
                 Extract_OnlyPurchase_Group()
             End If

@@ -82,6 +82,8 @@ Partial Public Class Frm_SalesRegType2
 
         '' Extract only Sales & saving other series ''
         Try
+            ' The reports below query the workbook's file, so the vouchers sheet is saved first.
+            Globals.ThisAddIn.Application.ActiveWorkbook.Save()
             ''sales summary & details report
             If Chk_SE_Group.Checked = True Then
                 Extract_OnlySales_Group()

@@ -153,6 +153,43 @@ Public Class XmlReportsTests
         Assert.Equal("No Records Found", CStr(first))
     End Sub
 
+    ''' <summary>Reg Extract from the cell menu: the summaries query the workbook's file, which holds the vouchers sheet only once it is saved.</summary>
+    <Theory>
+    <InlineData("Sales", "Sundry Debtors", 237770)>
+    <InlineData("Purchase", "Sundry Creditors", -278598)>
+    <InlineData("Journal", "Sundry Debtors", -15000)>
+    Public Sub RegisterExtractSummarisesItsVouchersByParent(register As String, parent As String, net As Decimal)
+        Dim before As List(Of String) = Nothing
+        Using dialogs = host.Answering()
+            host.Run(
+                Sub()
+                    before = host.SheetNames()
+                    Select Case register
+                        Case "Sales" : Jobs.Run(Of T_CAAT.Frm_SalesRegType2)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Sales_Reg_Extract.Execute(),
+                                                                            Sub(f)
+                                                                                f.Chk_SelectAll_Ext.Checked = True
+                                                                                f.cmdOK.PerformClick()
+                                                                            End Sub)
+                        Case "Purchase" : Jobs.Run(Of T_CAAT.Frm_PurchaseRegType2)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Purchase_reg_Extract.Execute(),
+                                                                                  Sub(f)
+                                                                                      f.Chk_SelectAll_Ext.Checked = True
+                                                                                      f.cmdOK.PerformClick()
+                                                                                  End Sub)
+                        Case Else : Jobs.Run(Of T_CAAT.Frm_JournalType1)(Sub() T_CAAT.Globals.ThisAddIn.Reports_Journal_Reg_Extract.Execute(),
+                                                                        Sub(f)
+                                                                            f.Chk_SelectAll_Ext.Checked = True
+                                                                            f.cmdOK.PerformClick()
+                                                                        End Sub)
+                    End Select
+                End Sub)
+            Assert.Empty(dialogs.Texts)
+        End Using
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        host.Run(Sub() lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith(register & "Reg_Ext_Summary"))))
+        Dim row = lines.Single(Function(l) CStr(l("Parent")) = parent)
+        Assert.Equal(net, Amount(row, "SumOfDebit") - Amount(row, "SumOfCredit"))
+    End Sub
+
     <Fact>
     Public Sub StockItemListPutsEachItemUnderItsOwnGroup()
         Dim before As List(Of String) = Nothing
