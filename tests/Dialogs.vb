@@ -9,6 +9,8 @@ Public NotInheritable Class Dialogs
     Private ReadOnly answers As New Queue(Of DialogResult)
     Private ReadOnly timer As New Timer With {.Interval = 200}
     Public ReadOnly Property Texts As New List(Of String)
+    ''' <summary>Every form seen open since the host last tidied them away.</summary>
+    Public ReadOnly Property Seen As New HashSet(Of Form)
 
     Public Sub New()
         AddHandler timer.Tick, AddressOf Answer
@@ -29,6 +31,7 @@ Public NotInheritable Class Dialogs
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Seen.Add(f)
             Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             If message IsNot Nothing AndAlso f.Visible Then
                 SyncLock answers

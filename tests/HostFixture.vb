@@ -49,8 +49,23 @@ Public Class HostFixture
                                  Catch ex As Exception
                                      failure = ex
                                  End Try
+                                 Tidy()
                              End Sub, MethodInvoker))
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ''' <summary>
+    ''' Disposes the forms the steps closed but left undisposed, as a dialog a handler shows and never disposes,
+    ''' and lets pending finalizers run while this UI thread waits. Left to the finalizer thread while the UI thread
+    ''' draws, libgdiplus can free a region or font twice and abort Mono.
+    ''' </summary>
+    Private Sub Tidy()
+        For Each f In dialogs.Seen.Where(Function(x) Not x.IsDisposed AndAlso Not x.Visible).ToList()
+            f.Dispose()
+        Next
+        dialogs.Seen.Clear()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
     End Sub
 
     ''' <summary>Answers the dialogs the next steps open with these answers, in order (see Dialogs).</summary>

@@ -20,15 +20,26 @@ repo=$(pwd)
 # machine-wide data folder (CommonApplicationData, /usr/share under Mono).
 run=/var/tmp/tcaat-run; mkdir -p "$run/C:"; ln -sfn /usr/share "$run/C:/ProgramData"; cd "$run"
 mkdir -p "$repo/tests/bin/Debug/net48/C:"; ln -sfn /usr/share "$repo/tests/bin/Debug/net48/C:/ProgramData"
-export HOME_FOR_TESTS=$(mktemp -d)
 out=$(mktemp)
+# One run of the suite into $out. Mono can abort in libgdiplus (a font or region freed twice) and then hang in
+# its crash reporter: the runner is stopped 30 s after its summary or Mono's crash report, or after 30 minutes.
 # -noappdomain: unloading a test domain under Mono can deadlock when a timer thread is aborted mid-sort.
-HOME="$HOME_FOR_TESTS" LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow -noappdomain 2>&1 | tee "$out" &
-# Mono can abort in a font finalizer as the runner exits, after the summary, and then hang in its crash
-# reporter: once the summary is out, the runner gets 30 s to end and is then stopped.
-while kill -0 $! 2>/dev/null && ! grep -q "TCAAT.Tests  *Total: [0-9]" "$out"; do sleep 5; done
-for _ in $(seq 1 30); do kill -0 $! 2>/dev/null || break; sleep 1; done
-pkill -9 -f "xunit.console.exe $repo/tests" 2>/dev/null; wait
+run_suite() {
+  HOME=$(mktemp -d) LC_ALL=en_IN.UTF-8 xvfb-run -a -s "-screen 0 1280x800x24" mono "$runner/xunit.console.exe" "$repo/tests/bin/Debug/net48/TCAAT.Tests.dll" -parallel none -noshadow -noappdomain 2>&1 | tee "$out" &
+  local start=$SECONDS
+  while kill -0 $! 2>/dev/null && ! grep -qE "TCAAT.Tests  *Total: [0-9]|Native Crash Reporting" "$out" && [ $((SECONDS - start)) -lt 1800 ]; do sleep 5; done
+  for _ in $(seq 1 30); do kill -0 $! 2>/dev/null || break; sleep 1; done
+  # A child of the crashed runner can keep the pipe open: tee is stopped too.
+  pkill -9 -f "xunit.console.exe $repo/tests" 2>/dev/null; sleep 2; kill -9 $! 2>/dev/null; wait $!
+}
+run_suite
+# A run that ended without its summary and with no failed test is run once more, on the sample company reloaded;
+# that second run is the one reported. A run that reported a failed test is never run again.
+if ! grep -q "TCAAT.Tests  *Total: [0-9]" "$out" && ! grep -q "\[FAIL\]" "$out"; then
+  echo "tests/run.sh: the test runner ended without its summary and with no failed test; the suite is run once more and that run is reported."
+  (cd "$repo" && bash stubs/Accounting/start.sh reset) >/dev/null
+  run_suite
+fi
 total=$(grep -oE "Total: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 failed=$(grep -oE "Failed: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
 errors=$(grep -oE "Errors: [0-9]+" "$out" | tail -1 | grep -oE "[0-9]+")
