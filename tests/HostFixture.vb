@@ -60,8 +60,6 @@ Public Class HostFixture
     ''' draws, libgdiplus can free a region or font twice and abort Mono.
     ''' </summary>
     Private Sub Tidy()
-        ' Steps that showed no form, such as reading a sheet, leave nothing to tidy.
-        If dialogs.Seen.Count = 0 Then Exit Sub
         For Each f In dialogs.Seen.Where(Function(x) Not x.IsDisposed AndAlso Not x.Visible).ToList()
             f.Dispose()
         Next
