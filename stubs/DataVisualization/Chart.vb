@@ -35,7 +35,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Pyramid
     End Enum
 
-    ' The numbers the add-in sets (FrmNavigate.9.vb): None 0, Square 1, Circle 2, Diamond 3, Triangle 4, Cross 5.
+    ' The numbers the add-in sets (FrmNavigate.ChartTypeCases.vb): None 0, Square 1, Circle 2, Diamond 3, Triangle 4, Cross 5.
     Public Enum MarkerStyle
         None = 0
         Square = 1
