@@ -145,7 +145,6 @@ Partial Public Class Frm_AdditionalLedgers
     ''' like that amount. The name and GST ledger dropdowns get the list but no preselection.
     ''' </summary>
     Protected Sub loadcolumndetails()
-        'issue 43
         ' Autoselect specified options in each dropdown combo box
         ' load the columns to combobox
         Try
