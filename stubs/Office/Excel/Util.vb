@@ -369,47 +369,47 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Function ToXLHAlign(v As Object) As XLAlignmentHorizontalValues
             Select Case CInt(v)
-                Case -4131 : Return XLAlignmentHorizontalValues.Left
-                Case -4152 : Return XLAlignmentHorizontalValues.Right
-                Case -4108 : Return XLAlignmentHorizontalValues.Center
-                Case -4130 : Return XLAlignmentHorizontalValues.Justify
-                Case 5 : Return XLAlignmentHorizontalValues.Fill
-                Case 7 : Return XLAlignmentHorizontalValues.CenterContinuous
-                Case -4117 : Return XLAlignmentHorizontalValues.Distributed
+                Case XlHAlign.xlHAlignLeft : Return XLAlignmentHorizontalValues.Left
+                Case XlHAlign.xlHAlignRight : Return XLAlignmentHorizontalValues.Right
+                Case XlHAlign.xlHAlignCenter : Return XLAlignmentHorizontalValues.Center
+                Case XlHAlign.xlHAlignJustify : Return XLAlignmentHorizontalValues.Justify
+                Case XlHAlign.xlHAlignFill : Return XLAlignmentHorizontalValues.Fill
+                Case XlHAlign.xlHAlignCenterAcrossSelection : Return XLAlignmentHorizontalValues.CenterContinuous
+                Case XlHAlign.xlHAlignDistributed : Return XLAlignmentHorizontalValues.Distributed
                 Case Else : Return XLAlignmentHorizontalValues.General
             End Select
         End Function
 
         Public Function FromXLHAlign(v As XLAlignmentHorizontalValues) As Integer
             Select Case v
-                Case XLAlignmentHorizontalValues.Left : Return -4131
-                Case XLAlignmentHorizontalValues.Right : Return -4152
-                Case XLAlignmentHorizontalValues.Center : Return -4108
-                Case XLAlignmentHorizontalValues.Justify : Return -4130
-                Case XLAlignmentHorizontalValues.Fill : Return 5
-                Case XLAlignmentHorizontalValues.CenterContinuous : Return 7
-                Case XLAlignmentHorizontalValues.Distributed : Return -4117
-                Case Else : Return 1
+                Case XLAlignmentHorizontalValues.Left : Return XlHAlign.xlHAlignLeft
+                Case XLAlignmentHorizontalValues.Right : Return XlHAlign.xlHAlignRight
+                Case XLAlignmentHorizontalValues.Center : Return XlHAlign.xlHAlignCenter
+                Case XLAlignmentHorizontalValues.Justify : Return XlHAlign.xlHAlignJustify
+                Case XLAlignmentHorizontalValues.Fill : Return XlHAlign.xlHAlignFill
+                Case XLAlignmentHorizontalValues.CenterContinuous : Return XlHAlign.xlHAlignCenterAcrossSelection
+                Case XLAlignmentHorizontalValues.Distributed : Return XlHAlign.xlHAlignDistributed
+                Case Else : Return XlHAlign.xlHAlignGeneral
             End Select
         End Function
 
         Public Function ToXLVAlign(v As Object) As XLAlignmentVerticalValues
             Select Case CInt(v)
-                Case -4160 : Return XLAlignmentVerticalValues.Top
-                Case -4108 : Return XLAlignmentVerticalValues.Center
-                Case -4130 : Return XLAlignmentVerticalValues.Justify
-                Case -4117 : Return XLAlignmentVerticalValues.Distributed
+                Case XlVAlign.xlVAlignTop : Return XLAlignmentVerticalValues.Top
+                Case XlVAlign.xlVAlignCenter : Return XLAlignmentVerticalValues.Center
+                Case XlVAlign.xlVAlignJustify : Return XLAlignmentVerticalValues.Justify
+                Case XlVAlign.xlVAlignDistributed : Return XLAlignmentVerticalValues.Distributed
                 Case Else : Return XLAlignmentVerticalValues.Bottom
             End Select
         End Function
 
         Public Function FromXLVAlign(v As XLAlignmentVerticalValues) As Integer
             Select Case v
-                Case XLAlignmentVerticalValues.Top : Return -4160
-                Case XLAlignmentVerticalValues.Center : Return -4108
-                Case XLAlignmentVerticalValues.Justify : Return -4130
-                Case XLAlignmentVerticalValues.Distributed : Return -4117
-                Case Else : Return -4107
+                Case XLAlignmentVerticalValues.Top : Return XlVAlign.xlVAlignTop
+                Case XLAlignmentVerticalValues.Center : Return XlVAlign.xlVAlignCenter
+                Case XLAlignmentVerticalValues.Justify : Return XlVAlign.xlVAlignJustify
+                Case XLAlignmentVerticalValues.Distributed : Return XlVAlign.xlVAlignDistributed
+                Case Else : Return XlVAlign.xlVAlignBottom
             End Select
         End Function
 
