@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports System.Text.RegularExpressions
 Imports WINCER_PF
+Imports Excel = Microsoft.Office.Interop.Excel
 
 Partial Public Class Frm_Audit_CashBankTrans
     Inherits System.Windows.Forms.Form
@@ -352,9 +353,9 @@ Partial Public Class Frm_Audit_CashBankTrans
 
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
             ' -4160 is xlTop and -4131 is xlLeft.
-            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = -4160 'xlAlignTop
-            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = -4131
-            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = -4131
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = Excel.XlVAlign.xlVAlignTop
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
             ' With row 2 selected, FreezePanes keeps row 1, the header, visible while scrolling.
             Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
             Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
@@ -362,8 +363,8 @@ Partial Public Class Frm_Audit_CashBankTrans
             'for wrap with multiple columns
             With Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow
                 ' -4108 is xlCenter. The header row is centred both ways.
-                .VerticalAlignment = -4108
-                .HorizontalAlignment = -4108 'center
+                .VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
+                .HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                 .font.bold = True
             End With
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
@@ -381,7 +382,7 @@ Partial Public Class Frm_Audit_CashBankTrans
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
                 ' -4152 is xlRight. Columns B to E hold the amounts and are right-aligned, then
                 ' given the Comma style.
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4152
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B2:E2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
@@ -393,7 +394,7 @@ Partial Public Class Frm_Audit_CashBankTrans
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.EntireRow.Select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4108 'center
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
 

@@ -927,15 +927,15 @@ Partial Public Class Frm_LedgerScrutiny_3
             Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
             Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = XlVAlign.xlVAlignTop
-            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = -4131
-            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = -4131
+            Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = XlHAlign.xlHAlignLeft
+            Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = XlHAlign.xlHAlignLeft
             Globals.ThisAddIn.Application.ActiveSheet.Rows(2).Select()
             Globals.ThisAddIn.Application.ActiveSheet.Application.ActiveWindow.FreezePanes = True
 
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             ' -4108 is Excel's centre alignment and -4131 its left alignment.
-            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = -4108
-            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = -4108
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Entirerow.VerticalAlignment = XlVAlign.xlVAlignCenter
+            Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).EntireRow.HorizontalAlignment = XlHAlign.xlHAlignCenter
             Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).entirerow.font.bold = True
             Globals.ThisAddIn.Application.ActiveSheet.columns.autofit()
 
@@ -984,16 +984,16 @@ Partial Public Class Frm_LedgerScrutiny_3
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4152 'xlValign.xlvalignright
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.Range("B2:C2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4131 ' xlValign.xlvalignleft
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.Range("D2:F2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4152 ' xlValign.xlvalignright
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignRight
                 Globals.ThisAddIn.Application.ActiveSheet.Range("G2").Select()
                 Globals.ThisAddIn.Application.Selection.entirecolumn.select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4131 ' xlValign.xlvalignleft
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
             End Try
@@ -1008,7 +1008,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Select()
                 Globals.ThisAddIn.Application.Selection.EntireRow.Select()
-                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = -4131
+                Globals.ThisAddIn.Application.Selection.HorizontalAlignment = XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).select()
             Catch ex As Exception
 

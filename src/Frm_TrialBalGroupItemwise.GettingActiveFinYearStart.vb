@@ -164,7 +164,7 @@ Partial Public Class Frm_TrialBalGroupItemwise
 
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 33
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit
-                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = XlVAlign.xlVAlignTop : Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = -4131
+                Globals.ThisAddIn.Application.ActiveSheet.UsedRange.VerticalAlignment = XlVAlign.xlVAlignTop : Globals.ThisAddIn.Application.ActiveSheet.UsedRange.HorizontalAlignment = XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.Columns("A").HorizontalAlignment = XlHAlign.xlHAlignLeft
                 Globals.ThisAddIn.Application.ActiveSheet.cells(1, 1).EntireRow.font.bold = True
                 ' UsedRange starts at A1 here, so this is the first empty row below the data. A
