@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic.FileIO
 Partial Public Class FrmAnaliticalFilter
     Inherits System.Windows.Forms.Form
 
-    Private Sub FrmAnaliticalFilterr_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmAnaliticalFilter_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Paired with ResumeLayout below, so the form lays out once after every list has been
         ' filled.
         Me.SuspendLayout()

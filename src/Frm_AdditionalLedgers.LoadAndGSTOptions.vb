@@ -6,7 +6,7 @@ Partial Public Class Frm_AdditionalLedgers
     ''' and lists, then the Cr/Dr preset. The preset comes last so the list switching above never
     ''' undoes it.
     ''' </summary>
-    Private Sub AdditionalLedger_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_AdditionalLedgers_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Any exception from this call or from loadcolumndetails is shown to the user. The form
             ' still opens, and the later steps still run.

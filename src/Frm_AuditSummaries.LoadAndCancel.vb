@@ -49,7 +49,7 @@ Partial Public Class Frm_AuditSummaries
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Frm_AuditSummarise_Report_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_AuditSummaries_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         GlobalVariable1.QuickTip = "Summarise"
         Try
             Dim EndYear As Integer

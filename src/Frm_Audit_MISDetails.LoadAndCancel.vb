@@ -15,7 +15,7 @@ Partial Public Class Frm_Audit_MISDetails
     ''' <summary>
     ''' The Handles clause binds this to the form's own Load event, whatever the method is named.
     ''' </summary>
-    Private Sub Frm_Audit_Exceptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_Audit_MISDetails_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         QuickTip = "MIS Details"
 
         ''This fetch current financial year start date

@@ -6,7 +6,7 @@ Partial Public Class Frm_CashBankTransation
     Inherits System.Windows.Forms.Form
 
 #Disable Warning IDE1006 ' Naming Styles
-    Private Sub Frm_BankBook_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_CashBankTransation_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 #Enable Warning IDE1006 ' Naming Styles
         If TCAAT_Pro_SelectState = True Then
             QuickTip = "Cash And Bank"

@@ -19,7 +19,7 @@ Public Class Frm_DB_Monthly
     Dim EduMode As String = Nothing
     Dim TotalVchNo As String = Nothing
     Dim PriFileFldOrder As New ArrayList
-    Private Sub Frm_DayBook_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_DB_Monthly_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Stays empty unless OK reaches the workbook save step, so a cancelled or failed dialog
         ' does not leave an earlier name behind.
         GlobalVariable1.DB_MonthWiseWBName = ""

@@ -104,7 +104,7 @@ Partial Public Class Frm_ImportIntegratedVouchers
         txt_FolderPath.Text = FolderBrowserDialog1.SelectedPath
     End Sub
 
-    Private Sub Frm_Import_AllVouchers_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Frm_ImportIntegratedVouchers_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Globals.ThisAddIn.Application.DisplayAlerts = True
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub

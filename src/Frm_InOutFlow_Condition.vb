@@ -15,7 +15,7 @@ Public Class Frm_InOutFlow_Condition
     ''' rebuilds the lists anyway, so it alone decides what is shown first. Any exception is
     ''' swallowed and the dialog opens with whatever was filled so far.
     ''' </summary>
-    Private Sub Frm_CostCentre_Select_Option_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_InOutFlow_Condition_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Cleared on every load so nothing from an earlier use of the dialog carries over.
             ' Cancel, a dismissed folder picker or the Month-Wise path leave DB_SaveLocation as

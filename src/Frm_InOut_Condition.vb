@@ -19,7 +19,7 @@ Public Class Frm_InOut_Condition
     ''' <summary>
     ''' Any exception here is swallowed and the form still opens, possibly with partly filled lists.
     ''' </summary>
-    Private Sub Frm_CostCentre_Select_Option_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub Frm_InOut_Condition_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
             ' Cleared on every open so that a Cancel leaves no file name or save location from an
             ' earlier run.

@@ -1,7 +1,7 @@
 Partial Public Class Frm_MasterInfo4SchIII
     Inherits System.Windows.Forms.Form
 
-    Private Sub Frm_MasterInfo_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_MasterInfo4SchIII_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If GSTCAAT_SelectState = True Then
             QuickTip = "Master Info"
         Else

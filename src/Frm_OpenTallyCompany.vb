@@ -145,7 +145,7 @@ Public Class Frm_OpenTallyCompany
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub Frm_TallySelectCompany_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_OpenTallyCompany_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             If TCAAT_Pro_SelectState = True Then
                 QuickTip = "Tally"

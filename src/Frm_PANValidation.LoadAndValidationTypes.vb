@@ -29,7 +29,7 @@ Partial Public Class Frm_PANValidation
 
     End Sub
 
-    Private Sub Frm_Validation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_PANValidation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Cp = Globals.ThisAddIn.Application.ActiveWorkbook.Name
         ' When eLambda_Status is "True", output goes to the Excel sheet by default.
         If eLambda_Status = "True" Then

@@ -121,7 +121,7 @@ Public Class Frm_PanelSettingOptions_TCAAT
 
     End Sub
 
-    Private Sub Frm_PanelSettingOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_PanelSettingOptions_TCAAT_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Indexes 0, 1 and 2 follow the same order as Sc_No 1, 2 and 3 and gReP1 to gReP3. Any
         ' value other than "1" unchecks the box. If reading fails, the boxes not yet set keep the

@@ -5,7 +5,7 @@ Partial Public Class Frm_Periodic
     Public PerYearStartYear As String = Nothing
 
 
-    Private Sub Frm_VerifyBalance_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_Periodic_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 

@@ -13,7 +13,7 @@ Partial Public Class Frm_PreviewSalary
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub Frm_PreviewSales_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_PreviewSalary_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The grid starts read-only. Editing is switched on by double-clicking the grid or with
         ' Btn_EditData.
         dgv_PreviewData.ReadOnly = True

@@ -19,7 +19,7 @@ Partial Public Class Frm_PreviewServices
         Globals.ThisAddIn.Application.ScreenUpdating = True
     End Sub
 
-    Private Sub Frm_PreviewSales_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_PreviewServices_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         dgv_PreviewData.ReadOnly = True
         MakeColumnsVisibleBasedOnCountOfValues()
         Me.Focus()

@@ -15,7 +15,7 @@ Public Class Frm_Receivable
     ''' adds 1 to it for the end year, so it must be set before that call.
     ''' </summary>
     Public RecYearStartYear As String = Nothing
-    Private Sub Frm_VerifyBalance_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub Frm_Receivable_Load(sender As Object, e As EventArgs) Handles Me.Load
 
     End Sub
     Private Sub btn_cancel_Click(sender As Object, e As EventArgs)

@@ -3,7 +3,7 @@ Imports System.IO
 Partial Public Class Frm_RepeatedTrans
     Inherits System.Windows.Forms.Form
 
-    Private Sub Frm_TCAATRSF_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_RepeatedTrans_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         If GSTCAAT_SelectState = True Then
             QuickTip = "Repeated Transactions"

@@ -12,7 +12,7 @@ Partial Public Class Frm_RevenueLedgers
     ''' Sets up the quick tip, the display-field list and the fixed revenue condition each time the
     ''' form loads.
     ''' </summary>
-    Private Sub Frm_Ledgers_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_RevenueLedgers_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         QuickTip = "Revenue Ledgers"
 
         ' Cleared on every load, so the display-field list always starts empty when this dialog

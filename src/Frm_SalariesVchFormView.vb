@@ -10,7 +10,7 @@ Public Class Frm_SalariesVchFormView
     Public TallyDataConn As Boolean = False
     Public BWAvailable As Boolean = False
 
-    Private Sub Frm_ServicesVchFormView_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_SalariesVchFormView_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
 
             If Not Indx = 0 Then

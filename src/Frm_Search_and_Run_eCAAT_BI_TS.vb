@@ -1011,7 +1011,7 @@ Public Class Frm_Search_and_Run_eCAAT_BI_TS
         oToolTip.Hide(Panel1)
     End Sub
 
-    Private Sub DescToolTip_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Frm_Search_and_Run_eCAAT_BI_TS_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         DescToolTip.Dispose()
     End Sub
 

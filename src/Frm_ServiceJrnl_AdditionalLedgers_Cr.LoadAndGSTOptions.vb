@@ -9,7 +9,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
     ''' On load, stored values are reset and column details reloaded. When connected to the
     ''' accounting package, the form is then switched to pick-only mode.
     ''' </summary>
-    Private Sub Frm_SerJv_AdditionalLedgerCr_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_ServiceJrnl_AdditionalLedgers_Cr_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
 
             ' Both calls share one Try. If ClearAdditionalLedgerValues throws, loadcolumndetails

@@ -5,7 +5,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
     ''' Prepares the dialog. Stored ledger values are cleared before the column details load, and
     ''' any failure in either step is swallowed so the form still opens.
     ''' </summary>
-    Private Sub Frm_SerJv_AdditionalLedger_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_ServiceJrnl_AdditionalLedgers_Dr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Call ClearAdditionalLedgerValues()
             Call loadcolumndetails()

@@ -13,7 +13,7 @@ Public Class Frm_TCAATAudit_HelpForm
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub Frm_Frm_TCAATAudit_HelpForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_TCAATAudit_HelpForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 End Class

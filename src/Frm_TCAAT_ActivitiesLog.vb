@@ -21,7 +21,7 @@ Public Class Frm_TCAAT_ActivitiesLog
 #End Region
 
 #Region "Form Load"
-    Private Sub Frm_RerunTasks_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_TCAAT_ActivitiesLog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         QuickTip = "Activities Log"
         Try
             ' Column 2 holds the Qry_SOAP value and stays hidden. Rows are added by position, so

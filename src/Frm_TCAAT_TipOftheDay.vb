@@ -927,7 +927,7 @@ Public Class Frm_TCAAT_TipOftheDay
     ''' <summary>
     ''' Also covers closing by the title bar or Esc, which does not go through Btn_Close_Click.
     ''' </summary>
-    Private Sub Frm_TipOftheDay_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Frm_TCAAT_TipOftheDay_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         TCAATFormClosing()
     End Sub
 

@@ -789,7 +789,7 @@ Public Class Frm_TC_AddFunctionsToScheduler
         End Try
     End Sub
 
-    Private Sub Frm_Profile_Template_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Frm_TC_AddFunctionsToScheduler_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' Runs on every way of closing, including the title bar button, so Excel is never left
         ' with updating off.
         Globals.ThisAddIn.Application.ScreenUpdating = True

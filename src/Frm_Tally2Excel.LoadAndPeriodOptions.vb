@@ -1,7 +1,7 @@
 Partial Public Class Frm_Tally2Excel
     Inherits System.Windows.Forms.Form
 
-    Private Sub Frm_ImportPurchases_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_Tally2Excel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Set before any loading so it is in place even if the loads below fail.
         GlobalVariable1.QuickTip = "Tally2Excel"

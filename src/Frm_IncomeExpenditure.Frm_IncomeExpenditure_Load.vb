@@ -7,7 +7,7 @@ Partial Public Class Frm_IncomeExpenditure
     Friend WithEvents Txt_Containing As System.Windows.Forms.TextBox
     Friend WithEvents Chk_Con_SelectAll As System.Windows.Forms.CheckBox
 
-    Private Sub Frm_DayBook_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_IncomeExpenditure_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         DB_PriGrp_Status = "False"

@@ -11,7 +11,7 @@ Partial Public Class Frm_SalesRegister4Zen
     ''' Fills the voucher date range with a default financial year and records the installed
     ''' spreadsheet version. Each step has its own Try, so a failure in one never stops the other.
     ''' </summary>
-    Private Sub Frm_SalesRegisters_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_SalesRegister4Zen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         GlobalVariable1.QuickTip = "Sales Registers4Zen"
 
         Try

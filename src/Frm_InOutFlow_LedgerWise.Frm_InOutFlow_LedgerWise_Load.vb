@@ -7,7 +7,7 @@ Partial Public Class Frm_InOutFlow_LedgerWise
     Friend WithEvents Txt_Containing As System.Windows.Forms.TextBox
     Friend WithEvents Chk_Con_SelectAll As System.Windows.Forms.CheckBox
 
-    Private Sub Frm_DayBook_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_InOutFlow_LedgerWise_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         GlobalVariable1.DB_PriGrp_Status = "False"

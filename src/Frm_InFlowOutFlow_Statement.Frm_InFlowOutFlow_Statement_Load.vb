@@ -11,7 +11,7 @@ Partial Public Class Frm_InFlowOutFlow_Statement
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub Frm_DayBook_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_InFlowOutFlow_Statement_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Globals.ThisAddIn.Application.ScreenUpdating = False 'False For Access Excel Runtime Error 
         Globals.ThisAddIn.Application.DisplayAlerts = False
         DB_PriGrp_Status = "False"

@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic.ApplicationServices
 Partial Public Class Frm_IncomeExpenditure_Monthly
     Inherits System.Windows.Forms.Form
 
-    Private Sub Frm_DayBook_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Frm_IncomeExpenditure_Monthly_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Screen updating and alerts are off while the form loads; Cancel turns both back on.
         Globals.ThisAddIn.Application.ScreenUpdating = False
