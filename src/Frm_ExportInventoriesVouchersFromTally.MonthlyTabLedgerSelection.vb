@@ -18,10 +18,10 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 Rb_Group1.Checked = False
                 Rb_Ledger1.Checked = False
                 Rb_Mon_Contains.Checked = False
-                DB_PriGrp_Status = CStr("True")
+                DB_PriGrp_Status = "True"
             ElseIf Chk_PrimaryGroup1.Checked = False Then
                 Cb_PrimaryGroupList1.Visible = False
-                DB_PriGrp_Status = CStr("False")
+                DB_PriGrp_Status = "False"
             End If
         Catch ex As Exception
         End Try
@@ -39,11 +39,11 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             ' choice remain.
             Cbo_LoadGroup1.Items.Clear()
             If Rb_All_Ledger1.Checked = True Then
-                DB_Ledgers_Status = CStr("All")
+                DB_Ledgers_Status = "All"
             ElseIf Rb_Exp_ledger1.Checked = True Then
-                DB_Ledgers_Status = CStr("Expense")
+                DB_Ledgers_Status = "Expense"
             ElseIf Rb_Monthly_Revenue.Checked = True Then
-                DB_Ledgers_Status = CStr("Revenue")
+                DB_Ledgers_Status = "Revenue"
             End If
             If Chk_PrimaryGroup1.Checked = True Then
                 ' The chosen primary group is stored before the dialog opens, so the dialog can

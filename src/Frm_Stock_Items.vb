@@ -893,7 +893,7 @@ lastline:
             For i = 1 To names
                 ' Selecting each sheet changes the active sheet; the caller relies on the saved
                 ' sheet name to get back.
-                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(CType(i, Object)).Select()
+                Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets(i).Select()
                 If Globals.ThisAddIn.Application.ActiveSheet.Range("A1").Value = "Stock Item Name" Then
                     'Verify sample data
 
