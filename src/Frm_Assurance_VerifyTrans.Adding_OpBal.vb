@@ -247,9 +247,10 @@ Partial Public Class Frm_Assurance_VerifyTrans
                 Try
                     Dim dltrowidx As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
                     Dim lastCellValue As Object = Globals.ThisAddIn.Application.ActiveSheet.Cells(dltrowidx, 1).Value
-                    ' The bottom row of the used range after the sort is deleted and the workbook
-                    ' saved; a failure at either step is ignored.
-                    Globals.ThisAddIn.Application.ActiveSheet.Cells(dltrowidx, 1).EntireRow.Delete()
+                    ' The bottom row of the used range after the sort is deleted only when its
+                    ' first cell is empty, and the workbook saved; a failure at either step is
+                    ' ignored.
+                    If lastCellValue Is Nothing OrElse CStr(lastCellValue).Trim() = "" Then Globals.ThisAddIn.Application.ActiveSheet.Cells(dltrowidx, 1).EntireRow.Delete()
                     Globals.ThisAddIn.Application.ActiveWorkbook.Save()
                 Catch EX As Exception
 
