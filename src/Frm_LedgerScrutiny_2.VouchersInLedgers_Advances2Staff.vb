@@ -576,12 +576,11 @@ Partial Public Class Frm_LedgerScrutiny_2
                 ' The message shows the escaped name, e.g. "&amp;" in place of "&".
                 processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
-                ' In Visual Basic this test is true for an empty string as well as Nothing. An
-                ' empty response for any one ledger therefore ends the run, and no sheet is
-                ' written for ledgers already read.
+                ' In Visual Basic this test is true for an empty string as well as Nothing. A
+                ' ledger with an empty response is skipped and the next ledger is requested.
                 If vouchers = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 Try
                     Dim originalString As String = vouchers

@@ -593,7 +593,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                 If responseStr = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try

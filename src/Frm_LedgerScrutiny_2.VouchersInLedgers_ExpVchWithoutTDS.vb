@@ -626,7 +626,7 @@ Partial Public Class Frm_LedgerScrutiny_2
 
                 If GSTXML = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 Try
