@@ -107,10 +107,11 @@ Partial Public Class Frm_Audit_MISDetails
 
                         End Try
                         Dim CountPerVarDepLeg = 0
-                        ' These paths, and those at 110 and 125, are taken from the ENVELOPE
-                        ' section, not from the account-name node. So every account name walks
-                        ' all current-year, previous-year and variance nodes in the response.
-                        Dim SelectTCKcity As XmlNodeList = section.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
+                        CountVariance = 0
+                        ' The balance and variance nodes are siblings of the account-name node.
+                        ' These paths, and the two below, take only the one that follows this
+                        ' account name before the next account name, so each account gets its own.
+                        Dim SelectTCKcity As XmlNodeList = itemName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBCURRYRBAL][1][self::TNETSATBCURRYRBAL]/TNETSATBCURRYRCLBAL")
                         For Each itemcity As XmlNode In SelectTCKcity
                             Dim CurrYrDr As String = Nothing
                             Dim CurrYrCr As String = Nothing
@@ -125,7 +126,7 @@ Partial Public Class Frm_Audit_MISDetails
 
                             End Try
 
-                            Dim SelectTCKdist As XmlNodeList = section.SelectNodes("TNETSATBPREVYRBAL/TNETSATBPREVYRCLBAL")
+                            Dim SelectTCKdist As XmlNodeList = itemName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBPREVYRBAL][1][self::TNETSATBPREVYRBAL]/TNETSATBPREVYRCLBAL")
                             For Each itemdist As XmlNode In SelectTCKdist
                                 PrevYrDr = ""
                                 PrevYrCr = ""
@@ -140,14 +141,14 @@ Partial Public Class Frm_Audit_MISDetails
 
                                 End Try
 
-                                Dim Variance As XmlNodeList = section.SelectNodes("TNETSATBVARIANCE")
+                                Dim Variance As XmlNodeList = itemName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBVARIANCE][1][self::TNETSATBVARIANCE]")
                                 For Each itemVariance As XmlNode In Variance
                                     ' A variance node becomes a row only when the two counters
-                                    ' match. CountPerVarDepLeg advances on every variance node
-                                    ' visited, and CountVariance advances once per
-                                    ' previous-year block. With one previous-year block, only
-                                    ' the first TNETSATBVARIANCE node gives a row and the rest
-                                    ' are skipped.
+                                    ' match. Both restart for each account; CountPerVarDepLeg
+                                    ' advances on every variance node visited, and CountVariance
+                                    ' advances once per previous-year block. With the account's
+                                    ' one previous-year block, its one TNETSATBVARIANCE node
+                                    ' gives the row.
                                     If CountVariance <> CountPerVarDepLeg Then
                                         CountPerVarDepLeg = CountPerVarDepLeg + 1
                                         Continue For

@@ -756,7 +756,7 @@ Partial Class Frm_CashBankTransation
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_ShtName = SheetFileName & Now.Second
+                    Org_ShtName = SheetFileName
                 End Try
 
 
@@ -773,7 +773,7 @@ Partial Class Frm_CashBankTransation
                 Catch ex As Exception
                     Globals.ThisAddIn.Application.ActiveSheet.Name = SheetFileName & Now.Second
                     SheetFileName = Globals.ThisAddIn.Application.ActiveSheet.Name
-                    Org_ShtName = SheetFileName & Now.Second
+                    Org_ShtName = SheetFileName
                 End Try
                 Try
                     Delimiters()

@@ -93,9 +93,9 @@ Partial Public Class Frm_Periodic
 
                 For Each xNodeEmp As System.Xml.XmlNode In xNodeRow
                     Dim m As Integer = 0
-                    ' The current-year, previous-year and variance lists below are selected from
-                    ' the ENVELOPE node, not from the account-name node, so every account name
-                    ' walks all of them.
+                    ' The current-year, previous-year and variance nodes are siblings of the
+                    ' account-name node. The lists below take only the one that follows each
+                    ' account name before the next account name, so each account gets its own.
                     Dim TNETSADispNAmeNodes As XmlNodeList = xNodeEmp.SelectNodes("TNETSAACCNAME")
                     For Each dispName As System.Xml.XmlNode In TNETSADispNAmeNodes
                         TNETSADispName = ""
@@ -106,7 +106,8 @@ Partial Public Class Frm_Periodic
                         End Try
 
                         Dim q As Integer = 0
-                        Dim nodes As XmlNodeList = xNodeEmp.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
+                        m = 0
+                        Dim nodes As XmlNodeList = dispName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBCURRYRBAL][1][self::TNETSATBCURRYRBAL]/TNETSATBCURRYRCLBAL")
                         For Each node As XmlNode In nodes
                             Dim CurrBALDRBAL As String = Nothing
                             Dim CurrBALCRBAL As String = Nothing
@@ -125,7 +126,7 @@ Partial Public Class Frm_Periodic
 
                             Dim PrevBALDRBAL As String = ""
                             Dim PrevBALCRBAL As String = ""
-                            Dim NodesPrevBAL As XmlNodeList = xNodeEmp.SelectNodes("TNETSATBPREVYRBAL/TNETSATBPREVYRCLBAL")
+                            Dim NodesPrevBAL As XmlNodeList = dispName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBPREVYRBAL][1][self::TNETSATBPREVYRBAL]/TNETSATBPREVYRCLBAL")
                             For Each NodePrevBAL As XmlNode In NodesPrevBAL
                                 PrevBALDRBAL = ""
                                 PrevBALCRBAL = ""
@@ -141,15 +142,15 @@ Partial Public Class Frm_Periodic
 
                                 End Try
 
-                                Dim nodesVarianceAmount As XmlNodeList = xNodeEmp.SelectNodes("TNETSATBVARIANCE")
+                                Dim nodesVarianceAmount As XmlNodeList = dispName.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBVARIANCE][1][self::TNETSATBVARIANCE]")
                                 For Each nodeVarianceAmount As XmlNode In nodesVarianceAmount
                                     ' A row is written only when the previous-year counter m
                                     ' equals the variance counter q. m counts previous-year nodes
-                                    ' across the whole envelope, while q restarts for each account
+                                    ' and q variance nodes, both restarting for each account
                                     ' name. Moving where either counter is reset or incremented
-                                    ' changes which combinations become rows. With one account,
-                                    ' one current, one previous and one variance node, m = q = 0
-                                    ' gives exactly one row.
+                                    ' changes which combinations become rows. With one current,
+                                    ' one previous and one variance node per account, m = q = 0
+                                    ' gives each account exactly one row.
                                     If m = q Then
 
 

@@ -86,14 +86,12 @@ Partial Public Class Frm_Periodic
                 Dim DispName As String = ""
                 Dim DisplayName As String = ""
                 For Each RootNode As XmlNode In TallyCompanyNode
-                    ' j is reset per ENVELOPE and advances once per previous-year node. i is reset
-                    ' per account name and advances once per variance node. A row is written only
-                    ' when they are equal.
+                    ' j advances once per previous-year node and i once per variance node; both
+                    ' are reset per account name. A row is written only when they are equal.
                     Dim j As Integer = 0
-                    ' When the account, current-year, previous-year and variance lists all have N
-                    ' entries, the j = i test matches only the k-th entry of each list. With N =
-                    ' 2, the two rows come from i = j = 0 and i = j = 7. This pairing depends on
-                    ' equal list lengths.
+                    ' The current-year, previous-year and variance lists below take only the node
+                    ' that follows the account name before the next account name, so with one of
+                    ' each per account, i = j = 0 gives each account its own row.
                     Dim TblScr_120_Node As XmlNodeList = RootNode.SelectNodes("TNETSAACCNAME")
                     For Each TblScr_120Node As XmlNode In TblScr_120_Node
                         DisplayName = ""
@@ -105,7 +103,8 @@ Partial Public Class Frm_Periodic
 
                         End Try
                         Dim i As Integer = 0
-                        Dim TblScr_120_1_Node As XmlNodeList = RootNode.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
+                        j = 0
+                        Dim TblScr_120_1_Node As XmlNodeList = TblScr_120Node.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBCURRYRBAL][1][self::TNETSATBCURRYRBAL]/TNETSATBCURRYRCLBAL")
                         For Each TblScr_120_1Node As XmlNode In TblScr_120_1_Node
                             ' The debit defaults to "" so the Replace below still works when the
                             ' debit element is missing. The credit defaults to Nothing.
@@ -122,7 +121,7 @@ Partial Public Class Frm_Periodic
 
                             End Try
 
-                            Dim TblScr_120_2_Node As XmlNodeList = RootNode.SelectNodes("TNETSATBPREVYRBAL/TNETSATBPREVYRCLBAL")
+                            Dim TblScr_120_2_Node As XmlNodeList = TblScr_120Node.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBPREVYRBAL][1][self::TNETSATBPREVYRBAL]/TNETSATBPREVYRCLBAL")
                             For Each TblScr_120_2Node As XmlNode In TblScr_120_2_Node
                                 Dim TBPrevDBAmt As String = ""
                                 Dim TBPrevCRAmt As String = ""
@@ -137,7 +136,7 @@ Partial Public Class Frm_Periodic
 
                                 End Try
 
-                                Dim TblScr_120_3_Node As XmlNodeList = RootNode.SelectNodes("TNETSATBVARIANCE")
+                                Dim TblScr_120_3_Node As XmlNodeList = TblScr_120Node.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBVARIANCE][1][self::TNETSATBVARIANCE]")
                                 For Each TblScr_120_3Node As XmlNode In TblScr_120_3_Node
                                     If j = i Then
                                         Dim LineVariance As String = ""

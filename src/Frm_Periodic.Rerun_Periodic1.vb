@@ -78,10 +78,11 @@ Partial Public Class Frm_Periodic
 
                         End Try
                         Dim j As Integer = 0
-                        ' These paths, like those at 96 and 111, are taken from the envelope node,
-                        ' not the account node. Every account name therefore walks all balance and
-                        ' variance nodes of its envelope.
-                        Dim NodList = Node1.SelectNodes("TNETSATBCURRYRBAL/TNETSATBCURRYRCLBAL")
+                        i = 0
+                        ' The balance and variance nodes are siblings of the account node. These
+                        ' paths, like the two below, take only the one that follows this account
+                        ' name before the next account name, so each account gets its own.
+                        Dim NodList = Node11.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBCURRYRBAL][1][self::TNETSATBCURRYRBAL]/TNETSATBCURRYRCLBAL")
                         For Each Node3 As XmlNode In NodList
 
                             Dim PrevYrClosingByDr As String = ""
@@ -100,7 +101,7 @@ Partial Public Class Frm_Periodic
 
                             End Try
 
-                            Dim nodlst = Node1.SelectNodes("TNETSATBPREVYRBAL/TNETSATBPREVYRCLBAL")
+                            Dim nodlst = Node11.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBPREVYRBAL][1][self::TNETSATBPREVYRBAL]/TNETSATBPREVYRCLBAL")
                             For Each Node2 As XmlNode In nodlst
                                 Dim PrevYrClosingBalDr As String = ""
                                 Dim PrevYrClosingBalCr As String = ""
@@ -115,12 +116,11 @@ Partial Public Class Frm_Periodic
 
                                 End Try
 
-                                Dim nodList1 = Node1.SelectNodes("TNETSATBVARIANCE")
+                                Dim nodList1 = Node11.SelectNodes("following-sibling::*[self::TNETSAACCNAME or self::TNETSATBVARIANCE][1][self::TNETSATBVARIANCE]")
                                 For Each Node4 As XmlNode In nodList1
                                     ' A row is added only when j equals i. The i counter counts
-                                    ' previous-year nodes across the whole envelope and is reset
-                                    ' only per ENVELOPE. The j counter restarts for each account
-                                    ' name and counts every variance node passed. So each
+                                    ' previous-year nodes and the j counter every variance node
+                                    ' passed; both restart for each account name. So each
                                     ' previous-year pass yields at most one matching variance
                                     ' node.
                                     If i = j Then
