@@ -363,26 +363,27 @@ Partial Public Class Frm_BillWiseTrans
                     End If
                 Catch ex As Exception
                 End Try
-                ' The trimmed search text is kept in the field ContainsLedger and placed inside
-                ' single quotes in the query.
+                ' The trimmed search text is kept in the field ContainsLedger and passed to the
+                ' query as its parameter.
                 ContainsLedger = Trim(Txt_Mon_Contains.Text)
                 Dim str As String = ""
                 If Chk_PrimaryGroup1.Checked = True Then
                     Dim str1 As String = Nothing
                     str1 = Cb_PrimaryGroupList1.SelectedItem.ToString()
                     If str1 = "All" Then
-                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ?"
                     Else
                         ' Unlike LoadValidLedger1, a group name with a dot is still matched
                         ' exactly here. The name search never applies the balance filter.
-                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & str1 & """"
+                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = """ & str1 & """"
                     End If
                 Else
-                    str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                    str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ?"
                 End If
                 TC1.Open()
                 Try
                     Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     tallyda.Fill(Dt_TCAT)
                 Finally
                     TC1.Close()
@@ -424,16 +425,17 @@ Partial Public Class Frm_BillWiseTrans
                     Dim str1 As String = Nothing
                     str1 = Cb_PrimaryGroupList1.SelectedItem.ToString()
                     If str1 = "All" Then
-                        str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "'"
+                        str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains ?"
                     Else
-                        str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & str1 & """"
+                        str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains ? And $_PrimaryGroup = """ & str1 & """"
                     End If
                 Else
-                    str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "'"
+                    str = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains ?"
                 End If
                 TC1.Open()
                 Try
                     Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     tallyda.Fill(Dt_TCAT)
                 Finally
                     TC1.Close()
@@ -475,16 +477,17 @@ Partial Public Class Frm_BillWiseTrans
                     If str1 = "All" Then
                         ' Revenue search: the name filter is combined with the six income and
                         ' expense primary groups. No balance filter applies.
-                        str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                        str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                     Else
-                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & str1 & """"
+                        str = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = """ & str1 & """"
                     End If
                 Else
-                    str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                    str = "Select $Name as [Name] from ListofAllLedgers Where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                 End If
                 TC1.Open()
                 Try
                     Dim tallyda As New OdbcDataAdapter(str, TC1)
+                    tallyda.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     tallyda.Fill(Dt_TCAT)
                 Finally
                     TC1.Close()

@@ -165,23 +165,24 @@ Partial Public Class Frm_DailyBreakup
             End Try
 
             Dim strSql As String = ""
-            ContainsLedger = Trim(Txt_Containing.Text).Replace("'", "''")
+            ContainsLedger = Trim(Txt_Containing.Text)
             If Chk_PrimaryGroup.Checked = True Then
                 Dim PrimaryGroupValue As String = Nothing
                 PrimaryGroupValue = Cb_PrimaryGroupList.SelectedItem.ToString().Replace("'", "''")
                 If PrimaryGroupValue = "All" Then
-                    strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                    strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains ?"
                 Else
 
-                    strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroupValue & "'"
+                    strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = '" & PrimaryGroupValue & "'"
                 End If
             Else
-                strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains '" & ContainsLedger & "'"
+                strSql = "Select $Name As [Name] From ListofAllLedgers Where $Name Contains ?"
             End If
 
             MyOdbcConnection.Open()
             Try
                 Dim da As OdbcDataAdapter = New OdbcDataAdapter(strSql, MyOdbcConnection)
+                da.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                 da.Fill(dt)
             Finally
                 MyOdbcConnection.Close()

@@ -276,17 +276,18 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     PrimaryGroup = Cb_PrimaryGroupList.SelectedItem.ToString()
                     If PrimaryGroup = "All" Then
                         ' With "All", only the name filter applies.
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where $Name Contains ?"
                     Else
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = '" & PrimaryGroup & "'"
                     End If
                 Else
-                    Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                    Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where $Name Contains ?"
                 End If
 
                 Ledger_Odbc_Connection.Open()
                 Try
                     Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
                 Finally
                     Ledger_Odbc_Connection.Close()
@@ -324,17 +325,18 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                     Dim PrimaryGroup As String = Nothing
                     PrimaryGroup = Cb_PrimaryGroupList.SelectedItem.ToString()
                     If PrimaryGroup = "All" Then
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains ?"
                     Else
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains ? And $_PrimaryGroup = '" & PrimaryGroup & "'"
                     End If
                 Else
-                    Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                    Ledger_Sql_Command_String = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains ?"
                 End If
 
                 Ledger_Odbc_Connection.Open()
                 Try
                     Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
                 Finally
                     Ledger_Odbc_Connection.Close()
@@ -373,19 +375,20 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         ' Both sides of the And are kept separate by the parentheses around the
                         ' six groups. Without them, the name test would bind only to 'Sales
                         ' Accounts'.
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                     Else
                         ' A specific group replaces the six-group restriction, the same as in
                         ' LoadValidLedger.
-                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & PrimaryGroup & "'"
+                        Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = '" & PrimaryGroup & "'"
                     End If
                 Else
-                    Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                    Ledger_Sql_Command_String = "Select $Name as [Name] from ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                 End If
 
                 Ledger_Odbc_Connection.Open()
                 Try
                     Dim Ledger_Run_Odbc_Data_Adapter As New OdbcDataAdapter(Ledger_Sql_Command_String, Ledger_Odbc_Connection)
+                    Ledger_Run_Odbc_Data_Adapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                     Ledger_Run_Odbc_Data_Adapter.Fill(Ledger_Data_Table)
                 Finally
                     Ledger_Odbc_Connection.Close()

@@ -176,16 +176,17 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Dim ListV As String = Nothing
                         ListV = Cb_PrimaryGroupList1.SelectedItem.ToString.Replace("'", "''")
                         If ListV = "All" Then
-                            sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                            sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains ?"
                         Else
-                            sql_S = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & ListV & "'"
+                            sql_S = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = '" & ListV & "'"
                         End If
                     Else
-                        sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                        sql_S = "Select $Name as [Name] from ListofAllLedgers where $Name Contains ?"
                     End If
                     Conn.Open()
                     Try
                         Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                         SelectCommand.Fill(dt)
                     Finally
                         Conn.Close()
@@ -221,16 +222,17 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                         Dim ListV As String = Nothing
                         ListV = Cb_PrimaryGroupList1.SelectedItem.ToString.Replace("'", "''")
                         If ListV = "All" Then
-                            sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                            sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains ?"
                         Else
-                            sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & ListV & "'"
+                            sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup Where $Name Contains ? And $_PrimaryGroup = '" & ListV & "'"
                         End If
                     Else
-                        sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                        sql_S = "Select $Name as [Name] from LedgerUnderExpensesGroup where $Name Contains ?"
                     End If
                     Conn.Open()
                     Try
                         Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                         SelectCommand.Fill(dt)
                     Finally
                         Conn.Close()
@@ -268,20 +270,21 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                             ' groups listed here.
                             sql_S = "Select $Name as [Name] from ListofAllLedgers where " &
                        "($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')" &
-                       " And $Name Contains '" & ContainsLedger & "'"
+                       " And $Name Contains ?"
                         Else
                             ' When a specific primary group is chosen, only that group is tested,
                             ' and the six-group list above is not applied.
-                            sql_S = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = '" & ListV & "'"
+                            sql_S = "Select $Name as [Name] from ListofAllLedgers Where $Name Contains ? And $_PrimaryGroup = '" & ListV & "'"
                         End If
                     Else
                         sql_S = "Select $Name as [Name] from ListofAllLedgers where " &
                        "($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes' Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts')" &
-                       " And $Name Contains '" & ContainsLedger & "'"
+                       " And $Name Contains ?"
                     End If
                     Conn.Open()
                     Try
                         Dim SelectCommand As New System.Data.Odbc.OdbcDataAdapter(sql_S, Conn)
+                        SelectCommand.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
                         SelectCommand.Fill(dt)
                     Finally
                         Conn.Close()

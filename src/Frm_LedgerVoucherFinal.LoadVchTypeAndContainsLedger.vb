@@ -199,19 +199,20 @@ Partial Public Class Frm_LedgerVoucherFinal
                     PrimaryGroupList = Cb_PrimaryGroupList.SelectedItem.ToString
                     ' "All" means no primary group condition is added.
                     If PrimaryGroupList = "All" Then
-                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains ?"
                     Else
-                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & PrimaryGroupList & """"
+                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains ? And $_PrimaryGroup = """ & PrimaryGroupList & """"
 
                     End If
                 Else
-                    QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains '" & ContainsLedger & "'"
+                    QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains ?"
                 End If
 
                 oConn.Open()
 
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
+                dAdapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
 
                 Try
                     dAdapter.Fill(oTable)
@@ -270,14 +271,14 @@ Partial Public Class Frm_LedgerVoucherFinal
                     PrimaryGroupList = Cb_PrimaryGroupList.SelectedItem.ToString
                     If PrimaryGroupList = "All" Then
 
-                        QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                        QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains ?"
                     Else
 
-                        QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & PrimaryGroupList & """"
+                        QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains ? And $_PrimaryGroup = """ & PrimaryGroupList & """"
                     End If
                 Else
 
-                    QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains '" & ContainsLedger & "'"
+                    QueryString = "Select $Name as [Name] From LedgerUnderExpensesGroup where $Name Contains ?"
                 End If
 
 
@@ -285,6 +286,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
+                dAdapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
 
                 Try
                     dAdapter.Fill(oTable)
@@ -343,15 +345,15 @@ Partial Public Class Frm_LedgerVoucherFinal
                         ' groups: direct and indirect expenses and incomes, purchase accounts and
                         ' sales accounts.
                         QueryString = "Select $Name as [Name] From ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes'" &
-                         " Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                         " Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                     Else
                         ' When a specific group is chosen, that group replaces the six-group
                         ' restriction.
-                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains '" & ContainsLedger & "' And $_PrimaryGroup = """ & PrimaryGroupList & """"
+                        QueryString = "Select $Name as [Name] From ListofAllLedgers where $Name Contains ? And $_PrimaryGroup = """ & PrimaryGroupList & """"
                     End If
                 Else
                     QueryString = "Select $Name as [Name] From ListofAllLedgers where ($_PrimaryGroup = 'Direct Expenses' Or $_PrimaryGroup = 'Direct Incomes' Or $_PrimaryGroup = 'Indirect Expenses' Or $_PrimaryGroup = 'Indirect Incomes'" &
-                          " Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains '" & ContainsLedger & "'"
+                          " Or $_PrimaryGroup = 'Purchase Accounts' Or $_PrimaryGroup = 'Sales Accounts') And $Name Contains ?"
                 End If
 
 
@@ -359,6 +361,7 @@ Partial Public Class Frm_LedgerVoucherFinal
 
                 Dim dAdapter _
                 As New System.Data.Odbc.OdbcDataAdapter(QueryString, oConn)
+                dAdapter.SelectCommand.Parameters.AddWithValue("Name", ContainsLedger)
 
                 Try
                     dAdapter.Fill(oTable)
