@@ -326,6 +326,18 @@ Partial Public Class Frm_ConfigureAndCreate
         Catch ex As Exception
 
         End Try
+        Try
+            If chk_RenameColumns.Checked Then
+                RenameColumns = "Yes"
+                For i As Integer = 0 To dgv_renameColumns.Rows.Count - 1
+                    ' Each row is saved as "new name-column", and rows are joined with "*".
+                    selectedColToRename = selectedColToRename + "*" + dgv_renameColumns.Rows(i).Cells(0).Value.ToString + "-" + dgv_renameColumns.Rows(i).Cells(2).Value.ToString
+                Next
+                selectedColToRename = selectedColToRename.TrimStart("*"c)
+            End If
+        Catch ex As Exception
+
+        End Try
         ' These two steps store only a "Yes" flag and no column list.
         If chk_RemoveColumnsWithBlankRows.Checked Then
             RemoveEmptyCols = "Yes"

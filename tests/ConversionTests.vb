@@ -1078,4 +1078,44 @@ Public Class ConversionTests
         End Using
         Assert.Equal({"Data", "Data_C", "Templates"}, names.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub HarmoniseSheetSavesTheRenamedColumnsWithItsSettings()
+        Dim settings = "Rename " & Guid.NewGuid().ToString("N")
+        Dim saved As New List(Of String)
+        Using answers = host.Answering(DialogResult.OK)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Party", "Amount"}, {"Alpha", 100})
+                    OnForm(Of T_CAAT.Frm_ConfigureAndCreate)(
+                        Sub(f)
+                            f.chk_RenameColumns.Checked = True
+                            f.chkl_RenameColumns.SetItemChecked(f.chkl_RenameColumns.Items.IndexOf("Party"), True)
+                            f.dgv_renameColumns.Rows(0).Cells(0).Value = "Customer"
+                            f.txt_SettingsType.Text = settings
+                            f.btn_SaveConfiguration.PerformClick()
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_HarmoniseSheet.PerformClick()
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.EndsWith(": Configuration has been saved."))
+        End Using
+        Dim mdb = Path.Combine(T_CAAT.GlobalVariable1.pfFolderPath, "WINCER", "T_CAAT", "E2TDB.mdb")
+        Using con As New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & mdb & ";")
+            con.Open()
+            Using cmd As New OleDbCommand("Select RenameColumns, selectedColToRename From ConfigAndSave Where SettingsType = ?", con)
+                cmd.Parameters.AddWithValue("?", settings)
+                Using r = cmd.ExecuteReader()
+                    While r.Read()
+                        saved.Add(r(0).ToString() & "|" & r(1).ToString())
+                    End While
+                End Using
+            End Using
+            Using cmd As New OleDbCommand("Delete From ConfigAndSave Where SettingsType = ?", con)
+                cmd.Parameters.AddWithValue("?", settings)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Assert.Equal({"Yes|Customer-Party"}, saved)
+    End Sub
 End Class
