@@ -90,8 +90,8 @@ Partial Public Class Frm_DebtorFollowUp
             ToDate = CStr(row(1))
         Next
 
-        ' If the text can't be read as a date it is left unchanged, and the CDate below reads it
-        ' under the current culture.
+        ' If the text can't be read as a date it is left unchanged, and the reading below takes it
+        ' only if it is already written day-first (dd-MM-yyyy).
         Try
             FrmDate = Format(CDate(FrmDate), "dd-MM-yyyy")
         Catch ex As Exception
@@ -101,8 +101,8 @@ Partial Public Class Frm_DebtorFollowUp
         Catch ex As Exception
         End Try
 
-        Dtp_StartDate_Vch.Value = CDate(FrmDate)
-        Dtp_EndDate_Vch.Value = CDate(ToDate)
+        Dtp_StartDate_Vch.Value = Date.ParseExact(FrmDate, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
+        Dtp_EndDate_Vch.Value = Date.ParseExact(ToDate, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
 
     End Sub
 #End Region

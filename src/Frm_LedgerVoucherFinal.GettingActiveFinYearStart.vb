@@ -301,7 +301,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                     StartDate1 = Clipboard.GetText()
                     Try
                         ' If the text can't be parsed, StartDate1 keeps the raw clipboard text.
-                        ' The CDate calls below then throw, and the outer catch leaves all four
+                        ' The readings below then throw, and the outer catch leaves all four
                         ' form fields unchanged.
                         StartDate1 = Format(CDate(StartDate1), "dd-MM-yyyy")
                     Catch ex As Exception
@@ -312,8 +312,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                     ' throws into the catch.
                     Mon_Year = StartDate1.Substring(StartDate1.Length - 4)
 
-                    Input_StrDate.Value = CDate(StartDate1)
-                    Ext_StrDate.Value = CDate(StartDate1)
+                    Input_StrDate.Value = Date.ParseExact(StartDate1, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
+                    Ext_StrDate.Value = Date.ParseExact(StartDate1, "dd-MM-yyyy", Globalization.CultureInfo.InvariantCulture)
                     Txt_StartingPeriod1.Text = StartDate1
                     Txt_StartingPeriod.Text = StartDate1
                 Catch ex As Exception

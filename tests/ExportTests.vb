@@ -104,6 +104,26 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub DebtorFollowUpOpensOnTheBooksYearUnderAMonthFirstRegionalFormat()
+        Dim year = Accounting.Query("Select $_ThisYearBeg, $_ThisYearEnd From StatCompanyOperations").Rows(0)
+        Dim dates As Date() = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+                    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+                    Try
+                        Jobs.Click(Of T_CAAT.Frm_DebtorFollowUp)(host.Ribbon.Mnu_DebtorsFollowUp, Sub(f) dates = {f.Dtp_StartDate_Vch.Value.Date, f.Dtp_EndDate_Vch.Value.Date})
+                    Finally
+                        Threading.Thread.CurrentThread.CurrentCulture = culture
+                    End Try
+                End Sub)
+            Assert.Empty(answers.Texts)
+        End Using
+        Assert.Equal({CDate(year(0)).Date, CDate(year(1)).Date}, dates)
+    End Sub
+
+    <Fact>
     Public Sub MasterInfoEmailIdsStandBesideTheirOwnLedgers()
         Dim books = Accounting.Query("Select $Name, $EMail from Ledger").Rows.Cast(Of DataRow)().
             ToDictionary(Function(r) CStr(r(0)), Function(r) If(IsDBNull(r(1)), "", CStr(r(1))))
