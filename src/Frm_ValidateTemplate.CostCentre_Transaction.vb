@@ -214,6 +214,7 @@ Partial Public Class Frm_ValidateTemplate
                                 ' it.
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -224,18 +225,15 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
                                         Dim CCamount As String = ""
-                                        ' The first allocation (value1 = 0) fills the current last
-                                        ' row. Each later allocation adds a row and copies date,
-                                        ' type, number and party into it. Narration is not copied,
-                                        ' so it appears only on the voucher's first row. value1
-                                        ' starts again at 0 for every category, so the first
-                                        ' allocation of a second category also writes into the
-                                        ' current last row instead of adding one.
+                                        ' The first allocation of the entry (value1 = 0) fills the
+                                        ' current last row. Each later allocation, in this category
+                                        ' or a later one, adds a row and copies date, type, number
+                                        ' and party into it. Narration is not copied, so it appears
+                                        ' only on the voucher's first row.
                                         If value1 = 0 Then
                                             Try
                                                 CCName = CostCenterAllocationsobjbranchNode.SelectSingleNode("NAME").InnerText
@@ -301,6 +299,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -311,7 +310,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -396,6 +394,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -406,7 +405,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -470,6 +468,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -480,7 +479,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -548,6 +546,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item8.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -558,7 +557,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -624,6 +622,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item8.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -634,7 +633,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -711,6 +709,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item9.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -721,7 +720,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -785,6 +783,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item9.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -795,7 +794,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -874,6 +872,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item10.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -884,7 +883,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -948,6 +946,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item10.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -958,7 +957,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1026,6 +1024,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item11.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -1036,7 +1035,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -1101,6 +1099,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                     Dim CategoryAllocationsNodes As XmlNodeList = item11.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                    Dim value1 As Integer = 0
                                     For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                         Dim Category As String = ""
@@ -1111,7 +1110,6 @@ Partial Public Class Frm_ValidateTemplate
                                         End Try
 
                                         Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                        Dim value1 As Integer = 0
                                         For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                             Dim CCName As String = ""
@@ -1184,6 +1182,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item12.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1194,7 +1193,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1258,6 +1256,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item12.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1268,7 +1267,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1345,6 +1343,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1355,7 +1354,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1419,6 +1417,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = innerobjbranchNode.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1429,7 +1428,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1499,6 +1497,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item2.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1509,7 +1508,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1573,6 +1571,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item2.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1583,7 +1582,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1652,6 +1650,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item3.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1662,7 +1661,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
@@ -1726,6 +1724,7 @@ Partial Public Class Frm_ValidateTemplate
 
                                 Dim CategoryAllocationsNodes As XmlNodeList = item3.SelectNodes("CATEGORYALLOCATIONS.LIST")
 
+                                Dim value1 As Integer = 0
                                 For Each CategoryAllocationsobjbranchNode As XmlNode In CategoryAllocationsNodes
 
                                     Dim Category As String = ""
@@ -1736,7 +1735,6 @@ Partial Public Class Frm_ValidateTemplate
                                     End Try
 
                                     Dim CostCenterAllocationsNodes As XmlNodeList = CategoryAllocationsobjbranchNode.SelectNodes("COSTCENTREALLOCATIONS.LIST")
-                                    Dim value1 As Integer = 0
                                     For Each CostCenterAllocationsobjbranchNode As XmlNode In CostCenterAllocationsNodes
 
                                         Dim CCName As String = ""
