@@ -80,7 +80,8 @@ Partial Public Class Frm_ImportIntegratedVouchers
                 chk_BillWise.Checked = True
             End If
 
-            If (foundHeading.Contains("Attendance Type") And foundHeading.Contains("Attendance Type Time Value")) Then
+            ' Attendance is not turned on while e2TPro_Click "Yes" hides it (see Load).
+            If e2TPro_Click <> "Yes" And (foundHeading.Contains("Attendance Type") And foundHeading.Contains("Attendance Type Time Value")) Then
                 chk_Attendance.Checked = True
             End If
 

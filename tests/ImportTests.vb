@@ -171,6 +171,27 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub VouchersWithAttendanceHiddenLeaveAttendanceUncheckedOnASheetWithItsHeadings()
+        Dim attendance As Boolean = True
+        Try
+            host.Run(
+                Sub()
+                    Dim ws = host.Excel.Workbooks.Add().ActiveSheet
+                    Dim headings = {"Trans Id", "Date", "Attendance Type", "Attendance Type Time Value"}
+                    For c = 0 To headings.Length - 1
+                        ws.Cells(1, c + 1).Value = headings(c)
+                    Next
+                    ' What the ribbon's Pro item sets before the form opens.
+                    T_CAAT.GlobalVariable1.e2TPro_Click = "Yes"
+                    Jobs.Click(Of T_CAAT.Frm_ImportIntegratedVouchers)(host.Ribbon.Mnu_TCAAT_ImportVouchers, Sub(f) attendance = f.chk_Attendance.Checked)
+                End Sub)
+        Finally
+            T_CAAT.GlobalVariable1.e2TPro_Click = "No"
+        End Try
+        Assert.False(attendance)
+    End Sub
+
+    <Fact>
     Public Sub VouchersTypedIntoANewWorkbookNotYetSavedArePosted()
         Try
             Dim before = Accounting.ClosingBalances()
