@@ -35,6 +35,8 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Dim i As Integer = 0
             Dim J As Integer = 0
 
+            ' Exact match of the chosen date column in the header row gives its column number.
+            ColNo = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             i = ColNo
 
             J = StartRowNo

@@ -25,6 +25,8 @@ Partial Public Class Frm_ConvertSalariesData
 
             Dim startRow As Integer = 0
             Try
+                ' Exact match of the chosen date column in the header row gives its column number.
+                T_X = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             Catch ex As Exception
             End Try
             iColmRow = T_X

@@ -91,6 +91,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 If GlobalVariable1.DB_Trendline5 = Globals.ThisAddIn.Application.Worksheets(current_sheet).Cells(1, i).Value Then
 
                     HeaderColumn = i
+                    inventoryColumn = i
                     ' Address returns e.g. "$C$1". Splitting on "$" gives "", "C", "1", so index 1
                     ' is the column letter.
                     HeaderLetter = Split(Globals.ThisAddIn.Application.Worksheets(current_sheet).Cells(1, i).Address, "$")(1)

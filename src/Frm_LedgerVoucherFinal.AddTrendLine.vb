@@ -57,6 +57,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' letter stays "".
                 If DB_Trendline5 = Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Cells(1, i).Value Then
                     DateColIndex = i
+                    DescColIndex = i
                     ' Address() gives text such as "$AB$1". Splitting on "$" yields "", "AB", "1",
                     ' so element 1 is the column letter.
                     DateCell = Split(Globals.ThisAddIn.Application.Worksheets(ActiveSheetName).Cells(1, i).Address(), "$")(1)

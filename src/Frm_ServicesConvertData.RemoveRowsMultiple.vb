@@ -28,6 +28,8 @@ Partial Public Class Frm_ServicesConvertData
             col1 = 0
             col2 = 0
             Try
+                ' Exact match of the chosen date column in the header row gives its column number.
+                i = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectJVDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             Catch ex As Exception
             End Try
             col1 = i
