@@ -197,8 +197,8 @@ Partial Public Class Frm_LedgerVoucherFinal
                 ' With SuccessCell set, a group is keyed on the pair of the SuccessColIndex and
                 ' DateColIndex columns, and a change in either closes it. Column A gets the first
                 ' key and column B the second, so the amounts shift one column right: D for
-                ' sparklines, C for a chart. Without SuccessCell the grouping matches Summary but
-                ' uses the DateColIndex column.
+                ' sparklines, C for a chart. Without SuccessCell the grouping matches Summary, on
+                ' the same DB_Trendline5 column.
                 Dim SeriesDescValue As String = ""
                 For i As Integer = 2 To TotalRows
                     If SuccessCell <> "" Then
