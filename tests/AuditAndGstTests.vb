@@ -58,6 +58,19 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
+    Public Sub BalanceSheetFormLeavesExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
+        Dim loaded As Boolean
+        host.Run(
+            Sub()
+                Dim form As New T_CAAT.Frm_TallyBalanceSheet()
+                form.Show()
+                loaded = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
+                form.Close()
+            End Sub)
+        Assert.True(loaded)
+    End Sub
+
+    <Fact>
     Public Sub GstFormsLeaveExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
         Dim frozen As New List(Of String)
         host.Run(
