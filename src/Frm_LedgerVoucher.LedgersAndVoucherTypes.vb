@@ -45,7 +45,8 @@ Partial Public Class Frm_LedgerVoucher
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
             MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
 
@@ -173,7 +174,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show("Error in Tally Connection: " + ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
 
@@ -313,7 +315,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             xlads = 1
