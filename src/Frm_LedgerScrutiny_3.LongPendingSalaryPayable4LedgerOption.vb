@@ -477,14 +477,14 @@ Partial Public Class Frm_LedgerScrutiny_3
                     End Try
                 End If
             Catch ex As Exception
-                ' After this message the loop goes on; the remaining steps for this ledger still
-                ' run on whatever XMLString holds.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
 
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -496,7 +496,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             proJsonStr = RTxt_XML.Text
             proJsonStr = XMLString
             ' Setting and later clearing the clipboard replaces whatever the user had copied.
-            Clipboard.SetText(proJsonStr)
+            If Not String.IsNullOrEmpty(proJsonStr) Then Clipboard.SetText(proJsonStr)
             Dim myobject As Object
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete further down
             ' removes this same sheet. DisplayAlerts is off so that Delete does not ask for
