@@ -547,12 +547,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
             Catch ex As Exception
-                ' After this message the loop goes on to the steps below with whatever the
-                ' response string holds.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 GlobalVariable1.EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show(text:="No response received from Tally", caption:="eCAAT", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)
                 GlobalVariable1.EndProgressBar()
+                Continue For
 
             End Try
             Try
@@ -564,9 +564,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             ResponseXMLstr1 = Nothing
             ResponseXMLstr1 = RTxt_XML.Text
             ResponseXMLstr1 = ResponseXMLstr
-            ' Clipboard.SetText throws on a null or empty string, and this call is outside any
-            ' Try. The response must be non-empty here.
-            Clipboard.SetText(ResponseXMLstr1)
+            ' Clipboard.SetText throws on a null or empty string, so an empty response is not put
+            ' there.
+            If Not String.IsNullOrEmpty(ResponseXMLstr1) Then Clipboard.SetText(ResponseXMLstr1)
             ' Worksheets.Add with After set to the active sheet makes the new sheet active. The
             ' ActiveSheet.Delete below therefore removes this same sheet, and DisplayAlerts is
             ' False so the delete does not prompt.
@@ -1519,6 +1519,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show(text:="No response received from Tally", caption:="eCAAT", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)
                 GlobalVariable1.EndProgressBar()
+                Continue For
             End Try
             Try
                 GlobalVariable1.HttpReplace()
@@ -1527,7 +1528,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ResponseXMLstr1 = Nothing
             ResponseXMLstr1 = RTxt_XML.Text
             ResponseXMLstr1 = ResponseXMLstr
-            Clipboard.SetText(ResponseXMLstr1)
+            If Not String.IsNullOrEmpty(ResponseXMLstr1) Then Clipboard.SetText(ResponseXMLstr1)
             Dim WShtCompanyName As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), Type.Missing, Type.Missing)
             Try
                 Try
