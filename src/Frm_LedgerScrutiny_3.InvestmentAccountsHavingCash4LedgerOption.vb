@@ -624,10 +624,10 @@ Partial Public Class Frm_LedgerScrutiny_3
             Catch ex As Exception
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
-                ' After the message, work on this ledger carries on below; the loop is not left
-                ' here.
+                ' After the message the loop skips this ledger and goes on to the next one.
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 GlobalVariable1.EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -639,7 +639,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim XMLPaste1 As String = Nothing
             XMLPaste1 = RTxt_XML.Text
             XMLPaste1 = ResXML1
-            Clipboard.SetText(XMLPaste1)
+            If Not String.IsNullOrEmpty(XMLPaste1) Then Clipboard.SetText(XMLPaste1)
 
             ' Worksheets.Add activates the new sheet, so the ActiveSheet.Delete further down
             ' removes this same sheet. DisplayAlerts must be False there, or Excel asks for
