@@ -563,6 +563,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 GlobalVariable1.EndProgressBar()
+                Continue For
 
             End Try
 
@@ -577,7 +578,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ResponseStr2 = RTxt_XML.Text
             ResponseStr2 = ResponseStr
 
-            Clipboard.SetText(ResponseStr2)
+            If Not String.IsNullOrEmpty(ResponseStr2) Then Clipboard.SetText(ResponseStr2)
 
             ' Worksheets.Add with After set to the active sheet makes the new sheet the active
             ' one, and the delete further down relies on that.

@@ -559,12 +559,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
             Catch ex As Exception
-                ' After the message, execution continues with the rest of this iteration using
-                ' whatever responseString holds.
+                ' After the message the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -578,7 +578,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             ReX = responseString
             ' The raw response is put on the clipboard and cleared again below, before the grid
             ' contents are copied through it.
-            Clipboard.SetText(ReX)
+            If Not String.IsNullOrEmpty(ReX) Then Clipboard.SetText(ReX)
             Dim xsheet
             ' Worksheets.Add makes the new sheet the active one. The ActiveSheet.Delete further
             ' down therefore removes this same sheet.

@@ -573,6 +573,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 GlobalVariable1.EndProgressBar()
+                Continue For
 
             End Try
 
@@ -590,7 +591,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             filePathFileName = TallyRS
 
 
-            Clipboard.SetText(filePathFileName)
+            If Not String.IsNullOrEmpty(filePathFileName) Then Clipboard.SetText(filePathFileName)
             ' Worksheets.Add makes the new sheet active. The Delete call a few steps on removes
             ' this same sheet, and with alerts off Excel asks for no confirmation.
             newWB = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

@@ -556,6 +556,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 Call GlobalVariable1.EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -567,7 +568,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             respocpy = RTxt_XML.Text
             respocpy = Response
 
-            Clipboard.SetText(respocpy)
+            If Not String.IsNullOrEmpty(respocpy) Then Clipboard.SetText(respocpy)
 
             ' Adding a sheet after the active one makes the new sheet active. The Delete below
             ' removes it again because it is still the active sheet.

@@ -587,6 +587,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -596,7 +597,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim XML As String = Nothing
             XML = RTxt_XML.Text
             XML = Response
-            Clipboard.SetText(XML)
+            If Not String.IsNullOrEmpty(XML) Then Clipboard.SetText(XML)
             ' Worksheets.Add makes the new sheet active. The ActiveSheet.Delete further down
             ' removes this same sheet, so the two steps must stay paired and nothing may change
             ' the active sheet between them.
@@ -653,11 +654,10 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
             ' For a String, VB treats "= Nothing" as equal to an empty string, so an empty reply
-            ' also jumps to label a. That ends the whole method: the remaining ledgers are skipped
-            ' and no result sheet is written.
+            ' takes this branch. Only this ledger is skipped; the next one is requested.
             If Response = Nothing Then
                 EndProgressBar()
-                GoTo a
+                Continue For
             Else
                 Try
                     Dim inputStr As String = Response
@@ -1044,8 +1044,6 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             End Try
         End If
-' Reached from the empty-reply jump above, skipping all sheet output.
-a:
     End Sub
 
 End Class

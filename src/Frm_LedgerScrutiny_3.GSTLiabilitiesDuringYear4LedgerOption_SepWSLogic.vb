@@ -759,6 +759,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
 
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Continue For
             End Try
 
             '-----------
@@ -778,7 +779,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             '----------- Copy the respective response to the Clipboard (If required) --------------
 
-            System.Windows.Forms.Clipboard.SetText(RTxt)
+            If Not String.IsNullOrEmpty(RTxt) Then System.Windows.Forms.Clipboard.SetText(RTxt)
 
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete below removes
             ' this sheet and not the user's sheet.

@@ -509,12 +509,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Catch ex As Exception
                 End Try
             Catch ex As Exception
-                ' After this message the loop still continues to the sheet and parsing steps with
-                ' whatever TB_XML holds.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 Call EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -527,9 +527,9 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             CurrentFilePath = TB_XML
 
-            ' Clipboard.SetText throws when the text is null or empty, and this call is not inside
-            ' a Try.
-            Clipboard.SetText(CurrentFilePath)
+            ' Clipboard.SetText throws when the text is null or empty, so an empty response is not
+            ' put there.
+            If Not String.IsNullOrEmpty(CurrentFilePath) Then Clipboard.SetText(CurrentFilePath)
 
             ' Worksheets.Add with After set to the active sheet makes the new sheet active. The
             ' Delete below therefore removes this sheet, and DisplayAlerts being False stops the

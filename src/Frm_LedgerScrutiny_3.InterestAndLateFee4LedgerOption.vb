@@ -520,11 +520,12 @@ Partial Public Class Frm_LedgerScrutiny_3
                     End Try
                 End If
             Catch ex As Exception
-                ' After the message, the loop carries on with the remaining steps for this ledger.
+                ' After the message, the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 ' This runs for every response that reaches this point. A non-empty response
@@ -540,7 +541,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             ' The response goes onto the clipboard and is cleared again after the scratch sheet
             ' work; text copied earlier is lost.
-            Clipboard.SetText(RXML)
+            If Not String.IsNullOrEmpty(RXML) Then Clipboard.SetText(RXML)
             ' Worksheets.Add with only the After argument inserts a sheet after the active one and
             ' makes it active. The same pass deletes it again further down. The Add and that
             ' Delete have to stay paired, or a blank sheet is left behind for each ledger.

@@ -587,6 +587,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -598,7 +599,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim test As String = Nothing
             test = RTxt_XML.Text
             test = MydataXml
-            Clipboard.SetText(test)
+            If Not String.IsNullOrEmpty(test) Then Clipboard.SetText(test)
             Dim oSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
 
             Try

@@ -618,12 +618,12 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
             Catch ex As Exception
-                ' The loop is not left here, so the steps below still run for this ledger with
-                ' whatever response holds.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
 
             Try
@@ -636,7 +636,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim XMLData As String = Nothing
             XMLData = RTxt_XML.Text
             XMLData = response
-            Clipboard.SetText(XMLData)
+            If Not String.IsNullOrEmpty(XMLData) Then Clipboard.SetText(XMLData)
             Dim xlWorkBook As Object
             ' Worksheets.Add with only the After argument puts a new sheet after the active one
             ' and activates it. The Delete further down removes the active sheet, so each ledger

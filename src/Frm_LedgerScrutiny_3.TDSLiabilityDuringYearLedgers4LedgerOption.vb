@@ -511,13 +511,13 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 End Try
             Catch ex As Exception
-                ' After this message the loop still goes on to parse whatever xmlResponse holds
-                ' for this ledger.
+                ' After this message the loop skips this ledger and goes on to the next one.
                 EndProgressBar()
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 HttpReplace()
@@ -527,7 +527,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim xmlResponseString As String = Nothing
             xmlResponseString = RTxt_XML.Text
             xmlResponseString = xmlResponse
-            Clipboard.SetText(xmlResponseString)
+            If Not String.IsNullOrEmpty(xmlResponseString) Then Clipboard.SetText(xmlResponseString)
             ' Worksheets.Add with only the second argument puts the new sheet after the active one
             ' and makes it active. That scratch sheet is the one deleted below with alerts off, so
             ' no delete confirmation appears.

@@ -78,6 +78,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("No response received from Tally", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 EndProgressBar()
+                Continue For
             End Try
             Try
                 Call HttpReplace()
@@ -86,7 +87,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim XMLStr1 As String = Nothing
             XMLStr1 = RTxt_XML1.Text
             XMLStr1 = Response
-            Clipboard.SetText(XMLStr1)
+            If Not String.IsNullOrEmpty(XMLStr1) Then Clipboard.SetText(XMLStr1)
             ' The new worksheet goes after the active sheet, because the second argument of
             ' Worksheets.Add is After.
             NewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
