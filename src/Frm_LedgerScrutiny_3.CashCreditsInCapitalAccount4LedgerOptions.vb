@@ -501,7 +501,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             TXT_Qry_SmartView = MyXMLResponse
             ' This replaces whatever the user had on the clipboard. The clipboard is cleared again
             ' further down.
-            Windows.Forms.Clipboard.SetText(TXT_Qry_SmartView)
+            If Not String.IsNullOrEmpty(TXT_Qry_SmartView) Then Windows.Forms.Clipboard.SetText(TXT_Qry_SmartView)
             ' Adding after the active sheet makes the new sheet active. The ActiveSheet.Delete
             ' below relies on that same sheet still being active.
             Dim M_Resp As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

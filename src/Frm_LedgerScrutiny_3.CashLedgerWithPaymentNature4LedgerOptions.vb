@@ -496,7 +496,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim st As String = Nothing
             st = RTxt_XML.Text
             st = zz
-            Clipboard.SetText(st)
+            If Not String.IsNullOrEmpty(st) Then Clipboard.SetText(st)
             ' Worksheets.Add(Before, After) places the new sheet after the active one and makes it
             ' active, so it is the sheet the Delete at 487 removes.
             Dim worksheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

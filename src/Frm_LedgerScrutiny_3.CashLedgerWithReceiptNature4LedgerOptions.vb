@@ -573,7 +573,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
             strMain = strExportedData
 
-            Clipboard.SetText(strMain)
+            If Not String.IsNullOrEmpty(strMain) Then Clipboard.SetText(strMain)
 
             ' The new sheet goes after the active sheet and becomes active. It is the one deleted
             ' again below, with DisplayAlerts off so no confirmation appears.

@@ -510,7 +510,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             OutPutStr = RTxt_XML.Text
             OutPutStr = xdoc
 
-            Clipboard.SetText(OutPutStr)
+            If Not String.IsNullOrEmpty(OutPutStr) Then Clipboard.SetText(OutPutStr)
             ' Adding a sheet after the active one makes the new sheet active. The Delete at 508
             ' acts on the active sheet.
             Dim MyNewSheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(System.Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name), System.Type.Missing, System.Type.Missing)

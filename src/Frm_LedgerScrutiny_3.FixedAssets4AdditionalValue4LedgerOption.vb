@@ -572,7 +572,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim XMLStr As String = Nothing
             XMLStr = RTxt_XML.Text
             XMLStr = TallyResponse
-            Clipboard.SetText(XMLStr)
+            If Not String.IsNullOrEmpty(XMLStr) Then Clipboard.SetText(XMLStr)
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete further down
             ' removes this same sheet.
             Dim sheet = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

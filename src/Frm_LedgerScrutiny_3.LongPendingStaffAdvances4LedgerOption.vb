@@ -597,7 +597,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             vstring = vXMLResponse_Ledger_OP_1
             ' This puts the raw response on the system clipboard, replacing what the user had
             ' there. It is cleared again below.
-            Clipboard.SetText(vstring)
+            If Not String.IsNullOrEmpty(vstring) Then Clipboard.SetText(vstring)
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete below
             ' removes this same sheet. DisplayAlerts is false, so Excel asks no confirmation.
             Dim NewSht = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name)) 'add new  worksheet

@@ -539,7 +539,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             RTxt_Xml_Str = RTxt_XML.Text
             RTxt_Xml_Str = ResponseXML_String
 
-            Clipboard.SetText(RTxt_Xml_Str)
+            If Not String.IsNullOrEmpty(RTxt_Xml_Str) Then Clipboard.SetText(RTxt_Xml_Str)
 
             Dim xlWorkSheetNew As Object
             xlWorkSheetNew = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

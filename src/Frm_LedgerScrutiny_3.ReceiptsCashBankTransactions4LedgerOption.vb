@@ -510,7 +510,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
 
             ' The user's clipboard content is replaced here and cleared further down.
-            Clipboard.SetText(TmpData)
+            If Not String.IsNullOrEmpty(TmpData) Then Clipboard.SetText(TmpData)
             ' Worksheets.Add makes the new sheet active, so the ActiveSheet.Delete below removes
             ' this same sheet.
             Dim objWorkSheet1 = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(Type.Missing, Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))

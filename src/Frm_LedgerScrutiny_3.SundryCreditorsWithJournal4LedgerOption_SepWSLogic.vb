@@ -650,7 +650,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             xmlResponse = RTxt_XML.Text
             xmlResponse = Response
 
-            Clipboard.SetText(xmlResponse)
+            If Not String.IsNullOrEmpty(xmlResponse) Then Clipboard.SetText(xmlResponse)
 
             Dim nType69 As Object
             'CREATE BLANK EXCEL SHEET

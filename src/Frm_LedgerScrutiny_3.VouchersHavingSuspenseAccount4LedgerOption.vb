@@ -609,7 +609,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Xml_STock_Data = RTxt_XML.Text
             Xml_STock_Data = ResponseXML
 
-            Clipboard.SetText(Xml_STock_Data)
+            If Not String.IsNullOrEmpty(Xml_STock_Data) Then Clipboard.SetText(Xml_STock_Data)
             Dim NewRange4Query As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Worksheets.Add(
                        After:=Globals.ThisAddIn.Application.ActiveWorkbook.Sheets(Globals.ThisAddIn.Application.ActiveSheet.name))
             Try
