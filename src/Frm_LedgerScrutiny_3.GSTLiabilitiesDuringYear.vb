@@ -9,8 +9,8 @@ Partial Public Class Frm_LedgerScrutiny_3
     ''' <summary>
     ''' For each ledger in Ary_GSTLiabilities4Ledgers, this asks Tally for that ledger's vouchers in
     ''' the chosen date range and adds one grid row per ledger entry. It then copies the grid to a
-    ''' new worksheet. A connection error or an empty response ends the method without writing the
-    ''' data sheet.
+    ''' new worksheet. A connection error ends the method without writing the data sheet; a ledger
+    ''' with an empty response is skipped.
     ''' </summary>
     Private Sub GSTLiabilitiesDuringYear()
         ' Both settings are turned back on only in the connection-error path and the outer Catch
@@ -571,11 +571,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Call processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
 
                 ' In VB a String compared with Nothing is also equal to "". So an empty response
-                ' ends the whole method here, like a missing one. The remaining ledgers are
-                ' skipped and no sheet is written.
+                ' skips this ledger, like a missing one, and the next ledger is requested.
                 If bup = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 Else
 
                     Try

@@ -610,11 +610,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 GlobalVariable1.EndProgressBar()
                 WINCER_PF.processThread.Show("Extracting " & Ledger & " Transactions...Please wait...")
                 ' In Visual Basic an empty string equals Nothing. A missing response and an empty
-                ' one therefore both end the whole method here, and the ledgers after this one are
-                ' not processed.
+                ' one therefore both skip this ledger, and the next ledger is requested.
                 If ResponseXML_Ext = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
                 ' XML Format Response XMl Starts here 
 

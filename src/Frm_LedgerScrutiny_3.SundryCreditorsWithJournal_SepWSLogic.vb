@@ -722,11 +722,10 @@ Partial Public Class Frm_LedgerScrutiny_3
                 WINCER_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
 
                 ' For strings, = Nothing is also true for an empty string. An empty response
-                ' therefore ends the whole run, not only this ledger, and no further sheets are
-                ' made.
+                ' therefore skips only this ledger, and the next ledger is requested.
                 If strResponse = Nothing Then
                     EndProgressBar()
-                    Exit Sub
+                    Continue For
                 End If
 
                 '***REMOVING LINEBREAK HTML CHARACTERS FROM THE STRING***'

@@ -589,11 +589,10 @@ Partial Public Class Frm_LedgerScrutiny_3
             End Try
             GlobalVariable1.EndProgressBar()
             PRISAREX_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
-            ' An empty response ends the whole method, not just this ledger. Remaining ledgers are
-            ' not requested and no sheet is written.
+            ' An empty response skips only this ledger, and the next ledger is requested.
             If Str_Response = vbNullString Then
                 GlobalVariable1.EndProgressBar()
-                Exit Sub
+                Continue For
             End If
             Try
                 Dim inputString As String = Str_Response
@@ -1591,7 +1590,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             PRISAREX_PF.processThread.Show("Extracting " + Ledger + " Transactions...Please wait...")
             If Str_Response = vbNullString Then
                 GlobalVariable1.EndProgressBar()
-                Exit Sub
+                Continue For
             End If
             Try
                 Dim inputString As String = Str_Response

@@ -531,7 +531,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 
                 If result_Data = Nothing Then
                     GlobalVariable1.EndProgressBar()
-                    Exit Sub
+                    Continue For
                 Else
                     'USING REGEX TO REMOVE THE SPECIAL CHARACTERS IN XML TAGS BUT NOT TREAT THEM AS SPECIAL CHARACTERS
 
