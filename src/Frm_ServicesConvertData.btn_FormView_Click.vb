@@ -921,7 +921,7 @@ Partial Public Class Frm_ServicesConvertData
                                         CC_Credits3 = Convert.ToDouble(frm_PreviewFrm.dgv_PreviewData.Rows(rw).Cells("CCCredit").Value)
                                         Array_CC_Credit_Value.Add(CC_Credits3)
 
-                                        Array_Debit_Rowposition.Add(rw)
+                                        Array_Credit_Rowposition.Add(rw)
 
                                         DebitRowindex = 1
                                         CC_Debits2 = 0.0

@@ -964,6 +964,48 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub ServicesJvFormViewKeepsTheCostCentreCreditOfEachDebitLineAfterTheCredit()
+        Dim converted As New List(Of String), lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, {"Date", "Vch No", "Party Name", "Invoice Value", "Sales Ledger", "Taxable Value", "Discount", "TDS", "Cost Category", "Cost Centre", "CC Debit", "CC Credit"},
+                              {New Date(2023, 5, 9), "JV-3", "Alpha Retail", 9700, "Sales - Local", 10000, 100, 200, "Primary Cost Category", "Head Office", 0, 10000})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            MapJournal(f)
+                            OnForm(Of T_CAAT.Frm_ServiceJrnl_AdditionalLedgers_Dr)(
+                                Sub(d)
+                                    d.cb_discountAmt_AdLeg.SelectedItem = "Discount" : d.txt_DiscountLedger.Text = "Discount Allowed"
+                                    d.Cbo_LedgerNameAmt1.SelectedItem = "TDS" : d.Chk_LedgerNameAmt1.Checked = True
+                                    d.Btn_OK.PerformClick()
+                                    If d.Visible Then d.Close()
+                                End Sub)
+                            f.Chk_AdditionalLedgers_Dr.Checked = True
+                            f.Button1.PerformClick() : f.chk_SelectCostCentres.Checked = True : f.Cbo_CC_LedgerName.SelectedItem = "Party Name"
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                converted.Add(r.Cells("PartyName").Value & "|" & r.Cells("CCCredit").Value)
+                            Next
+                            f.Chk_Services_TotalMultipleTransInSigleRow.Checked = True
+                            OnForm(Of T_CAAT.Frm_PreviewServices)(
+                                Sub(p)
+                                    For Each r As DataGridViewRow In p.dgv_PreviewData.Rows
+                                        lines.Add(r.Cells("Led_Name").Value & "|" & r.Cells("CCCredit").Value)
+                                    Next
+                                    p.Close()
+                                End Sub)
+                            f.btn_FormView.PerformClick()
+                            If Not f.IsDisposed Then f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal(4, lines.Count)
+        Assert.Equal(converted, lines)
+    End Sub
+
+    <Fact>
     Public Sub ServicesJvOpensOnASheetWithAColumnWithoutHeading()
         Dim opened As Boolean
         Using answers = host.Answering(DialogResult.Yes)
