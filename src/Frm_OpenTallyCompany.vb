@@ -98,16 +98,20 @@ Public Class Frm_OpenTallyCompany
             Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
             startInfo.FileName = ExeLocation & "\tally.exe"
             Dim ATH As String = Nothing
+            ' Quotes a value as one argument the way the Windows command line is read: a quote in it
+            ' is escaped, and the backslashes before a quote or the end are doubled.
+            Dim Arg = Function(a As String) Chr(34) & RegularExpressions.Regex.Replace(RegularExpressions.Regex.Replace(a, "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1") & Chr(34)
             For i As Integer = 0 To Chk_CompanyNumber.CheckedItems.Count - 1
-                ' Each ticked company adds its own CrLf-separated block of switches; for companies
-                ' 10000 and 10001 this gives "/NOINILOAD /LOAD:10000 ..." then a CrLf, then
-                ' "/NOINILOAD /LOAD:10001 ...".
-                ATH = ATH & vbCrLf & "/NOINILOAD /LOAD:" & Chk_CompanyNumber.CheckedItems(i) & " " & Chr(34) & "/TDL:C:\ProgramData\PRISAREX\T_CAAT\CMPAutoLoad.TXT" & Chr(34) & " /SETVAR:SVVarUN:" & txt_UserName.Text & " /SETVAR:SVVarPass:" & txt_password.Text & ""
-                ' Only the first pass starts with a CrLf, since ATH begins as Nothing, so this
-                ' only strips that leading break.
+                ' Each ticked company adds its own /LOAD switch; for companies 10000 and 10001 this
+                ' gives "/LOAD:10000 /LOAD:10001".
+                ATH = ATH & " /LOAD:" & Chk_CompanyNumber.CheckedItems(i)
+                ' Only the first pass starts with a space, since ATH begins as Nothing, so this
+                ' only strips that leading space.
                 ATH = ATH.TrimStart
             Next
-            startInfo.Arguments = ATH
+            ' The other switches come once, so the TDL is loaded once, and the user name and
+            ' password stay whole arguments whatever spaces or quotes they hold.
+            startInfo.Arguments = "/NOINILOAD " & ATH & " " & Chr(34) & "/TDL:C:\ProgramData\PRISAREX\T_CAAT\CMPAutoLoad.TXT" & Chr(34) & " " & Arg("/SETVAR:SVVarUN:" & txt_UserName.Text) & " " & Arg("/SETVAR:SVVarPass:" & txt_password.Text)
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             ' This replaces the Hidden style set just above, so Minimized is what the process
             ' gets.

@@ -54,6 +54,35 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub OpenTallyStartsTheTickedCompaniesWithOneSetOfSwitches()
+        ' A tally.exe that writes the arguments it gets, one a line, and two company folders.
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        IO.Directory.CreateDirectory(IO.Path.Combine(dir, "data", "10000"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(dir, "data", "10001"))
+        IO.File.WriteAllText(IO.Path.Combine(dir, "tally.exe"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & dir & "/args.txt""" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(dir, "tally.exe")).WaitForExit()
+        Dim loads As New List(Of String)
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim f As New T_CAAT.Frm_OpenTallyCompany
+                    f.Show()
+                    f.txt_tallyExeLoc.Text = dir
+                    f.Txt_BrowserLocation.Text = IO.Path.Combine(dir, "data")
+                    For i = 0 To f.Chk_CompanyNumber.Items.Count - 1
+                        f.Chk_CompanyNumber.SetItemChecked(i, True)
+                        loads.Add("/LOAD:" & CStr(f.Chk_CompanyNumber.Items(i)))
+                    Next
+                    f.txt_UserName.Text = "Audit User"
+                    f.txt_password.Text = "pass"
+                    f.Btn_ConnectTally.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal({"/NOINILOAD"}.Concat(loads).Concat({"/TDL:C:\ProgramData\PRISAREX\T_CAAT\CMPAutoLoad.TXT", "/SETVAR:SVVarUN:Audit User", "/SETVAR:SVVarPass:pass"}),
+                     IO.File.ReadAllLines(IO.Path.Combine(dir, "args.txt")))
+    End Sub
+
+    <Fact>
     Public Sub ConnectionCheckSaysTallyIsConnected()
         Using answers = host.Answering()
             host.Run(Sub() host.Ribbon.Mnu_TCAAT_ConnectionCheck.PerformClick())
