@@ -238,9 +238,10 @@ Partial Public Class Frm_RatioAnalysis
                                 StrValue = REMOVENUMERIC_Retain(StrValue)
                             End If
 
-                            ' A ratio shaped "x:y" keeps only the part before the colon, drops its
-                            ' dots and one leading zero, and gets a percent sign. For example,
-                            ' "0.45:1" becomes "045", then "45%", and "1.25:1" becomes "125%". The
+                            ' A ratio shaped "x:y" keeps only the part before the colon, written
+                            ' with two decimals, drops its dot and one leading zero, and gets a
+                            ' percent sign. For example, "0.45:1" becomes "045", then "45%",
+                            ' "0.5:1" becomes "50%" and "1.25:1" becomes "125%". The
                             ' first character is compared with 0 as a number, so it must be a
                             ' digit; otherwise the exception ends the whole run through the outer
                             ' Catch.
@@ -253,7 +254,7 @@ Partial Public Class Frm_RatioAnalysis
 
 
                                 A = bb(0).ToString()
-                                A = A.Replace(".", "")
+                                A = A.Replace(A.Trim, Val(A).ToString("0.00", Globalization.CultureInfo.InvariantCulture)).Replace(".", "")
                                 C = A.Substring(0, 1)
                                 If C = 0 Then
                                     A = A.Remove(0, 1)
@@ -281,7 +282,7 @@ Partial Public Class Frm_RatioAnalysis
 
 
                                 A1 = bb(0).ToString()
-                                A1 = A1.Replace(".", "")
+                                A1 = A1.Replace(A1.Trim, Val(A1).ToString("0.00", Globalization.CultureInfo.InvariantCulture)).Replace(".", "")
                                 C1 = A1.Substring(0, 1)
 
 

@@ -225,16 +225,17 @@ Partial Public Class Frm_RatioAnalysis
                             s = REMOVENUMERIC_Retain(s)
                         End If
 
-                        ' A value with a colon is a ratio. The part before the colon has its dots
-                        ' removed, a leading zero dropped and "%" appended, so "0.45:1" becomes
-                        ' "45%" and "1.25:1" becomes "125%". That part must start with a digit; an
-                        ' empty part or a non-numeric first character throws.
+                        ' A value with a colon is a ratio. The part before the colon is written
+                        ' with two decimals and its dot removed, a leading zero dropped and "%"
+                        ' appended, so "0.45:1" becomes "45%", "0.5:1" becomes "50%" and "1.25:1"
+                        ' becomes "125%". That part must start with a digit; an empty part or a
+                        ' non-numeric first character throws.
                         If s.Contains(":") Then
 
                             Dim b() As String = s.Split(":")
                             Dim Strn As String
                             Strn = b(0).ToString
-                            Strn = Strn.Replace(".", "")
+                            Strn = Strn.Replace(Strn.Trim, Val(Strn).ToString("0.00", Globalization.CultureInfo.InvariantCulture)).Replace(".", "")
                             Dim ABC As String
                             ABC = Strn.Substring(0, 1)
                             If ABC = 0 Then
@@ -264,7 +265,7 @@ Partial Public Class Frm_RatioAnalysis
                             Dim b() As String = st.Split(":")
                             Dim Strn As String
                             Strn = b(0).ToString
-                            Strn = Strn.Replace(".", "")
+                            Strn = Strn.Replace(Strn.Trim, Val(Strn).ToString("0.00", Globalization.CultureInfo.InvariantCulture)).Replace(".", "")
                             Dim ABC As String
                             ABC = Strn.Substring(0, 1)
                             If ABC = 0 Then
