@@ -81,7 +81,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
 
             ' The new sheet becomes the active sheet, and every later ActiveSheet and Selection
             ' call relies on that.
-            Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
+            Dim TmpSheet As Object = Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
             Try
                 Globals.ThisAddIn.Application.ActiveSheet.Name = "Groups"
             Catch
@@ -160,7 +160,7 @@ Partial Public Class Frm_Specific_Expense_Ledgers
                 Globals.ThisAddIn.Application.DisplayAlerts = False
                 ' The temporary sheet is removed after its values have been read through the
                 ' clipboard.
-                Globals.ThisAddIn.Application.Sheets("Groups").Select()
+                TmpSheet.Select()
                 Globals.ThisAddIn.Application.ActiveWindow.SelectedSheets.Delete()
 
 
