@@ -332,7 +332,6 @@ Partial Public Class Frm_Audit_Exceptions
                 Catch ex5 As Exception
                     objTempSheet.delete()
                 End Try
-                ' Alerts are turned back on only on this path and in the catch below.
                 Globals.ThisAddIn.Application.DisplayAlerts = True
 
             Catch ex As Exception
@@ -347,6 +346,9 @@ Partial Public Class Frm_Audit_Exceptions
             DeleteTempSheet(objTempSheet)
             EndProgressBar()
             MessageBox.Show(exAll.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class

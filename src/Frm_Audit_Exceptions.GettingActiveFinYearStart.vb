@@ -387,6 +387,9 @@ Partial Public Class Frm_Audit_Exceptions
             If con IsNot Nothing AndAlso con.State <> 0 Then con.Close()
             DeleteTempSheet(tempSheet)
             EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 

@@ -324,6 +324,9 @@ Partial Public Class Frm_BillWiseTrans
         Catch ex As Exception
             EndProgressBar()
             If conODBC4 IsNot Nothing Then conODBC4.Close()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class

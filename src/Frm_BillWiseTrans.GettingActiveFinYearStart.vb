@@ -333,6 +333,9 @@ Partial Public Class Frm_BillWiseTrans
             EndProgressBar()
             If oCon IsNot Nothing Then oCon.Close()
 
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 End Class

@@ -40,8 +40,8 @@ Partial Public Class Frm_BillWiseTrans
 
         End If
 
-        ' Screen updating and alerts stay off while the dialog is open. They are restored by
-        ' cmdOK_Click.
+        ' Screen updating and alerts are off while the year is read. The two reads below turn
+        ' them back on when they end.
         Globals.ThisAddIn.Application.ScreenUpdating = False
         Globals.ThisAddIn.Application.DisplayAlerts = False
         DB_PriGrp_Status = "False"

@@ -304,6 +304,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             Call GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 
@@ -549,6 +552,9 @@ Partial Public Class Frm_LedgerScrutiny_3
             Call GlobalVariable1.EndProgressBar()
         Catch ex As Exception
             Call GlobalVariable1.EndProgressBar()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 

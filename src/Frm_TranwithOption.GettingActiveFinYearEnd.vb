@@ -328,6 +328,8 @@ Partial Public Class Frm_TranwithOption
                 If conn2 IsNot Nothing AndAlso conn2.State <> 0 Then conn2.Close()
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 

@@ -382,6 +382,8 @@ Partial Public Class Frm_TranwithOption
                 If CdbCon IsNot Nothing AndAlso CdbCon.State <> 0 Then CdbCon.Close()
             Catch ex As Exception
             End Try
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub

@@ -317,6 +317,9 @@ Partial Public Class Frm_TrialBalGroupItemwise
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
             If strConn IsNot Nothing Then strConn.Close()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
 
     End Sub

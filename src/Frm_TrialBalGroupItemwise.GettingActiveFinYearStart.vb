@@ -9,8 +9,8 @@ Partial Public Class Frm_TrialBalGroupItemwise
     ''' <summary>
     ''' Pulls company settings from StatCompanyOperations into a temporary sheet, turns it into one
     ''' row per field, and loads This Year Begin Date into Dtp_StartDate before deleting the sheet.
-    ''' If the connection or the query fails, the method only ends the progress bar and returns, and
-    ''' the date picker keeps its value.
+    ''' If the connection or the query fails, the method ends the progress bar and returns, and the
+    ''' date picker keeps its value.
     ''' </summary>
     Private Sub GettingActiveFinYearStart()
         ' Prompts and redrawing are switched off for the whole import.
@@ -277,6 +277,9 @@ Partial Public Class Frm_TrialBalGroupItemwise
             GlobalVariable1.EndProgressBar()
             If conn IsNot Nothing Then conn.Close : conn = Nothing
             Exit Sub
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
 

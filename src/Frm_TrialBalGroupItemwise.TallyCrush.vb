@@ -169,6 +169,9 @@ Partial Public Class Frm_TrialBalGroupItemwise
         Catch ex As Exception
             Call EndProgressBar()
             If myADODBConnection IsNot Nothing Then myADODBConnection.Close()
+        Finally
+            Globals.ThisAddIn.Application.ScreenUpdating = True
+            Globals.ThisAddIn.Application.DisplayAlerts = True
         End Try
     End Sub
     Private Sub Txt_StartYear_KeyPress(sender As Object, ByVal e As KeyPressEventArgs) Handles Txt_StartYear.KeyPress

@@ -104,6 +104,31 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
+    Public Sub ReportFormsLeaveExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
+        Dim frozen As New List(Of String)
+        Dim check = Sub(name As String)
+                        If Not (host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts) Then frozen.Add(name)
+                        host.Excel.ScreenUpdating = True
+                        host.Excel.DisplayAlerts = True
+                    End Sub
+        host.Run(
+            Sub()
+                Jobs.Click(Of T_CAAT.Frm_Audit_Exceptions)(host.Ribbon.Mnu_TCAAT_Exceptions,
+                    Sub(f)
+                        check(f.Name)
+                        f.Rb_Custom.Checked = True
+                        check(f.Name & " custom")
+                    End Sub)
+                Jobs.Click(Of T_CAAT.Frm_BillWiseTrans)(host.Ribbon.Mnu_TCAAT_BillWiseTransactions, Sub(f) check(f.Name))
+                Jobs.Click(Of T_CAAT.Frm_LedgerScrutiny_3)(host.Ribbon.Mnu_LedgerScrutiny3, Sub(f) check(f.Name))
+                Jobs.Click(Of T_CAAT.Frm_TranwithOption)(host.Ribbon.Mnu_TCAAT_LedgersWithGroups, Sub(f) check(f.Name))
+                Jobs.Click(Of T_CAAT.Frm_TrialBalGroupItemwise)(host.Ribbon.Mnu_TCAAT_PeriodWise, Sub(f) check(f.Name))
+                Jobs.Click(Of T_CAAT.Frm_UserStatistics)(host.Ribbon.Mnu_TCAAT_AllUsers, Sub(f) check(f.Name))
+            End Sub)
+        Assert.Empty(frozen)
+    End Sub
+
+    <Fact>
     Public Sub AuditSummariesExpenseColumnarKeepsEachLedgersOpeningAndClosingRows()
         Dim before As List(Of String) = Nothing
         Using answers = host.Answering(DialogResult.Yes)
