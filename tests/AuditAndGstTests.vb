@@ -58,19 +58,6 @@ Public Class AuditAndGstTests
     End Sub
 
     <Fact>
-    Public Sub BalanceSheetFormLeavesExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
-        Dim loaded As Boolean
-        host.Run(
-            Sub()
-                Dim form As New T_CAAT.Frm_TallyBalanceSheet()
-                form.Show()
-                loaded = host.Excel.ScreenUpdating AndAlso host.Excel.DisplayAlerts
-                form.Close()
-            End Sub)
-        Assert.True(loaded)
-    End Sub
-
-    <Fact>
     Public Sub GstFormsLeaveExcelScreenUpdatingAndAlertsOnAfterReadingTheYear()
         Dim frozen As New List(Of String)
         host.Run(
@@ -124,6 +111,11 @@ Public Class AuditAndGstTests
                 Jobs.Click(Of T_CAAT.Frm_TranwithOption)(host.Ribbon.Mnu_TCAAT_LedgersWithGroups, Sub(f) check(f.Name))
                 Jobs.Click(Of T_CAAT.Frm_TrialBalGroupItemwise)(host.Ribbon.Mnu_TCAAT_PeriodWise, Sub(f) check(f.Name))
                 Jobs.Click(Of T_CAAT.Frm_UserStatistics)(host.Ribbon.Mnu_TCAAT_AllUsers, Sub(f) check(f.Name))
+                ' The scheduler opens the Balance Sheet without the ribbon's own switching off and on.
+                Dim balanceSheet As New T_CAAT.Frm_TallyBalanceSheet()
+                balanceSheet.Show()
+                check(balanceSheet.Name)
+                balanceSheet.Close()
             End Sub)
         Assert.Empty(frozen)
     End Sub
