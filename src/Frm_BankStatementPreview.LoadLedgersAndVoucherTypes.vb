@@ -136,6 +136,8 @@ Partial Public Class Frm_BankStatementPreview
         While reader.Read
             listOfledgerstoTest.Add(reader(0).ToString)
         End While
+        reader.Close()
+        Conn.Close()
 
         Dim LedgerCol As New DataGridViewComboBoxColumn
         LedgerCol.HeaderText = "LedgerName"
@@ -235,6 +237,8 @@ Partial Public Class Frm_BankStatementPreview
         While reader.Read
             ListofVoucherTypes.Add(reader(0).ToString)
         End While
+        reader.Close()
+        Conn.Close()
 
         Dim LedgerCol As New DataGridViewComboBoxColumn
         LedgerCol.HeaderText = "VchType"
