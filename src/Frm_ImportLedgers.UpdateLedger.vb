@@ -328,6 +328,7 @@ Partial Public Class Frm_ImportLedgers
             Me.Close()
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             undo_change_symbol()
             Globals.ThisAddIn.Application.ActiveSheet.Cells(1, 1).Select()
             ' This applies the same rule as the normal path, so a failed row leaves Excel in the
@@ -452,6 +453,7 @@ Partial Public Class Frm_ImportLedgers
             End If
         Catch ex As Exception
             EndPrb()
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Try
                 undo_change_symbol()
             Catch ex1 As Exception

@@ -319,7 +319,7 @@ Partial Public Class Frm_ImportLedgers
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 

@@ -104,6 +104,37 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub MastersAlteredWithAnOpeningBalanceTheLedgerAlterCannotReadSayWhy()
+        Try
+            Using answers = host.Answering(DialogResult.Yes, DialogResult.OK, DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        Dim ws = host.Excel.Workbooks.Add().ActiveSheet
+                        ws.Name = "Ledgers"
+                        Dim cells = {({"Ledger Name", "New Ledger Name", "Parent", "Opening Balance", "Dr/Cr"}), ({"Cash", "Cash", "Cash-in-Hand", "1,500.00 Dr", "Dr"})}
+                        For r = 0 To cells.Length - 1
+                            For c = 0 To cells(r).Length - 1
+                                ws.Cells(r + 1, c + 1).Value = cells(r)(c)
+                            Next
+                        Next
+                        Jobs.Click(Of T_CAAT.Frm_importIntegratedMasters)(host.Ribbon.Mnu_TCAAT_ImportMasters,
+                            Sub(f)
+                                f.rb_Alter.Checked = True
+                                For i = 0 To f.chkl_Masters.Items.Count - 1
+                                    f.chkl_Masters.SetItemChecked(i, True)
+                                Next
+                                f.btn_Ok.PerformClick()
+                            End Sub)
+                    End Sub)
+                ' The alter stops at the amount it cannot read, and says so rather than closing without a word.
+                Assert.Contains(answers.Texts, Function(t) t.Contains("1,500.00 Dr"))
+            End Using
+        Finally
+            Accounting.StandIn("reset")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AlterParentsToAGroupTheCompanyLacksIsNotReportedAsAltered()
         Try
             Using answers = host.Answering(DialogResult.Yes, DialogResult.Yes, DialogResult.Yes)
