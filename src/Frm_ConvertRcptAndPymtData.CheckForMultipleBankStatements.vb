@@ -7,7 +7,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
     ''' <summary>
     ''' Finds the header row of every selected worksheet or workbook by matching it to the header
     ''' row of the sheet that is active at the start, then converts each match. Any exception
-    ''' escaping the inner Try blocks ends the whole run silently at the outer Catch.
+    ''' escaping the inner Try blocks ends the whole run at the outer Catch, which shows it.
     ''' </summary>
     Protected Sub CheckForMultipleBankStatements()
 
@@ -207,6 +207,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
 
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -215,6 +215,7 @@ Partial Public Class Frm_ConvertSalariesData
                 UpdatePBar()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -10,8 +10,8 @@ Partial Public Class Frm_SalesData
     ''' </summary>
     Protected Sub CheckForMultipleBankStatements()
 
-        ' Any error not caught inside ends the whole run here without notice, so items after the
-        ' failing sheet are not converted and the grid is not loaded.
+        ' Any error not caught inside ends the whole run at the Catch below, which shows it; items
+        ' after the failing sheet are not converted and the grid is not loaded.
         Try
             Dim LastColumn As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Columns.Count
             Dim LastRow As Integer = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
@@ -221,9 +221,8 @@ Partial Public Class Frm_SalesData
                             End If
                         Next
                     End If
-                    ' Progress starts at 4 and goes up by one per selected workbook. With Maximum
-                    ' 10, at most 6 workbooks fit. Setting Value past Maximum throws
-                    ' ArgumentOutOfRangeException, which the outer Catch absorbs.
+                    ' Progress starts at 4 and goes up by one per selected workbook. Setting Value
+                    ' past Maximum throws ArgumentOutOfRangeException, which the outer Catch shows.
                     pintMultiple = pintMultiple + 1
                     ProgressBar1.Value = (pintMultiple)
 
@@ -241,7 +240,7 @@ Partial Public Class Frm_SalesData
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
 

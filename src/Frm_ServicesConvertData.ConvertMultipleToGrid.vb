@@ -8,8 +8,8 @@ Partial Public Class Frm_ServicesConvertData
     ''' <summary>
     ''' Reads the header values from the first row of the active sheet, then finds and converts the
     ''' matching row on each selected worksheet, or on every sheet of each selected workbook. Any
-    ''' error that escapes the inner handlers reaches the outer Catch and ends the whole run with no
-    ''' message.
+    ''' error that escapes the inner handlers reaches the outer Catch, which shows it, and ends the
+    ''' whole run.
     ''' </summary>
     Protected Sub CheckForMultipleBankStatements()
 
@@ -254,7 +254,7 @@ Try
             End If
 
 Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
 End Try
 
     End Sub

@@ -740,6 +740,47 @@ Public Class ConversionTests
         End Using
     End Sub
 
+    ''' <summary>The sheet ticked last, whose headers are lower down, leaves row 1 empty; the stop that follows is told, not only "No data available".</summary>
+    <Fact>
+    Public Sub ConversionOfSeveralSheetsSaysWhyItStoppedWhenTheLastSheetsRowOneIsEmpty()
+        Using answers = host.Answering()
+            host.Run(Sub() JvWorkbook(Tuple.Create("Feb", 3, {JvHeader, New Object() {New Date(2023, 2, 3), "JV-2", "Gamma Mart", 590, "Sales - Local", 500}})))
+            VouchersOfAllSheets()
+            Assert.Contains(answers.Texts, Function(t) t.StartsWith("T-CAAT: Index was out of range"))
+        End Using
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    Dim header As Object() = {"Date", "Ref No", "Narration", "Withdrawal", "Deposit"}
+                    UserSheet(host.Excel, header, {New Date(2023, 4, 5), "R-1", "Rent", 500, 0})
+                    Dim feb = host.Excel.ActiveWorkbook.Worksheets.Add(After:=host.Excel.ActiveWorkbook.Worksheets("Data"))
+                    feb.Name = "Feb"
+                    For c As Integer = 0 To header.Length - 1
+                        feb.Cells(3, c + 1).Value = header(c)
+                    Next
+                    host.Excel.ActiveWorkbook.Worksheets("Data").Activate()
+                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                        Sub(f)
+                            OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                                Sub(d)
+                                    d.chk_SelectAll.Checked = True
+                                    d.btn_ok.PerformClick()
+                                End Sub)
+                            DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                            f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
+                            f.rb_MultipleCredit.Checked = True
+                            f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal" : f.cb_CrPartyName.SelectedItem = "Narration"
+                            f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
+                            f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
+                            f.btn_FillData.PerformClick()
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
+                End Sub)
+            Assert.Contains(answers.Texts, Function(t) t.StartsWith("T-CAAT: Index was out of range"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DebitCreditSingleRowPostsEachRowWithItsOwnDetails()
         Dim lines As New List(Of String)
