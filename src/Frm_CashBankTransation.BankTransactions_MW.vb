@@ -991,10 +991,10 @@ Partial Public Class Frm_CashBankTransation
                     ClassOutputFile = Globals.ThisAddIn.Application.ActiveSheet.Name
                 End If
                 Try
-                    ' The intermediate sheet is deleted before the output sheet takes its name at
-                    ' the end of the next block, because two sheets cannot share a name. Alerts
-                    ' are off, so no prompt appears.
-                    Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
+                    ' Once the export has run, the intermediate sheet is deleted before the output
+                    ' sheet takes its name at the end of the next block, because two sheets cannot
+                    ' share a name. Alerts are off, so no prompt appears.
+                    If ClassOutputFile IsNot Nothing Then Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
                     Globals.ThisAddIn.Application.Sheets(ClassOutputFile & "").Activate
                 Catch ex As Exception
 

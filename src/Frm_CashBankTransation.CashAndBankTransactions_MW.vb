@@ -1242,9 +1242,9 @@ Partial Public Class Frm_CashBankTransation
                 Try
                     ' The delete runs without a prompt only while DisplayAlerts is still False,
                     ' and the catch of the main block sets it back to True. When NewSheet is
-                    ' Nothing, NewSheet & "" is "", so the Activate throws after the delete has
-                    ' already run, and the catch ignores it.
-                    Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
+                    ' Nothing, nothing was exported, so the first sheet is kept; NewSheet & "" is
+                    ' "", so the Activate throws and the catch ignores it.
+                    If NewSheet IsNot Nothing Then Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
                     Globals.ThisAddIn.Application.Sheets(NewSheet & "").Activate
                 Catch
 

@@ -1029,9 +1029,9 @@ Partial Public Class Frm_CashBankTransation
                 End If
 
                 Try
-                    ' The first sheet is deleted so that its name, Org_ShtName, can be given to
-                    ' the exported sheet at 994.
-                    Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
+                    ' Once the export has run, the first sheet is deleted so that its name,
+                    ' Org_ShtName, can be given to the exported sheet at 994.
+                    If ClassifiedSheetName IsNot Nothing Then Globals.ThisAddIn.Application.Sheets(Org_ShtName).Delete
                     Globals.ThisAddIn.Application.Sheets(If(ClassifiedSheetName, "")).Activate
                 Catch ex As System.Exception
 
