@@ -78,8 +78,8 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
             Try
                 ' A failed delete is ignored here; WriteAllLines below overwrites an existing file
                 ' anyway.
-                If File.Exists(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML") Then
-                    File.Delete(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML")
+                If File.Exists(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML") Then
+                    File.Delete(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML")
                 End If
             Catch ex As Exception
 
@@ -97,9 +97,9 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                     MyList.RemoveAt(x)
                 End If
             Next
-            File.WriteAllLines(GlobalVariable1.pfFolderPath & "\PRISAREX\T_CAAT\test_Db.XML", MyList)
+            File.WriteAllLines(GlobalVariable1.pfFolderPath & "\WINCER\T_CAAT\test_Db.XML", MyList)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

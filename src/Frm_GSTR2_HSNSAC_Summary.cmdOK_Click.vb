@@ -105,8 +105,8 @@ Partial Public Class Frm_GSTR2_HSNSAC_Summary
                     XmlDoc = New Xml.XmlDocument
                     Try
                         ' If the in-memory parse fails, the document is read from the file at the
-                        ' path below after GetNewXMLFile(strPath). If that load also fails, the
-                        ' outer catch shows the message and ends the run.
+                        ' path below after GetNewXMLFile(strPath). If that write or load also
+                        ' fails, the outer catch shows the message and ends the run.
                         XmlDoc.Load(New StringReader(strPath))
                     Catch ex As Exception
                         GetNewXMLFile(strPath)
