@@ -22,6 +22,8 @@ Partial Public Class Frm_AuditSummaries
             Chk_PercExpSparkline.Checked = False
             Chk_NettAllSparkline.Checked = False
             Chk_NettExpSparkline.Checked = False
+            Chk_PercRevSparkline.Checked = False
+            Chk_NettRevSparkline.Checked = False
             Chk_Inv_CBQty.Checked = False
             Chk_Inv_CBValue.Checked = False
         End If
@@ -34,6 +36,8 @@ Partial Public Class Frm_AuditSummaries
             Chk_PercExpSparkline.Checked = False
             Chk_NettAllSparkline.Checked = False
             Chk_NettExpSparkline.Checked = False
+            Chk_PercRevSparkline.Checked = False
+            Chk_NettRevSparkline.Checked = False
             Chk_Inv_CBQty.Checked = False
             Chk_Inv_CBValue.Checked = False
         End If
@@ -45,6 +49,8 @@ Partial Public Class Frm_AuditSummaries
             Chk_PercExpSparkline.Checked = False
             Chk_NettAllSparkline.Checked = False
             Chk_NettExpSparkline.Checked = False
+            Chk_PercRevSparkline.Checked = False
+            Chk_NettRevSparkline.Checked = False
             Chk_Inv_CBQty.Checked = False
             Chk_Inv_CBValue.Checked = False
         End If

@@ -574,6 +574,25 @@ Public Class AuditFormsTests
     End Sub
 
     <Fact>
+    Public Sub SummariesClearingEverySparklineStyleUnticksTheRevenueSparklines()
+        ' Ticking a revenue sparkline ticks the Line style; clearing the last style clears every sparkline choice.
+        Dim percRev, nettRev As Boolean
+        Dim texts As List(Of String) = Nothing
+        RunForm(Of T_CAAT.Frm_AuditSummaries)(AddressOf host.Ribbon.Mnu_TCAAT_AuditSummaries.PerformClick,
+            Sub(f)
+                f.Chk_PercRevSparkline.Checked = True
+                f.Chk_NettRevSparkline.Checked = True
+                f.Chk_SL_Column.Checked = False
+                f.Chk_SL_WinLoss.Checked = False
+                f.Chk_SL_Line.Checked = False
+                percRev = f.Chk_PercRevSparkline.Checked
+                nettRev = f.Chk_NettRevSparkline.Checked
+            End Sub, texts)
+        Assert.False(percRev)
+        Assert.False(nettRev)
+    End Sub
+
+    <Fact>
     Public Sub CompliancesFormLeavesExcelRedrawingAndAlertsOnWhileOpen()
         ' Its load reads the year's start and end through sheets of its own; choosing a custom period reads the start again.
         Dim onLoad, onCustom As Boolean
