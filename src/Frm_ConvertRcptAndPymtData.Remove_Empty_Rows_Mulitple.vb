@@ -102,11 +102,13 @@ Partial Public Class Frm_ConvertRcptAndPymtData
             Dim i As Integer = 0
             i = StartRowNo
 
-            Dim j As Integer = 0
+            ' Exact matches in the header row give the receipt amount, payment amount and date
+            ' column numbers. With a single amount column, both amount checks read that column.
+            Dim j As Integer = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_Amt1.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
 
-            Dim z As Integer = 0
+            Dim z As Integer = If(rb_SingleCredit.Checked, j, Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_Amt2.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0))
 
-            Dim k As Integer = 0
+            Dim k As Integer = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
 
             Dim lastRow As Integer = 0
             lastRow = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count

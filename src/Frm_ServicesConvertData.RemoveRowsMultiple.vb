@@ -93,13 +93,18 @@ Partial Public Class Frm_ServicesConvertData
             i = StartRowNo
             Dim col1CntrEnd As Integer = 0
             Try
+                ' Exact matches in the header row give the debit and credit amount columns. The form
+                ' names them only for a single debit or credit; with several amount columns the
+                ' number stays 0 and the first cell read below throws, so no row is checked.
+                If rb_MultipleDebit.Checked = False Then col1CntrEnd = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_DrAmt.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             Catch ex As Exception
             End Try
             Dim col2cntr As Integer = 0
             Try
+                If rb_MultipleCredit.Checked = False Then col2cntr = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_CrAmt.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             Catch ex As Exception
             End Try
-            Dim col3cntr As Integer = 0
+            Dim col3cntr As Integer = Globals.ThisAddIn.Application.WorksheetFunction.Match(cb_SelectJVDate.SelectedItem.ToString(), Globals.ThisAddIn.Application.ActiveSheet.Rows(StartRowNo), 0)
             Dim lastrows As Integer = 0
             lastrows = Globals.ThisAddIn.Application.ActiveSheet.UsedRange.Rows.Count
             ' The scan starts two rows below the used-range count. Rows there have no date, so

@@ -440,13 +440,14 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
-    Public Sub RctPymtRemovingInvalidRowsDropsTheTotalRowOfTheDateColumn()
+    Public Sub RctPymtRemovingInvalidRowsDropsTheTotalAndClosingBalanceRows()
         Dim lines As New List(Of String)
         Using answers = host.Answering(DialogResult.Yes)
             host.Run(
                 Sub()
                     UserSheet(host.Excel, {"Date", "Ref No", "Narration", "Withdrawal", "Deposit"},
-                              {New Date(2023, 4, 5), "R-1", "Rent", 500, 0}, {New Date(2023, 4, 6), "R-2", "Alpha Retail", 0, 2500}, {"Total", Nothing, Nothing, 500, 2500})
+                              {New Date(2023, 4, 5), "R-1", "Rent", 500, 0}, {New Date(2023, 4, 6), "R-2", "Alpha Retail", 0, 2500}, {New Date(2023, 4, 7), "R-3", "Beta Stores", 0, 1000},
+                              {"Total", Nothing, Nothing, 500, 3500}, {"Closing Balance", Nothing, Nothing, Nothing, 3000})
                     OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
                         Sub(f)
                             f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
@@ -463,7 +464,7 @@ Public Class ConversionTests
                     host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
                 End Sub)
         End Using
-        Assert.Equal({"R-1|Rent|500|0", "R-1|HDFC Bank|0|500", "R-2|HDFC Bank|2500|0", "R-2|Alpha Retail|0|2500"}, lines.ToArray())
+        Assert.Equal({"R-1|Rent|500|0", "R-1|HDFC Bank|0|500", "R-2|HDFC Bank|2500|0", "R-2|Alpha Retail|0|2500", "R-3|HDFC Bank|1000|0", "R-3|Beta Stores|0|1000"}, lines.ToArray())
     End Sub
 
     <Fact>
@@ -738,6 +739,29 @@ Public Class ConversionTests
                                       Tuple.Create("Mar", 1, {JvHeader, New Object() {New Date(2023, 3, 3), "JV-3", "Beta Stores", 236, "Sales - Local", 200}})))
             Assert.Equal({"JV-1", "JV-2", "JV-3"}, VouchersOfAllSheets())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ServicesJvRemovingInvalidRowsDropsAGrandTotalRowAndKeepsARowWithOnlyADebitAmount()
+        Dim lines As New List(Of String)
+        Using answers = host.Answering(DialogResult.Yes)
+            host.Run(
+                Sub()
+                    UserSheet(host.Excel, JvHeader, {New Date(2023, 5, 9), "JV-1", "Alpha Retail", 1180, "Sales - Local", 1000},
+                              {New Date(2023, 5, 10), "JV-2", "Gamma Mart", 590, "Sales - Local", Nothing}, {"Grand total", Nothing, Nothing, 1770, Nothing, 1000})
+                    OnForm(Of T_CAAT.Frm_ServicesConvertData)(
+                        Sub(f)
+                            MapJournal(f)
+                            f.btn_FillData.PerformClick()
+                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                            Next
+                            f.Close()
+                        End Sub)
+                    host.Ribbon.Mnu_TCAAT_ServicesJVs.PerformClick()
+                End Sub)
+        End Using
+        Assert.Equal({"JV-1|Alpha Retail|1180|0", "JV-1|Sales - Local|0|1000", "JV-2|Gamma Mart|590|0", "JV-2|Sales - Local|0|590"}, lines.ToArray())
     End Sub
 
     <Fact>
