@@ -74,7 +74,7 @@ Partial Public Class Frm_ConvertRcptAndPymtData
                         End If
                     Else
                         If chk_RemoveUnwantedRows.Checked = True Then
-                            Remove_Empty_Rows_Mulitple(p8)
+                            Remove_Empty_Rows_Mulitple(p9)
                         End If
                         ConvertData_Multiple(p9, p12)
                     End If

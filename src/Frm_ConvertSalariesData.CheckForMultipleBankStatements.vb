@@ -73,7 +73,7 @@ Partial Public Class Frm_ConvertSalariesData
 
                     Else
                         If chk_RemoveUnwantedRows.Checked = True Then
-                            Remove_Empty_Rows_Mulitple(irowCount)
+                            Remove_Empty_Rows_Mulitple(1)
                         End If
                         convertData_Multiple(1, ifirstcol)
 

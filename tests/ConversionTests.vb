@@ -441,30 +441,41 @@ Public Class ConversionTests
 
     <Fact>
     Public Sub RctPymtRemovingInvalidRowsDropsTheTotalAndClosingBalanceRows()
-        Dim lines As New List(Of String)
-        Using answers = host.Answering(DialogResult.Yes)
-            host.Run(
-                Sub()
-                    UserSheet(host.Excel, {"Date", "Ref No", "Narration", "Withdrawal", "Deposit"},
-                              {New Date(2023, 4, 5), "R-1", "Rent", 500, 0}, {New Date(2023, 4, 6), "R-2", "Alpha Retail", 0, 2500}, {New Date(2023, 4, 7), "R-3", "Beta Stores", 0, 1000},
-                              {"Total", Nothing, Nothing, 500, 3500}, {"Closing Balance", Nothing, Nothing, Nothing, 3000})
-                    OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
-                        Sub(f)
-                            f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
-                            f.rb_MultipleCredit.Checked = True
-                            f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal" : f.cb_CrPartyName.SelectedItem = "Narration"
-                            f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
-                            f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
-                            f.btn_FillData.PerformClick()
-                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
-                                lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
-                            Next
-                            f.Close()
-                        End Sub)
-                    host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
-                End Sub)
-        End Using
-        Assert.Equal({"R-1|Rent|500|0", "R-1|HDFC Bank|0|500", "R-2|HDFC Bank|2500|0", "R-2|Alpha Retail|0|2500", "R-3|HDFC Bank|1000|0", "R-3|Beta Stores|0|1000"}, lines.ToArray())
+        ' Once on the sheet alone, and once as the only sheet ticked for several sheets.
+        For Each several In {False, True}
+            Dim lines As New List(Of String)
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        UserSheet(host.Excel, {"Date", "Ref No", "Narration", "Withdrawal", "Deposit"},
+                                  {New Date(2023, 4, 5), "R-1", "Rent", 500, 0}, {New Date(2023, 4, 6), "R-2", "Alpha Retail", 0, 2500}, {New Date(2023, 4, 7), "R-3", "Beta Stores", 0, 1000},
+                                  {"Total", Nothing, Nothing, 500, 3500}, {"Closing Balance", Nothing, Nothing, Nothing, 3000})
+                        OnForm(Of T_CAAT.Frm_ConvertRcptAndPymtData)(
+                            Sub(f)
+                                If several Then
+                                    OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                                        Sub(d)
+                                            d.chk_SelectAll.Checked = True
+                                            d.btn_ok.PerformClick()
+                                        End Sub)
+                                    DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                                End If
+                                f.chk_Bank.Checked = True : f.chk_Receipts.Checked = True : f.chk_Payments.Checked = True
+                                f.rb_MultipleCredit.Checked = True
+                                f.cb_Amt1.SelectedItem = "Deposit" : f.cb_Amt2.SelectedItem = "Withdrawal" : f.cb_CrPartyName.SelectedItem = "Narration"
+                                f.cb_BankName.SelectedIndex = 0 : f.txt_BankName.Text = "HDFC Bank"
+                                f.Cbo_VchType4Rct.Text = "Receipt" : f.Cbo_VchType4Pymt.Text = "Payment"
+                                f.btn_FillData.PerformClick()
+                                For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                    lines.Add(String.Join("|", r.Cells("VchNumber").Value, r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value))
+                                Next
+                                f.Close()
+                            End Sub)
+                        host.Ribbon.Mnu_TCAAT_ReceiptPayment.PerformClick()
+                    End Sub)
+            End Using
+            Assert.Equal({"R-1|Rent|500|0", "R-1|HDFC Bank|0|500", "R-2|HDFC Bank|2500|0", "R-2|Alpha Retail|0|2500", "R-3|HDFC Bank|1000|0", "R-3|Beta Stores|0|1000"}, lines.ToArray())
+        Next
     End Sub
 
     <Fact>
@@ -1194,30 +1205,41 @@ Public Class ConversionTests
 
     <Fact>
     Public Sub SalariesRemovingInvalidRowsDropsTheTotalRowOfTheDateColumn()
-        Dim lines As New List(Of String)
-        Using answers = host.Answering(DialogResult.Yes)
-            host.Run(
-                Sub()
-                    UserSheet(host.Excel, {"Date", "Employee", "Basic", "HRA", "PF", "Net Pay"},
-                              {New Date(2023, 4, 30), "Asha", 20000, 5000, 1800, 23200}, {New Date(2023, 4, 30), "Ravi", 15000, 4000, 1500, 17500},
-                              {"Total", Nothing, 35000, 9000, 3300, 40700})
-                    OnForm(Of T_CAAT.Frm_ConvertSalariesData)(
-                        Sub(f)
-                            f.txt_CompanyName.Text = "Omega Payroll"
-                            f.cb_SelectDate.SelectedItem = "Date" : f.cb_employeeName.SelectedItem = "Employee"
-                            f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("Basic"), True)
-                            f.chkl_SelectDeductions.SetItemChecked(f.chkl_SelectDeductions.Items.IndexOf("PF"), True)
-                            f.cb_SalaryPayable.SelectedItem = "Net Pay" : f.rb_LedgerNames.Checked = True
-                            f.btn_FillData.PerformClick()
-                            For Each r As DataGridViewRow In f.dgv_SalesData.Rows
-                                lines.Add(String.Join("|", r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value, r.Cells("EmployeeName").Value))
-                            Next
-                            f.Close()
-                        End Sub)
-                    host.Ribbon.Mnu_TCAAT_Salaries.PerformClick()
-                End Sub)
-        End Using
-        Assert.Equal({"Basic|20000|0|Asha", "PF|0|1800|Asha", "Net Pay|0|23200|Asha", "Basic|15000|0|Ravi", "PF|0|1500|Ravi", "Net Pay|0|17500|Ravi"}, lines.ToArray())
+        ' Once on the sheet alone, and once as the only sheet ticked for several sheets.
+        For Each several In {False, True}
+            Dim lines As New List(Of String)
+            Using answers = host.Answering(DialogResult.Yes)
+                host.Run(
+                    Sub()
+                        UserSheet(host.Excel, {"Date", "Employee", "Basic", "HRA", "PF", "Net Pay"},
+                                  {New Date(2023, 4, 30), "Asha", 20000, 5000, 1800, 23200}, {New Date(2023, 4, 30), "Ravi", 15000, 4000, 1500, 17500},
+                                  {"Total", Nothing, 35000, 9000, 3300, 40700})
+                        OnForm(Of T_CAAT.Frm_ConvertSalariesData)(
+                            Sub(f)
+                                If several Then
+                                    OnForm(Of T_CAAT.Frm_SelectMultipleBankstatements)(
+                                        Sub(d)
+                                            d.chk_SelectAll.Checked = True
+                                            d.btn_ok.PerformClick()
+                                        End Sub)
+                                    DirectCast(f.Controls.Find("RB_Multiple", True)(0), RadioButton).Checked = True
+                                End If
+                                f.txt_CompanyName.Text = "Omega Payroll"
+                                f.cb_SelectDate.SelectedItem = "Date" : f.cb_employeeName.SelectedItem = "Employee"
+                                f.chkl_SelectEarnings.SetItemChecked(f.chkl_SelectEarnings.Items.IndexOf("Basic"), True)
+                                f.chkl_SelectDeductions.SetItemChecked(f.chkl_SelectDeductions.Items.IndexOf("PF"), True)
+                                f.cb_SalaryPayable.SelectedItem = "Net Pay" : f.rb_LedgerNames.Checked = True
+                                f.btn_FillData.PerformClick()
+                                For Each r As DataGridViewRow In f.dgv_SalesData.Rows
+                                    lines.Add(String.Join("|", r.Cells("PartyName").Value, r.Cells("DebitAmt").Value, r.Cells("CreditAmount").Value, r.Cells("EmployeeName").Value))
+                                Next
+                                f.Close()
+                            End Sub)
+                        host.Ribbon.Mnu_TCAAT_Salaries.PerformClick()
+                    End Sub)
+            End Using
+            Assert.Equal({"Basic|20000|0|Asha", "PF|0|1800|Asha", "Net Pay|0|23200|Asha", "Basic|15000|0|Ravi", "PF|0|1500|Ravi", "Net Pay|0|17500|Ravi"}, lines.ToArray())
+        Next
     End Sub
 
     <Fact>
