@@ -11,8 +11,8 @@ Partial Class Frm_AdditionalLedgers
         Dim objCnAccess As OdbcConnection = Nothing
         Dim drLedgers1 As OdbcDataReader = Nothing
 
-        ' Every exception from here on is swallowed with no message. Because the items are cleared
-        ' first, a failed read leaves all the pickers empty.
+        ' A failed connection or read is shown to the user. Because the items are cleared first, it
+        ' leaves all the pickers empty.
         Try
             'make sure that the DropDownStyle is set to DropDown!
             Try
@@ -184,7 +184,7 @@ Partial Class Frm_AdditionalLedgers
             objCnAccess.Close()
 
         Catch objException As Exception
-
+            System.Windows.Forms.MessageBox.Show(objException.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Finally
             If drLedgers1 IsNot Nothing AndAlso Not drLedgers1.IsClosed Then drLedgers1.Close()
             If objCmdSelect IsNot Nothing Then objCmdSelect.Dispose()

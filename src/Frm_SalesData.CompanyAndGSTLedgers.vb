@@ -320,7 +320,7 @@ Partial Public Class Frm_SalesData
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -10,8 +10,8 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
 
     ''' <summary>
     ''' Fills the ten ledger dropdowns and a grid column with the distinct ledger names read over
-    ''' ODBC, and turns on type-ahead for the dropdowns. Every error is swallowed, so a failure
-    ''' part-way leaves the controls only partly filled, with no message.
+    ''' ODBC, and turns on type-ahead for the dropdowns. An error that ends the fill is shown to the
+    ''' user and leaves the controls only partly filled.
     ''' </summary>
     Protected Sub GetSalesLedgers()
         Try
@@ -180,7 +180,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Cr
             End Try
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -5,8 +5,8 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Rebuilds every ledger picker from the ledger names in the local accounting data. Any failure
-    ''' is swallowed, so the boxes may be left empty.
+    ''' Rebuilds every ledger picker from the ledger names in the local accounting data. A failed
+    ''' connection or read is shown to the user and leaves the boxes empty.
     ''' </summary>
     Protected Sub GetSalesLedgers()
 
@@ -155,7 +155,7 @@ Partial Public Class Frm_ServiceJrnl_AdditionalLedgers_Dr
                 Connection.Close()
             End Try
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
     End Sub
 
