@@ -26,7 +26,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Dim dr As DataRow
             sql = ""
             sql = "Select $Name From Ledger Where $Parent Contains 'Unsecured Loan'"
-            ' If the connection fails, the outer Catch swallows it.
+            ' If the connection fails, the outer Catch shows the error.
             conn.Open()
             Try
                 adp = New Odbc.OdbcDataAdapter(sql, conn)
@@ -41,7 +41,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -6,7 +6,7 @@ Partial Public Class Frm_LedgerScrutiny_3
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Refills the debtor list from the local Tally ODBC source. Every error is swallowed, so a
+    ''' Refills the debtor list from the local Tally ODBC source. Every error is shown, and a
     ''' failed read leaves the list empty.
     ''' </summary>
     Private Sub SundryDebtors4Ledgers()
@@ -38,7 +38,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             strQuery = "Select $Name From Ledger Where $_PrimaryGroup = 'Sundry Debtors'"
 
             ' If neither size matched, the connection has no connection string and Open throws,
-            ' which the outer Catch absorbs.
+            ' which the outer Catch shows.
             TallyConnection.Open()
 
             Try
@@ -55,6 +55,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -100,6 +101,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -145,6 +147,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -60,6 +60,7 @@ Partial Public Class Frm_LedgerScrutiny_3 'Dt 04-03-09
             Next
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -6,7 +6,7 @@ Partial Public Class Frm_LedgerScrutiny_3
 #Region "Fixed Assets Purchase during year"
     Private Sub FixedAssetsPurchaseDuringYear4Ledgers()
         Try
-            ' Rebuilt from scratch on each call; any failure below is swallowed, leaving the list
+            ' Rebuilt from scratch on each call; any failure below is shown and leaves the list
             ' empty.
             Ary_FixedAssetsPurchasedDuringYearLedgers.Clear()
             Dim odbcCon As New OdbcConnection
@@ -39,7 +39,7 @@ Partial Public Class Frm_LedgerScrutiny_3
             Next
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub

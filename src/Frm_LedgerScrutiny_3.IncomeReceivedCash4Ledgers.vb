@@ -36,6 +36,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_IncomeReceivedCash4Ledgers.Add(row(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class

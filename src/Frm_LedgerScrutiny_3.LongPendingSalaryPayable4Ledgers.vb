@@ -55,7 +55,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_SalaryPayableLedgers.Add(ro(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 #End Region

@@ -32,6 +32,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_RcptPymtsCashBankLedgers.Add(dtLedger.Item(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
         ' Outside the outer Try, so Cash is always added last, even when the connection or query
         ' fails.

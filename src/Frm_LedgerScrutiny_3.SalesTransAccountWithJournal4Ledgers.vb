@@ -50,7 +50,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_SalesAccountLedgers.Add(dr.Item(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -37,6 +37,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_TDSLiabilityDuringYearLedgers.Add(r(0))
             Next
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -35,7 +35,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                 Ary_SuspenseAccountLedgers.Add(row.Item(0))
             Next
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
