@@ -58,7 +58,10 @@ Partial Public Class Frm_ScheduleIIIReports
             Next
 
         Catch ex As Exception
-
+            ' Without the year's dates no report can be built, so the form closes.
+            MessageBox.Show(ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
+            Exit Sub
         End Try
 
         ' Keep only the text before the first space, which drops any time part after the date.
