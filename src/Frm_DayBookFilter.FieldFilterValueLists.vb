@@ -43,6 +43,8 @@ Partial Public Class Frm_DayBookFilter
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Dim I As Integer = 1
@@ -56,6 +58,8 @@ Partial Public Class Frm_DayBookFilter
             Catch ex As Exception
                 EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End Try
             Call Globals.ThisAddIn.Application.ActiveWorkbook.Sheets.Add()
