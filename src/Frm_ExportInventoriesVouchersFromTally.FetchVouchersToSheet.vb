@@ -27,6 +27,8 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             If Dtp_StartDate.Value.Date <= Dtp_EndDate.Value.Date Then
             Else
                 MessageBox.Show("Check the Start and End Period Dates.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End If
             STartProgressBar()
@@ -79,6 +81,7 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
                 ' Ends here without parsing when building the request or reading the response
                 ' fails.
                 EndProgressBar()
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Globals.ThisAddIn.Application.ScreenUpdating = True
                 MessageBox.Show("Error in Tally Connection: " & ex.Message, "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
