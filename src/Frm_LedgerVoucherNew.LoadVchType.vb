@@ -55,7 +55,7 @@ Partial Public Class Frm_LedgerVoucherNew
                     conObj.Open("DSN=TallyODBC64_9000;")
                 End If
 
-            Catch ex As Exception : GlobalVariable1.EndProgressBar() : MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Sub
+            Catch ex As Exception : GlobalVariable1.EndProgressBar() : MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) : Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True : Exit Sub
 
 
             End Try
@@ -69,7 +69,7 @@ Partial Public Class Frm_LedgerVoucherNew
                 '10/09/2023
                 rsObj.Open("Select " & srcdbfld & " from  " & src & " where $_TotalVouchers > 0", conObj, 1, 3)
 
-            Catch ex As Exception : GlobalVariable1.EndProgressBar() : MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Sub
+            Catch ex As Exception : GlobalVariable1.EndProgressBar() : MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information) : Globals.ThisAddIn.Application.ScreenUpdating = True : Globals.ThisAddIn.Application.DisplayAlerts = True : Exit Sub
 
             End Try
 
