@@ -58,6 +58,8 @@ Partial Public Class Frm_LedgerVoucher
         ' An empty response ends the load with no message.
         If xmlstr = Nothing Then
             GlobalVariable1.EndProgressBar()
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End If
         Try
@@ -134,7 +136,8 @@ Partial Public Class Frm_LedgerVoucher
         Catch ex As Exception
             GlobalVariable1.EndProgressBar()
             MessageBox.Show(ex.Message, "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-
+            Globals.ThisAddIn.Application.DisplayAlerts = True
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             Exit Sub
         End Try
         Globals.ThisAddIn.Application.DisplayAlerts = True
@@ -186,6 +189,8 @@ Partial Public Class Frm_LedgerVoucher
 
             If xmlstrCom = Nothing Then
                 GlobalVariable1.EndProgressBar()
+                Globals.ThisAddIn.Application.ScreenUpdating = True
+                Globals.ThisAddIn.Application.DisplayAlerts = True
                 Exit Sub
             End If
             Try
@@ -253,6 +258,8 @@ Partial Public Class Frm_LedgerVoucher
                     If Chk_Ext_VchType.Items.Count = 0 Then
                         GlobalVariable1.EndProgressBar()
                         MessageBox.Show("There are no voucher types for the specified period.", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Globals.ThisAddIn.Application.ScreenUpdating = True
+                        Globals.ThisAddIn.Application.DisplayAlerts = True
                         Exit Sub
                     End If
 
@@ -330,7 +337,8 @@ Partial Public Class Frm_LedgerVoucher
             Catch ex As Exception
                 GlobalVariable1.EndProgressBar()
                 MessageBox.Show(" Tally is not opened. Please Open Tally and select Company.", "eCAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+                Globals.ThisAddIn.Application.DisplayAlerts = True
+                Globals.ThisAddIn.Application.ScreenUpdating = True
                 Exit Sub
             End Try
             Try
