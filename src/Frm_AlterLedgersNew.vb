@@ -686,7 +686,7 @@ Public Class Frm_AlterLedgersNew
             Dim dt As New DataTable
 
             TallyMsg = strResponse
-            Dim Errs As Boolean = TallyMsg.Contains("<ERRORS>1</ERRORS>")
+            Dim Errs As Boolean = System.Text.RegularExpressions.Regex.IsMatch(TallyMsg, "<ERRORS>[1-9]")
             Dim startingTagPosition As Integer = 1
             Dim EndTagPosition As Integer = 1
             Dim dataresult As String = Nothing

@@ -198,11 +198,11 @@ Public Class Frm_BillWiseUpdateLedgers
             exitstatuss = ""
             Dim dt As New System.Data.DataTable()
             xmlstr = xmlstrresponse
-            bConError = xmlstr.Contains("<ERRORS>1</ERRORS>")
+            bConError = System.Text.RegularExpressions.Regex.IsMatch(xmlstr, "<ERRORS>[1-9]")
             Dim sIndex As Integer = 1
             Dim markAsIndex As Integer = 1
             Dim DesctxtOut As String = Nothing
-            ' The success branch runs only with no <LINEERROR> and no "<ERRORS>1</ERRORS>". Every
+            ' The success branch runs only with no <LINEERROR> and an ERRORS count of 0. Every
             ' other reply goes to the error branch.
             If iLast = 0 And bConError = False Then
                 Try

@@ -94,9 +94,9 @@ Public Class Frm_ImportCostCategory
             errr = ""
             Dim TagsTbl As New DataTable
             xmlString = tallyretruntext
-            Dim flagStatus As Boolean = xmlString.Contains("<ERRORS>1</ERRORS>")
+            Dim flagStatus As Boolean = System.Text.RegularExpressions.Regex.IsMatch(xmlString, "<ERRORS>[1-9]")
             ' The summary branch needs both conditions: no LINEERROR tag and no
-            ' "<ERRORS>1</ERRORS>" text. Otherwise the failure branch lists the same counts plus
+            ' ERRORS count above 0. Otherwise the failure branch lists the same counts plus
             ' the error text.
             If indexedPOS = 0 And flagStatus = False Then
                 Dim Ds As New DataSet

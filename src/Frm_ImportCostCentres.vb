@@ -120,15 +120,15 @@ Public Class Frm_ImportCostCentres
             Dim reader As New StreamReader(dataStream)
             Dim responseFromServer As String = reader.ReadToEnd().ToString
             Dim linNoerror As Integer = 0
-            ' InStrRev gives 0 when the tag is absent. Success needs neither a <LINEERROR> nor
-            ' <ERRORS>1</ERRORS> in the reply.
+            ' InStrRev gives 0 when the tag is absent. Success needs no <LINEERROR> and an
+            ' ERRORS count of 0 in the reply.
             linNoerror = InStrRev(responseFromServer, "<LINEERROR>")
             Dim XML As String = Nothing
             Dim message As String = Nothing
             message = ""
             Dim table As New DataTable
             XML = responseFromServer
-            Dim contains = XML.Contains("<ERRORS>1</ERRORS>")
+            Dim contains = System.Text.RegularExpressions.Regex.IsMatch(XML, "<ERRORS>[1-9]")
             If linNoerror = 0 And contains = False Then
                 Dim ds As New DataSet()
                 ' The reply is loaded as a DataSet, and the rows of its first table must have

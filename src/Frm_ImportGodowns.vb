@@ -204,8 +204,8 @@ Public Class Frm_ImportGodowns
 
             strData = responseData
             ' Success needs both no <LINEERROR> anywhere (InStrRev returns 0 when it is absent)
-            ' and no "<ERRORS>1</ERRORS>".
-            Dim IsError As Boolean = strData.Contains("<ERRORS>1</ERRORS>")
+            ' and an ERRORS count of 0.
+            Dim IsError As Boolean = System.Text.RegularExpressions.Regex.IsMatch(strData, "<ERRORS>[1-9]")
 
             If nErrLinepos = 0 And IsError = False Then
                 Dim data_set As New DataSet

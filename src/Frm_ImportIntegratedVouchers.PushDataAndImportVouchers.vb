@@ -59,9 +59,8 @@ Partial Public Class Frm_ImportIntegratedVouchers
             Dim ds As New DataTable
             APIRes = responseData
 
-            ' This matches an error count of exactly 1 only. Other counts reach the error branch
-            ' only through a LINEERROR tag.
-            Dim DoesError As Boolean = APIRes.Contains("<ERRORS>1</ERRORS>")
+            ' Any error count above 0 reaches the error branch, with or without a LINEERROR tag.
+            Dim DoesError As Boolean = System.Text.RegularExpressions.Regex.IsMatch(APIRes, "<ERRORS>[1-9]")
 
             Dim Tally_DocxmlDocumentStart As Integer = 1
             Dim Tally_DocxmlDocumentEnd As Integer = 1

@@ -94,9 +94,8 @@ Partial Public Class Frm_ImportLedgers
             Dim LineDetails As New DataTable
 
             Dim xmlStrng = responseFromServer
-            ' Only the literal text <ERRORS>1</ERRORS> sets this flag. Any other count in that tag
-            ' leaves it False.
-            Dim bisError As Boolean = xmlStrng.Contains("<ERRORS>1</ERRORS>")
+            ' Any ERRORS count above 0 sets this flag; a count of 0 leaves it False.
+            Dim bisError As Boolean = System.Text.RegularExpressions.Regex.IsMatch(xmlStrng, "<ERRORS>[1-9]")
 
             Dim _Ind1 As Integer = 1
             Dim _Ind2 As Integer = 1

@@ -78,10 +78,10 @@ Public Class Frm_ImportStockItems
             xmlText = responseFromServer
 
             Dim skip As Boolean
-            skip = xmlText.Contains("<ERRORS>1</ERRORS>")
+            skip = System.Text.RegularExpressions.Regex.IsMatch(xmlText, "<ERRORS>[1-9]")
 
-            ' The response counts as a success only with no LINEERROR tag and no
-            ' "<ERRORS>1</ERRORS>".
+            ' The response counts as a success only with no LINEERROR tag and an
+            ' ERRORS count of 0.
             If instrrev = 0 And skip = False Then
 
                 Dim tf As New DataSet()

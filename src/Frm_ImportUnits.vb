@@ -83,8 +83,8 @@ Public Class Frm_ImportUnits
             Dim responseString As String = sr.ReadToEnd().ToString()
             Dim isExists As Integer = 0
 
-            ' The response counts as a success only when it has no <LINEERROR> and not the exact
-            ' text <ERRORS>1</ERRORS>. Other error totals pass this check.
+            ' The response counts as a success only when it has no <LINEERROR> and an ERRORS
+            ' count of 0.
             isExists = InStrRev(responseString, "<LINEERROR>")
 
 
@@ -95,7 +95,7 @@ Public Class Frm_ImportUnits
             Dim dsty As New DataTable()
 
             dststr = responseString
-            chkstr = dststr.Contains("<ERRORS>1</ERRORS>")
+            chkstr = System.Text.RegularExpressions.Regex.IsMatch(dststr, "<ERRORS>[1-9]")
 
             If isExists = 0 And chkstr = False Then
                 Dim dataSet As New DataSet()

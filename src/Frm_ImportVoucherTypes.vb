@@ -72,14 +72,14 @@ Public Class Frm_ImportVoucherTypes
 
             Index = 0
             ' InStrRev returns 0 when the marker is absent. The post counts as successful only
-            ' when neither "<LINEERROR>" nor "<ERRORS>1</ERRORS>" appears.
+            ' when no "<LINEERROR>" appears and the ERRORS count is 0.
             Index = InStrRev(responseFromServer, "<LINEERROR>")
             Dim XMLString As String = Nothing
             Dim successMessage As String = Nothing
             successMessage = ""
             Dim dt As System.Data.DataTable = New System.Data.DataTable()
             XMLString = responseFromServer
-            XMLStatus = XMLString.Contains("<ERRORS>1</ERRORS>")
+            XMLStatus = System.Text.RegularExpressions.Regex.IsMatch(XMLString, "<ERRORS>[1-9]")
             'Check whether the response reports no line error and no errors
             If Index = 0 And XMLStatus = False Then
 

@@ -80,7 +80,7 @@ Public Class Frm_Import_Currencies
             Dim responseFromServer As String = reader.ReadToEnd().ToString()
             Dim INDEXOFSTRING As Integer = 0
             ' InStrRev returns a 1-based position, or 0 when the tag is absent. Only 0, together
-            ' with no "<ERRORS>1</ERRORS>", selects the success branch.
+            ' with an ERRORS count of 0, selects the success branch.
             INDEXOFSTRING = InStrRev(responseFromServer, "<LINEERROR>")
             Dim All_Errors As String = Nothing 'errors of all the
             Dim CheckError As Boolean
@@ -88,7 +88,7 @@ Public Class Frm_Import_Currencies
             errB = ""
             Dim dtblError As New DataTable
             All_Errors = responseFromServer
-            CheckError = All_Errors.Contains("<ERRORS>1</ERRORS>")
+            CheckError = System.Text.RegularExpressions.Regex.IsMatch(All_Errors, "<ERRORS>[1-9]")
             If INDEXOFSTRING = 0 And CheckError = False Then
                 Dim ds As New DataSet
                 'Read the XML into a DataSet

@@ -360,10 +360,9 @@ Public Class Frm_Input_VoucherTypes
             Dim dt As New DataTable
 
             Value = output
-            ' The first branch runs only when the response has no <LINEERROR> and does not contain
-            ' exactly <ERRORS>1</ERRORS>. A response reporting two errors without a LINEERROR
-            ' element still takes it.
-            PostedSuccessfully = Value.Contains("<ERRORS>1</ERRORS>")
+            ' The first branch runs only when the response has no <LINEERROR> and its ERRORS count
+            ' is 0.
+            PostedSuccessfully = System.Text.RegularExpressions.Regex.IsMatch(Value, "<ERRORS>[1-9]")
             If j = 0 And PostedSuccessfully = False Then
                 Dim ds As New DataSet
                 ds.ReadXml(New System.IO.StringReader(output))

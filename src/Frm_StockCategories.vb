@@ -57,8 +57,8 @@ Public Class Frm_StockCategories
             Dim responseFromServer As String = reader.ReadToEnd().ToString()
 
             Dim errstr As Integer = 0
-            ' InStrRev returns 0 when the text is absent. Success needs no LINEERROR tag and no
-            ' "<ERRORS>1</ERRORS>" in the server's reply.
+            ' InStrRev returns 0 when the text is absent. Success needs no LINEERROR tag and an
+            ' ERRORS count of 0 in the server's reply.
             errstr = InStrRev(responseFromServer, "<LINEERROR>")
 
             Dim XMLSTR As String = Nothing
@@ -67,7 +67,7 @@ Public Class Frm_StockCategories
             MsgStr = ""
             Dim tableDt As New DataTable
             XMLSTR = responseFromServer
-            chk = XMLSTR.Contains("<ERRORS>1</ERRORS>")
+            chk = System.Text.RegularExpressions.Regex.IsMatch(XMLSTR, "<ERRORS>[1-9]")
             If errstr = 0 And chk = False Then
                 Dim export As New DataSet
                 ' The reply is read into a DataSet. Each count in the first table, Created,

@@ -114,10 +114,10 @@ Public Class Frm_Stock_Items
             oNlytext = ""
             Dim dT As New DataTable
             t1 = returnStrXML
-            Dim ss = t1.Contains("<ERRORS>1</ERRORS>")
+            Dim ss = System.Text.RegularExpressions.Regex.IsMatch(t1, "<ERRORS>[1-9]")
 
-            ' The reply counts as a success only when it has no LINEERROR element and does not
-            ' contain the exact text <ERRORS>1</ERRORS>.
+            ' The reply counts as a success only when it has no LINEERROR element and its ERRORS
+            ' count is 0.
             If index = 0 And ss = False Then
                 Dim ds As New DataSet
                 ' The first table of the reply carries the Created, Altered, Combined, Ignored and

@@ -63,9 +63,8 @@ Partial Public Class Frm_importIntegratedMasters
             linerror = ""
             Dim dt As New DataTable
             StrResultCheck = StrResult
-            ' This matches only the literal "<ERRORS>1</ERRORS>". For example,
-            ' "<ERRORS>2</ERRORS>" leaves IsCreated False.
-            IsCreated = StrResultCheck.Contains("<ERRORS>1</ERRORS>")
+            ' Any ERRORS count above 0 sets IsCreated, with or without a LINEERROR tag.
+            IsCreated = System.Text.RegularExpressions.Regex.IsMatch(StrResultCheck, "<ERRORS>[1-9]")
             Dim ColumnCount As Integer = 1
             Dim ColumnCountXml As Integer = 1
             Dim XmlColumnName As String = Nothing

@@ -175,7 +175,7 @@ Public Module GlobalFunctions
             Exit Sub
         End Try
         Dim summary As String = ""
-        If InStr(reply, "<LINEERROR>") = 0 And Not reply.Contains("<ERRORS>1</ERRORS>") Then
+        If InStr(reply, "<LINEERROR>") = 0 And Not System.Text.RegularExpressions.Regex.IsMatch(reply, "<ERRORS>[1-9]") Then
             Try
                 Dim Ds As New DataSet
                 Ds.ReadXml(New StringReader(reply))
