@@ -238,9 +238,9 @@ Partial Public Class Frm_PurcReg_Basic
                         If DB_Trendline4 = "Debit" Then
                             If qt <> 0 And qt1 <> 0 Then
 
-                                ' Both sides are nonzero, so the net is debit minus credit: 500
-                                ' and 200 give 300.
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt - qt1
+                                ' Both sides are nonzero, so the net is credit minus debit: 500
+                                ' and 200 give -300.
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1 - qt
 
                             ElseIf qt = 0 Then
 
@@ -248,15 +248,15 @@ Partial Public Class Frm_PurcReg_Basic
 
                             Else
 
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = -Math.Abs(qt)
 
                             End If
 
                         ElseIf DB_Trendline4 = "Credit" Then
                             If qt1 <> 0 And qt <> 0 Then
 
-                                ' Here credit is the base, so credit 200 and debit 500 give -300.
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1 - qt
+                                ' Here credit is the minus side, so credit 200 and debit 500 give 300.
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt - qt1
 
 
                             ElseIf qt1 = 0 Then
@@ -265,7 +265,7 @@ Partial Public Class Frm_PurcReg_Basic
 
                             Else
 
-                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = qt1
+                                Globals.ThisAddIn.Application.Cells(l, totalCol).value = -Math.Abs(qt1)
 
                             End If
                         End If
