@@ -658,11 +658,10 @@ Partial Public Class Frm_Audit_CashBankTrans
                                 strVchNum = tempNode.InnerText
                                 ' The first six characters are cut, then the last character after
                                 ' trimming. For example, a 10-character text keeps the 3
-                                ' characters at positions 6 to 8. The second cut uses the length
-                                ' before trimming. Text shorter than six characters throws, and
-                                ' nothing is added to arrVchNum for that voucher.
+                                ' characters at positions 6 to 8. Text shorter than six characters
+                                ' throws, and nothing is added to arrVchNum for that voucher.
                                 strVchNum = strVchNum.Remove(0, 6)
-                                strVchNum = strVchNum.Trim().Remove(strVchNum.Length - 1)
+                                strVchNum = strVchNum.Trim().Remove(strVchNum.Trim().Length - 1)
                             Else
                                 strVchNum = "-"
                             End If

@@ -896,7 +896,7 @@ Partial Public Class Frm_Audit_Exceptions
                                 ' "123456789" becomes "789" and then "78". Text shorter than six
                                 ' characters throws, and the Catch skips the Add for that entry.
                                 DSPEXPLVCHNUMBER_Vch_List = DSPEXPLVCHNUMBER_Vch_List.Remove(0, 6)
-                                DSPEXPLVCHNUMBER_Vch_List = DSPEXPLVCHNUMBER_Vch_List.Trim().Remove(DSPEXPLVCHNUMBER_Vch_List.Length - 1)
+                                DSPEXPLVCHNUMBER_Vch_List = DSPEXPLVCHNUMBER_Vch_List.Trim().Remove(DSPEXPLVCHNUMBER_Vch_List.Trim().Length - 1)
                             Else
 
                                 DSPEXPLVCHNUMBER_Vch_List = "-"

@@ -743,13 +743,11 @@ Partial Public Class Frm_LedgerScrutiny_3
                             If nodeop4.InnerText <> "" Then
                                 DSPEXPLVCHNUMBER = nodeop4.InnerText
                                 ' The first six characters are dropped, then the last character
-                                ' after Trim. Length is read before Trim runs. Example:
-                                ' "abcdef123)" becomes "123)", then "123". If Trim shortens the
-                                ' string, or the value has fewer than six characters, Remove
-                                ' throws. The catch then skips the Add, and later numbers shift up
-                                ' one row.
+                                ' after Trim. Example: "abcdef123)" becomes "123)", then "123". If
+                                ' the value has fewer than six characters, Remove throws. The catch
+                                ' then skips the Add, and later numbers shift up one row.
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Trim().Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
                             End If
@@ -1646,7 +1644,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                             If nodeop4.InnerText <> "" Then
                                 DSPEXPLVCHNUMBER = nodeop4.InnerText
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Trim().Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
                             End If

@@ -731,7 +731,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' shorter than 6 characters throws, no entry is added, and later
                                 ' numbers in this reply shift up one row.
                                 EXPLVCHNUMBER = EXPLVCHNUMBER.Remove(0, 6)
-                                EXPLVCHNUMBER = EXPLVCHNUMBER.Trim.Remove((EXPLVCHNUMBER.Length) - 1)
+                                EXPLVCHNUMBER = EXPLVCHNUMBER.Trim.Remove(EXPLVCHNUMBER.Trim.Length - 1)
                             Else
                                 EXPLVCHNUMBER = "-"
                             End If

@@ -760,7 +760,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' Text shorter than six characters throws, the catch skips the
                                 ' Add, and this list falls one short.
                                 v4 = v4.Remove(0, 6)
-                                v4 = v4.Trim().Remove(v4.Length - 1)
+                                v4 = v4.Trim().Remove(v4.Trim().Length - 1)
                             Else
                                 v4 = "-"
                             End If

@@ -717,7 +717,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' throws and the catch adds nothing. Every later number in this
                                 ' list then moves up one row.
                                 VNarration = VNarration.Remove(0, 6)
-                                VNarration = VNarration.Trim.Remove(VNarration.Length() - 1)
+                                VNarration = VNarration.Trim.Remove(VNarration.Trim.Length - 1)
                             Else
                                 VNarration = "-"
                             End If

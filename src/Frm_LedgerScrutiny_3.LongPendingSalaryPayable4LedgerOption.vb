@@ -663,7 +663,7 @@ Partial Public Class Frm_LedgerScrutiny_3
                                 ' shorter than seven characters makes Remove throw, the Catch
                                 ' skips the Add, and this list ends up shorter than the date list.
                                 DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Remove(0, 6)
-                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Length - 1)
+                                DSPEXPLVCHNUMBER = DSPEXPLVCHNUMBER.Trim().Remove(DSPEXPLVCHNUMBER.Trim().Length - 1)
                             Else
                                 DSPEXPLVCHNUMBER = "-"
                             End If

@@ -146,7 +146,7 @@ Partial Class Frm_LedgerVoucherFinal
                             ' shorter than six characters throws and adds no entry, which shifts
                             ' every later number by one row.
                             vchNumber = vchNumber.Remove(0, 6)
-                            vchNumber = vchNumber.Trim().Remove(vchNumber.Length - 1)
+                            vchNumber = vchNumber.Trim().Remove(vchNumber.Trim().Length - 1)
                         Else
                             vchNumber = "-"
                         End If

@@ -179,7 +179,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                             ' For example, "ABCDEF123)" becomes "123". Text shorter than seven
                             ' characters throws, and no number is added for it.
                             dspvchnumber = dspvchnumber.Remove(0, 6)
-                            dspvchnumber = dspvchnumber.Trim().Remove(dspvchnumber.Length - 1)
+                            dspvchnumber = dspvchnumber.Trim().Remove(dspvchnumber.Trim().Length - 1)
                         Else
                             dspvchnumber = "-"
                         End If

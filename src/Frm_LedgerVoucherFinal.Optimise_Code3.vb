@@ -152,7 +152,7 @@ Partial Public Class Frm_LedgerVoucherFinal
                             ' number is added for that entry. For 12 characters with no outer
                             ' spaces, characters 7 through 11 remain.
                             strvchno = strvchno.Remove(0, 6)
-                            strvchno = strvchno.Trim().Remove(strvchno.Length - 1)
+                            strvchno = strvchno.Trim().Remove(strvchno.Trim().Length - 1)
                         Else
                             strvchno = "-"
                         End If
