@@ -88,15 +88,16 @@ Partial Public Class Frm_ExportInventoriesVouchersFromTally
             EndProgressBar()
 
             MessageBox.Show("No records to Append", "T-CAAT", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            ' Alerts are off so Delete does not ask for confirmation. Only a sheet whose name
-            ' contains "Append" is removed, which leaves the user's own active sheet in place.
+            ' Alerts are off so Delete does not ask for confirmation. Only the sheet AppendFiles1
+            ' added is removed: its name contains "Append", and it is not PriName, the user's own
+            ' sheet, which is still the active one when the error comes before that sheet is added.
             Globals.ThisAddIn.Application.DisplayAlerts = False
 
             Dim actsheet As String = Nothing
 
             actsheet = Globals.ThisAddIn.Application.ActiveSheet.Name
 
-            If actsheet.Contains("Append") = True Then
+            If actsheet.Contains("Append") = True And actsheet <> PriName Then
                 Globals.ThisAddIn.Application.ActiveSheet.Delete()
             End If
 
