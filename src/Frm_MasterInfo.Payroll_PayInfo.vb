@@ -187,15 +187,16 @@ Partial Public Class Frm_MasterInfo
                 End If
 
                 ' In the default layout, columns 15 to 18 (O to R) are Is Cost Center On, Show In
-                ' Payslip, Use For Gratuity and Is TDS Projected. In display-field mode, whatever
-                ' fields sit in these columns are converted too. If row 2 is blank, End(xlDown)
-                ' runs to the next filled cell or the bottom of the sheet.
+                ' Payslip, Use For Gratuity and Is TDS Projected. In display-field mode other
+                ' fields can sit in these columns, so they are left as read. If row 2 is blank,
+                ' End(xlDown) runs to the next filled cell or the bottom of the sheet.
+                If Rb_Default.Checked = True Then
                 Globals.ThisAddIn.Application.Cells(2, 15).select
                 Globals.ThisAddIn.Application.ActiveSheet.Range(Globals.ThisAddIn.Application.Selection, Globals.ThisAddIn.Application.Selection.End(EXCEL.XlDirection.xlDown)).Select()
 
-                ' "-1" must be replaced before "1". Otherwise -1 turns into "-Yes". Because the
-                ' match is xlPart, any cell containing a 1 or a 0 is changed as well. For example,
-                ' 10 becomes "Yes0" and then "YesNo".
+                ' "-1" must be replaced before "1". Otherwise -1 turns into "-Yes". The match is
+                ' xlPart, which is safe here because in the default layout these columns hold
+                ' only flag values.
                 Globals.ThisAddIn.Application.Selection.Replace(What:="-1", _
                                Replacement:="Yes", LookAt:=EXCEL.XlLookAt.xlPart, _
                                SearchOrder:=EXCEL.XlSearchOrder.xlByRows, MatchCase:=False, _
@@ -270,6 +271,7 @@ Partial Public Class Frm_MasterInfo
                                SearchOrder:=EXCEL.XlSearchOrder.xlByRows, MatchCase:=False, _
                                SearchFormat:=False, _
                                ReplaceFormat:=False)
+                End If
 
                 Globals.ThisAddIn.Application.ActiveSheet.Tab.ColorIndex = 4
                 Globals.ThisAddIn.Application.ActiveSheet.columns.autofit

@@ -281,6 +281,38 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub MasterInfoSalaryInfoKeepsAChosenBalanceInTheFlagColumns()
+        Dim books = Accounting.Query("Select $Name, $_ClosingBalance from PayHead").Rows.Cast(Of DataRow)().ToDictionary(Function(r) CStr(r(0)), Function(r) CDec(r(1)))
+        Dim lines As List(Of Dictionary(Of String, Object)) = Nothing
+        Using answers = host.Answering()
+            host.Run(
+                Sub()
+                    Dim before = host.SheetNames()
+                    Jobs.Click(Of T_CAAT.Frm_MasterInfo)(host.Ribbon.Mnu_TCAAT_MasterInfo,
+                        Sub(f)
+                            f.Rb_Display_Flds.Checked = True
+                            ' The first 14 fields and then Closing Balance, which comes 15th: where the default
+                            ' layout has Is Cost Center On.
+                            Jobs.Run(Of T_CAAT.Frm_DisplayFields_TCAAT)(Sub() f.Chk_Payroll_PayInfo.Checked = True,
+                                Sub(d)
+                                    For i = 0 To 13
+                                        d.Chk_DisplayFlds.SetItemChecked(i, True)
+                                    Next
+                                    d.Chk_DisplayFlds.SetItemChecked(d.Chk_DisplayFlds.Items.IndexOf("Closing Balance"), True)
+                                    d.Btn_OK.PerformClick()
+                                End Sub)
+                            f.Btn_OK.PerformClick()
+                        End Sub)
+                    lines = Sheets.Rows(host.Excel, host.SheetNames().Except(before).Single(Function(n) n.StartsWith("Mst_SalaryInfo")))
+                End Sub)
+        End Using
+        Assert.Equal(books.Count, lines.Count)
+        For Each l In lines
+            Assert.Equal(books(CStr(l("Name"))), Amount(l, "ClosingBalance"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MasterInfoRevenueLedgersWriteTheFieldsChosenForThem()
         Dim revenueGroups = {"Direct Expenses", "Direct Incomes", "Indirect Expenses", "Indirect Incomes", "Purchase Accounts", "Sales Accounts"}
         Dim books = Accounting.Query("Select $Name, $_PrimaryGroup from Ledger").Rows.Cast(Of DataRow)().
