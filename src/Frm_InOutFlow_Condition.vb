@@ -130,7 +130,7 @@ Public Class Frm_InOutFlow_Condition
                 DB_SecondFld = Nothing
 
                 ' SelectedItem is Nothing when a list is empty, as in row-wise with no cost
-                ' categories or more than four. ToString then throws and the inner Catch swallows
+                ' categories. ToString then throws and the inner Catch swallows
                 ' it. DB_FileName is not set, and the dialog still closes.
                 DB_FirstFld = Cbo_DB_SelectFld.SelectedItem.ToString
                 DB_SecondFld = Cbo_DB_SummarizedOn.SelectedItem.ToString
@@ -272,7 +272,7 @@ Public Class Frm_InOutFlow_Condition
     ''' <summary>
     ''' Rebuilds the lists when Row-Wise becomes checked, and here the items depend on the cost
     ''' category count. With 1 category the numbered fields run to 1, with 2 they run to 2, and with
-    ''' 3 or 4 they run to 3. With 0 or more than 4 categories no branch matches and all lists stay
+    ''' 3 or more they run to 3. With 0 categories no branch matches and all lists stay
     ''' empty, for Details as well.
     ''' </summary>
     Private Sub Rb_Row_Wise_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Rb_Row_Wise.CheckedChanged
@@ -283,9 +283,9 @@ Public Class Frm_InOutFlow_Condition
             Try
                 If Rb_InFlowStatement.Checked = True And Rb_OutFlow_Statement.Checked = True Then
                     If Rb_Details.Checked = True Then
-                        ' The Details items are the same for counts 1 to 4. The count test only
-                        ' keeps them empty outside that range.
-                        If Ary_ListOfCC.Count = 4 Then
+                        ' The Details items are the same for any count from 1 up. The count test
+                        ' only keeps them empty with no category.
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("LedgerName")
                             Cbo_DB_SummarizedOn.Items.Add("Credit")
                             Cbo_DB_SummarizedOnSec.Items.Add("Debit")
@@ -303,8 +303,8 @@ Public Class Frm_InOutFlow_Condition
                             Cbo_DB_SummarizedOnSec.Items.Add("Debit")
                         End If
                     ElseIf Rb_Summary.Checked = True Then
-                        ' Four categories still give three numbered fields, the same as three.
-                        If Ary_ListOfCC.Count = 4 Then
+                        ' Four or more categories still give three numbered fields, the same as three.
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("CostCentre1")
                             Cbo_DB_SelectFld.Items.Add("CostCentre2")
                             Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -350,7 +350,7 @@ Public Class Frm_InOutFlow_Condition
                     End If
                 ElseIf Rb_InFlowStatement.Checked = True Then
                     If Rb_Details.Checked = True Then
-                        If Ary_ListOfCC.Count = 4 Then
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("LedgerName")
                             Cbo_DB_SummarizedOn.Items.Add("Credit")
 
@@ -368,7 +368,7 @@ Public Class Frm_InOutFlow_Condition
 
                         End If
                     ElseIf Rb_Summary.Checked = True Then
-                        If Ary_ListOfCC.Count = 4 Then
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("CostCentre1")
                             Cbo_DB_SelectFld.Items.Add("CostCentre2")
                             Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -402,7 +402,7 @@ Public Class Frm_InOutFlow_Condition
                     End If
                 ElseIf Rb_OutFlow_Statement.Checked = True Then
                     If Rb_Details.Checked = True Then
-                        If Ary_ListOfCC.Count = 4 Then
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("LedgerName")
                             Cbo_DB_SummarizedOn.Items.Add("Debit")
 
@@ -422,7 +422,7 @@ Public Class Frm_InOutFlow_Condition
 
                         End If
                     ElseIf Rb_Summary.Checked = True Then
-                        If Ary_ListOfCC.Count = 4 Then
+                        If Ary_ListOfCC.Count >= 4 Then
                             Cbo_DB_SelectFld.Items.Add("CostCentre1")
                             Cbo_DB_SelectFld.Items.Add("CostCentre2")
                             Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -504,7 +504,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
                         Cbo_DB_SummarizedOnSec.Items.Add("Debit")
@@ -522,7 +522,7 @@ Public Class Frm_InOutFlow_Condition
                         Cbo_DB_SummarizedOnSec.Items.Add("Debit")
                     End If
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -584,7 +584,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
 
@@ -602,7 +602,7 @@ Public Class Frm_InOutFlow_Condition
 
                     End If
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -651,7 +651,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Debit")
                     ElseIf Ary_ListOfCC.Count = 3 Then
@@ -666,7 +666,7 @@ Public Class Frm_InOutFlow_Condition
                     End If
 
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -740,7 +740,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
                         Cbo_DB_SummarizedOnSec.Items.Add("Debit")
@@ -758,7 +758,7 @@ Public Class Frm_InOutFlow_Condition
                         Cbo_DB_SummarizedOnSec.Items.Add("Debit")
                     End If
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -820,7 +820,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Debit")
                     ElseIf Ary_ListOfCC.Count = 3 Then
@@ -835,7 +835,7 @@ Public Class Frm_InOutFlow_Condition
                     End If
 
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -884,7 +884,7 @@ Public Class Frm_InOutFlow_Condition
                 End If
             ElseIf Rb_Row_Wise.Checked = True Then
                 If Rb_Details.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
 
@@ -902,7 +902,7 @@ Public Class Frm_InOutFlow_Condition
 
                     End If
                 ElseIf Rb_Summary.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -963,9 +963,9 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SummarizedOn.Items.Add("Credit")
                     Cbo_DB_SummarizedOnSec.Items.Add("Debit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    ' As in the row-wise handler, Details items appear only for 1 to 4 cost
-                    ' categories.
-                    If Ary_ListOfCC.Count = 4 Then
+                    ' As in the row-wise handler, Details items appear only with at least one
+                    ' cost category.
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
                         Cbo_DB_SummarizedOnSec.Items.Add("Debit")
@@ -988,7 +988,7 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SelectFld.Items.Add("LedgerName")
                     Cbo_DB_SummarizedOn.Items.Add("Credit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Credit")
                     ElseIf Ary_ListOfCC.Count = 3 Then
@@ -1007,7 +1007,7 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SelectFld.Items.Add("LedgerName")
                     Cbo_DB_SummarizedOn.Items.Add("Debit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("LedgerName")
                         Cbo_DB_SummarizedOn.Items.Add("Debit")
                     ElseIf Ary_ListOfCC.Count = 3 Then
@@ -1036,7 +1036,7 @@ Public Class Frm_InOutFlow_Condition
     ''' <summary>
     ''' Rebuilds the lists when Summary becomes checked. Column-wise offers the single CostCentre
     ''' field. Row-wise offers numbered CostCentre, Credit and Debit fields, up to three by cost
-    ''' category count, and none for 0 or more than 4.
+    ''' category count, and none for 0.
     ''' </summary>
     Private Sub Rb_Summary_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Rb_Summary.CheckedChanged
         If Rb_Summary.Checked = True Then
@@ -1049,7 +1049,7 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SummarizedOn.Items.Add("CC_Credit")
                     Cbo_DB_SummarizedOnSec.Items.Add("CC_Debit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -1098,7 +1098,7 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SelectFld.Items.Add("CostCentre")
                     Cbo_DB_SummarizedOn.Items.Add("CC_Credit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
@@ -1134,7 +1134,7 @@ Public Class Frm_InOutFlow_Condition
                     Cbo_DB_SelectFld.Items.Add("CostCentre")
                     Cbo_DB_SummarizedOn.Items.Add("CC_Debit")
                 ElseIf Rb_Row_Wise.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("CostCentre1")
                         Cbo_DB_SelectFld.Items.Add("CostCentre2")
                         Cbo_DB_SelectFld.Items.Add("CostCentre3")
