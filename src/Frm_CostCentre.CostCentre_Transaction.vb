@@ -1793,13 +1793,13 @@ Partial Public Class Frm_CostCentre
                             inventoryEntries = xNodes.SelectNodes("ALLINVENTORYENTRIES.LIST/ACCOUNTINGALLOCATIONS.LIST")      '-----------------
 
                             Dim inventoryEntriesRow As Integer = 0
-                            ' The test uses rowsCount from the LEDGERENTRIES loop just above. The
-                            ' first inventory allocation fills the last row only when that loop
-                            ' found no entries.
+                            ' The test uses the counts of both ledger loops above. The first
+                            ' inventory allocation fills the last row only when neither loop found
+                            ' any entry.
                             For Each inventx0tx As XmlNode In inventoryEntries
                                 'Finds all the node by name that matches
 
-                                If rowsCount = 0 Then             'Transaction is FROM
+                                If rowsCount = 0 And allledgerRowsCount = 0 Then             'Transaction is FROM
                                     Dim sLedgerName As String = ""
                                     Dim sAmount As String = ""
 

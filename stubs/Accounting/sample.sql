@@ -344,6 +344,7 @@ INSERT INTO tl_costentry (`$VoucherID`, `$LedgerName`, `$Category`, `$CostCentre
  (9, 'Basic Pay', 'Primary Cost Category', 'Priya Nair', -25000),
  (13, 'Sales - Local', 'Primary Cost Category', 'Pune Branch', 46500),
  (17, 'Sales - Local', 'Primary Cost Category', 'Head Office', -15000),
+ (17, 'Alpha Retail', 'Departments', 'Sales Dept', 17700),
  (20, 'Electricity Charges', 'Primary Cost Category', 'Head Office', -8450),
  (24, 'Sales - Local', 'Primary Cost Category', 'Head Office', 24000),
  (30, 'Sales - Local', 'Departments', 'Sales Dept', 46000),
