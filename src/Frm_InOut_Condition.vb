@@ -9,9 +9,9 @@ Imports System.ComponentModel
 Public Class Frm_InOut_Condition
 
     ''' <summary>
-    ''' Holds the cost category names read by ListOfCostCategory. Its Count (1 to 4) sets how many
-    ''' numbered Debit/Credit and CostCentre entries the row-wise lists get. With a count of 0 or
-    ''' more than 4, the row-wise lists are left empty.
+    ''' Holds the cost category names read by ListOfCostCategory. Its Count (1 or more) sets how many
+    ''' numbered Debit/Credit and CostCentre entries the row-wise lists get. With a count of 0,
+    ''' the row-wise lists are left empty.
     ''' </summary>
     Dim Ary_ListOfCC As New ArrayList
     Dim Ary_Count_CC As New ArrayList
@@ -269,8 +269,8 @@ Public Class Frm_InOut_Condition
     ''' <summary>
     ''' Row-wise gives one numbered Debit/Credit suffix and one CostCentre entry per cost category,
     ''' capped at three. Example: 2 categories give Debit, Debit1, Debit2 (plus the matching Credit
-    ''' entries when both statements are on) and group-by CostCentre1, CostCentre2. Any count
-    ''' outside 1 to 4 leaves the lists empty.
+    ''' entries when both statements are on) and group-by CostCentre1, CostCentre2. A count of 0
+    ''' leaves the lists empty.
     ''' </summary>
     Private Sub Rb_Row_Wise_CheckedChanged(sender As Object, e As EventArgs) Handles Rb_Row_Wise.CheckedChanged
         If Rb_Row_Wise.Checked = True Then
@@ -281,7 +281,7 @@ Public Class Frm_InOut_Condition
             Try
                 If Rb_InFlowStatement.Checked = True And Rb_OutFlow_Statement.Checked = True Then
                     ' Counts 4 and 3 produce identical lists, with suffix 3 as the highest.
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("Date")
 
                         Chk_SummarisedOn.Items.Add("Debit")
@@ -342,7 +342,7 @@ Public Class Frm_InOut_Condition
                         Cbo_GroupBy.Items.Add("CostCentre1")
                     End If
                 ElseIf Rb_InFlowStatement.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("Date")
 
                         Chk_SummarisedOn.Items.Add("Credit")
@@ -390,7 +390,7 @@ Public Class Frm_InOut_Condition
                         Cbo_GroupBy.Items.Add("CostCentre1")
                     End If
                 ElseIf Rb_OutFlow_Statement.Checked = True Then
-                    If Ary_ListOfCC.Count = 4 Then
+                    If Ary_ListOfCC.Count >= 4 Then
                         Cbo_DB_SelectFld.Items.Add("Date")
 
                         Chk_SummarisedOn.Items.Add("Debit")
@@ -478,7 +478,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Debit")
@@ -554,7 +554,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Credit")
@@ -617,7 +617,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Debit")
@@ -699,7 +699,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Debit")
@@ -775,7 +775,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Debit")
@@ -838,7 +838,7 @@ Public Class Frm_InOut_Condition
                 Cbo_GroupBy.Items.Add("Category")
                 Cbo_GroupBy.Items.Add("CostCentre")
             ElseIf Rb_Row_Wise.Checked = True Then
-                If Ary_ListOfCC.Count = 4 Then
+                If Ary_ListOfCC.Count >= 4 Then
                     Cbo_DB_SelectFld.Items.Add("Date")
 
                     Chk_SummarisedOn.Items.Add("Credit")
